@@ -1,0 +1,14 @@
+using System;
+
+namespace Agora.Athena.Datasources
+{
+    /// <summary>
+    /// Carries no message or inner exception; only its type tells callers what went wrong.
+    /// </summary>
+    public class AthenaDisplayNumberException : System.Exception
+    {
+        public AthenaDisplayNumberException() : base()
+        {
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Agora.Athena.Render
+{
+    /// <summary>
+    /// Page orientation used when rendering.
+    /// </summary>
+    public enum AthenaPageOrientation
+    {
+        Portrait,
+        Landscape
+    }
+}

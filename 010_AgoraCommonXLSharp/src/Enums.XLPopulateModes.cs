@@ -1,0 +1,13 @@
+namespace Agora.Common.XLSharp {
+    /// <summary>
+    /// These are bit flags: IgnoreAll, 7, is IgnoreCells | IgnoreObjects | IgnoreFormatting.
+    /// Default, 0, ignores nothing.
+    /// </summary>
+    public enum XLPopulateModes {
+        Default = 0,
+        IgnoreCells = 1,
+        IgnoreObjects = 2,
+        IgnoreFormatting = 4,
+        IgnoreAll = 7
+    }
+}

@@ -1,0 +1,13 @@
+namespace Agora.Common.XLSharp.Read.Records.Escher.Local
+{
+    /// <summary>
+    /// Kept only so the record type is recognised; its body is not parsed.
+    /// </summary>
+    internal class EscherDeletedPsplRecord : EscherBaseRecord
+    {
+        public EscherDeletedPsplRecord(int length, int version, int offset, BiffRecord record)
+            : base(XLEscherRecordTypes.DeletedPspl, length, version, offset, record, false)
+        {
+        }
+    }
+}

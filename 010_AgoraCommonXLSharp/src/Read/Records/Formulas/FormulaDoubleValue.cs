@@ -1,0 +1,25 @@
+using System.Collections.Generic;
+using Agora.Common.XLSharp.Helpers;
+
+namespace Agora.Common.XLSharp.Read.Records.Formulas
+{
+    /// <summary>
+    /// Number constant: 8 bytes read as a double.
+    /// </summary>
+    internal class FormulaDoubleValue : FormulaBase
+    {
+        private double _value = 0;
+
+        public FormulaDoubleValue(byte[] data, int offset)
+            : base(data, XLFormulas.Double, offset, 8)
+        {
+            _value = DoubleHelper.GetDouble(data, offset);
+        }
+
+        internal override void BuildFormulaSymbol(XLWorkbook workbook, System.Collections.Generic.Stack<string> stack, int relRow, int relColumn)
+        {
+            // Uses current-culture formatting, so the decimal separator can vary between machines.
+            stack.Push(_value.ToString());
+        }
+    }
+}

@@ -1,0 +1,93 @@
+using System;
+
+namespace Agora.Common.XLSharp.Read.Records.Formulas {
+    /// <summary>
+    /// Token ids read from a formula's byte stream; a value missing here has no name, so members
+    /// must keep their exact numbers.
+    /// </summary>
+    internal enum XLFormulas {
+	Expr =			0x01,
+	Table =			0x02,
+	Add =			0x03,
+	Subtract =		0x04,
+	Multiply =		0x05,
+	Divide =		0x06,
+	Power =			0x07,
+	Concat =		0x08,
+	LessThan =		0x09,
+	LessEqual =		0x0A,
+	Equal =			0x0B,
+	GreaterEqual =          0x0C,
+	GreaterThan =           0x0D,
+	NotEqual =              0x0E,
+	Intersect =		0x0F,
+	Union =			0x10,
+	Range =			0x11,
+	UnaryPlus =		0x12,
+	UnaryMinus =		0x13,
+	Percent =		0x14,
+	Parenthesis =		0x15,
+	MissingArg =		0x16,
+	String =		0x17,
+	Extended =		0x18,
+	Attribute =		0x19,
+	Sheet =			0x1A,
+	SheetEnd =		0x1B,
+	Error =			0x1C,
+	Bool =			0x1D,
+	Integer =		0x1E,
+	Double =		0x1F,
+	Array =			0x20,
+	/// <summary>
+	/// The 0x2x, 0x4x and 0x6x ranges repeat the same token kinds, each 0x20 apart: Function1 0x21,
+	/// Function2 0x41 and Function3 0x61 differ only in those bits.
+	/// </summary>
+	Function1 =		0x21,
+	FunctionVar1 =		0x22,
+	NamedRange1 =		0x23,
+	Ref1 =			0x24,
+	Area1 =			0x25,
+	MemArea =		0x26,
+	MemError =		0x27,
+	MemNoMem =		0x28,
+	MemFunction1 =		0x29,
+	RefError1 =		0x2A,
+	AreaError =		0x2B,
+	RefV1 =			0x2C,
+	AreaV1 =		0x2D,
+	MemAreaV =              0x2E,
+	NoMemV =		0x2F,
+        /// <summary>
+        /// The 0x30 to 0x37 range has no members, so those ids have no name.
+        /// </summary>
+        FuncCE =		0x38,		
+	Name1 =			0x39,
+	Ref3D1 =		0x3A,
+	Area3D1 =		0x3B,
+	RefError3D =		0x3C,
+	AreaError3D =		0x3D,
+	Function2 =		0x41,
+	FunctionVar2 =		0x42,
+	NamedRange2 =		0x43,
+	Ref2 =			0x44,
+	Area2 =			0x45,
+	MemFunction2 =		0x49,
+	RefError2 =		0x4A,
+	RefV2 =			0x4C,
+	AreaV2 =		0x4D,
+	Name2 =			0x59,
+        Ref3D2 =                0x5A,
+        Area3D2 =               0x5B,
+	        
+        Function3 =		0x61,
+	FunctionVar3 =		0x62,
+	NamedRange3 =		0x63,
+	Ref3 =			0x64,
+	Area3 =			0x65,
+	MemFunction3 =		0x69,
+	RefError3 =		0x6A,
+	RefV3 =			0x6C,
+	AreaV3 =		0x6D,
+	Ref3D3 =		0x7A,
+    }
+}

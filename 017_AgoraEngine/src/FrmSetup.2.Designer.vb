@@ -1,0 +1,50 @@
+Partial Class FrmSetup
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents MenuAddDatabaseTextFiles As System.Windows.Forms.MenuItem
+    Public WithEvents MenuAddDatabaseXL As System.Windows.Forms.MenuItem
+    Public WithEvents MenuAddDatabaseMSSQL As System.Windows.Forms.MenuItem
+    Public WithEvents MenuAddDatabaseOracle As System.Windows.Forms.MenuItem
+    Public WithEvents MenuDeleteConnection As System.Windows.Forms.MenuItem
+    Public WithEvents MenuDelete As System.Windows.Forms.MenuItem
+    Public WithEvents MenuTestConnection As System.Windows.Forms.MenuItem
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents LvConnections As System.Windows.Forms.ListView
+    Friend WithEvents Product As System.Windows.Forms.ColumnHeader
+    Friend WithEvents DSN As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Database As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Version As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FentenoAuthor As System.Windows.Forms.ColumnHeader
+    Friend WithEvents CompileDate As System.Windows.Forms.ColumnHeader
+    Friend WithEvents FentenoCode As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ImConnStatus As System.Windows.Forms.ImageList
+    Friend WithEvents ConMenuAdd As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuConnectionAdd As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuConnectionTest As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAdd As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuConnections As System.Windows.Forms.ContextMenu
+    Public WithEvents FrEmailVIM As System.Windows.Forms.GroupBox
+    Public WithEvents FrEmailMAPI As System.Windows.Forms.GroupBox
+    Public WithEvents FrEmailSMTP As System.Windows.Forms.GroupBox
+    Friend WithEvents ConMenuDatabaseAddCubeAnalysis As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddTextFiles As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddExcel As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddMicrosoftSQL As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddOracle As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDelete As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuConnectionDelete As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddMicrosoftAccess As System.Windows.Forms.MenuItem
+    Friend WithEvents ConMenuDatabaseAddOther As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAddDatabaseMicrosoftAccess As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAddDatabaseOther As System.Windows.Forms.MenuItem
+    Friend WithEvents ImForm As System.Windows.Forms.ImageList
+    Friend WithEvents MenuFile As System.Windows.Forms.MenuItem
+    Public WithEvents MenuEdit As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuNew As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAddConnection As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuAddDB As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuSave As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuFileLine1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuExit As System.Windows.Forms.MenuItem
+    Friend WithEvents CkOEMtoANSI As System.Windows.Forms.CheckBox
+End Class

@@ -1,0 +1,728 @@
+#Region " Imports "
+
+Option Strict On
+
+
+Imports Agora.Console
+
+#End Region
+
+''' <summary>
+''' Collapses the node that is currently selected in the console tree.
+''' </summary>
+Public Class CommandItemCollapseAll
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@BGT_COLLDESC &-")
+    Private Const _AccessKey As Char = "C"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+#Region " Execute "
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oItem As ConsoleTreeItem = Nothing
+        Try
+            oItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Finally
+        End Try
+
+        If oItem Is Nothing Then Return False
+
+        ' The tree item's Extender must be a TreeNode, or the cast throws. Passing False also
+        ' collapses every descendant, so expanding the node again shows only its first level.
+        CType(oItem.Extender, TreeNode).Collapse(False)
+
+        Return True
+
+    End Function
+
+#End Region
+
+End Class
+
+
+''' <summary>
+''' Opens the structure duplication form, but only when a budget item is selected.
+''' </summary>
+Public Class CommandItemCopyStructure
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@BUDGET_STRTDUP")
+    Private Const _AccessKey As Char = "S"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+#Region " Execute "
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oItem As ConsoleTreeItem = Nothing
+        Dim oBudgetItem As VbmBudgetItem
+
+        Try
+            oItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Finally
+        End Try
+
+        If oItem Is Nothing Then Return False
+
+        ' The cast also acts as the type check. Any selection that is not a TreeItemBudget lands
+        ' in the Catch and asks the user to select a budget item. The item itself is not handed to
+        ' the form; the form receives only the connection.
+        Try
+            oBudgetItem = CType(oItem, TreeItemBudget).Item
+        Catch
+            SafeMessage(oAgora.Translate("@SELECT_PLS2%", New String() {"@BUDGET_ITEM"}), , , MessageBoxIcon.Information)
+            Return False
+        End Try
+
+        Dim frmDupStructure As New frmDuplicateBudgetStructure
+        frmDupStructure.InitialiseFormData(Connection)
+        frmDupStructure.ShowDialog()
+
+        Return True
+
+    End Function
+
+#End Region
+
+End Class
+
+Public Class CommandItemCut
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@CUT")
+    Private Const _AccessKey As Char = "C"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Cut"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+End Class
+
+''' <summary>
+''' Deletes the selected tree item through the helper that matches its type.
+''' </summary>
+Public Class CommandItemDelete
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@DELETE")
+    Private Const _AccessKey As Char = "D"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Delete"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+#Region " Execute "
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oItem As ConsoleTreeItem = Nothing
+        Try
+            oItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Finally
+        End Try
+
+        If oItem Is Nothing Then Return False
+
+        If TypeOf oItem Is TreeItemBudget Then
+            BudgetHelper.Delete(Connection, CType(oItem, TreeItemBudget).Guid)
+
+        ElseIf TypeOf oItem Is TreeItemGroup Then
+            BudgetGroupHelper.Delete(Connection, CType(oItem, TreeItemGroup).Guid, True)
+
+        ElseIf TypeOf oItem Is TreeItemFileWorkbook Then
+            WorkbookHelper.Delete(Connection, CType(oItem, TreeItemFileWorkbook).Guid, True)
+
+        ElseIf TypeOf oItem Is TreeItemFileStoredFile Then
+            StoredFileHelper.Delete(Connection, CType(oItem, TreeItemFileStoredFile).Guid, True)
+
+        ElseIf TypeOf oItem Is TreeItemConnection Then
+
+            SafeMessage(oAgora.Translate("@DELETE_BYOTHER"), , , MessageBoxIcon.Error)
+            Return True
+
+        Else
+            oAgora.Debug.Warning("Unhandled type", oItem.GetType.ToString)
+            Return False
+        End If
+
+        Return True
+
+    End Function
+
+#End Region
+
+End Class
+
+Public Class CommandItemExpandAll
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@EXPAND_DES")
+    Private Const _AccessKey As Char = "x"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+#Region " Execute "
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oItem As ConsoleTreeItem = Nothing
+        Try
+            oItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Finally
+        End Try
+
+        If oItem Is Nothing Then Return False
+
+        ' ExpandAll opens every descendant level, not just the selected node.
+        CType(oItem.Extender, TreeNode).ExpandAll()
+
+        Return True
+
+    End Function
+
+#End Region
+
+End Class
+
+
+''' <summary>
+''' Opens the workbook utility manager in LinkFormulas mode. It does not look at the tree selection.
+''' </summary>
+Public Class CommandItemLinkXlFormulas
+    Inherits Command
+
+
+    Private _Text As String = oAgora.Translate("@BGT_LINKXLB")
+    Private Const _AccessKey As Char = "L"c
+
+    Private _ConnectionIndex As Integer
+
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Manage Workbook Utilities"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Connection.FormControllers.Show(FormControllerShowStyle.WorkbookUtilityManager, Connection, , WorkbookUtilityStyle.LinkFormulas)
+
+        Return True
+
+    End Function
+
+End Class
+
+
+Public Class CommandItemNewBudget
+    Inherits Command
+
+
+    Private _Text As String = oAgora.Translate("@BGT_BUDGET")
+    Private Const _AccessKey As Char = "B"c
+
+    Private _ConnectionIndex As Integer
+
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Manage Budgets"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        ' When no users are defined, the user is asked whether to go on. No returns False and
+        ' opens nothing; Yes continues as normal.
+        Dim oUsers As List(Of VbmUser) = Connection.Database.TableHandlers.User.FindList
+        If oUsers.Count = 0 Then
+            If SafeMessage(oAgora.Translate("@SEC_USERNO%?", New String() {SytarelMain.ProjectDisplayName}), , MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                Return False
+            End If
+        End If
+
+        Connection.FormControllers.Show(FormControllerShowStyle.BudgetManager, Connection, , , True)
+
+        Return True
+
+    End Function
+
+End Class
+
+
+Public Class CommandItemNewBudgetGroup
+    Inherits Command
+
+
+    Private _Text As String = oAgora.Translate("@BGT_CCENTRE")
+    Private Const _AccessKey As Char = "G"c
+
+    Private _ConnectionIndex As Integer
+
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Manage Budget Groups"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oUsers As List(Of VbmUser) = Connection.Database.TableHandlers.User.FindList
+        If oUsers.Count = 0 Then
+            If SafeMessage(oAgora.Translate("@SEC_USERNO%?", New String() {SytarelMain.ProjectDisplayName}), , MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                Return False
+            End If
+        End If
+
+        ' The selection is not checked for Nothing here. A selected budget or group passes its
+        ' style and Guid to the group manager. Any other item leaves the style as Invalid and
+        ' passes no Guid.
+        Dim oItem As ConsoleTreeItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Dim oBudgetObjectStyle As VbmBudgetObjectStyle = VbmBudgetObjectStyle.Invalid
+        Dim sGuid As String = ""
+
+        If TypeOf oItem Is TreeItemBudget Then
+            oBudgetObjectStyle = VbmBudgetObjectStyle.Budget
+            sGuid = DirectCast(oItem, TreeItemBudget).Guid
+        ElseIf TypeOf oItem Is TreeItemGroup Then
+            oBudgetObjectStyle = VbmBudgetObjectStyle.Group
+            sGuid = DirectCast(oItem, TreeItemGroup).Guid
+        End If
+
+        Connection.FormControllers.Show(FormControllerShowStyle.BudgetGroupManager, Connection, , , True, oBudgetObjectStyle, sGuid)
+
+        Return True
+
+    End Function
+
+End Class
+
+
+Public Class CommandItemNewBudgetWorkbook
+    Inherits Command
+
+
+    Private _Text As String = oAgora.Translate("@WORKBOOK")
+    Private Const _AccessKey As Char = "W"c
+
+    Private _ConnectionIndex As Integer
+
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Manage Workbooks"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        ' Uses the same no-user confirmation as CommandItemNewBudget.
+        Dim oUsers As List(Of VbmUser) = Connection.Database.TableHandlers.User.FindList
+        If oUsers.Count = 0 Then
+            If SafeMessage(oAgora.Translate("@SEC_USERNO%?", New String() {SytarelMain.ProjectDisplayName}), , MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                Return False
+            End If
+        End If
+
+        Dim oItem As ConsoleTreeItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Dim sGuid As String = ""
+
+        ' Only a selected group supplies a Guid. Selecting a budget or any other item passes none.
+        If TypeOf oItem Is TreeItemGroup Then
+            sGuid = DirectCast(oItem, TreeItemGroup).Guid
+        End If
+
+        Connection.FormControllers.Show(FormControllerShowStyle.WorkbookManager, Connection, , , True, , sGuid)
+
+        Return True
+
+    End Function
+
+End Class
+
+
+Public Class CommandItemNewStoredFile
+    Inherits Command
+
+
+    Private _Text As String = oAgora.Translate("@FILE_STORE")
+    Private Const _AccessKey As Char = "S"c
+
+    Private _ConnectionIndex As Integer
+
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        MyBase.New()
+
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oUsers As List(Of VbmUser) = Connection.Database.TableHandlers.User.FindList
+        If oUsers.Count = 0 Then
+            If SafeMessage(oAgora.Translate("@SEC_USERNO%?", New String() {SytarelMain.ProjectDisplayName}), , MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                Return False
+            End If
+        End If
+
+        Dim oItem As ConsoleTreeItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        Dim sGuid As String = ""
+
+        ' As with the workbook command, only a selected group supplies a Guid to the stored-file
+        ' form.
+        If TypeOf oItem Is TreeItemGroup Then
+            sGuid = DirectCast(oItem, TreeItemGroup).Guid
+        End If
+
+        Connection.FormControllers.Show(FormControllerShowStyle.StoredFile, Connection, , , True, , sGuid)
+
+        Return True
+
+    End Function
+
+End Class
+
+
+Public Class CommandItemPaste
+    Inherits Command
+
+#Region " Properties "
+
+    Private _Text As String = oAgora.Translate("@PASTE")
+    Private Const _AccessKey As Char = "P"c
+
+    Private _ConnectionIndex As Integer
+
+#End Region
+
+#Region " Initialise "
+
+    Public Sub New(ByVal ConnectionIndex As Integer)
+
+        MyBase.New()
+
+        IconHashTable = SytarelMain.IconHashTable : IconName = "Paste"
+        _ConnectionIndex = ConnectionIndex
+
+        Synchronise()
+
+    End Sub
+
+
+    Private ReadOnly Property Connection() As TreeItemConnection
+        Get
+            Return SytarelMain.ConnectionData(_ConnectionIndex)
+        End Get
+    End Property
+
+
+#End Region
+
+#Region " Synchronisation "
+
+    Private Sub Synchronise()
+
+        Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
+
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,4 @@
+namespace Agora.ReportDesk.Common.Debugging
+{
+	internal enum ReportDeskSQLDebuggerReturnStates {Accept, Ignore, Abort}
+}

@@ -1,0 +1,4 @@
+namespace Agora.ReportDesk.Common
+{
+	public delegate string TranslateValueHandler(string value, string[] parameters);
+}

@@ -1,0 +1,8 @@
+namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
+{
+    enum ExecuteFlag
+    {
+        YES = 1,
+        NO = 0
+    }
+}

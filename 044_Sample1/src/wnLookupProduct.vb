@@ -1,0 +1,71 @@
+Namespace Sample1
+Public Class wnLookupProduct
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+
+    End Sub
+
+    Public Cancelled As Boolean = True
+    Public ProductCode As String = ""
+    Public ProductDescription As String = ""
+
+    Private Sub wnLookupProduct_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Reset on every load so only an OK with a selection reports a result.
+        Cancelled = True
+        Dim x As Agora.WS.csDtoProductList
+        Dim img As Image
+        Try
+            x = Fenteno.ProductListGet(SessionID)
+            ImageList1.Images.Clear()
+            ListView1.SmallImageList = ImageList1
+            ' Clear also removes the columns, so the headers are added again below.
+            ListView1.Clear()
+            ListView1.View = View.Details
+            'Add Column Headers
+            ListView1.Columns.Add("Code", 80, HorizontalAlignment.Left)
+            ListView1.Columns.Add("Description", 150, HorizontalAlignment.Left)
+            ListView1.Columns.Add("Version", 80, HorizontalAlignment.Left)
+            Dim i As Integer
+            For i = 0 To UBound(x.Item)
+                'Create Item 
+                Dim lsi As ListViewItem
+                lsi = ListView1.Items.Add(x.Item(i).Code)
+                lsi.SubItems.Add(x.Item(i).Description)
+                lsi.SubItems.Add(x.Item(i).Version)
+                ' The code is kept in Tag and read back when OK is pressed.
+                lsi.Tag = x.Item(i).Code
+                'Create Image
+                If Not x.Item(i).Branding.IconSmall Is Nothing Then
+                    img = Drawing.Image.FromStream(New System.IO.MemoryStream(x.Item(i).Branding.IconSmall))
+                    ImageList1.Images.Add(img)
+                    ' Only items with an icon get an index; it points at the image just added,
+                    ' which matches because the image list was emptied first.
+                    lsi.ImageIndex = ImageList1.Images.Count - 1
+                End If
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+        End Try
+    End Sub
+
+    Private Sub cmCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmCancel.Click
+        Me.Close()
+    End Sub
+
+    Private Sub cmOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmOK.Click
+        ' With nothing selected the dialog stays open and Cancelled stays True.
+        If ListView1.SelectedItems.Count < 1 Then Exit Sub
+        ProductCode = ListView1.SelectedItems(0).Tag.ToString
+        ProductDescription = ListView1.SelectedItems(0).SubItems(1).Text
+        Cancelled = False
+        Me.Close()
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,192 @@
+namespace FendeZo
+{
+    using System;
+    using System.Collections;
+    using System.ComponentModel;
+    using System.Data;
+    using System.Runtime.InteropServices;
+
+    /// <summary>
+    /// The version history of one AuthorizationObject, keyed by StampVersion.
+    /// </summary>
+    [Guid("e5e134b1-e6d2-4b8e-a81c-0fa1bbfaa2a6"), ClassInterface(ClassInterfaceType.AutoDual), Description("The history collection object for data type AuthorizationObject"), ComVisible(true)]
+    public class AuthorizationObjectHistories : DictionaryBase
+    {
+        private IDictionary m_diction;
+        private DataObjectBase m_Parent;
+        private Root m_Root;
+
+        internal AuthorizationObjectHistories(Root root)
+        {
+            this.m_diction = this;
+            this.m_Root = root;
+        }
+
+        [DispId(0xc350), Description("Tests if the member with the long/Key key is contained in this collection.")]
+        public bool Contains(long key)
+        {
+            return this.m_diction.Contains(key);
+        }
+
+        /// <summary>
+        /// This hides DictionaryBase.Clear, so COM callers cannot empty the history.
+        /// </summary>
+        [DispId(0xc351), Description("This method is empty and does nothing. It prevents from being executed.")]
+        public void Clear()
+        {
+        }
+
+        [DispId(0xc352), Description("Init the collection with the object related to the parent only")]
+        public void Init(DataObjectBase Parent)
+        {
+            try
+            {
+                if (Parent != null)
+                {
+                    this.m_Parent = Parent;
+                }
+                this.InitializeCollection();
+            }
+            catch (Exception exception1)
+            {
+                throw new COMTreeException(exception1);
+            }
+        }
+
+        protected virtual bool InitializeCollection()
+        {
+            // Members are loaded only while the collection is empty, so Init after the first load
+            // does not reload.
+            if (base.Count == 0)
+            {
+                this.GetMembers();
+                return true;
+            }
+            return false;
+        }
+
+        private void GetMembers()
+        {
+            try
+            {
+                DataTable table1 = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
+                foreach (DataRow row1 in table1.Rows)
+                {
+                    AuthorizationObjectHistory history1 = this.CreateMember(row1);
+                    if (history1 != null)
+                    {
+                        this.AddMemberToCollection(history1);
+                    }
+                }
+            }
+            catch (Exception exception1)
+            {
+                throw exception1;
+            }
+        }
+
+        internal void AddMemberToCollection(AuthorizationObjectHistory Obj)
+        {
+            // A duplicate StampVersion makes Add throw, and that stops GetMembers.
+            this.m_diction.Add(Obj.StampVersion, Obj);
+        }
+
+        [Description("Returns a AuthorizationObjectHistory by index. Returns null if no AuthorizationObjectHistory with the given index was found."), DispId(50010)]
+        public AuthorizationObjectHistory Item(int index)
+        {
+            int num1 = -1;
+            AuthorizationObjectHistory history1 = null;
+            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
+            while (enumerator1.MoveNext())
+            {
+                num1++;
+                history1 = enumerator1.Current;
+                if (num1 == index)
+                {
+                    return history1;
+                }
+            }
+            return null;
+        }
+
+        private AuthorizationObjectHistoriesEnumerator GetEnumerator()
+        {
+            return new AuthorizationObjectHistoriesEnumerator(base.GetEnumerator());
+        }
+
+        [Description("Returns a AuthorizationObjectHistory by time stamp.Returns null if no AuthorizationObjectHistory with the correct timestamp was found."), DispId(50011)]
+        public AuthorizationObjectHistory ItemByTime(DateTime Index)
+        {
+            return this.TimeStamp(Index);
+        }
+
+        private AuthorizationObjectHistory TimeStamp(DateTime TimeStamp)
+        {
+            AuthorizationObjectHistory history1 = null;
+            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
+            while (enumerator1.MoveNext())
+            {
+                history1 = enumerator1.Current;
+                if ((history1 != null) && history1.StampTime.Equals(TimeStamp))
+                {
+                    return history1;
+                }
+            }
+            return null;
+        }
+
+        [Description("Returns a AuthorizationObjectHistory by version. Returns null if no AuthorizationObjectHistory with the given version was found."), DispId(50012)]
+        public AuthorizationObjectHistory GetHistoryByVersion(int Version)
+        {
+            AuthorizationObjectHistory history1 = null;
+            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
+            while (enumerator1.MoveNext())
+            {
+                history1 = enumerator1.Current;
+                if (history1.StampVersion == Version)
+                {
+                    return history1;
+                }
+            }
+            return null;
+        }
+
+        protected internal AuthorizationObjectHistory CreateMember(DataRow dr)
+        {
+            AuthorizationObjectHistory history1 = new AuthorizationObjectHistory(this.m_Root, this.m_Parent);
+            if (history1 != null)
+            {
+                history1.RefreshStamp(dr);
+            }
+            return history1;
+        }
+
+        public class AuthorizationObjectHistoriesEnumerator
+        {
+            private IEnumerator baseEnumerator;
+
+            public AuthorizationObjectHistoriesEnumerator(IEnumerator baseEnum)
+            {
+                this.baseEnumerator = baseEnum;
+            }
+
+            public bool MoveNext()
+            {
+                return this.baseEnumerator.MoveNext();
+            }
+
+            public void Reset()
+            {
+                this.baseEnumerator.Reset();
+            }
+
+            public AuthorizationObjectHistory Current
+            {
+                get
+                {
+                    return (AuthorizationObjectHistory) ((DictionaryEntry) this.baseEnumerator.Current).Value;
+                }
+            }
+        }
+    }
+}

@@ -1,0 +1,22 @@
+using System.Reflection;
+using AlnoLix.Tools;
+using AlnoLix.Tools.Log;
+using AlnoLix.ServerAPI;
+using AlnoLix.ServerAPI.Database;
+
+namespace FendeZo
+{
+	/// <summary>
+	/// Moved to Modelling.dll due to Assembly <> COMTree mixup
+	/// </summary>
+    
+	internal class ClassFactoryModelling
+	{
+		/// <summary>
+		/// Kept as an empty internal type; it has no members here.
+		/// </summary>
+		protected internal ClassFactoryModelling()
+		{
+		}
+	}
+}

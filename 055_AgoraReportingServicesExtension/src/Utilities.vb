@@ -1,0 +1,26 @@
+Option Strict On
+Option Explicit On
+
+Module Utilities
+
+    ''' <summary>
+    ''' Writes to the local machine's Application log under a fixed source, creating the source
+    ''' on first use. Creating it needs administrative rights. Any failure is swallowed, so
+    ''' logging never throws into the caller.
+    ''' </summary>
+    Public Sub Log(ByVal blurb As String)
+        Try
+            Dim appName As String = "Fenteno Reporting Services Extension"
+            Dim logName As String = "Application"
+            Dim otherMachineName As String = "."
+
+            If Not EventLog.SourceExists(appName, otherMachineName) Then
+                EventLog.CreateEventSource(appName, logName, otherMachineName)
+            End If
+            Dim el As New EventLog(logName, otherMachineName, appName)
+            el.WriteEntry(blurb)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+End Module

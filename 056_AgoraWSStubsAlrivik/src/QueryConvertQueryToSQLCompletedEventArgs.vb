@@ -1,0 +1,53 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.ComponentModel
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports System.Diagnostics
+Imports System.Xml.Serialization
+
+
+''' <summary>
+''' The slots are fixed: 0 is the feedback list, 1 the query item and 2 the SQL text. The
+''' SQL-to-query result without validation keeps its string at slot 1 instead.
+''' </summary>
+<System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
+ System.ComponentModel.DesignerCategoryAttribute("code")>  _
+Public Class QueryConvertQueryToSQLCompletedEventArgs
+    Inherits System.ComponentModel.AsyncCompletedEventArgs
+    
+    Private results() As Object
+    
+    Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+        MyBase.New(exception, cancelled, userState)
+        Me.results = results
+    End Sub
+    
+    '''<remarks/>
+    Public ReadOnly Property Result() As csDtoQueryFeedBackList
+        Get
+            Me.RaiseExceptionIfNecessary
+            Return CType(Me.results(0),csDtoQueryFeedBackList)
+        End Get
+    End Property
+    
+    '''<remarks/>
+    Public ReadOnly Property pQueryItem() As csDtoQueryItem
+        Get
+            Me.RaiseExceptionIfNecessary
+            Return CType(Me.results(1),csDtoQueryItem)
+        End Get
+    End Property
+    
+    '''<remarks/>
+    Public ReadOnly Property SQLstatement() As String
+        Get
+            ' Throws on a failed or cancelled call before the text is read.
+            Me.RaiseExceptionIfNecessary
+            ' A Nothing in slot 2 comes back as Nothing, not an empty string.
+            Return CType(Me.results(2),String)
+        End Get
+    End Property
+End Class

@@ -1,0 +1,46 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.ComponentModel
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports System.Diagnostics
+Imports System.Xml.Serialization
+
+
+''' <summary>
+''' Holds a feedback list at slot 0 and the field item at slot 1.
+''' </summary>
+<System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
+ System.ComponentModel.DesignerCategoryAttribute("code")>  _
+Public Class QueryFieldDetailsGetCompletedEventArgs
+    Inherits System.ComponentModel.AsyncCompletedEventArgs
+    
+    Private results() As Object
+    
+    Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+        MyBase.New(exception, cancelled, userState)
+        Me.results = results
+    End Sub
+    
+    '''<remarks/>
+    Public ReadOnly Property Result() As csDtoQueryFeedBackList
+        Get
+            ' Each getter rechecks for failure, so reading FieldItem after an error throws
+            ' just as Result does.
+            Me.RaiseExceptionIfNecessary
+            Return CType(Me.results(0),csDtoQueryFeedBackList)
+        End Get
+    End Property
+    
+    '''<remarks/>
+    Public ReadOnly Property FieldItem() As csDtoFieldItem
+        Get
+            Me.RaiseExceptionIfNecessary
+            ' Slot 1 is cast, not converted. Another reference type there throws
+            ' InvalidCastException, and Nothing comes back as Nothing.
+            Return CType(Me.results(1),csDtoFieldItem)
+        End Get
+    End Property
+End Class

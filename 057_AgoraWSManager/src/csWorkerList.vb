@@ -1,0 +1,24 @@
+Public Class csWorkerList
+    Friend Count As Integer = 0
+    Public ThreadLockObject As New Object
+    Public ThreadLockWorkerStartObject As New Object
+    Public Item() As csWorkerItem
+
+
+    ''' <summary>
+    ''' Appends a new worker and returns its 1-based index; Item(0) stays unused.
+    ''' </summary>
+    Public Function Add() As Integer
+        SyncLock Me
+            Me.Count += 1
+            Try
+                ReDim Preserve Me.Item(Me.Count)
+                Me.Item(Me.Count) = New csWorkerItem
+                Return Me.Count
+            Catch ex As Exception
+                Throw ex
+            End Try
+        End SyncLock
+    End Function
+
+End Class

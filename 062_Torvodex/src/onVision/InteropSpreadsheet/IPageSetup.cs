@@ -1,0 +1,29 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Torvodex.onVision.InteropSpreadsheet;
+
+/// <summary>
+/// Hidden dispatch interface for page setup, exposing only a dialog and a scale setter.
+/// </summary>
+[Guid("A352F05E-91F5-4BB6-AD5C-F8DA2F232D7E")]
+[TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDispatchable)]
+[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+[ComImport]
+public interface IPageSetup
+{
+	/// <summary>
+	/// The bool is the component's own result, returned directly because PreserveSig is set.
+	/// </summary>
+	[DispId(42)]
+	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+	bool ShowPageDialog();
+
+	/// <summary>
+	/// nMode is a short and nScaleFactor an int; both pass straight through to the component.
+	/// </summary>
+	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+	[DispId(43)]
+	void SetScale(short nMode, int nScaleFactor);
+}

@@ -1,0 +1,12 @@
+namespace Dorveren.Common.Controls
+{
+    /// <summary>
+    /// None is last, so it is not the default; an unset field reads as MultipleRow.
+    /// </summary>
+    public enum ValidationModes
+    {
+        MultipleRow,
+        SingleRow,
+        None
+    }
+}

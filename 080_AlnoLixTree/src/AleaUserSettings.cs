@@ -1,0 +1,344 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools.Log;
+
+
+namespace AlnoLix.Tree {
+	/// <summary>
+	/// The class provides type AleaUserSettings to the runtime. It should not be modified.
+	/// <para>
+	/// AleaUserSettings is a collection class that allows retrieval of items of type <see cref="AlnoLix.Tree.AleaUserSetting" />
+	/// all together to a defined extent. Depending on the consumer's need one can retrieve projectormodelusersetting objects.
+	///</para>
+	/// </summary>
+
+
+
+	public class AleaUserSettings : DataCollectionBase {
+
+		/// <summary>
+		/// Creates the collection for the given parent; with ReadOnly set, Add throws instead of
+		/// creating members.
+		/// </summary>
+		protected internal AleaUserSettings(DataObjectBase Parent, bool ReadOnly) : base(Parent, ReadOnly){
+		}
+
+		public AleaUserSetting this[Guid key]{
+			get{
+				// The timestamp check and access hook run before the lookup so the dictionary
+				// reflects the current state of the store.
+				CheckTimeStamp();
+				OnAccess();
+				object obj = m_diction[key];
+				// A missing key yields null unless the root is configured to throw, so callers
+				// must handle both outcomes.
+				if(obj == null && this.Root().IndexerThrowsException){
+					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+				}
+				return ((AleaUserSetting)obj);
+			}
+		}
+
+		public AleaUserSetting this[int Index]{
+			get{
+				// Starts at -1 so that the first member moved to gets position 0.
+				int i = -1;
+				AleaUserSetting obj = null;
+				// Without an order list the position follows enumeration order, which costs a walk
+				// of up to Index members per call.
+				if(m_orderlist == null){
+					AleaUserSettingsEnumerator iter = GetEnumerator();
+					while(iter.MoveNext()){
+						i++;
+						obj = iter.Current;
+						if(i == Index){
+							return obj;
+						}
+					}
+				}else{
+					// Members not yet in the order list are appended at the end, so this getter
+					// changes m_orderlist. For example, with 2 ordered ids, 5 members and Index 3,
+					// the three missing ids take positions 2, 3 and 4, and position 3 is returned.
+					if(Index >= m_orderlist.Count){//in DEFAULT ORDER but not ordered yet
+						DataObjectBase Obj;
+						Guid guidObj;
+						foreach(DictionaryEntry dictobj in m_diction){
+							Obj = (DataObjectBase) dictobj.Value;
+							guidObj = Obj.Identification();
+							// The containment check keeps an id from being listed twice when this
+							// fill runs again.
+							if(!m_orderlist.ContainsValue(guidObj))
+								m_orderlist.Add(m_orderlist.Count, Obj.Identification() );
+						}
+					}
+					// An index still beyond the filled list falls through and returns null rather
+					// than throwing.
+					if(Index < m_orderlist.Count){
+						Guid IdForKey = (Guid) m_orderlist[Index];
+						// This goes through the key indexer, so a listed id whose member is gone
+						// may throw when the root is configured to throw.
+						return this[IdForKey];
+					}
+				}
+				// An index past the end, or a negative index with no order list, ends here.
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// GetEnumerator allows to enumerate all instances of type AleaUserSetting of this collection.
+		/// </summary>
+		// <example>
+		/// AleaUserSettingsEnumerator enumerator = AleaUserSettingsInstance.GetEnumerator();
+		/// while (enumerator.MoveNext())
+		/// {
+		///		AleaUserSetting obj = enumerator.Current
+		///		Console.WriteLine(obj.ToString());
+		/// }
+		/// </example>
+		/// <returns>AleaUserSettingsEnumerator. An enumerator that can be used to iterate through all AleaUserSettings.</returns>
+		public AleaUserSettingsEnumerator GetEnumerator() {
+			// The check runs before the enumerator is built, because the base enumerator reads the
+			// dictionary as it is at that moment.
+			CheckTimeStamp();
+			OnAccess();
+			return new AleaUserSettingsEnumerator(base.GetEnumerator());
+		}
+
+
+		/// <summary>
+		/// Returns the trashed members as a separate read-only collection, or null when none exist,
+		/// never an empty collection.
+		/// </summary>
+		public AleaUserSettings RummageTrashcan()
+		{
+		 	CheckTimeStamp();
+		 	OnAccess();
+		 	// The trash view has no parent and is read-only, so Add on it always throws.
+		 	AleaUserSettings tempTrashedMembers = new AleaUserSettings(null, true);
+		 	tempTrashedMembers.m_isTrash = true;
+		 	// The trash view shares this collection's root and where clause, so a refresh reads
+		 	// the same scope.
+		 	tempTrashedMembers.Root(this.Root());
+		 	tempTrashedMembers.m_WhereClause = m_WhereClause;
+		 	AleaUserSetting obj;
+		 	foreach(object dictEntry in m_trashcan){
+		 		obj = (AleaUserSetting)((DictionaryEntry)dictEntry).Value;
+		 		if (obj != null)
+		 		{
+		 			// Cached trash entries are used first, and null values are skipped.
+		 			tempTrashedMembers.m_diction.Add(obj.Identification(),obj);
+		 		}
+		 	}
+		 	// The store is only queried when the cache held nothing. The loaded members are
+		 	// written back into m_trashcan, so the next call is served from memory.
+		 	if (tempTrashedMembers.Count == 0)
+		 	{
+		 		try
+		 		{
+		 			tempTrashedMembers.Refresh(true);
+		 			foreach (DataObjectBase tempobj in tempTrashedMembers)
+		 			{
+		 				m_trashcan[tempobj.Identification()] = tempobj;
+		 			}
+		 		}
+		 		catch (Exception exc)
+		 		{
+		 			LOG.WriteError(exc);
+		 			
+		 		}
+		 	}
+		 	if (tempTrashedMembers.Count == 0)
+		 	{
+		 		return null;
+		 	}
+		 	return tempTrashedMembers;
+		}
+
+
+
+		/// <summary>ObjectType returns always the string "ProjectOrModelUserSetting" in AleaUserSettings</summary>
+		/// <returns>String value "ProjectOrModelUserSetting"</returns>
+		/// <remarks>This stringvalue is normally the same as the class's name, but not in this case. The convention is to use
+		/// this information for management of the objectreferences to be added to the underlying database.</remarks>
+		public override string ObjectType(){
+				// This name, not the class name, is the object type used for the database
+				// references.
+				return "ProjectOrModelUserSetting";
+		}
+
+		/// <summary>Abstract classmethod not required in collection class but must still be added because of inheritance.</summary>
+		/// <returns>String value of ID construct</returns>
+		/// <remarks>By virtue of its information it is used by DWCore to support creation and compilation of read SQL commands.</remarks>
+		internal override string IdentificationColumn(){
+			return "ID";
+		}
+
+		/// <summary>
+		/// Abstract classmethod not required in collection class but must still be added because of inheritance. It tells whether the current collection
+		/// is a SSO Single Sign On member. This is only possible if the current collection is highest subtype..
+		/// </summary>
+		/// <returns>Always returns false here.</returns>
+		internal override bool IsSsoMember() {
+			return false;
+		}
+
+		/// <summary>
+		/// Abstract classmethod not required in collection class but must still be added because of inheritance. It tells whether the current collection
+		/// is allowed to participate in more than one parent.
+		/// </summary>
+		/// <returns>Always returns true here.</returns>
+		internal override bool MultipleParentType() {
+			return true;
+		}
+
+		/// <summary>
+		/// Abstract classmethod to be overridden.
+		/// This method tells whether the current data object is versioned in the data store.
+		/// </summary>
+		/// <returns>Always returns true here.</returns>
+		internal override bool CheckoutEnabled() {
+			return true;
+		}
+
+		/// <summary>
+		/// This is a method which reveals the parent type of the collection. In case the collection is in root set then it returns null.
+		/// </summary>
+		internal Alea Parent {
+			get {
+				return ((Alea) m_Parent);
+			}
+		}
+
+		/// <summary>
+		/// This is a protected helper method to do exactly the same as the public Add method, plus it receives as parameter
+		/// the Guid which has already been generated, so basically this is an internal add mechanism which ignores the opportunity to 
+		/// define whether the identification shall be created automatically.
+		/// </summary>
+		/// <param name="dr">This datarow represents all properties of an AleaUserSetting, among them its ID</param>
+		/// <returns>Always an instance of AleaUserSetting</returns>
+		protected internal override DataObjectBase CreateMember(DataRow dr) {
+
+			// The ID column is read as text and parsed, so a missing or malformed value throws
+			// here, before any member exists.
+			Guid Id = new Guid(dr[IdentificationColumn()].ToString());
+			AleaUserSetting tempAleaUserSetting = this.Root().Factory.CreateAleaUserSetting(Id, this, IsReadOnly);
+			// Data from the row is applied only to a member that is not yet valid and not checked
+			// out. An object the factory already holds keeps its in-memory state.
+			if ((tempAleaUserSetting != null) && (!tempAleaUserSetting.IsValid) && (!tempAleaUserSetting.IsCheckedout) ){
+				tempAleaUserSetting.Refresh(dr);
+			}
+			// Any failure in reading or converting StampStatus, or a null member from the factory,
+			// is swallowed here. The member is then returned without its status initialised, or
+			// null is returned.
+			try {
+				AlnoLix.ServerAPI.Database.EObjectStatus dataStatus = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				tempAleaUserSetting.InitStatus(dataStatus, false);
+				tempAleaUserSetting.PostInitialize();
+			}
+			catch (Exception) {
+			}
+			return (AleaUserSetting) tempAleaUserSetting;
+		}
+	
+		/// <summary> Method: Add()
+		/// Creates an instance of AleaUserSetting with a newly generated identification and adds it to the instance of AleaUserSettings.
+		///
+		/// The newly created goupusersetting object is created in memory only but is not yet stored in the data base. To commit
+		/// the goupusersetting instance as data, call its Commit method.
+		/// </summary>
+		/// <returns>
+		/// AleaUserSetting - the runtime object of the newly created goupusersetting. This return value should be verified for consistency or error cases.
+		/// </returns>
+		public AleaUserSetting Add() {
+			// A fresh Guid is generated for each call, so repeated calls never reuse an
+			// identification.
+			return Add(System.Guid.NewGuid());
+		}
+
+		/// <summary>
+		/// Creates an instance of AleaUserSetting with the given identification and adds it to this collection.
+		/// </summary>
+		/// <param name="id">The identification to be used as primary key when creating a runtime object which does not
+		/// yet exist in the underlying database</param>
+		/// <returns>Always an instance of AleaUserSetting, resp. the subtype to be added this collection</returns>
+		public AleaUserSetting Add(System.Guid id) {
+			// The access hook runs even when the collection is read-only and the call is about to
+			// throw.
+			OnAccess();
+			AleaUserSetting tempObj = null;
+			if (!IsReadOnly) {
+				// If the factory returns null, nothing is added and null is returned.
+				AleaUserSetting Obj = this.Root().Factory.CreateAleaUserSetting(id, this, IsReadOnly);
+				if (Obj != null) {
+					//initialize data status here:
+					Obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
+					// The parent id is assigned after the status is set to New and before
+					// PostInitialize, so initialisation already sees the link to the owner.
+					Obj.IDProjectOrModel = m_Parent.Identification();
+					Obj.PostInitialize();
+					// The member exists in memory only until it is committed.
+					AddMemberToCollection(Obj);
+					tempObj = Obj;
+				}
+
+			}
+			else {
+				throw new CollectionIsReadOnlyException(ObjectType());
+			}
+			return tempObj;
+		}
+
+		/// <summary>
+		/// This class is a help to process enumerations instances of AleaUserSetting.
+		/// <example>
+		/// AleaUserSettingsEnumerator iter = primary.GetEnumerator();
+		/// while (iter.MoveNext()) {
+		/// 	iter.Current.GetType().ToString() ;
+		/// }
+		/// </example>
+		///</summary>
+		public class AleaUserSettingsEnumerator {
+
+			private IEnumerator baseEnumerator;
+
+			public AleaUserSettingsEnumerator(IEnumerator baseEnum)
+			{
+			   baseEnumerator = baseEnum;
+			}
+
+			/// <summary>Enters the next topmost entry if existing and returns true (otherwise false)</summary>
+			/// <returns>A result based on Ienumerator method runs</returns>
+			public bool MoveNext()
+			{
+			   return baseEnumerator.MoveNext();
+			}
+
+			/// <summary>
+			/// This is the type specific instance of an IEnumerator Current property.
+			/// </summary>
+			/// <value>The current enumerated instance from ordered enumeration</value>
+			public AleaUserSetting Current
+			{
+				get
+				{
+					object entry = baseEnumerator.Current;
+					// Each base entry is a DictionaryEntry, so only its Value is the member; a
+					// value of another type throws an InvalidCastException.
+					return (AleaUserSetting)((DictionaryEntry)(entry)).Value;
+				}
+			}
+
+			/// <summary>
+			/// This is the type specific instance of an IEnumerator Reset method.
+			/// </summary>
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+	}
+
+
+}

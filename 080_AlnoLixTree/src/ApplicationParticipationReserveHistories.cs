@@ -1,0 +1,249 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Dto;
+
+namespace AlnoLix.Tree 
+{
+	///<summary>
+	///Collection class for business logic object ApplicationParticipationReserveHistory;
+	///This is a generated class and it's NOT recommended changing the content of this file.
+	///</summary>
+	public class ApplicationParticipationReserveHistories : DictionaryBase
+	{
+
+		/// <summary>
+		/// Holds the collection itself, so members are stored and looked up through the non-generic
+		/// IDictionary view of the base.
+		/// </summary>
+		private IDictionary m_diction;
+        private Root m_Root;
+        private DataObjectBase m_Parent;
+		
+		#region Construction methods
+
+		/// <summary>
+		/// Internal so that instances come from inside the assembly; Init must be called before the
+		/// collection holds any members.
+		/// </summary>
+		internal ApplicationParticipationReserveHistories()
+		{
+			m_diction = this; 
+		}
+
+        public bool Contains(long key)
+        {
+            return m_diction.Contains(key);
+        }
+
+        /// <summary>
+        /// Hides the base Clear and does nothing, so callers cannot empty a loaded history through
+        /// this method.
+        /// </summary>
+        public void Clear()
+        {
+        }
+
+
+        /// <summary>
+        /// A null Parent leaves any earlier parent in place; loading then fails if no parent was
+        /// ever set.
+        /// </summary>
+        public void Init(Root root, DataObjectBase Parent)
+        {
+            m_Root = root;
+            if (Parent != null)
+            {
+                m_Parent = Parent;
+            }
+            InitializeCollection();
+        }
+
+		/// <summary>
+		/// Initialize the collection and fix the privileges
+		/// </summary>
+		protected virtual bool InitializeCollection()
+		{
+			// Loads from the database only while the collection is empty, so a second Init does
+			// not add duplicate versions.
+			if(Count == 0)
+			{
+				GetMembers();
+				return true;
+			}
+
+			return false;
+		}
+		#endregion
+
+		#region Private and protected methods
+
+
+		private void GetMembers()
+		{
+			try 
+			{
+                // The parent identification is upper-cased before the lookup, so the query always
+                // receives the upper-case text form of the identifier.
+                DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+				ApplicationParticipationReserveHistory newObj;
+
+				foreach (DataRow dr in dt.Rows)
+				{
+					newObj = CreateMember(dr);
+					if (newObj != null)
+					{
+						AddMemberToCollection(newObj);
+					}
+				}
+			}
+			catch (Exception ex)
+			{
+				throw ex;
+			}
+		}
+
+		internal void AddMemberToCollection(ApplicationParticipationReserveHistory Obj)
+		{
+            // Members are keyed by StampVersion, so two rows with the same version make Add throw
+            // and stop the load.
+            m_diction.Add(Obj.StampVersion, Obj);
+		}
+
+		#endregion
+
+		#region Properties, indexers
+		
+
+		/// <summary>
+		/// Indexer method with index in a collection as argument. Index is started from zero.
+		/// </summary>		
+		public ApplicationParticipationReserveHistory this[int index]
+		{
+			get 
+			{
+				// Walks the dictionary in its own enumeration order, which is not sorted by
+				// version; an index past the end gives null.
+				int i = -1;
+				ApplicationParticipationReserveHistory retVal = null;
+				ApplicationParticipationReserveHistories.ApplicationParticipationReserveHistoriesEnumerator enu = GetEnumerator();
+				while(enu.MoveNext())
+				{
+					i++;
+					retVal = (ApplicationParticipationReserveHistory)enu.Current;
+					if (index == i)
+					{
+						return retVal;
+					}
+				}
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// Enumerator method.
+		/// </summary>
+		/// <returns>ApplicationParticipationReserveHistoriesEnumerator</returns>
+		private ApplicationParticipationReserveHistories.ApplicationParticipationReserveHistoriesEnumerator GetEnumerator()
+		{
+			return new ApplicationParticipationReserveHistories.ApplicationParticipationReserveHistoriesEnumerator(base.GetEnumerator());
+		}
+		
+		/// <summary>
+		/// Indexer method with the TimeStamp of the ApplicationParticipationReserveHistory member as argument.
+		/// </summary>
+		public ApplicationParticipationReserveHistory this[DateTime Index]
+		{
+			get
+			{
+				return (ApplicationParticipationReserveHistory)TimeStamp(Index);
+			}
+		}
+
+		private ApplicationParticipationReserveHistory TimeStamp(DateTime TimeStamp)
+		{
+			object retval = null;
+			ApplicationParticipationReserveHistory tmp;
+			ApplicationParticipationReserveHistories.ApplicationParticipationReserveHistoriesEnumerator enu = GetEnumerator();
+			while(enu.MoveNext())
+			{
+				tmp = (ApplicationParticipationReserveHistory)enu.Current;
+				
+				if (tmp != null)
+				{
+					// Needs an exact DateTime match, ticks included; a time that is even a
+					// millisecond off returns null.
+					if(tmp.StampTime.Equals(TimeStamp))
+					{
+						retval = tmp;
+						break;
+					}
+				}
+			}
+			return (ApplicationParticipationReserveHistory)retval;
+		}
+
+		public ApplicationParticipationReserveHistory GetHistoryByVersion(int Version)
+		{
+			ApplicationParticipationReserveHistory retval = null;
+			ApplicationParticipationReserveHistory tmp;
+			ApplicationParticipationReserveHistories.ApplicationParticipationReserveHistoriesEnumerator enu = GetEnumerator();
+			while (enu.MoveNext())
+			{
+				tmp = (ApplicationParticipationReserveHistory)enu.Current;
+			    // Version is an int while the dictionary key is StampVersion, so this loop
+			    // compares values instead of using a keyed lookup.
+			    if(tmp.StampVersion == Version)
+				{
+					retval = tmp;
+					break;
+				}
+			}
+			return retval;
+		}
+
+		protected internal ApplicationParticipationReserveHistory CreateMember(DataRow dr)
+		{
+			ApplicationParticipationReserveHistory member;
+
+			// The factory may return null, in which case the row is skipped by GetMembers.
+			member = m_Root.Factory.CreateApplicationParticipationReserveHistory(m_Root, m_Parent);
+            if (member != null)
+            {
+				member.RefreshStamp(dr);
+            }
+			return member;
+		}
+
+		public class ApplicationParticipationReserveHistoriesEnumerator
+		{
+			System.Collections.IEnumerator baseEnumerator;
+
+			public ApplicationParticipationReserveHistoriesEnumerator(System.Collections.IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+
+			public ApplicationParticipationReserveHistory Current
+			{
+				get { 
+					object o = baseEnumerator.Current;
+					// The base enumerator yields DictionaryEntry items, so the history object is
+					// taken from Value.
+					return (ApplicationParticipationReserveHistory)((DictionaryEntry)o).Value; 
+				}
+			}
+
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+		#endregion
+	}
+}

@@ -1,0 +1,210 @@
+using AlnoLix.Tree;
+using DWException = AlnoLix.Tools.DWException;
+using ExceptionHelper = AlnoLix.Tools.ExceptionHelper;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Version history of a planning role permission, keyed by StampVersion.
+	/// </summary>
+	public class ApplicationPlanningRolePermissionHistories : System.Collections.DictionaryBase
+	{
+	    private System.Collections.IDictionary m_diction;
+
+		#region Methods
+		
+		internal ApplicationPlanningRolePermissionHistories()
+		{
+			// The IDictionary view routes adds into the inner Hashtable.
+			m_diction = this;
+        }
+
+		/// <summary>
+		/// The boxed key type must equal StampVersion's type for a match, so a long does not match
+		/// an int.
+		/// </summary>
+		public bool Contains(long key)
+		{
+
+			return m_diction.Contains(key);
+		}
+		
+		/// <summary>
+		/// Does nothing, so loaded history survives a call to Clear.
+		/// </summary>
+		public new void Clear()
+		{
+
+		}
+		#endregion //Methods
+
+		#region Initialize
+		private Root m_Root;
+		private DataObjectBase m_Parent;
+
+		/// <summary>
+		/// A second Init on a filled collection does not reload it. A null Parent keeps the old
+		/// one.
+		/// </summary>
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root = root;
+			if (Parent!= null)
+			{
+				m_Parent = Parent;
+			}
+			InitializeCollection();
+		}
+        protected virtual bool InitializeCollection()
+        {
+            if (Count == 0)
+            {
+                GetMembers();
+                return true;
+            }
+            return false;
+        }
+        private void GetMembers()
+        {
+            System.Data.DataTable Mtbl;
+            ApplicationPlanningRolePermissionHistory ApplicationPlanningRolePermissionHistoryTemp;
+            try
+            {
+                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                {
+                    ApplicationPlanningRolePermissionHistoryTemp = CreateMember(Mdr);
+                    if (ApplicationPlanningRolePermissionHistoryTemp != null)
+                    {
+                        AddMemberToCollection(ApplicationPlanningRolePermissionHistoryTemp);
+                    }
+                }
+            }
+            catch (System.Exception ex)
+            {
+                // Rethrown with a reset stack trace.
+                throw ex;
+            }
+        }
+        internal void AddMemberToCollection(ApplicationPlanningRolePermissionHistory Obj)
+        {
+            // A repeated version makes Add throw and stops loading.
+            m_diction.Add(Obj.StampVersion, Obj);
+        }
+		#endregion // Initialize
+		
+		#region iEnumerator
+        /// <summary>
+        /// Index follows Hashtable order, not version. Out of range gives null.
+        /// </summary>
+        public ApplicationPlanningRolePermissionHistory this[int index]
+        {
+            get
+            {
+                int x = -1;
+                ApplicationPlanningRolePermissionHistory B;
+                ApplicationPlanningRolePermissionHistoriesEnumerator E = GetEnumerator();
+                while (E.MoveNext())
+                {
+                    x++;
+                    B = (ApplicationPlanningRolePermissionHistory)E.Current;
+                    if (x == index)
+                    {
+                        return B;
+                    }
+                }
+                return null;
+            }
+        }
+		
+
+
+		#region strongly typed enumerators
+		private new ApplicationPlanningRolePermissionHistoriesEnumerator GetEnumerator()
+		{
+			return new ApplicationPlanningRolePermissionHistoriesEnumerator(base.GetEnumerator());
+		}
+    public class ApplicationPlanningRolePermissionHistoriesEnumerator
+    {
+        System.Collections.IEnumerator baseEnumerator;
+
+        public ApplicationPlanningRolePermissionHistoriesEnumerator(System.Collections.IEnumerator baseEnum)
+        {
+            this.baseEnumerator = baseEnum;
+        }
+        public bool MoveNext() { return baseEnumerator.MoveNext(); }
+        public ApplicationPlanningRolePermissionHistory Current
+        {
+            get
+            {
+                object o = baseEnumerator.Current;
+                return (ApplicationPlanningRolePermissionHistory)((System.Collections.DictionaryEntry)o).Value;
+            }
+        }
+        public void Reset() { baseEnumerator.Reset(); }
+    }
+    
+		#endregion // Enumerator
+		#endregion //iEnumerator
+
+		
+        #region Indexers
+
+
+        public ApplicationPlanningRolePermissionHistory this[System.DateTime Index]
+        {
+            get
+            {
+                return (TimeStamp(Index));
+            }
+        }
+
+        private ApplicationPlanningRolePermissionHistory TimeStamp(System.DateTime TimeStamp)
+        {
+            ApplicationPlanningRolePermissionHistory value = null;
+            ApplicationPlanningRolePermissionHistoriesEnumerator x = GetEnumerator();
+            while (x.MoveNext())
+            {
+                value = x.Current;
+                if (value != null)
+                {
+                    // Matches the exact tick value only.
+                    if (value.StampTime.Equals(TimeStamp))
+                    {
+                        return value;
+                    }
+                }
+            }
+            return null;
+        }
+        
+        public ApplicationPlanningRolePermissionHistory GetHistoryByVersion(int Version)
+        {
+            ApplicationPlanningRolePermissionHistory value = null;
+            ApplicationPlanningRolePermissionHistoriesEnumerator x = GetEnumerator();
+            while (x.MoveNext())
+            {
+                value = x.Current;
+                // No null guard before reading StampVersion.
+                if (value.StampVersion == Version)
+                {
+                    return value;
+                }
+            }
+            return null;
+        }
+        #endregion
+
+        #region Factory Methods
+        internal protected ApplicationPlanningRolePermissionHistory CreateMember(System.Data.DataRow dr)
+        {
+            ApplicationPlanningRolePermissionHistory value = m_Root.Factory.CreateApplicationPlanningRolePermissionHistory(m_Root, m_Parent);
+            if (value != null)
+            {
+                value.RefreshStamp(dr);
+            }
+            return value;
+        } 
+        #endregion
+    }
+}

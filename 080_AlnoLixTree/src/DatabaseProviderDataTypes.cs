@@ -1,0 +1,439 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.ServerAPI.Database;
+using AlnoLix.ServerAPI.ServerMessages;
+using AlnoLix.SharedTypes;
+using AlnoLix.Tools.DataCompress;
+using AlnoLix.Tools.Log;
+
+namespace AlnoLix.Tree
+{
+    /// <summary>
+    /// Represents one instance or none of a "DatabaseProviderDataTypes" collection in the object repository.
+    /// </summary>
+    ///
+    public class DatabaseProviderDataTypes : DataCollectionBase
+    {
+        /// <summary>
+        /// Constructor for instantiation of a collection inside an object.
+        /// </summary>
+        ///
+        /// <param name="Parent">
+        /// The instance of <see cref="DataObjectBase"/> this instance belongs to.
+        /// </param>
+        ///
+        /// <param name="ReadOnly">
+        /// Boolean to indicate that this instance is only for reading, no add or delete operations are allowed.
+        /// </param>
+        ///
+        protected internal DatabaseProviderDataTypes(DataObjectBase Parent, bool ReadOnly) :
+            base(Parent, ReadOnly)
+        {
+        }
+
+        /// <summary>
+        /// Gets a member of the collection by unique identification of type <see cref="Guid" />.
+        /// </summary>
+        ///
+        public DatabaseProviderDataType this[Guid key]
+        {
+            get
+            {
+                // Refreshes a stale collection before the lookup, so the key is tested against
+                // current server state rather than an outdated cache.
+                CheckTimeStamp();
+                OnAccess();
+                object o = m_diction[key];
+                // A missing key returns null unless the root is set to throw; callers must handle
+                // both behaviours depending on that root setting.
+                if (o == null && Root().IndexerThrowsException)
+                {
+                    throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+                }
+
+                return (DatabaseProviderDataType)o;
+            }
+        }
+
+        /// <summary>
+        /// Gets a member of the collection by its index number.
+        /// </summary>
+        ///
+        public DatabaseProviderDataType this[int Index]
+        {
+            get
+            {
+                // Starts at -1 so the first member enumerated gets position 0.
+                int COUNTERINDEX = -1;
+                DatabaseProviderDataType o = null;
+
+                // Without an order list, position follows the dictionary's enumeration order,
+                // which is not guaranteed to be stable between loads.
+                if (m_orderlist == null)
+                {
+                    DatabaseProviderDataTypesEnumerator ie = GetEnumerator();
+                    while (ie.MoveNext())
+                    {
+                        COUNTERINDEX++;
+                        o = ie.Current;
+                        if (COUNTERINDEX == Index)
+                        {
+                            return o;
+                        }
+                    }
+                }
+                else
+                {
+                    // At this point within the if-statement, it will be next index for lazyloaded object.
+                    if (Index >= m_orderlist.Count)
+                    {
+                        DataObjectBase cb;
+                        Guid cid;
+                        // Members loaded after the order list was built are appended at the end,
+                        // each once, so earlier positions keep pointing at the same Guid.
+                        foreach (DictionaryEntry ce in m_diction)
+                        {
+                            cb = (DataObjectBase)ce.Value;
+                            cid = cb.Identification();
+                            if (!m_orderlist.ContainsValue(cid))
+                            {
+                                m_orderlist.Add(m_orderlist.Count, cb.Identification());
+                            }
+                        }
+                    }
+                    //At this point within the if-statement, it will be next index for refreshed lazyloaded object.
+                    if (Index < m_orderlist.Count)
+                    {
+                        // Goes through the Guid indexer, so a stale check runs and a missing
+                        // member may throw when the root is set to do so.
+                        Guid cik = (Guid)m_orderlist[Index];
+                        return this[cik];
+                    }
+                }
+                // An index that is negative or beyond the last member gives null, never an
+                // exception.
+                return null;
+            }
+        }
+
+        /// <summary>
+        /// Gets an enumerator that can iterate all the members of a collection that are currently loaded into the program.
+        /// To do this, one also need to find out what members can be loaded by the use of the
+        /// <see cref="DataCollectionBase.Refresh()"/> method.
+        /// </summary>
+        ///
+        public DatabaseProviderDataTypesEnumerator GetEnumerator()
+        {
+            CheckTimeStamp();
+            OnAccess();
+            return new DatabaseProviderDataTypesEnumerator(base.GetEnumerator());
+        }
+
+        /// <summary>
+        /// Makes it possible to browse the trashcan for a collection.
+        /// </summary>
+        ///
+        public DatabaseProviderDataTypes RummageTrashcan()
+        {
+            CheckTimeStamp();
+            OnAccess();
+
+            // Create an empty collection as an instance of the original collection
+            DatabaseProviderDataTypes coll = new DatabaseProviderDataTypes(null, true);
+            // and then tell it that this should be the trashcan collection and share the root.
+            coll.m_isTrash = true;
+            coll.Root(Root());
+
+            // Add criteria for selection in accordance with the current collection
+            coll.m_WhereClause = this.m_WhereClause;
+
+            // Now, move the expired members from this collection into the trashcan collection.
+            DatabaseProviderDataType o;
+            // Members already moved to this collection's trashcan are copied in first; entries
+            // whose value is null are skipped.
+            foreach (object ob in this.m_trashcan)
+            {
+                o = (DatabaseProviderDataType)((DictionaryEntry)(ob)).Value;
+                if (o != null)
+                {
+                    coll.m_diction.Add(o.Identification(), o);
+                }
+            }
+
+            // Last thing to do is to try to find member from trashcan in the database.
+            // This is only possible if there aren't any members already.
+            if (coll.Count == 0)
+            {
+                // Add member from trashcan, /the ghostcollection, until it can't be located in the database.
+                try
+                {
+                    // The first time, we add the members to the ghost collection to see if the trashcan has
+                    // been cleaned on the server.
+                    // The last members in the trashcan will stay in the collection if the trashcan haven't
+                    // been cleaned.
+                    // The second and every other time, the member objects will end up expired no matter what
+                    // we do, because we can't save them anywhere in the database.
+                    coll.Refresh(true);
+                    // Members the server still reports for the trash query are written back to
+                    // this collection's trashcan, keyed by their Guid, so the next call finds them
+                    // locally.
+                    foreach (DatabaseProviderDataType o2 in coll)
+                    {
+                        m_trashcan[o2.Identification()] = o2;
+                    }
+                }
+                catch (Exception exp)
+                {
+                    // A failed server lookup is only logged; the caller then gets null as if the
+                    // trashcan were empty.
+                    LOG.WriteError(exp);
+                }
+            }
+
+            // At last, if the collection is empty, don't bother to return an empty collection.
+            if (coll.Count == 0)
+            {
+                // Callers must check for null rather than for an empty collection.
+                return null;
+            }
+
+            return coll;
+        }
+
+        /// <summary>
+        /// Gets a member of the collection by its name.
+        /// </summary>
+        ///
+        public DatabaseProviderDataType this[string memberName]
+        {
+            get
+            {
+                CheckTimeStamp();
+                OnAccess();
+                // Name matching ignores case; the first loaded member whose name matches is
+                // returned.
+                DatabaseProviderDataType o = Name(memberName);
+                if (o == null && Root().IndexerThrowsException)
+                {
+                    throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
+                }
+                return o;
+            }
+        }
+
+        /// <summary>
+        /// Determines if the collection already contains a member with the given name.
+        /// </summary>
+        ///
+        public bool ContainsName(string name)
+        {
+            return Name(name) != null;
+        }
+
+        /// <summary>
+        /// Get a member object
+        /// </summary>
+        private DatabaseProviderDataType Name(string membername)
+        {
+            if (membername == null)
+            {
+                return null;
+            }
+
+            DatabaseProviderDataType o = null;
+            DatabaseProviderDataTypesEnumerator ie = GetEnumerator();
+            while (ie.MoveNext())
+            {
+                o = ie.Current;
+                // Both sides are upper-cased with the current culture, and members with a null
+                // name never match.
+                if (o != null && o.Name != null && o.Name.ToUpper().Equals(membername.ToUpper()))
+                {
+                    return o;
+                }
+            }
+            return null;
+        }
+
+        /// <summary>
+        /// Returns a string containing the name of the class.
+        /// </summary>
+        ///
+        /// <returns>
+        /// The name of the class.
+        /// </returns>
+        ///
+        /// <remarks>
+        /// This function was only used by the <b>Session</b> class for error handling when collections could not be loaded.
+        /// </remarks>
+        ///
+        public override string ObjectType()
+        {
+            return "DatabaseProviderDataType";
+        }
+
+        internal override string IdentificationColumn()
+        {
+            return "ID";
+        }
+
+        internal override bool IsSsoMember()
+        {
+            return false;
+        }
+
+        internal override bool MultipleParentType()
+        {
+            return true;
+        }
+
+        internal override bool CheckoutEnabled()
+        {
+            return true;
+        }
+
+        //
+        // Define the parent class of the collection.
+        //
+        internal DatabaseProvider Parent
+        {
+            get
+            {
+                return (DatabaseProvider)m_Parent;
+            }
+        }
+
+        //
+        // This function returns the new member to be put in the collection.
+        //
+        protected internal override DataObjectBase CreateMember(DataRow dr)
+        {
+            // This class only contains members with Guid as an identification, so we get it like this.
+            Guid id = new Guid(dr[IdentificationColumn()].ToString());
+            // Use the current factory, stored at the root, to create the new object
+            DatabaseProviderDataType o = Root().Factory.CreateDatabaseProviderDataType(id, this, IsReadOnly);
+            // Refresh the member, if the object contains data
+            if (o != null)
+            {
+                // An object that is already valid or checked out keeps its in-memory values and is
+                // not overwritten from the row.
+                if (!o.IsValid && !o.IsCheckedout)
+                {
+                    o.Refresh(dr);
+                }
+            }
+            try
+            {
+                // A row without a usable StampStatus column lands in the empty catch, which also
+                // skips PostInitialize for that member.
+                EObjectStatus intStatusLazy = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                o.InitStatus(intStatusLazy, false);
+                // Tell member object that its initialization is done
+                o.PostInitialize();
+            }
+            catch (Exception)
+            {
+            }
+            // Return the new member
+            return o;
+        }
+
+        /// <summary>
+        /// Adds a new member to the collection.
+        /// </summary>
+        ///
+        public DatabaseProviderDataType Add()
+        {
+            // Each call creates a new random Guid, so two calls never share an identity.
+            return Add(Guid.NewGuid());
+        }
+
+        /// <summary>
+        /// Adds a new member to the collection.
+        /// By use of this method, the collection is forced to not create a new identification of the object.
+        /// </summary>
+        ///
+        public DatabaseProviderDataType Add(Guid id)
+        {
+            OnAccess();
+            DatabaseProviderDataType o = null;
+            // Read-only collections, such as the trashcan view, reject Add with an exception
+            // instead of returning null.
+            if (!IsReadOnly)
+            {
+                // Use the current factory, stored at the root, to create the new object
+                o = Root().Factory.CreateDatabaseProviderDataType(id, this, IsReadOnly);
+                if (o != null)
+                {
+                    // Set modified status for the member
+                    o.InitStatus(EObjectStatus.EObjectStatus_Modified, true);
+                    // Set the reference to the parent.
+                    o.IDDatabaseProvider = m_Parent.Identification();
+                    // Tell member object that its initialization is done
+                    o.PostInitialize();
+                    // Add object to the collection
+                    AddMemberToCollection(o);
+                }
+            }
+            else
+            {
+                throw new CollectionIsReadOnlyException(ObjectType());
+            }
+            return o;
+        }
+
+        /// <summary>
+        /// Emumerator implementation. Returns objects from the collection.
+        /// </summary>
+        ///
+        public class DatabaseProviderDataTypesEnumerator
+        {
+            private readonly IEnumerator baseEnumerator;
+
+            /// <summary>
+            /// An instance of <see cref="IEnumerator"/>
+            /// </summary>
+            ///
+            public DatabaseProviderDataTypesEnumerator(IEnumerator baseEnum)
+            {
+                this.baseEnumerator = baseEnum;
+            }
+
+            /// <summary>
+            /// Inherited from old <b>IEnumerator</b> interface.
+            /// </summary>
+            ///
+            public bool MoveNext()
+            {
+                return baseEnumerator.MoveNext();
+            }
+
+            /// <summary>
+            /// Returns the current <see cref="DatabaseProviderDataType">DatabaseProviderDataType</see> object from the collection.
+            /// </summary>
+            ///
+            public DatabaseProviderDataType Current
+            {
+                get
+                {
+                    object ie = baseEnumerator.Current;
+                    // The base enumerator yields dictionary entries; only the value, the member
+                    // object, is exposed.
+                    return (DatabaseProviderDataType)((DictionaryEntry)ie).Value;
+                }
+            }
+
+            /// <summary>
+            /// Inherited from old <b>IEnumerator</b> interface.
+            /// </summary>
+            ///
+            public void Reset()
+            {
+                baseEnumerator.Reset();
+            }
+
+        }
+
+    }
+}

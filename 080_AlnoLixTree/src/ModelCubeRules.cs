@@ -1,0 +1,249 @@
+using System;
+using ServerAPI = AlnoLix.ServerAPI;
+using AlnoLix.Tree;
+using AlnoLix.Tools;
+
+namespace AlnoLix.Tree
+{
+    /// <summary>
+    /// Cube rules keyed by Guid. Access refreshes against the store's timestamp first.
+    /// </summary>
+    public class ModelCubeRules : DataCollectionBase
+    {
+        protected internal ModelCubeRules(DataObjectBase Parent, bool ReadOnly)
+            : base(Parent, ReadOnly)
+        {
+        }
+
+        public ModelCubeRule this[System.Guid key]
+        {
+            get
+            {
+                CheckTimeStamp();
+                OnAccess();
+                object o = m_diction[key];
+                // Whether a missing key throws or returns null depends on the root setting.
+                if (o == null && Root().IndexerThrowsException) {
+                    throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+                }
+                return (ModelCubeRule)o;
+            }
+        }
+
+        public ModelCubeRule this[int Index]
+        {
+            get
+            {
+                int x = -1;
+                ModelCubeRule B;
+                if (m_orderlist == null)
+                {
+                    ModelCubeRulesEnumerator E = GetEnumerator();
+                    while (E.MoveNext())
+                    {
+                        x++;
+                        B = (ModelCubeRule)E.Current;
+                        if (x == Index)
+                        {
+                            return B;
+                        }
+                    }
+                }
+                else
+                {
+                    // The order list can lag behind the dictionary. Any members not yet listed are
+                    // appended in enumeration order before indexing. For example, with 3 ordered
+                    // and 2 unlisted rules, index 4 becomes valid once it is at 5 entries.
+                    if (Index >= m_orderlist.Count)
+                    {
+                        foreach (System.Collections.DictionaryEntry d in m_diction)
+                        {
+                            DataObjectBase ob = (DataObjectBase)((System.Collections.DictionaryEntry)d).Value;
+                            System.Guid guid = ob.Identification();
+                            if (!m_orderlist.ContainsValue(guid))
+                            {
+                                m_orderlist.Add(m_orderlist.Count, ob.Identification());
+                            }
+                        }
+                    }
+                    if (Index < m_orderlist.Count)
+                    {
+                        System.Guid CollectionKey;
+                        CollectionKey = (System.Guid)m_orderlist[Index];
+                        // This goes back through the Guid indexer, so a stale order-list Guid can
+                        // throw or return null.
+                        return this[CollectionKey];
+                    }
+                }
+                return null;
+            }
+        }
+
+        #region iEnumerator
+
+        #region strongly typed enumerators
+        public new ModelCubeRulesEnumerator GetEnumerator()
+        {
+            CheckTimeStamp();
+            OnAccess();
+            return new ModelCubeRulesEnumerator(base.GetEnumerator());
+        }
+
+        public class ModelCubeRulesEnumerator
+        {
+            System.Collections.IEnumerator baseEnumerator;
+
+            public ModelCubeRulesEnumerator(System.Collections.IEnumerator baseEnum)
+            {
+                this.baseEnumerator = baseEnum;
+            }
+            public bool MoveNext() { return baseEnumerator.MoveNext(); }
+            public ModelCubeRule Current
+            {
+                get
+                {
+                    object o = baseEnumerator.Current;
+                    return (ModelCubeRule)((System.Collections.DictionaryEntry)o).Value;
+                }
+            }
+            public void Reset() { baseEnumerator.Reset(); }
+        }
+
+        #endregion
+        #endregion //iEnumerator
+
+        #region RummageTrashcan
+        /// <summary>
+        /// Builds a read-only collection of deleted rules. The cached trash is used first, and if
+        /// it is empty the trash is loaded from the store and cached. It returns null rather than
+        /// an empty collection.
+        /// </summary>
+        public ModelCubeRules RummageTrashcan()
+        {
+            CheckTimeStamp();
+            OnAccess();
+
+            ModelCubeRules Result = new ModelCubeRules(null, true);
+            Result.m_isTrash = true;
+            Result.Root(Root());
+            Result.m_WhereClause = m_WhereClause;
+            foreach (System.Collections.DictionaryEntry d in this.m_trashcan)
+            {
+                ModelCubeRule ob = (ModelCubeRule)((System.Collections.DictionaryEntry)d).Value;
+                if (ob != null)
+                {
+                    Result.m_diction.Add(ob.Identification(), ob);
+                }
+            }
+            if (Result.Count == 0)
+            {
+                try
+                {
+                    // A load failure is only logged, so the caller sees null, the same as an empty
+                    // trash.
+                    Result.Refresh(true);
+                    foreach (DataObjectBase ob in Result)
+                    {
+                        m_trashcan[ob.Identification()] = ob;
+                    }
+                }
+                catch (Exception ex)
+                {
+                    AlnoLix.Tools.Log.LOG.WriteError(ex);
+                }
+            }
+            if (Result.Count == 0)
+            {
+                return null;
+            }
+            return Result;
+        }
+        #endregion
+
+        #region Overrides
+        public override string ObjectType()
+        {
+            return ("ModelCubeRule");
+        }
+
+        internal override string IdentificationColumn()
+        {
+            return ("ID");
+        }
+        internal override bool IsSsoMember()
+        {
+            return false;
+        }
+        internal override bool MultipleParentType()
+        {
+            return true;
+        }
+        internal override bool CheckoutEnabled()
+        {
+            return true;
+        }
+
+        protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
+        {
+            // The ID column must hold a Guid string, or the Guid constructor throws
+            // FormatException.
+            System.Guid ID = new System.Guid(dr[this.IdentificationColumn()].ToString());
+            ModelCubeRule Member = this.Root().Factory.CreateModelCubeRule(ID, this, IsReadOnly);
+            // Valid or checked-out members are not overwritten from the row, so local edits are
+            // kept.
+            if (Member != null && !Member.IsValid && !Member.IsCheckedout)
+            {
+                Member.Refresh(dr);
+            }
+            // A missing or bad StampStatus column, or a null Member, is ignored silently, and
+            // PostInitialize is then skipped.
+            try
+            {
+                ServerAPI.Database.EObjectStatus X = (ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+                Member.InitStatus(X, false);
+                Member.PostInitialize();
+            }
+            catch (System.Exception)
+            {
+            }
+            return Member;
+        }
+        #endregion // Overrides
+
+        #region Add, Remove, Delete
+        public ModelCubeRule Add()
+        {
+            return Add(System.Guid.NewGuid());
+        }
+        /// <summary>
+        /// Throws on a read-only collection. The rule is marked as Add, so it exists only in memory
+        /// until saved.
+        /// </summary>
+        public ModelCubeRule Add(System.Guid id)
+        {
+            OnAccess();
+
+            ModelCubeRule Result = null;
+            if (!IsReadOnly)
+            {
+                ModelCubeRule i = this.Root().Factory.CreateModelCubeRule(id, this, IsReadOnly);
+                if (i != null)
+                {
+                    i.InitStatus(ServerAPI.Database.EObjectStatus.Add, true);
+                    // The back-reference is set only when the owning object is a ModelCube,
+                    // because this collection can have several parent types.
+                    if (m_Parent is ModelCube) { i.ModelCube = ((ModelCube)m_Parent); }
+                    i.PostInitialize();
+                    AddMemberToCollection(i);
+                    Result = i;
+                }
+            }
+            else
+            {
+                throw new CollectionIsReadOnlyException(ObjectType());
+            }
+            return Result;
+        }
+        #endregion // Add, Remove, Delete
+    }
+}

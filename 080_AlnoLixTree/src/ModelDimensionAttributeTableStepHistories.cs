@@ -1,0 +1,218 @@
+using System;
+using System.Collections;
+using AlnoLix.Tree;
+using DWException = AlnoLix.Tools.DWException;
+using ExceptionHelper = AlnoLix.Tools.ExceptionHelper;
+
+namespace AlnoLix.Tree
+{
+    /// <summary>
+    /// Version history of the parent object, keyed by StampVersion (boxed as the stamp's own type).
+    /// Rows are loaded once from the store on Init.
+    /// </summary>
+    public class ModelDimensionAttributeTableStepHistories : DictionaryBase
+	{
+	    private IDictionary m_diction;
+
+		#region Methods
+		
+		internal ModelDimensionAttributeTableStepHistories()
+		{
+			// Points the IDictionary view at this instance, so adds go through DictionaryBase's
+			// inner Hashtable.
+			m_diction = this;
+        }
+
+		/// <summary>
+		/// The long key only matches entries whose boxed StampVersion has the same type. Hashtable
+		/// compares boxed long and int as different keys.
+		/// </summary>
+		public bool Contains(long key)
+		{
+
+			return m_diction.Contains(key);
+		}
+		
+		/// <summary>
+		/// Hides DictionaryBase.Clear and does nothing, so loaded history cannot be discarded
+		/// through this type.
+		/// </summary>
+		public new void Clear()
+		{
+
+		}
+		#endregion //Methods
+
+		#region Initialize
+		private Root m_Root;
+		private DataObjectBase m_Parent;
+
+		/// <summary>
+		/// A null Parent keeps any earlier parent. Loading only happens when the collection is
+		/// still empty, so calling Init again does not reload.
+		/// </summary>
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root = root;
+			if (Parent!= null)
+			{
+				m_Parent = Parent;
+			}
+			InitializeCollection();
+		}
+        protected virtual bool InitializeCollection()
+        {
+            if (Count == 0)
+            {
+                GetMembers();
+                return true;
+            }
+            return false;
+        }
+        private void GetMembers()
+        {
+            System.Data.DataTable Mtbl;
+            ModelDimensionAttributeTableStepHistory ModelDimensionAttributeTableStepHistoryTemp;
+            try
+            {
+                // The parent id is sent upper-cased, which is the form the history query is given.
+                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                {
+                    ModelDimensionAttributeTableStepHistoryTemp = CreateMember(Mdr);
+                    if (ModelDimensionAttributeTableStepHistoryTemp != null)
+                    {
+                        AddMemberToCollection(ModelDimensionAttributeTableStepHistoryTemp);
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                // throw ex resets the stack trace to this line.
+                throw ex;
+            }
+        }
+        internal void AddMemberToCollection(ModelDimensionAttributeTableStepHistory Obj)
+        {
+            // Add throws on a duplicate StampVersion, which aborts the whole load at that row.
+            m_diction.Add(Obj.StampVersion, Obj);
+        }
+		#endregion // Initialize
+		
+		#region iEnumerator
+        /// <summary>
+        /// Position follows Hashtable enumeration order, not version order. It is O(n), and an
+        /// index out of range returns null.
+        /// </summary>
+        public ModelDimensionAttributeTableStepHistory this[int index]
+        {
+            get
+            {
+                int x = -1;
+                ModelDimensionAttributeTableStepHistory B;
+                ModelDimensionAttributeTableStepHistoriesEnumerator E = GetEnumerator();
+                while (E.MoveNext())
+                {
+                    x++;
+                    B = (ModelDimensionAttributeTableStepHistory)E.Current;
+                    if (x == index)
+                    {
+                        return B;
+                    }
+                }
+                return null;
+            }
+        }
+		
+
+
+		#region strongly typed enumerators
+		private new ModelDimensionAttributeTableStepHistoriesEnumerator GetEnumerator()
+		{
+			return new ModelDimensionAttributeTableStepHistoriesEnumerator(base.GetEnumerator());
+		}
+    public class ModelDimensionAttributeTableStepHistoriesEnumerator
+    {
+        IEnumerator baseEnumerator;
+
+        public ModelDimensionAttributeTableStepHistoriesEnumerator(IEnumerator baseEnum)
+        {
+            this.baseEnumerator = baseEnum;
+        }
+        public bool MoveNext() { return baseEnumerator.MoveNext(); }
+        public ModelDimensionAttributeTableStepHistory Current
+        {
+            get
+            {
+                object o = baseEnumerator.Current;
+                return (ModelDimensionAttributeTableStepHistory)((DictionaryEntry)o).Value;
+            }
+        }
+        public void Reset() { baseEnumerator.Reset(); }
+    }
+    
+		#endregion // Enumerator
+		#endregion //iEnumerator
+
+		
+        #region Indexers
+
+
+        public ModelDimensionAttributeTableStepHistory this[System.DateTime Index]
+        {
+            get
+            {
+                return (TimeStamp(Index));
+            }
+        }
+
+        private ModelDimensionAttributeTableStepHistory TimeStamp(System.DateTime TimeStamp)
+        {
+            ModelDimensionAttributeTableStepHistory value = null;
+            ModelDimensionAttributeTableStepHistoriesEnumerator x = GetEnumerator();
+            while (x.MoveNext())
+            {
+                value = x.Current;
+                if (value != null)
+                {
+                    // Exact DateTime match, including ticks. A nearby time returns null.
+                    if (value.StampTime.Equals(TimeStamp))
+                    {
+                        return value;
+                    }
+                }
+            }
+            return null;
+        }
+        
+        public ModelDimensionAttributeTableStepHistory GetHistoryByVersion(int Version)
+        {
+            ModelDimensionAttributeTableStepHistory value = null;
+            ModelDimensionAttributeTableStepHistoriesEnumerator x = GetEnumerator();
+            while (x.MoveNext())
+            {
+                value = x.Current;
+                // Unlike the time lookup, this does not skip null entries.
+                if (value.StampVersion == Version)
+                {
+                    return value;
+                }
+            }
+            return null;
+        }
+        #endregion
+
+        #region Factory Methods
+        internal protected ModelDimensionAttributeTableStepHistory CreateMember(System.Data.DataRow dr)
+        {
+            // The factory may return null, and the caller then skips that row.
+            ModelDimensionAttributeTableStepHistory value = m_Root.Factory.CreateModelDimensionAttributeTableStepHistory(m_Root, m_Parent);
+            if (value != null)
+            {
+                value.RefreshStamp(dr);
+            }
+            return value;
+        } 
+        #endregion
+    }
+}

@@ -1,0 +1,256 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// ModelMemberAttributeValueHistories contains ModelMemberAttributeValueHistories objects
+	/// </summary>
+	public class ModelMemberAttributeValueHistories : DictionaryBase
+	{
+		#region Internally Used Members
+		/// <summary>
+		/// Entries are keyed by StampVersion, so each version of the parent appears at most once.
+		/// </summary>
+		private IDictionary m_diction;
+		private Root m_Root;
+		private DataObjectBase m_Parent;
+
+		/// <summary>
+		/// do not use the default constructor (internal use)
+		/// </summary>
+		internal ModelMemberAttributeValueHistories()
+		{
+			m_diction = this;
+		}
+	
+		/// <summary>
+		/// Looks up by version key.
+		/// </summary>
+		public bool Contains(long key)
+		{
+			return m_diction.Contains(key);
+		}
+
+		
+		public void Clear()
+		{
+		}
+
+		/// <summary>
+		/// A null Parent leaves any earlier parent in place. Loading happens only while the
+		/// collection is empty, so calling Init again does not reload.
+		/// </summary>
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root   = root;
+			if (Parent != null)
+			{
+				m_Parent = Parent;
+			}
+			InitializeCollection();
+		}
+
+		protected virtual bool InitializeCollection()
+		{
+			// Loads only an empty collection, so entries already loaded are never fetched twice.
+			if (this.Count == 0)
+			{
+				this.GetMembers();
+				return true;
+			}
+			return false;
+		}
+		/// <summary>
+		/// Loads one stamp entry per history row of the parent. The identification is upper-cased
+		/// before the query. Rows for which the factory returns null are skipped.
+		/// </summary>
+		private void GetMembers()
+		{
+			try
+			{
+				DataTable dt   = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),
+					m_Parent.Identification().ToString().ToUpper());
+
+				ModelMemberAttributeValueHistory buf;
+				foreach(System.Data.DataRow dr in dt.Rows)
+				{
+					buf = this.CreateMember(dr);
+					if (buf != null)
+					{
+						AddMemberToCollection(buf);
+					}
+				}
+			}
+			catch (Exception)
+			{
+				throw;
+			}
+		}
+		#endregion		
+		internal void AddMemberToCollection(ModelMemberAttributeValueHistory Obj)
+		{
+			// Hashtable.Add throws on a duplicate key, so two rows with the same StampVersion fail
+			// the whole load.
+			m_diction.Add(Obj.StampVersion, Obj);
+		}
+
+
+		#region ICollection Members
+		/// <summary>
+		/// iterates over all ModelMemberAttributeValueHistory objects
+		/// </summary>
+		/// <param name="index"></param>
+		/// <returns></returns>
+		public ModelMemberAttributeValueHistory this[int index]
+		{
+			// Position follows the hashtable's enumeration order, not version order. An index that
+			// is negative or not below Count yields null.
+			get
+			{
+				int i = -1;
+				ModelMemberAttributeValueHistory child = null;
+				ModelMemberAttributeValueHistoriesEnumerator enumerator = this.GetEnumerator();
+				while (enumerator.MoveNext())
+				{
+					i++;
+					child = (ModelMemberAttributeValueHistory)enumerator.Current;
+					if (i == index)
+					{
+						return child;
+					}
+				}
+				return null;
+			}
+		}
+		
+		/// <summary>
+		/// GetEnumerator
+		/// </summary>
+		/// <returns></returns>
+		private ModelMemberAttributeValueHistoriesEnumerator GetEnumerator()
+		{
+			return new ModelMemberAttributeValueHistoriesEnumerator(base.GetEnumerator());
+		}
+
+		public ModelMemberAttributeValueHistory this[System.DateTime Index]
+		{
+			get
+			{
+				return this.TimeStamp(Index);
+			}
+		}
+		
+		/// <summary>
+		/// DateTime.Equals compares ticks, so only an exact stamp time matches. Nothing within a
+		/// tolerance is found.
+		/// </summary>
+		private ModelMemberAttributeValueHistory TimeStamp(System.DateTime TimeStamp)
+		{
+			ModelMemberAttributeValueHistory child = null;
+
+			ModelMemberAttributeValueHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
+			{
+				child = (ModelMemberAttributeValueHistory)enumerator.Current;
+				if (child != null)
+				{
+					if (child.StampTime.Equals(TimeStamp))
+					{
+						return child;
+					}
+				}
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// Returns null when no entry carries that version.
+		/// </summary>
+		public ModelMemberAttributeValueHistory GetHistoryByVersion(int Version)
+		{
+			ModelMemberAttributeValueHistory retObj = null;
+
+			ModelMemberAttributeValueHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
+			{
+				retObj = (ModelMemberAttributeValueHistory)enumerator.Current;
+				if (retObj.StampVersion == Version)
+				{
+					return retObj;
+				}
+			}
+
+			return null;
+		}
+		#endregion
+
+		#region Operators
+		/// <summary>
+		/// Only the stamp is read here; the stored values of the version are loaded by the history
+		/// object itself.
+		/// </summary>
+		protected internal ModelMemberAttributeValueHistory CreateMember(DataRow dr)
+		{
+			ModelMemberAttributeValueHistory hisObj = m_Root.Factory.CreateModelMemberAttributeValueHistory(m_Root, m_Parent);
+			if (hisObj != null)
+			{
+				hisObj.RefreshStamp(dr);
+			}
+			return hisObj;
+		}
+
+		#endregion
+
+
+
+
+		#region Enumerator
+		/// <summary>
+		/// ModelMemberAttributeValueHistoriesEnumerator
+		/// </summary>
+		public class ModelMemberAttributeValueHistoriesEnumerator
+		{
+			#region Private Members
+			private IEnumerator baseEnumerator;
+		
+			public ModelMemberAttributeValueHistoriesEnumerator(IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+			#endregion
+
+			#region IEnumerator like properties/methods
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+		
+			/// <summary>
+			/// returns the next ModelMemberAttributeValueHistory
+			/// </summary>
+			public ModelMemberAttributeValueHistory Current
+			{
+				get
+				{
+					object objDE = baseEnumerator.Current;
+					// The base enumerator yields DictionaryEntry items; the value is the history
+					// object.
+					return (ModelMemberAttributeValueHistory) ((System.Collections.DictionaryEntry)objDE).Value;
+				}
+			}
+		
+			/// <summary>
+			/// resets the internal base enumerator
+			/// </summary>
+			public void Reset()
+			{
+				this.baseEnumerator.Reset();
+			}
+			#endregion
+		}
+		#endregion
+	}
+}

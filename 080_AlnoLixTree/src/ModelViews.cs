@@ -1,0 +1,349 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools.Log;
+using AlnoLix.ServerAPI.Database;
+using AlnoLix.Tools;
+using AlnoLix.Tools.Aliases;
+using AlnoLix.Tree.Properties;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// This is the generated code based class representing a collection of ModelView
+	/// items. This code is based upon the code generation framework provided
+	/// with the NObjects .NET Object/Relational mapping framework available at 
+	/// http://www.nobjects.com/ 
+	/// 
+	/// The code generated is customized to all the object container and ownership 
+	/// rules you defined in the DataWiz schema and it is highly strongly typed.
+	/// 
+	/// You cannot (and should not) directly create instances of this class. You 
+	/// can only get instances of this class by accessing the appropriate properties 
+	/// of the DataWiz business objects ModelView.
+	/// 
+	/// You have to enable 'Lazy Loading' for this property to get exported. Click 'Help' for 
+	/// more detailed information 
+	/// (<see href="ms-help://DataWiz.NET/BaseClasses/ModelView.htm#Lazy_Loading_link">Help</see>). 
+	/// 
+	/// Documentation for this business object:
+	/// 
+	/// Model personification. It could be a diagram, a network of SQL cells, ...
+	/// </summary>
+	public class ModelViews : DataCollectionBase
+	{
+		//constructor
+		// only derived classes can access constructor.
+
+		protected internal ModelViews(DataObjectBase Parent, bool ReadOnly) : base(Parent, ReadOnly) 
+		{
+		}
+
+		/// <summary>
+		/// Collection indexer for accessing items in the collection by key.
+		/// </summary>
+		public ModelView this[Guid key]
+		{
+			get
+			{
+				// Every public read checks the timestamp and access first, so a stale or invalid
+				// collection is dealt with before the dictionary is read.
+				CheckTimeStamp();
+				OnAccess();	
+				Object tmp = m_diction[key];
+				// A missing key gives null unless the root is set to make indexers throw.
+				if ( tmp == null && Root().IndexerThrowsException )
+				{									   
+				  throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+				}
+				return (ModelView)tmp;				
+			}		
+		}
+		/// <summary>
+		/// Collection indexer for accessing items fast in the collection by index.
+		/// </summary>
+		public ModelView this[int Index]
+        {
+            get
+            {
+                int count = -1;
+                ModelView o;
+                // Without an order list, positions follow dictionary enumeration order, which is
+                // not guaranteed to stay stable.
+                if (m_orderlist == null)
+                {
+                    ModelViewsEnumerator osenum = GetEnumerator();
+                    while (osenum.MoveNext())
+                    {
+                        count++;
+                        o = osenum.Current;
+                        if (count == Index)
+                        {
+                            return o;
+                        }
+                    }
+                }
+                else
+                {
+                    // The order list is filled lazily: members not yet listed get the next free
+                    // position, so earlier positions never move.
+                    if (Index >= m_orderlist.Count)
+                    {
+                        // create all missing elements in the m_orderlist to access quickly by index later.
+                        foreach (DictionaryEntry entry in m_diction)
+                        {
+                            DataObjectBase objectBase = (DataObjectBase)entry.Value;
+                            Guid id = objectBase.Identification();
+                            if (!m_orderlist.ContainsValue(id))
+                            {
+                                // The key is the current count, so positions stay dense from 0;
+                                // for example two listed members mean the next one gets key 2.
+                                m_orderlist.Add(m_orderlist.Count, objectBase.Identification());
+                            }
+                        }
+                    }//if
+
+                    if (Index < m_orderlist.Count)
+                    {
+                        Guid id = (Guid)m_orderlist[Index];
+                        // Goes through the Guid indexer, so the timestamp and access checks run
+                        // again and a member removed from the dictionary gives null or throws.
+                        return this[id];
+                    }
+                }//if
+                return null;
+            }
+        }
+	
+		public ModelViewsEnumerator GetEnumerator()
+		{
+			CheckTimeStamp();
+			OnAccess();	
+			return (new ModelViewsEnumerator(((IEnumerable) this).GetEnumerator()));
+		}		
+
+		/// <summary>
+		/// Returns the trashcan of this collection.
+		/// 
+		/// This method should be called to retrieve members from the trashcan. 
+		/// The resulting ModelExistantCollection has WhereClause and Parent set as in current collection
+		/// </summary>
+		/// <returns>ModelExistantCollection</returns>
+		public ModelViews RummageTrashcan()		
+		{
+			CheckTimeStamp();
+			OnAccess();	
+			
+			// The trash view is read-only and has no parent; only the root and where clause are
+			// copied from this collection.
+			ModelViews col = new ModelViews(null, true);
+			col.m_isTrash = true;			
+			col.Root(Root());			
+			col.m_WhereClause = m_WhereClause;
+			
+			foreach (DictionaryEntry ent in m_trashcan)
+			{
+				ModelView m = (ModelView)ent.Value;
+				if (m != null)
+				{
+					col.m_diction.Add(m.Identification(), m);							
+				}
+			}
+			// The database is queried only when the cached trashcan is empty, and the loaded
+			// members are cached for later calls.
+			if (col.Count == 0)
+			{
+				try
+				{
+					col.Refresh(true);
+					foreach (DataObjectBase m in col)
+					{
+						m_trashcan[m.Identification()] = m;
+					}
+				}
+				catch (Exception e)
+				{
+					// A failed load is logged and ignored, so a database error looks the same as
+					// an empty trashcan.
+					AlnoLix.Tools.Log.LOG.WriteError(e);
+				}
+			}
+			// Returns null instead of an empty collection when nothing is in the trash.
+			if (col.Count == 0) return null;
+			return col;			
+		}
+		/// <summary>
+		/// Collection indexer for accessing items in the collection by Name.
+		/// </summary>
+		public ModelView this[string memberName]
+		{
+			get
+			{
+				CheckTimeStamp();
+				OnAccess();	
+				ModelView o;
+				o = Name(memberName);
+				if (o == null && Root().IndexerThrowsException)
+				{						
+				  throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
+				}				
+				return (ModelView)o;				
+			}
+		}
+		
+		public bool ContainsName(string name)
+		{
+			return !(Name(name) == null);
+		}
+
+		private ModelView Name(string membername)
+		{
+			if (membername == null) return null;
+			
+			ModelView o = null;
+			ModelViewsEnumerator osenum = GetEnumerator();
+			while (osenum.MoveNext())
+			{
+				o = osenum.Current;
+				if (o != null)
+				{
+					// Names are compared without regard to case through ToUpper, and the first
+					// match in enumeration order wins.
+					if (o.Name != null && o.Name.ToUpper().Equals(membername.ToUpper()))
+						return o;
+				}
+			}
+			return null;
+		}		
+		//A short name for objects of this type
+		public override string ObjectType()
+		{
+			return "ModelView";
+		}
+		
+		internal override string IdentificationColumn()
+		{
+			return "ID";
+		}
+		
+		internal override bool IsSsoMember()
+		{
+			return false;
+		}
+		
+		internal override bool MultipleParentType()
+		{
+			return true;
+		}
+		
+		internal override bool CheckoutEnabled()
+		{
+			return true;
+		}
+		
+		//casting wrapper for parent type.
+		internal Model Parent
+		{
+			get
+			{
+				return (Model)m_Parent;
+			}
+		}
+		
+		//This is Factory method pattern to enable overriding: 
+		protected internal override DataObjectBase CreateMember(DataRow dr)
+		{
+			Guid id = new Guid(dr[IdentificationColumn()].ToString());
+			ModelView o = Root().Factory.CreateModelView(id, this, IsReadOnly);
+			// A member that is already valid or checked out keeps its in-memory state instead of
+			// being overwritten by the row.
+			if (o != null && !o.IsValid && !o.IsCheckedout)
+			{
+				o.Refresh(dr);                
+			}
+			try
+			{
+				// Any failure here is swallowed, including a missing StampStatus column or a null
+				// member, which then comes back as null.
+				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				o.InitStatus(status, false);
+                o.PostInitialize();
+			}
+			catch (Exception)
+			{				
+			}
+			return o;			
+		}
+
+		/// <summary>
+		/// creates a new instance of ModelView and causes
+		/// it to be inserted into the correct data table.
+		/// </summary>
+		/// <returns>The newly created ModelView object.
+		/// </returns>
+		public ModelView Add()            
+        {
+			return Add(Guid.NewGuid());
+		}
+				
+		/// <summary>
+		/// creates a new instance of ModelView and causes
+		/// it to be inserted into the correct data table, with the defined id
+		/// </summary>
+		/// <returns>The newly created ModelView object.
+		/// </returns>
+		public ModelView Add(Guid id)
+        {
+			OnAccess();				
+			ModelView o = null;			
+			// Read-only collections throw instead of returning null.
+			if (!IsReadOnly)
+			{
+				o = Root().Factory.CreateModelView(id,this, IsReadOnly);
+				if (o != null)
+				{
+					// The member is marked checked out as new before IDModel is set, so the
+					// setter's CanChange check lets the change through.
+					o.InitStatus(ServerAPI.Database.EObjectStatus.osCreatedByUserAndCheckedOut, true);
+					// Ties the new member to the owning model; it is added only to this in-memory
+					// collection until the member is saved.
+					o.IDModel = m_Parent.Identification(); // change only in collection 
+					o.PostInitialize();
+					AddMemberToCollection(o);
+				}			            	
+			}
+			else
+			{
+				throw new CollectionIsReadOnlyException(ObjectType());
+			}
+			return o;
+		}		
+		
+		public class ModelViewsEnumerator
+        {
+			private IEnumerator baseEnumerator;
+			
+			public ModelViewsEnumerator(IEnumerator baseEnum)
+			{
+				baseEnumerator = baseEnum;
+			}
+			
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+			public ModelView Current
+			{
+				get
+				{
+					DictionaryEntry entry = (DictionaryEntry) baseEnumerator.Current;
+					return (ModelView) entry.Value;					
+				}				
+			}
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+	}
+}

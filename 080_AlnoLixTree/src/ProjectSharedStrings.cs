@@ -1,0 +1,329 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+using System.Collections.Generic;
+using AlnoLix.Tree;
+
+namespace AlnoLix.Tree
+{	
+
+	/// <summary>
+	/// Typed collection of a project's shared strings keyed by Guid in m_diction, with optional
+	/// positional order kept in m_orderlist.
+	/// </summary>
+	public class ProjectSharedStrings : DataCollectionBase
+	{
+		/// <summary>
+		/// ProjectSharedStrings Constructor
+		/// </summary>
+		protected internal ProjectSharedStrings( DataObjectBase Parent, bool ReadOnly ) : base(Parent, ReadOnly) { }
+		
+		/// <summary>
+		/// GetEnumerator
+		/// </summary>
+		public ProjectSharedStringsEnumerator GetEnumerator()
+		{
+			CheckTimeStamp();
+			OnAccess();
+			return new ProjectSharedStringsEnumerator( base.GetEnumerator() ) ;
+		}
+
+		/// <summary>
+		/// RummageTrashcan
+		/// </summary>
+		public ProjectSharedStrings RummageTrashcan()
+		{
+			CheckTimeStamp();
+			OnAccess();
+			// The trash view is a separate read-only collection with no parent; it borrows this
+			// collection's root and where clause so a refresh reads the same scope.
+			ProjectSharedStrings trashList = new ProjectSharedStrings(null, true);
+			trashList.m_isTrash = true;
+			trashList.Root(Root());
+			trashList.m_WhereClause = m_WhereClause;
+            // Members already cached in m_trashcan are reused first, so the database is only
+            // queried when the cache holds none.
+            foreach (DictionaryEntry kvp in m_trashcan)
+            {
+                ProjectSharedString result = (ProjectSharedString)kvp.Value;
+				if (result != null)
+				{
+					trashList.m_diction.Add(result.Identification(), result);
+				}
+			}
+			if (trashList.Count == 0)
+			{
+				try
+				{
+					// Only reached when the cache is empty; every row read here is copied back
+					// into m_trashcan so later calls skip the database.
+					trashList.Refresh(true);
+					foreach (DataObjectBase readObj in trashList)
+					{
+						m_trashcan[readObj.Identification()] = readObj;
+					}
+				}
+				catch (Exception ex)
+				{
+					// A failed load is logged and swallowed, so the caller sees null rather than
+					// an exception.
+					Log.LOG.WriteError(ex);
+				}
+			}
+
+			// An empty trash is reported as null, never as an empty collection.
+			if (trashList.Count == 0)
+				trashList = null;
+
+			return trashList;
+		}
+		
+		/// <summary>
+		/// Indexor
+		/// </summary>
+		public ProjectSharedString this[ Guid key ]
+		{
+			get
+			{
+				CheckTimeStamp();
+				OnAccess();
+				object obj = m_diction[key];
+				// A missing key returns null unless the root is set to throw for missing members.
+				if(obj == null && Root().IndexerThrowsException)
+					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+				return (ProjectSharedString) obj;
+			}
+		}
+		
+		/// <summary>
+		/// Indexor
+		/// </summary>
+		public ProjectSharedString this[ int Index ]
+		{
+			get
+			{
+				int i = -1 ;
+				ProjectSharedString r = null ;
+
+				if ( m_orderlist == null )
+				{
+					ProjectSharedStringsEnumerator e = GetEnumerator();
+					while ( e.MoveNext() )
+					{
+						i++ ;
+						r = e.Current ;
+
+						if ( i == Index )
+						{
+							return r ;
+						}
+					}
+				}
+				else
+				{
+					// Members not yet in the order list are appended at the end, so an index past
+					// the ordered part reaches them; e.g. 3 ordered plus 2 unordered members makes
+					// indexes 3 and 4 valid.
+					if ( Index >= m_orderlist.Count )
+					{
+						//----- if index is larger than existing ordered items count, fill in the remaining items from diction
+						DataObjectBase obj;
+						Guid key;
+                        foreach (DictionaryEntry kvp in m_diction)
+                        {
+                            obj = (DataObjectBase)kvp.Value;
+							key = obj.Identification();
+							if ( ! m_orderlist.ContainsValue(key) )
+								m_orderlist.Add(m_orderlist.Count, obj.Identification());
+						}
+					}
+					if ( Index < m_orderlist.Count )
+					{
+						Guid key = (Guid) m_orderlist[Index];
+						return (this[key]); 
+					}
+				}
+
+				// An index that is negative or past the last member returns null instead of
+				// throwing.
+				return null ;
+			}
+		}
+
+        public class ProjectSharedStringsEnumerator 
+		{
+			IEnumerator baseEnumerator;
+			
+			public ProjectSharedStringsEnumerator(IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+			
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+			
+			public ProjectSharedString Current
+			{
+				get
+				{
+					object obj = baseEnumerator.Current;
+					return (ProjectSharedString) ((DictionaryEntry) obj).Value;
+				}
+			}
+			
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+
+		/// <summary>
+		/// Indexor
+		/// </summary>
+		public ProjectSharedString this[ string memberName ]
+		{
+			get
+			{
+				CheckTimeStamp();
+				OnAccess();
+				// Matching is case-insensitive through ToUpper, and the first match in enumeration
+				// order wins when names repeat.
+				ProjectSharedString member = Name(memberName);
+				if ( member == null && Root().IndexerThrowsException)
+					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
+
+				return member ;
+			}
+		}
+		
+		/// <summary>
+		/// ContainsName
+		/// </summary>
+		public bool ContainsName( string name )
+		{
+			return ( Name(name) != null ) ;
+		}
+		
+		/// <summary>
+		/// Name
+		/// </summary>
+		private ProjectSharedString Name( string membername )
+		{
+			if ( membername == null ) return null;
+            foreach (ProjectSharedString member in this)
+			{
+				if ( member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()) )
+				{
+					return member;
+				}
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// ObjectType
+		/// </summary>
+		public override string ObjectType() { return "ProjectSharedString";	}
+		
+		/// <summary>
+		/// IdentificationColumn
+		/// </summary>
+		internal override string IdentificationColumn() { return "ID"; }
+		
+		/// <summary>
+		/// IsSsoMember
+		/// </summary>
+		internal override bool IsSsoMember() { return false; }
+		
+		/// <summary>
+		/// MultipleParentType
+		/// </summary>
+		internal override bool MultipleParentType() { return true; }
+		
+		/// <summary>
+		/// CheckoutEnabled
+		/// </summary>
+		internal override bool CheckoutEnabled() { return true; }
+				
+		/// <summary>
+		/// Parent
+		/// </summary>
+		internal Project Parent
+		{
+			// The cast throws if the parent is not a Project.
+			get { return (Project) this.m_Parent; }
+        }
+
+       
+		/// <summary>
+		/// CreateMember
+		/// </summary>
+		protected internal override DataObjectBase CreateMember( DataRow dr )
+		{
+			// Both ID columns must hold valid Guid text, or the Guid constructor throws and the
+			// row is not turned into a member.
+			Guid id = new Guid(dr[IdentificationColumn()].ToString());
+			ProjectSharedString member = Root().Factory.CreateProjectSharedString( id, new Guid(dr["IDProjectSharedStringType"].ToString()), this, IsReadOnly) ;
+			// Members that are already valid or checked out keep their in-memory state instead of
+			// being overwritten from the row.
+			if ( member != null && ! member.IsValid && ! member.IsCheckedout )
+			{
+				member.Refresh( dr );
+			}
+			try
+			{
+				// Any failure while reading StampStatus or initialising is ignored, so a member
+				// can be returned without a status set.
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				member.InitStatus(status, false);
+				member.PostInitialize();
+			}
+			catch( Exception )
+			{}
+			return member;
+		}
+
+		/// <summary>
+		/// Add
+		/// </summary>		
+		public ProjectSharedString Add( Guid idIDProjectSharedStringType )
+		{
+			return Add( Guid.NewGuid(), idIDProjectSharedStringType );
+		}
+		/// <summary>
+		/// Add
+		/// </summary>
+		public ProjectSharedString Add( Guid id, Guid idIDProjectSharedStringType )
+		{
+			OnAccess();
+			ProjectSharedString result = null;
+			// A read-only collection throws rather than returning null; null comes back only when
+			// the factory creates nothing.
+			if ( IsReadOnly == false )
+			{
+				ProjectSharedString newMember = Root().Factory.CreateProjectSharedString( id, idIDProjectSharedStringType, this, IsReadOnly );
+				if ( newMember != null )
+				{
+					// The Inserted status is set before the fields so the member is marked as new
+					// when it is later saved.
+					newMember.InitStatus(EObjectStatus.Inserted, true);
+					newMember.ProjectSharedStringTypeID = idIDProjectSharedStringType;
+					// The new string is bound to the owning project through the parent's ID.
+					newMember.IDProject = this.m_Parent.Identification();
+					newMember.PostInitialize();
+					AddMemberToCollection( newMember );
+					result = newMember;
+				}
+			}
+			else
+			{
+				throw new CollectionIsReadOnlyException(ObjectType());
+			}
+			return result;
+		}
+	}	
+}

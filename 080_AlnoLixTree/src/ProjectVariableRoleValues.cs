@@ -1,0 +1,249 @@
+namespace AlnoLix.Tree
+{
+    using AlnoLix.ServerAPI.Database;
+    using AlnoLix.Tools;
+    using System;
+    using System.Collections;
+    using System.Data;
+    using AlnoLix.Tools.Log;
+
+    /// <summary>
+    /// Role-specific values of a project variable, loaded through the shared data collection base
+    /// with checkout and trash support.
+    /// </summary>
+    public class ProjectVariableRoleValues : DataCollectionBase
+    {
+        protected internal ProjectVariableRoleValues(DataObjectBase Parent, bool ReadOnly) : base(Parent, ReadOnly)
+        {
+        }
+
+        public ProjectVariableRoleValue this[Guid key]
+        {
+            get
+            {
+                this.CheckTimeStamp();
+                base.OnAccess();
+                // A missing key yields null unless the root asks indexers to throw.
+                object obj2 = m_diction[key];
+                if ((obj2 == null) && this.Root().IndexerThrowsException)
+                {
+                    throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
+                }
+                return (ProjectVariableRoleValue)obj2;
+            }
+        }
+
+        public ProjectVariableRoleValue this[int Index]
+        {
+            get
+            {
+                int num = -1;
+                ProjectVariableRoleValue value2 = null;
+                // Without an order list the index follows dictionary enumeration order; an
+                // out-of-range index returns null.
+                if (this.m_orderlist == null)
+                {
+                    ProjectVariableRoleValuesEnumerator enumerator = this.GetEnumerator();
+                    while (enumerator.MoveNext())
+                    {
+                        num++;
+                        value2 = enumerator.Current;
+                        if (num == Index)
+                        {
+                            return value2;
+                        }
+                    }
+                    return null;
+                }
+                // Members not yet in the order list are appended at the end before lookup, so an
+                // index past the known order can still hit a newly added member.
+                if (Index >= this.m_orderlist.Count)
+                {
+                    foreach (DictionaryEntry entry in this.m_diction)
+                    {
+                        DataObjectBase base2 = (DataObjectBase)entry.Value;
+                        Guid key = base2.Identification();
+                        if (!this.m_orderlist.ContainsValue(key))
+                        {
+                            this.m_orderlist.Add(this.m_orderlist.Count, base2.Identification());
+                        }
+                    }
+                }
+                if (Index < this.m_orderlist.Count)
+                {
+                    object obj2 = this.m_orderlist[Index];
+                    return this[(Guid)obj2];
+                }
+                return value2;
+            }
+        }
+
+        public ProjectVariableRoleValuesEnumerator GetEnumerator()
+        {
+            this.CheckTimeStamp();
+            this.OnAccess();
+            return new ProjectVariableRoleValuesEnumerator(base.GetEnumerator());
+        }
+
+        /// <summary>
+        /// Returns deleted members as a read-only trash collection, or null when there are none.
+        /// </summary>
+        public ProjectVariableRoleValues RummageTrashcan()
+        {
+            this.CheckTimeStamp();
+            base.OnAccess();
+            ProjectVariableRoleValues values = new ProjectVariableRoleValues(null, true)
+            {
+                m_isTrash = true
+            };
+            values.Root(this.Root());
+            values.m_WhereClause = base.m_WhereClause;
+            foreach (DictionaryEntry entry2 in this.m_trashcan)
+            {
+                ProjectVariableRoleValue value2 = (ProjectVariableRoleValue)entry2.Value;
+                if (value2 != null)
+                {
+                    values.m_diction.Add(value2.Identification(), value2);
+                }
+            }
+            // Only when nothing is cached in the trashcan is the database asked; the loaded
+            // members are then cached for later calls.
+            if (values.Count == 0)
+            {
+                try
+                {
+                    values.Refresh(true);
+                    foreach (DataObjectBase base2 in values)
+                    {
+                        this.m_trashcan[base2.Identification()] = base2;
+                    }
+                }
+                catch (Exception exception)
+                {
+                    // Load failures are logged and the method falls through to return null.
+                    LOG.WriteError(exception, new string[0]);
+                }
+            }
+            if (values.Count == 0)
+            {
+                return null;
+            }
+            return values;
+        }
+
+        public override string ObjectType()
+        {
+            return "ProjectVariableRoleValue";
+        }
+
+        internal override string IdentificationColumn()
+        {
+            return "ID";
+        }
+
+        internal override bool IsSsoMember()
+        {
+            return false;
+        }
+
+        internal override bool MultipleParentType()
+        {
+            return true;
+        }
+
+        internal override bool CheckoutEnabled()
+        {
+            return true;
+        }
+
+        protected internal override DataObjectBase CreateMember(DataRow dr)
+        {
+            Guid gGuid = new Guid(dr[this.IdentificationColumn()].ToString());
+            ProjectVariableRoleValue item = this.Root().Factory.CreateProjectVariableRoleValue(gGuid, this, base.IsReadOnly);
+            // An item already valid or checked out keeps its in-memory state instead of being
+            // overwritten by the row.
+            if ((item != null) && (!item.IsValid && !item.IsCheckedout))
+            {
+                item.Refresh(dr);
+            }
+            // A missing or non-numeric StampStatus, or a null item, is swallowed here, leaving the
+            // status uninitialised.
+            try
+            {
+                EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                item.InitStatus(status, false);
+                item.PostInitialize();
+            }
+            catch (Exception)
+            {
+            }
+            return item;
+        }
+
+        public ProjectVariableRoleValue Add()
+        {
+            return this.Add(Guid.NewGuid());
+        }
+
+        /// <summary>
+        /// Creates a new member; a read-only collection throws instead.
+        /// </summary>
+        public ProjectVariableRoleValue Add(Guid id)
+        {
+            base.OnAccess();
+            ProjectVariableRoleValue item = null;
+            if (!base.IsReadOnly)
+            {
+                ProjectVariableRoleValue value2 = this.Root().Factory.CreateProjectVariableRoleValue(id, this, base.IsReadOnly);
+                if (value2 != null)
+                {
+                    value2.InitStatus(EObjectStatus.eNew, true);
+                    // The variable is linked only when the parent is a ProjectVariable; otherwise
+                    // the new value has no variable set.
+                    if (this.m_Parent is ProjectVariable)
+                    {
+                        value2.ProjectVariable = (ProjectVariable)this.m_Parent;
+                    }
+                    value2.PostInitialize();
+                    base.AddMemberToCollection(value2);
+                    item = value2;
+                }
+                return item;
+            }
+            throw new CollectionIsReadOnlyException(this.ObjectType());
+        }
+
+        /// <summary>
+        /// Typed wrapper over the dictionary enumerator that yields each entry's value.
+        /// </summary>
+        public class ProjectVariableRoleValuesEnumerator
+        {
+            private IEnumerator baseEnumerator;
+
+            public ProjectVariableRoleValuesEnumerator(IEnumerator baseEnum)
+            {
+                this.baseEnumerator = baseEnum;
+            }
+
+            public bool MoveNext()
+            {
+                return this.baseEnumerator.MoveNext();
+            }
+
+            public ProjectVariableRoleValue Current
+            {
+                get
+                {
+                    object current = this.baseEnumerator.Current;
+                    DictionaryEntry entry = (DictionaryEntry)current;
+                    return (ProjectVariableRoleValue)entry.Value;
+                }
+            }
+
+            public void Reset()
+            {
+                this.baseEnumerator.Reset();
+            }
+        }
+    }
+}

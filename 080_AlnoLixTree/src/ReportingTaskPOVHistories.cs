@@ -1,0 +1,278 @@
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Collection of ReportingTaskPOVHistory.
+	/// </summary>
+	public class ReportingTaskPOVHistories : DictionaryBase
+	{
+		/// <summary>
+		/// Implement a generic enumerator for collection.
+		/// </summary>
+		public class ReportingTaskPOVHistoriesEnumerator
+		{
+			private IEnumerator baseEnumerator;
+			/// <summary>
+			/// Constructor IEnumerator baseEnum.
+			/// </summary>
+			/// <param name="baseEnum">The original enumerator object.</param>
+			public ReportingTaskPOVHistoriesEnumerator(IEnumerator baseEnum)
+			{	
+				// ctor
+				this.baseEnumerator = baseEnum;
+			}
+			/// <summary>
+			/// Check if it exist next object.
+			/// </summary>
+			/// <returns>If does not exist next object, return false.</returns>
+			public bool MoveNext()
+			{
+				return this.baseEnumerator.MoveNext();
+			}				
+			/// <summary>
+			/// Return current value.
+			/// </summary>
+			public ReportingTaskPOVHistory Current
+			{
+				get
+				{	
+					// The base enumerator yields DictionaryEntry items whose values are the
+					// history stamps; the keys are stamp versions.
+					DictionaryEntry de = (DictionaryEntry)this.baseEnumerator.Current;
+					return (ReportingTaskPOVHistory)de.Value;
+				}
+			}
+			/// <summary>
+			/// Move pointer to start position.
+			/// </summary>
+			public void Reset()
+			{
+				this.baseEnumerator.Reset();
+			}
+		}
+
+	    /// <summary>
+	    /// Stock collection implementation.
+	    /// This DictionaryBase class provides the abstract base class for a strongly 
+	    /// typed collection of key-and-value pairs.
+	    /// </summary>
+		private IDictionary m_diction;
+		private Root m_Root;
+		private DataObjectBase m_Parent;
+		#region Checkout/Constructor
+		/// <summary>
+		/// Constructor of collection.
+		/// </summary>
+		internal ReportingTaskPOVHistories()
+		{
+			m_diction = this as IDictionary;
+		}
+		#endregion
+		#region Standard ddcs interfaces
+		/// <summary>
+		/// Check if key exists.
+		/// </summary>
+		/// <returns> Return True if exist, else it return False.</returns>
+		public bool Contains(long key)
+		{
+			// Keys are stored as StampVersion values, so a long key matches only if its boxed type
+			// equals the stored key type.
+			return m_diction.Contains(key);
+		}
+		/// <summary>
+		/// Remove all elements of collection from memory.
+		/// </summary>
+		public void Clear()
+		{
+			// Noting is needed here, because we mapping the result of last call from server to this collection
+			// in osedRoot it force alive original object to refresh it's collection;
+		}
+		#endregion
+		#region Refresh/Update
+		// After refresh (update the result (dataset)  into root collections), the base object want add it self 
+		// into collection by call this interface
+		/// <summary>
+		/// Init collection.
+		/// </summary>
+		/// <param name="root">The Root object.</param>
+		/// <param name="Parent">Parent object.</param>
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root = root;
+			if (Parent != null)
+				m_Parent = Parent;	// because we can not create it directly, we always pass parent object
+			// Init may be called more than once, but InitializeCollection loads only while the
+			// collection is empty.
+			InitializeCollection();
+		}
+
+		/// <summary>
+		/// (Override) Initialize member collection, this method will be called only one in its life cycle.(Internal)
+		/// </summary>
+		/// <returns>Returns TRUE if init successfully; else return FALSE</returns>
+		protected virtual bool InitializeCollection()
+		{
+			// A history with no rows stays empty, so every later Init queries the data source
+			// again.
+			if (Count == 0)
+			{
+				GetMembers();
+				return true;
+			}
+			return false;
+		}
+
+		/// <summary>
+		/// Select and init all member from datasource.
+		/// </summary>
+		private void GetMembers()
+		{
+			try
+			{
+				// The parent must be set before this runs; a null m_Parent throws here, and the ID
+				// is sent in upper case.
+				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+				foreach(DataRow dr in dt.Rows)
+				{
+					ReportingTaskPOVHistory o = CreateMember(dr);
+					if (o != null)
+					{
+						AddMemberToCollection(o);
+					}
+				}
+			}
+			catch(Exception e)
+			{
+				// Rethrowing with throw e resets the stack trace to this line.
+				throw e;
+			}
+		}
+
+		/// <summary>
+		/// Add object to Collection.(Internal)
+		/// </summary>
+		/// <param name="Obj">Object</param>
+		internal void AddMemberToCollection(ReportingTaskPOVHistory Obj)
+		{
+			// Two rows with the same StampVersion make Add throw an ArgumentException, which stops
+			// the whole load.
+			m_diction.Add(Obj.StampVersion, Obj);
+		}
+		#endregion
+		#region Properties
+		/// <summary>
+		/// Get ReportingTaskPOVHistory with specified index.
+		/// </summary>
+		/// <param name="index">Index.</param>
+		/// <returns>ReportingTaskPOVHistory at target <c>index</c>.</returns>
+		public ReportingTaskPOVHistory this[int index]
+		{
+			get
+			{
+				// Position follows hash table enumeration order, not version order, and an index
+				// that is out of range returns null.
+				int i = -1;
+				ReportingTaskPOVHistory o = null;
+				ReportingTaskPOVHistoriesEnumerator it = this.GetEnumerator();
+				while (it.MoveNext())
+				{
+					i++;
+					o = it.Current;
+					if (i == index)
+						return o;
+				}
+				return null;
+			}
+		}
+		/// <summary>
+		/// Enumerator of collection.
+		/// </summary>
+		/// <returns>Enumerator of collection.</returns>
+		private ReportingTaskPOVHistoriesEnumerator GetEnumerator()
+		{
+			return new ReportingTaskPOVHistoriesEnumerator(base.GetEnumerator());
+		}
+
+		/// <summary>
+		/// Get ReportingTaskPOVHistory with specified datetime.
+		/// </summary>
+		/// <param name="Index">Index.</param>
+		/// <returns>ReportingTaskPOVHistory with specified datetime.</returns>
+		public ReportingTaskPOVHistory this[DateTime Index]
+		{
+			get
+			{
+				return TimeStamp(Index);
+			}
+		}
+
+		/// <summary>
+		/// Get ReportingTaskPOVHistory with specified datetime.
+		/// </summary>
+		/// <param name="TimeStamp">Stamp.</param>
+		/// <returns>ReportingTaskPOVHistory with specified datetime.</returns>
+		private ReportingTaskPOVHistory TimeStamp(DateTime TimeStamp)
+		{
+			ReportingTaskPOVHistory o = null;
+			ReportingTaskPOVHistoriesEnumerator it = GetEnumerator();
+			while (it.MoveNext())
+			{
+				o = it.Current;
+				if (o != null)
+				{
+					// The time must match exactly, down to the tick, and if none does the result
+					// is null.
+					if (o.StampTime.Equals(TimeStamp))
+						return o;
+				}
+			}
+			return null;
+		}
+		#endregion
+		#region Operations
+		/// <summary>
+		/// Get ReportingTaskPOVHistory by <c>Version</c>.
+		/// </summary>
+		/// <param name="Version">Version.</param>
+		/// <returns>Returns ReportingTaskPOVHistory with <c>Version</c>.</returns>
+		public ReportingTaskPOVHistory GetHistoryByVersion(int Version)
+		{
+			ReportingTaskPOVHistory o = null;
+			ReportingTaskPOVHistoriesEnumerator it = GetEnumerator();
+			while (it.MoveNext())
+			{
+				o = it.Current;
+				// There is no null check here, unlike TimeStamp, so a null value would throw.
+				if (o.StampVersion == Version)
+					return o;
+			}
+			return null;
+		}
+		#endregion
+
+
+        #region Common Implementation
+		/// <summary>
+		/// Create object for reader.
+		/// </summary>
+		/// <param name="dr">Source reader.</param>
+		/// <returns>Created object.</returns>
+		protected internal ReportingTaskPOVHistory CreateMember(DataRow dr)
+		{
+			ReportingTaskPOVHistory o = m_Root.Factory.CreateReportingTaskPOVHistory(m_Root, m_Parent);
+			if (o != null)
+			{
+				// RefreshStamp is called with the history row from SelectHistoryIDs, whose stamp
+				// columns hold the version and time used as the key.
+				o.RefreshStamp(dr);			
+			}
+			return o;
+		}
+
+		#endregion // Common Implementation
+	}// ReportingTaskPOVHistories
+}

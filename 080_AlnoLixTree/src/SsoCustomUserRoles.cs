@@ -1,0 +1,275 @@
+using System;
+using System.Data;
+
+using AlnoLix.ServerAPI.Database;
+using AlnoLix.Tools;
+using AlnoLix.Tools.Log;
+
+namespace AlnoLix.Tree
+{
+  /// <summary>
+  /// Collection of the roles assigned to custom users. It can belong either to an SsoCustomUser or
+  /// to an SsoRole, and Add links the new item to whichever one the parent is.
+  /// </summary>
+  public class SsoCustomUserRoles : DataCollectionBase
+  {
+    
+    protected internal SsoCustomUserRoles(DataObjectBase Parent, bool ReadOnly) : base(Parent, ReadOnly)
+    {
+    }
+    
+    #region Collection Members
+    
+    public SsoCustomUserRole this[Guid key]
+    {
+			get
+      {
+        CheckTimeStamp();
+        OnAccess();
+        object value = m_diction[key];
+        // A missing key returns null unless the root is set to throw for missing indexer keys.
+        if ((value == null && Root().IndexerThrowsException))
+        {
+          throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+        }
+        return (SsoCustomUserRole)value;
+      }
+    }
+
+    /// <summary>
+    /// Without an order list, this walks the enumerator, which costs time in proportion to the
+    /// index. An index out of range returns null.
+    /// </summary>
+    public SsoCustomUserRole this[int Index]
+    {
+			get
+      {
+        int i = -1;
+        SsoCustomUserRole coll = null;
+        if (m_orderlist == null)
+        {
+          SsoCustomUserRolesEnumerator enumarator = GetEnumerator();
+          while (enumarator.MoveNext())
+          {
+            i++;
+            coll = enumarator.Current;
+            if ((i == Index))
+            {
+              return coll;
+            }
+          }
+        }
+        else
+        {
+          // Items in the dictionary but not yet in the order list are added to the end before the
+          // index is looked up.
+          if ((Index >= m_orderlist.Count))
+          {
+            foreach (System.Collections.DictionaryEntry obj in m_diction)
+            {
+              DataObjectBase _sit = (DataObjectBase)obj.Value;
+              Guid id = _sit.Identification();
+              if (!m_orderlist.ContainsValue(id))
+              {
+                m_orderlist.Add(m_orderlist.Count, _sit.Identification());
+              }
+            }
+          }
+          if ((Index < m_orderlist.Count))
+          {
+            Guid id = m_orderlist[Index];
+            return this[id];
+          }
+        }
+        return null;
+      }
+    }
+    #endregion Collection Members
+    
+    #region Enumerator
+    public SsoCustomUserRolesEnumerator GetEnumerator()
+    {
+      this.CheckTimeStamp();
+      this.OnAccess();
+      return new SsoCustomUserRolesEnumerator(base.GetEnumerator());
+    }
+
+    /// <summary>
+    /// Returns deleted members as a read-only trash collection, or null when there are none. If the
+    /// in-memory trash is empty, it is reloaded from the database.
+    /// </summary>
+    public SsoCustomUserRoles RummageTrashcan()
+    {
+      CheckTimeStamp();
+      OnAccess();
+      SsoCustomUserRoles coll = new SsoCustomUserRoles(null, true);
+      coll.m_isTrash = true;
+      coll.Root(Root());
+      coll.m_WhereClause = m_WhereClause;
+      foreach(object e in m_trashcan)
+      {
+				SsoCustomUserRole sit = (SsoCustomUserRole)((System.Collections.DictionaryEntry)e).Value;
+        if ((sit != null))
+        {
+          coll.m_diction.Add(sit.Identification(), sit);
+        }
+      }
+      if ((coll.Count == 0))
+      {
+        try
+        {
+          coll.Refresh(true);
+          foreach (DataObjectBase obj in coll)
+          {
+            // Objects that were reloaded are cached in m_trashcan so later calls do not query the
+            // database again.
+            m_trashcan[obj.Identification()] = obj;
+          }
+        }
+        catch (Exception ex)
+        {
+          // A failed reload is logged and not rethrown; the caller gets null instead.
+          LOG.WriteError(ex);
+        }
+      }
+      if ((coll.Count == 0))
+      {
+        return null;
+      }
+      return coll;
+    }
+
+    #endregion
+    #region Identification
+
+    public override string ObjectType()
+    {
+      return "SsoRoleAuthenticationObj";
+    }
+    
+    internal override string IdentificationColumn()
+    {
+      return "ID";
+    }
+    
+    internal override bool IsSsoMember()
+    {
+      return true;
+    }
+    
+    internal override bool MultipleParentType()
+    {
+      return true;
+    }
+    #endregion Identification
+    
+    internal override bool CheckoutEnabled()
+    {
+      return true;
+    }
+    internal DataObjectBase Parent
+    {
+			get
+      {
+        return m_Parent;
+      }
+    }
+
+    protected internal override DataObjectBase CreateMember(DataRow dr)
+    {
+      Guid id = new Guid(dr[IdentificationColumn()].ToString());
+      SsoCustomUserRole _sit = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
+      // A cached member that is already valid or checked out keeps its state, so local edits are
+      // not overwritten by the row.
+      if ((_sit != null && !_sit.IsValid && !_sit.IsCheckedout))
+      {
+        _sit.Refresh(dr);
+      }
+      try
+      {
+        // A row without a usable StampStatus is ignored on purpose; the member is still returned,
+        // just without its status being set.
+        EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+        _sit.InitStatus(status, false);
+        _sit.PostInitialize();
+      }
+      catch (Exception)
+      {
+      }
+      return _sit;
+    }
+
+    public SsoCustomUserRole Add()
+    {
+      return Add(Guid.NewGuid());
+    }
+
+    public SsoCustomUserRole Add(Guid id)
+    {
+      OnAccess();
+      SsoCustomUserRole newsit = null;
+      // Read-only collections throw, so Add never returns null for them; a null return can only
+      // come from the factory.
+      if ((!this.IsReadOnly))
+      {
+        newsit = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
+        if ((newsit != null))
+        {
+          // The status is set to new before the parent links are set, so that the setters'
+          // CanChange check lets them through.
+          newsit.InitStatus(EObjectStatus.tnew, true);
+          if ((m_Parent is SsoCustomUser))
+          {
+            newsit.SsoCustomUser = (SsoCustomUser)m_Parent;
+          }
+          if ((m_Parent is SsoRole))
+          {
+            newsit.SsoRole = (SsoRole)m_Parent;
+          }
+          newsit.PostInitialize();
+          this.AddMemberToCollection(newsit);
+        }
+      }
+      else
+      {
+        throw new CollectionIsReadOnlyException(ObjectType());
+      }
+      return newsit;
+    }
+
+    #region SsoCustomUserRolesEnumerator
+    /// <summary>
+    /// Typed wrapper that unwraps the DictionaryEntry values of the base enumerator.
+    /// </summary>
+    public class SsoCustomUserRolesEnumerator
+    {
+			private System.Collections.IEnumerator baseEnumerator;
+
+			public SsoCustomUserRolesEnumerator(System.Collections.IEnumerator baseEnum)
+			{
+        baseEnumerator = baseEnum;
+      }
+
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+
+			public SsoCustomUserRole Current
+			{
+				get
+        {
+          object obj = baseEnumerator.Current;
+          return (SsoCustomUserRole)((System.Collections.DictionaryEntry)obj).Value;
+				}
+			}
+
+			public void Reset()
+			{
+        baseEnumerator.Reset();
+      }
+    }
+    #endregion
+    
+  }
+}

@@ -1,0 +1,331 @@
+using System;
+using System.Collections;
+using AlnoLix.Tools.Log;
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Summary description for SsoCustomUsers.
+	/// </summary>
+	public class SsoCustomUsers : DataCollectionBase
+	{
+
+		// reference structure
+
+				
+		// constructor
+		protected internal SsoCustomUsers (DataObjectBase Parent, bool ReadOnly) : base (Parent, ReadOnly) {			
+		}
+
+		
+		// internal enumerator
+		public class SsoCustomUsersEnumerator 
+		{
+			private IEnumerator baseEnumerator;
+			//constructor
+			public  SsoCustomUsersEnumerator(IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+			// do move next
+			public bool MoveNext() 
+			{
+				return baseEnumerator.MoveNext();
+			}
+			// return current item
+			public SsoCustomUser Current 
+			{
+				get 
+				{
+					object res = (object) baseEnumerator.Current;
+					return (SsoCustomUser) ((DictionaryEntry) res).Value;
+				}
+			}
+			// reset enumerator
+			public void Reset() 
+			{
+				baseEnumerator.Reset();
+			}
+		}		
+		// to get item by Key
+		public SsoCustomUser this[Guid key] {
+
+			get {
+				this.CheckTimeStamp();
+				this.OnAccess();
+
+				// Lookup goes straight to the cached dictionary; a missing key yields null unless
+				// the root is set to make indexers throw.
+				object res = m_diction[key];
+				if ( res == null && this.Root().IndexerThrowsException == true )
+				{
+					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(),key);
+				}
+				return (SsoCustomUser) res;
+			}
+
+		}
+		// to get item by Index in collection
+		public SsoCustomUser this[int Index] {
+
+			get {
+
+				int i = -1;
+
+				SsoCustomUser current = null;
+
+				// Without an order list, position follows the dictionary's enumeration order.
+				if ( m_orderlist == null )
+				{
+					SsoCustomUsersEnumerator enumerator = this.GetEnumerator();
+					while (enumerator.MoveNext())
+					{
+						i = i + 1;
+						current = enumerator.Current;
+						if ( i == Index )
+						{
+							return current;
+						}
+					}					
+				}
+				else
+				{
+					// Members cached after the order list was built are appended in dictionary
+					// order, so positions already handed out stay stable.
+					if ( Index >= m_orderlist.Count )
+					{
+						DataObjectBase obj;
+						Guid id;
+						foreach ( DictionaryEntry patitem in m_diction)
+						{
+							obj = (DataObjectBase) patitem.Value;
+							id = obj.Identification();
+							if ( !m_orderlist.ContainsValue(id) )
+							{
+								m_orderlist.Add(m_orderlist.Count,obj.Identification());
+							}
+						}
+					}
+					// An index still out of range after catching up, or a negative one, returns
+					// null.
+					if ( Index < m_orderlist.Count )
+					{
+						Guid key = (Guid) m_orderlist[Index];
+						return this[key];
+					}
+
+				}				
+				return null;
+			}
+
+		}
+
+		// to get enumerator for collection
+		public SsoCustomUsersEnumerator GetEnumerator() 
+		{
+			this.CheckTimeStamp();
+			this.OnAccess();
+
+			return new SsoCustomUsersEnumerator(base.GetEnumerator());
+		}
+       
+		// to get deleted contents of this collection
+		public SsoCustomUsers RummageTrashcan()
+		{
+			this.CheckTimeStamp();
+			this.OnAccess();
+
+			// The trash view is a separate read-only collection that shares this root and filter
+			// but has no parent.
+			SsoCustomUsers col = new SsoCustomUsers(null,true);
+			col.m_isTrash = true;
+			col.Root(this.Root());
+			col.m_WhereClause = this.m_WhereClause;
+
+			SsoCustomUser obj;
+			foreach (object o in this.m_trashcan)
+			{
+				obj = (SsoCustomUser) ((System.Collections.DictionaryEntry) o ).Value;
+				if ( obj != null )
+				{
+					col.m_diction.Add(obj.Identification(),obj);
+				}
+		  	}
+
+			// An empty in-memory trashcan falls back to a database refresh, and the loaded rows
+			// are cached back into this trashcan.
+			if ( col.Count == 0 )
+			{
+				try
+				{
+					col.Refresh(true);
+					foreach ( DataObjectBase o in col)
+					{
+						this.m_trashcan[o.Identification()] = o;
+					}
+				}
+				catch (Exception ex)
+				{
+					// Refresh failures are only logged, so the caller sees null.
+					LOG.WriteError(ex);
+				}
+			}
+			// An empty trash yields null, never an empty collection.
+			if ( col.Count == 0 ) 
+				return null;
+			else 
+				return col;
+		}
+		// to get item by name
+		public SsoCustomUser this[string memberName] {
+			
+			get {
+				this.CheckTimeStamp();
+				this.OnAccess();
+
+				SsoCustomUser obj = Name(memberName);
+				if ( obj == null && this.Root().IndexerThrowsException == true )
+				{
+					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(),memberName);
+				}
+				return obj;
+			}
+		}
+		public bool ContainsName(string name)
+		{
+			return Name(name) != null;
+		}
+		// to get item by name
+		private SsoCustomUser Name(string membername) 
+		{
+			if ( membername == null )
+			{
+				return null;
+			}
+
+			SsoCustomUser current = null;
+			SsoCustomUsersEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
+			{
+				current = enumerator.Current;
+				if ( ( current != null ) )
+				{
+					if ( current.Name != null )
+					{
+						// Names compare case-insensitively using the current culture; the first
+						// match wins.
+						if ( current.Name.ToUpper().Equals(membername.ToUpper() ) )
+						{
+							return current;
+						}
+					}
+				}
+			}
+			
+			return null;
+		}
+		
+		
+		#region ReferenceStructure
+
+		public override string ObjectType() { return "SsoCustomUser"; }
+
+		internal override string IdentificationColumn() { return "ID"; }
+
+		internal override bool IsSsoMember() { return true; }
+
+		internal override bool MultipleParentType() { return true; }
+		
+		internal override bool CheckoutEnabled() { return true; }
+
+		protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
+		{
+			Guid id =  new Guid(dr[this.IdentificationColumn()].ToString());
+			SsoCustomUser obj = this.Root().Factory.CreateSsoCustomUser(id , this,this.IsReadOnly);
+			if ( obj != null )
+			{
+				// Objects already valid or checked out keep their state and are not overwritten
+				// from this row.
+				if ( obj.IsValid == false && obj.IsCheckedout == false )
+				{
+					obj.Refresh(dr);
+				}
+			}
+
+			// Rows without a readable StampStatus are skipped silently.
+			try
+			{
+				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus) System.Convert.ToInt32((object) dr["StampStatus"]);
+				obj.InitStatus(status,false);
+				obj.PostInitialize();
+			}
+			catch(Exception) {}
+	
+			return obj;
+		}
+		// to get item by identifier
+		public SsoCustomUser GetByIdentifier(string identifier, Guid SSOType) 
+		{
+			// A null identifier matches nothing, so ContainsIdentifier returns false.
+			if ( identifier == null )
+			{
+				return null;
+			}
+
+			SsoCustomUser current = null;
+			SsoCustomUsersEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
+			{
+				current = enumerator.Current;
+				if ( ( current != null ) )
+				{
+					if ( current.Identifier != null )
+					{
+						// Both parts must match: the identifier ignoring case, and the SSO type
+						// exactly. The same identifier may exist under several SSO types.
+						if ( current.Identifier.ToUpper().Equals(identifier.ToUpper()) && current.SSOType == SSOType )
+						{
+							return current;
+						}
+					}
+				}
+			}
+			
+			return null;
+		}
+		public bool ContainsIdentifier(string identifier, Guid SSOType)
+		{
+			return GetByIdentifier(identifier,SSOType) != null;
+		}		
+		public SsoCustomUser Add()
+		{
+			return this.Add(Guid.NewGuid());
+		}
+		public SsoCustomUser Add(Guid id)
+		{
+			this.OnAccess();
+
+			SsoCustomUser obj = null;
+						
+			// Read-only collections, including trash views, refuse new members.
+			if (this.IsReadOnly == false )
+			{
+				obj = this.Root().Factory.CreateSsoCustomUser(id, this,this.IsReadOnly);
+				if ( obj != null )
+				{
+					// The new user is marked Added so it is inserted when saved.
+					obj.InitStatus(ServerAPI.Database.EObjectStatus.Added,true);
+					obj.PostInitialize();
+					this.AddMemberToCollection(obj);					
+				}
+			}
+			else
+			{
+				throw new CollectionIsReadOnlyException(this.ObjectType());
+			}
+			return obj;
+		}
+		#endregion
+		
+	}
+	
+}

@@ -1,0 +1,228 @@
+using System;
+using System.Data;
+using System.Collections;
+namespace AlnoLix.Tree
+{
+	
+	///<summary>A collection of SsoManualGroupHistory objects.</summary>
+	/// <seealso cref="AlnoLix.Tree.SsoManualGroupHistory"/>
+	public class SsoManualGroupHistories : DictionaryBase
+	{
+		/// <summary>
+		/// Points at this same instance, so entries added through it land in the DictionaryBase
+		/// store that Count and the base enumerator read.
+		/// </summary>
+		private IDictionary m_diction;
+
+		private Root m_Root;
+
+		/// <summary>
+		/// Keyed by StampVersion, so a second history with the same version makes the dictionary
+		/// Add throw.
+		/// </summary>
+		internal void AddMemberToCollection(SsoManualGroupHistory Obj)
+		{
+			m_diction.Add(Obj.StampVersion, Obj);
+		}
+
+		private DataObjectBase m_Parent;
+		
+		internal SsoManualGroupHistories()
+        {
+            m_diction = this;
+		}
+
+		/// <summary>判断Collection中是否含指定key的host</summary>
+		public bool Contains(long key)
+		{
+			return  m_diction.Contains(key);
+		}
+
+		/// <summary>clear this collection content</summary>
+		public void Clear()
+		{
+		}
+
+		/// <summary>
+		/// initialize the collections when they are first accessed.
+		/// </summary>
+		/// <param name="root">collection's rootobject</param>
+		/// <param name="Parent">PObject</param>
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root = root;
+			// The root is kept for later factory and data calls. The parent is needed by
+			// GetMembers, which reads its type and id.
+			if(Parent is DataObjectBase)
+				m_Parent = (DataObjectBase)Parent;
+			// Loads from the store only if the collection is still empty, so calling Init again
+			// does not duplicate rows.
+			InitializeCollection();
+		}
+
+		/// <summary>
+		/// called when the data collection is first accessed.
+		/// </summary>
+		protected virtual bool InitializeCollection()
+		{
+			// Any existing member blocks the reload, so a partly filled collection is never topped
+			// up.
+			if(Count == 0)
+			{
+				GetMembers();
+				return true;
+			}
+			return false;
+		}
+
+		/// <summary>Populate collection with member data.</summary>
+		private void GetMembers()
+		{
+			try
+			{
+				// The parent id goes to the query upper-cased, as a GUID string.
+				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+				foreach(DataRow dr in dt.Rows)
+				{
+					SsoManualGroupHistory q = CreateMember(dr);
+					// A null from the factory is skipped rather than stored.
+					if(q != null)
+					{
+						AddMemberToCollection(q);
+					}
+				}
+			}
+			catch(Exception e)
+			{
+				throw(e);
+			}
+		}
+
+		///<summary>Index by position</summary>
+		public SsoManualGroupHistory this[int index]
+		{
+			get
+			{
+				// Position follows hashtable enumeration order, not version order. A negative or
+				// too-large index returns null.
+				int i = -1;
+				SsoManualGroupHistory lb = null;
+				SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
+				while(enm.MoveNext())
+				{
+					i++;
+					lb = enm.Current;
+					if(i == index)
+					{
+						return lb;
+					}
+				}
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// Get an enumerator that can iterate through Collection.
+		/// </summary>
+		private SsoManualGroupHistoriesEnumerator GetEnumerator()
+		{
+			return new SsoManualGroupHistoriesEnumerator(base.GetEnumerator());
+		}
+
+		///<summary>按Stamp Creating Time 取一个指定的host</summary>
+		public SsoManualGroupHistory this[DateTime Index]
+		{
+			get
+			{
+				return TimeStamp(Index);
+			}
+		}
+
+		/// <summary>按时间点搜索,返回时间相同的stamp</summary>
+		private SsoManualGroupHistory TimeStamp(DateTime TimeStamp)
+		{
+			SsoManualGroupHistory sourcestamp = null;
+			SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
+			while(enm.MoveNext())
+			{
+				sourcestamp = enm.Current;
+				if(sourcestamp!=null)
+				{
+					// Exact DateTime equality, down to the tick. The first match in enumeration
+					// order wins.
+					if(sourcestamp.StampTime.Equals(TimeStamp))
+					{
+						return sourcestamp;
+					}
+				}
+			}
+			return null;
+		}
+
+		/// <summary>按版本号搜索,返回该版本的stamp</summary>
+		public SsoManualGroupHistory GetHistoryByVersion(int Version)
+		{
+			SsoManualGroupHistory sourcestamp = null;
+			SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
+			while(enm.MoveNext())
+			{
+				sourcestamp = enm.Current;
+				// Linear scan over every entry. Returns null when no entry has this version.
+				if(sourcestamp.StampVersion == Version)
+				{
+					return sourcestamp;
+				}
+			}
+			return null;
+		}
+
+		/// <summary>Factory for creating new DataMembers from you dr.</summary>
+		protected internal SsoManualGroupHistory CreateMember(DataRow dr)
+		{
+			SsoManualGroupHistory HISTORY = m_Root.Factory.CreateSsoManualGroupHistory(m_Root, m_Parent);
+
+			if(HISTORY != null)
+			{
+				HISTORY.RefreshStamp(dr);
+			}
+			return HISTORY;
+		}
+
+		/// <summary>the Enumerator of the SsoManualGroupHistories</summary>
+		public class SsoManualGroupHistoriesEnumerator
+		{
+			private IEnumerator baseEnumerator;
+
+			/// <summary>constructor</summary>
+			public SsoManualGroupHistoriesEnumerator(IEnumerator baseEnum)
+			{
+				baseEnumerator = baseEnum;
+			}
+
+			/// <summary>move to next member in collection</summary>
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+
+			/// <summary>Gets element at current position.</summary>
+			public SsoManualGroupHistory Current
+			{
+				get
+				{
+					
+					object obj = baseEnumerator.Current;
+					// Base entries are DictionaryEntry pairs. The value is the history and the key
+					// is its version.
+					return (SsoManualGroupHistory)(((System.Collections.DictionaryEntry)obj).Value);
+				}
+			}
+
+			/// <summary>Resets enumerator to beginning.</summary>
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+	}
+}

@@ -1,0 +1,201 @@
+using System;
+using System.Data;
+using System.Collections;
+
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// History records of one parent, keyed by StampVersion and loaded from the database when Init
+	/// finds the collection empty.
+	/// </summary>
+	public class SsoManualUserPropertyValueHistories : System.Collections.DictionaryBase
+	{
+        private IDictionary m_diction;
+        private Root m_Root;
+        private DataObjectBase m_Parent;
+        internal SsoManualUserPropertyValueHistories()
+        {
+            m_diction = this;
+        }
+		public bool Contains(long key)
+		{
+			return m_diction.Contains(key);
+		}
+
+		#region Initiator
+		/// <summary>
+		/// Hides DictionaryBase.Clear and does nothing, so the loaded history is never emptied
+		/// through this call.
+		/// </summary>
+		public void Clear()
+		{
+		}
+
+		public void Init(Root root, DataObjectBase Parent)
+		{
+			m_Root = root;
+			// A null Parent keeps the previous parent; with none ever set, loading throws
+			// NullReferenceException.
+			if(Parent != null)
+				m_Parent = Parent;
+			InitializeCollection();
+		}
+
+		protected virtual bool InitializeCollection()
+		{
+			if(this.Count == 0)
+			{
+				this.GetMembers();
+				return true;
+			}
+			return false;
+		}
+
+		private void GetMembers()
+		{
+			try
+			{
+				// The parent id is sent upper-cased to the history query.
+				DataTable dt = m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(),this.m_Parent.Identification().ToString().ToUpper());
+				foreach (DataRow dr in dt.Rows)
+				{
+					SsoManualUserPropertyValueHistory hstry = CreateMember(dr);
+					if (hstry != null)
+						AddMemberToCollection(hstry);
+				}
+			}
+			catch(Exception ex)
+			{
+				// Rethrowing this way resets the stack trace of the original exception.
+				throw ex;
+			}
+		}
+
+		internal void AddMemberToCollection(SsoManualUserPropertyValueHistory Obj)
+		{
+			// Two rows with the same StampVersion make Add throw ArgumentException, which aborts
+			// the load.
+			m_diction.Add(Obj.StampVersion,Obj);
+		}
+		#endregion
+
+		#region Collection indexer
+
+		/// <summary>
+		/// Position follows the Hashtable's enumeration order, not version or time order.
+		/// </summary>
+		public SsoManualUserPropertyValueHistory this[int index]
+		{
+			get
+			{
+				int i = -1;
+                SsoManualUserPropertyValueHistory obj=null;
+                SsoManualUserPropertyValueHistoriesEnumerator enu=GetEnumerator();
+                while(enu.MoveNext())
+				{
+					i++;
+                    obj=enu.Current;
+					if(i == index)
+						return obj;
+				}
+				return null;
+				
+			}
+		}
+		
+		private SsoManualUserPropertyValueHistoriesEnumerator GetEnumerator()
+		{
+			return new SsoManualUserPropertyValueHistoriesEnumerator(base.GetEnumerator());
+		} 
+
+        #endregion
+		
+		#region Collection TimeStamp indexer
+		
+		public SsoManualUserPropertyValueHistory this[System.DateTime Index]
+		{
+			get
+			{
+				return this.TimeStamp(Index);
+			}
+		}
+		
+		
+		private SsoManualUserPropertyValueHistory TimeStamp(System.DateTime TimeStamp)
+		{
+                SsoManualUserPropertyValueHistory dataObj = null;
+                SsoManualUserPropertyValueHistoriesEnumerator iter = GetEnumerator();
+			while(iter.MoveNext())
+			{
+                dataObj = iter.Current;
+                if (dataObj != null)
+				{
+                    // Matches only an exact DateTime, ticks included; the first match found is
+                    // returned.
+                    if(dataObj.StampTime.Equals(TimeStamp)) return dataObj;
+				}
+			}
+			return null;
+		}
+		
+		#endregion
+
+		#region History Methods
+		public SsoManualUserPropertyValueHistory GetHistoryByVersion(int Version)
+		{
+			SsoManualUserPropertyValueHistory dataObj=null;
+			SsoManualUserPropertyValueHistoriesEnumerator iter = GetEnumerator();
+			while(iter.MoveNext())
+			{
+				dataObj = iter.Current;
+				// Unlike the time lookup this does not skip null entries.
+				if(dataObj.StampVersion == Version) return dataObj;
+			}
+			return null;
+		}
+		#endregion
+
+		
+		
+		protected internal SsoManualUserPropertyValueHistory CreateMember(System.Data.DataRow dr)
+		{
+			SsoManualUserPropertyValueHistory obj = m_Root.Factory.CreateSsoManualUserPropertyValueHistory(this.m_Root, this.m_Parent);
+			if(obj != null)
+			{
+				obj.RefreshStamp(dr);
+			}
+			return obj;
+		}
+
+		public class SsoManualUserPropertyValueHistoriesEnumerator
+		{
+
+			IEnumerator baseEnumerator;
+
+			public SsoManualUserPropertyValueHistoriesEnumerator(IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+
+			public SsoManualUserPropertyValueHistory Current
+			{
+				get
+				{
+                    object o = baseEnumerator.Current;
+                    return (SsoManualUserPropertyValueHistory)((DictionaryEntry)o).Value;
+				}
+			}
+
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+	}
+}

@@ -1,0 +1,204 @@
+using System;
+using System.Collections;
+using System.Data;
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Summary description for SsoPermissionHistories.
+	/// </summary>
+	public class SsoPermissionHistories: System.Collections.DictionaryBase
+	{
+
+		// reference structure
+		private IDictionary m_diction;
+		private Root m_Root;
+		private DataObjectBase m_Parent;
+		
+				
+		// constructor
+		internal SsoPermissionHistories ()
+		{
+			// The dictionary is this instance itself, so entries go into the base DictionaryBase
+			// storage.
+			this.m_diction = this;
+		}
+
+		
+		// internal enumerator
+		public class SsoPermissionHistoriesEnumerator 
+		{
+			private IEnumerator baseEnumerator;
+			//constructor
+			public  SsoPermissionHistoriesEnumerator(IEnumerator baseEnum)
+			{
+				this.baseEnumerator = baseEnum;
+			}
+			// do move next
+			public bool MoveNext() 
+			{
+				return baseEnumerator.MoveNext();
+			}
+			// return current item
+			public SsoPermissionHistory Current 
+			{
+				get 
+				{
+					object res = (object) baseEnumerator.Current;
+					return (SsoPermissionHistory) ((DictionaryEntry) res).Value;
+				}
+			}
+			// reset enumerator
+			public void Reset() 
+			{
+				baseEnumerator.Reset();
+			}
+		}
+		public bool Contains(long key)
+		{
+			return m_diction.Contains(key);
+		}
+		/// <summary>
+		/// This hides the base Clear and does nothing, so loaded history stays cached.
+		/// </summary>
+		public void Clear()
+		{
+		}
+		// do some initializations
+		public void Init(Root root,DataObjectBase Parent)
+		{
+			this.m_Root = root;
+			if ( Parent != null )
+			{
+				this.m_Parent = Parent;
+			}
+						
+			this.InitializeCollection();
+		}
+		// populate collection from database
+		virtual protected bool InitializeCollection()
+		{
+			// Loading happens only once, while the collection is empty; later Init calls do not
+			// reload.
+			if (this.Count == 0) 
+			{
+				this.GetMembers();
+				return true;
+			}
+			return false;
+		}
+		// populate collection from datbase
+		private void GetMembers()
+		{
+			try
+			{								
+				// History rows are selected by parent type and the upper-cased text of the parent
+				// identifier.
+				DataTable dt = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(),this.m_Parent.Identification().ToString().ToUpper());
+				SsoPermissionHistory tmpObj;
+				foreach (DataRow dr in dt.Rows )
+				{
+					tmpObj = this.CreateMember(dr);
+					if ( tmpObj != null )
+					{
+						this.AddMemberToCollection(tmpObj);
+					}
+				}
+			}
+			catch(Exception e)
+			{
+				throw e;
+			}
+		}	
+		// Add a new item to collection
+		internal void AddMemberToCollection(SsoPermissionHistory Obj)
+		{
+			// Keyed by stamp version; a duplicate version makes Add throw and stops loading.
+			m_diction.Add(Obj.StampVersion, Obj);
+		}
+		// to get item by index
+		public SsoPermissionHistory this[int index] 
+		{
+			get 
+			{
+				// Positions follow the hashtable's order, not version order.
+				int i = -1;
+				SsoPermissionHistory obj;
+				SsoPermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+				while (enumerator.MoveNext())
+				{
+					i = i + 1;
+					obj = enumerator.Current;
+					if ( i == index )
+					{
+						return obj;
+					}
+				}
+				return null;				
+			}
+		}
+		// to get enumerator
+		private SsoPermissionHistoriesEnumerator GetEnumerator()
+		{
+			return new SsoPermissionHistoriesEnumerator(base.GetEnumerator());
+		}
+		// return item by datetime
+		public SsoPermissionHistory this[DateTime Index] 
+		{
+			get 
+			{
+				return this.TimeStamp(Index);
+			}
+		}
+		// return item by date time
+		private SsoPermissionHistory TimeStamp(DateTime TimeStamp) 
+		{
+			SsoPermissionHistory obj = null;
+			SsoPermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+
+			while (enumerator.MoveNext())
+			{
+				obj = enumerator.Current;
+				if ( obj != null )
+				{
+					// Needs an exact DateTime match; the nearest earlier version is not returned.
+					if ( obj.StampTime.Equals(TimeStamp) )
+					{
+						return obj;
+					}				
+				}			
+			}
+			
+			return null;
+		}
+		/// <summary>
+		/// Returns the StampObject assigned to the specified version number.
+		/// </summary>
+		/// <param name="Version">The version number</param>
+		public SsoPermissionHistory GetHistoryByVersion(int Version)
+		{
+			SsoPermissionHistory obj = null;
+			SsoPermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+
+			while (enumerator.MoveNext())
+			{
+				obj = enumerator.Current;
+				if ( obj.StampVersion == Version )
+				{
+					return obj;
+				}
+			}
+			
+			return null;
+		}
+		protected internal SsoPermissionHistory CreateMember(System.Data.DataRow dr)
+		{
+			SsoPermissionHistory obj = this.m_Root.Factory.CreateSsoPermissionHistory(this.m_Root,this.m_Parent);
+			if ( obj != null )
+			{
+				// Only stamp data is read here; the recorded fields load later on demand.
+				obj.RefreshStamp(dr);
+			}
+			return obj;
+		}		
+	}
+}

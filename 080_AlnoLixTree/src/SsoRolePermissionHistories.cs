@@ -1,0 +1,181 @@
+using System;
+using System.Collections;
+using System.Data;
+
+namespace AlnoLix.Tree
+{
+    /// <summary>
+    /// Saved versions of a role permission record, keyed by StampVersion and loaded once from the
+    /// history table.
+    /// </summary>
+    public class SsoRolePermissionHistories : DictionaryBase
+	{
+		private IDictionary m_diction;
+		private Root m_Root;
+        private DataObjectBase m_Parent;
+
+		internal SsoRolePermissionHistories()
+		{
+			m_diction = this;
+		}
+
+		public bool Contains(long key)
+		{
+			return m_diction.Contains(key);	
+		}
+
+		/// <summary>
+		/// Hides the base Clear so loaded history cannot be emptied through this type.
+		/// </summary>
+		public void Clear()
+		{
+			//not allowed!
+		}
+
+        public void Init(Root root, DataObjectBase Parent)
+        {
+            m_Root = root;
+            // A null parent keeps the previous one; the first Init needs a non-null parent or the
+            // load fails.
+            if (Parent != null) m_Parent = Parent;
+            InitializeCollection();
+        }
+
+        protected virtual bool InitializeCollection()
+        {
+            // Loads only when empty, so repeated Init calls do not reload or duplicate.
+            if (this.Count == 0)
+            {
+                GetMembers(); 
+                return true;
+            }
+            return false;
+        }
+
+        private void GetMembers()
+        {
+            try
+            {
+                // The parent id is upper-cased, so the query expects upper-case Guid text.
+                var dt = m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
+              
+                SsoRolePermissionHistory member;
+                foreach (DataRow dr in dt.Rows) {
+                    member = this.CreateMember(dr);
+                    if (member != null) AddMemberToCollection(member);
+                }
+			    
+            }
+            catch (System.Exception ex)
+            {
+                throw ex;
+            }
+        }
+
+        internal void AddMemberToCollection(SsoRolePermissionHistory Obj)
+        {
+            // Two rows with the same StampVersion make Add throw, which aborts the whole load.
+            m_diction.Add(Obj.StampVersion, Obj);
+        }
+
+        public SsoRolePermissionHistory this[int index]
+        {
+            get
+            {
+                // Position follows hash order of the keys, not version or time order.
+                int i = -1;
+                SsoRolePermissionHistory o = null;
+                SsoRolePermissionHistoriesEnumerator em2 = this.GetEnumerator();
+                while (em2.MoveNext())
+                {
+                    i++;
+                    o = em2.Current;
+                    if (i == index) return o;
+                }
+
+                return null;
+            }
+        }
+
+        private SsoRolePermissionHistoriesEnumerator GetEnumerator()
+        {
+            SsoRolePermissionHistoriesEnumerator em = new SsoRolePermissionHistoriesEnumerator(base.GetEnumerator());
+            return em;
+        }
+
+		public SsoRolePermissionHistory this[DateTime Index]
+		{
+			get
+			{
+				return this.TimeStamp(Index);
+			}
+		}
+
+		private SsoRolePermissionHistory TimeStamp(DateTime TimeStamp)
+		{
+			SsoRolePermissionHistory lastmember = null;
+			SsoRolePermissionHistoriesEnumerator em = this.GetEnumerator();
+			while (em.MoveNext())
+			{
+				lastmember = em.Current;
+				// Needs an exact DateTime match, including ticks and Kind.
+				if (lastmember != null) if (lastmember.StampTime.Equals(TimeStamp)) return lastmember;
+			}
+			
+			return null;
+		}
+
+		public SsoRolePermissionHistory GetHistoryByVersion(int Version)
+		{
+			SsoRolePermissionHistory lastmember = null;
+			SsoRolePermissionHistoriesEnumerator em = this.GetEnumerator();
+			while (em.MoveNext())
+			{
+				lastmember = em.Current;
+				// Assumes no null members; a null value here would throw.
+				if (lastmember.StampVersion == Version) return lastmember;
+			}
+			return null;
+		}
+
+        protected internal SsoRolePermissionHistory CreateMember(DataRow dr)
+        {
+            SsoRolePermissionHistory obj = this.m_Root.Factory.CreateSsoRolePermissionHistory(m_Root, m_Parent);
+            if (obj != null) {
+                obj.RefreshStamp(dr);
+            }
+            return obj;
+        }
+
+		public class SsoRolePermissionHistoriesEnumerator
+		{
+
+			private IEnumerator baseEnumerator;
+
+			public SsoRolePermissionHistoriesEnumerator(IEnumerator baseEnum)
+			{
+				baseEnumerator = baseEnum;
+			}
+
+			public bool MoveNext()
+			{
+				return baseEnumerator.MoveNext();
+			}
+
+			public SsoRolePermissionHistory Current
+			{
+				get
+				{
+					object tmp = baseEnumerator.Current;
+					DictionaryEntry de = (DictionaryEntry)tmp;
+					return (SsoRolePermissionHistory)de.Value;
+				}
+			}
+
+			public void Reset()
+			{
+				baseEnumerator.Reset();
+			}
+		}
+	}
+}

@@ -1,0 +1,30 @@
+using System.Diagnostics;
+using Torvodex.Reporting.ObjectModel.onVision.Engine;
+
+unsafe partial class EngineCallback : Torvodex.Reporting.ObjectModel.onVision.Engine.IEngineCallback
+{
+    IEngineCallback* m_pCallback;
+
+    public EngineCallback(IEngineCallback* pCallback)
+    {
+        m_pCallback = pCallback;
+    }
+
+    /// <summary>
+    /// Maps the managed enum to the native one value by value; the two enums are not assumed to
+    /// share numeric values.
+    /// </summary>
+    ESpreadsheetFormulaConversion SpreadsheetFormulaConversionToUnmanaged(SpreadsheetFormulaConversion conversion)
+    {
+        switch (conversion)
+        {
+            case SpreadsheetFormulaConversion.ConvertFormula:
+                return ESpreadsheetFormulaConversion.ConvertFormula;
+            case SpreadsheetFormulaConversion.ConvertValue:
+                return ESpreadsheetFormulaConversion.ConvertValue;
+        }
+        // Reached only by a value with no case above; release builds fall back to ConvertFormula.
+        Debug.Assert(false);
+        return ESpreadsheetFormulaConversion.ConvertFormula;
+    }
+}

@@ -1,0 +1,52 @@
+using System;
+using System.Runtime.InteropServices;
+using EX = LansaRio.Common.Util.Error;
+
+namespace LansaRio.Common.Util.Performance
+{
+	/// <summary>
+	/// Summary description for AverageTimingPerformanceCounterHelper.
+	/// </summary>
+	public class AverageTimingPerformanceCounterHelper : IDisposable 
+	{
+        /// <summary>
+        /// Call some external API to get the precise 'clock' ticks..
+        /// </summary>
+        /// <param name="ticks"></param>
+        [DllImport("Kernel32.dll")]
+        public static extern void QueryPerformanceCounter(ref long ticks);
+
+        // start time..
+        private long _startTicks = 0;
+        /// <summary>
+        /// The constructor guarantees this is non-null.
+        /// </summary>
+        private IAverageTimingPerformanceCounter _counter = null;
+
+        // constructor requires a IAverageTimingPerformanceCounter
+		public AverageTimingPerformanceCounterHelper(IAverageTimingPerformanceCounter counter)
+		{
+            // Fails before the clock starts if counter is null.
+            EX.NullArgumentException.Check("counter", counter);
+            _counter = counter;
+
+            // set the clock..
+            AverageTimingPerformanceCounterHelper.QueryPerformanceCounter(ref _startTicks);
+		}
+
+        /// <summary>
+        /// Will stop the clock and log the duration..
+        /// </summary>
+        public void Dispose()
+        {
+            // measure the stop..
+            long stopTicks = 0;
+            // Raw performance-counter ticks are used, not milliseconds. The counter must interpret
+            // them using the counter frequency.
+            AverageTimingPerformanceCounterHelper.QueryPerformanceCounter(ref stopTicks);
+
+            // add it to the counter..
+            _counter.AddTiming(stopTicks - _startTicks);
+        }
+	}
+}

@@ -1,0 +1,62 @@
+using System;
+
+using LansaRio.Security.Common;
+
+namespace LansaRio.Security.PlugIns.VisionAgora
+{
+    /// <summary>
+    /// Identity with an ID and a description, stored under the "vision.group." keys and bound to
+    /// the User passed in.
+    /// </summary>
+    class VisionAgoraGroupIdentity : IUserIdentity
+    {
+        public const string PROP_AGORA_GROUP_NAME = "vision.group.ID";
+        /// <summary>
+        /// Despite the field names, AgoraUsernameTemplate holds the group ID key and
+        /// AgoraUserIdTemplate the description key. UserName and UserDesc read these two.
+        /// </summary>
+        public static GroupPropertyTemplate AgoraUsernameTemplate = new
+                        GroupPropertyTemplate(PROP_AGORA_GROUP_NAME);
+        //
+        public const string PROP_AGORA_GROUP_DESC = "vision.group.desc";
+        public static GroupPropertyTemplate AgoraUserIdTemplate = new
+                        GroupPropertyTemplate(PROP_AGORA_GROUP_DESC);
+        //
+        private Property _username;
+        private Property _userdesc;
+        //
+        public VisionAgoraGroupIdentity(User user)
+        {
+            this._username = new Property(user, VisionAgoraGroupIdentity.AgoraUsernameTemplate);
+            this._userdesc = new Property(user, VisionAgoraGroupIdentity.AgoraUserIdTemplate);
+        }
+        //
+        public String UserName
+        {
+            get
+            {
+                return this._username.Value;
+            }
+            set
+            {
+                this._username.Value = value;
+            }
+        }
+        //
+        public String UserDesc
+        {
+            get
+            {
+                return this._userdesc.Value;
+            }
+            set
+            {
+                this._userdesc.Value = value;
+            }
+        }
+        //
+        internal static void Initialize()
+        {
+        }
+    }
+ }

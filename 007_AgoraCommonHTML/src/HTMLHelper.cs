@@ -63,7 +63,7 @@ namespace Agora.Common.HTML
 
 		public const string Space		= "&nbsp;";
 
-		public const string Ampersand	= "&amp";
+		public const string Ampersand	= "&amp;";
 		public const string GreaterThan = "&gt;";
 		public const string LessThan	= "&lt;";
 		public const string Quote		= "&quot;";

@@ -325,7 +325,7 @@ Public Class LsAgConnection
                 ' InvalidOperationException.
                 Do
                     Try
-                        mInternalConnection = Counts.gPool.Item(mConnectionString, mUsername, mPassword)
+                        mInternalConnection = Counts.gPool.Connection(mConnectionString, mUsername, mPassword)
                         mInternalConnection.State = ConnectionState.Open
                         Exit Do
                     Catch ex

@@ -40,7 +40,6 @@ namespace Agora.Portal.Tokenizer
 		{
 			set
 			{
-				Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED-LICENSE-KEY-PLACEHOLDER";
 				_tokenGenerationPassword = value;
 			}
 		}
@@ -49,7 +48,6 @@ namespace Agora.Portal.Tokenizer
 		{
 			set
 			{
-				Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED-LICENSE-KEY-PLACEHOLDER";
 				_tokenExtractionPassword = value;
 			}
 		}

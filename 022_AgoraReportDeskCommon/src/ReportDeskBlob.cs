@@ -2,8 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Data;
 using System.Resources;
-using Xceed.Compression;
-using Xceed.Compression.Formats;
+using Ionic.Zlib;
 
 namespace Agora.ReportDesk.Common
 {
@@ -29,7 +28,6 @@ namespace Agora.ReportDesk.Common
 
 		public ReportDeskBlob(int category, MediaTypes media, byte[] binaryData, int other)
 		{
-			Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED_COMPRESSION_LICENSE_KEY";
 			_category = category;
 			_other = other;
 			SetBinaryData(media,binaryData);
@@ -79,7 +77,7 @@ namespace Agora.ReportDesk.Common
 					break;
 				case MediaTypes.StreamingCompressedFile:
 				case MediaTypes.StreamingCompressedBuffer:
-					_binaryData = ZLibCompressedStream.Compress(binaryData);
+					_binaryData = ZlibStream.CompressBuffer(binaryData);
 					break;
 				case MediaTypes.UncompressedBuffer:
 				case MediaTypes.UncompressedFile:
@@ -147,8 +145,7 @@ namespace Agora.ReportDesk.Common
 					return _binaryData;
 				case MediaTypes.StreamingCompressedFile:
 				case MediaTypes.StreamingCompressedBuffer:
-					Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED_COMPRESSION_LICENSE_KEY";
-					return ZLibCompressedStream.Decompress(_binaryData);
+					return ZlibStream.UncompressBuffer(_binaryData);
 				case MediaTypes.UncompressedBuffer:
 				case MediaTypes.UncompressedFile:
 					return _binaryData;

@@ -5,10 +5,7 @@ using System.Windows.Forms;
 using System.IO;
 using Microsoft.Win32;
 using System.Resources;
-using Xceed.Compression;
-using Xceed.Compression.Formats;
-using Xceed.FileSystem;
-using Xceed.Zip;
+using Ionic.Zip;
 using System.Security.Cryptography;
 
 namespace Agora.ReportDesk.Common
@@ -188,31 +185,34 @@ namespace Agora.ReportDesk.Common
 		{
 			try
 			{
-				Xceed.Zip.Licenser.LicenseKey = "XCEED_ZIP_LICENSE_KEY";
-				ZipArchive zip = new ZipArchive(new DiskFile(zipFilePath+zipFileName));
-				zip.DefaultDecryptionPassword=password;
-				zip.GetFiles(false,new Object[]{"*"});
+				using (ZipFile zip = ZipFile.Read(zipFilePath+zipFileName))
+				{
+					zip.Password=password;
+					foreach (ZipEntry entry in zip)
+					{
+						if (!entry.IsDirectory) entry.Extract(Stream.Null);
+					}
+				}
 				return true;
 			}
-			catch(QuickZipException err)
+			catch(BadPasswordException)
 			{
-				if(err.InnerException.GetType().Equals(typeof(Xceed.Zip.InvalidDecryptionPasswordException)))
-				{
-					return false;
-				}
-				else
-				{
-					throw err;
-				}
+				return false;
 			}
 		}
 
 		public static void UncompressFile(string zipFilename, string destinationFolder, string password, bool replaceFiles, params string[] filesToUnzip)
 		{
-			Xceed.Zip.Licenser.LicenseKey = "XCEED_ZIP_LICENSE_KEY";
-			ZipArchive zip = new ZipArchive(new DiskFile(zipFilename));
-			zip.DefaultDecryptionPassword=password;
-			zip.CopyFilesTo(new DiskFolder(destinationFolder),true,replaceFiles,filesToUnzip);
+			using (ZipFile zip = ZipFile.Read(zipFilename))
+			{
+				zip.Password=password;
+				ExtractExistingFileAction action = replaceFiles ? ExtractExistingFileAction.OverwriteSilently : ExtractExistingFileAction.DoNotOverwrite;
+				if (filesToUnzip == null || filesToUnzip.Length == 0)
+					zip.ExtractAll(destinationFolder, action);
+				else
+					foreach (string filter in filesToUnzip)
+						zip.ExtractSelectedEntries(filter, null, destinationFolder, action);
+			}
 		}
 
 		public static int GenerateRandomNumberBetween(int lower, int upper)

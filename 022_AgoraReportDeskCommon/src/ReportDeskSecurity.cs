@@ -16,7 +16,7 @@ namespace Agora.ReportDesk.Common
 		public const string DBCOL_ALIAS_CRC = "SecCRC";
 		#endregion
 
-		public enum SecurityModes:int{Read=1,Modify=2,Delete=3,Create=4       }
+		public enum SecurityModes:int{Read=1,CanModify=2,CanDelete=3,CanCreate=4       }
 		
 		public const int SEC_MASK_LENGTH=9;
 		private int _category;

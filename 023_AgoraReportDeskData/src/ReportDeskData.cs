@@ -405,7 +405,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -524,7 +524,7 @@ namespace Agora.ReportDesk.Data
 
                     sql += ",Sec.CRC AS SecCRC";
 
-                    if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                    if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                     {
                         sql += " FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREE + " Nodes," + ReportDeskAccess.REPORTDESK_TABLE_HTREESEC + " Sec";
                         where += " Nodes.NodeID=Sec.NodeID AND ";
@@ -548,7 +548,7 @@ namespace Agora.ReportDesk.Data
                             if (k != 0)
                                 where += " AND ";
 
-                            if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                            if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                                 where += "(bitand(Sec.SecMask" + (i + 1) + "," + user.SecurityMask[i] + ")<>0)";
                             else
                                 where += "(Sec.SecMask" + (i + 1) + " & " + user.SecurityMask[i] + "<>0)";
@@ -645,7 +645,7 @@ namespace Agora.ReportDesk.Data
 
                     sql += ",Sec.CRC AS SecCRC";
 
-                    if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                    if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                     {
                         sql += " FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREE + " Nodes," + ReportDeskAccess.REPORTDESK_TABLE_HTREESEC + " Sec";
                         where += " Nodes.NodeID=Sec.NodeID AND ";
@@ -670,7 +670,7 @@ namespace Agora.ReportDesk.Data
                             if (k != 0)
                                 where += " AND ";
 
-                            if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                            if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                                 where += "(bitand(Sec.SecMask" + (i + 1) + "," + user.SecurityMask[i] + ")<>0)";
                             else
                                 where += "(Sec.SecMask" + (i + 1) + " & " + user.SecurityMask[i] + "<>0)";
@@ -1138,7 +1138,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -1344,7 +1344,7 @@ namespace Agora.ReportDesk.Data
                 IDbCommand comm = conn.CreateCommand();
                 comm.CommandType = CommandType.Text;
                 comm.CommandText = "INSERT INTO " + ReportDeskAccess.REPORTDESK_TABLE_HTREESEC;
-                comm.CommandText += " " + security.GenerateInsertSQL(ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9);
+                comm.CommandText += " " + security.GenerateInsertSQL(ReportDeskAccess.Hint == ReportDeskDBHints.Oracle);
 
                 HandleDebugSQLMode(comm, ReportDeskAccess.ResourceManager.GetString("NetEnterpriseDebuggerTitle"), ReportDeskAccess.ResourceManager.GetString("Debug_AddingSecurity"));
 
@@ -1433,7 +1433,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -1743,7 +1743,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -1780,7 +1780,7 @@ namespace Agora.ReportDesk.Data
                 string sql = "";
                 IDbCommand comm = conn.CreateCommand();
                 comm.CommandType = CommandType.Text;
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     sql = "DELETE " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTR;
                     sql += " WHERE EXISTS (SELECT 1 FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTRVALUE + " J2 WHERE ";
@@ -1790,7 +1790,7 @@ namespace Agora.ReportDesk.Data
                 else // SQL Server and others - this code is like soooo ugly.
                 {
                     // delete top level first...
-                    sql = "DELETE " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTR;
+                    sql = "DELETE J1";
                     sql += " FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTR + " J1 ";
                     sql += "INNER JOIN " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTRVALUE + " J2 ON J1.AttrID = J2.AttrID AND J2.NodeID=" + node.NodeID + "";
                     sql += " WHERE J1.Category=" + node.Category + "";
@@ -1802,7 +1802,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -1821,7 +1821,7 @@ namespace Agora.ReportDesk.Data
 
                 comm.ExecuteNonQuery();
 
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     comm.CommandText = "commit";
                     comm.ExecuteNonQuery();
@@ -1869,7 +1869,7 @@ namespace Agora.ReportDesk.Data
                 string sql = "";
 
                 // oracle is a sane DBMS so this is easier...
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     sql = "SELECT * FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTR + " J1," + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTRVALUE + " J2";
                     sql += " WHERE J1.AttrID=J2.AttrID";
@@ -1929,7 +1929,7 @@ namespace Agora.ReportDesk.Data
                 string sql = "";
 
                 // oracle is a sane DBMS so this is easier...
-                if (ReportDeskAccess.Hint == ReportDeskDBHints.OracleServer9)
+                if (ReportDeskAccess.Hint == ReportDeskDBHints.Oracle)
                 {
                     sql = "SELECT * FROM " + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTR + " J1," + ReportDeskAccess.REPORTDESK_TABLE_HTREEATTRVALUE + " J2";
                     sql += " WHERE J1.AttrID=J2.AttrID";

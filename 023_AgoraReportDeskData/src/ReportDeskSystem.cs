@@ -427,11 +427,11 @@ namespace Agora.ReportDesk.Data
 						cmdSys.CommandText = "select SYSDATE || ' ' from dual" ;
 						reader = cmdSys.ExecuteReader() ;
 						break ;
-					case ReportDeskDBHints.MSSQL:
+					case ReportDeskDBHints.SQLServer:
 						cmdSys.CommandText = "SELECT " + SQLSERVER_SERIAL_TIME;
 						reader = cmdSys.ExecuteReader() ;
 						break;
-					case ReportDeskDBHints.MySQL:
+					case ReportDeskDBHints.MYSQL:
 						cmdSys.CommandText = "SELECT " + MYSQL_SERIAL_TIME;
 						reader = cmdSys.ExecuteReader() ;
 						break;
@@ -561,7 +561,7 @@ namespace Agora.ReportDesk.Data
 				
 				byte[] buffer = System.Text.Encoding.Unicode.GetBytes(demoInfo) ;
 				
-				ReportDeskBlob blob = new ReportDeskBlob(100999, ReportDeskBlob.MediaTypes.BinaryFile, buffer, demoInfo.GetHashCode()+buffer.Length) ;
+				ReportDeskBlob blob = new ReportDeskBlob(100999, ReportDeskBlob.MediaTypes.UncompressedFile, buffer, demoInfo.GetHashCode()+buffer.Length) ;
 				ReportDeskData.AddBlob(blob, ReportDeskUser.generatePublishingUser(PUBLISHING_USER_SEED, "admin", "admin")) ;
 
 			}
@@ -876,13 +876,13 @@ namespace Agora.ReportDesk.Data
 						cmdSys.CommandText = "commit";
 						cmdSys.ExecuteNonQuery() ;
 						break ;
-					case ReportDeskDBHints.MSSQL:
+					case ReportDeskDBHints.SQLServer:
 						cmdSys.CommandText = "UPDATE " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 							" SET DAT_TEXT3=" + SQLSERVER_SERIAL_TIME + 
 							" WHERE KEY_ID Like '" + SESSIONCOUNT_PREFIX + "%' AND DAT_TEXT1='" + computerName.Replace("'","''") + "'";
 						res = cmdSys.ExecuteNonQuery() ;
 						break;
-					case ReportDeskDBHints.MySQL:
+					case ReportDeskDBHints.MYSQL:
 						cmdSys.CommandText = "UPDATE " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 							" SET DAT_TEXT3=" + MYSQL_SERIAL_TIME + 
 							" WHERE KEY_ID Like '" + SESSIONCOUNT_PREFIX + "%' AND DAT_TEXT1='" + computerName.Replace("'","''") + "'";
@@ -932,13 +932,13 @@ namespace Agora.ReportDesk.Data
 						cmdSys.CommandText = "commit";
 						cmdSys.ExecuteNonQuery() ;
 						break ;
-					case ReportDeskDBHints.MSSQL:
+					case ReportDeskDBHints.SQLServer:
 						cmdSys.CommandText = "DELETE FROM " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 							" WHERE KEY_ID Like '" + SESSIONCOUNT_PREFIX + "%' AND " +
 							SQLSERVER_SERIAL_TIME_EXPIRE + " > DAT_TEXT3" ;
 						cmdSys.ExecuteNonQuery() ;
 						break;
-					case ReportDeskDBHints.MySQL:
+					case ReportDeskDBHints.MYSQL:
 						cmdSys.CommandText = "DELETE FROM " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 							" WHERE KEY_ID Like '" + SESSIONCOUNT_PREFIX + "%' AND " +
 							MYSQL_SERIAL_TIME_EXPIRE + " > DAT_TEXT3" ;
@@ -1048,7 +1048,7 @@ namespace Agora.ReportDesk.Data
 							cmdSys.CommandText = "commit";
 							cmdSys.ExecuteNonQuery() ;
 							break ;
-						case ReportDeskDBHints.MSSQL:
+						case ReportDeskDBHints.SQLServer:
 							cmdSys.CommandText = "UPDATE " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 								" SET DAT_LONG=" + sessionsOpen + 
 								",DAT_TEXT2='" + sessionTimeout + 
@@ -1056,7 +1056,7 @@ namespace Agora.ReportDesk.Data
 								" WHERE KEY_ID='" + existingID + "'" ;
 							res = cmdSys.ExecuteNonQuery() ;
 							break;
-						case ReportDeskDBHints.MySQL:
+						case ReportDeskDBHints.MYSQL:
 							cmdSys.CommandText = "UPDATE " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM + 
 								" SET DAT_LONG=" + sessionsOpen + 
 								",DAT_TEXT2='" + sessionTimeout + 
@@ -1084,12 +1084,12 @@ namespace Agora.ReportDesk.Data
 							cmdSys.CommandText = "commit";
 							cmdSys.ExecuteNonQuery() ;
 							break ;
-						case ReportDeskDBHints.MSSQL:
+						case ReportDeskDBHints.SQLServer:
 							cmdSys.CommandText = "INSERT INTO " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM +
 								" VALUES ('" + existingID + "'," + sessionsOpen + ",'" + computerName.Replace("'","''") + "','" + sessionTimeout + "'," + SQLSERVER_SERIAL_TIME + ",'')";
 							res = cmdSys.ExecuteNonQuery() ;
 							break;
-						case ReportDeskDBHints.MySQL:
+						case ReportDeskDBHints.MYSQL:
 							cmdSys.CommandText = "INSERT INTO " + ReportDeskAccess.REPORTDESK_TABLE_SYSTEM +
 								" VALUES ('" + existingID + "'," + sessionsOpen + ",'" + computerName.Replace("'","''") + "','" + sessionTimeout + "'," + MYSQL_SERIAL_TIME + ",'')";
 							res = cmdSys.ExecuteNonQuery() ;
@@ -1235,7 +1235,7 @@ namespace Agora.ReportDesk.Data
 
 				if(newPassword.Length < 4)
 				{
-					throw new Exception(ReportDeskAccess.ResourceManager.GetString("PasswordToSmall").Replace("%%1", "" + 3)) ;
+					throw new Exception(ReportDeskAccess.ResourceManager.GetString("PasswordToSmall").Replace("%%1", "" + PASSWORD_MIN_LENGTH)) ;
 				}
 
 				conSys = ReportDeskAccess.GetConnection() ;

@@ -77,7 +77,7 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
 
     Public Property CommandType() As DataProcessing.CommandType Implements DataProcessing.IDbCommand.CommandType
         Get
-            Return MyBase.CommandType
+            Return CType(MyBase.CommandType, DataProcessing.CommandType)
         End Get
         Set(ByVal Value As DataProcessing.CommandType)
 
@@ -87,7 +87,7 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
                 Throw New NotSupportedException
             End If
 
-            MyBase.CommandType = Value
+            MyBase.CommandType = CType(Value, System.Data.CommandType)
         End Set
     End Property
 

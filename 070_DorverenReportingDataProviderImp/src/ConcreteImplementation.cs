@@ -277,33 +277,33 @@ namespace Dorveren.Reporting.DataProvider.Implementation
         {
             switch (type)
             {
-                case ESObjectData.DataType.String:
-                    return DataType.String;
+                case ESObjectData.DataType.Text:
+                    return DataType.Text;
                 
-                case ESObjectData.DataType.Stream:
-                    return DataType.Stream;
+                case ESObjectData.DataType.Binary:
+                    return DataType.Binary;
                 
-                case ESObjectData.DataType.Number:
-                    return DataType.Number;
+                case ESObjectData.DataType.Decimal:
+                    return DataType.Decimal;
 
                 case ESObjectData.DataType.Boolean:
                     return DataType.Boolean;
                 
-                // ShortDate, Date and LongDate all become LongDate, so the original date kind
-                // cannot be recovered from the result.
-                case ESObjectData.DataType.LongDate:
-                case ESObjectData.DataType.ShortDate:
-                case ESObjectData.DataType.Date:
-                    return DataType.LongDate;
+                case ESObjectData.DataType.Datetime:
+                    return DataType.Datetime;
 
-                case ESObjectData.DataType.Time:
-                    return DataType.Time;
-
+                // Tiny, small and plain integers all become Integer.
+                case ESObjectData.DataType.TinyInteger:
+                case ESObjectData.DataType.SmallInteger:
                 case ESObjectData.DataType.Integer:
                     return DataType.Integer;
 
-                case ESObjectData.DataType.ShortTime:
-                    return DataType.ShortTime;
+                case ESObjectData.DataType.BigInteger:
+                    return DataType.BigInteger;
+
+                // Hierarchy lookups take lists of node names.
+                case ESObjectData.DataType.Hierarchy:
+                    return DataType.List;
 
                 // Any back end type that is not listed maps to Unknown rather than throwing.
                 default:
@@ -325,25 +325,25 @@ namespace Dorveren.Reporting.DataProvider.Implementation
                     return ParameterCondition.Equal;
 
                 case ESParameterData.ParameterCondition.Between:
-                    return ParameterCondition.Between;
+                    return ParameterCondition.BetweenInclusive;
 
                 case ESParameterData.ParameterCondition.NotBetween:
-                    return ParameterCondition.NotBetween;
+                    return ParameterCondition.NotBetweenInclusive;
 
                 case ESParameterData.ParameterCondition.NotEqual:
                     return ParameterCondition.NotEqual;
 
                 case ESParameterData.ParameterCondition.Greater:
-                    return ParameterCondition.Greater;
+                    return ParameterCondition.GreaterThan;
 
                 case ESParameterData.ParameterCondition.Less:
-                    return ParameterCondition.Less;
+                    return ParameterCondition.LessThan;
 
                 case ESParameterData.ParameterCondition.GreaterOrEqual:
-                    return ParameterCondition.GreaterOrEqual;
+                    return ParameterCondition.GreaterThanOrEqual;
 
                 case ESParameterData.ParameterCondition.LessOrEqual:
-                    return ParameterCondition.LessOrEqual;
+                    return ParameterCondition.LessThanOrEqual;
 
                 case ESParameterData.ParameterCondition.StartsWith:
                     return ParameterCondition.StartsWith;
@@ -352,10 +352,10 @@ namespace Dorveren.Reporting.DataProvider.Implementation
                     return ParameterCondition.NotStartsWith;
 
                 case ESParameterData.ParameterCondition.Contains:
-                    return ParameterCondition.Contains;
+                    return ParameterCondition.Includes;
 
                 case ESParameterData.ParameterCondition.NotContains:
-                    return ParameterCondition.NotContains;
+                    return ParameterCondition.NotIncludes;
 
                 case ESParameterData.ParameterCondition.EndsWith:
                     return ParameterCondition.EndsWith;
@@ -370,17 +370,17 @@ namespace Dorveren.Reporting.DataProvider.Implementation
                     return ParameterCondition.NotLike;
 
                 case ESParameterData.ParameterCondition.In:
-                    return ParameterCondition.In;
+                    return ParameterCondition.InList;
 
                 case ESParameterData.ParameterCondition.NotIn:
-                    return ParameterCondition.NotIn;
+                    return ParameterCondition.NotInList;
 
                 case ESParameterData.ParameterCondition.IsNull:
                     return ParameterCondition.IsNull;
 
-                // Any back end condition that is not listed maps to Undefined.
+                // Any back end condition that is not listed maps to Unknown.
                 default:
-                    return ParameterCondition.Undefined;
+                    return ParameterCondition.Unknown;
             }
         }
 
@@ -393,16 +393,15 @@ namespace Dorveren.Reporting.DataProvider.Implementation
         {
             switch (type)
             {
-                case ESParameterData.ValueSource.LOV:
-                    return LookupValueSource.LOV;
+                case ESParameterData.ValueSource.ExportService:
+                    return LookupValueSource.ExportService;
 
-                case ESParameterData.ValueSource.LOVUnlimited:
-                    return LookupValueSource.LOVUnlimited;
+                case ESParameterData.ValueSource.ShortcutResolver:
+                    return LookupValueSource.ShortcutResolver;
 
-                // Only the two list of values sources are carried over. Every other source becomes
-                // None.
+                // Every other source becomes Unknown.
                 default:
-                    return LookupValueSource.None;
+                    return LookupValueSource.Unknown;
             }
         }
 
@@ -421,10 +420,10 @@ namespace Dorveren.Reporting.DataProvider.Implementation
                 case ESObjectData.SortingOrder.Descending:
                     return ColumnSortingOrder.Descending;
 
-                // Any value other than Ascending or Descending becomes NotSorted. This mirrors the
+                // Any value other than Ascending or Descending becomes None. This mirrors the
                 // reverse conversion below, so those three values survive a round trip.
                 default:
-                    return ColumnSortingOrder.NotSorted;
+                    return ColumnSortingOrder.None;
             }
         }
         
@@ -445,7 +444,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
                     return ESObjectData.SortingOrder.Descending;
 
                 default:
-                    return ESObjectData.SortingOrder.NotSorted;
+                    return ESObjectData.SortingOrder.None;
             }
         }
     }
@@ -471,7 +470,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
         protected override bool FillCollection()
         {
             // Only children of the ExportService type are requested from the group's data.
-            var items = parent.Bridge.GetESChildObjects(parent.Data, ESObjectData.Type.ExportService);
+            var items = parent.Bridge.GetESChildObjects(parent.Data, ESObjectData.Type.Service);
             if (items == null)
             {
                 // A null result reports that the fill failed. This is not treated as an empty

@@ -302,7 +302,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		{
 			// Each typed overload fixes the DataType it sends; SetValueInternal rejects it if the
 			// parameter does not accept that type.
-			SetValueInternal(service.FindParameter(parameter), DataType.TEXT, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Text, value);
 		}
 		
 		/// <summary>
@@ -315,7 +315,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		{
 			// ConvertArray returns null for a null bound, and SetValueInternal then throws
 			// ArgumentNullException.
-			SetValueInternal(service.FindParameter(parameter), DataType.TEXT, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Text, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -327,7 +327,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		{
 			// Null items are dropped; an empty or all-null sequence becomes null and is rejected
 			// as a null value.
-			SetValueInternal(service.FindParameter(parameter), DataType.TEXT, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Text, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -337,7 +337,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="value">Value of the parameter.</param>
 		public void SetParameterValue(string parameter, int value)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, value);
 		}
 		
 		/// <summary>
@@ -348,7 +348,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="to">End value of the range.</param>
 		public void SetParameterValue(string parameter, int from, int to)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -358,7 +358,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="values">Array of integer values to set.</param>
 		public void SetParameterValue(string parameter, IEnumerable<int> values)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -369,7 +369,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		public void SetParameterValue(string parameter, long value)
 		{
 			// Long values are sent as INTEGER, the same as int values.
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, value);
 		}
 		
 		/// <summary>
@@ -380,7 +380,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="to">End value of the range.</param>
 		public void SetParameterValue(string parameter, long from, long to)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -390,7 +390,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="values">Array of long integer values to set.</param>
 		public void SetParameterValue(string parameter, IEnumerable<long> values)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.INTEGER, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Integer, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -400,7 +400,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="value">Value of the parameter.</param>
 		public void SetParameterValue(string parameter, decimal value)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.NUM, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Decimal, value);
 		}
 		
 		/// <summary>
@@ -411,7 +411,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="to">End value of the range.</param>
 		public void SetParameterValue(string parameter, decimal from, decimal to)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.NUM, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Decimal, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -421,7 +421,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="values">Array of decimal values to set.</param>
 		public void SetParameterValue(string parameter, IEnumerable<decimal> values)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.NUM, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Decimal, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -431,7 +431,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="value">Value of the parameter.</param>
 		public void SetParameterValue(string parameter, bool value)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.BOOLEAN, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Boolean, value);
 		}
 		
 		/// <summary>
@@ -442,7 +442,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="to">End value of the range.</param>
 		public void SetParameterValue(string parameter, bool from, bool to)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.BOOLEAN, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Boolean, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -452,7 +452,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="values">Array of boolean values to set.</param>
 		public void SetParameterValue(string parameter, IEnumerable<bool> values)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.BOOLEAN, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Boolean, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -462,7 +462,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="value">Value of the parameter.</param>
 		public void SetParameterValue(string parameter, DateTime value)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.DATETIME, value);
+			SetValueInternal(service.FindParameter(parameter), DataType.Datetime, value);
 		}
 		
 		/// <summary>
@@ -473,7 +473,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="to">End value of the range.</param>
 		public void SetParameterValue(string parameter, DateTime from, DateTime to)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.DATETIME, ConvertArray(from, to));
+			SetValueInternal(service.FindParameter(parameter), DataType.Datetime, ConvertArray(from, to));
 		}
 		
 		/// <summary>
@@ -483,7 +483,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="values">Array of DATETIME values to set.</param>
 		public void SetParameterValue(string parameter, IEnumerable<DateTime> values)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.DATETIME, ConvertArray(values));
+			SetValueInternal(service.FindParameter(parameter), DataType.Datetime, ConvertArray(values));
 		}
 		
 		/// <summary>
@@ -495,7 +495,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		{
 			// Sends the node's unique name rather than the node itself; a node that is not an
 			// IHierarchyObject fails on the cast.
-			SetValueInternal(service.FindParameter(parameter), DataType.LOOKUP, new object[] { (value as IHierarchyObject).UniqueName });
+			SetValueInternal(service.FindParameter(parameter), DataType.List, new object[] { (value as IHierarchyObject).UniqueName });
 		}
 
 		/// <summary>
@@ -512,7 +512,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			{
 				valuesInternal.Add((node as IHierarchyObject).UniqueName);
 			}
-			SetValueInternal(service.FindParameter(parameter), DataType.LOOKUP, ConvertArray(valuesInternal));
+			SetValueInternal(service.FindParameter(parameter), DataType.List, ConvertArray(valuesInternal));
 		}
 
 		/// <summary>
@@ -522,7 +522,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="elementUniqueName">Unique name of hierarchical element to set.</param>
 		public void SetParameterLookupValue(string parameter, string elementUniqueName)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.LOOKUP, new object[] { elementUniqueName });
+			SetValueInternal(service.FindParameter(parameter), DataType.List, new object[] { elementUniqueName });
 		}
 
 		/// <summary>
@@ -532,7 +532,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="elementUniqueNames">Unique names of hierarchical elements to set.</param>
 		public void SetParameterLookupValue(string parameter, IEnumerable<string> elementUniqueNames)
 		{
-			SetValueInternal(service.FindParameter(parameter), DataType.LOOKUP, ConvertArray(elementUniqueNames));
+			SetValueInternal(service.FindParameter(parameter), DataType.List, ConvertArray(elementUniqueNames));
 		}
 
 		/// <summary>
@@ -674,29 +674,29 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 				}
 				switch (column.Type)
 				{
-					case DataType.BOOLEAN:
+					case DataType.Boolean:
 						{
 							types.Add(typeof(bool));
 						}
 						break;
-					case DataType.DATETIME:
+					case DataType.Datetime:
 						{
 							types.Add(typeof(DateTime));
 						}
 						break;
-					case DataType.NUM:
+					case DataType.Decimal:
 						{
 							types.Add(typeof(decimal));
 						}
 						break;
-					case DataType.INTEGER:
+					case DataType.Integer:
 						{
 							// INTEGER columns map to long, so reading them through GetInt32 fails
 							// on the unboxing cast.
 							types.Add(typeof(long));
 						}
 						break;
-					case DataType.TEXT:
+					case DataType.Text:
 						{
 							types.Add(typeof(string));
 						}
@@ -767,7 +767,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			}
 			switch (parameter.Type)
 			{
-				case DataType.BOOLEAN:
+				case DataType.Boolean:
 					{
 						bool value;
 						if (!bool.TryParse(stringValue, out value))
@@ -776,7 +776,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 						}
 						return value;
 					}
-				case DataType.DATETIME:
+				case DataType.Datetime:
 					{
 						// Shortcut date parameters keep the raw text, matching the TEXT type that
 						// SetValueInternal records for shortcuts.
@@ -793,7 +793,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 						}
 						return value;
 					}
-				case DataType.NUM:
+				case DataType.Decimal:
 					{
 						decimal value;
 						if (!decimal.TryParse(stringValue, out value))
@@ -802,7 +802,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 						}
 						return value;
 					}
-				case DataType.LONG:
+				case DataType.BigInteger:
 					{
 						long value;
 						if (!long.TryParse(stringValue, out value))
@@ -811,7 +811,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 						}
 						return value;
 					}
-				case DataType.INTEGER:
+				case DataType.Integer:
 					{
 						int value;
 						if (!int.TryParse(stringValue, out value))
@@ -820,8 +820,8 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 						}
 						return value;
 					}
-				case DataType.TEXT:
-				case DataType.LOOKUP:
+				case DataType.Text:
+				case DataType.List:
 					{
 						return stringValue;
 					}
@@ -875,7 +875,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			if (parameter.HasShortcutValue)
 			{
 				// All shortcut parameters are of type TEXT.
-				typeToSet = ESObjectData.DataType.TEXT;
+				typeToSet = ESObjectData.DataType.Text;
 			}
 			options.parameters.Add(parameter.UniqueName, value);
 			options.parameterTypes.Add(parameter.UniqueName, typeToSet);

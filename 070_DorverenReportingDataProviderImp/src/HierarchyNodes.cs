@@ -1,5 +1,4 @@
 using Dorveren.Reporting.DataProvider.Bridge;
-using Dorveren.Reporting.DataProvider.Interface;
 using System.Collections;
 using System.Collections.Generic;
 namespace Dorveren.Reporting.DataProvider.Implementation

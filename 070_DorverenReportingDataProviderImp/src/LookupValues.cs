@@ -72,9 +72,9 @@ namespace Dorveren.Reporting.DataProvider.Implementation {
             foreach (Bridge.ESObjectData bval in list) {
                 // A shortcut is built from the whole service object, a report value from its data
                 // alone.
-                if (sourceType == LookupValueSource.Shortcut)
+                if (sourceType == LookupValueSource.ShortcutResolver)
                     tval = new Shortcut(parent, bval);
-                else if (sourceType == LookupValueSource.Report)
+                else if (sourceType == LookupValueSource.ExportService)
                     tval = new TypedValue(parent, bval.data);
                 values.Add(tval);
             }

@@ -37,7 +37,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 				{
 					// With a null path, the first item is taken as the root; if the bridge returns
 					// nothing, root stays null and a null is returned.
-					ESObjectDataCollection temp = bridge.GetESObject(null, -1, ESObjectData.Type.GROUP);
+					ESObjectDataCollection temp = bridge.GetESObject(null, -1, ESObjectData.Type.Group);
 					if (temp != null)
 					{
 						root = new ExportServiceRootGroup(this, temp.GetItem(0));
@@ -63,7 +63,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			{
 				return result;
 			}
-			ESObjectDataCollection groupCollection = bridge.GetESObject(path, -1, ESObjectData.Type.GROUP);
+			ESObjectDataCollection groupCollection = bridge.GetESObject(path, -1, ESObjectData.Type.Group);
 			if (groupCollection == null)
 			{
 				return null;
@@ -73,7 +73,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			// tree from the root downward.
 			foreach (ESObjectData group in groupCollection)
 			{
-				if (group.type == ESObjectData.Type.GROUP)
+				if (group.type == ESObjectData.Type.Group)
 				{
 					if (!groups.TryGetValue(group.uniqueName, out result))
 					{
@@ -105,7 +105,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			{
 				return result;
 			}
-			ESObjectDataCollection groupCollection = bridge.GetESObject(name, -1, ESObjectData.Type.SERVICE);
+			ESObjectDataCollection groupCollection = bridge.GetESObject(name, -1, ESObjectData.Type.Service);
 			if (groupCollection == null)
 			{
 				return null;
@@ -116,7 +116,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			// attached to the group processed last.
 			foreach (ESObjectData group in groupCollection)
 			{
-				if (group.type == ESObjectData.Type.GROUP)
+				if (group.type == ESObjectData.Type.Group)
 				{
 					if (!groups.TryGetValue(group.uniqueName, out temp))
 					{

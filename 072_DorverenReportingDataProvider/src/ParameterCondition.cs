@@ -25,6 +25,10 @@ namespace Dorveren.Reporting.DataProvider
 		Like,
 		StartsWith,
 		EndsWith,
-		Includes
+		Includes,
+		NotStartsWith,
+		NotEndsWith,
+		NotLike,
+		NotIncludes
 	};
 }

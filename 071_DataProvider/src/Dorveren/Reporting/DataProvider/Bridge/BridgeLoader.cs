@@ -36,6 +36,37 @@ namespace Dorveren.Reporting.DataProvider.Bridge
         }
 
         /// <summary>
+        /// Starts the Java virtual machine with the provider of the requested version (pmdp.Runtime stands in for both).
+        /// On failure the reasons are in Errors.
+        /// </summary>
+        public bool Load(BridgeParameters parameters)
+        {
+            if (loaded) return true;
+            if (parameters.Version != ProviderVersion.V112 && parameters.Version != ProviderVersion.V120)
+            {
+                errors.Add("The requested version of PMDP is not supported.");
+                return false;
+            }
+            if (!pmdp.Runtime.Start(parameters.JreHome, parameters.ProviderPath, parameters.HeapMinimum, parameters.HeapMaximum, parameters.PermanentGenerationSize, errors))
+            {
+                return false;
+            }
+            version = parameters.Version;
+            loaded = true;
+            return true;
+        }
+
+        public void Unload()
+        {
+            if (loaded)
+            {
+                pmdp.Runtime.Stop();
+            }
+            loaded = false;
+            version = ProviderVersion.Unknown;
+        }
+
+        /// <summary>
         /// Only V112 and V120 get a bridge. Any other version, including Unknown, adds an error and
         /// returns null, so callers must check for null and read Errors.
         /// </summary>

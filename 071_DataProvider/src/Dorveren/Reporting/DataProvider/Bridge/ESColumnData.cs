@@ -7,5 +7,7 @@ namespace Dorveren.Reporting.DataProvider.Bridge
     {
         public ESObjectData.DataType dataType;
         public ESObjectData.SortingOrder sorting;
+
+        public ESColumnData() : base(ESObjectData.Type.Column) { }
     }
 }

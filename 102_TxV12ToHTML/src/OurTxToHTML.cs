@@ -54,9 +54,7 @@ namespace TxV12ToHTML
                     nRetValue = (int)ERRORS.INPUT_INVALID;
                 }
 
-                // Also reached when _txDoc is null; File.Exists returns false for null, so
-                // INPUT_NOTFOUND replaces INPUT_INVALID.
-                if (!File.Exists(_txDoc))
+                else if (!File.Exists(_txDoc))
                 {
                     nRetValue = (int)ERRORS.INPUT_NOTFOUND;
                 }
@@ -113,9 +111,7 @@ namespace TxV12ToHTML
                 }
                 catch (Exception)
                 {
-                    // A failed save also returns INPUT_FAILED; OUTPUT_FAILED is never returned
-                    // here.
-                    nRetValue = (int)ERRORS.INPUT_FAILED;
+                    nRetValue = (int)ERRORS.OUTPUT_FAILED;
                 }
 
             }

@@ -6,7 +6,6 @@ using System.Windows.Ink;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
 using System.Collections.ObjectModel;
-using Dorveren.Common.Resources;
 using Dorveren.Common.Helpers;
 
 namespace Dorveren.Common.Controls

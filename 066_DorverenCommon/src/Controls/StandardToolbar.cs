@@ -1,6 +1,5 @@
 using System.Collections.ObjectModel;
 using System.Windows;
-using System.Windows.Browser;
 using System.Windows.Controls;
 
 using Dorveren.Common.Controls.Helpers;

@@ -1,5 +1,4 @@
 using System.Windows;
-using System.Windows.Browser;
 using System.Windows.Controls;
 using Dorveren.Common.Controls.Helpers;
 

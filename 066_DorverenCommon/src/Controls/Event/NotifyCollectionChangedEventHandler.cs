@@ -12,5 +12,5 @@ namespace Dorveren.Common.Controls.Event
     /// Shares its name with the framework's collection-changed handler, so a file importing both
     /// namespaces needs qualified names.
     /// </summary>
-    public delegate void NotifyCollectionChangedEventHandler(object sender, NotifyCollectionChangedEventArgs e);
+    public delegate void NotifyCollectionChangedEventHandler(object sender, System.Collections.Specialized.NotifyCollectionChangedEventArgs e);
 }

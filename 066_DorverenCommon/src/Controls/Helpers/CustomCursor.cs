@@ -21,7 +21,7 @@ namespace Dorveren.Common.Controls.Helpers
             // Hit testing is off so the image never takes mouse input from what lies beneath it.
             this.IsHitTestVisible = false;
             this.cursorResource = resource;
-            this.Template = (ControlTemplate)(XamlReader.Load(CursorTemplate));
+            this.Template = (ControlTemplate)(XamlReader.Parse(CursorTemplate));
             // Forces OnApplyTemplate now, so cursorImage is set before MoveTo can run.
             this.ApplyTemplate();
         }

@@ -422,9 +422,9 @@ namespace LansaRio.Common.Util.Document {
     } else {
      TableStyle tableStyle = table.Style;
      if (tableStyle.StyleName != null) {
-      TableStyle style = m_doc.DocumentStyles.TableStyles[tableStyle.StyleName];
-      if (style != null) {
-       tableStyle = style;
+      TableStyle namedStyle = m_doc.DocumentStyles.TableStyles[tableStyle.StyleName];
+      if (namedStyle != null) {
+       tableStyle = namedStyle;
       }
      }
      TableCellStyle defRowStyle = tableStyle.DefaultCellStyle;

@@ -5,7 +5,6 @@ using System.Collections;
 using System.Collections.Generic;
 
 using LansaRio.Common.Util.Error;
-using ArgumentException=LansaRio.Common.Util.Error.ArgumentException;
 
 namespace LansaRio.Common.Util.Generic
 {

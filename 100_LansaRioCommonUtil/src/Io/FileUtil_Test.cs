@@ -17,6 +17,7 @@ namespace LansaRio.Common.Util.Io
 		{ }
 
 		[Test]
+		[Platform(Include = "Win", Reason = "Drive letters and subst drives (QueryDosDevice) exist on Windows only")]
 		public void IsOnVirtualDrive()
 		{
 			// P: counts as a virtual drive in either letter case; plain local drive letters do

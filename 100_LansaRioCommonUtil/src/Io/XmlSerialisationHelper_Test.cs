@@ -522,7 +522,8 @@ namespace LansaRio.Common.Util.Io
 
 			// The attribute holds the type's full name followed by its assembly name, without
 			// version or key details.
-			Assert.AreEqual("<elementName wigType=\"LansaRio.Common.Util.Io.XmlSerialisationHelper_Test, RalbeTec.Common.Util\" />", stringWriter.ToString());
+			// The tests now build into their own assembly, so its name is read, not written in.
+			Assert.AreEqual("<elementName wigType=\"LansaRio.Common.Util.Io.XmlSerialisationHelper_Test, " + typeof(XmlSerialisationHelper_Test).Assembly.GetName().Name + "\" />", stringWriter.ToString());
 		}
 
 		[Test]

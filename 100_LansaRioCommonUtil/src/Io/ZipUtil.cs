@@ -1,7 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
-using ICSharpCode.SharpZipLib.Checksums;	
+using ICSharpCode.SharpZipLib.Checksum;	
 using ICSharpCode.SharpZipLib.Zip;	
 
 namespace LansaRio.Common.Util.Io

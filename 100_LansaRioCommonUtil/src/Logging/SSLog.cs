@@ -9,7 +9,6 @@ using System.Text.RegularExpressions;
 using System.Threading;
 using System.Text;
 using System.Xml;
-using Win32;
 using log4net;
 using log4net.Appender;
 using log4net.Config;
@@ -153,6 +152,12 @@ namespace LansaRio.Common.Util.Logging
         /// </summary>
         private static void Trace(string msg)
         {
+            // kernel32 is Windows-only: elsewhere the message goes to the trace listeners.
+            if (Environment.OSVersion.Platform != PlatformID.Win32NT)
+            {
+                System.Diagnostics.Trace.WriteLine(msg);
+                return;
+            }
 
             SecurityPermission sp = new SecurityPermission(SecurityPermissionFlag.UnmanagedCode);
             sp.Assert();
@@ -1272,7 +1277,7 @@ namespace LansaRio.Common.Util.Logging
                     fp.Assert();
                     string path = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData);
                     CodeAccessPermission.RevertAssert();
-                    _defaultLogPath = Path.Combine(path, LOGSTORE_PATH);
+                    _defaultLogPath = Path.Combine(path, LOGSTORE_PATH.Replace('\\', Path.DirectorySeparatorChar));
                 }
 
                 return _defaultLogPath;

@@ -16,6 +16,15 @@ namespace LansaRio.Common.Util.Performance
         [DllImport("Kernel32.dll")]
         public static extern void QueryPerformanceCounter(ref long ticks);
 
+        // kernel32 is Windows-only: elsewhere the same high-resolution ticks come from Stopwatch.
+        private static void ReadTicks(ref long ticks)
+        {
+            if (Environment.OSVersion.Platform == PlatformID.Win32NT)
+                QueryPerformanceCounter(ref ticks);
+            else
+                ticks = System.Diagnostics.Stopwatch.GetTimestamp();
+        }
+
         // start time..
         private long _startTicks = 0;
         /// <summary>
@@ -31,7 +40,7 @@ namespace LansaRio.Common.Util.Performance
             _counter = counter;
 
             // set the clock..
-            AverageTimingPerformanceCounterHelper.QueryPerformanceCounter(ref _startTicks);
+            ReadTicks(ref _startTicks);
 		}
 
         /// <summary>
@@ -43,7 +52,7 @@ namespace LansaRio.Common.Util.Performance
             long stopTicks = 0;
             // Raw performance-counter ticks are used, not milliseconds. The counter must interpret
             // them using the counter frequency.
-            AverageTimingPerformanceCounterHelper.QueryPerformanceCounter(ref stopTicks);
+            ReadTicks(ref stopTicks);
 
             // add it to the counter..
             _counter.AddTiming(stopTicks - _startTicks);

@@ -1,5 +1,4 @@
 using System;
-using LansaRio.Common.Util.Caching;
 using LansaRio.Common.Util.Logging;
 
 namespace LansaRio.Common.Util.Performance

@@ -18,6 +18,7 @@ namespace LansaRio.Common.Util.RalbeTec5
 		}
 
 		[Test]
+		[Platform(Include = "Win", Reason = "Needs the native Windows library ssccur.dll")]
 		public void TestEncryptionDecryption()
 		{
 			// A BadImageFormatException is swallowed, so the test passes without any check when

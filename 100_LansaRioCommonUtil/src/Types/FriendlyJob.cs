@@ -2,7 +2,6 @@ using System;
 using System.Xml;
 using System.Xml.Schema;
 using System.Xml.Serialization;
-using LansaRio.Common.Util.Exceptions;
 
 namespace LansaRio.Common.Util.Types
 {

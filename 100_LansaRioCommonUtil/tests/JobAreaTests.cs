@@ -1,0 +1,211 @@
+// Tests for the job areas of LansaRio.Common.Util that the first commit's own tests leave
+// uncovered: logging, SOAP faults, the error display form, preferences, performance timing and the
+// per-namespace message resources.
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Web.Services.Protocols;
+using System.Windows.Forms;
+using LansaRio.Common.Util.Error;
+using LansaRio.Common.Util.I18N;
+using LansaRio.Common.Util.Logging;
+using LansaRio.Common.Util.Performance;
+using LansaRio.Common.Util.Preferences;
+using LansaRio.Common.Util.Threads;
+using NUnit.Framework;
+
+namespace LansaRio.Common.Util.Tests
+{
+	[TestFixture]
+	public class SSLog_Test
+	{
+		private const string APP = "LansaRioUtilLogTest";
+		private string _dir;
+
+		[SetUp]
+		public void SetUp()
+		{
+			_dir = Path.Combine(Path.GetTempPath(), "sslog-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(_dir);
+		}
+
+		[TearDown]
+		public void TearDown()
+		{
+			Directory.Delete(_dir, true);
+			string logDir = Path.Combine(SSLog.DefaultLogPath, APP);
+			if (Directory.Exists(logDir)) Directory.Delete(logDir, true);
+		}
+
+		[Test]
+		public void WritesEnabledLevelsToTheApplicationLogFile()
+		{
+			string config = Path.Combine(_dir, APP + ".SU.Config");
+			File.WriteAllText(config, "<configuration><application name=\"" + APP + "\" package=\"" + APP + "\" level=\"DEBUG\" /></configuration>");
+
+			SSLog log = new SSLog(typeof(SSLog_Test));
+			try
+			{
+				log.InitialiseLogger(config);
+				Assert.IsTrue(log.IsDebugEnabled);
+				Assert.IsFalse(log.IsVerboseEnabled);
+
+				log.Debug("written {0}", 42);
+				log.Verbose("below the level");
+				log.Error("unbalanced { brace {0}", "kept");
+
+				string logFile = Path.Combine(Path.Combine(SSLog.DefaultLogPath, APP), APP + ".log");
+				string text;
+				using (var reader = new StreamReader(new FileStream(logFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
+				{
+					text = reader.ReadToEnd();
+				}
+				StringAssert.Contains("written 42", text);
+				StringAssert.Contains("unbalanced { brace kept", text);
+				StringAssert.DoesNotContain("below the level", text);
+			}
+			finally
+			{
+				log.DisableLogging();
+			}
+		}
+	}
+
+	[TestFixture]
+	public class SoapFault_Test
+	{
+		[Test]
+		public void ExceptionChainTravelsAsFaultDetail()
+		{
+			Exception chain = new BackgroundException(new EmptyCollectionArgumentException("orders"));
+
+			SoapException fault = SOAPAdapter.CreateSoapException(chain, null);
+			EvolutionSOAPDetail[] details = SoapExceptionAdapter.AdaptSoapException(fault);
+
+			Assert.AreEqual(2, details.Length);
+			Assert.AreEqual("The background activity failed.", details[0].UserMessage);
+			Assert.AreEqual("1-3", details[1].ErrorId);
+			Assert.AreEqual("The collection argument 'orders' was empty.", details[1].DetailMessage);
+			StringAssert.StartsWith(typeof(EmptyCollectionArgumentException).FullName, details[1].StackTrace);
+		}
+	}
+
+	[TestFixture, Apartment(ApartmentState.STA)]
+	public class InternalUtilErrorDisplayForm_Test
+	{
+		[Test]
+		public void ListsTheChainAndTogglesTheDetails()
+		{
+			Exception chain;
+			try { throw new BackgroundException(new EmptyCollectionArgumentException("orders")); }
+			catch (BackgroundException e) { chain = e; }
+			using (InternalUtilErrorDisplayForm form = new InternalUtilErrorDisplayForm(chain))
+			{
+				ListView list = form.Controls.OfType<ListView>().Single();
+				TextBox details = form.Controls.OfType<TextBox>().Single();
+				Button detailsButton = form.Controls.OfType<Button>().Single(b => b.Text == "&Details");
+
+				Assert.AreEqual(2, list.Items.Count);
+				Assert.AreEqual("1-3", list.Items[1].Text);
+				Assert.AreEqual("The collection argument is empty.", list.Items[1].SubItems[1].Text);
+
+				form.Show();
+				Assert.IsFalse(details.Visible, "details start hidden");
+				detailsButton.PerformClick();
+				Assert.IsTrue(details.Visible, "the details button shows them");
+				Assert.IsNotEmpty(chain.StackTrace);
+				Assert.AreEqual(chain.StackTrace, details.Text, "the first row's stack is shown");
+				form.Close();
+			}
+		}
+	}
+
+	[TestFixture]
+	public class Preferences_Test
+	{
+		private static void StoreReadAndRemove(IPreferencesNode root)
+		{
+			string name = "UtilTest" + Guid.NewGuid().ToString("N");
+			IPreferencesNode node = root.GetNodeForPath(name + "/child");
+			try
+			{
+				string changedKey = null;
+				node.PreferenceChanged += delegate(object sender, Preferences.Event.PreferenceChangeEventArgs e) { changedKey = e.Key; };
+
+				node["count"] = 12;
+				Assert.AreEqual("count", changedKey);
+				node["data"] = new byte[] { 1, 2, 3 };
+
+				Assert.AreEqual(12, node.GetInt32("count", -1));
+				Assert.AreEqual(-1, node.GetInt32("missing", -1));
+				CollectionAssert.AreEqual(new byte[] { 1, 2, 3 }, node.GetByteArray("data", null));
+				CollectionAssert.AreEqual(new[] { "count", "data" }, node.Keys);
+				Assert.AreEqual("/" + name + "/child", node.AbsolutePath);
+				Assert.IsTrue(root.NodeExists("/" + name + "/child"));
+
+				Assert.IsTrue(node.RemovePreference("count"));
+				Assert.AreEqual(-1, node.GetInt32("count", -1));
+			}
+			finally
+			{
+				root.GetNodeForPath(name).RemoveNode();
+			}
+			Assert.IsFalse(root.NodeExists("/" + name));
+		}
+
+		[Test]
+		public void FileStoreKeepsTypedValues()
+		{
+			StoreReadAndRemove(WindowsFileSystemStore.Instance.GetUserRootNodeFromStorage());
+		}
+
+		[Test]
+		public void RegistryStoreKeepsTypedValues()
+		{
+			StoreReadAndRemove(RegistryStore.Instance.GetUserRootNodeFromStorage());
+		}
+	}
+
+	[TestFixture]
+	public class Performance_Test
+	{
+		private class RecordingCounter : IAverageTimingPerformanceCounter
+		{
+			public long Ticks = -1;
+			public void AddTiming(long ticks) { Ticks = ticks; }
+		}
+
+		[Test]
+		public void MissingCounterIsANoOpAndTimingsReachTheCounter()
+		{
+			IIncrementingPerformanceCounter missing = PerformanceCounterFactory.CreateIncrementalCounter("LansaRio Util Tests " + Guid.NewGuid(), "none");
+			Assert.IsNotNull(missing);
+			missing.Increment();
+
+			RecordingCounter counter = new RecordingCounter();
+			using (new AverageTimingPerformanceCounterHelper(counter))
+			{
+				Thread.Sleep(20);
+			}
+			Assert.Greater(counter.Ticks, 0L);
+		}
+	}
+
+	[TestFixture]
+	public class NamespaceResources_Test
+	{
+		[Test]
+		public void MessagesComeFromTheNamespaceResources()
+		{
+			Assert.AreEqual("unassigned", NamespaceResources.GetText(typeof(SSException), "UnassignedText", "fallback"));
+			Assert.AreEqual("fallback", NamespaceResources.GetText(typeof(SSException), "NoSuchKey", "fallback"));
+
+			EmptyCollectionArgumentException e = new EmptyCollectionArgumentException("orders");
+			Assert.AreEqual("The collection argument is empty.", e.UserMessage);
+			Assert.AreEqual("1-3", e.ExceptionId);
+			Assert.AreEqual("<unassigned>", new BackgroundException(e).ExceptionId);
+			Assert.AreEqual("<unassigned>:1-3", new BackgroundException(e).ErrorIdRef);
+		}
+	}
+}

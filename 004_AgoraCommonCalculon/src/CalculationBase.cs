@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Agora.Common.Common.Interfaces;
 
 namespace Agora.Common.Calculon
 {

@@ -220,6 +220,9 @@ namespace Agora.Common.Calculon
 								break;
 						}
 					}
+					// A name that starts the formula ends the walk with no delimiter, one step past it.
+					if (isNeg)
+						loc--;
 
 					// Work out the end of the bracket.
 					negToken = c.Index;

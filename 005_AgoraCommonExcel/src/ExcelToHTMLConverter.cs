@@ -7,6 +7,7 @@ using GemBox.ExcelLite;
 using Agora.Common.Base;
 using Agora.Common.HTML;
 using Agora.Common.Excel;
+using Agora.Common.ExcelNumberFormat;
 
 namespace Agora.Common.Excel
 {
@@ -777,8 +778,8 @@ namespace Agora.Common.Excel
 							if (((column.Width / SizeConversion) < ColumnHeaderHeight))
 								builder.Append(TabMe(tabLevel) + "<th CLASS=" + AddStyle(styles, "font-weight:normal;font-family:Arial;font-size:" + ((int)(column.Width / SizeConversion) / 2) + "pt;" +
 									"background-color:" + HTMLHelper.ToString(HeaderBackgroundColor) + ";" +
-									HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";" + 
-									HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";") + 
+									HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";" + 
+									HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";") + 
 									">" + ExcelColumnCollection.ColumnIndexToName(column_index) + "</th>\r\n");
 							else
 								builder.Append(TabMe(tabLevel) + "<th>" + ExcelColumnCollection.ColumnIndexToName(column_index) + "</th>\r\n");
@@ -933,8 +934,8 @@ namespace Agora.Common.Excel
 						if ((row.Height / 15) < ColumnHeaderHeight)
 							builder.Append(TabMe(tabLevel) + "<th CLASS=" + AddStyle(styles, "font-weight:normal;font-family:Arial;font-size:" + (row.Height / 15 / 2) + "pt;" +
 								"background-color:" + HTMLHelper.ToString(HeaderBackgroundColor) + ";" +
-								HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid,  HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";" + 
-								HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";") +
+								HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid,  HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";" + 
+								HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";") +
 								">" + (row_index + 1) + "</th>\r\n");
 						else
 							builder.Append(TabMe(tabLevel) + "<th>" + (row_index+1) + "</th>\r\n");
@@ -1195,27 +1196,27 @@ namespace Agora.Common.Excel
 		private static HTMLFontWeights GetWeight(ExcelFont font)
 		{
 			if (font.Weight == 700)
-				return HTMLFontWeights.bold;
+				return HTMLFontWeights.Bold;
 			else if (font.Weight == 400)
-				return HTMLFontWeights.normal;
+				return HTMLFontWeights.Normal;
 			else if (font.Weight < 200)
-				return HTMLFontWeights.Ultralight;
+				return HTMLFontWeights.w100;
 			else if (font.Weight < 300)
-				return HTMLFontWeights.Light;
+				return HTMLFontWeights.w200;
 			else if (font.Weight < 400)
-				return HTMLFontWeights.SemiLight;
+				return HTMLFontWeights.w300;
 			else if (font.Weight < 500)
-				return HTMLFontWeights.Regular;
+				return HTMLFontWeights.w400;
 			else if (font.Weight < 600)
-				return HTMLFontWeights.Medium;
+				return HTMLFontWeights.w500;
 			else if (font.Weight < 700)
-				return HTMLFontWeights.SemiBold;
+				return HTMLFontWeights.w600;
 			else if (font.Weight < 800)
-				return HTMLFontWeights.ExtraBold;
+				return HTMLFontWeights.w700;
 			else if (font.Weight < 900)
-				return HTMLFontWeights.Heavy;
+				return HTMLFontWeights.w800;
 			else
-				return HTMLFontWeights.Black;
+				return HTMLFontWeights.w900;
 		}
 
 		private static GemBox.ExcelLite.CellStyle GetStyleForCell(ExcelWorksheet sheet, int row, int column)
@@ -1281,7 +1282,7 @@ namespace Agora.Common.Excel
 				{
 					builder.Append("color:" + HTMLHelper.ToString(sheet.Cells[r, c].Style.Font.Color) + ";");
 					builder.Append(HTMLHelper.GetHTMLFont(sheet.Cells[r, c].Style.Font.Name, 
-						sheet.Cells[r, c].Style.Font.Size / 20, HTMLSizeUnits.pt, 
+						sheet.Cells[r, c].Style.Font.Size / 20, HTMLSizeUnits.Point, 
 						ExcelToHTMLConverter.GetWeight(sheet.Cells[r, c].Style.Font),
 						sheet.Cells[r, c].Style.Font.Italic ? HTMLFontStyles.Italic : HTMLFontStyles.Normal));
 				}
@@ -1289,14 +1290,14 @@ namespace Agora.Common.Excel
 				{
 					builder.Append("color:" + HTMLHelper.ToString(sheet.Rows[r].Style.Font.Color) + ";");
 					builder.Append(HTMLHelper.GetHTMLFont(sheet.Rows[r].Style.Font.Name, sheet.Rows[r].Style.Font.Size / 20, 
-						HTMLSizeUnits.pt, ExcelToHTMLConverter.GetWeight(sheet.Rows[r].Style.Font),
+						HTMLSizeUnits.Point, ExcelToHTMLConverter.GetWeight(sheet.Rows[r].Style.Font),
 						sheet.Rows[r].Style.Font.Italic ? HTMLFontStyles.Italic : HTMLFontStyles.Normal));
 				}
 				else if (!sheet.Columns[c].IsStyleDefault)
 				{
 					builder.Append("color:" + HTMLHelper.ToString(sheet.Columns[c].Style.Font.Color) + ";");
 					builder.Append(HTMLHelper.GetHTMLFont(sheet.Columns[c].Style.Font.Name, sheet.Columns[c].Style.Font.Size / 20, 
-						HTMLSizeUnits.pt, ExcelToHTMLConverter.GetWeight(sheet.Columns[c].Style.Font),
+						HTMLSizeUnits.Point, ExcelToHTMLConverter.GetWeight(sheet.Columns[c].Style.Font),
 						sheet.Columns[c].Style.Font.Italic ? HTMLFontStyles.Italic : HTMLFontStyles.Normal));
 				}
 			}
@@ -1500,7 +1501,7 @@ namespace Agora.Common.Excel
 			if (!isEmpty)
 			{
 				builder.Append("color:" + HTMLHelper.ToString(style.Font.Color) + ";");
-				builder.Append(HTMLHelper.GetHTMLFont(style.Font.Name, style.Font.Size / 20, HTMLSizeUnits.pt, 
+				builder.Append(HTMLHelper.GetHTMLFont(style.Font.Name, style.Font.Size / 20, HTMLSizeUnits.Point, 
 					ExcelToHTMLConverter.GetWeight(style.Font), style.Font.Italic ? HTMLFontStyles.Italic : HTMLFontStyles.Normal));
 				builder.Append("text-align:" + align + ";vertical-align:" + valign + ";");
 			}
@@ -1634,8 +1635,8 @@ namespace Agora.Common.Excel
 			builder.Append("\t\tM\\:V{visibility:hidden}\r\n");
 			builder.Append("\t\tth{font-weight: normal;font-family:Arial;font-size:10pt;background-color:" + 
 				HTMLHelper.ToString(HeaderBackgroundColor) + ";" + 
-				HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";" + 
-				HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.px) + ";}\r\n");
+				HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Right, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";" + 
+				HTMLHelper.GetHTMLBorder(HTMLBorderLocations.Bottom, HTMLBorderStyles.Solid, HeaderBorderRightAndBottom, 1, HTMLSizeUnits.Pixels) + ";}\r\n");
 
 			// Make sure header rows and columns for top and left border
 			builder.Append("\t\tthead th{border-top:1px solid #ACA899;}\r\n");

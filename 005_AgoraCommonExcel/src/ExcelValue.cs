@@ -1,6 +1,6 @@
 using System.Drawing;
 
-namespace Agora.Common.Excel
+namespace Agora.Common.ExcelNumberFormat
 {
 	/// <summary>
 	/// Cell text with an optional colour; OverriddenColor tells an explicit Color.Empty apart from

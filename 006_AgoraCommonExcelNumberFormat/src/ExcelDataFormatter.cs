@@ -8,11 +8,15 @@ namespace Agora.Common.ExcelNumberFormat
 	public enum ExcelFormatDisplayModes
 	{
 		Default,
-		Spread
+		Spread,
+		// Names the callers use: the usual display, and text for a formula (no padding markers).
+		Normal = Default,
+		ConditionalAbsoluted
 	}
 
 	public enum ExcelFormatType
 	{
+		General,
 		Unknown,
 		Date,
 		Number
@@ -30,6 +34,18 @@ namespace Agora.Common.ExcelNumberFormat
 		General,
 		Date,
 		Time,
-		DateTime
+		DateTime,
+		// Text that is no number or date, and text kept as typed.
+		String,
+		Text,
+		// Names the callers use for the same categories.
+		Percent = Percentage,
+		Currency1 = Currency,
+		Number1 = Number,
+		Date1 = Date,
+		Date2 = DateTime,
+		Date3 = Time,
+		// A negative amount in brackets, such as ($12.00).
+		Currency2 = 10
 	}
 }

@@ -8,6 +8,10 @@ namespace Agora.Common.XLSharp {
         IgnoreCells = 1,
         IgnoreObjects = 2,
         IgnoreFormatting = 4,
-        IgnoreAll = 7
+        IgnoreAll = 7,
+        // Names the callers load with: everything, or the sheets and names without cells and drawings.
+        All = Default,
+        AllRecords = Default,
+        MediumModeNoPopulate = IgnoreCells | IgnoreObjects
     }
 }

@@ -496,7 +496,10 @@ namespace Agora.Common.Spread.HTML
           return new HTMLConvertResult(new Exception("Pages have not been built yet"));
         }
 
-        return new HTMLConvertResult();
+        // The page is the region of rows and the region of columns with these indexes.
+        SpreadPagedRegion rows = (SpreadPagedRegion)_pagedRows[pageRow];
+        SpreadPagedRegion columns = (SpreadPagedRegion)_pagedColumns[pageColumn];
+        return SpreadToHTML.Convert(Sheet, options, rows.Start, columns.Start, rows.End, columns.End);
       }
       catch (Exception ex)
       {
@@ -1065,7 +1068,7 @@ namespace Agora.Common.Spread.HTML
 
                   // Right-aligned text grows the span to the left and other text grows it to the
                   // right, matching the side a spreadsheet overflows into.
-                  if (horizontalAlignment == HTMLHorizontalAlignments.RightToLeft)
+                  if (horizontalAlignment == HTMLHorizontalAlignments.Right)
                   {
                     offset = -1;
                   }
@@ -1139,7 +1142,7 @@ namespace Agora.Common.Spread.HTML
 
     private static HTMLHorizontalAlignments GetHorizontalAlignmentFor(SheetView sheet, Cell cell, object value)
     {
-      HTMLHorizontalAlignments horizontalAlignment = HTMLHorizontalAlignments.LeftToRight;
+      HTMLHorizontalAlignments horizontalAlignment = HTMLHorizontalAlignments.Left;
 
       // Only General alignment depends on cell type and value. Explicit Left, Center and Right map
       // directly, and any other value falls back to left to right.
@@ -1156,19 +1159,19 @@ namespace Agora.Common.Spread.HTML
 
             if (cellType == null)
             {
-              horizontalAlignment = HTMLHorizontalAlignments.LeftToRight;
+              horizontalAlignment = HTMLHorizontalAlignments.Left;
             }
             else if (cellType.GetType() == typeof(TextCellType))
             {
-              horizontalAlignment = HTMLHorizontalAlignments.LeftToRight;
+              horizontalAlignment = HTMLHorizontalAlignments.Left;
             }
             else if (cellType.GetType() == typeof(NumberCellType))
             {
-              horizontalAlignment = HTMLHorizontalAlignments.RightToLeft;
+              horizontalAlignment = HTMLHorizontalAlignments.Right;
             }
             else if (cellType.GetType() == typeof(CurrencyCellType))
             {
-              horizontalAlignment = HTMLHorizontalAlignments.RightToLeft;
+              horizontalAlignment = HTMLHorizontalAlignments.Right;
             }
             else if (cellType.GetType() == typeof(GeneralCellType))
             {
@@ -1176,28 +1179,28 @@ namespace Agora.Common.Spread.HTML
               // right like numbers. Every other value type aligns left.
               if ((value.GetType() == typeof(CalcError)) || (value.GetType() == typeof(double)) || (value.GetType() == typeof(decimal)) || (value.GetType() == typeof(short)))
               {
-                horizontalAlignment = HTMLHorizontalAlignments.RightToLeft;
+                horizontalAlignment = HTMLHorizontalAlignments.Right;
               }
               else
               {
-                horizontalAlignment = HTMLHorizontalAlignments.LeftToRight;
+                horizontalAlignment = HTMLHorizontalAlignments.Left;
               }
             }
             break;
           }
         case CellHorizontalAlignment.Center:
           {
-            horizontalAlignment = HTMLHorizontalAlignments.Centered;
+            horizontalAlignment = HTMLHorizontalAlignments.Center;
             break;
           }
         case CellHorizontalAlignment.Left:
           {
-            horizontalAlignment = HTMLHorizontalAlignments.LeftToRight;
+            horizontalAlignment = HTMLHorizontalAlignments.Left;
             break;
           }
         case CellHorizontalAlignment.Right:
           {
-            horizontalAlignment = HTMLHorizontalAlignments.RightToLeft;
+            horizontalAlignment = HTMLHorizontalAlignments.Right;
             break;
           }
       }
@@ -1221,6 +1224,101 @@ namespace Agora.Common.Spread.HTML
     private static void RenderCell(SheetView sheet, Cell cell, CellRange inRange, StringBuilder HTMLBuilder, Hashtable styles, SpreadToHTMLOptions options, Graphics graphics, bool isFirstRow, bool isFirstColumn, int endRow, int endColumn)
     {
       RenderCell(sheet, cell, inRange, HTMLBuilder, styles, options, graphics, isFirstRow, isFirstColumn, endRow, endColumn, cell.Text, cell.Value, false);
+    }
+
+    /// <summary>
+    /// Converts a Spread Cell to a HTML Table Cell showing the given text
+    /// </summary>
+    /// <remarks>
+    /// The table cell spans the range's rows and columns. Its alignment, colours, font and
+    /// borders become one CSS class; headers take their own border, other cells the sheet's.
+    /// </remarks>
+    /// <param name="sheet">FpSpread's SheetView</param>
+    /// <param name="cell">Spread Cell (or Header Cell) to convert</param>
+    /// <param name="inRange">Range the HTML Table Cell covers</param>
+    /// <param name="HTMLBuilder">StringBuilder with the converted HTML code</param>
+    /// <param name="styles">Hashtable of style names and CSS classes</param>
+    /// <param name="options">Convertion Options</param>
+    /// <param name="graphics">Graphics object for calulating cell spans.</param>
+    /// <param name="isFirstRow">True if the cell is the first row in the table.</param>
+    /// <param name="isFirstColumn">True if the cell is the first column in the table.</param>
+    /// <param name="endRow">Last Row converted in the Table.</param>
+    /// <param name="endColumn">Last Column converted in the Table.</param>
+    /// <param name="text">Text to show in the cell</param>
+    /// <param name="value">Value the alignment is worked out from</param>
+    /// <param name="isHeader">True if the cell is a Row or Column Header cell</param>
+    private static void RenderCell(SheetView sheet, Cell cell, CellRange inRange, StringBuilder HTMLBuilder, Hashtable styles, SpreadToHTMLOptions options, Graphics graphics, bool isFirstRow, bool isFirstColumn, int endRow, int endColumn, string text, object value, bool isHeader)
+    {
+      HTMLBuilder.Append("\t\t<td");
+
+      if (inRange.RowCount > 1)
+      {
+        HTMLBuilder.Append(" rowspan=" + inRange.RowCount);
+      }
+
+      if (inRange.ColumnCount > 1)
+      {
+        HTMLBuilder.Append(" colspan=" + inRange.ColumnCount);
+      }
+
+      if (value != null)
+      {
+        HTMLBuilder.Append(" align=\"" + HTMLHelper.ToString(SpreadToHTML.GetHorizontalAlignmentFor(sheet, cell, value)) + "\"");
+      }
+
+      switch (cell.VerticalAlignment)
+      {
+        case CellVerticalAlignment.Top:
+          {
+            HTMLBuilder.Append(" valign=\"" + HTMLHelper.ToString(HTMLVerticalAlignments.Top) + "\"");
+            break;
+          }
+        case CellVerticalAlignment.Center:
+          {
+            HTMLBuilder.Append(" valign=\"" + HTMLHelper.ToString(HTMLVerticalAlignments.Center) + "\"");
+            break;
+          }
+        case CellVerticalAlignment.Bottom:
+          {
+            HTMLBuilder.Append(" valign=\"" + HTMLHelper.ToString(HTMLVerticalAlignments.Bottom) + "\"");
+            break;
+          }
+      }
+
+      StringBuilder cssStyle = new StringBuilder();
+
+      if (!cell.BackColor.IsEmpty)
+      {
+        cssStyle.Append("background-color:" + HTMLHelper.ToString(cell.BackColor) + ";");
+      }
+
+      Font font = (cell.Font != null) ? cell.Font : sheet.DefaultStyle.Font;
+
+      if (font != null)
+      {
+        cssStyle.Append(HTMLHelper.GetHTMLFont(font));
+      }
+
+      cssStyle.Append("color:" + HTMLHelper.ToString(cell.ForeColor.IsEmpty ? sheet.DefaultStyle.ForeColor : cell.ForeColor) + ";");
+
+      if (isHeader)
+      {
+        if (cell.Border is ComplexBorder)
+        {
+          SpreadToHTML.RenderHeaderBorder(cell, cssStyle);
+        }
+      }
+      else
+      {
+        SpreadToHTML.RenderBorder(sheet, inRange.Row, inRange.Column, cssStyle, isFirstRow, isFirstColumn);
+      }
+
+      HTMLBuilder.Append(" CLASS=\"" + SpreadToHTML.AddStyle(styles, cssStyle.ToString()) + "\"");
+      HTMLBuilder.Append(">");
+      // The text is escaped so markup characters in it show as text; an empty cell keeps its
+      // size with a non-breaking space.
+      HTMLBuilder.Append((text == null || text.Length == 0) ? "&nbsp;" : HTMLHelper.MakeHTMLSafe(text));
+      HTMLBuilder.Append("</td>\r\n");
     }
 
     /// <summary>
@@ -1497,12 +1595,12 @@ namespace Agora.Common.Spread.HTML
         case CellHorizontalAlignment.General:
         case CellHorizontalAlignment.Center:
           {
-            HTMLBuilder.Append("align=\"" + HTMLHelper.ToString(HTMLHorizontalAlignments.Centered) + "\"");
+            HTMLBuilder.Append("align=\"" + HTMLHelper.ToString(HTMLHorizontalAlignments.Center) + "\"");
             break;
           }
         case CellHorizontalAlignment.Right:
           {
-            HTMLBuilder.Append("align=\"" + HTMLHelper.ToString(HTMLHorizontalAlignments.RightToLeft) + "\"");
+            HTMLBuilder.Append("align=\"" + HTMLHelper.ToString(HTMLHorizontalAlignments.Right) + "\"");
             break;
           }
       }
@@ -1515,7 +1613,7 @@ namespace Agora.Common.Spread.HTML
           }
         case CellVerticalAlignment.Center:
           {
-            HTMLBuilder.Append("valign=\"" + HTMLHelper.ToString(HTMLVerticalAlignments.Middle) + "\"");
+            HTMLBuilder.Append("valign=\"" + HTMLHelper.ToString(HTMLVerticalAlignments.Center) + "\"");
             break;
           }
       }

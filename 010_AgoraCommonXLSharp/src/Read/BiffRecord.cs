@@ -22,8 +22,8 @@ namespace Agora.Common.XLSharp.Read
         /// </summary>
         public BiffRecord(byte[] streamData, int offset, BiffWorkbookReader file)
         {
-            _code = streamData.getInt2(offset);
-            _length = streamData.getInt2(offset + 2);            
+            _code = IntegerHelper.getInt2(streamData, offset);
+            _length = IntegerHelper.getInt2(streamData, offset + 2);            
             _file = file;
             _file.Skip(4);
             // Only the payload position is kept. The bytes are fetched when Data is first read.

@@ -1,4 +1,3 @@
-using GemBox.Spreadsheet;
 
 namespace Agora.Common.XLSharp.XLDrawings
 {

@@ -1,6 +1,5 @@
 using System;
 using Agora.Common.Calculon.Calculations;
-using Agora.Common.Calculon.Extensions;
 
 namespace Agora.Common.Calculon.Functions.Information
 {

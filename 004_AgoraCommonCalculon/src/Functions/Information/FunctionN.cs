@@ -1,4 +1,3 @@
-using Agora.Common.Calculon.Extensions;
 
 namespace Agora.Common.Calculon.Functions.Information
 {

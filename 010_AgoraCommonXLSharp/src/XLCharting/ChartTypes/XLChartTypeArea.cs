@@ -1,5 +1,4 @@
 using System;
-using Agora.Common.XLSharp.Read.Records.Worksheet.Charts;
 using Agora.Common.XLSharp.Read.Records.Chart;
 
 namespace Agora.Common.XLSharp.XLCharting.ChartTypes

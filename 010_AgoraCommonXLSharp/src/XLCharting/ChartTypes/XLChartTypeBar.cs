@@ -1,4 +1,3 @@
-using Agora.Common.XLSharp.Read.Records.Worksheet.Charts;
 using Agora.Common.XLSharp.Read.Records.Chart;
 
 namespace Agora.Common.XLSharp.XLCharting.ChartTypes

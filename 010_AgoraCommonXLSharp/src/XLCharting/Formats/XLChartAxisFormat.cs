@@ -1,5 +1,4 @@
 using System;
-using Agora.Common.XLSharp.Read.Records.Worksheet.Axis;
 
 namespace Agora.Common.XLSharp.XLCharting.Formats
 {

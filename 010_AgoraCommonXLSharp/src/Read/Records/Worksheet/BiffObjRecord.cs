@@ -16,7 +16,7 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
 
             _objs.Add(objBase);
             int offset = objBase.Length+4;
-            while (objBase.Type != XLObjData.End)
+            while (objBase.Type != XLObjRecordTypes.End)
             {
                 objBase = ObjFactory.ReadObjRecord(Record,offset);
                 offset += objBase.Length+4;

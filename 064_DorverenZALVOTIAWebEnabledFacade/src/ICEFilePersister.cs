@@ -1,4 +1,5 @@
 using System;
+using System.Configuration;
 using System.IO;
 using LansaRio.Common.Util.Error;
 using LansaRio.Common.Util.Logging;
@@ -10,6 +11,12 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
         private static ISSLog s_log = new SSLog(typeof(ICEFilePersister));
 
         private const String ICE_FILE_EXT = ".ice";
+
+        /// <summary>
+        /// The folder (with its trailing separator) for the .ice files; the appSettings key
+        /// "ICEFilePersister.StoringPath" points it elsewhere.
+        /// </summary>
+        private static readonly String ICE_FILE_STORING_PATH = ConfigurationManager.AppSettings["ICEFilePersister.StoringPath"] ?? "c:\\";
 
         /// <summary>
         /// Writes the bytes to a new uniquely named .ice file and returns its guid, which is the
@@ -24,9 +31,9 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
             {
                 // The guid is chosen so that no .ice file with that name exists yet, which means
                 // FileMode.Create will not overwrite an earlier upload.
-                String guid = CreateGuidForUniqueFile("c:\\");
+                String guid = CreateGuidForUniqueFile(ICE_FILE_STORING_PATH);
 
-                String s = "c:\\" + guid + ICE_FILE_EXT;
+                String s = ICE_FILE_STORING_PATH + guid + ICE_FILE_EXT;
 
                 MemoryStream d = new MemoryStream(fileBytes);
                 FileStream fs = new FileStream(s, FileMode.Create);

@@ -91,7 +91,7 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
         /// </summary>
         private static void CheckWithinContainingDir(String guid)
         {
-            String fullBase = Path.GetFullPath(ReportFileManager.TEMP_REPORT_FILE_STORING_PATH).TrimEnd('\\') + "\\";
+            String fullBase = Path.GetFullPath(ReportFileManager.TEMP_REPORT_FILE_STORING_PATH).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
             String full = Path.GetFullPath(Path.Combine(fullBase, guid));
 
             if (!full.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase) || full.Length == fullBase.Length)

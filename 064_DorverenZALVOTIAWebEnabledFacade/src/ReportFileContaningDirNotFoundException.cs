@@ -15,5 +15,10 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
         private static readonly String __SSRES__USER = "Can not find Directory '{0}'.";
 
         private static readonly String __SSRES__DETAIL = "Can not find Directory '{0}'.";
+
+        public ReportFileContaningDirNotFoundException(String directory)
+            : base(null, directory)
+        {
+        }
     }
 }

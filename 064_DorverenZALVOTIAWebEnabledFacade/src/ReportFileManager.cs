@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Configuration;
 using System.IO;
 using ICSharpCode.SharpZipLib.Core;
 using ICSharpCode.SharpZipLib.Zip;
@@ -20,7 +21,11 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
             ICE
         }
 
-        internal static readonly String TEMP_REPORT_FILE_STORING_PATH = @"c:\VisionTemp";
+        /// <summary>
+        /// The appSettings key "ReportFileManager.TempReportFileStoringPath" points the folder
+        /// elsewhere.
+        /// </summary>
+        internal static readonly String TEMP_REPORT_FILE_STORING_PATH = ConfigurationManager.AppSettings["ReportFileManager.TempReportFileStoringPath"] ?? @"c:\VisionTemp";
 
         private static ISSLog s_log = new SSLog(typeof(ReportFileManager));
 
@@ -165,7 +170,7 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
                 // The zip always skips .ice files and itself. The filter entries are extensions
                 // without the dot. For example, "log" excludes a.log, and the comparison is
                 // case-sensitive.
-                if (!ext.ToUpper().Equals("." + ReportFileType.ICE.ToString()) && !fileName.Equals(ZipFullFileName) && !(ext.Length > 0 && filterByExt.Contains(ext.Substring(1))))
+                if (!ext.ToUpper().Equals("." + ReportFileType.ICE.ToString()) && !Path.GetFullPath(fileName).Equals(Path.GetFullPath(ZipFullFileName)) && !(ext.Length > 0 && filterByExt.Contains(ext.Substring(1))))
                 {
                     if (pathInZip.Equals(String.Empty))
                     {
@@ -250,7 +255,7 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
         /// </summary>
         private static String CombineWithinDir(String baseDir, String name, String paramName)
         {
-            String fullBase = Path.GetFullPath(baseDir).TrimEnd('\\') + "\\";
+            String fullBase = Path.GetFullPath(baseDir).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
             String full = Path.GetFullPath(Path.Combine(fullBase, name));
 
             if (!full.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase) || full.Length == fullBase.Length)

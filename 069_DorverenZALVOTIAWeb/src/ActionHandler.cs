@@ -26,6 +26,9 @@ namespace Dorveren.ZALVOTIA.Web {
 				type.GetProperty("User").SetValue(handler, Page.User, null);
 				object[] parameters = new object[] { Session, Request, Response };
 				method.Invoke(handler, parameters);
+			} catch (System.Threading.ThreadAbortException) {
+				// A handler that ends the response (Response.End) has finished the request.
+				throw;
 			} catch (Exception ex) {
 				s_log.Error("Failed to handle execCode: " + execCode, ex);
 				Response.StatusCode = 500;

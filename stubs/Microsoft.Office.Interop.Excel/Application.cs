@@ -8,7 +8,7 @@ using System.Runtime.InteropServices;
 
 namespace Microsoft.Office.Interop.Excel
 {
-    public interface _Application
+    public partial interface _Application
     {
         /// <summary>Runs a macro by name with up to 30 arguments; returns the macro's result.</summary>
         object Run([Optional] object Macro,
@@ -20,11 +20,11 @@ namespace Microsoft.Office.Interop.Excel
             [Optional] object Arg26, [Optional] object Arg27, [Optional] object Arg28, [Optional] object Arg29, [Optional] object Arg30);
     }
 
-    public interface Application : _Application
+    public partial interface Application : _Application
     {
     }
 
-    public class ApplicationClass : Application
+    public partial class ApplicationClass : Application
     {
         // Excel's error code for a macro it cannot run.
         private const int CannotRunMacro = unchecked((int)0x800A03EC);

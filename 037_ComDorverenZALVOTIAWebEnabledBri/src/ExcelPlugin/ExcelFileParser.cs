@@ -19,7 +19,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.ExcelPlugin {
 
             s_log.Debug("Starting excel application...");
             // Starts Excel through COM by class ID rather than by a type reference.
-            Application xl = (Application) Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
+            Application xl = (Application) Activator.CreateInstance(ComClass.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
             Workbooks books = xl.Workbooks;
             _Workbook book = null;
             try {

@@ -68,7 +68,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
                 // Creation failures land in the catch below and are rethrown as
                 // ICEExecuteException like any other error.
                 comObject = (LsExecInterface)
-                    Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("BC22D6A5-D62F-4DD2-9888-FDCDBA0EC0C6")));
+                    Activator.CreateInstance(util.ComClass.GetTypeFromCLSID(new Guid("BC22D6A5-D62F-4DD2-9888-FDCDBA0EC0C6")));
                 s_log.Debug("Building the executing task condition...");
 
                 string condition = builder.BuildExecuteCondition();

@@ -58,7 +58,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
             try
             {
                 s_log.Debug("Creating the COM object...");
-                visionCom = (LsAgEx10p1.LsExecInterface)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("BC22D6A5-D62F-4DD2-9888-FDCDBA0EC0C6")));
+                visionCom = (LsAgEx10p1.LsExecInterface)Activator.CreateInstance(util.ComClass.GetTypeFromCLSID(new Guid("BC22D6A5-D62F-4DD2-9888-FDCDBA0EC0C6")));
                 LsAgEx10p1.LS_ALERT_EXEC_WORKBOOK iceData = new LsAgEx10p1.LS_ALERT_EXEC_WORKBOOK();
 
                 s_log.Debug("Validate the user and password...");

@@ -11,6 +11,8 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Model
         PDF = 1,
         HTML = 2,
         MS_Office = 4,
+        // The ICE workbook itself, with its outputs in a zip.
+        ICE = 8,
         NONE = 0
     }
 }

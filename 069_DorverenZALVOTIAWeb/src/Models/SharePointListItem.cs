@@ -33,18 +33,18 @@ namespace Dorveren.ZALVOTIA.Web.Models
                 _fileName = value;
                 _extension = WebUtils.GetFileExtension(_fileName);
                 // The match ignores case, so "REPORT.ICE" counts as a report file. Any other
-                // extension, including none, gives FileType.Invalid.
+                // extension, including none, gives FileType.Unknown.
                 if (String.Compare("ice", _extension, ignoreCase: true) == 0)
                 {
-                    _fileType = FileType.ICEFile;
+                    _fileType = FileType.ExecutiveReport;
                 }
                 else if ((String.Compare("xls", _extension, ignoreCase: true) == 0) || (String.Compare("xlsx", _extension, ignoreCase: true) == 0))
                 {
-                    _fileType = FileType.ExcelFile;
+                    _fileType = FileType.OfficeExcel;
                 }
                 else
                 {
-                    _fileType = FileType.Invalid;
+                    _fileType = FileType.Unknown;
                 }
             }
         }

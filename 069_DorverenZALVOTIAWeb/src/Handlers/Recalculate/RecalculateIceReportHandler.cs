@@ -85,7 +85,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Recalculate {
 				PublishToSharePoint(localFile, remoteUrl, "pdf", option);
 			}
 
-			if ((recalcOption.OutputFormats & OutputFormat.EXCEL) == OutputFormat.EXCEL) {
+			if ((recalcOption.OutputFormats & OutputFormat.MS_Office) == OutputFormat.MS_Office) {
 				PublishToSharePoint(localFile, remoteUrl, "doc", option);
 				PublishToSharePoint(localFile, remoteUrl, "xls", option);
 				PublishToSharePoint(localFile, remoteUrl, "docx", option);

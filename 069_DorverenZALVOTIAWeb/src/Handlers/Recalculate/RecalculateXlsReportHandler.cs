@@ -56,7 +56,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Recalculate {
 
             // Publish to SharePoint if required
             if (isLiveReport) {
-                PublishOption publishOption = PublishOption.OVERRIDE;
+                PublishOption publishOption = PublishOption.OVERWRITE;
                 if (isLiveReportVersionEnabled) {
                     publishOption = WebUtils.GetPublishOption(liveReportVersionType);
                 }
@@ -67,7 +67,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Recalculate {
             }
 
             if (isStaticDataCopy) {
-                PublishOption dataCopyPublishOption = PublishOption.OVERRIDE;
+                PublishOption dataCopyPublishOption = PublishOption.OVERWRITE;
                 if (isStaticDataCopyVersionEnabled) {
                     dataCopyPublishOption = WebUtils.GetPublishOption(staticDataCopyVersionType);
                 } else {

@@ -17,7 +17,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.SharePoint {
             SharePointListItem item = (SharePointListItem)session[ITEM_SESSION_KEY];
             response.ContentType = "text/plain";
             if (item == null) {
-                response.Write(VersionType.UNSUPPORTED.ToString());
+                response.Write(VersionType.None.ToString());
             } else {
                 response.Write(item.VersionType.ToString());
             }

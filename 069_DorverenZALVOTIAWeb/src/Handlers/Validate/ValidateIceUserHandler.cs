@@ -22,7 +22,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Validate
             String password = request.Form["password"];
             String guid = request["guid"];
 
-            String fullPath = new ReportFileManager().GetFullReportFileName(guid, ReportFileManager.ReportFileType.EXECUTIVE);
+            String fullPath = new ReportFileManager().GetFullReportFileName(guid, ReportFileManager.ReportFileType.ICE);
             s_log.Debug("Local Executive Report file path: " + fullPath);
 
             RecalculationOption option = null;

@@ -25,7 +25,7 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Validate {
             String password = request.Form["password"];
             String guid = request["guid"];
 
-            String fullPath = new ReportFileManager().GetFullReportFileName(guid, ReportFileManager.ReportFileType.EXCEL);
+            String fullPath = new ReportFileManager().GetFullReportFileName(guid, ReportFileManager.ReportFileType.XL);
             s_log.Debug("Local MS Office Excel file path: " + fullPath);
             ExcelExecuteOption option = ExcelFileParser.LoadExcelFileInfo(fullPath, username, password);
 

@@ -486,7 +486,8 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish
         private string ParseSPServiceRoot(string url)
         {
             s_log.Debug("Get sharepoint service root from URL : '{0}'", url);
-            string pattern = @"http\:\/\/[a-zA-Z0-9][-a-zA-Z0-9]{0,62}(\.[a-zA-Z0-9][-a-zA-Z0-9]{0,62})*\.?";
+            // The port, where the URL names one, belongs to the root.
+            string pattern = @"http\:\/\/[a-zA-Z0-9][-a-zA-Z0-9]{0,62}(\.[a-zA-Z0-9][-a-zA-Z0-9]{0,62})*\.?(\:[0-9]+)?";
             Regex regex = new Regex(pattern);
 
             Match m = regex.Match(url);

@@ -1,0 +1,1 @@
+<%@ Application Language="C#" Inherits="Dorveren.ZALVOTIA.Web.Global" %>

@@ -212,7 +212,8 @@ Public Class MainMenu
         cbWebServiceURL.Items.Add("http://localhost/Agora.WS/Alrivik.asmx")
         cbWebServiceURL.Items.Add("http://localhost:1586/Agora.WS/Alrivik.asmx")
         cbWebServiceURL.Items.Add("http://server.example/Agora.WS/Alrivik.asmx")
-        cbWebServiceURL.Text = "http://localhost/Agora.WS/Alrivik.asmx"
+        ' The default address is the proxy's, which comes from the web-service URL setting.
+        cbWebServiceURL.Text = mdSample.Fenteno.Url
         TxTestBusinessUnit.Text = "PK1"
 
     End Sub

@@ -16,7 +16,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldItem
         
         ''' <summary>
@@ -178,7 +178,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldRules
         
         Private filterModeField As LS_FIELD_FILTER_MODE
@@ -354,7 +354,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldAttributes
         
         Private isMeasureField As Boolean
@@ -488,7 +488,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldItemProductDetails
         
         Private codeField As String
@@ -540,7 +540,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldItemTableDetails
         
         Private codeField As String
@@ -596,7 +596,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldCodePathItem
         
         Private codePathField As String
@@ -615,7 +615,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoFieldCodePathList
         
         Private itemField() As csDtoFieldCodePathItem
@@ -642,7 +642,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryLookupSQLGroupingItem
         
         Private groupIDField As Integer
@@ -793,7 +793,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryLookupSQLGroupingList
         
         Private errorsDetectedField As Boolean
@@ -838,7 +838,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQuerySqlItem
         
         Private sQLstatementField As String
@@ -857,7 +857,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQuerySqlList
         
         Private abortOnErrorsField As Boolean
@@ -892,7 +892,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSetList
         
         Private errorsDetectedField As Boolean
@@ -933,7 +933,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSet
         
         Private productCodeField As String
@@ -1022,7 +1022,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSetColumnList
         
         Private itemField() As csDtoRecordSetColumnItem
@@ -1041,7 +1041,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSetColumnItem
         
         Private codePathField As String
@@ -1131,7 +1131,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSetPage
         
         Private activeField As Boolean
@@ -1205,7 +1205,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordDebug
         
         Private activeField As Boolean
@@ -1249,7 +1249,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoRecordSetItem
         
         Private categoryField As LS_RECORDSET_ROW_CATAGORY
@@ -1285,7 +1285,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryFeedBackList
         
         Private itemField() As csDtoQueryFeedBackItem
@@ -1304,7 +1304,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryFeedBackItem
         
         Private codeField As String
@@ -1376,7 +1376,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryList
         
         Private abortOnErrorsField As Boolean
@@ -1411,7 +1411,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryItem
         
         Private queryModeField As LS_QUERY_MODE
@@ -1500,7 +1500,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryFilterList
         
         Private topModeField As LS_QUERY_TOP
@@ -1596,7 +1596,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryFilterOptions
         
         Private extensionsModeField As Boolean
@@ -1648,7 +1648,7 @@ Namespace Sample1.Agora.WS
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.ws-vendor.example/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQueryFilterItem
         
         Private codePathField As String

@@ -2,7 +2,7 @@ namespace Torvodex.onVision.ScheduledTasks.ScheduledTasksService {
     using System.Runtime.Serialization;
     using System;
     using System.ComponentModel;
-    using Microsoft.Practices.Unity;
+    using Unity;
     
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.Serialization", "4.0.0.0")]
     [System.Runtime.Serialization.DataContractAttribute(Name="ScheduledTaskExport", Namespace="http://schemas.datacontract.org/2004/07/Torvodex.onVision.WSDataProvider.Schedules")]
@@ -158,8 +158,8 @@ namespace Torvodex.onVision.ScheduledTasks.ScheduledTasksService {
         public bool IsDynamicDestinationEnabled {
             get {
                 // Retrieve the UnityContainer
-                Microsoft.Practices.Unity.IUnityContainer unityContainer =
-                    (Microsoft.Practices.Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
+                Unity.IUnityContainer unityContainer =
+                    (Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
                 // Resolve the ViewModel
                 ViewModels.ScheduledTasksViewModel model =
                     unityContainer.Resolve<ViewModels.ScheduledTasksViewModel>();
@@ -201,8 +201,8 @@ namespace Torvodex.onVision.ScheduledTasks.ScheduledTasksService {
         public bool IsUseDynamicRecipientListEnabled {
             get {
                 // Retrieve the UnityContainer
-                Microsoft.Practices.Unity.IUnityContainer unityContainer =
-                    (Microsoft.Practices.Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
+                Unity.IUnityContainer unityContainer =
+                    (Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
                 // Resolve the ViewModel
                 ViewModels.ScheduledTasksViewModel model =
                     unityContainer.Resolve<ViewModels.ScheduledTasksViewModel>();
@@ -281,8 +281,8 @@ namespace Torvodex.onVision.ScheduledTasks.ScheduledTasksService {
         public string DestinationFull {
             get { 
                 // Retrieve the UnityContainer
-                Microsoft.Practices.Unity.IUnityContainer unityContainer =
-                    (Microsoft.Practices.Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
+                Unity.IUnityContainer unityContainer =
+                    (Unity.IUnityContainer)System.Windows.Application.Current.Resources["UnityContainer"];
                 // Resolve the ViewModel
                 ViewModels.ScheduledTasksViewModel model =
                     unityContainer.Resolve<ViewModels.ScheduledTasksViewModel>();

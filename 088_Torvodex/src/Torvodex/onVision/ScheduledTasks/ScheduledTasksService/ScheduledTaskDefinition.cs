@@ -4,9 +4,7 @@ using System.Runtime.Serialization;
 using System.ComponentModel;
 using Torvodex.onVision.ScheduledTasks.Common;
 using Torvodex.onVision.ScheduledTasks.Resources;
-using System.ServiceModel.DomainServices.Client;
 using System.Windows;
-using System.Windows.Browser;
 using Torvodex.onVision.ScheduledTasks.ViewModels;
 using System.ComponentModel.DataAnnotations;
 

@@ -1,9 +1,7 @@
 using System;
 using Torvodex.onVision.ScheduledTasks.Common;
 using Torvodex.onVision.ScheduledTasks.Resources;
-using System.ServiceModel.DomainServices.Client;
 using System.Windows;
-using System.Windows.Browser;
 using Torvodex.onVision.ScheduledTasks.ViewModels;
 using System.ComponentModel.DataAnnotations;
 using Torvodex.onVision.ScheduledTasks.ScheduledTasksService;

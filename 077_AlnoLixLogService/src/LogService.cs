@@ -46,7 +46,14 @@ namespace AlnoLix.Log.Service
 
  
             this.m_ServiceController = new ServiceController();
-            this.m_ServiceController.ServiceName = "Contoso10 BI Repository Log Service";
+            try
+            {
+                this.m_ServiceController.ServiceName = "Contoso10 BI Repository Log Service";
+            }
+            catch (System.NotImplementedException)
+            {
+                // Mono's service controller on Linux implements no name lookup; the controller is not used otherwise.
+            }
 
 		}
 

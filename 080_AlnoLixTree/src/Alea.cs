@@ -704,7 +704,7 @@ namespace AlnoLix.Tree
 		public bool Export(string Filename)
 		{
 			Replication export = new Replication();
-			DatabaseProviderType t = Root().Data.DatabaseType;
+			AlnoLix.Tools.Configuration.DatabaseProviderType t = Root().Data.DatabaseType;
 			var cs = Root().Data.ConnectionString;
 			export.SetSourceConnection(cs, t);
 			return export.Export(CLASSNAME, m_ID, Filename);
@@ -719,7 +719,7 @@ namespace AlnoLix.Tree
 		public bool Export(bool ForceUpdate, string AdditionalComment, string Filename)
 		{
 			Replication export = new Replication();
-			DatabaseProviderType t = Root().Data.DatabaseType;
+			AlnoLix.Tools.Configuration.DatabaseProviderType t = Root().Data.DatabaseType;
 			var cs = Root().Data.ConnectionString;
 			export.SetSourceConnection(cs, t);
 

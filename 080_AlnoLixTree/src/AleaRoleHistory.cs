@@ -21,7 +21,7 @@ namespace AlnoLix.Tree
 		/// ChildOrder uses a value wrapper that starts as not-null with the default value until a
 		/// row sets or nulls it.
 		/// </summary>
-		private AlnoLix.Tools.Query.DoubleValue m_ChildOrder = new AlnoLix.Tools.Query.DoubleValue(AlnoLix.Tools.Query.DoubleValue.DefaultValue, false);
+		private AlnoLix.Tree.DoubleValue m_ChildOrder = new AlnoLix.Tree.DoubleValue(AlnoLix.Tree.DoubleValue.DefaultValue, false);
 
 
 		#endregion
@@ -140,7 +140,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a DoubleValue encapsulating the column ChildOrder in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.DoubleValue ChildOrder
+		public AlnoLix.Tree.DoubleValue ChildOrder
 		{
 			get
 			{

@@ -324,7 +324,7 @@ public class AleaUserPermission : DataObjectBase
                     {
 						// Null cannot clear the link; it throws, so the ID can return to
 						// Guid.Empty only through the internal ID setter.
-						throw new DWCore.Tools.DWCoreEmptyArgumentException ("Permission");
+						throw new AlnoLix.Tools.DWCoreEmptyArgumentException ("Permission");
                     }
 
 			        this.SetChanged();
@@ -385,7 +385,7 @@ public class AleaUserPermission : DataObjectBase
                     }
                     else
                     {
-						throw new DWCore.Tools.DWCoreEmptyArgumentException ("AuthorizationObject");
+						throw new AlnoLix.Tools.DWCoreEmptyArgumentException ("AuthorizationObject");
                     }
 
 			        this.SetChanged();
@@ -448,7 +448,7 @@ public class AleaUserPermission : DataObjectBase
                     }
                     else
                     {
-						throw new DWCore.Tools.DWCoreEmptyArgumentException ("Alea");
+						throw new AlnoLix.Tools.DWCoreEmptyArgumentException ("Alea");
                     }
 
 			        this.SetChanged();

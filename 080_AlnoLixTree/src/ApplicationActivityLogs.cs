@@ -23,7 +23,7 @@ namespace AlnoLix.Tree
                 object obj = m_diction[key]; 
                 
                 if((obj == null) && (this.Root().IndexerThrowsException))
-                    throw new AlnoLix.ServerAPI.Kernel.MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
+                    throw new AlnoLix.Tree.MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
                 
                 return (ApplicationActivityLog)obj;
             }
@@ -237,7 +237,7 @@ namespace AlnoLix.Tree
 					obj = objTmp;
                 }
               } else {
-                throw new AlnoLix.ServerAPI.Kernel.CollectionIsReadOnlyException(this.ObjectType());
+                throw new AlnoLix.Tree.CollectionIsReadOnlyException(this.ObjectType());
             }
             return obj;
         }

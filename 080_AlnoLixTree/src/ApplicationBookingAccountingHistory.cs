@@ -23,8 +23,8 @@ namespace AlnoLix.Tree
 		/// Nullable columns use value wrappers created as not-null with the default value until a
 		/// row sets them or marks them null.
 		/// </summary>
-		private AlnoLix.Tools.Query.DoubleValue m_TaxIndex = new AlnoLix.Tools.Query.DoubleValue(AlnoLix.Tools.Query.DoubleValue.DefaultValue, false);
-		private AlnoLix.Tools.Query.DoubleValue m_TaxRate = new AlnoLix.Tools.Query.DoubleValue(AlnoLix.Tools.Query.DoubleValue.DefaultValue, false);
+		private AlnoLix.Tree.DoubleValue m_TaxIndex = new AlnoLix.Tree.DoubleValue(AlnoLix.Tree.DoubleValue.DefaultValue, false);
+		private AlnoLix.Tree.DoubleValue m_TaxRate = new AlnoLix.Tree.DoubleValue(AlnoLix.Tree.DoubleValue.DefaultValue, false);
 		private double m_Debit;
 		private double m_Credit;
 		private System.Guid m_IDApplicationAccountProperty;
@@ -39,10 +39,10 @@ namespace AlnoLix.Tree
 		private string m_PartnerSegment3;
 		private string m_Description;
 		private string m_Assignment;
-		private AlnoLix.Tools.Query.IntValue m_RecType = new AlnoLix.Tools.Query.IntValue(AlnoLix.Tools.Query.IntValue.DefaultValue, false);
-		private AlnoLix.Tools.Query.IntValue m_SystemIndex = new AlnoLix.Tools.Query.IntValue(AlnoLix.Tools.Query.IntValue.DefaultValue, false);
-		private AlnoLix.Tools.Query.DoubleValue m_TranslatedValue = new AlnoLix.Tools.Query.DoubleValue(AlnoLix.Tools.Query.DoubleValue.DefaultValue, false);
-		private AlnoLix.Tools.Query.DoubleValue m_CurrencyRate = new AlnoLix.Tools.Query.DoubleValue(AlnoLix.Tools.Query.DoubleValue.DefaultValue, false);
+		private AlnoLix.Tree.IntValue m_RecType = new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue, false);
+		private AlnoLix.Tree.IntValue m_SystemIndex = new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue, false);
+		private AlnoLix.Tree.DoubleValue m_TranslatedValue = new AlnoLix.Tree.DoubleValue(AlnoLix.Tree.DoubleValue.DefaultValue, false);
+		private AlnoLix.Tree.DoubleValue m_CurrencyRate = new AlnoLix.Tree.DoubleValue(AlnoLix.Tree.DoubleValue.DefaultValue, false);
 		private string m_CurrencyCode;
 		private string m_Detail1;
 
@@ -366,7 +366,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a DoubleValue encapsulating the column TaxIndex in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.DoubleValue TaxIndex
+		public AlnoLix.Tree.DoubleValue TaxIndex
 		{
 			get
 			{
@@ -383,7 +383,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a DoubleValue encapsulating the column TaxRate in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.DoubleValue TaxRate
+		public AlnoLix.Tree.DoubleValue TaxRate
 		{
 			get
 			{
@@ -608,7 +608,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a IntValue encapsulating the column RecType in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.IntValue RecType
+		public AlnoLix.Tree.IntValue RecType
 		{
 			get
 			{
@@ -623,7 +623,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a IntValue encapsulating the column SystemIndex in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.IntValue SystemIndex
+		public AlnoLix.Tree.IntValue SystemIndex
 		{
 			get
 			{
@@ -638,7 +638,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a DoubleValue encapsulating the column TranslatedValue in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.DoubleValue TranslatedValue
+		public AlnoLix.Tree.DoubleValue TranslatedValue
 		{
 			get
 			{
@@ -653,7 +653,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Gets a DoubleValue encapsulating the column CurrencyRate in the databse
 		/// </summary>
-		public AlnoLix.Tools.Query.DoubleValue CurrencyRate
+		public AlnoLix.Tree.DoubleValue CurrencyRate
 		{
 			get
 			{

@@ -292,7 +292,7 @@ namespace AlnoLix.Tree
                return objs[this.m_IDRolePerm];
             }
             else
-               throw new Exceptions.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ApplicationBookingStoreRolePermission");
+               throw new EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ApplicationBookingStoreRolePermission");
          }
          set
          {
@@ -315,7 +315,7 @@ namespace AlnoLix.Tree
                      this.m_IDRolePerm = value.Identification();
                   }
                   else
-                     throw new Exceptions.InconsistentMemberPropertyException(Exceptions.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
+                     throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
                }
                else
                   throw new DWCoreEmptyArgumentException("ApplicationBookingStoreRolePermission");
@@ -367,7 +367,7 @@ namespace AlnoLix.Tree
                return objs[this.m_IDRegisterredApplication];
             }
             else
-               throw new Exceptions.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "RegisterredApplication");
+               throw new EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "RegisterredApplication");
          }
          set
          {
@@ -389,7 +389,7 @@ namespace AlnoLix.Tree
                      this.m_IDRegisterredApplication = value.Identification();
                   }
                   else
-                     throw new Exceptions.InconsistentMemberPropertyException(Exceptions.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
+                     throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
                }
                else
                   throw new DWCoreEmptyArgumentException("RegisterredApplication");

@@ -311,7 +311,7 @@ namespace AlnoLix.Tree
             }
          }
          else
-            throw new Exceptions.CollectionIsReadOnlyException(this.ObjectType());
+            throw new CollectionIsReadOnlyException(this.ObjectType());
          return obj;
       }
       #endregion

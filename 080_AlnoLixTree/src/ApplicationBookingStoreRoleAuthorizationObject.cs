@@ -374,7 +374,7 @@ namespace AlnoLix.Tree
 				{
 					
                     // No object, yet!
-                    throw new AlnoLix.Tools.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ApplicationBookingStoreRole");
+                    throw new AlnoLix.Tree.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ApplicationBookingStoreRole");
 				}
 			}
 			set 
@@ -452,7 +452,7 @@ namespace AlnoLix.Tree
 				{
 					
                     // No object, yet!
-                    throw new AlnoLix.Tools.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "AuthorizationObject");
+                    throw new AlnoLix.Tree.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "AuthorizationObject");
 				}
 			}
 			set 

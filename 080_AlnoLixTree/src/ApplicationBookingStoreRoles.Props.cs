@@ -203,7 +203,7 @@ namespace AlnoLix.Tree
 			// A missing or invalid StampStatus silently skips status setup and PostInitialize.
 			try
 			{
-				Database.EObjectStatus stampstatus = (Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+				AlnoLix.ServerAPI.Database.EObjectStatus stampstatus = (AlnoLix.ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
 				Member.InitStatus(stampstatus, false);
 				Member.PostInitialize();
 			}
@@ -227,7 +227,7 @@ namespace AlnoLix.Tree
 				ApplicationBookingStoreRole treeobj = this.Root().Factory.CreateApplicationBookingStoreRole(id, this, this.IsReadOnly);
 				if (treeobj != null)
 				{
-					treeobj.InitStatus(Database.EObjectStatus.Unchanged, true);
+					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Unchanged, true);
 					// The store link is set only when the owner is a booking store; other parent
 					// types leave it empty, and reading it later throws.
 					if (m_Parent is ApplicationBookingStore)

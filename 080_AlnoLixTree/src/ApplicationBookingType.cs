@@ -5,7 +5,6 @@ using System.Collections.Specialized;
 using System.ComponentModel; 
 using AlnoLix.Tools; 
 using AlnoLix.Resource; 
-using CircularReferenceException = AlnoLix.Tools.DWCoreCircularReferenceException; 
 using EmptyArgumentException = AlnoLix.Tools.DWCoreEmptyArgumentException; 	
 
 namespace AlnoLix.Tree

@@ -33,9 +33,9 @@ namespace AlnoLix.Tree
 		private Boolean m_Depreciate;
 		private Double m_Goodwill;
 		private Int32 m_AmortizationType;
-		private AlnoLix.ServerAPI.Database.IntValue m_AmortizationStartYear = new AlnoLix.ServerAPI.Database.IntValue(AlnoLix.ServerAPI.Database.IntValue.DefaultValue, false);
+		private AlnoLix.Tree.IntValue m_AmortizationStartYear = new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue, false);
 		private string m_AmortizationStartPeriod;
-		private AlnoLix.ServerAPI.Database.IntValue m_AmortizationEndYear = new AlnoLix.ServerAPI.Database.IntValue(AlnoLix.ServerAPI.Database.IntValue.DefaultValue, false);
+		private AlnoLix.Tree.IntValue m_AmortizationEndYear = new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue, false);
 		private string m_AmortizationEndPeriod;
 		private string m_DetailAccount;
 		private string m_DetailContraAccount;
@@ -321,7 +321,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// The same IntValue instance is returned, not a copy, so callers see this object's state.
 		/// </summary>
-		public AlnoLix.ServerAPI.Database.IntValue AmortizationStartYear
+		public AlnoLix.Tree.IntValue AmortizationStartYear
 		{
 			get
 			{
@@ -339,7 +339,7 @@ namespace AlnoLix.Tree
 			}
 		}
 
-		public AlnoLix.ServerAPI.Database.IntValue AmortizationEndYear
+		public AlnoLix.Tree.IntValue AmortizationEndYear
 		{
 			get
 			{

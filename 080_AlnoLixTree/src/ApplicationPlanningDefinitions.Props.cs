@@ -218,7 +218,7 @@ namespace AlnoLix.Tree
 			// PostInitialize.
 			try
 			{
-				Database.EObjectStatus stampstatus = (Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+				AlnoLix.ServerAPI.Database.EObjectStatus stampstatus = (AlnoLix.ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
 				Member.InitStatus(stampstatus, false);
 				Member.PostInitialize();
 			}
@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
 				ApplicationPlanningDefinition treeobj = this.Root().Factory.CreateApplicationPlanningDefinition(id, this, this.IsReadOnly);
 				if (treeobj != null)
 				{
-					treeobj.InitStatus(Database.EObjectStatus.Unchanged, true);
+					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Unchanged, true);
 					// The new member is bound to the parent's Guid before PostInitialize, which
 					// therefore sees the parent link.
 					treeobj.IDApplicationPlanning = this.m_Parent.Identification();

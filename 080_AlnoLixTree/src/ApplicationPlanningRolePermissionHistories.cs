@@ -1,6 +1,4 @@
 using AlnoLix.Tree;
-using DWException = AlnoLix.Tools.DWException;
-using ExceptionHelper = AlnoLix.Tools.ExceptionHelper;
 
 namespace AlnoLix.Tree
 {

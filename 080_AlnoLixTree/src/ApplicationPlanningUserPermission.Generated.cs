@@ -3,7 +3,6 @@ using Common = Torvodex.Common.Tools;
 using DB = AlnoLix.ServerAPI.Database;
 using Tools = AlnoLix.Tools;
 using XML = AlnoLix.ServerAPI.XML;
-using TextKeys = AlnoLix.Resource.TextKeys;
 using System.Collections;
 using System.Collections.Generic;
 using AlnoLix.Tree;

@@ -3,7 +3,6 @@ using System.Data;
 using System.Collections; 
 using AlnoLix.Tools; 
 using AlnoLix.Resource; 
-using CircularReferenceException = AlnoLix.Tools.DWCoreCircularReferenceException; 	
 
 namespace AlnoLix.Tree
 {

@@ -27,7 +27,7 @@ namespace AlnoLix.Tree
 
 		private string m_ConnString = string.Empty;
 		private string m_RepoName = string.Empty;
-		private DatabaseProviderType m_ProviderType;
+		private AlnoLix.Tools.Configuration.DatabaseProviderType m_ProviderType;
     private bool m_UseConnString;
 
     #region Constructors
@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
     /// Gets or sets the type of the database.
     /// </summary>
     /// <value>The type of the database.</value>
-		public DatabaseProviderType DatabaseType
+		public AlnoLix.Tools.Configuration.DatabaseProviderType DatabaseType
 		{
 			get
 			{
@@ -253,7 +253,7 @@ namespace AlnoLix.Tree
                 {
                   // Provider type
                   UInt16 databaseProvider = brData.ReadUInt16();
-                  m_ProviderType = (DatabaseProviderType) databaseProvider;
+                  m_ProviderType = (AlnoLix.Tools.Configuration.DatabaseProviderType) databaseProvider;
 
                   // Conection string.
                   headerLen = brData.ReadUInt16();

@@ -308,8 +308,8 @@ namespace AlnoLix.Tree
             // member. A null obj from the factory also ends up here and is returned as null.
             try
             {
-                DWCore.ServerAPI.Database.EObjectStatus eStatus =
-                    (DWCore.ServerAPI.Database.EObjectStatus)
+                AlnoLix.ServerAPI.Database.EObjectStatus eStatus =
+                    (AlnoLix.ServerAPI.Database.EObjectStatus)
                     Convert.ToInt32(dr["StampStatus"]);
                 obj.InitStatus(eStatus, false);
                 obj.PostInitialize();

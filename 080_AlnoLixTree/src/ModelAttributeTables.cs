@@ -17,7 +17,7 @@ namespace AlnoLix.Tree
 /// Typed collection of ModelAttributeTable members, keyed by Guid in m_diction and optionally
 /// ordered through m_orderlist.
 /// </summary>
-public class ModelAttributeTables : AlnoLix.ServerAPI.DataCollectionBase
+public class ModelAttributeTables : AlnoLix.Tree.DataCollectionBase
 {
 
 	protected internal ModelAttributeTables(DataObjectBase Parent,bool ReadOnly)
@@ -113,7 +113,7 @@ public class ModelAttributeTables : AlnoLix.ServerAPI.DataCollectionBase
 	  if (TrashCollection.Count==0) {
 		 try {
 		     TrashCollection.Refresh(true);
-		     foreach (AlnoLix.ServerAPI.ObjectRepresentation.DataObjectBase obj in TrashCollection) {
+		     foreach (AlnoLix.Tree.DataObjectBase obj in TrashCollection) {
 				 m_trashcan[obj.Identification()] = obj;
 			 }
         } catch (System.Exception ex) {

@@ -43,7 +43,7 @@ namespace AlnoLix.Tree{
 		/// <summary>
 		/// Nullable integer wrapper; SetNull maps to DBNull on save.
 		/// </summary>
-		private IntValue m_MDXElementSource=new AlnoLix.Tools.IntValue(AlnoLix.Tools.IntValue.DefaultValue,false);
+		private IntValue m_MDXElementSource=new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue,false);
 
 		#endregion
 		/// <summary> Property <c>Property_ID</c> represents the underlaying column "ID" in the table ModelDimensionAttributeTableStep</summary>
@@ -352,7 +352,7 @@ namespace AlnoLix.Tree{
 						ModelDimensionAttributeTables col =Root().Factory.CreateModelDimensionAttributeTables((DataObjectBase)null,this.IsReadOnly);
 						// The id is upper-cased in the filter to match how ids are written in
 						// other queries.
-						col.Init(AlnoLix.ServerAPI.MD.DataObjectBase.WC_PREFIX + ModelDimensionAttributeTable.MEMBER_ID + "='" + m_IDModelDimensionAttributTable.ToString().ToUpper()+ "'");
+						col.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + ModelDimensionAttributeTable.MEMBER_ID + "='" + m_IDModelDimensionAttributTable.ToString().ToUpper()+ "'");
 						// The Guid indexer can throw when the root is set to throw on a missing
 						// member.
 						return col[m_IDModelDimensionAttributTable];
@@ -385,7 +385,7 @@ namespace AlnoLix.Tree{
 						ITreeBase tmpObj=Root().Cache.GetObject(m_IDProjectCommand);
 						if(tmpObj is ProjectCommand)return (ProjectCommand)tmpObj;
 						ProjectCommands col =Root().Factory.CreateProjectCommands((DataObjectBase)null,this.IsReadOnly);
-						col.Init(AlnoLix.ServerAPI.MD.DataObjectBase.WC_PREFIX + ProjectCommand.MEMBER_ID + "='" + m_IDProjectCommand.ToString().ToUpper()+ "'");
+						col.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + ProjectCommand.MEMBER_ID + "='" + m_IDProjectCommand.ToString().ToUpper()+ "'");
 						return col[m_IDProjectCommand];
 					}
 					else

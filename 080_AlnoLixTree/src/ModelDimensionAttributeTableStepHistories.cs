@@ -1,8 +1,6 @@
 using System;
 using System.Collections;
 using AlnoLix.Tree;
-using DWException = AlnoLix.Tools.DWException;
-using ExceptionHelper = AlnoLix.Tools.ExceptionHelper;
 
 namespace AlnoLix.Tree
 {

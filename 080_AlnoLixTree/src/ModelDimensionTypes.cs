@@ -16,7 +16,7 @@ namespace AlnoLix.Tree
 /// <summary>
 /// Typed collection of ModelDimensionType members, also addressable by EModelDimensionType.
 /// </summary>
-public class ModelDimensionTypes : AlnoLix.ServerAPI.DataCollectionBase
+public class ModelDimensionTypes : AlnoLix.Tree.DataCollectionBase
 {
 
 	protected internal ModelDimensionTypes(DataObjectBase Parent,bool ReadOnly)
@@ -112,7 +112,7 @@ public class ModelDimensionTypes : AlnoLix.ServerAPI.DataCollectionBase
 	  if (TrashCollection.Count==0) {
 		 try {
 		     TrashCollection.Refresh(true);
-		     foreach (AlnoLix.ServerAPI.ObjectRepresentation.DataObjectBase obj in TrashCollection) {
+		     foreach (AlnoLix.Tree.DataObjectBase obj in TrashCollection) {
 				 m_trashcan[obj.Identification()] = obj;
 			 }
         } catch (System.Exception ex) {

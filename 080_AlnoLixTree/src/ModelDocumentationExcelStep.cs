@@ -557,7 +557,7 @@ namespace AlnoLix.Tree
 
 		/// <summary>
 		/// GroupLevel
-		/// Data Type = AlnoLix.Tools.IntValue
+		/// Data Type = AlnoLix.Tree.IntValue
 		/// </summary>
 		public IntValue GroupLevel
 		{

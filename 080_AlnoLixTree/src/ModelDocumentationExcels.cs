@@ -17,7 +17,7 @@ namespace AlnoLix.Tree
 /// Typed collection of ModelDocumentationExcel members, keyed by Guid in m_diction and optionally
 /// ordered through m_orderlist.
 /// </summary>
-public class ModelDocumentationExcels : AlnoLix.ServerAPI.DataCollectionBase
+public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 {
 
 	protected internal ModelDocumentationExcels(DataObjectBase Parent,bool ReadOnly)
@@ -114,7 +114,7 @@ public class ModelDocumentationExcels : AlnoLix.ServerAPI.DataCollectionBase
 	  if (TrashCollection.Count==0) {
 		 try {
 		     TrashCollection.Refresh(true);
-		     foreach (AlnoLix.ServerAPI.ObjectRepresentation.DataObjectBase obj in TrashCollection) {
+		     foreach (AlnoLix.Tree.DataObjectBase obj in TrashCollection) {
 				 m_trashcan[obj.Identification()] = obj;
 			 }
         } catch (System.Exception ex) {

@@ -17,7 +17,7 @@ namespace AlnoLix.Tree
 /// Typed collection of ModelImportExportColumn members, keyed by Guid in m_diction and optionally
 /// ordered through m_orderlist.
 /// </summary>
-public class ModelImportExportColumns : AlnoLix.ServerAPI.DataCollectionBase
+public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 {
 
 	protected internal ModelImportExportColumns(DataObjectBase Parent,bool ReadOnly)
@@ -119,7 +119,7 @@ public class ModelImportExportColumns : AlnoLix.ServerAPI.DataCollectionBase
 	  if (TrashCollection.Count==0) {
 		 try {
 		     TrashCollection.Refresh(true);
-		     foreach (AlnoLix.ServerAPI.ObjectRepresentation.DataObjectBase obj in TrashCollection) {
+		     foreach (AlnoLix.Tree.DataObjectBase obj in TrashCollection) {
 				 m_trashcan[obj.Identification()] = obj;
 			 }
         } catch (System.Exception ex) {

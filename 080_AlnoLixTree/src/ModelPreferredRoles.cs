@@ -191,7 +191,7 @@ namespace AlnoLix.Tree
 			// without PostInitialize.
 			try
 			{
-				 EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				 AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
 				 item.InitStatus( status, false);
 				 item.PostInitialize();
 			}catch(Exception){}
@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 				if( item != null )
 				{
 					
-					item.InitStatus(EObjectStatus.objNew,true);
+					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.objNew,true);
 					// The model link is set only when the parent is a Model; under another parent
 					// the new item stays unlinked.
 					if(m_Parent is Model)

@@ -32,7 +32,7 @@ namespace AlnoLix.Tree
 			private System.Guid m_IDModel;
 			private string m_Name = string.Empty;
 			private string m_Description;
-			private AlnoLix.Tools.IntValue m_Ordinal = new AlnoLix.Tools.IntValue(AlnoLix.Tools.IntValue.DefaultValue,false);
+			private AlnoLix.Tree.IntValue m_Ordinal = new AlnoLix.Tree.IntValue(AlnoLix.Tree.IntValue.DefaultValue,false);
 			private System.Guid m_IDParentRuleGroup;
 			private AlnoLix.Tree.ModelRuleGroups m_ModelRuleGroups;
 			private AlnoLix.Tree.ModelRules m_ModelRules;
@@ -421,7 +421,7 @@ namespace AlnoLix.Tree
 			}
 			
 			
-			public AlnoLix.Tools.IntValue Ordinal 
+			public AlnoLix.Tree.IntValue Ordinal 
 			{
 				get 
 				{

@@ -19,7 +19,7 @@ namespace AlnoLix.Tree
 		#region Variables
 
 		private IDictionary m_diction;
-		private DWCore.Tree.Root m_Root = null;
+		private AlnoLix.Tree.Root m_Root = null;
 		private DataObjectBase m_Parent;
 
 		#endregion

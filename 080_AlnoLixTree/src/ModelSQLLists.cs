@@ -5,7 +5,6 @@ using AlnoLix.Tools.Log;
 using AlnoLix.ServerAPI.Database;
 using AlnoLix.Tools;
 using AlnoLix.Tools.Aliases;
-using AlnoLix.Tree.Properties;
 
 namespace AlnoLix.Tree
 {

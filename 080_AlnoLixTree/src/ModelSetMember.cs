@@ -418,7 +418,7 @@ namespace AlnoLix.Tree
         {
           // Null is refused with an exception, so the link can never be cleared through this
           // setter.
-          throw new DWCore.Tools.DWCoreEmptyArgumentException ("ModelSet");
+          throw new AlnoLix.Tools.DWCoreEmptyArgumentException ("ModelSet");
         }
         // Only reached after a successful assignment, so failed checks never mark the member
         // changed.

@@ -201,7 +201,7 @@ namespace AlnoLix.Tree
 			{
 				 // A missing or invalid StampStatus column is ignored, leaving the item in its
 				 // default status without PostInitialize.
-				 EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				 AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
 				 item.InitStatus( status, false);
 				 item.PostInitialize();
 			}catch(Exception){}
@@ -223,7 +223,7 @@ namespace AlnoLix.Tree
 				if( item != null )
 				{
 					
-					item.InitStatus(EObjectStatus.objNew,true);
+					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.objNew,true);
 					// The parent link is set before PostInitialize and before the item joins the
 					// collection.
 					item.IDModelSet = m_Parent.Identification();

@@ -352,7 +352,7 @@ namespace AlnoLix.Tree
 			}
 			else
 			{
-				throw new AlnoLix.Tools.CollectionIsReadOnlyException(ObjectType());
+				throw new AlnoLix.Tree.CollectionIsReadOnlyException(ObjectType());
 			}
 			return newMember;
 		}

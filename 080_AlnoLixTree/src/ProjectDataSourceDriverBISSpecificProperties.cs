@@ -63,7 +63,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public BISVersion Version { get; set; }
 
-		protected override bool Deserialize(Common.Tools.Xml.XmlLoader loader)
+		protected override bool Deserialize(Torvodex.Common.Tools.Xml.XmlLoader loader)
 		{
 			// Every read below is relative to the BIS element, so the UnselectElement call at the
 			// end must stay paired with this call.
@@ -71,14 +71,14 @@ namespace AlnoLix.Tree
 			// If Version cannot be read, it falls back to V112, the same default the constructor
 			// uses.
 			if (!loader.ReadElement("Version",
-				new Common.Tools.Xml.SetValue<BISVersion>(
+				new Torvodex.Common.Tools.Xml.SetValue<BISVersion>(
 				delegate(BISVersion value)
 				{
 					Version = value;
 				})))
 				Version = BISVersion.V112;
 			loader.ReadElement("Port",
-				new Common.Tools.Xml.SetValue<int>(
+				new Torvodex.Common.Tools.Xml.SetValue<int>(
 				delegate(int value)
 				{
 					Port = value;
@@ -86,25 +86,25 @@ namespace AlnoLix.Tree
 			// The XML names CASServer, CASPort, LDAPServer and LDAPPort differ from the property
 			// names. Serialize must write the same names.
 			loader.ReadElement("CASServer",
-				new Common.Tools.Xml.SetValue<string>(
+				new Torvodex.Common.Tools.Xml.SetValue<string>(
 				delegate(string value)
 				{
 					CASServerName = value;
 				}));
 			loader.ReadElement("CASPort",
-				new Common.Tools.Xml.SetValue<int>(
+				new Torvodex.Common.Tools.Xml.SetValue<int>(
 				delegate(int value)
 				{
 					CASServerPort = value;
 				}));
 			loader.ReadElement("LDAPServer",
-				new Common.Tools.Xml.SetValue<string>(
+				new Torvodex.Common.Tools.Xml.SetValue<string>(
 				delegate(string value)
 				{
 					LDAPServerName = value;
 				}));
 			loader.ReadElement("LDAPPort",
-				new Common.Tools.Xml.SetValue<int>(
+				new Torvodex.Common.Tools.Xml.SetValue<int>(
 				delegate(int value)
 				{
 					LDAPServerPort = value;
@@ -115,7 +115,7 @@ namespace AlnoLix.Tree
 			return true;
 		}
 
-		protected override void Serialize(Common.Tools.Xml.XmlBuilder builder)
+		protected override void Serialize(Torvodex.Common.Tools.Xml.XmlBuilder builder)
 		{
 			// Element names and nesting must match Deserialize, or saved settings will not load
 			// back.

@@ -18,7 +18,7 @@ namespace AlnoLix.Tree
     /// This directory holds member information
     /// </summary>
 
-    public class ProjectDimensionAttributes : AlnoLix.Tools.DataCollectionBase
+    public class ProjectDimensionAttributes : AlnoLix.Tree.DataCollectionBase
     {
 
         /// <summary> 

@@ -18,7 +18,7 @@ namespace AlnoLix.Tree
     /// This directory holds member information
     /// </summary>
 
-    public class ProjectRoles : AlnoLix.Tools.DataCollectionBase
+    public class ProjectRoles : AlnoLix.Tree.DataCollectionBase
     {
 
         /// <summary> 

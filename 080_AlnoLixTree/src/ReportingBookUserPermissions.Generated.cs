@@ -7,7 +7,6 @@ using AlnoLix.Tools.Log;
 using AlnoLix.ServerAPI.Database;
 using AlnoLix.ServerAPI.Application;
 using AlnoLix.ServerAPI.Infrastructures;
-using AlnoLix.Tree.Properties;
 
 namespace AlnoLix.Tree
 {

@@ -364,7 +364,7 @@ namespace AlnoLix.Tree {
                         return tmp[this.m_IDScheduleResultType];
                     }
 
-                } else throw new AlnoLix.Tools.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ScheduleResultType");
+                } else throw new AlnoLix.Tree.EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "ScheduleResultType");
             }
             // A null value or one from another Root throws before SetChanged. SetChanged runs only
             // after a successful assignment.
@@ -374,7 +374,7 @@ namespace AlnoLix.Tree {
                 if (CanChange(true)) {
                     if (value != null) {
                         if (this.Root() == value.Root()) this.m_IDScheduleResultType = value.Identification();
-                        else throw new AlnoLix.Tools.InconsistentMemberPropertyException(AlnoLix.Tools.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
+                        else throw new AlnoLix.Tree.InconsistentMemberPropertyException(AlnoLix.Tree.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root().CosID, value.Root().CosID);
                     } else throw new  AlnoLix.Tools.DWCoreEmptyArgumentException("ScheduleResultType"); this.SetChanged();}
             }
         }
@@ -638,7 +638,7 @@ namespace AlnoLix.Tree {
             }
             else
             {
-                throw new AlnoLix.Tools.CollectionIsReadOnlyException(this.ObjectType());
+                throw new AlnoLix.Tree.CollectionIsReadOnlyException(this.ObjectType());
             }
             return cosMember;
         }
@@ -829,7 +829,7 @@ namespace AlnoLix.Tree {
             }
             else
             {
-                throw new AlnoLix.Tools.CollectionIsReadOnlyException(this.ObjectType());
+                throw new AlnoLix.Tree.CollectionIsReadOnlyException(this.ObjectType());
             }
             return cosMember;
         }

@@ -334,7 +334,7 @@ namespace AlnoLix.Tree
 		/// <remarks>"Path: Root()"</remarks>
 		/// <param name="dr"></param>
 		/// <returns></returns>
-		protected internal override AlnoLix.ServerAPI.DataObjectBase CreateMember(DataRow dr)
+		protected internal override AlnoLix.Tree.DataObjectBase CreateMember(DataRow dr)
 		{
 			// Throws if the ID column is null or not a GUID.
 			System.Guid key = new System.Guid(dr[this.IdentificationColumn()].ToString());

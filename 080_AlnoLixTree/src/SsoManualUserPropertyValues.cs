@@ -153,7 +153,7 @@ namespace AlnoLix.Tree
             // error; any exception is discarded.
             try
             {
-                Database.EObjectStatus tempStatus = (Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                AlnoLix.ServerAPI.Database.EObjectStatus tempStatus = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
                 temp_object.InitStatus(tempStatus, false);
                 temp_object.PostInitialize();
             }
@@ -175,7 +175,7 @@ namespace AlnoLix.Tree
                 SsoManualUserPropertyValue temp = this.Root().Factory.CreateSsoManualUserPropertyValue(id, this, IsReadOnly);
                 if (temp != null)
                 {
-                    temp.InitStatus(Database.EObjectStatus.New, true);
+                    temp.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     temp.IDCombAuthObj = m_Parent.Identification();
                     temp.PostInitialize();
                     AddMemberToCollection(temp);

@@ -52,7 +52,7 @@ namespace AlnoLix.Tree
 				// Throw an exception to make sure we get run-time warning if member doesn't exist in collection.
 				if (member == null && this.Root().IndexerThrowsException)
 				{
-					throw new AlnoLix.Tools.Exceptions.MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
+					throw new AlnoLix.Tree.MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
 				}
 				return (AlnoLix.Tree.SsoProviderEntry) member;
 			}
@@ -310,7 +310,7 @@ namespace AlnoLix.Tree
 			}
 			else 
 			{
-				throw new AlnoLix.Tools.Exceptions.CollectionIsReadOnlyException(this.ObjectType());
+				throw new AlnoLix.Tree.CollectionIsReadOnlyException(this.ObjectType());
 			}
 			return SsoProviderEntry;
 		}

@@ -307,7 +307,7 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						throw new CyreZaEmptyArgumentException("VisualFramework");
+						throw new DWCoreEmptyArgumentException("VisualFramework");
 					}
 
 					SetChanged();
@@ -377,7 +377,7 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						throw new CyreZaEmptyArgumentException("VisualFrameworkMenu");
+						throw new DWCoreEmptyArgumentException("VisualFrameworkMenu");
 					}
 
 					SetChanged();

@@ -119,15 +119,15 @@ namespace AlnoLix.Tree
 		/// Unlike the subsystem's VisualFramework property, an unset link throws
 		/// EmptyMemberPropertyException instead of returning null.
 		/// </summary>
-		public DWCore.Tree.VisualFrameworkAction VisualFrameworkAction
+		public AlnoLix.Tree.VisualFrameworkAction VisualFrameworkAction
 		{
 			get
 			{
 				if (m_IDVisualFrameworkAction != System.Guid.Empty)
 				{
 					ITreeBase o0 = this.Root().Cache.GetObject(m_IDVisualFrameworkAction);
-					if (o0 is DWCore.Tree.VisualFrameworkAction) return (DWCore.Tree.VisualFrameworkAction)o0;
-					DWCore.Tree.VisualFrameworkActions __VisualFrameworkAction = this.Root().Factory.CreateVisualFrameworkActions(null, this.IsReadOnly);
+					if (o0 is AlnoLix.Tree.VisualFrameworkAction) return (AlnoLix.Tree.VisualFrameworkAction)o0;
+					AlnoLix.Tree.VisualFrameworkActions __VisualFrameworkAction = this.Root().Factory.CreateVisualFrameworkActions(null, this.IsReadOnly);
 					__VisualFrameworkAction.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDVisualFrameworkAction.ToString().ToUpper() + "'");
 					return __VisualFrameworkAction[m_IDVisualFrameworkAction];
 				}
@@ -168,15 +168,15 @@ namespace AlnoLix.Tree
 			get { return m_IDVisualFrameworkMenuItem; }
 			internal set { m_IDVisualFrameworkMenuItem = value; }
 		}
-		public DWCore.Tree.VisualFrameworkMenuItem VisualFrameworkMenuItem
+		public AlnoLix.Tree.VisualFrameworkMenuItem VisualFrameworkMenuItem
 		{
 			get
 			{
 				if (m_IDVisualFrameworkMenuItem != System.Guid.Empty)
 				{
 					ITreeBase o0 = this.Root().Cache.GetObject(m_IDVisualFrameworkMenuItem);
-					if (o0 is DWCore.Tree.VisualFrameworkMenuItem) return (DWCore.Tree.VisualFrameworkMenuItem)o0;
-					DWCore.Tree.VisualFrameworkMenuItems __VisualFrameworkMenuItem = this.Root().Factory.CreateVisualFrameworkMenuItems(null, this.IsReadOnly);
+					if (o0 is AlnoLix.Tree.VisualFrameworkMenuItem) return (AlnoLix.Tree.VisualFrameworkMenuItem)o0;
+					AlnoLix.Tree.VisualFrameworkMenuItems __VisualFrameworkMenuItem = this.Root().Factory.CreateVisualFrameworkMenuItems(null, this.IsReadOnly);
 					__VisualFrameworkMenuItem.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDVisualFrameworkMenuItem.ToString().ToUpper() + "'");
 					return __VisualFrameworkMenuItem[m_IDVisualFrameworkMenuItem];
 				}

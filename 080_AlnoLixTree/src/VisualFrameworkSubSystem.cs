@@ -207,15 +207,15 @@ namespace AlnoLix.Tree
 		/// Resolves through the root cache first and only queries the database on a miss. Returns
 		/// null when no framework is set.
 		/// </summary>
-		public DWCore.Tree.VisualFramework VisualFramework
+		public AlnoLix.Tree.VisualFramework VisualFramework
 		{
 			get
 			{
 				if (m_IDVisualFramework != System.Guid.Empty)
 				{
 					ITreeBase o0 = Root().Cache.GetObject(m_IDVisualFramework);
-					if (o0 is DWCore.Tree.VisualFramework) return (DWCore.Tree.VisualFramework)o0;
-					DWCore.Tree.VisualFrameworks __VisualFramework = Root().Factory.CreateVisualFrameworks(null, this.IsReadOnly);
+					if (o0 is AlnoLix.Tree.VisualFramework) return (AlnoLix.Tree.VisualFramework)o0;
+					AlnoLix.Tree.VisualFrameworks __VisualFramework = Root().Factory.CreateVisualFrameworks(null, this.IsReadOnly);
 					// The ID is upper-cased to match the form used in the other where clauses
 					// built here.
 					__VisualFramework.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDVisualFramework.ToString().ToUpper() + "'");
@@ -250,7 +250,7 @@ namespace AlnoLix.Tree
 			set { if (this.Root().AllowSetterToRefreshMember) this.OnAccess(); if (this.CanChange(true)) { m_Name = value; this.SetChanged(); } }
 		}
 
-		public DWCore.Tree.VisualFrameworkSubSystems VisualFrameworkSubSystems
+		public AlnoLix.Tree.VisualFrameworkSubSystems VisualFrameworkSubSystems
 		{
 			get
 			{
@@ -267,7 +267,7 @@ namespace AlnoLix.Tree
 			}
 		}
 
-		public DWCore.Tree.VisualFrameworkActions VisualFrameworkActions
+		public AlnoLix.Tree.VisualFrameworkActions VisualFrameworkActions
 		{
 			get
 			{
@@ -280,7 +280,7 @@ namespace AlnoLix.Tree
 			}
 		}
 
-		public DWCore.Tree.VisualFrameworkIconSubsystemLinks VisualFrameworkIconSubsystemLinks
+		public AlnoLix.Tree.VisualFrameworkIconSubsystemLinks VisualFrameworkIconSubsystemLinks
 		{
 			get
 			{

@@ -45,7 +45,7 @@ namespace  AlnoLix_ComTree60
 		/// <param name="key">The IDentification parameter referrs to the GUID of the wanted data object</param>
 		[DispId(50000)]
 		[Description("Returns a AleaRoleAuthorizationObject object by key. the function returns an exception if the key does not exist.")]
-		public AlnoLix_ComTree60.AleaRoleAuthorizationObject ItemByGuid(string key)
+		public FendeZo.AleaRoleAuthorizationObject ItemByGuid(string key)
 		{
 			try
 			{
@@ -71,7 +71,7 @@ namespace  AlnoLix_ComTree60
 		}
 
 		/// ItemByGuid
-		internal AlnoLix_ComTree60.AleaRoleAuthorizationObject ItemByGuid(Guid key)
+		internal FendeZo.AleaRoleAuthorizationObject ItemByGuid(Guid key)
 		{
 			try
 			{
@@ -100,7 +100,7 @@ namespace  AlnoLix_ComTree60
 		/// <param name="Index">int containing the index</param>
 		[DispId(50001)]
 		[Description("Returns a AleaRoleAuthorizationObject object by numeric index. The function returns null if no AleaRoleAuthorizationObject object with the given index was found.")]
-		public AlnoLix_ComTree60.AleaRoleAuthorizationObject Item(int Index)
+		public FendeZo.AleaRoleAuthorizationObject Item(int Index)
 		{
 			try
 			{
@@ -254,7 +254,7 @@ namespace  AlnoLix_ComTree60
 
 		[DispId(50010)]
 		[Description("Create a new AleaRoleAuthorizationObject object and add it to the collection")]
-		public AlnoLix_ComTree60.AleaRoleAuthorizationObject Add()
+		public FendeZo.AleaRoleAuthorizationObject Add()
 		{
 			try
 			{
@@ -273,9 +273,9 @@ namespace  AlnoLix_ComTree60
 						
 						// This is an exact type match. The parent link is set only when the parent
 						// is an AleaRole itself.
-						if (m_Parent.GetType() == typeof(AlnoLix_ComTree60.AleaRole))
+						if (m_Parent.GetType() == typeof(FendeZo.AleaRole))
 						{
-							m.AleaRole = (AlnoLix_ComTree60.AleaRole)m_Parent;
+							m.AleaRole = (FendeZo.AleaRole)m_Parent;
 						}
 						
 						m.PostInitialize();

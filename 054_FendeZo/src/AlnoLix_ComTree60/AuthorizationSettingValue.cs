@@ -266,7 +266,7 @@ namespace AlnoLix_ComTree60
 								m_IDAuthorizationObject = value.Identification();
 							}
 							else
-								throw new InconsistentMemberPropertyException(AlnoLix.Tools.InconsistentMemberPropertyException.Property.Root, ObjectType(), Root.CosID, value.Root.CosID);
+								throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), Root.CosID, value.Root.CosID);
 						}
 						else
 						{

@@ -413,7 +413,7 @@ namespace  AlnoLix_ComTree60
 		/// GetInheritedPermission
 		[Description("The method returns true if the current user inherits the defined permission. The current state of the permission will be inherited from all relevant authorization objects the user is assigned to depending on the sso ticket. ")]
 		[DispId(50100)]
-		public bool GetInheritedPermission(AlnoLix_ComTree60.Permission Source)
+		public bool GetInheritedPermission(FendeZo.Permission Source)
 		{
 			try
 			{
@@ -430,7 +430,7 @@ namespace  AlnoLix_ComTree60
 		/// GetEffectivePermissions
 		[Description("The method retrieves the effective permissisons for a specific user or group on this object. If WhatIf is set to true, the checked out records of the current connected user is taken into account.")]
 		[DispId(50101)]
-		public AlnoLix_ComTree60.Permissions GetEffectivePermissions(AuthorizationObject UserOrGroup, bool WhatIf)
+		public FendeZo.Permissions GetEffectivePermissions(AuthorizationObject UserOrGroup, bool WhatIf)
 		{
 			// A null user or group returns null without querying the server.
 			if (UserOrGroup == null)
@@ -439,7 +439,7 @@ namespace  AlnoLix_ComTree60
 			}
 			string filter = string.Empty;
 			// The result collection is opened read-only.
-			AlnoLix_ComTree60.Permissions permissions = this.Root.Factory.CreatePermissions(this, true);
+			FendeZo.Permissions permissions = this.Root.Factory.CreatePermissions(this, true);
 			DataTable dt = this.Root.Data.GetModelPermissions(this.Identification().ToString().ToUpper(),
 			                                       this.Root.TypeInfo.PermissionTypes.GetPermissionType(EPermissionType.ProjectPermission).ID.ToString().ToUpper(),
 			                                       UserOrGroup.Identification().ToString().ToUpper(), WhatIf);
@@ -477,7 +477,7 @@ namespace  AlnoLix_ComTree60
 		/// GetEffectiveRoles
 		[DispId(50102)]
 		[Description("The method retrieves the effective roles for a specific user or group on this object.")]
-		public AlnoLix_ComTree60.ProjectRoles GetEffectiveRoles(AuthorizationObject UserOrGroup)
+		public FendeZo.ProjectRoles GetEffectiveRoles(AuthorizationObject UserOrGroup)
 		{
 			if (UserOrGroup == null)
 			{

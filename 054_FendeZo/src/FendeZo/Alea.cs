@@ -359,7 +359,7 @@ namespace FendeZo{
             // Only permissions of the AleaPermission type are asked for. WhatIf also counts the
             // current user's checked-out records.
             DataTable dt = this.Root.Data.GetModelPermissions(this.Identification().ToString().ToUpper(),
-                this.Root.TypeInfo.PermissionTypes.GetPermissionType(AlnoLix.ServerAPI.Database.EPermissionType.AleaPermission).ID.ToString().ToUpper(),
+                this.Root.TypeInfo.PermissionTypes.GetPermissionType(AlnoLix.Tree.EPermissionType.AleaPermission).ID.ToString().ToUpper(),
                 UserOrGroup.Identification().ToString().ToUpper(),
                 WhatIf);
             try

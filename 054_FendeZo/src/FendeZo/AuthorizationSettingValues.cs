@@ -234,7 +234,7 @@ namespace FendeZo
 			// without status initialization.
 			try 
 			{
-				Database.EObjectStatus s = (Database.EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
+				AlnoLix.ServerAPI.Database.EObjectStatus s = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
 				m.InitStatus( s , false );
 				m.PostInitialize();
 			}
@@ -269,7 +269,7 @@ namespace FendeZo
 					{
 						// Status is set to new before PostInitialize and before the member joins
 						// the collection.
-						m.InitStatus( Database.EObjectStatus.eNew , true );
+						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.eNew , true );
 						m.PostInitialize();
 						AddMemberToCollection( m );
 						result = m;

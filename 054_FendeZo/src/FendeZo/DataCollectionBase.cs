@@ -360,7 +360,7 @@ namespace FendeZo
             }
         }
 
-        internal void CheckTimeStamp()
+        internal int CheckTimeStamp()
         {
             // Only collections of multiple-parent types follow cache timestamps; others refresh
             // only through ForceRefresh.
@@ -373,8 +373,10 @@ namespace FendeZo
                 if (m_isTrash == false)
                 {
                     Refresh(false);
+                    return 1;
                 }
             }
+            return 0;
         }
 
         internal void SetTimeStamp()

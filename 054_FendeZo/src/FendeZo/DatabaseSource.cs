@@ -115,7 +115,7 @@ namespace FendeZo
 							if(this.Root == value.Root){
 								m_IDSsoPropertyDefinition = value.Identification();
 							}else{
-								throw new InconsistentMemberPropertyException(AlnoLix.Tools.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
+								throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
 							}
 						}else{
 							throw new AlnoLix.Tools.DWCoreEmptyArgumentException("SsoPropertyDefinition");
@@ -850,7 +850,7 @@ namespace FendeZo
 							if(this.Root == value.Root){
 								m_IDCustomGroup = value.Identification();
 							}else{
-								throw new InconsistentMemberPropertyException(AlnoLix.Tools.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
+								throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
 							}
 						}else{
 							throw new AlnoLix.Tools.DWCoreEmptyArgumentException("SsoCustomGroup");
@@ -895,7 +895,7 @@ namespace FendeZo
 							if(this.Root == value.Root){
 								m_IDManualGroup = value.Identification();
 							}else{
-								throw new InconsistentMemberPropertyException(AlnoLix.Tools.InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
+								throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, this.ObjectType(), this.Root.CosID, value.Root.CosID);
 							}
 						}else{
 							throw new AlnoLix.Tools.DWCoreEmptyArgumentException("SsoManualGroup");

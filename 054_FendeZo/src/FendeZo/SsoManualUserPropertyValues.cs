@@ -239,7 +239,7 @@ namespace FendeZo
 			// status initialization.
 			try 
 			{
-				Database.EObjectStatus s = (Database.EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
+				AlnoLix.ServerAPI.Database.EObjectStatus s = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
 				m.InitStatus( s , false );
 				m.PostInitialize();
 			}
@@ -269,7 +269,7 @@ namespace FendeZo
 
 					if(m!=null) 
 					{
-						m.InitStatus( Database.EObjectStatus.eNew , true );
+						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.eNew , true );
 						// The new value is linked to the parent's identification before
 						// PostInitialize; a collection without parent throws here and Add fails.
 						m.IDCombAuthObj = this.m_Parent.Identification();

@@ -130,7 +130,7 @@ namespace AlnoLix.Tools.Configuration
 				// Empty segments from doubled or trailing separators are skipped; the parse
 				// results are ignored because only the syntax check matters here.
 				if(!String.IsNullOrEmpty(s))
-					ID.TryParse(s, ref i1, ref i2);
+					ID.TryParse(s, out i1, out i2);
 			}
 		}
 
@@ -147,7 +147,7 @@ namespace AlnoLix.Tools.Configuration
 				{
 					// Reset per segment so an unparsed part does not inherit the previous range.
 					i1 = 0; i2 = 0;
-					ID.TryParse(s, ref i1, ref i2);
+					ID.TryParse(s, out i1, out i2);
 
 					_ids.Add(new ID(i1, i2));
 				}

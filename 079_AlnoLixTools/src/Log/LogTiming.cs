@@ -23,8 +23,16 @@ namespace AlnoLix.Tools.Log
             m_StopTime = 0;
             // A frequency of 0 means no performance counter is available. The code then falls back
             // to DateTime ticks.
-            if (QueryPerformanceFrequency(ref m_Freq) == 0)
+            try
             {
+                if (QueryPerformanceFrequency(ref m_Freq) == 0)
+                {
+                    m_bHighSecurity = false;
+                }
+            }
+            catch (Exception)
+            {
+                // No kernel32 (Mono on Linux): DateTime ticks as well.
                 m_bHighSecurity = false;
             }
 

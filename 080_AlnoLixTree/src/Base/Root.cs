@@ -1,0 +1,182 @@
+using System;
+using AlnoLix.ServerAPI.Data;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// The root object of the tree: the session on one repository database, with the class
+	/// factory, the object cache and the entry collections.
+	/// </summary>
+	public sealed class Root
+	{
+		private readonly ClassFactoryManager m_FactoryManager;
+		private readonly CacheManager m_CacheManager = new CacheManager();
+		private DWDataProvider m_Data;
+		private Guid m_CosID = Guid.Empty;
+		private bool m_AllowSetterToRefreshMember = true;
+		private bool m_IndexerThrowsException;
+		private Projects m_Projects;
+		private Permissions m_Permissions;
+		private Settings m_Settings;
+		private DatabaseProviders m_DatabaseProviders;
+		private AuthorizationObjects m_AuthorizationObjects;
+		private SsoManagement m_SsoManagement;
+
+		public Root()
+		{
+			m_FactoryManager = new ClassFactoryManager(this);
+		}
+
+		/// <summary>Opens the repository database given by its connection string.</summary>
+		public Root(string connectionString)
+			: this()
+		{
+			Connect(connectionString, Environment.UserName);
+		}
+
+		/// <summary>Connects to the repository as the given actor (written in the stamps).</summary>
+		public void Connect(string connectionString, string actor)
+		{
+			if (m_Data != null)
+				m_Data.Close();
+			m_Data = new DWDataProvider(connectionString, actor);
+			m_CosID = m_Data.CosID();
+			m_CacheManager.Clear();
+		}
+
+		public void Close()
+		{
+			if (m_Data != null)
+				m_Data.Close();
+			m_Data = null;
+			m_CacheManager.Clear();
+		}
+
+		internal ClassFactoryManager Factory { get { return m_FactoryManager; } }
+		internal CacheManager Cache { get { return m_CacheManager; } }
+		internal DWDataProvider Data { get { return m_Data; } }
+
+		public bool Connected { get { return m_Data != null; } }
+
+		/// <summary>The unique id of the repository (empty when not connected).</summary>
+		public Guid CosID { get { return Connected ? m_CosID : Guid.Empty; } }
+
+		/// <summary>Whether a property setter first loads the object (OnAccess).</summary>
+		public bool AllowSetterToRefreshMember
+		{
+			get { return m_AllowSetterToRefreshMember; }
+			set { m_AllowSetterToRefreshMember = value; }
+		}
+
+		/// <summary>Whether a collection indexer throws for a missing member instead of returning null.</summary>
+		public bool IndexerThrowsException
+		{
+			get { return m_IndexerThrowsException; }
+			set { m_IndexerThrowsException = value; }
+		}
+
+		/// <summary>The authorization object of the user working on the repository (the actor).</summary>
+		public AuthorizationObject User()
+		{
+			if (!Connected)
+				return null;
+			return AuthorizationObjects[m_Data.Actor];
+		}
+
+		#region transactions
+		public void BeginTransaction()
+		{
+			m_Data.BeginTransaction();
+		}
+
+		public void CommitTransaction()
+		{
+			m_Data.CommitTransaction();
+		}
+
+		public void RollbackTransaction()
+		{
+			m_Data.RollbackTransaction();
+		}
+
+		public bool InTransaction { get { return m_Data != null && m_Data.InTransaction; } }
+		#endregion
+
+		#region entry collections
+		public SsoManagement SsoManagement
+		{
+			get
+			{
+				if (m_SsoManagement == null)
+					m_SsoManagement = new SsoManagement(this);
+				return m_SsoManagement;
+			}
+		}
+
+		public Projects Projects
+		{
+			get
+			{
+				if (m_Projects == null)
+				{
+					m_Projects = Factory.CreateProjects(null, false);
+					m_Projects.Init(string.Empty);
+				}
+				return m_Projects;
+			}
+		}
+
+		public Permissions Permissions
+		{
+			get
+			{
+				if (m_Permissions == null)
+				{
+					m_Permissions = Factory.CreatePermissions(null, false);
+					m_Permissions.Init(string.Empty);
+				}
+				return m_Permissions;
+			}
+		}
+
+		public Settings Settings
+		{
+			get
+			{
+				if (m_Settings == null)
+				{
+					m_Settings = Factory.CreateSettings(null, false);
+					m_Settings.Init(string.Empty);
+				}
+				return m_Settings;
+			}
+		}
+
+		public DatabaseProviders DatabaseProviders
+		{
+			get
+			{
+				if (m_DatabaseProviders == null)
+				{
+					m_DatabaseProviders = Factory.CreateDatabaseProviders(null, false);
+					m_DatabaseProviders.Init(string.Empty);
+				}
+				return m_DatabaseProviders;
+			}
+		}
+
+		public AuthorizationObjects AuthorizationObjects
+		{
+			get
+			{
+				if (m_AuthorizationObjects == null)
+				{
+					m_AuthorizationObjects = Factory.CreateAuthorizationObjects(null, false);
+					m_AuthorizationObjects.Init(string.Empty);
+				}
+				return m_AuthorizationObjects;
+			}
+		}
+		#endregion
+	}
+}

@@ -1,0 +1,69 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	public class AleaPreferredRoleHistory : HistoryBase
+	{
+		private Guid m_ID;
+		private Guid m_IDProjectOrModel;
+		private Guid m_IDAuthorizationObject;
+		private Guid m_IDRole;
+
+		internal AleaPreferredRoleHistory(DataObjectBase Parent) : base(Parent)
+		{
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			m_ID = DWConvertion.ToGuid(dr["ID"]);
+			m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+			m_IDAuthorizationObject = DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
+			m_IDRole = DWConvertion.ToGuid(dr["IDRole"]);
+		}
+
+		public Guid ID
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_ID;
+			}
+		}
+
+		public Guid IDProjectOrModel
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDProjectOrModel;
+			}
+		}
+
+		public Guid IDAuthorizationObject
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDAuthorizationObject;
+			}
+		}
+
+		public Guid IDRole
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDRole;
+			}
+		}
+	}
+}

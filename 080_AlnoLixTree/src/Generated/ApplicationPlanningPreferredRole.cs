@@ -1,0 +1,341 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Class <c>ApplicationPlanningPreferredRole</c> represents a ApplicationPlanningPreferredRole.
+	/// </summary>
+	public partial class ApplicationPlanningPreferredRole : DataObjectBase
+	{
+		internal const string CLASSNAME = "ApplicationPlanningPreferredRole";
+		internal const string OBJECT_TYPE = "PreferredModelRoleAuthorizationObject";
+		internal const bool OBJECTGROUP_SSO = false;
+
+		internal const string MEMBER_ID = "ID";
+		internal const string MEMBER_IDPROJECTORMODEL = "IDProjectOrModel";
+		internal const string MEMBER_IDAUTHORIZATIONOBJECT = "IDAuthorizationObject";
+		internal const string MEMBER_IDROLE = "IDRole";
+		internal const string MEMBER_IDAPPLICATIONPLANNING = "IDApplicationPlanning";
+
+		private Guid m_ID;
+		private Guid m_IDProjectOrModel;
+		private Guid m_IDAuthorizationObject;
+		private Guid m_IDRole;
+		private Guid m_IDApplicationPlanning;
+
+		public static string Property_ID
+		{
+			get { return MEMBER_ID; }
+		}
+
+		public static string Property_IDProjectOrModel
+		{
+			get { return MEMBER_IDPROJECTORMODEL; }
+		}
+
+		public static string Property_IDAuthorizationObject
+		{
+			get { return MEMBER_IDAUTHORIZATIONOBJECT; }
+		}
+
+		public static string Property_IDRole
+		{
+			get { return MEMBER_IDROLE; }
+		}
+
+		public static string Property_IDApplicationPlanning
+		{
+			get { return MEMBER_IDAPPLICATIONPLANNING; }
+		}
+
+		internal override System.Collections.Specialized.StringCollection DataMembers()
+		{
+			return new System.Collections.Specialized.StringCollection{MEMBER_ID, MEMBER_IDPROJECTORMODEL, MEMBER_IDAUTHORIZATIONOBJECT, MEMBER_IDROLE, MEMBER_IDAPPLICATIONPLANNING};
+		}
+
+		protected internal ApplicationPlanningPreferredRole(DataCollectionBase Parent, bool ReadOnly) : base(Parent, ReadOnly)
+		{}
+
+		public override System.Guid Identification()
+		{
+			return m_ID;
+		}
+
+		internal override void Identification(System.Guid ID)
+		{
+			m_ID = ID;
+		}
+
+		internal override string IdentificationColumn()
+		{
+			return MEMBER_ID;
+		}
+
+		internal override bool IsSsoMember()
+		{
+			return OBJECTGROUP_SSO;
+		}
+
+		internal override bool MultipleParentType()
+		{
+			return true;
+		}
+
+		public override string IdentificationName()
+		{
+			OnAccess();
+			return m_ID.ToString();
+		}
+
+		public override string ObjectType()
+		{
+			return OBJECT_TYPE;
+		}
+
+		public static string ObjectName()
+		{
+			return CLASSNAME;
+		}
+
+		protected override bool MakeNameUnique()
+		{
+			return false;
+		}
+
+		protected internal override void Clear()
+		{
+			base.Clear();
+			m_IDProjectOrModel = default(Guid);
+			m_IDAuthorizationObject = default(Guid);
+			m_IDRole = default(Guid);
+			m_IDApplicationPlanning = default(Guid);
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			this.m_ID = DWConvertion.ToGuid(dr["ID"]);
+			this.m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+			this.m_IDAuthorizationObject = DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
+			this.m_IDRole = DWConvertion.ToGuid(dr["IDRole"]);
+			this.m_IDApplicationPlanning = DWConvertion.ToGuid(dr["IDApplicationPlanning"]);
+		}
+
+		protected override void UpdateMember(DataTable dt, ref object[] arr)
+		{
+			arr[dt.Columns.IndexOf(MEMBER_ID)] = m_ID;
+			arr[dt.Columns.IndexOf(MEMBER_IDPROJECTORMODEL)] = m_IDProjectOrModel;
+			arr[dt.Columns.IndexOf(MEMBER_IDAUTHORIZATIONOBJECT)] = m_IDAuthorizationObject;
+			arr[dt.Columns.IndexOf(MEMBER_IDROLE)] = m_IDRole;
+			arr[dt.Columns.IndexOf(MEMBER_IDAPPLICATIONPLANNING)] = m_IDApplicationPlanning;
+		}
+
+		internal override bool UpdateWithChildCollections(bool recursive, bool throwException)
+		{
+			if (IsValid)
+			{
+				if ((this.IsCheckedout || this.IsNew))
+				{
+					if (!(Update(throwException)))
+					{
+						return false;
+					}
+				}
+			}
+			return true;
+		}
+
+		public System.Guid ID
+		{
+			get
+			{
+				return m_ID;
+			}
+		}
+
+		public ApplicationPlanningPreferredRoles Parent
+		{
+			get
+			{
+				OnAccess();
+				return (ApplicationPlanningPreferredRoles)(m_Parent);
+			}
+		}
+
+		public ApplicationPlanningPreferredRoleHistories History
+		{
+			get
+			{
+				return this.Root().Factory.CreateApplicationPlanningPreferredRoleHistories(this.Root(), this);
+			}
+		}
+
+		public Guid IDProjectOrModel
+		{
+			get
+			{
+				OnAccess();
+				return m_IDProjectOrModel;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDProjectOrModel = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDAuthorizationObject
+		{
+			get
+			{
+				OnAccess();
+				return m_IDAuthorizationObject;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDAuthorizationObject = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public AuthorizationObject AuthorizationObject
+		{
+			get
+			{
+				if (m_IDAuthorizationObject != System.Guid.Empty)
+				{
+					AlnoLix.Tree.ITreeBase ic = this.Root().Cache.GetObject(m_IDAuthorizationObject);
+					if (ic is AuthorizationObject)
+					{
+						return (AuthorizationObject)ic;
+					}
+					AuthorizationObjects parent = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					parent.Init(WC_PREFIX + @"ID='" + m_IDAuthorizationObject.ToString().ToUpper() + @"'");
+					return parent[m_IDAuthorizationObject];
+				}
+				return null;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if (CanChange(true))
+				{
+					if (value == null)
+					{
+						this.m_IDAuthorizationObject = System.Guid.Empty;
+					}
+					else
+					{
+						if (value.Root() != this.Root())
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), this.Root().CosID, value.Root().CosID);
+						this.m_IDAuthorizationObject = value.Identification();
+					}
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDRole
+		{
+			get
+			{
+				OnAccess();
+				return m_IDRole;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDRole = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDApplicationPlanning
+		{
+			get
+			{
+				OnAccess();
+				return m_IDApplicationPlanning;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDApplicationPlanning = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public ApplicationPlanning ApplicationPlanning
+		{
+			get
+			{
+				if (m_IDApplicationPlanning != System.Guid.Empty)
+				{
+					AlnoLix.Tree.ITreeBase ic = this.Root().Cache.GetObject(m_IDApplicationPlanning);
+					if (ic is ApplicationPlanning)
+					{
+						return (ApplicationPlanning)ic;
+					}
+					ApplicationPlannings parent = this.Root().Factory.CreateApplicationPlannings(null, this.IsReadOnly);
+					parent.Init(WC_PREFIX + @"ID='" + m_IDApplicationPlanning.ToString().ToUpper() + @"'");
+					return parent[m_IDApplicationPlanning];
+				}
+				return null;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if (CanChange(true))
+				{
+					if (value == null)
+					{
+						this.m_IDApplicationPlanning = System.Guid.Empty;
+					}
+					else
+					{
+						if (value.Root() != this.Root())
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), this.Root().CosID, value.Root().CosID);
+						this.m_IDApplicationPlanning = value.Identification();
+					}
+					SetChanged();
+				}
+			}
+		}
+	}
+}

@@ -1,0 +1,341 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Class <c>ModelPreferredRole</c> represents a ModelPreferredRole.
+	/// </summary>
+	public partial class ModelPreferredRole : DataObjectBase
+	{
+		internal const string CLASSNAME = "ModelPreferredRole";
+		internal const string OBJECT_TYPE = "ModelPreferredRole";
+		internal const bool OBJECTGROUP_SSO = false;
+
+		internal const string MEMBER_ID = "ID";
+		internal const string MEMBER_IDPROJECTORMODEL = "IDProjectOrModel";
+		internal const string MEMBER_IDAUTHORIZATIONOBJECT = "IDAuthorizationObject";
+		internal const string MEMBER_IDROLE = "IDRole";
+		internal const string MEMBER_IDMODEL = "IDModel";
+
+		private Guid m_ID;
+		private Guid m_IDProjectOrModel;
+		private Guid m_IDAuthorizationObject;
+		private Guid m_IDRole;
+		private Guid m_IDModel;
+
+		public static string Property_ID
+		{
+			get { return MEMBER_ID; }
+		}
+
+		public static string Property_IDProjectOrModel
+		{
+			get { return MEMBER_IDPROJECTORMODEL; }
+		}
+
+		public static string Property_IDAuthorizationObject
+		{
+			get { return MEMBER_IDAUTHORIZATIONOBJECT; }
+		}
+
+		public static string Property_IDRole
+		{
+			get { return MEMBER_IDROLE; }
+		}
+
+		public static string Property_IDModel
+		{
+			get { return MEMBER_IDMODEL; }
+		}
+
+		internal override System.Collections.Specialized.StringCollection DataMembers()
+		{
+			return new System.Collections.Specialized.StringCollection{MEMBER_ID, MEMBER_IDPROJECTORMODEL, MEMBER_IDAUTHORIZATIONOBJECT, MEMBER_IDROLE, MEMBER_IDMODEL};
+		}
+
+		protected internal ModelPreferredRole(DataCollectionBase Parent, bool ReadOnly) : base(Parent, ReadOnly)
+		{}
+
+		public override System.Guid Identification()
+		{
+			return m_ID;
+		}
+
+		internal override void Identification(System.Guid ID)
+		{
+			m_ID = ID;
+		}
+
+		internal override string IdentificationColumn()
+		{
+			return MEMBER_ID;
+		}
+
+		internal override bool IsSsoMember()
+		{
+			return OBJECTGROUP_SSO;
+		}
+
+		internal override bool MultipleParentType()
+		{
+			return true;
+		}
+
+		public override string IdentificationName()
+		{
+			OnAccess();
+			return m_ID.ToString();
+		}
+
+		public override string ObjectType()
+		{
+			return OBJECT_TYPE;
+		}
+
+		public static string ObjectName()
+		{
+			return CLASSNAME;
+		}
+
+		protected override bool MakeNameUnique()
+		{
+			return false;
+		}
+
+		protected internal override void Clear()
+		{
+			base.Clear();
+			m_IDProjectOrModel = default(Guid);
+			m_IDAuthorizationObject = default(Guid);
+			m_IDRole = default(Guid);
+			m_IDModel = default(Guid);
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			this.m_ID = DWConvertion.ToGuid(dr["ID"]);
+			this.m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+			this.m_IDAuthorizationObject = DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
+			this.m_IDRole = DWConvertion.ToGuid(dr["IDRole"]);
+			this.m_IDModel = DWConvertion.ToGuid(dr["IDModel"]);
+		}
+
+		protected override void UpdateMember(DataTable dt, ref object[] arr)
+		{
+			arr[dt.Columns.IndexOf(MEMBER_ID)] = m_ID;
+			arr[dt.Columns.IndexOf(MEMBER_IDPROJECTORMODEL)] = m_IDProjectOrModel;
+			arr[dt.Columns.IndexOf(MEMBER_IDAUTHORIZATIONOBJECT)] = m_IDAuthorizationObject;
+			arr[dt.Columns.IndexOf(MEMBER_IDROLE)] = m_IDRole;
+			arr[dt.Columns.IndexOf(MEMBER_IDMODEL)] = m_IDModel;
+		}
+
+		internal override bool UpdateWithChildCollections(bool recursive, bool throwException)
+		{
+			if (IsValid)
+			{
+				if ((this.IsCheckedout || this.IsNew))
+				{
+					if (!(Update(throwException)))
+					{
+						return false;
+					}
+				}
+			}
+			return true;
+		}
+
+		public System.Guid ID
+		{
+			get
+			{
+				return m_ID;
+			}
+		}
+
+		public ModelPreferredRoles Parent
+		{
+			get
+			{
+				OnAccess();
+				return (ModelPreferredRoles)(m_Parent);
+			}
+		}
+
+		public ModelPreferredRoleHistories History
+		{
+			get
+			{
+				return this.Root().Factory.CreateModelPreferredRoleHistories(this.Root(), this);
+			}
+		}
+
+		public Guid IDProjectOrModel
+		{
+			get
+			{
+				OnAccess();
+				return m_IDProjectOrModel;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDProjectOrModel = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDAuthorizationObject
+		{
+			get
+			{
+				OnAccess();
+				return m_IDAuthorizationObject;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDAuthorizationObject = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public AuthorizationObject AuthorizationObject
+		{
+			get
+			{
+				if (m_IDAuthorizationObject != System.Guid.Empty)
+				{
+					AlnoLix.Tree.ITreeBase ic = this.Root().Cache.GetObject(m_IDAuthorizationObject);
+					if (ic is AuthorizationObject)
+					{
+						return (AuthorizationObject)ic;
+					}
+					AuthorizationObjects parent = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					parent.Init(WC_PREFIX + @"ID='" + m_IDAuthorizationObject.ToString().ToUpper() + @"'");
+					return parent[m_IDAuthorizationObject];
+				}
+				return null;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if (CanChange(true))
+				{
+					if (value == null)
+					{
+						this.m_IDAuthorizationObject = System.Guid.Empty;
+					}
+					else
+					{
+						if (value.Root() != this.Root())
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), this.Root().CosID, value.Root().CosID);
+						this.m_IDAuthorizationObject = value.Identification();
+					}
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDRole
+		{
+			get
+			{
+				OnAccess();
+				return m_IDRole;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDRole = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDModel
+		{
+			get
+			{
+				OnAccess();
+				return m_IDModel;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDModel = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Model Model
+		{
+			get
+			{
+				if (m_IDModel != System.Guid.Empty)
+				{
+					AlnoLix.Tree.ITreeBase ic = this.Root().Cache.GetObject(m_IDModel);
+					if (ic is Model)
+					{
+						return (Model)ic;
+					}
+					Models parent = this.Root().Factory.CreateModels(null, this.IsReadOnly);
+					parent.Init(WC_PREFIX + @"ID='" + m_IDModel.ToString().ToUpper() + @"'");
+					return parent[m_IDModel];
+				}
+				return null;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if (CanChange(true))
+				{
+					if (value == null)
+					{
+						this.m_IDModel = System.Guid.Empty;
+					}
+					else
+					{
+						if (value.Root() != this.Root())
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), this.Root().CosID, value.Root().CosID);
+						this.m_IDModel = value.Identification();
+					}
+					SetChanged();
+				}
+			}
+		}
+	}
+}

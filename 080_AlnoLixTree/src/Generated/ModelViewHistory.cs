@@ -1,0 +1,81 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	public class ModelViewHistory : HistoryBase
+	{
+		private Guid m_ID;
+		private Guid m_IDModel;
+		private string m_Name;
+		private string m_Description;
+		private Guid m_IDProjectCommand;
+
+		internal ModelViewHistory(DataObjectBase Parent) : base(Parent)
+		{
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			m_ID = DWConvertion.ToGuid(dr["ID"]);
+			m_IDModel = DWConvertion.ToGuid(dr["IDModel"]);
+			m_Name = dr["Name"] is DBNull ? null : dr["Name"].ToString();
+			m_Description = dr["Description"] is DBNull ? null : dr["Description"].ToString();
+			m_IDProjectCommand = DWConvertion.ToGuid(dr["IDProjectCommand"]);
+		}
+
+		public Guid ID
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_ID;
+			}
+		}
+
+		public Guid IDModel
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDModel;
+			}
+		}
+
+		public string Name
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_Name;
+			}
+		}
+
+		public string Description
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_Description;
+			}
+		}
+
+		public Guid IDProjectCommand
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDProjectCommand;
+			}
+		}
+	}
+}

@@ -1,0 +1,81 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	public class ProjectHistory : HistoryBase
+	{
+		private Guid m_ID;
+		private string m_Name;
+		private string m_Description;
+		private int m_UpgradeVersion;
+		private string m_SharedStringCulture;
+
+		internal ProjectHistory(DataObjectBase Parent) : base(Parent)
+		{
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			m_ID = DWConvertion.ToGuid(dr["ID"]);
+			m_Name = dr["Name"] is DBNull ? null : dr["Name"].ToString();
+			m_Description = dr["Description"] is DBNull ? null : dr["Description"].ToString();
+			m_UpgradeVersion = dr["UpgradeVersion"] is DBNull ? 0 : Convert.ToInt32(dr["UpgradeVersion"]);
+			m_SharedStringCulture = dr["SharedStringCulture"] is DBNull ? null : dr["SharedStringCulture"].ToString();
+		}
+
+		public Guid ID
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_ID;
+			}
+		}
+
+		public string Name
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_Name;
+			}
+		}
+
+		public string Description
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_Description;
+			}
+		}
+
+		public int UpgradeVersion
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_UpgradeVersion;
+			}
+		}
+
+		public string SharedStringCulture
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_SharedStringCulture;
+			}
+		}
+	}
+}

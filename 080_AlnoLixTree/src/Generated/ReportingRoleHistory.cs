@@ -1,0 +1,45 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	public class ReportingRoleHistory : HistoryBase
+	{
+		private Guid m_ID;
+		private Guid m_IDProjectOrModel;
+
+		internal ReportingRoleHistory(DataObjectBase Parent) : base(Parent)
+		{
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			m_ID = DWConvertion.ToGuid(dr["ID"]);
+			m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+		}
+
+		public Guid ID
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_ID;
+			}
+		}
+
+		public Guid IDProjectOrModel
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDProjectOrModel;
+			}
+		}
+	}
+}

@@ -1,0 +1,81 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	public class ReportingUserSettingHistory : HistoryBase
+	{
+		private Guid m_ID;
+		private Guid m_IDProjectOrModel;
+		private Guid m_IDAuthorizationObject;
+		private Guid m_IDSetting;
+		private string m_Value;
+
+		internal ReportingUserSettingHistory(DataObjectBase Parent) : base(Parent)
+		{
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			m_ID = DWConvertion.ToGuid(dr["ID"]);
+			m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+			m_IDAuthorizationObject = DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
+			m_IDSetting = DWConvertion.ToGuid(dr["IDSetting"]);
+			m_Value = dr["Value"] is DBNull ? null : dr["Value"].ToString();
+		}
+
+		public Guid ID
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_ID;
+			}
+		}
+
+		public Guid IDProjectOrModel
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDProjectOrModel;
+			}
+		}
+
+		public Guid IDAuthorizationObject
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDAuthorizationObject;
+			}
+		}
+
+		public Guid IDSetting
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_IDSetting;
+			}
+		}
+
+		public string Value
+		{
+			get
+			{
+				if (!Loaded)
+					GetMembers();
+				return m_Value;
+			}
+		}
+	}
+}

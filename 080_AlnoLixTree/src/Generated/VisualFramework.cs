@@ -1,0 +1,351 @@
+// Generated in the shape of the DWCoreFactory classes of this tree.
+using System;
+using System.Collections;
+using System.Data;
+using AlnoLix.Tools;
+using AlnoLix.ServerAPI.Database;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// Class <c>VisualFramework</c> represents a VisualFramework.
+	/// </summary>
+	public partial class VisualFramework : DataObjectBase
+	{
+		internal const string CLASSNAME = "VisualFramework";
+		internal const string OBJECT_TYPE = "VisualFramework";
+		internal const bool OBJECTGROUP_SSO = false;
+
+		internal const string MEMBER_ID = "ID";
+		internal const string MEMBER_NAME = "Name";
+		internal const string MEMBER_IDPROJECT = "IDProject";
+
+		private Guid m_ID;
+		private string m_Name = "";
+		private Guid m_IDProject;
+
+		public static string Property_ID
+		{
+			get { return MEMBER_ID; }
+		}
+
+		public static string Property_Name
+		{
+			get { return MEMBER_NAME; }
+		}
+
+		public static string Property_IDProject
+		{
+			get { return MEMBER_IDPROJECT; }
+		}
+
+		internal override System.Collections.Specialized.StringCollection DataMembers()
+		{
+			return new System.Collections.Specialized.StringCollection{MEMBER_ID, MEMBER_NAME, MEMBER_IDPROJECT};
+		}
+
+		protected internal VisualFramework(DataCollectionBase Parent, bool ReadOnly) : base(Parent, ReadOnly)
+		{}
+
+		public override System.Guid Identification()
+		{
+			return m_ID;
+		}
+
+		internal override void Identification(System.Guid ID)
+		{
+			m_ID = ID;
+		}
+
+		internal override string IdentificationColumn()
+		{
+			return MEMBER_ID;
+		}
+
+		internal override bool IsSsoMember()
+		{
+			return OBJECTGROUP_SSO;
+		}
+
+		internal override bool MultipleParentType()
+		{
+			return true;
+		}
+
+		public override string IdentificationName()
+		{
+			OnAccess();
+			return m_Name;
+		}
+
+		public override string ObjectType()
+		{
+			return OBJECT_TYPE;
+		}
+
+		public static string ObjectName()
+		{
+			return CLASSNAME;
+		}
+
+		protected override bool MakeNameUnique()
+		{
+			return false;
+		}
+
+		protected internal override void Clear()
+		{
+			base.Clear();
+			m_Name = default(string);
+			m_IDProject = default(Guid);
+		}
+
+		internal override void RefreshMember(DataRow dr)
+		{
+			this.m_ID = DWConvertion.ToGuid(dr["ID"]);
+			this.m_Name = dr["Name"] is DBNull ? null : dr["Name"].ToString();
+			this.m_IDProject = DWConvertion.ToGuid(dr["IDProject"]);
+		}
+
+		protected override void UpdateMember(DataTable dt, ref object[] arr)
+		{
+			arr[dt.Columns.IndexOf(MEMBER_ID)] = m_ID;
+			arr[dt.Columns.IndexOf(MEMBER_NAME)] = m_Name;
+			arr[dt.Columns.IndexOf(MEMBER_IDPROJECT)] = m_IDProject;
+		}
+
+		internal override bool UpdateWithChildCollections(bool recursive, bool throwException)
+		{
+			if (IsValid)
+			{
+				if ((this.IsCheckedout || this.IsNew))
+				{
+					if (!(Update(throwException)))
+					{
+						return false;
+					}
+				}
+			}
+			return true;
+		}
+
+		public System.Guid ID
+		{
+			get
+			{
+				return m_ID;
+			}
+		}
+
+		public VisualFrameworks Parent
+		{
+			get
+			{
+				OnAccess();
+				return (VisualFrameworks)(m_Parent);
+			}
+		}
+
+		public VisualFrameworkHistories History
+		{
+			get
+			{
+				return this.Root().Factory.CreateVisualFrameworkHistories(this.Root(), this);
+			}
+		}
+
+		public string Name
+		{
+			get
+			{
+				OnAccess();
+				return m_Name;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_Name = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Guid IDProject
+		{
+			get
+			{
+				OnAccess();
+				return m_IDProject;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if ((CanChange(true)))
+				{
+					this.m_IDProject = value;
+					SetChanged();
+				}
+			}
+		}
+
+		public Project Project
+		{
+			get
+			{
+				if (m_IDProject != System.Guid.Empty)
+				{
+					AlnoLix.Tree.ITreeBase ic = this.Root().Cache.GetObject(m_IDProject);
+					if (ic is Project)
+					{
+						return (Project)ic;
+					}
+					Projects parent = this.Root().Factory.CreateProjects(null, this.IsReadOnly);
+					parent.Init(WC_PREFIX + @"ID='" + m_IDProject.ToString().ToUpper() + @"'");
+					return parent[m_IDProject];
+				}
+				return null;
+			}
+			set
+			{
+				if (this.Root().AllowSetterToRefreshMember)
+				{
+					OnAccess();
+				}
+				if (CanChange(true))
+				{
+					if (value == null)
+					{
+						this.m_IDProject = System.Guid.Empty;
+					}
+					else
+					{
+						if (value.Root() != this.Root())
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Root, ObjectType(), this.Root().CosID, value.Root().CosID);
+						this.m_IDProject = value.Identification();
+					}
+					SetChanged();
+				}
+			}
+		}
+
+		public VisualFrameworkMainMenus VisualFrameworkMainMenus
+		{
+			get
+			{
+				VisualFrameworkMainMenus collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkMainMenus(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkMenus VisualFrameworkMenus
+		{
+			get
+			{
+				VisualFrameworkMenus collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkMenus(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkPreferredRoles VisualFrameworkPreferredRoles
+		{
+			get
+			{
+				VisualFrameworkPreferredRoles collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkPreferredRoles(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkStatusBarItems VisualFrameworkStatusBarItems
+		{
+			get
+			{
+				VisualFrameworkStatusBarItems collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkStatusBarItems(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkSubSystems VisualFrameworkSubSystems
+		{
+			get
+			{
+				VisualFrameworkSubSystems collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkSubSystems(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkToolBars VisualFrameworkToolBars
+		{
+			get
+			{
+				VisualFrameworkToolBars collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkToolBars(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkTreeNodes VisualFrameworkTreeNodes
+		{
+			get
+			{
+				VisualFrameworkTreeNodes collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkTreeNodes(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public VisualFrameworkUserPermissions VisualFrameworkUserPermissions
+		{
+			get
+			{
+				VisualFrameworkUserPermissions collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateVisualFrameworkUserPermissions(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDVisualFramework='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+	}
+}

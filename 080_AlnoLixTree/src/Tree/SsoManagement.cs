@@ -1,0 +1,51 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using Dorveren.BI.Repository.Sso;
+
+namespace AlnoLix.Tree
+{
+	/// <summary>
+	/// The user management of a repository: its SSO providers.
+	/// </summary>
+	public class SsoManagement
+	{
+		private readonly Root m_Root;
+
+		internal SsoManagement(Root root)
+		{
+			m_Root = root;
+		}
+
+		public Root Root()
+		{
+			return m_Root;
+		}
+
+		/// <summary>
+		/// The SSO providers that report their user and group types. Those are reported by the
+		/// provider assemblies running in the SSO service, which is not part of this tree (a
+		/// sign-in service is not rebuilt): here no provider reports, and only the basic user and
+		/// group types of the repository apply.
+		/// </summary>
+		public ISsoProviderInformations Providers
+		{
+			get { return new SsoProviderInformations(); }
+		}
+
+		private sealed class SsoProviderInformations : ISsoProviderInformations
+		{
+			private readonly List<ISsoProviderInformation> m_List = new List<ISsoProviderInformation>();
+
+			public int Count
+			{
+				get { return m_List.Count; }
+			}
+
+			public IEnumerator GetEnumerator()
+			{
+				return m_List.GetEnumerator();
+			}
+		}
+	}
+}

@@ -1,0 +1,126 @@
+using System;
+using NUnit.Framework;
+
+namespace AlnoLix.Tree.Tests
+{
+	[TestFixture]
+	public class RepositoryTests
+	{
+		private static Project NewProject(Root root, string name)
+		{
+			Project project = root.Projects.Add();
+			project.Name = name;
+			project.Checkin(true);
+			return project;
+		}
+
+		[Test]
+		public void EntityWithChildCollectionAndHistoryIsWrittenAndReadBack()
+		{
+			string name = "Sales " + Guid.NewGuid();
+			Root root = TreeDatabase.Open();
+			Project project = NewProject(root, name);
+			ProjectLanguage language = project.ProjectLanguages.Add();
+			language.Name = "English";
+			language.Culture = "en-US";
+			language.Checkin(true);
+
+			Assert.That(project.Checkout(true), Is.True);
+			project.Description = "second version";
+			Assert.That(project.Checkin(true), Is.True);
+
+			Root other = TreeDatabase.Open();
+			Project read = other.Projects[name];
+			Assert.That(read, Is.Not.Null);
+			Assert.That(read.Identification(), Is.EqualTo(project.Identification()));
+			Assert.That(read.Description, Is.EqualTo("second version"));
+			Assert.That(read.ProjectLanguages.Count, Is.EqualTo(1));
+			Assert.That(read.ProjectLanguages["English"].Culture, Is.EqualTo("en-US"));
+
+			ProjectHistories history = read.History;
+			Assert.That(history.Count, Is.EqualTo(2));
+			Assert.That(history.GetHistoryByVersion(1).Description, Is.Null);
+			Assert.That(history.GetHistoryByVersion(2).Description, Is.EqualTo("second version"));
+			Assert.That(history.GetHistoryByVersion(2).Name, Is.EqualTo(name));
+		}
+
+		[Test]
+		public void AConfirmedObjectCanOnlyBeChangedWhenCheckedOut()
+		{
+			Root root = TreeDatabase.Open();
+			Project project = NewProject(root, "Locked " + Guid.NewGuid());
+			Assert.Throws<MemberIsNotCheckedOutException>(() => project.Description = "x");
+			Assert.Throws<MemberIsNotCheckedOutException>(() => project.Update(true));
+			Assert.That(project.Update(false), Is.False);
+		}
+
+		[Test]
+		public void MissingMembersGiveNullOrThrowAsTheRootSays()
+		{
+			Root root = TreeDatabase.Open();
+			Assert.That(root.Projects["no such project"], Is.Null);
+			root.IndexerThrowsException = true;
+			Assert.Throws<MemberDoesNotExistOrIsNotAccessibleException>(() => { Project p = root.Projects[Guid.NewGuid()]; });
+		}
+
+		[Test]
+		public void DeletedMemberIsRestoredFromTheTrashcan()
+		{
+			Root root = TreeDatabase.Open();
+			Project project = NewProject(root, "Trash " + Guid.NewGuid());
+			ProjectLanguage language = project.ProjectLanguages.Add();
+			language.Name = "German";
+			language.Culture = "de-DE";
+			language.Checkin(true);
+
+			Root second = TreeDatabase.Open();
+			ProjectLanguages languages = second.Projects[project.Identification()].ProjectLanguages;
+			ProjectLanguage toDelete = languages["German"];
+			toDelete.Checkout(true);
+			toDelete.Delete();
+			Assert.That(languages.Update(true), Is.True);
+			Assert.That(languages.Count, Is.EqualTo(0));
+
+			// A new session finds the deleted member only in the trashcan.
+			Root third = TreeDatabase.Open();
+			ProjectLanguages again = third.Projects[project.Identification()].ProjectLanguages;
+			Assert.That(again.Count, Is.EqualTo(0));
+			ProjectLanguages trash = again.RummageTrashcan();
+			Assert.That(trash, Is.Not.Null);
+			Assert.That(trash.Count, Is.EqualTo(1));
+			Assert.Throws<CollectionIsReadOnlyException>(() => trash.Add());
+			foreach (ProjectLanguage deleted in trash)
+			{
+				Assert.That(deleted.Undelete(), Is.True);
+				Assert.That(deleted.Checkin(true), Is.True);
+			}
+			Assert.That(again.ContainsName("German"), Is.True);
+
+			Root fourth = TreeDatabase.Open();
+			ProjectLanguages restored = fourth.Projects[project.Identification()].ProjectLanguages;
+			Assert.That(restored.Count, Is.EqualTo(1));
+			Assert.That(restored["German"].Culture, Is.EqualTo("de-DE"));
+			Assert.That(restored.RummageTrashcan(), Is.Null);
+		}
+
+		[Test]
+		public void CheckinOfADeletedMemberRemovesItAndKeepsItsHistory()
+		{
+			Root root = TreeDatabase.Open();
+			Project project = NewProject(root, "Gone " + Guid.NewGuid());
+			ProjectLanguage language = project.ProjectLanguages.Add();
+			language.Name = "French";
+			language.Culture = "fr-FR";
+			language.Checkin(true);
+			language.Checkout(true);
+			language.Delete();
+			Assert.That(language.Checkin(true), Is.True);
+
+			Root other = TreeDatabase.Open();
+			ProjectLanguages languages = other.Projects[project.Identification()].ProjectLanguages;
+			Assert.That(languages.Count, Is.EqualTo(0));
+			Assert.That(languages.RummageTrashcan(), Is.Null);
+			Assert.That(language.History.Count, Is.EqualTo(2));
+		}
+	}
+}

@@ -33,15 +33,15 @@ Partial Friend Class csEngineBase
             Dim ConUpdateSt As String = ""
 
             ' Once marked done, the check is skipped entirely on later calls.
-            If AutoUpdateAlreadyDone Then GoTo AutoUpdateDone
-            AutoUpdateDirectoryIsValid = False
-            If AutoUpdateDirectory = "" Then GoTo AutoUpdateDone
+            If ec.AutoUpdateAlreadyDone Then GoTo AutoUpdateDone
+            ec.AutoUpdateDirectoryIsValid = False
+            If ec.AutoUpdateDirectory = "" Then GoTo AutoUpdateDone
 
-            Call LogMessage("InstallAutoUpdateCheck", "Start " & AutoUpdateDirectory)
+            Call LogMessage("InstallAutoUpdateCheck", "Start " & ec.AutoUpdateDirectory)
 
             'Confirm wait until time
             If Not ClientFind("LS_SYS", "AutoUpdateMessageWaitUntil", ConUpdateSt) Then
-                If AutoUpdateIsForced Then
+                If ec.AutoUpdateIsForced Then
                     Call LogMessage("", "Force updates")
                 ElseIf IsDate(ConUpdateSt) And Len(ConUpdateSt) > 3 Then
                     ' The check is strictly later than today, so updates resume on the stored date
@@ -57,34 +57,34 @@ Partial Friend Class csEngineBase
             Try
                 ' The lists come back 1-based, which is why the loop below starts at 1 and element
                 ' 0 is unused.
-                Call AlchemyDirectoryProductList(dirToSearch, dirDescription, NbrOfCons, "PRO", AutoUpdateDirectory)
+                Call AlchemyDirectoryProductList(dirToSearch, dirDescription, NbrOfCons, "PRO", ec.AutoUpdateDirectory)
                 ' An empty folder ends the check without queuing anything.
                 If NbrOfCons = 0 Then
-                    Call LogMessage("", "Invalid network directory File=" & AutoUpdateDirectory & " no files")
+                    Call LogMessage("", "Invalid network directory File=" & ec.AutoUpdateDirectory & " no files")
                     Err.Clear()
-                    AutoUpdateDirectoryIsValid = True
+                    ec.AutoUpdateDirectoryIsValid = True
                     GoTo AutoUpdateDone
                 Else
-                    AutoUpdateDirectoryIsValid = False
+                    ec.AutoUpdateDirectoryIsValid = False
                     ' Nothing is queued in silent running, even when the folder holds definitions.
-                    If SilentRunning Then
-                        Call LogMessage("", "Don't do any auto updates if in silent running.  Valid directory " & xif(AutoUpdateDirectoryIsValid, "Yes", "No"))
+                    If ec.SilentRunning Then
+                        Call LogMessage("", "Don't do any auto updates if in silent running.  Valid directory " & xif(ec.AutoUpdateDirectoryIsValid, "Yes", "No"))
                         GoTo AutoUpdateDone
                     End If
                 End If
             Catch ex As Exception
                 ' A listing failure ends the whole check; no file is examined.
-                AutoUpdateDirectoryIsValid = True
-                Call LogMessage("", "Invalid network directory File=" & AutoUpdateDirectory & " Error=" & Err.Number & " " & Err.Description)
+                ec.AutoUpdateDirectoryIsValid = True
+                Call LogMessage("", "Invalid network directory File=" & ec.AutoUpdateDirectory & " Error=" & Err.Number & " " & Err.Description)
                 Err.Clear()
                 GoTo AutoUpdateDone
             End Try
 
             'Merge file present
-            ConUpdateSt = AlchemyMergeDirectory(AutoUpdateDirectory)
+            ConUpdateSt = AlchemyMergeDirectory(ec.AutoUpdateDirectory)
 
             'Dont check the merge directory
-            If Trim(UCase(ConUpdateSt)) = Trim(UCase(AutoUpdateDirectory)) Then
+            If Trim(UCase(ConUpdateSt)) = Trim(UCase(ec.AutoUpdateDirectory)) Then
                 'Do nothing
             Else
                 bMergePresent = DirExists(ConUpdateSt)
@@ -243,11 +243,11 @@ NewProductDetailFolderNow:
 
                     ' The product coded "Vision" takes the brand name outright. Others have
                     ' "Vision" replaced in their description, and Replace matches case by default.
-                    If Branding.Enabled = True And Branding.Name <> "" Then
+                    If ec.Branding.Enabled = True And ec.Branding.Name <> "" Then
                         If UCase(curcon_update.Item(curcon_update.Count).ProductCode) = UCase("Vision") Then
-                            curcon_update.Item(curcon_update.Count).ProductDesc = TranslateMesPlus(Branding.Name)
+                            curcon_update.Item(curcon_update.Count).ProductDesc = TranslateMesPlus(ec.Branding.Name)
                         Else
-                            curcon_update.Item(curcon_update.Count).ProductDesc = Replace(TranslateMesPlus(ConUpdate.Description), "Vision", Branding.Name)
+                            curcon_update.Item(curcon_update.Count).ProductDesc = Replace(TranslateMesPlus(ConUpdate.Description), "Vision", ec.Branding.Name)
                         End If
                     Else
                         curcon_update.Item(curcon_update.Count).ProductDesc = TranslateMesPlus(ConUpdate.Description)
@@ -306,15 +306,15 @@ AutoUpdateDone:
                 If DP <> "" Then
                     jet.db.Provider = DP
                     jet.db.EngineType = LS_CONNECTION.IS_NONE
-                    dbLib.sql_IdbConnectionStringComDeparse(jet.db, DP, DD, LS_CONNECTION.IS_NONE)
-                    dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
-                    dbLib.sql_IDbConnectionOpen(jet.db)
+                    ec.dbLib.sql_IdbConnectionStringComDeparse(jet.db, DP, DD, LS_CONNECTION.IS_NONE)
+                    ec.dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
+                    ec.dbLib.sql_IDbConnectionOpen(jet.db)
                 Else
                     jet.db.Provider = "System.Data.SqlClient"
                     jet.db.EngineType = LS_CONNECTION.IS_MSSQL
-                    dbLib.sql_IdbConnectionStringComDeparse(jet.db, "System.Data.SqlClient", DD, LS_CONNECTION.IS_NONE)
-                    dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
-                    dbLib.sql_IDbConnectionOpen(jet.db)
+                    ec.dbLib.sql_IdbConnectionStringComDeparse(jet.db, "System.Data.SqlClient", DD, LS_CONNECTION.IS_NONE)
+                    ec.dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
+                    ec.dbLib.sql_IDbConnectionOpen(jet.db)
                 End If
                 If IsMONO() Then
                     MessageBox.Show(DD, "MONO OPEN WITH CONNECTION STRING")
@@ -329,8 +329,8 @@ AutoUpdateDone:
                     jet.db.ProviderHints = "Microsoft.Jet.OLEDB.4.0"
                     jet.db.Database = jet.AccessFileName
                     jet.db.EngineType = LS_CONNECTION.IS_ACCESS
-                    dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
-                    dbLib.sql_IDbConnectionOpen(jet.db)
+                    ec.dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
+                    ec.dbLib.sql_IDbConnectionOpen(jet.db)
                 Catch ex As Exception
                     'This should not fail
                     Try
@@ -345,8 +345,8 @@ AutoUpdateDone:
                         jet.db.Database = "" + JetCacheLocation + "Language.cache|" + JetCacheLocation + "Register.cache|" + JetCacheLocation + "Config.cache"
                         jet.db.DataSource = "localhost"
                         jet.db.EngineType = LS_CONNECTION.IS_VISION_CACHE
-                        dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
-                        dbLib.sql_IDbConnectionOpen(jet.db)
+                        ec.dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
+                        ec.dbLib.sql_IDbConnectionOpen(jet.db)
                     Catch ex2 As Exception
                         ' The message carries the Access error, not the cache one. The outer Catch
                         ' swallows it and only returns True.

@@ -15,21 +15,21 @@ Partial Friend Class FrmSetup
         With EngineBase
             ' A ParentConnectionIndex of 0 means a top-level product, so its whole folder is
             ' deleted. Otherwise only the sub-connection's stored settings are removed.
-            If .curcon(mCurrentConnection).SubConnection.ParentConnectionIndex = 0 Then
+            If .curcon.Item(mCurrentConnection).SubConnection.ParentConnectionIndex = 0 Then
                 Beep()
                 ' DefaultButton2 makes No the default answer, so pressing Enter does not delete
                 ' anything.
                 If MsgBox(.TranslateMes("@ASK_DELETE", TxProduct.Text, Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, TxProduct.Text) = MsgBoxResult.Yes Then
-                    EngineBase.DirDelete(EngineBase.AlchemyDirectoryGet(False, False) & .curcon(mCurrentConnection).ProductCode)
+                    EngineBase.DirDelete(EngineBase.AlchemyDirectoryGet(False, False) & .curcon.Item(mCurrentConnection).ProductCode)
                 Else
                     Exit Sub
                 End If
             Else
                 Beep()
-                If MsgBox(.TranslateMes("@ASK_DELETE", TxProduct.Text & "(" & .curcon(mCurrentConnection).SubConnection.Code & ")", Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, TxProduct.Text) = MsgBoxResult.Yes Then
+                If MsgBox(.TranslateMes("@ASK_DELETE", TxProduct.Text & "(" & .curcon.Item(mCurrentConnection).SubConnection.Code & ")", Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, TxProduct.Text) = MsgBoxResult.Yes Then
                     ' This builds the key prefix shared by every setting of this sub-connection.
                     ' Each delete below appends one setting name to it.
-                    EngineMsg = EngineBase.ConnectSettingsGroupSubConnectionKey(.curcon(mCurrentConnection).ProductCode, .curcon(mCurrentConnection).SubConnection.Id, "")
+                    EngineMsg = EngineBase.ConnectSettingsGroupSubConnectionKey(.curcon.Item(mCurrentConnection).ProductCode, .curcon.Item(mCurrentConnection).SubConnection.Id, "")
                     Call EngineBase.ClientDelete("AL_CON_SUB", EngineMsg & "SubDesc")
                     Call EngineBase.ClientDelete("AL_CON_SUB", EngineMsg & "SubAlias")
                     Call EngineBase.ClientDelete("AL_CON_SUB", EngineMsg & "Enabled")
@@ -103,17 +103,17 @@ ERROR_Renamed:
             On Error Resume Next
             Err.Clear()
             VbScriptObject.ExecuteStatement("Result=" & QUOTE & "" & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductCode=" & QUOTE & .curcon(CurrentConnection).ProductCode & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductSubCode=" & QUOTE & .curcon(CurrentConnection).SubConnection.Code & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductDescription=" & QUOTE & .curcon(CurrentConnection).ProductDesc & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductCode=" & QUOTE & .curcon.Item(CurrentConnection).ProductCode & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductSubCode=" & QUOTE & .curcon.Item(CurrentConnection).SubConnection.Code & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductDescription=" & QUOTE & .curcon.Item(CurrentConnection).ProductDesc & QUOTE)
             VbScriptObject.ExecuteStatement("ProductConIndex=" & CurrentConnection)
-            VbScriptObject.ExecuteStatement("ProductDirectory=" & QUOTE & .curcon(CurrentConnection).Directory & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductEngine=" & QUOTE & .curcon(CurrentConnection).EngineName & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductDSN=" & QUOTE & .curcon(CurrentConnection).DSN & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductDatabase=" & QUOTE & .curcon(CurrentConnection).Database & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductUser=" & QUOTE & .curcon(CurrentConnection).UserID & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductPassword=" & QUOTE & .curcon(CurrentConnection).Password & QUOTE)
-            VbScriptObject.ExecuteStatement("ProductQueryTimeOut=" & .curcon(CurrentConnection).QueryTimeOut)
+            VbScriptObject.ExecuteStatement("ProductDirectory=" & QUOTE & .curcon.Item(CurrentConnection).Directory & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductEngine=" & QUOTE & .curcon.Item(CurrentConnection).EngineName & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductDSN=" & QUOTE & .curcon.Item(CurrentConnection).DSN & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductDatabase=" & QUOTE & .curcon.Item(CurrentConnection).Database & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductUser=" & QUOTE & .curcon.Item(CurrentConnection).UserID & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductPassword=" & QUOTE & .curcon.Item(CurrentConnection).Password & QUOTE)
+            VbScriptObject.ExecuteStatement("ProductQueryTimeOut=" & .curcon.Item(CurrentConnection).QueryTimeOut)
             ' The script sees ProductUpdateDetails as False. The connection fields are read back
             ' only if the script sets it to True.
             VbScriptObject.ExecuteStatement("ProductUpdateDetails=" & CStr(False)) 'Flag to update all the variables when we exit
@@ -126,8 +126,8 @@ ERROR_Renamed:
             Err.Clear()
 
             'Run the code
-            IncludeCode = .curcon(CurrentConnection).Scripting.InstallScript
-            Call EngineBase.IncludeFileRead(.curcon(CurrentConnection).Directory, .curcon(CurrentConnection).ProductDesc, IncludeCode)
+            IncludeCode = .curcon.Item(CurrentConnection).Scripting.InstallScript
+            Call EngineBase.IncludeFileRead(.curcon.Item(CurrentConnection).Directory, .curcon.Item(CurrentConnection).ProductDesc, IncludeCode)
             InstallModeLockObjects(True)
             Call EngineBase.LogMessage("CmFentenoInstall_Click", IncludeCode)
             VbScriptObject.ExecuteStatement(IncludeCode)
@@ -139,19 +139,19 @@ ERROR_Renamed:
             ' before the run.
             If Err.Number Then
                 Beep()
-                Call MsgBox(.TranslateMes("@ERROR%", VbScriptObject.Error.Text & " Line:" & VbScriptObject.Error.Line & " Column:" & VbScriptObject.Error.Column, Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Exclamation, "Script Error " & .curcon(CurrentConnection).ProductDesc)
-                EngineBase.LogMessage("ERROR", "VbScirpt Error=" & VbScriptObject.Error.Text & " Line:" & VbScriptObject.Error.Line & " Column:" & VbScriptObject.Error.Column & vbLf & .curcon(CurrentConnection).Scripting.InstallScript)
+                Call MsgBox(.TranslateMes("@ERROR%", VbScriptObject.Error.Text & " Line:" & VbScriptObject.Error.Line & " Column:" & VbScriptObject.Error.Column, Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Exclamation, "Script Error " & .curcon.Item(CurrentConnection).ProductDesc)
+                EngineBase.LogMessage("ERROR", "VbScirpt Error=" & VbScriptObject.Error.Text & " Line:" & VbScriptObject.Error.Line & " Column:" & VbScriptObject.Error.Column & vbLf & .curcon.Item(CurrentConnection).Scripting.InstallScript)
                 Exit Sub
             End If
 
             SubConnectionEnabled = VbScriptObject.Eval("ProductUpdateDetails")
             If SubConnectionEnabled = False Then Exit Sub
 
-            .curcon(CurrentConnection).DSN = VbScriptObject.Eval("ProductDSN")
-            .curcon(CurrentConnection).Database = VbScriptObject.Eval("ProductDatabase")
-            .curcon(CurrentConnection).UserID = VbScriptObject.Eval("ProductUser")
-            .curcon(CurrentConnection).Password = VbScriptObject.Eval("ProductPassword")
-            .curcon(CurrentConnection).QueryTimeOut = VbScriptObject.Eval("ProductQueryTimeOut")
+            .curcon.Item(CurrentConnection).DSN = VbScriptObject.Eval("ProductDSN")
+            .curcon.Item(CurrentConnection).Database = VbScriptObject.Eval("ProductDatabase")
+            .curcon.Item(CurrentConnection).UserID = VbScriptObject.Eval("ProductUser")
+            .curcon.Item(CurrentConnection).Password = VbScriptObject.Eval("ProductPassword")
+            .curcon.Item(CurrentConnection).QueryTimeOut = VbScriptObject.Eval("ProductQueryTimeOut")
             ' The engine name is trimmed and upper-cased before lookup. If the name is unknown,
             ' the engine is left as it was, but DSN, database, login and timeout have already been
             ' taken from the script.
@@ -159,25 +159,25 @@ ERROR_Renamed:
             If EngineBase.ConnectGetEngineEnum(EngineMsg) = csEngineConstants.LS_CONNECTION.IS_NONE Then
                 Call EngineBase.SystemWarning("FrmSetup.CmFentenoInstall_Click", "Fenteno Error invalid Engine name returned " & EngineMsg)
             Else
-                .curcon(CurrentConnection).Engine = EngineBase.ConnectGetEngineEnum(EngineMsg)
+                .curcon.Item(CurrentConnection).Engine = EngineBase.ConnectGetEngineEnum(EngineMsg)
             End If
 
             ' This assumes the selected list row belongs to CurrentConnection.
             SubItem = LvConnections.SelectedItems.Item(0)
             ' Access, Excel and FoxPro show Database in column 1 and DSN in column 2. Other
             ' engines show DSN first.
-            Select Case .curcon(CurrentConnection).Engine
+            Select Case .curcon.Item(CurrentConnection).Engine
                 Case Is = csEngineConstants.LS_CONNECTION.IS_ACCESS, csEngineConstants.LS_CONNECTION.IS_XL
-                    SubItem.SubItems(1).Text = .curcon(CurrentConnection).Database
-                    SubItem.SubItems(2).Text = .curcon(CurrentConnection).DSN
+                    SubItem.SubItems(1).Text = .curcon.Item(CurrentConnection).Database
+                    SubItem.SubItems(2).Text = .curcon.Item(CurrentConnection).DSN
                 Case Is = csEngineConstants.LS_CONNECTION.IS_FOXPRO
                     ' FoxPro never keeps a DSN, even if the script returned one.
-                    .curcon(CurrentConnection).DSN = ""
-                    SubItem.SubItems(1).Text = .curcon(CurrentConnection).Database
-                    SubItem.SubItems(2).Text = .curcon(CurrentConnection).DSN
+                    .curcon.Item(CurrentConnection).DSN = ""
+                    SubItem.SubItems(1).Text = .curcon.Item(CurrentConnection).Database
+                    SubItem.SubItems(2).Text = .curcon.Item(CurrentConnection).DSN
                 Case Else
-                    SubItem.SubItems(1).Text = .curcon(CurrentConnection).DSN
-                    SubItem.SubItems(2).Text = .curcon(CurrentConnection).Database
+                    SubItem.SubItems(1).Text = .curcon.Item(CurrentConnection).DSN
+                    SubItem.SubItems(2).Text = .curcon.Item(CurrentConnection).Database
             End Select
             mCurrentConnection = CurrentConnection
             ' The flag is True only while ConnectionDisplay runs. The error path also resets it.

@@ -7,7 +7,7 @@ Partial Friend Class FrmSetup
 	
 	
 	''' <summary>
-	''' Fills every connection field, lookup and option from EngineBase.curcon(mCurrentConnection),
+	''' Fills every connection field, lookup and option from EngineBase.curcon.Item(mCurrentConnection),
 	''' showing only the fields the connection's engine uses.
 	''' </summary>
 	Private Sub ConnectionDisplay()
@@ -18,10 +18,10 @@ Partial Friend Class FrmSetup
 		
 		Dim i As Short
 		
-		TxProduct.text = EngineBase.TranslateMes(EngineBase.curcon(mCurrentConnection).ProductDesc)
+		TxProduct.text = EngineBase.TranslateMes(EngineBase.curcon.Item(mCurrentConnection).ProductDesc)
 		
 		
-		CmFentenoInstall.Visible = Trim(EngineBase.curcon(mCurrentConnection).Scripting.InstallScript) <> ""
+		CmFentenoInstall.Visible = Trim(EngineBase.curcon.Item(mCurrentConnection).Scripting.InstallScript) <> ""
 		
 		
 		' Connection 1 can never be deleted, nor have connections added from it.
@@ -36,7 +36,7 @@ Partial Friend Class FrmSetup
 		Else
 			
 			' Analysis-type engines (MSOLAP, MISAG) cannot have connections added.
-			Select Case EngineBase.curcon(mCurrentConnection).Engine
+			Select Case EngineBase.curcon.Item(mCurrentConnection).Engine
 				Case csEngineConstants.LS_CONNECTION.IS_MSOLAP, csEngineConstants.LS_CONNECTION.IS_MISAG
 					MenuAddConnection.Enabled = False
 					ConMenuConnectionAdd.Enabled = False
@@ -48,14 +48,14 @@ Partial Friend Class FrmSetup
 			' Deletable when this is a child sub-connection (not a parent, Id > 0), or when the
 			' product code starts with "LS-" or "CB-". The same flag also enables the delete menus
 			' and sets the bold style of LbProductSubCode.
-			If Not EngineBase.curcon(mCurrentConnection).SubConnection.IsParent And EngineBase.curcon(mCurrentConnection).SubConnection.Id > 0 Then
+			If Not EngineBase.curcon.Item(mCurrentConnection).SubConnection.IsParent And EngineBase.curcon.Item(mCurrentConnection).SubConnection.Id > 0 Then
 				
 				mCmProductArrayDelete_Visible = True
 				
 			Else
 				
 				
-				Select Case Left(EngineBase.curcon(mCurrentConnection).ProductCode, 3)
+				Select Case Microsoft.VisualBasic.Left(EngineBase.curcon.Item(mCurrentConnection).ProductCode, 3)
 					Case "LS-", "CB-"
 						mCmProductArrayDelete_Visible = True
 					Case Else
@@ -67,9 +67,9 @@ Partial Friend Class FrmSetup
 		End If
 		' The sub-connection frame is shown only for a child sub-connection, with its code
 		' read-only. Parents and plain connections hide it.
-		If EngineBase.curcon(mCurrentConnection).SubConnection.Id > 0 Or EngineBase.curcon(mCurrentConnection).SubConnection.IsParent Then
+		If EngineBase.curcon.Item(mCurrentConnection).SubConnection.Id > 0 Or EngineBase.curcon.Item(mCurrentConnection).SubConnection.IsParent Then
 			
-			If EngineBase.curcon(mCurrentConnection).SubConnection.IsParent Then
+			If EngineBase.curcon.Item(mCurrentConnection).SubConnection.IsParent Then
 				FrProductSubIndex.Visible = False
 			Else
 				FrProductSubIndex.Visible = True
@@ -77,7 +77,7 @@ Partial Friend Class FrmSetup
 				TxProductSubDescription.Visible = True
 				TxProductSubDescription.Enabled = False
 				TxProductSubDescription.ReadOnly = True
-				TxProductSubDescription.text = EngineBase.curcon(mCurrentConnection).SubConnection.Code
+				TxProductSubDescription.text = EngineBase.curcon.Item(mCurrentConnection).SubConnection.Code
 			End If
 		Else
 			FrProductSubIndex.Visible = False
@@ -87,14 +87,14 @@ Partial Friend Class FrmSetup
 		
 		' Primary connections have no alias. The OEM-to-ANSI option is also hidden and cleared for
 		' them further below.
-		If EngineBase.curcon(mCurrentConnection).UseAsPrimary Then
+		If EngineBase.curcon.Item(mCurrentConnection).UseAsPrimary Then
 			LbProductAlias.Visible = False
 			TxProductSubAlias.text = ""
 			TxProductSubAlias.Visible = False
 		Else
 			LbProductAlias.Visible = True
 			TxProductSubAlias.Visible = True
-			TxProductSubAlias.text = EngineBase.curcon(mCurrentConnection).SubConnection.SubAlias
+			TxProductSubAlias.text = EngineBase.curcon.Item(mCurrentConnection).SubConnection.SubAlias
 		End If
 		
 		
@@ -103,25 +103,25 @@ Partial Friend Class FrmSetup
 		
 		' Access and Excel keep the file path in Database and show it in TxAccessFile, while
 		' TxDatabase shows the DSN. FoxPro clears both DSN fields.
-		Select Case EngineBase.curcon(mCurrentConnection).Engine
+		Select Case EngineBase.curcon.Item(mCurrentConnection).Engine
 			Case csEngineConstants.LS_CONNECTION.IS_ACCESS, csEngineConstants.LS_CONNECTION.IS_XL
-				TxAccessFile.text = EngineBase.curcon(mCurrentConnection).Database
-				TxDatabase.text = EngineBase.curcon(mCurrentConnection).DSN
+				TxAccessFile.text = EngineBase.curcon.Item(mCurrentConnection).Database
+				TxDatabase.text = EngineBase.curcon.Item(mCurrentConnection).DSN
 			Case csEngineConstants.LS_CONNECTION.IS_FOXPRO
 				TxAccessFile.text = ""
 				CbDSN.text = ""
-				TxDatabase.text = EngineBase.curcon(mCurrentConnection).Database
+				TxDatabase.text = EngineBase.curcon.Item(mCurrentConnection).Database
 			Case Else
-				CbDSN.text = EngineBase.curcon(mCurrentConnection).DSN
-				TxDatabase.text = EngineBase.curcon(mCurrentConnection).Database
+				CbDSN.text = EngineBase.curcon.Item(mCurrentConnection).DSN
+				TxDatabase.text = EngineBase.curcon.Item(mCurrentConnection).Database
 		End Select
 		
-		TxUserID.text = EngineBase.curcon(mCurrentConnection).UserID
+		TxUserID.text = EngineBase.curcon.Item(mCurrentConnection).UserID
 		' Only a placeholder is shown. The stored password is kept in Tag, not in the visible
 		' text.
 		TxPassword.text = LS_DUMMY_PASSWORD
-		TxPassword.Tag = EngineBase.curcon(mCurrentConnection).Password
-		TxQueryTimeOut.text = EngineBase.curcon(mCurrentConnection).QueryTimeOut
+		TxPassword.Tag = EngineBase.curcon.Item(mCurrentConnection).Password
+		TxQueryTimeOut.text = EngineBase.curcon.Item(mCurrentConnection).QueryTimeOut
 		LbProductSubCode.Font = VB6.FontChangeBold(LbProductSubCode.Font, mCmProductArrayDelete_Visible)
 		
 		ConnectionDisplayStatus(mCurrentConnection)
@@ -130,30 +130,30 @@ Partial Friend Class FrmSetup
 		
 		' Platforms is matched by substring, so any Platforms text containing a token offers that
 		' entry. The entries appear in the order of these lines, not by item data number.
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "MS-SQL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@MS_SQL"), 1)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "MS-OLAP") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft Analysis Services", 2)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "ACCESS") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft Access", 4)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "FOXPRO") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft FoxPro", 6)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "MS-SQL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@MS_SQL"), 1)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "MS-OLAP") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft Analysis Services", 2)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "ACCESS") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft Access", 4)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "FOXPRO") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Microsoft FoxPro", 6)))
 		
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "ORACLE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Oracle", 3)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "DB2") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("DB2", 10)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "DBASE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("dBase", 5)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "SYBASE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Sybase", 7)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "CACHE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Cache", 8)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "CONCORDE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Concorde", 9)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "BTRIEVE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Pervasive Btrieve", 11)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "RETRIEVE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Retrieve", 12)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "MICROFOCUS") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("MicroFocus", 13)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "ORACLE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Oracle", 3)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "DB2") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("DB2", 10)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "DBASE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("dBase", 5)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "SYBASE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Sybase", 7)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "CACHE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Cache", 8)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "CONCORDE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Concorde", 9)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "BTRIEVE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Pervasive Btrieve", 11)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "RETRIEVE") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("Retrieve", 12)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "MICROFOCUS") Then CbDbSelect.Items.Add((New VB6.ListBoxItem("MicroFocus", 13)))
 		
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "XL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@MS_EXCEL"), 14)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "TEXT") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@SQL_TEXT"), 15)))
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "MYSQL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("MySQL"), 17)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "XL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@MS_EXCEL"), 14)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "TEXT") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@SQL_TEXT"), 15)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "MYSQL") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("MySQL"), 17)))
 		
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "OTHER") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@OTHER"), 18)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "OTHER") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.TranslateMes("@OTHER"), 18)))
 		
 		' The plug-in entry is labelled with the connection's DSN when one is set, and "Plug In"
 		' otherwise.
-		If InStr(EngineBase.curcon(mCurrentConnection).Platforms, "PLUGIN") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.xif(EngineBase.curcon(mCurrentConnection).DSN <> "", EngineBase.curcon(mCurrentConnection).DSN, "Plug In"), 99)))
+		If InStr(EngineBase.curcon.Item(mCurrentConnection).Platforms, "PLUGIN") Then CbDbSelect.Items.Add((New VB6.ListBoxItem(EngineBase.xif(EngineBase.curcon.Item(mCurrentConnection).DSN <> "", EngineBase.curcon.Item(mCurrentConnection).DSN, "Plug In"), 99)))
 		
 		
 		
@@ -162,7 +162,7 @@ Partial Friend Class FrmSetup
 		' number added above must match its LS_CONNECTION value. If no entry matches, nothing is
 		' selected, because Items.Clear leaves SelectedIndex at -1.
 		For i = 0 To (CbDbSelect.Items.Count) - 1
-			If VB6.GetItemData(CbDbSelect, i) = EngineBase.curcon(mCurrentConnection).Engine Then
+			If VB6.GetItemData(CbDbSelect, i) = EngineBase.curcon.Item(mCurrentConnection).Engine Then
 				CbDbSelect.SelectedIndex = i
 				Exit For
 			End If
@@ -204,13 +204,13 @@ Partial Friend Class FrmSetup
 		CkDSNOther.Visible = False
 		
 		For i = 0 To (CbDbSelect.SelectedIndex - 1)
-			If VB6.GetItemData(CbDbSelect, i) = EngineBase.curcon(mCurrentConnection).Engine Then
+			If VB6.GetItemData(CbDbSelect, i) = EngineBase.curcon.Item(mCurrentConnection).Engine Then
 				CbDbSelect.SelectedIndex = i
 				Exit For
 			End If
 		Next 
 		
-		Select Case EngineBase.curcon(mCurrentConnection).Engine
+		Select Case EngineBase.curcon.Item(mCurrentConnection).Engine
 			Case csEngineConstants.LS_CONNECTION.IS_MSSQL
 				LbDatabase.text = EngineBase.TranslateMes("@DB")
 				LbUserID.Font = VB6.FontChangeBold(LbUserID.Font, True)
@@ -246,7 +246,7 @@ Partial Friend Class FrmSetup
 				CmOdbcLookup.Visible = False
 				
 				' Only MSOLAP hides the user and password fields. MISAG keeps them.
-				If EngineBase.curcon(mCurrentConnection).Engine = csEngineConstants.LS_CONNECTION.IS_MSOLAP Then
+				If EngineBase.curcon.Item(mCurrentConnection).Engine = csEngineConstants.LS_CONNECTION.IS_MSOLAP Then
 					LbUserID.Visible = False
 					LbPassword.Visible = False
 					TxUserID.Visible = False
@@ -360,7 +360,7 @@ Partial Friend Class FrmSetup
 				
 				' The header option comes from the DSN text, ignoring case. For example,
 				' "...;HDR=Yes" is shown checked, and a DSN without "HDR=YES" is shown unchecked.
-				If InStr(UCase(EngineBase.curcon(mCurrentConnection).DSN), "HDR=YES") Then
+				If InStr(UCase(EngineBase.curcon.Item(mCurrentConnection).DSN), "HDR=YES") Then
 					CkDSNOther.CheckState = System.Windows.Forms.CheckState.Checked
 				Else
 					CkDSNOther.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -416,17 +416,17 @@ Partial Friend Class FrmSetup
 		' connection's picture on screen.
 		ImProduct.image = Nothing
 		
-		If EngineBase.curcon(mCurrentConnection).GraphicsIconFileName(1) <> "" Then
+		If EngineBase.curcon.Item(mCurrentConnection).GraphicsIconFileName(1) <> "" Then
 			' From here on errors are skipped rather than sent to ErrorHandler, for the rest of
 			' this procedure. A missing or unreadable icon file then leaves ImProduct empty, and
 			' any later failure in the remaining lines goes unreported.
 			On Error Resume Next
-			ImProduct.image = Image.FromFile(EngineBase.curcon(mCurrentConnection).GraphicsIconFileName(2))
+			ImProduct.image = Image.FromFile(EngineBase.curcon.Item(mCurrentConnection).GraphicsIconFileName(2))
 		End If
 		
 		' A "Vision" product, compared case-insensitively, is always enabled. Its checkbox is
 		' hidden, and its list item is forced to checked.
-		If UCase(EngineBase.curcon(mCurrentConnection).ProductCode) = UCase("Vision") Then
+		If UCase(EngineBase.curcon.Item(mCurrentConnection).ProductCode) = UCase("Vision") Then
 			CkConnectionEnable.CheckState = System.Windows.Forms.CheckState.Checked
 			CkConnectionEnable.Visible = False
 			' Requires an item selected in LvConnections. With none, SelectedItems(0) raises an
@@ -437,16 +437,16 @@ Partial Friend Class FrmSetup
 			CkConnectionEnable.Visible = True
 		End If
 		
-		CkConnectionVisible.CheckState = EngineBase.xif(EngineBase.curcon(mCurrentConnection).Visible, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
+		CkConnectionVisible.CheckState = EngineBase.xif(EngineBase.curcon.Item(mCurrentConnection).Visible, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
 		
-		If EngineBase.curcon(mCurrentConnection).UseAsPrimary Then
+		If EngineBase.curcon.Item(mCurrentConnection).UseAsPrimary Then
 			
 			CkOEMtoANSI.Visible = False
 			CkOEMtoANSI.CheckState = System.Windows.Forms.CheckState.Unchecked
 		Else
 			
 			CkOEMtoANSI.Visible = True
-			CkOEMtoANSI.CheckState = EngineBase.xif(EngineBase.curcon(mCurrentConnection).ConvertOEMtoANSI, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
+			CkOEMtoANSI.CheckState = EngineBase.xif(EngineBase.curcon.Item(mCurrentConnection).ConvertOEMtoANSI, System.Windows.Forms.CheckState.Checked, System.Windows.Forms.CheckState.Unchecked)
 		End If
 		Exit Sub
 		

@@ -89,6 +89,7 @@ End Class
         ERROR_PRODUCT_CODE = 20
         ERROR_TABLE_CODE = 30
         ERROR_CODEPATH = 31
+        ERROR_INVALID_CODE_PATH = ERROR_CODEPATH
         ERROR_FILTER_CODEPATH = 40
         ERROR_FILTER_VALUE = 41
         ERROR_OUTPUT_CODEPATH = 50
@@ -98,6 +99,7 @@ End Class
         ERROR_TEMPLATE = 81
         ERROR_SQL = 100
         ERROR_INTERNAL = 200
+        IS_ERR_SYSTEM = ERROR_INTERNAL
         ERROR_CONNECTION_FAILED = 201
         ERROR_PAGE = 300
         ERROR_USER_NOT_LOGGED_ON = 400
@@ -173,6 +175,9 @@ End Class
     ''' </summary>
     Public Sub Add(Category As csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT, UserMessage As String)
         _Add(Category, UserMessage, "", "", True)
+    End Sub
+    Public Sub Add(Category As csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT, UserMessage As String, DeveloperMessage As String)
+        _Add(Category, UserMessage, DeveloperMessage, "", True)
     End Sub
     Public Sub Add(Category As csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT, UserMessage As String, DeveloperMessage As String, Code As String)
         _Add(Category, UserMessage, DeveloperMessage, Code, True)

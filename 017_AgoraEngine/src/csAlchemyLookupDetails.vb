@@ -50,7 +50,7 @@ Public Class csAlchemyLookupDetails
             Case csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_FIXED
                 FindColumnCount = 3
             Case csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_SQL
-                FindColumnCount = curAlchemyDef.Product.Item(AlchemyBase.gProductCurrent).Lookup.Table.Item(mLookupIndex).Count
+                FindColumnCount = curAlchemyDef.Product(AlchemyBase.gProductCurrent).Lookup.Table(mLookupIndex).Count
 
         End Select
     End Function

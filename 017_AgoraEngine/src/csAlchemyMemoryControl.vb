@@ -565,6 +565,8 @@ Public Class csAlchemyConstants
         IS_SQL = 2
         IS_FIXED_HIERARCHY = 3
         IS_SQL_HIERARCHY = 4
+        IS_LS_CODE_TABLES = IS_FIXED
+        IS_USER_CODE_TABLES = IS_SQL
     End Enum
     Friend Enum LS_ALCHEMY_GUI_WINDOW
         IS_PRODUCT_LIST = 100

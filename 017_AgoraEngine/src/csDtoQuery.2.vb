@@ -336,7 +336,7 @@ Partial Public Class csDtoQuery
 
                 With Alchemy.Output
 
-                    Select Case .Vartype(i)
+                    Select Case .VariableType(i)
 
                         Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING
                             dc.DataType = System.Type.GetType("System.String")
@@ -539,7 +539,7 @@ Partial Public Class csDtoQuery
 
                     End If
 
-                    .DataType = Alchemy.Output.Vartype(i)
+                    .DataType = Alchemy.Output.VariableType(i)
                     .Length = Alchemy.AlchemyBase.AlchemyFieldMaxLength(i)
 
                     ' Lookup description outputs get a fixed length of 100. This runs before
@@ -552,7 +552,7 @@ Partial Public Class csDtoQuery
 
                     End Select
 
-                    Select Case Alchemy.Output.Vartype(i)
+                    Select Case Alchemy.Output.VariableType(i)
 
                         Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY, csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE,
                              csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE,

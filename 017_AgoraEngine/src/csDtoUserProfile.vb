@@ -65,7 +65,7 @@ Public Class csDtoUserProfile
                 idHasGroup = True
                 trec = "??"
                 Try
-                    trec = Alchemy.ControlTags.Item(2)
+                    trec = Alchemy.ControlTags.SubItemValue(2)
                     Alchemy.ControlTags.ResolveBuffer(trec)
                     trec = Engine.Language.TransMesPlus(Alchemy.Product.TransMes(trec))
                 Catch ex As Exception
@@ -77,7 +77,7 @@ Public Class csDtoUserProfile
                 OptionGroup_.Description = trec
                 ' Wrapping in commas lets the later search match whole entries only; the extra
                 ' commas added at lookup time do no harm.
-                OptionGroup_.SubItemsIdList = "," & Alchemy.ControlTags.Item(1) & ","
+                OptionGroup_.SubItemsIdList = "," & Alchemy.ControlTags.SubItemValue(1) & ","
                 idCont = idCont + 1
                 ' Group IDs run 1, 2, 3 in load order; GroupID 0 on an option means no group.
                 OptionGroup_.ID = idCont
@@ -89,7 +89,7 @@ Public Class csDtoUserProfile
             While Not Alchemy.ControlTags.Eof
                 trec = "??"
                 Try
-                    trec = Alchemy.ControlTags.Item(2)
+                    trec = Alchemy.ControlTags.SubItemValue(2)
                     Alchemy.ControlTags.ResolveBuffer(trec)
                     trec = Engine.Language.TransMesPlus(Alchemy.Product.TransMes(trec))
                 Catch ex As Exception
@@ -104,7 +104,7 @@ Public Class csDtoUserProfile
                     ' "X" takes the default from the tag's first field, where "1" means on.
                     ' "Y" forces on. Anything else is off, including a string too short to
                     ' reach this position.
-                    Case "X" : Option_.State = Trim(Alchemy.ControlTags.Item(1)) = "1"
+                    Case "X" : Option_.State = Trim(Alchemy.ControlTags.SubItemValue(1)) = "1"
                     Case "Y" : Option_.State = True
                     Case Else : Option_.State = False
                 End Select
@@ -179,7 +179,7 @@ Public Class csDtoUserProfile
                 ' Exactly 140 settings, indexes 0 to 139; _TransferCommit writes back the same
                 ' range.
                 For i = 0 To 139
-                    .Settings.VisionApps(i) = Engine.User.Item(i)
+                    .Settings.VisionApps(i) = Engine.User.ProfileGrantsAccessTo(i)
                 Next
             End With
 
@@ -430,7 +430,7 @@ Public Class csDtoUserProfile
                 Engine.User.ProfileCode = .Code
                 Engine.User.ProfileDescription = .Description
                 For i = 0 To 139
-                    Engine.User.Item(i) = .Settings.VisionApps(i)
+                    Engine.User.ProfileGrantsAccessTo(i) = .Settings.VisionApps(i)
                 Next
                 ' The header and the 140 settings are written here, before any product is
                 ' matched to a connection or its password unprotected. A later failure returns

@@ -21,7 +21,6 @@ Partial Friend Class csEngineBase
     'field         : Names can be anything but must not contain these 3 characters
     'Value         : These characters are significant in value and carried across  ' $ ' are translated to  quotes in engine
 
-    Private _LanguageLastText As String
 
 
 

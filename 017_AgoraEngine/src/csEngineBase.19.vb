@@ -39,7 +39,7 @@ Partial Friend Class csEngineBase
                 For I = 0 To 15
                     ' Indexes 0 to 15 of Lang are searched by user name, and the index is returned
                     ' as the language number, so Lang must be ordered by LS_LANGUAGE value.
-                    If Trim(UCase(Language)) = Trim(UCase(Lang(I).UserName)) Then
+                    If Trim(UCase(Language)) = Trim(UCase(Lang.Item(I).UserName)) Then
                         J = CType(I, LS_LANGUAGE) : Return J
                     End If
                 Next
@@ -90,10 +90,10 @@ Partial Friend Class csEngineBase
         ' Only Lang user names are matched here. The fixed names of LangTextToNumber are not
         ' recognised unless a user name equals them.
         For I = 0 To 15
-            If Trim(UCase(Language)) = Trim(UCase(Lang(I).UserName)) Then
+            If Trim(UCase(Language)) = Trim(UCase(Lang.Item(I).UserName)) Then
                 Return CType(I, LS_LANGUAGE)
             End If
-            If Trim(UCase(Language)) = Trim(UCase(Lang(I).UserName)) Then
+            If Trim(UCase(Language)) = Trim(UCase(Lang.Item(I).UserName)) Then
                 Return CType(I, LS_LANGUAGE)
             End If
         Next
@@ -451,7 +451,7 @@ Partial Friend Class csEngineBase
         Catch excep As Exception
             ' Errors are reported with the SQL text and not rethrown. Entries appended before the
             ' failure stay in gTableSchema.
-            SystemWarning("sql_TableSchemaSet ", excep.Message & LF & SQLSelect)
+            SystemWarning("sql_TableSchemaSet ", excep.Message & vbLf & SQLSelect)
             sql_IDataReaderClose(dRead)
         End Try
     End Function

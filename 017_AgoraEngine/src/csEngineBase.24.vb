@@ -401,7 +401,7 @@ Partial Friend Class csEngineBase
 
         On Error GoTo FileError
 
-        FileBuffer = "/*DRAVOZO-19630523*/" & Chr(13) & Chr(10) & FileEnCrypt(Right(Space(20) & Password, 20) & Chr(9) & Format(Now, "yyyy-MM-dd HH\:mm\:ss") & Chr(9) & Timer & Chr(9) & Chr(9) & Chr(9)) & Chr(13) & Chr(10)
+        FileBuffer = "/*DRAVOZO-19630523*/" & Chr(13) & Chr(10) & FileEnCrypt(Right(Space(20) & Password, 20) & Chr(9) & Format(Now, "yyyy-MM-dd HH\:mm\:ss") & Chr(9) & DateAndTime.Timer & Chr(9) & Chr(9) & Chr(9)) & Chr(13) & Chr(10)
 
         LogMessage("FileLoadAndEnCrypt", Filename)
         file_index = FreeFile()

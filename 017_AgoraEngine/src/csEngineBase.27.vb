@@ -193,7 +193,7 @@ Friend Partial Class csEngineBase
     ' insert or update a register
     ' return true if error
     ' -------------------
-    Public Function ServerRegisterCommit(ByRef KeyID As String, ByRef n1 As Integer, ByRef d1 As String, ByRef d2 As String, ByRef d3 As String, ByRef d4 As String, Optional ByRef DontShowErrors As Boolean = False, Optional ByVal Mode As LS_SERVER_REG_COMMIT = LS_SERVER_REG_COMMIT.IS_AUTO, Optional ByVal RecursiveCall As Boolean = False) As Boolean
+    Public Function ServerRegisterCommit(ByRef KeyID As String, ByRef n1 As Integer, ByRef d1 As String, Optional ByRef d2 As String = "", Optional ByRef d3 As String = "", Optional ByRef d4 As String = "", Optional ByRef DontShowErrors As Boolean = False, Optional ByVal Mode As LS_SERVER_REG_COMMIT = LS_SERVER_REG_COMMIT.IS_AUTO, Optional ByVal RecursiveCall As Boolean = False) As Boolean
         Dim qrys As String = ""
         Dim IsLog As Boolean
         Dim ModeReal As LS_SERVER_REG_COMMIT

@@ -33,7 +33,7 @@ Partial Friend Class csEngineBase
             Lang.Default_Renamed = 0
             ' A LastASCII value that is already set is kept. LE_LAST_ASCII is used only when it is
             ' empty.
-            gcEngine.LastASCII = xif(gcEngine.LastASCII = "", LE_LAST_ASCII, gcEngine.LastASCII)
+            ec.LastASCII = xif(ec.LastASCII = "", LE_LAST_ASCII, ec.LastASCII)
             '
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_XL_CUBE_ANALYSIS, "XLCubeAnalysis")
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_XL_DRILLDOWN, "XLDrilldown")
@@ -83,7 +83,7 @@ Partial Friend Class csEngineBase
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_QUERY_WIZARD, "QueryWizard")
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_CUSTOM_FENTENO, "CustomFenteno")
 
-            With gcEngine
+            With ec
 
                 'Branding
                 Call SystemBrandingFind("Enabled", sActualOrder, "No")
@@ -224,26 +224,26 @@ Partial Friend Class csEngineBase
 
         ' Each call overwrites this slot. Calling again with the same ModuleType replaces the
         ' earlier result.
-        gcEngine.AppModulesVisible(ModuleType) = bResult
+        ec.AppModulesVisible(ModuleType) = bResult
 
     End Sub
 
 
     Public Function SystemShutdown(ByRef Application As csEngineConstants.LS_APPLICATION) As Boolean
         ' Check on multiple instances engine is wanted to be killed.
-        If gcEngine.Start = 0 Then Exit Function
+        If ec.Start = 0 Then Exit Function
 
         Call LogMessage("Shutdown", "")
 
-        Select Case gcEngine.Start
+        Select Case ec.Start
             ' A count of 1, or a negative count, leads to the full shutdown below.
             Case 1, Is < 1
                 ' ok continue to shutdown complete
             Case Is > 1
                 ' The other instances still need the engine. One reference is released, and False
                 ' is returned without closing anything.
-                gcEngine.Start = gcEngine.Start - 1
-                Call LogMessage("", "Shutdown one shared instance of engine " & CStr(gcEngine.Start))
+                ec.Start = ec.Start - 1
+                Call LogMessage("", "Shutdown one shared instance of engine " & CStr(ec.Start))
                 Exit Function
         End Select
 
@@ -257,8 +257,8 @@ Partial Friend Class csEngineBase
 
         ' State is reset before the close steps that ignore errors. A later call then returns
         ' early even if those steps fail.
-        gcEngine.Start = 0
-        gcEngine.ConnectionFailure = False
+        ec.Start = 0
+        ec.ConnectionFailure = False
 
         Err.Clear()
 
@@ -290,7 +290,7 @@ Partial Friend Class csEngineBase
             ' The extra link is added only for SQL Server connections when the engine runs in web
             ' service mode.
             If Engine = csEngineConstants.LS_CONNECTION.IS_MSSQL Then
-                If gcEngine.WebServiceMode Then
+                If ec.WebServiceMode Then
                     sMessage &= vbLf & vbLf & "http://support.microsoft.com/?kbid=872905"
                 End If
             End If

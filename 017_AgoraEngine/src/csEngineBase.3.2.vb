@@ -393,7 +393,7 @@ LocalError:
         End If
 
         ' A comma separates parameters only when the code holds no "|".
-        Dim Delimiter As String = xif(InStr(Code, "|"), "|", ",")
+        Dim Delimiter As String = xif(InStr(Code, "|") > 0, "|", ",")
 
         'split
         Dim B As Short = InStr(Code, Delimiter)

@@ -229,8 +229,9 @@ ErrorEncountered:
 		Dim ex As System.Exception
 		
 		Try
-			Xceed.Zip.Licenser.LicenseKey = "XCEED-ZIP-LICENSE-KEY"
-			Xceed.Zip.QuickZip.Zip(ZipFileName, FilesToProcess)
+			Dim SourceDir As String = System.IO.Path.GetDirectoryName(FilesToProcess)
+			If SourceDir = "" Then SourceDir = BasePath
+			Call New ICSharpCode.SharpZipLib.Zip.FastZip().CreateZip(ZipFileName, SourceDir, False, ZipFileMaskToFilter(System.IO.Path.GetFileName(FilesToProcess)))
 			
 			Return False
 		Catch ex
@@ -239,12 +240,19 @@ ErrorEncountered:
 		End Try
 	End Function
 	
+	''' <summary>
+	''' Turns a file mask such as "*.xml" into the name filter of FastZip; "" or "*.*" takes all.
+	''' </summary>
+	Private Function ZipFileMaskToFilter(ByVal Mask As String) As String
+		If Mask = "" Or Mask = "*.*" Or Mask = "*" Then Return ""
+		Return "^" & System.Text.RegularExpressions.Regex.Escape(Mask).Replace("\*", ".*").Replace("\?", ".") & "$"
+	End Function
+	
 	Function ZipFileUnCompress(ByVal ZipFileName As String, ByVal UnzipToFolder As String, ByRef FilesToProcess As String, Optional ByRef SuppressErrorMessage As Boolean = True) As Boolean
 		Dim ex As System.Exception
 		
 		Try
-			Xceed.Zip.Licenser.LicenseKey = "XCEED-ZIP-LICENSE-KEY"
-			Xceed.Zip.QuickZip.Unzip(ZipFileName, UnzipToFolder, FilesToProcess, True)
+			Call New ICSharpCode.SharpZipLib.Zip.FastZip().ExtractZip(ZipFileName, UnzipToFolder, ZipFileMaskToFilter(FilesToProcess))
 			
 			Return False
 		Catch ex
@@ -260,8 +268,7 @@ ErrorEncountered:
 		Dim ex As System.Exception
 		
 		Try
-			Xceed.Zip.Licenser.LicenseKey = "XCEED-ZIP-LICENSE-KEY"
-			Xceed.Zip.QuickZip.Unzip(ZipFileName, UnzipToFolder, True, True, True, BasePath)
+			Call New ICSharpCode.SharpZipLib.Zip.FastZip().ExtractZip(ZipFileName, UnzipToFolder, "")
 			
 			Return False
 		Catch ex
@@ -275,10 +282,7 @@ ErrorEncountered:
 		Dim ex As System.Exception
 		
 		Try
-			Xceed.Zip.Licenser.LicenseKey = "XCEED-ZIP-LICENSE-KEY"
-			Xceed.Zip.QuickZip.Zip(ZipFileName, _
-			True, True, True, _
-			BasePath)
+			Call New ICSharpCode.SharpZipLib.Zip.FastZip().CreateZip(ZipFileName, BasePath, True, "")
 			
 			Return False
 		Catch ex
@@ -294,8 +298,11 @@ ErrorEncountered:
 		' UTF-16 bytes, so "AB" becomes 4 bytes before compression. ZipStringDecompress must
 		' decode with the same encoding.
 		Data2 = System.Text.Encoding.Unicode.GetBytes(Data)
-		Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED-COMPRESSION-LICENSE-KEY"
-		Return Xceed.Compression.Formats.ZLibCompressedStream.Compress(Data2)
+		Dim Packed As New System.IO.MemoryStream
+		Using Deflater As New ICSharpCode.SharpZipLib.Zip.Compression.Streams.DeflaterOutputStream(Packed)
+			Deflater.Write(Data2, 0, Data2.Length)
+		End Using
+		Return Packed.ToArray()
 		
 	End Function
 	
@@ -304,12 +311,14 @@ ErrorEncountered:
 		Dim Ret() As Byte = {0}
 		
 		
-		Xceed.Compression.Formats.Licenser.LicenseKey = "XCEED-COMPRESSION-LICENSE-KEY"
-		
 		' A failed decompress is swallowed. Ret keeps its one-byte placeholder, and no exception
 		' reaches the caller.
 		Try
-			Ret = Xceed.Compression.Formats.ZLibCompressedStream.Decompress(Data)
+			Dim Unpacked As New System.IO.MemoryStream
+			Using Inflater As New ICSharpCode.SharpZipLib.Zip.Compression.Streams.InflaterInputStream(New System.IO.MemoryStream(Data))
+				Inflater.CopyTo(Unpacked)
+			End Using
+			Ret = Unpacked.ToArray()
 			
 		Catch e As System.Exception
 		End Try

@@ -393,7 +393,7 @@ error_handler:
 
   End Sub
 
-	Friend Function UserSystemLoggingStateGet(ByVal InSystemStart As Boolean) As Boolean
+	Friend Function UserSystemLoggingStateGet(Optional ByVal InSystemStart As Boolean = False) As Boolean
 
     ' Outside system start, while ec.Start is zero or less, this reports logging on and leaves ec
     ' unchanged.

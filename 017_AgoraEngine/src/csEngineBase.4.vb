@@ -505,7 +505,7 @@ Continue_Renamed:
         LangExists = True
 
         'Id
-        TempLanguageFile = GetTempDir() & "LsLangMerge" & Timer & "$$$"
+        TempLanguageFile = GetTempDir() & "LsLangMerge" & DateAndTime.Timer & "$$$"
 
         'Try
         On Error Resume Next

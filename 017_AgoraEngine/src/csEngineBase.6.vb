@@ -203,7 +203,7 @@ err_:
                                ByRef PassDate As Date, _
                                ByRef CalType As LS_CAL_DATE, _
                                ByRef PlusDaysMonths As Short, _
-                               ByRef no1to2 As Short _
+                               Optional ByRef no1to2 As Short = 1 _
     )
         Dim Days As Short
         Dim temp As String

@@ -277,7 +277,7 @@ fail:
     ''' <summary>
     ''' Returns True when the expected table is missing, and sets the connection status to failed.
     ''' </summary>
-    Public Function ConnectCheckIsReallyCorrectProduct(ByRef ConIndex As Short, ByRef TestCubeAsWell As Boolean) As Boolean
+    Public Function ConnectCheckIsReallyCorrectProduct(ByRef ConIndex As Short, Optional ByRef TestCubeAsWell As Boolean = False) As Boolean
         Dim mes As String
         Dim title As String
 

@@ -47,7 +47,7 @@ Partial Friend Class csEngineBase
     '               ForceOpen - boolean flag, forces the opeing of disabled connections
     ' Returns:  Zero if ok or a non-zeo error number is the error
     ' Notes:    Sets Me.Con(ConIndex).IS_STATUS to indicate ok or failure
-    Function ConnectOpen(ByRef ConIndex As Short, ByRef ForceOpen As Boolean) As Integer
+    Function ConnectOpen(ByRef ConIndex As Short, Optional ByRef ForceOpen As Boolean = False) As Integer
         Dim PlugInObjectName$ = ""
         Dim PlugInAdoConnectionString$ = ""
         Dim PlugInError$ = ""

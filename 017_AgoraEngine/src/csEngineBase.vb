@@ -532,12 +532,6 @@ ErrorHandler:
     Private _DictionaryDr As System.Data.IDataReader
     Const LE_DICT_PARMS_MAX As Short = 30
 
-    Structure LE_DICT_PARMS_STRUCT
-        Dim Item() As LE_DICT_PARMS_ITEM_STRUCT
-        Dim Count As Short
-        Dim Max As Short
-    End Structure
-
     Structure LE_DICT_PARMS_ITEM_STRUCT
         Dim Category As Integer
         Dim AttrNo As Integer

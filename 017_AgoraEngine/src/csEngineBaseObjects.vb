@@ -2,12 +2,6 @@ Imports Microsoft.Win32
 Partial Friend Class csEngineBase
     Inherits csEngineBaseGlobals
 
-    ''' <summary>
-    ''' Same values as the Win32 predefined hive handles; here they only choose which hive the Reg
-    ''' functions open.
-    ''' </summary>
-    Public Const LS_WIN_REG_HKEY_LOCAL_MACHINE As Int32 = &H80000002
-    Public Const LS_WIN_REG_HKEY_CURRENT_USER As Int32 = &H80000001
 
     Private Structure LE_DICT_PARMS_STRUCT
         Dim Count As Short

@@ -97,11 +97,11 @@ Public Class csReportPrdDate
         End Set
     End Property
     '***
-    Public Property DateCategory() As agora.engine.LS_CAL_DATE
+    Public Property DateCategory() As csEngineConstants.LS_CAL_DATE
         Get
             DateCategory = EngineBase.curreptpd.item(EngineBase.curreptpd.Current).DateCategory
         End Get
-        Set(ByVal value As agora.engine.LS_CAL_DATE)
+        Set(ByVal value As csEngineConstants.LS_CAL_DATE)
             EngineBase.curreptpd.item(EngineBase.curreptpd.Current).DateCategory = value
         End Set
     End Property
@@ -127,7 +127,7 @@ Public Class csReportPrdDate
     , ByRef CurrentPeriod As Integer _
     , ByRef UseDate As Boolean _
     , ByRef CurrentDate As Date _
-    , ByRef DateCategory As agora.engine.LS_CAL_DATE _
+    , ByRef DateCategory As csEngineConstants.LS_CAL_DATE _
     , ByRef DateOffset As Short _
     )
         ' The blank test does not trim Code, so a code made only of spaces passes it. A blank code

@@ -40,6 +40,7 @@ Public Class csEngineConstants
         IS_VISION_ETL = 7
         IS_VISION_GENERIC_BUDGET_MANAGEMENT = 9
         IS_VISION_CUSTOM_FENTENO = 10
+        SERIAL_SUBMODULE_INDUSTRY_SECTOR_GROUPS_16 = 16
         IS_MAX = 40
     End Enum
 
@@ -61,6 +62,7 @@ Public Class csEngineConstants
         IS_ETL = 15
         IS_NET_ENTERPRISE = 16
         IS_SERIAL_POOLED = 18
+        IS_ANY = 17
         IS_OTHER = 19
         IS_F9 = 20
         ''' <summary>
@@ -261,6 +263,7 @@ Public Class csEngineConstants
         OTHER_2 = 13
         OTHER_3 = 14
         OTHER_4 = 15
+        RUSSIAN = OTHER_1
         IS_ALL = 16
         ''' <summary>
         ''' MAX_COUNT (15) is the last index, OTHER_4, not a count, so 0 To MAX_COUNT holds 16

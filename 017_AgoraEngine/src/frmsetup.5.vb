@@ -10,44 +10,6 @@ Partial Friend Class FrmSetup
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Holds the connection collection, so every read and write of connection settings on this form
-    ''' goes through it.
-    ''' </summary>
-    Private EngineBase As csEngineBase
-
-    Public ToolTip1 As System.Windows.Forms.ToolTip
-    ''' <summary>
-    ''' Index into EngineBase.curcon, which is walked from 1 to Count; 0 means no connection is
-    ''' selected and edits are ignored.
-    ''' </summary>
-    Private mCurrentConnection As Short
-    ''' <summary>
-    ''' While True, edits in the connection controls are not copied back into the collection.
-    ''' </summary>
-    Private mConnectionTransfer As Boolean
-
-    Public WithEvents CmTest As System.Windows.Forms.Button
-    Public WithEvents CmProductArrayDelete As System.Windows.Forms.Button
-    Public WithEvents TxProductSubAlias As System.Windows.Forms.TextBox
-    Public WithEvents CkDSNOther As System.Windows.Forms.CheckBox
-    Public WithEvents TxAccessFile As System.Windows.Forms.TextBox
-    Public WithEvents TxProductSubDescription As System.Windows.Forms.TextBox
-    Public WithEvents CkConnectionVisible As System.Windows.Forms.CheckBox
-    Public WithEvents CbDbSelect As System.Windows.Forms.ComboBox
-    Public WithEvents CkConnectionEnable As System.Windows.Forms.CheckBox
-    Public WithEvents TxPassword As System.Windows.Forms.TextBox
-    Public WithEvents TxUserID As System.Windows.Forms.TextBox
-    Public WithEvents TxDatabase As System.Windows.Forms.TextBox
-    Public WithEvents TxQueryTimeOut As System.Windows.Forms.TextBox
-    Public WithEvents CbDSN As System.Windows.Forms.ComboBox
-    Public WithEvents txtProfile As System.Windows.Forms.TextBox
-    Public WithEvents ImConnectionStatus As Microsoft.VisualBasic.Compatibility.VB6.PictureBoxArray
-    Friend WithEvents LvConnections As System.Windows.Forms.ListView
-    Friend WithEvents DSN As System.Windows.Forms.ColumnHeader
-    Friend WithEvents Database As System.Windows.Forms.ColumnHeader
-    Friend WithEvents CkOEMtoANSI As System.Windows.Forms.CheckBox
-
-    ''' <summary>
     ''' Shows exactly one of the three status images and sets the matching list icon: 0 for OK, 1
     ''' for untested, 2 for failed. Any other status hides all three and leaves the icon as it was.
     ''' </summary>

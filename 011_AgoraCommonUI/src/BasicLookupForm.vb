@@ -35,7 +35,7 @@ Public Class BasicLookupForm
         ' Add any initialization after the InitializeComponent() call.
         Me.StartPosition() = FormStartPosition.Manual
         Me.Text = "Lookup"
-        Me.Icon = CommonBase.Resources.GetIcon(Common.UI.CommonUiBase.Icons, "view", Agora.Common.Base.CommonIconStyle.GrayedareaIcon)
+        Me.Icon = CommonBase.Resources.GetIcon(Common.UI.CommonUiBase.Icons, "view", Agora.Common.Base.CommonIconStyle.Xp16)
         lvItems.MultiSelect = False
 
     End Sub

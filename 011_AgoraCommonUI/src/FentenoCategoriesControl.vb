@@ -584,7 +584,7 @@ Public Class FentenoCategoriesControl
         PropertiesDisplay(e.Node)
     End Sub
 
-    Private Sub txSQLstatement_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txSQLstatement_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txSQLstatement.TextChanged
         ' Test is available while either SQL box holds non-blank text.
         cmTest.Enabled = ((Trim(txSQLstatement.Text) <> "") Or (Trim(txCombinationSQL.Text) <> ""))
         cmSave.Enabled = True

@@ -5,7 +5,7 @@ Imports AGORA.Gateway
 Public Class FentenoUpdatesControl
 
     ' ---------------------------------------------------------------
-    Private _Agora As csAgora                                       ' Parent object
+    Private _Agora As Gateway.csAgora                                       ' Parent object
     Private _InstallList As csDtoProductDirectoryList               ' Current (installed directory)
     Private _UpdateList As csDtoProductDirectoryList                ' Updates (e.g. http://directory of components used for updating)
     Private _UpdateSource As String = ""                            ' Save server name to find resource
@@ -15,7 +15,7 @@ Public Class FentenoUpdatesControl
     ''' </summary>
     ''' <param name="Agora">Gateway Object (parent)</param>
     ''' <remarks></remarks>
-    Public Sub Initialize(ByRef Agora As csAgora)
+    Public Sub Initialize(ByRef Agora As Gateway.csAgora)
         _Agora = Agora
 
     End Sub
@@ -86,6 +86,12 @@ Public Class FentenoUpdatesControl
         Me.cbUpdateServers.Items.Add("http://updates.example/Agora.WS/Alrivik.asmx")
         Me.cbUpdateServers.Items.Add("http://localhost/Agora.WS/Alrivik.asmx")
         Me.cbUpdateServers.Text = "http://updates.example/Agora.WS/Alrivik.asmx"
+        ' appSetting FentenoUpdateServer of the host program points the updates at its own service.
+        Dim updateServer As String = System.Configuration.ConfigurationManager.AppSettings("FentenoUpdateServer")
+        If updateServer <> "" Then
+            Me.cbUpdateServers.Items.Insert(0, updateServer)
+            Me.cbUpdateServers.Text = updateServer
+        End If
         Me.pbProgress.Visible = False
     End Sub
 

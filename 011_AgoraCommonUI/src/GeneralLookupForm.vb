@@ -11,7 +11,7 @@ Imports Agora.Common.Base
 Public Class GeneralLookupForm
     Public Lookup As csDtoLookup
     Public Query As csDtoQueryItem
-    Public _Agora As csAgora
+    Public _Agora As Gateway.csAgora
 
     ''' <summary>
     ''' Read by the caller after the form closes. True unless OK succeeded.
@@ -161,7 +161,7 @@ Public Class GeneralLookupForm
                             myColumn = myList.Columns.Item(c_colIndex)
                             ' The stored column width is divided by 14, so a width of 1400 gives a
                             ' 100 pixel column.
-                            Me.LvLookup.Columns.Add(myColumn.Description, myColumn.Width / 14, HorizontalAlignment.Left)
+                            Me.LvLookup.Columns.Add(myColumn.Description, CInt(myColumn.Width / 14), HorizontalAlignment.Left)
                             myColumn = Nothing
                         Next
                     End If
@@ -215,7 +215,7 @@ Public Class GeneralLookupForm
                         For c_colIndex = 0 To myList.Columns.Item.Length - 1
                             Dim myColumn As csDtoLookupColumnItem
                             myColumn = myList.Columns.Item(c_colIndex)
-                            Me.LvLookup.Columns.Add(myColumn.Description, myColumn.Width / 14, HorizontalAlignment.Left)
+                            Me.LvLookup.Columns.Add(myColumn.Description, CInt(myColumn.Width / 14), HorizontalAlignment.Left)
                             myColumn = Nothing
                         Next
                     End If

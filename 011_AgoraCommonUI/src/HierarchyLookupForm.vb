@@ -11,7 +11,7 @@ Imports System.ComponentModel.Design
 Public Class HierarchyLookupForm
       Public Lookup As csDtoLookup
       Public Query As csDtoQueryItem
-      Public _Agora As csAgora
+      Public _Agora As Gateway.csAgora
       Public FilterValue As String = ""
       Public Cancelled As Boolean
       Private Function AddNode(ByRef Item As csDtoLookupHierarchyListItem, ByRef ParentNode As TreeNode) As Boolean

@@ -1,3 +1,5 @@
+Namespace Global.Agora.Common.UI.Base
+
 Public Interface ITranslateInterface
 
     Function TransMesPlus(ByVal LanguageKey As String) As String
@@ -16,3 +18,5 @@ Public Interface ITranslateInterface
     Sub TranslateWindowsForm(ByRef WinForm As System.Windows.Forms.Form)
 
 End Interface
+
+End Namespace

@@ -24,6 +24,30 @@ Public Class MessageBoxForm
     Private _defaultButton As Button
 #End Region
 
+#Region "Constructor"
+    ''' <summary>
+    ''' The button captions are translated here (language keys such as "@OK&amp;"), because
+    ''' Synchronise adds the buttons after it has translated the form.
+    ''' </summary>
+    Public Sub New(ByVal text As String, ByVal caption As String, ByVal choices As List(Of String), ByVal icon As Icon, ByVal defaultIndex As Integer, ByVal cancelIndex As Integer)
+        InitializeComponent()
+        _messageText = text
+        _caption = caption
+        _buttonText = New List(Of String)
+        For Each choice As String In choices
+            _buttonText.Add(CommonUIBase.Translate(choice))
+        Next
+        _icon = icon
+        _defaultIndex = defaultIndex
+        _cancelIndex = cancelIndex
+        _buttonSize = New Size(75, 23)
+        AddHandler Me.FormClosing, AddressOf MessageBoxEx_FormClosing
+        AddHandler Me.FormClosed, AddressOf MessageBoxEx_FormClosed
+        AddHandler Me.Shown, AddressOf MessageBoxEx_Shown
+        Synchronise()
+    End Sub
+#End Region
+
 #Region "Methods"
     ''' <summary>
     ''' Builds the buttons and sizes the form from the fields. _buttonText must hold at least one

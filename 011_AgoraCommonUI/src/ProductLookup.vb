@@ -59,12 +59,12 @@ Public Class ProductLookup
     Private _Win As ProductLookupForm
     Private _ProductCode As String = ""
     Private _Cancelled As Boolean = True
-    Private _Agora As csAgora
+    Private _Agora As Gateway.csAgora
 
     '----------------------------------------------------------------------------------
     'Initialise
     '----------------------------------------------------------------------------------
-    Public Sub New(ByRef Agora As csAgora)
+    Public Sub New(ByRef Agora As Gateway.csAgora)
         _Agora = Agora
     End Sub
 

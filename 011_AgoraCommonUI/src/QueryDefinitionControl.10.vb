@@ -1,3 +1,4 @@
+Imports Agora.Common.Base.CommonBase
 Imports Agora.Common.Base
 Imports Agora.Engine
 

@@ -36,37 +36,37 @@ Partial Public Class QueryDefinitionControl
                 .Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
                 .Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
 
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).HeaderText = Translate("@DESCRIPTION")
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).Width = 150
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).ReadOnly = True
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).DefaultCellStyle.BackColor = _colours.CellReadOnly
-                .Columns(FilterWindowColumnIndex.DESCRIPTION).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns(FilterWindowColumnIndex.Description).HeaderText = Translate("@DESCRIPTION")
+                .Columns(FilterWindowColumnIndex.Description).Width = 150
+                .Columns(FilterWindowColumnIndex.Description).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Description).ReadOnly = True
+                .Columns(FilterWindowColumnIndex.Description).DefaultCellStyle.BackColor = _colours.CellReadOnly
+                .Columns(FilterWindowColumnIndex.Description).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                .Columns(FilterWindowColumnIndex.HELP).HeaderText = " "
-                .Columns(FilterWindowColumnIndex.HELP).Width = 21
-                .Columns(FilterWindowColumnIndex.HELP).Resizable = DataGridViewTriState.False
-                .Columns(FilterWindowColumnIndex.HELP).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(FilterWindowColumnIndex.HELP).ReadOnly = True
-                .Columns(FilterWindowColumnIndex.HELP).DefaultCellStyle.BackColor = _colours.CellReadOnly
-                .Columns(FilterWindowColumnIndex.HELP).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns(FilterWindowColumnIndex.Lookup).HeaderText = " "
+                .Columns(FilterWindowColumnIndex.Lookup).Width = 21
+                .Columns(FilterWindowColumnIndex.Lookup).Resizable = DataGridViewTriState.False
+                .Columns(FilterWindowColumnIndex.Lookup).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Lookup).ReadOnly = True
+                .Columns(FilterWindowColumnIndex.Lookup).DefaultCellStyle.BackColor = _colours.CellReadOnly
+                .Columns(FilterWindowColumnIndex.Lookup).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                .Columns(FilterWindowColumnIndex.FROM).HeaderText = Translate("@XLB_FILTER_FRM")
-                .Columns(FilterWindowColumnIndex.FROM).Width = 150
-                .Columns(FilterWindowColumnIndex.FROM).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(FilterWindowColumnIndex.FROM).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns(FilterWindowColumnIndex.Value1).HeaderText = Translate("@XLB_FILTER_FRM")
+                .Columns(FilterWindowColumnIndex.Value1).Width = 150
+                .Columns(FilterWindowColumnIndex.Value1).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Value1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                .Columns(FilterWindowColumnIndex.TO).HeaderText = Translate("@XLB_FILTER_TO")
-                .Columns(FilterWindowColumnIndex.TO).Width = 150
-                .Columns(FilterWindowColumnIndex.TO).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(FilterWindowColumnIndex.TO).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns(FilterWindowColumnIndex.Value2).HeaderText = Translate("@XLB_FILTER_TO")
+                .Columns(FilterWindowColumnIndex.Value2).Width = 150
+                .Columns(FilterWindowColumnIndex.Value2).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Value2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
-                .Columns(FilterWindowColumnIndex.VALUE).HeaderText = Translate("@VALUE")
-                .Columns(FilterWindowColumnIndex.VALUE).Width = 150
-                .Columns(FilterWindowColumnIndex.VALUE).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(FilterWindowColumnIndex.VALUE).ReadOnly = True
-                .Columns(FilterWindowColumnIndex.VALUE).DefaultCellStyle.BackColor = _colours.CellReadOnly
-                .Columns(FilterWindowColumnIndex.VALUE).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns(FilterWindowColumnIndex.Resolved).HeaderText = Translate("@VALUE")
+                .Columns(FilterWindowColumnIndex.Resolved).Width = 150
+                .Columns(FilterWindowColumnIndex.Resolved).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Resolved).ReadOnly = True
+                .Columns(FilterWindowColumnIndex.Resolved).DefaultCellStyle.BackColor = _colours.CellReadOnly
+                .Columns(FilterWindowColumnIndex.Resolved).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
             End With
         Catch ex As Exception
             _agora.Debug.Warning(ex.Message)
@@ -80,7 +80,7 @@ Partial Public Class QueryDefinitionControl
             ' Grid edits below must not trigger the filter event handlers. Finally always clears
             ' the flag, even if an exception occurs.
             _ignoreEvents = True
-            dgvFilter.Item(FilterWindowColumnIndex.DESCRIPTION, row).Value = filterItem.DisplayName
+            dgvFilter.Item(FilterWindowColumnIndex.Description, row).Value = filterItem.DisplayName
 
             ' References are resolved to their names before ResolvedValue is snapshotted. If these
             ' steps were swapped, ResolvedValue would hold the raw values.
@@ -97,24 +97,24 @@ Partial Public Class QueryDefinitionControl
                 Case FilterItemStyle.QueryMode, FilterItemStyle.Product
                     'value not shown
                 Case Else
-                    dgvFilter.Item(FilterWindowColumnIndex.FROM, row).Value = filterItem.Value(0)
-                    dgvFilter.Item(FilterWindowColumnIndex.TO, row).Value = filterItem.Value(1)
-                    dgvFilter.Item(FilterWindowColumnIndex.VALUE, row).Value = filterItem.GetResolvedValue
+                    dgvFilter.Item(FilterWindowColumnIndex.Value1, row).Value = filterItem.Value(0)
+                    dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Value = filterItem.Value(1)
+                    dgvFilter.Item(FilterWindowColumnIndex.Resolved, row).Value = filterItem.GetResolvedValue
             End Select
 
             'show is the field is single valued
             If filterItem.IsSingleValue Then
-                With dgvFilter.Item(FilterWindowColumnIndex.TO, row)
+                With dgvFilter.Item(FilterWindowColumnIndex.Value2, row)
                     .Value = ""
                     .ReadOnly = True
                     .Style.BackColor = _colours.CellReadOnly
                 End With
-                With dgvFilter.Item(FilterWindowColumnIndex.HELP, row)
+                With dgvFilter.Item(FilterWindowColumnIndex.Lookup, row)
                     .ReadOnly = True
                     .Style.BackColor = _colours.CellReadOnly
                 End With
             Else
-                With dgvFilter.Item(FilterWindowColumnIndex.TO, row)
+                With dgvFilter.Item(FilterWindowColumnIndex.Value2, row)
                     .ReadOnly = False
                     .Style.BackColor = System.Drawing.SystemColors.Window
                 End With
@@ -128,7 +128,7 @@ Partial Public Class QueryDefinitionControl
                     ReDim items(_queryModes.Keys.Count - 1)
                     _queryModes.Keys.CopyTo(items, 0)
                     comboBox.Items.AddRange(items)
-                    dgvFilter.Item(FilterWindowColumnIndex.FROM, row) = comboBox
+                    dgvFilter.Item(FilterWindowColumnIndex.Value1, row) = comboBox
                     ' Items(0) is the fallback when no mode's code matches CodePath. This needs
                     ' _queryModes to hold at least one entry, because Items(0) throws on an empty
                     ' list.
@@ -157,7 +157,7 @@ Partial Public Class QueryDefinitionControl
                     ReDim items(_products.Keys.Count - 1)
                     _products.Keys.CopyTo(items, 0)
                     comboBox.Items.AddRange(items)
-                    dgvFilter.Item(FilterWindowColumnIndex.FROM, row) = comboBox
+                    dgvFilter.Item(FilterWindowColumnIndex.Value1, row) = comboBox
                     ' If no product code matches CodePath, the combo value is left unset.
                     For Each key As String In _products.Keys
                         If _products(key).ToUpper = filterItem.CodePath.ToUpper Then
@@ -170,7 +170,7 @@ Partial Public Class QueryDefinitionControl
                     ' "lookup" key must exist in _icons, or the indexer throws.
                     Dim Button3 As CommonDataGridViewImageButtonCell = New CommonDataGridViewImageButtonCell(dgvFilter)
                     Button3.Image = CType(_icons("lookup").ToBitmap, Image)
-                    dgvFilter.Item(FilterWindowColumnIndex.HELP, row) = Button3
+                    dgvFilter.Item(FilterWindowColumnIndex.Lookup, row) = Button3
             End Select
 
             ' The filter item is stored in the Tag of the ICON cell, so this must run before that
@@ -187,25 +187,25 @@ Partial Public Class QueryDefinitionControl
                     ' Replacing a cell drops its Tag, so the new image cell copies it over.
                     ' Without this the row would lose its filter item, and FilterItemGet would
                     ' return Nothing for it.
-                    cellCellStyle.Tag = dgvFilter.Item(FilterWindowColumnIndex.ICON, row).Tag
+                    cellCellStyle.Tag = dgvFilter.Item(FilterWindowColumnIndex.Icon, row).Tag
                     cellCellStyle.ToolTipText = filterItem.Comments
-                    dgvFilter.Item(FilterWindowColumnIndex.ICON, row) = cellCellStyle
+                    dgvFilter.Item(FilterWindowColumnIndex.Icon, row) = cellCellStyle
                 Catch
                 End Try
             End If
 
             'Colour in the referenced cells
             If filterItem.IsReferenceWithoutValueIndicator(0) Then
-                dgvFilter.Item(FilterWindowColumnIndex.FROM, row).Style.BackColor = _colours.CellReference
+                dgvFilter.Item(FilterWindowColumnIndex.Value1, row).Style.BackColor = _colours.CellReference
             Else
-                dgvFilter.Item(FilterWindowColumnIndex.FROM, row).Style.BackColor = _colours.CellNormal
+                dgvFilter.Item(FilterWindowColumnIndex.Value1, row).Style.BackColor = _colours.CellNormal
             End If
             ' Single-valued rows are skipped so that the read-only colour set on TO above is kept.
             If filterItem.IsSingleValue = False Then
                 If filterItem.IsReferenceWithoutValueIndicator(1) Then
-                    dgvFilter.Item(FilterWindowColumnIndex.TO, row).Style.BackColor = _colours.CellReference
+                    dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Style.BackColor = _colours.CellReference
                 Else
-                    dgvFilter.Item(FilterWindowColumnIndex.TO, row).Style.BackColor = _colours.CellNormal
+                    dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Style.BackColor = _colours.CellNormal
                 End If
             End If
 
@@ -215,10 +215,10 @@ Partial Public Class QueryDefinitionControl
                      csDtoQuery.LS_QUERY_FILTER_ACTION.LS_QUERY_FILTER_ACTION_GREATERTHEN, _
                      csDtoQuery.LS_QUERY_FILTER_ACTION.LS_QUERY_FILTER_ACTION_LESSTHEN
 
-                    dgvFilter.Comment(FilterWindowColumnIndex.FROM, row) = Nothing
+                    dgvFilter.Comment(FilterWindowColumnIndex.Value1, row) = Nothing
 
                 Case Else
-                    dgvFilter.Comment(FilterWindowColumnIndex.FROM, row) = New CommonDataGridViewMain.CommonDataGridViewCellCommentValue(Translate("@FILTER_COMP_OP"), Me.ConvertFilterActionToText(filterItem.Action), ToolTipIcon.Info)
+                    dgvFilter.Comment(FilterWindowColumnIndex.Value1, row) = New CommonDataGridViewMain.CommonDataGridViewCellCommentValue(Translate("@FILTER_COMP_OP"), Me.ConvertFilterActionToText(filterItem.Action), ToolTipIcon.Info)
 
             End Select
 
@@ -483,7 +483,7 @@ Partial Public Class QueryDefinitionControl
 
     Private Sub FilterItemSet(ByVal filterItem As qdFilterItem, ByVal Row As Integer)
         Try
-            dgvFilter.Item(FilterWindowColumnIndex.ICON, Row).Tag = filterItem
+            dgvFilter.Item(FilterWindowColumnIndex.Icon, Row).Tag = filterItem
         Catch ex As Exception
             _agora.Debug.Warning(ex.Message)
         End Try
@@ -492,7 +492,7 @@ Partial Public Class QueryDefinitionControl
     Private Function FilterItemGet(ByVal row As Integer) As qdFilterItem
         Try
             Dim filterItem As qdFilterItem
-            filterItem = CType(dgvFilter.Item(FilterWindowColumnIndex.ICON, row).Tag, qdFilterItem)
+            filterItem = CType(dgvFilter.Item(FilterWindowColumnIndex.Icon, row).Tag, qdFilterItem)
             Return filterItem
         Catch ex As Exception
             _agora.Debug.Warning(ex.Message)
@@ -536,7 +536,7 @@ Partial Public Class QueryDefinitionControl
             If row <> -1 Then
                 ' The cursor is placed on the FROM cell so that the user can type the value of the
                 ' filter just dropped.
-                dgvFilter.CurrentCell = dgvFilter.Item(FilterWindowColumnIndex.FROM, row)
+                dgvFilter.CurrentCell = dgvFilter.Item(FilterWindowColumnIndex.Value1, row)
                 dgvFilter.Focus()
             End If
         Catch ex As Exception

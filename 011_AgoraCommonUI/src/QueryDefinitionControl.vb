@@ -35,7 +35,7 @@ Partial Public Class QueryDefinitionControl
     Friend lblFilters As CommonLabelGradient
     Friend WithEvents dgvOutput As CommonDataGridView
 
-    Private _agora As csAgora
+    Private _agora As Gateway.csAgora
     Private _referenceProvider As CommonUIReferenceProvider
     Private _queryModes As Dictionary(Of String, String)
     Private _products As Dictionary(Of String, String)

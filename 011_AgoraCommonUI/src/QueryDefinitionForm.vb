@@ -7,7 +7,7 @@ Imports Agora.Engine
 
 Public Class QueryDefinitionForm
 
-  Private _agora As csAgora
+  Private _agora As Gateway.csAgora
   Private _referenceProvider As CommonUIReferenceProvider
 
   Private _querySql As String = ""
@@ -100,7 +100,7 @@ Public Class QueryDefinitionForm
     InitialiseKeyDownHandler()
 
     ' Load the query icon
-    Me.Icon = CommonBase.Resources.GetIcon(Agora.Common.UI.CommonUiBase.Icons, "query", CommonIconStyle.Large)
+    Me.Icon = CommonBase.Resources.GetIcon(Agora.Common.UI.CommonUiBase.Icons, "query", CommonIconStyle.Xp32)
 
     ' Autotranslate the form
     CommonUIBase.TranslateForm(Me)

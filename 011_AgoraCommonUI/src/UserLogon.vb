@@ -1,4 +1,5 @@
-Imports Agora.CommonUI.Base
+Imports Agora.Common.UI
+Imports Agora.Common.UI.Base
 Imports Agora.Gateway
 Imports Agora.Engine
 Imports Agora.Engine.csEngineConstants
@@ -90,9 +91,9 @@ Public Class UserLogon
     Private _Cancelled As Boolean = True
     Private _WindowCaptionLangKey As String = ""
     Private _SuppressMessages As Boolean
-    Private _Agora As csAgora
+    Private _Agora As Gateway.csAgora
 
-    Public Sub New(ByRef Agora As csAgora)
+    Public Sub New(ByRef Agora As Gateway.csAgora)
         _Agora = Agora
     End Sub
 

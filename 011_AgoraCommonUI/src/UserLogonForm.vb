@@ -1,7 +1,7 @@
 #Region "Imports"
 
 Imports Agora.Engine.csEngineConstants
-Imports Agora.Common.UI.Base.ITranslateInterface
+Imports Agora.Common.UI.Base
 
 Imports Agora.Engine.csDtoUser
 

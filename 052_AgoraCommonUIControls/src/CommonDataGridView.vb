@@ -73,13 +73,13 @@ Public Class CommonDataGridView
     CommonUiBase.Initialise()
 
     _imagesSortNormal.Add(CommonDataGridViewSortMode.Ascending, _
-        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort ascending", CommonIconStyle.Normal).ToBitmap)
+        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort ascending", CommonIconStyle.Xp16).ToBitmap)
     _imagesSortNormal.Add(CommonDataGridViewSortMode.Descending, _
-        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort descending", CommonIconStyle.Normal).ToBitmap)
+        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort descending", CommonIconStyle.Xp16).ToBitmap)
     _imagesSortSelected.Add(CommonDataGridViewSortMode.Ascending, _
-        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort ascending selected", CommonIconStyle.Normal).ToBitmap)
+        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort ascending selected", CommonIconStyle.Xp16).ToBitmap)
     _imagesSortSelected.Add(CommonDataGridViewSortMode.Descending, _
-        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort descending selected", CommonIconStyle.Normal).ToBitmap)
+        CommonBase.Resources.GetIcon(CommonUiBase.Icons, "sort descending selected", CommonIconStyle.Xp16).ToBitmap)
 
   End Sub
 
@@ -484,8 +484,8 @@ Public Class CommonDataGridView
 
   End Sub
 
-  Protected Overrides Sub SetSelectedCellCore(columnIndex As [Integer], _
-                                              rowIndex As [Integer], _
+  Protected Overrides Sub SetSelectedCellCore(columnIndex As Integer, _
+                                              rowIndex As Integer, _
                                               selected As [Boolean])
     MyBase.SetSelectedCellCore(columnIndex, rowIndex, selected)
   End Sub

@@ -44,7 +44,7 @@ Public Class CommonDataGridViewColumn
         Dim g As Graphics = _dgv.CreateGraphics
         Dim headerTextRowSize As SizeF
         For i As Integer = 0 To _headerTextByRow.Count - 1
-            headerTextRowSize = g.MeasureString(_headerTextByRow.Item(i), _dgv.Columns.Item(Me.Index).InheritedStyle.Font)
+            headerTextRowSize = g.MeasureString(_headerTextByRow.Item(i), ColumnFont(_dgv.Columns.Item(Me.Index)))
             If headerTextRowSize.Width + 10 > columnWidth Then
                 columnWidth = CInt(headerTextRowSize.Width) + 10
             End If
@@ -160,7 +160,7 @@ Public Class CommonDataGridViewColumn
             valueText = String.Join(vbLf & vbLf, valueList.ToArray)
         Else
             ' else add excess on end
-            Dim endText As New Text.StringBuilder
+            Dim endText As New System.Text.StringBuilder
             For i As Integer = 0 To valueRows.Length - 1
                 ' Rows past ColumnHeaderRowCount fold into the last row: A, B, C, D with two
                 ' header rows stores A and "B - C - D".
@@ -176,6 +176,7 @@ Public Class CommonDataGridViewColumn
 
 
         ' sync text and list construstions
+        _headerText = valueText
         SynchroniseHeaderTextStringFromList()
 
         Return valueText

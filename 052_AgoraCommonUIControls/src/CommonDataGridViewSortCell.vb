@@ -94,7 +94,7 @@ Partial Public Class CommonDataGridViewSortCell
             Dim sizeOfString As Size
             Dim startLocation As Point
             Dim clientRectangle As Rectangle
-            Dim stringMeasureString As SizeF = graphics.MeasureString("...", _dgv.Columns(ColumnIndex).InheritedStyle.Font)
+            Dim stringMeasureString As SizeF = graphics.MeasureString("...", ColumnFont(_dgv.Columns(ColumnIndex)))
 
             sizeOfString = New Size(CType(stringMeasureString.Width, Integer), CType(stringMeasureString.Height, Integer))
 
@@ -108,7 +108,7 @@ Partial Public Class CommonDataGridViewSortCell
             Else
                 penColour = SystemBrushes.GrayText
             End If
-            graphics.DrawString("...", _dgv.Columns(ColumnIndex).InheritedStyle.Font, penColour, CType(clientRectangle.X, Single), CType(clientRectangle.Y, Single), _drawingStringFormat)
+            graphics.DrawString("...", ColumnFont(_dgv.Columns(ColumnIndex)), penColour, CType(clientRectangle.X, Single), CType(clientRectangle.Y, Single), _drawingStringFormat)
 
         Else
             _sizeTooSmall = False
@@ -349,7 +349,7 @@ Partial Public Class CommonDataGridViewSortCell
             penColour = SystemBrushes.GrayText
         End If
 
-        g.DrawString(_drawingText, _dgv.Columns(ColumnIndex).InheritedStyle.Font, penColour, CType(_drawingRectangleText.X, Single), CType(_drawingRectangleText.Y, Single), _drawingStringFormat)
+        g.DrawString(_drawingText, ColumnFont(_dgv.Columns(ColumnIndex)), penColour, CType(_drawingRectangleText.X, Single), CType(_drawingRectangleText.Y, Single), _drawingStringFormat)
 
         ' The dashed box shows the text is clickable; it appears only when sorted, matching
         ' the click handler.

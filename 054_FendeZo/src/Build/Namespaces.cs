@@ -4,6 +4,7 @@ namespace AlnoLix.APIServer { }
 namespace AlnoLix.ComLibrary { }
 namespace AlnoLix.Runtime.Exceptions { }
 namespace AlnoLix.SSO.Configuration { }
+namespace AlnoLix.SSOAuthentication { }
 namespace AlnoLix.ServerAPI.Cache { }
 namespace AlnoLix.ServerAPI.Connect { }
 namespace AlnoLix.ServerAPI.CrossUnion { }

@@ -48,7 +48,9 @@ namespace AlnoLix.Tools.Configuration
 		MsSql,
 		Oracle,
 		OracleThin,
-		MySql
+		MySql,
+		SqlServer2000,
+		ActiveDirectory
 	}
 
 	public interface IRepositoryDatabase

@@ -41,7 +41,8 @@ namespace AlnoLix.LogAPI
 	{
 		CriticalError = 1,
 		Error = 2,
-		Warning = 3
+		Warning = 3,
+		COMTREE = 4
 	}
 
 	public interface ILogObject

@@ -2,6 +2,8 @@
 -- classes name it (ObjectType()), with the columns of its members and the workflow stamps;
 -- "type + History" holds each checked-in version (HistoryID is the object's ID).
 CREATE TABLE IF NOT EXISTS CosInfo (ID CHAR(36) NOT NULL PRIMARY KEY);
+-- Sign-on tickets that the sign-in service issued, checked at the login of a session.
+CREATE TABLE IF NOT EXISTS SsoTicket (Ticket VARCHAR(64) NOT NULL PRIMARY KEY, UserName VARCHAR(100) NOT NULL, Expires DATETIME NOT NULL);
 CREATE TABLE IF NOT EXISTS Property (ObjectType VARCHAR(100) NOT NULL, IDObject CHAR(36) NOT NULL, Name VARCHAR(200) NOT NULL, Value TEXT, PRIMARY KEY (ObjectType, IDObject, Name));
 CREATE TABLE IF NOT EXISTS PropertyHistory (ObjectType VARCHAR(100) NOT NULL, IDObject CHAR(36) NOT NULL, StampVersion INT NOT NULL, Name VARCHAR(200) NOT NULL, Value TEXT);
 CREATE TABLE IF NOT EXISTS `PreferredModelRoleAuthorizationObject` (`ID` CHAR(36) NOT NULL, `IDProjectOrModel` CHAR(36) NULL, `IDAuthorizationObject` CHAR(36) NULL, `IDRole` CHAR(36) NULL, `IDVisualFramework` CHAR(36) NULL, `IDApplicationPlanning` CHAR(36) NULL, `StampStatus` INT NOT NULL DEFAULT 0, `StampVersion` INT NOT NULL DEFAULT 0, `StampTime` DATETIME NULL, `StampActor` VARCHAR(100) NULL, PRIMARY KEY (`ID`));

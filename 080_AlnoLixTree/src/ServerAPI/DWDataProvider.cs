@@ -13,7 +13,7 @@ namespace AlnoLix.ServerAPI.Data
 	/// columns StampStatus, StampVersion, StampTime and StampActor; its history is kept in the
 	/// table "type + History" with one row per checked-in version.
 	/// </summary>
-	public class DWDataProvider : IDWCoreSQL, IDWCoreDataObject
+	public partial class DWDataProvider : IDWCoreSQL, IDWCoreDataObject
 	{
 		internal const string STAMP_STATUS = "StampStatus";
 		internal const string STAMP_VERSION = "StampVersion";
@@ -21,7 +21,7 @@ namespace AlnoLix.ServerAPI.Data
 		internal const string STAMP_ACTOR = "StampActor";
 
 		private readonly string m_ConnectionString;
-		private readonly string m_Actor;
+		private string m_Actor;
 		private MySqlConnection m_Connection;
 		private MySqlTransaction m_Transaction;
 
@@ -276,13 +276,17 @@ namespace AlnoLix.ServerAPI.Data
 		private string m_Culture = string.Empty;
 
 		/// <summary>
-		/// Opens the session on the repository of this connection; the ticket of the sign-in
-		/// service is not checked here (the account of the connection is the session's).
+		/// Opens the session for the user of a ticket that the sign-in service issued (table
+		/// SsoTicket) and that has not expired; the session then acts for that user.
 		/// </summary>
 		public bool Login(string repositoryName, string ticket, string culture)
 		{
 			m_Culture = culture ?? string.Empty;
-			return Connection.State == System.Data.ConnectionState.Open;
+			DataTable dt = Fill("SELECT UserName FROM SsoTicket WHERE Ticket=@p0 AND Expires > @p1", new object[] { ticket ?? string.Empty, DateTime.Now });
+			if (dt.Rows.Count == 0)
+				return false;
+			m_Actor = dt.Rows[0][0].ToString();
+			return true;
 		}
 
 		/// <summary>The id of the session's user (the actor's authorization object).</summary>

@@ -39,5 +39,8 @@ namespace AlnoLix.ServerAPI.Database
 		void RollbackTransaction();
 		bool InTransaction();
 		bool InnerTransactionRollbacked();
+
+		bool ChangePassword(string oldPassword, string newPassword);
+		string CasProxyTicket(string service);
 	}
 }

@@ -16,5 +16,6 @@ namespace Dorveren.BI.Repository.Sso
 	public interface ISsoProviderInformations : IEnumerable
 	{
 		int Count { get; }
+		ISsoProviderInformation this[int index] { get; }
 	}
 }

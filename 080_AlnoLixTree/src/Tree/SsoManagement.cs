@@ -42,6 +42,11 @@ namespace AlnoLix.Tree
 				get { return m_List.Count; }
 			}
 
+			public ISsoProviderInformation this[int index]
+			{
+				get { return m_List[index]; }
+			}
+
 			public IEnumerator GetEnumerator()
 			{
 				return m_List.GetEnumerator();

@@ -44,7 +44,7 @@ Public Class csBean
             ' Without a user name no session is started and Nothing is returned.
             If LocalUser.Trim = "" Then Return DS
             FeedBackProcedure = "QueryDataSetWithConnection"
-            WorkAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.LS_APPLICATION_FENTENO_WEBSERVICE, SessionID, Server, FeedBackProcedure)
+            WorkAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, SessionID, Server, FeedBackProcedure)
         Catch
         End Try
         Try

@@ -75,7 +75,7 @@ Public Class csDebug
     Public Function ShowError(ByVal Location As String, ByVal Description As String) As Boolean
         ' In silent mode the error is only logged. If Logging is off, it is lost.
         If _Agora.System.SilentRunning = True Then
-            Log(Location, Description, csEngineConstants.LS_DEBUG_TYPE.DEBUG_ERROR)
+            Log(Location, Description, csEngineConstants.LS_DEBUG_TYPE.IS_ERROR)
 
         Else
             If _Agora.LocalClient Is Nothing = True Then
@@ -92,7 +92,7 @@ Public Class csDebug
 
     Public Function ShowInfo(ByVal Location As String, ByVal Description As String) As Boolean
         If _Agora.System.SilentRunning = True Then
-            Log(Location, Description, csEngineConstants.LS_DEBUG_TYPE.DEBUG_TEXT)
+            Log(Location, Description, csEngineConstants.LS_DEBUG_TYPE.IS_INFO)
 
         Else
             If _Agora.LocalClient Is Nothing = True Then
@@ -127,7 +127,7 @@ Public Class csDebug
     ''' that overload needs no ParamArray expansion.
     ''' </summary>
     Public Sub Log(ByVal errorText As String, ByVal ParamArray otherText() As String)
-        Log(csEngineConstants.LS_DEBUG_TYPE.DEBUG_TEXT, errorText, otherText)
+        Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, errorText, otherText)
     End Sub
 
     Public Sub Log(ByVal style As csEngineConstants.LS_DEBUG_TYPE, ByVal errorText As String, ByVal ParamArray otherText() As String)
@@ -148,7 +148,7 @@ Public Class csDebug
     End Sub
 
     Public Sub Log(ByVal errorText As String, ByVal strings As ArrayList)
-        Log(csEngineConstants.LS_DEBUG_TYPE.DEBUG_TEXT, errorText, strings)
+        Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, errorText, strings)
     End Sub
 
     Public Sub Log(ByVal style As csEngineConstants.LS_DEBUG_TYPE, ByVal errorText As String, ByVal strings As ArrayList)

@@ -365,7 +365,7 @@ Public Class csFentenoProduct
       ' Format is ClientApp/Computer@Domain:User, identifying the calling method, machine and
       ' Windows user.
       Dim UserID As String = ClientApp & "/" & SystemInformation.ComputerName & "@" & SystemInformation.UserDomainName & ":" & SystemInformation.UserName
-      Select Case oWebService.SessionStart(SessionID, UserID, WS.Stubs.Alrivik.LS_SESSION_CONTROL.Multi, SessionID, InfoMessage)
+      Select Case oWebService.SessionStart(SessionID, UserID, WS.Stubs.Alrivik.LS_SESSION_CONTROL.ASSIGN_ID, SessionID, InfoMessage)
         ' Only OK keeps the proxy. Any other start result yields Nothing.
         Case WS.Stubs.Alrivik.LS_SESSION_START.OK
 

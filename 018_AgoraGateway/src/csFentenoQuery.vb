@@ -55,7 +55,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -84,7 +84,7 @@ Public Class csFentenoQuery
         If zFeedBack Is Nothing Then
           Dim zError As String = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " clFeedBack is nothing"
           Dim clFeedBack As New csDtoQueryFeedBackList
-          clFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, zError, zError, "")
+          clFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, zError, zError, "")
           Return clFeedBack
         Else
           ' The service's list is copied back only when the feedback has no items. Otherwise the
@@ -108,7 +108,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -167,7 +167,7 @@ Public Class csFentenoQuery
         If zFeedBack Is Nothing Then
           Dim zError As String = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " clFeedBack is nothing"
           Dim clFeedBack As New csDtoQueryFeedBackList
-          clFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, zError, zError, "")
+          clFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, zError, zError, "")
           Return clFeedBack
         Else
           ' pRecordSet is replaced only when there are no feedback items. With any item the
@@ -191,7 +191,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -268,7 +268,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -388,7 +388,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -427,7 +427,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -457,7 +457,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -496,7 +496,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -525,7 +525,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -576,7 +576,7 @@ Public Class csFentenoQuery
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -609,7 +609,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -652,7 +652,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -705,7 +705,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -747,7 +747,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, "", "")
       Return zFeedBack
     End Try
@@ -788,7 +788,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, "", pCodePath)
       Return zFeedBack
     End Try
@@ -854,7 +854,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -892,7 +892,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -931,7 +931,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
         zError, zError, "")
       Return zFeedBack
     End Try
@@ -968,7 +968,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1012,7 +1012,7 @@ Public Class csFentenoQuery
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
       ' Only two text arguments are passed here, so this goes to a different Add overload from the
       ' four-argument calls elsewhere.
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError)
       Return zFeedBack
     End Try
@@ -1049,7 +1049,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError)
       Return zFeedBack
     End Try
@@ -1081,7 +1081,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1114,7 +1114,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1145,7 +1145,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1178,7 +1178,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1205,7 +1205,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1237,7 +1237,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1268,7 +1268,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1301,7 +1301,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1328,7 +1328,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1355,7 +1355,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1385,7 +1385,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1412,7 +1412,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1442,7 +1442,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1469,7 +1469,7 @@ Public Class csFentenoQuery
       Dim zError As String = _
         Me.GetType.FullName & "." & _
         System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, _
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, _
                      zError, zError, "")
       Return zFeedBack
     End Try
@@ -1494,7 +1494,7 @@ Public Class csFentenoQuery
       Dim zError As String = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, zError, zError, "")
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, zError, zError, "")
       Return zFeedBack
     End Try
 
@@ -1514,7 +1514,7 @@ Public Class csFentenoQuery
       Dim zError As String = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, zError, zError, "")
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, zError, zError, "")
       Return zFeedBack
     End Try
 
@@ -1534,7 +1534,7 @@ Public Class csFentenoQuery
       Dim zError As String = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & ex.Message
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, zError)
       Dim zFeedBack As New csDtoQueryFeedBackList
-      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.errInternalError, zError, zError, "")
+      zFeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, zError, zError, "")
       Return zFeedBack
     End Try
 

@@ -216,20 +216,23 @@ Public Class csLibrary
                         .Columns.Item(idxColumn).IsNumeric = wsRecordSet.Columns.Item(idxColumn).IsNumeric
                         .Columns.Item(idxColumn).Length = wsRecordSet.Columns.Item(idxColumn).Length
                         Select Case wsRecordSet.Columns.Item(idxColumn).DataType
-                            Case LS_ALCHEMY_FIELD_VARTYPE.BYTES : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.BYTES
-                            Case LS_ALCHEMY_FIELD_VARTYPE.STRING : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.STRING
-                            Case LS_ALCHEMY_FIELD_VARTYPE.DATETIME : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.DATETIME
-                            Case LS_ALCHEMY_FIELD_VARTYPE.DOUBLE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.DOUBLE
-                            Case LS_ALCHEMY_FIELD_VARTYPE.INT : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.INT
-                            Case LS_ALCHEMY_FIELD_VARTYPE.INTEGER : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.INTEGER
-                            Case LS_ALCHEMY_FIELD_VARTYPE.UNKNOWN : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.UNKNOWN
-                            Case LS_ALCHEMY_FIELD_VARTYPE.DECIMAL : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.DECIMAL
-                            Case LS_ALCHEMY_FIELD_VARTYPE.SRDM_LOB : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.SRDM_LOB
-                            Case LS_ALCHEMY_FIELD_VARTYPE.SRDM_USER : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.SRDM_USER
-                            Case LS_ALCHEMY_FIELD_VARTYPE.XDOC_VERSION : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.XDOC_VERSION
-                            Case LS_ALCHEMY_FIELD_VARTYPE.XFILE_RECORD : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.XFILE_RECORD
-                            Case LS_ALCHEMY_FIELD_VARTYPE.ENUM_YESNO : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ENUM_YESNO
-                            Case Else : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.STRING
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_STRING : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_DATE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_LONG : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_PERIOD : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_PERIOD
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME_SEC : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME_SEC
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_TIME : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_TIME_SEC : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME_SEC
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_INCLUDE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_INCLUDE
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_EXCLUDE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_EXCLUDE
+                            Case LS_ALCHEMY_FIELD_VARTYPE.IS_NODE : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_NODE
+                            Case Else : .Columns.Item(idxColumn).DataType = Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING
                         End Select
                         .Columns.Item(idxColumn).CodePath = wsRecordSet.Columns.Item(idxColumn).CodePath
                     Next
@@ -257,13 +260,13 @@ Public Class csLibrary
                     For idxColumn = 0 To sz
                         .Item(idxColumn) = New Engine.csDtoRecordSetItem
                         Select Case wsRecordSet.Item(idxColumn).Category
-                            Case LS_RECORDSET_ROW_CATAGORY.header : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.header
-                            Case LS_RECORDSET_ROW_CATAGORY.record : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.record
-                            Case LS_RECORDSET_ROW_CATAGORY.sum : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.sum
-                            Case LS_RECORDSET_ROW_CATAGORY.sum_cff : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.sum_cff
-                            Case LS_RECORDSET_ROW_CATAGORY.sum_cfp : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.sum_cfp
-                            Case LS_RECORDSET_ROW_CATAGORY.sum_cof : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.sum_cof
-                            Case LS_RECORDSET_ROW_CATAGORY.sum_cop : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.sum_cop
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_NORMAL : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_NORMAL
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_GRAND_TOTAL : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_GRAND_TOTAL
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_1 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_1
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_2 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_2
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_3 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_3
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_4 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_4
+                            Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_5 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_5
                             Case Else : _Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, "unhandled enum " & wsRecordSet.Item(idxColumn).Category.ToString)
                                 GoTo ReturnNull
                         End Select
@@ -308,9 +311,9 @@ ReturnNull:
             clTarget.CodePath = wsLookup.CodePath
 
             Select Case wsLookup.SelectionMode
-                Case LS_LOOKUP_SELECT_MODE.multiple : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.multiple
-                Case LS_LOOKUP_SELECT_MODE.single : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.single
-                Case LS_LOOKUP_SELECT_MODE.none : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.none
+                Case LS_LOOKUP_SELECT_MODE.IS_SINGLE : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.IS_SINGLE
+                Case LS_LOOKUP_SELECT_MODE.IS_RANGE : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.IS_RANGE
+                Case LS_LOOKUP_SELECT_MODE.IS_MULIPLE : clTarget.SelectionMode = Engine.csDtoLookup.LS_LOOKUP_SELECT_MODE.IS_MULIPLE
             End Select
 
             If wsLookup.Value Is Nothing Then
@@ -326,26 +329,27 @@ ReturnNull:
             End If
 
             Select Case wsLookup.DataType
-                Case LS_LOOKUP_DATATYPE.decimal : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.decimal
-                Case LS_LOOKUP_DATATYPE.integer : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.integer
-                Case LS_LOOKUP_DATATYPE.string : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.string
-                Case LS_LOOKUP_DATATYPE.longinteger : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.longinteger
-                Case LS_LOOKUP_DATATYPE.logical : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.logical
-                Case LS_LOOKUP_DATATYPE.datetime : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.datetime
-                Case LS_LOOKUP_DATATYPE.undefined : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.undefined
+                Case LS_LOOKUP_DATATYPE.IS_STRING : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_STRING
+                Case LS_LOOKUP_DATATYPE.IS_NUMBER : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_NUMBER
+                Case LS_LOOKUP_DATATYPE.IS_PERIOD : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_PERIOD
+                Case LS_LOOKUP_DATATYPE.IS_TABLE : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_TABLE
+                Case LS_LOOKUP_DATATYPE.IS_PRODUCT : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_PRODUCT
+                Case LS_LOOKUP_DATATYPE.IS_DATE : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_DATE
+                Case LS_LOOKUP_DATATYPE.IS_TIME : clTarget.DataType = Engine.csDtoLookup.LS_LOOKUP_DATATYPE.IS_TIME
                 Case Else : _Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, "Unhandled clLookup.DataType enum " & wsLookup.DataType.ToString)
             End Select
 
             Select Case wsLookup.Category
-                Case LS_LOOKUP_CATEGORY.dynamic : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.dynamic : clTarget.Details = New Engine.csDtoLookupDynamicList
-                Case LS_LOOKUP_CATEGORY.fixed : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.fixed : clTarget.Details = New Engine.csDtoLookupFixedList
-                Case LS_LOOKUP_CATEGORY.hierarchy_managed : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.hierarchy_managed : clTarget.Details = New Engine.csDtoLookupHierarchyList
-                Case LS_LOOKUP_CATEGORY.hierarchy_unmanaged : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.hierarchy_unmanaged : clTarget.Details = New Engine.csDtoLookupHierarchyList
-                Case LS_LOOKUP_CATEGORY.period : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.period : clTarget.Details = New Engine.csDtoLookupPeriodList
-                Case LS_LOOKUP_CATEGORY.days : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.days : clTarget.Details = New Engine.csDtoLookupDateList
-                Case LS_LOOKUP_CATEGORY.years : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.years : clTarget.Details = New Engine.csDtoLookupDynamicList
-                Case LS_LOOKUP_CATEGORY.system_organisation : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.system_organisation : clTarget.Details = New Engine.csDtoLookupDynamicList
-                Case LS_LOOKUP_CATEGORY.yearsmonths : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.yearsmonths : clTarget.Details = New Engine.csDtoLookupDynamicList
+                Case LS_LOOKUP_CATEGORY.IS_NONE : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_NONE
+                Case LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST : clTarget.Details = New Engine.csDtoLookupDynamicList
+                Case LS_LOOKUP_CATEGORY.IS_FIXED_LIST : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_LIST : clTarget.Details = New Engine.csDtoLookupFixedList
+                Case LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY : clTarget.Details = New Engine.csDtoLookupHierarchyList
+                Case LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY : clTarget.Details = New Engine.csDtoLookupHierarchyList
+                Case LS_LOOKUP_CATEGORY.IS_PERIOD : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_PERIOD : clTarget.Details = New Engine.csDtoLookupPeriodList
+                Case LS_LOOKUP_CATEGORY.IS_DATE : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DATE : clTarget.Details = New Engine.csDtoLookupDateList
+                Case LS_LOOKUP_CATEGORY.IS_TIME : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_TIME
+                Case LS_LOOKUP_CATEGORY.IS_NUMBER : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_NUMBER
+                Case LS_LOOKUP_CATEGORY.IS_STRING : clTarget.Category = Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_STRING
                 Case Else : _Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, "Unhandled clLookup.Category enum " & clTarget.Category.ToString)
             End Select
 
@@ -427,7 +431,7 @@ ReturnNull:
             _Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, ex.Message)
             clError = New Engine.csDtoQueryFeedBackList
             sMessage = Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name & " " & ex.Message
-            clError.Add(Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.severe_error, sMessage, sMessage, "")
+            clError.Add(Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.IS_ERR_SYSTEM, sMessage, sMessage, "")
             Return clError
         End Try
 

@@ -277,9 +277,9 @@ Public Class csSystem
 
                 'check we can connect to webservice and
                 'store session id
-                ret = _Agora.WebService.SessionStart(_SessionID, _ClientReference, LS_SESSION_CONTROL.LS_USE_ONE, _SessionID, ErrorMessage)
+                ret = _Agora.WebService.SessionStart(_SessionID, _ClientReference, LS_SESSION_CONTROL.ASSIGN_ID, _SessionID, ErrorMessage)
                 Select Case ret
-                    Case LS_SESSION_START.LS_SESSION_RUNNING 'this is ok
+                    Case LS_SESSION_START.OK 'this is ok
                     Case Else
                         ' Only WebService is released. WebServiceAdmin, _WebServiceMode,
                         ' _ApplicationID and _ClientReference keep the values set above.
@@ -300,7 +300,7 @@ Public Class csSystem
 
                 lngRet = _Agora.LocalClient.Engine.System.Start("ENGINE_START_PASSWORD", ApplicationID, False)
                 Select Case lngRet
-                    Case csEngineConstants.LS_START.LS_START_SUCCESSFUL
+                    Case csEngineConstants.LS_START.IS_OK
                         ' In local mode the gateway makes the session ID itself and hands it
                         ' to the engine. SessionShutdown later checks that the two still
                         ' match.
@@ -408,7 +408,7 @@ Public Class csSystem
                     ' Cleared before the result is checked, so a failed terminate still leaves
                     ' the gateway without a session. ErrorMessage then holds the enum name.
                     _SessionID = ""
-                    If varRet <> LS_SESSION_TERMINATE.LS_SESSION_TERMINATE_SUCCESSFUL Then
+                    If varRet <> LS_SESSION_TERMINATE.OK Then
                         'something is wrong
                         ErrorMessage = varRet.ToString
                         Return False

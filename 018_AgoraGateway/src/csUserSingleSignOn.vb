@@ -230,66 +230,66 @@ Public Class csUserSingleSignOn
         ' NB You need to approve every language you pass so it can be checked at a higher level!
         Select Case ConvertTo
             Case "0", "00", "ENGLISH", "EN", "EN-US", "EN-AU", "EN-GB"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_ENGLISH
+                Language = csEngineConstants.LS_LANGUAGE.ENGLISH
             Case "1", "01", "JAPANESE", "JA", "JP"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_JAPANESE
+                Language = csEngineConstants.LS_LANGUAGE.JAPANESE
             Case "2", "02", "SPANISH", "Español".ToUpper, "ES"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_SPANISH
+                Language = csEngineConstants.LS_LANGUAGE.SPANISH
             Case "3", "03", "GERMAN", "Deutsch".ToUpper, "DE"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_GERMAN
+                Language = csEngineConstants.LS_LANGUAGE.GERMAN
             Case "4", "04", "FRENCH", "Français".ToUpper, "FR"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_FRENCH
+                Language = csEngineConstants.LS_LANGUAGE.FRENCH
             Case "5", "05", "ITALIAN", "Italiano".ToUpper, "IT"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_ITALIAN
+                Language = csEngineConstants.LS_LANGUAGE.ITALIAN
             Case "6", "06", "CHINESE_S", "CHS", "ZH-CHS", "ZH-CN"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_CHINESE_SIMPLIFIED
+                Language = csEngineConstants.LS_LANGUAGE.CHINESE_S
             Case "7", "07", "CHINESE_T", "CHT", "ZH-TW", "ZH-CHT", "ZH-HK"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_CHINESE_TRADITIONAL
+                Language = csEngineConstants.LS_LANGUAGE.CHINESE_T
             Case "8", "08", "KOREAN", "KR", "KO"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_KOREAN
+                Language = csEngineConstants.LS_LANGUAGE.KOREAN
             Case "9", "09", "INDONESIAN", "ID"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_INDONESIAN
+                Language = csEngineConstants.LS_LANGUAGE.INDONESIAN
             Case "10", "GREEK", "EL"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_GREEK
+                Language = csEngineConstants.LS_LANGUAGE.GREEK
             Case "11", "PORTUGUESE", "PT"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_PORTUGUESE
+                Language = csEngineConstants.LS_LANGUAGE.PORTUGUESE
             Case "12", "OTHER_1", "O1"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_OTHER_1
+                Language = csEngineConstants.LS_LANGUAGE.OTHER_1
             Case "13", "OTHER_2", "O2"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_OTHER_2
+                Language = csEngineConstants.LS_LANGUAGE.OTHER_2
             Case "14", "OTHER_3", "O3"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_OTHER_3
+                Language = csEngineConstants.LS_LANGUAGE.OTHER_3
             Case "15", "OTHER_4", "O4"
-                Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_OTHER_4
+                Language = csEngineConstants.LS_LANGUAGE.OTHER_4
             Case Else
                 ' Prefix matches run only after every exact code has failed. For example, "ES-MX"
                 ' becomes Spanish and "ZH-SG" is not recognized. The OTHER languages have no
                 ' prefix form.
                 Select Case True
                     Case ConvertTo Like "EN*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_ENGLISH
+                        Language = csEngineConstants.LS_LANGUAGE.ENGLISH
                     Case ConvertTo Like "JP*", ConvertTo Like "JA*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_JAPANESE
+                        Language = csEngineConstants.LS_LANGUAGE.JAPANESE
                     Case ConvertTo Like "ES*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_SPANISH
+                        Language = csEngineConstants.LS_LANGUAGE.SPANISH
                     Case ConvertTo Like "DE*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_GERMAN
+                        Language = csEngineConstants.LS_LANGUAGE.GERMAN
                     Case ConvertTo Like "FR*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_FRENCH
+                        Language = csEngineConstants.LS_LANGUAGE.FRENCH
                     Case ConvertTo Like "IT*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_ITALIAN
+                        Language = csEngineConstants.LS_LANGUAGE.ITALIAN
                     Case ConvertTo Like "ZH-C*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_CHINESE_SIMPLIFIED
+                        Language = csEngineConstants.LS_LANGUAGE.CHINESE_S
                     Case ConvertTo Like "ZH-T*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_CHINESE_TRADITIONAL
+                        Language = csEngineConstants.LS_LANGUAGE.CHINESE_T
                     Case ConvertTo Like "KO*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_KOREAN
+                        Language = csEngineConstants.LS_LANGUAGE.KOREAN
                     Case ConvertTo Like "ID*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_INDONESIAN
+                        Language = csEngineConstants.LS_LANGUAGE.INDONESIAN
                     Case ConvertTo Like "EL*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_GREEK
+                        Language = csEngineConstants.LS_LANGUAGE.GREEK
                     Case ConvertTo Like "PT*"
-                        Language = csEngineConstants.LS_LANGUAGE.LS_LANGUAGE_PORTUGUESE
+                        Language = csEngineConstants.LS_LANGUAGE.PORTUGUESE
                     Case Else
                         Return True
                 End Select

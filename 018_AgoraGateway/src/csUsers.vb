@@ -91,7 +91,7 @@ Public Class csUsers
 
       If Not _Agora.System.SessionActive Then
         _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, "No active Session")
-        Return LS_USER_VALIDATE.UNKNOWN_ERROR
+        Return LS_USER_VALIDATE.INTERNAL_ERROR
       End If
 
       If _IsUserDataLinkToken(UserCode) Then
@@ -423,14 +423,14 @@ Public Class csUsers
       If Not _Agora.System.SessionActive Then
         Message = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & vbLf & "There is no active Session. You must call System.SessionStart first."
         DeveloperMessage = Message
-        Return LS_USER_VALIDATE.UNKNOWN_ERROR
+        Return LS_USER_VALIDATE.INTERNAL_ERROR
       End If
 
       If _LogonUserCode <> "" Then
         'UnExpected False response
         Message = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & vbLf & "The User " & _LogonUserCode & " has already been logged onto this Session. Please Logoff before calling Logon."
         DeveloperMessage = Message
-        Return LS_USER_VALIDATE.UNKNOWN_ERROR
+        Return LS_USER_VALIDATE.INTERNAL_ERROR
       End If
 
       '******************************************************************************************
@@ -439,7 +439,7 @@ Public Class csUsers
       If SingleSignOnPacketCheck(UserCode) Then
         Dim pPacket As String = UserCode
         If Not SingleSignOnPacketDetails(pPacket, UserCode, UserPassword, Message, DeveloperMessage) Then
-          Return LS_USER_VALIDATE.ACCESS_DENIED
+          Return LS_USER_VALIDATE.PASSWORD_IS_INVALID
         End If
       End If
 
@@ -448,7 +448,7 @@ Public Class csUsers
       '* a datalink path or the typical userCode/password pair limited or _UpdateDataTookit Hashes
       '******************************************************************************************
       Logon = Validate(UserCode, UserPassword, Mode, False, Message)
-      If Logon <> LS_USER_VALIDATE.LOGON_SUCCESSFUL Then
+      If Logon <> LS_USER_VALIDATE.OK Then
         DeveloperMessage = Message
         Return Logon
       End If
@@ -488,7 +488,7 @@ Public Class csUsers
       '******************************************************************************************
       '* Failed to Logon - no more to do - return the failure result
       '******************************************************************************************
-      If Logon <> LS_USER_VALIDATE.LOGON_SUCCESSFUL Then
+      If Logon <> LS_USER_VALIDATE.OK Then
         Return Logon
       End If
 
@@ -504,12 +504,12 @@ Public Class csUsers
       '******************************************************************************************
       '* Logon succeeded
       '******************************************************************************************
-      Return LS_USER_VALIDATE.LOGON_SUCCESSFUL
+      Return LS_USER_VALIDATE.OK
     Catch ex As Exception
       Message = Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & vbLf & ex.Message
       DeveloperMessage = Message
       _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
-      Return LS_USER_VALIDATE.UNKNOWN_ERROR
+      Return LS_USER_VALIDATE.INTERNAL_ERROR
     End Try
 
   End Function

@@ -1,0 +1,31 @@
+Option Strict Off
+Option Explicit On
+
+Imports System
+Imports System.ComponentModel
+Imports System.Xml.Serialization
+
+Namespace Global.Agora.WS.Stubs.Alrivik
+''' <summary>
+''' Wraps the calendar-type array under a single Item element. A Nothing array is omitted, so check
+''' it before iterating.
+''' </summary>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
+ System.SerializableAttribute(),  _
+ System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
+Public Class csDtoLookupPeriodCalTypeList
+    
+    Private itemField() As csDtoLookupPeriodCalTypeItem
+    
+    Public Property Item() As csDtoLookupPeriodCalTypeItem()
+        Get
+            Return Me.itemField
+        End Get
+        Set
+            Me.itemField = value
+        End Set
+    End Property
+End Class
+End Namespace

@@ -52,7 +52,7 @@ Friend Class AlriVikqlParser
 								Select Case node.Rule.Name
 									Case "<QueryMode>"
 										For Each rt As SyntaxNode In node.Nodes
-											If Not rt.IsLeafNode Then
+											If rt.IsLeafNode Then
 												' Modes are matched by symbol name. Any other symbol
 												' resets the mode to IS_NONE.
 												Select Case rt.Symbol.Name
@@ -69,8 +69,6 @@ Friend Class AlriVikqlParser
 													Case Else
 														q.QueryMode = LS_QUERY_MODE.IS_NONE
 												End Select
-											Else
-												' And nothing
 											End If
 										Next
 								End Select
@@ -174,7 +172,7 @@ Friend Class AlriVikqlParser
 	Private Sub ParseColumnItem(ByVal q As csDtoQueryItem, ByVal columnItemNode As SyntaxNode)
 		Dim colItem As New csDtoQueryOutputItem
 		For Each node As SyntaxNode In columnItemNode.Nodes
-			If node Is Nothing Then
+			If node.IsLeafNode Then
 				Select Case node.Symbol.Name
 					Case "Id"
 						colItem.Alaise = node.Text
@@ -187,6 +185,7 @@ Friend Class AlriVikqlParser
 			Else
 				For Each node2 As SyntaxNode In node.Nodes
 					If Not node2.IsLeafNode Then
+						Dim isDistinct As Boolean = False
 						For Each rt As SyntaxNode In node2.Nodes
 							Select Case rt.Symbol.Name
 								Case "Id"
@@ -203,23 +202,26 @@ Friend Class AlriVikqlParser
 								Case "Sum"
 									colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_SUM
 								Case "DISTINCT"
-									' DISTINCT only upgrades an aggregate already set earlier
-									' in this node list, so the aggregate must come before it.
-									' Min and Max have no distinct form and stay as they are.
-									Select Case colItem.ExtractType
-										Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_AVERAGE
-											colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_AVERAGE
-										Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_COUNT
-											colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_COUNT
-										Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_SUM
-											colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_SUM
-									End Select
+									isDistinct = True
 								Case "*"
 									colItem.CodePath = "*"
 								Case "("
 								Case ")"
 							End Select
 						Next
+						' DISTINCT, written before the aggregate (DISTINCT SUM(x)) or inside it
+						' (SUM(DISTINCT x)), upgrades it. Min and Max have no distinct form and
+						' stay as they are.
+						If isDistinct Then
+							Select Case colItem.ExtractType
+								Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_AVERAGE
+									colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_AVERAGE
+								Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_COUNT
+									colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_COUNT
+								Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_SUM
+									colItem.ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_SUM
+							End Select
+						End If
 					Else
 						Select Case node2.Symbol.Name
 							Case "-"

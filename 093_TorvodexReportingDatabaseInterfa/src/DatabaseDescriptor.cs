@@ -77,6 +77,11 @@ namespace Torvodex.Reporting.DatabaseInterfaces
 			get { return provider == ProviderType.Sap; }
 		}
 
+		public bool IsAS
+		{
+			get { return provider == ProviderType.AS || provider == ProviderType.Adomd || provider == ProviderType.AdomdClient; }
+		}
+
 		/// <summary>
 		/// Czy interface jest MSAS2000
 		/// </summary>

@@ -67,7 +67,7 @@ namespace Torvodex.Reporting.SecurityObjectModel
 
 		public IRoles GetRoles(IReportCatalog catalog)
 		{
-			return ReportingRoleAuthorizationObjects(catalog as DWCore.Tree.Reporting) as IRoles;
+			return ReportingRoleAuthorizationObjects(catalog as AlnoLix.Tree.Reporting) as IRoles;
 		}
 
 		/// <summary>

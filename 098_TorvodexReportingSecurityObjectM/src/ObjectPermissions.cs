@@ -417,7 +417,7 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			}
 		}
 
-		protected virtual DWCore.Tree.Reporting Catalog
+		protected virtual AlnoLix.Tree.Reporting Catalog
 		{
 			get
 			{

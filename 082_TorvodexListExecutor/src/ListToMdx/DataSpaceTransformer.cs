@@ -155,7 +155,7 @@ namespace Torvodex.List.Executor.ListToMdx
 
                     if (dim.Members != null)
                     {
-                        if (dim.Members.Count == 1 && dim.EntryType != DimensionEntryType.Set)
+                        if (!combineMembers && dim.Members.Count == 1 && dim.EntryType != DimensionEntryType.Set)
                         {
                             if (dim.Members[0].Value.Length > 0)
                             {

@@ -4,7 +4,7 @@ using System.Linq;
 
 using AlnoLix.LogAPI;
 using AlnoLix.Tree;
-using AlnoLix.Tree.PermissionID;
+using static AlnoLix.Tree.PermissionID;
 
 namespace AlnoLix.ObjectModel
 {

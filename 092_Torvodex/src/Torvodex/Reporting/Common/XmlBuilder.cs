@@ -22,6 +22,13 @@ namespace Torvodex.Reporting.Common
 			: base(rootElement, version)
 		{
 		}
+
+		/// <summary>Begins an element that carries one attribute.</summary>
+		public void BeginElement< T >( string name, string attribute, T value )
+		{
+			BeginElement( name );
+			AddAttribute( attribute, value );
+		}
 	}
 
 	public class XmlLoader : Torvodex.Common.Tools.Xml.XmlLoader

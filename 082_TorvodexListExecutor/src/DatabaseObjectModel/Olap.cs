@@ -1,0 +1,73 @@
+using System.Collections;
+using Torvodex.Reporting.DatabaseInterfaces;
+
+namespace Torvodex.Reporting.DatabaseObjectModel.Olap
+{
+    /// <summary>Kind of an OLAP dimension.</summary>
+    public enum DimensionType
+    {
+        Regular,
+        Time,
+        Measure
+    }
+
+    /// <summary>
+    /// How far the server supports the zero-suppressing filter function FilterZS: not at all, for one
+    /// list on the other axis (Filter1), for several (FilterX), or directly on the axis (Filter0).
+    /// </summary>
+    public enum FilterFunctionSupport
+    {
+        None,
+        Filter1,
+        FilterX,
+        Filter0
+    }
+
+    public interface ILevel
+    {
+        bool HasUnaryOperator { get; }
+    }
+
+    public interface IHierarchy
+    {
+        string UniqueName { get; }
+        IEnumerable Levels { get; }
+    }
+
+    public interface IDimension
+    {
+        string UniqueName { get; }
+        DimensionType DimensionType { get; }
+        IEnumerable Hierarchies { get; }
+    }
+
+    public interface IDimensions : IEnumerable
+    {
+    }
+
+    public interface ICube
+    {
+        IDimensions Dimensions { get; }
+        IDimensions MeasureDimensions { get; }
+    }
+
+    public interface ICubes
+    {
+        ICube this[string name] { get; }
+    }
+
+    /// <summary>The rows of a query's result, read one after another.</summary>
+    public interface IDataSet
+    {
+        void Close();
+    }
+
+    /// <summary>An OLAP database behind a database alias: its product, its cubes, and MDX execution.</summary>
+    public interface IOlapDatabase
+    {
+        DatabaseDescriptor Descriptor { get; }
+        ICubes Cubes { get; }
+        IDataSet ExecuteDataSet(string mdx);
+    }
+}
+

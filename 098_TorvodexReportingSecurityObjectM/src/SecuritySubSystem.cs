@@ -1,0 +1,110 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using AlnoLix.ObjectModel;
+using AlnoLix.Tree;
+using Torvodex.Reporting.Common;
+using Torvodex.Reporting.ObjectModel;
+
+namespace Torvodex.Reporting.SecurityObjectModel
+{
+	/// <summary>What the security subsystem reads from its repository connection: the tree root and the SSO providers.</summary>
+	public class SecurityConnection
+	{
+		private readonly Root root;
+		private readonly SsoProviderCollection ssoProviders = new SsoProviderCollection();
+
+		public SecurityConnection(Root root)
+		{
+			this.root = root;
+		}
+
+		public Root Root
+		{
+			get { return root; }
+		}
+
+		public SsoProviderCollection SsoProviders
+		{
+			get { return ssoProviders; }
+		}
+	}
+
+	/// <summary>The SSO providers of a connection by id; an unknown id gives null.</summary>
+	public class SsoProviderCollection
+	{
+		private readonly Dictionary<Guid, ISsoProvider> providers = new Dictionary<Guid, ISsoProvider>();
+
+		public void Add(ISsoProvider provider)
+		{
+			providers[provider.ID] = provider;
+		}
+
+		public ISsoProvider this[Guid id]
+		{
+			get
+			{
+				ISsoProvider provider;
+				providers.TryGetValue(id, out provider);
+				return provider;
+			}
+		}
+	}
+
+	/// <summary>
+	/// The security subsystem of a repository connection: which permissions exist for each kind of
+	/// object (by the permission type of the repository's permissions), and the roles of projects
+	/// and catalogs.
+	/// </summary>
+	public class SecuritySubSystem : ISecuritySubSystem
+	{
+		private readonly SecurityConnection connection;
+		private readonly IMessageStack messageStack;
+
+		public SecuritySubSystem(SecurityConnection connection, IMessageStack messageStack)
+		{
+			this.connection = connection;
+			this.messageStack = messageStack;
+		}
+
+		public SecurityConnection Connection
+		{
+			get { return connection; }
+		}
+
+		public IMessageStack MessageStack
+		{
+			get { return messageStack; }
+		}
+
+		public IPermissions GetAvailablePermissions(SecurityObject type)
+		{
+			Guid permissionType;
+			switch (type)
+			{
+				case SecurityObject.Project:
+					permissionType = PermissionTypeID.ProjectPermission;
+					break;
+				case SecurityObject.Catalog:
+					permissionType = PermissionTypeID.ReportCatalogPermission;
+					break;
+				default:
+					permissionType = PermissionTypeID.ObjectPermission;
+					break;
+			}
+			return new PermissionsEx(connection.Root.Permissions.Values<Permission>()
+				.Where(p => p.Type == permissionType).OfType<IPermission>(), type);
+		}
+
+		public IRoles GetProjectRoles(IProject project)
+		{
+			return null;
+		}
+
+		public IRoles GetCatalogRoles(IReportCatalog catalog)
+		{
+			AlnoLix.Tree.Reporting reporting = catalog as AlnoLix.Tree.Reporting;
+			return reporting == null ? null : new ReportingRolesEx(reporting, false);
+		}
+	}
+}

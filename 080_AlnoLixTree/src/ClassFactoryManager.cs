@@ -4,6 +4,24 @@ namespace AlnoLix.Tree
 {
     public sealed partial class ClassFactoryManager
     {
+        private bool m_FactoryProjectSet;
+
+        /// <summary>Whether a caller has installed its own project class factory.</summary>
+        public bool IsClassFactoryProjectSet()
+        {
+            return m_FactoryProjectSet;
+        }
+
+        /// <summary>
+        /// Installs a project class factory (a class derived from ClassFactoryProject), so that the
+        /// tree creates the caller's derived classes from now on.
+        /// </summary>
+        public void SetClassFactoryProject(ClassFactoryProject factory)
+        {
+            m_FactoryProject = factory ?? new ClassFactoryProject();
+            m_FactoryProjectSet = factory != null;
+        }
+
         /// <summary>
         /// Creates a settings object under a fresh random ID and registers it in the root cache, so
         /// two calls never return the same instance.

@@ -16,5 +16,14 @@ namespace AlnoLix.Tree
 		CustomUser ,
 		[EnumMetaIdentification("7DDFB027-6931-4CDF-BF87-AE5602C65B57")]
 		CustomGroup ,
+		// The same kinds under the names the reporting security model uses.
+		[EnumMetaIdentification("CBDF3849-24F6-4162-A1CF-40820E174BFA")]
+		User = ManualUser ,
+		[EnumMetaIdentification("57E2F1AA-9E96-46B4-9E11-C437711F1A98")]
+		Group = ManualGroup ,
+		[EnumMetaIdentification("C0248421-1639-405E-A576-314B151BABFD")]
+		UserEx = CustomUser ,
+		[EnumMetaIdentification("7DDFB027-6931-4CDF-BF87-AE5602C65B57")]
+		GroupEx = CustomGroup ,
 	}
 }

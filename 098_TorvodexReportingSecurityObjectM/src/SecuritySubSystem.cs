@@ -12,11 +12,25 @@ namespace Torvodex.Reporting.SecurityObjectModel
 	public class SecurityConnection
 	{
 		private readonly Root root;
+		private readonly COSConnection cos;
 		private readonly SsoProviderCollection ssoProviders = new SsoProviderCollection();
 
 		public SecurityConnection(Root root)
 		{
 			this.root = root;
+		}
+
+		/// <summary>The security connection of an object model connection (on its root).</summary>
+		public SecurityConnection(COSConnection cos)
+			: this(cos.Root)
+		{
+			this.cos = cos;
+		}
+
+		/// <summary>The object model connection this one belongs to (null when opened on a bare root).</summary>
+		public COSConnection COSConnection
+		{
+			get { return cos; }
 		}
 
 		public Root Root
@@ -65,6 +79,9 @@ namespace Torvodex.Reporting.SecurityObjectModel
 		{
 			this.connection = connection;
 			this.messageStack = messageStack;
+			// From now on the tree of the connection creates the users, groups, permissions and
+			// roles of this subsystem (and the projects and catalogs of the object model).
+			connection.Root.Factory.SetClassFactoryProject(new ClassFactorySecurityEx(connection.COSConnection, this));
 		}
 
 		public SecurityConnection Connection

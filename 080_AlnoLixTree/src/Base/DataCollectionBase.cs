@@ -19,6 +19,9 @@ namespace AlnoLix.Tree
 
 		/// <summary>Members keyed by their Guid identification.</summary>
 		internal Hashtable m_diction = new Hashtable();
+
+		/// <summary>The members keyed by their Guid identification, for derived collections.</summary>
+		protected internal Hashtable Dictionary { get { return m_diction; } }
 		/// <summary>Position to Guid of the members, in the order they were added.</summary>
 		internal System.Collections.Generic.SortedList<int, Guid> m_orderlist = new System.Collections.Generic.SortedList<int, Guid>();
 		/// <summary>Deleted members, keyed by Guid, until they are checked in or undeleted.</summary>

@@ -114,6 +114,23 @@ namespace AlnoLix.Tree
 		public bool IsNew { get { return (m_Status & EObjectStatus.New) != 0; } }
 		public bool IsCheckedout { get { return (m_Status & (EObjectStatus.CheckedOut | EObjectStatus.New)) != 0; } }
 		public bool IsDeleted { get { return (m_Status & EObjectStatus.Deleted) != 0; } }
+
+		/// <summary>Whether the stored row is checked out by another actor than this session's.</summary>
+		public bool IsCheckedOutByOtherPerson
+		{
+			get
+			{
+				if (!m_InDatabase)
+					return false;
+				DataTable dt = Data.SelectObject(ObjectType(), IdentificationColumn(), Identification());
+				if (dt.Rows.Count == 0)
+					return false;
+				DataRow row = dt.Rows[0];
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(row[DWDataProvider.STAMP_STATUS]);
+				string actor = row[DWDataProvider.STAMP_ACTOR] is DBNull ? null : row[DWDataProvider.STAMP_ACTOR].ToString();
+				return (status & EObjectStatus.CheckedOut) != 0 && !string.Equals(actor, Data.Actor, StringComparison.OrdinalIgnoreCase);
+			}
+		}
 		public bool IsChanged { get { return m_Changed; } }
 		public bool IsOutOfDate { get { return m_OutOfDate; } }
 		public EObjectStatus Status { get { return m_Status; } }
@@ -408,6 +425,21 @@ namespace AlnoLix.Tree
 			return Checkin(true);
 		}
 
+		/// <summary>Delete that returns false instead of throwing when <paramref name="throwException"/> is false.</summary>
+		public bool Delete(bool throwException)
+		{
+			try
+			{
+				return Delete();
+			}
+			catch (Exception)
+			{
+				if (throwException)
+					throw;
+				return false;
+			}
+		}
+
 		/// <summary>Marks the object deleted; it goes to its collection's trashcan.</summary>
 		public bool Delete()
 		{
@@ -425,6 +457,21 @@ namespace AlnoLix.Tree
 			if (m_Parent != null)
 				m_Parent.Terminate(Identification(), false);
 			return true;
+		}
+
+		/// <summary>Undelete that returns false instead of throwing when <paramref name="throwException"/> is false.</summary>
+		public bool Undelete(bool throwException)
+		{
+			try
+			{
+				return Undelete();
+			}
+			catch (Exception)
+			{
+				if (throwException)
+					throw;
+				return false;
+			}
 		}
 
 		/// <summary>Takes a deleted, not yet checked in object back out of the trashcan.</summary>

@@ -52,7 +52,7 @@ namespace AlnoLix.Tree
 			m_CacheManager.Clear();
 		}
 
-		internal ClassFactoryManager Factory { get { return m_FactoryManager; } }
+		public ClassFactoryManager Factory { get { return m_FactoryManager; } }
 		internal CacheManager Cache { get { return m_CacheManager; } }
 		internal DWDataProvider Data { get { return m_Data; } }
 
@@ -83,10 +83,24 @@ namespace AlnoLix.Tree
 			return AuthorizationObjects[m_Data.Actor];
 		}
 
+		/// <summary>Whether the session's user holds a repository permission (directly or through a repository role).</summary>
+		public bool GetInheritedPermission(Guid PermissionID)
+		{
+			if (!Connected)
+				return false;
+			return m_Data.HasPermission(PermissionID.ToString().ToUpper());
+		}
+
 		#region transactions
 		public void BeginTransaction()
 		{
 			m_Data.BeginTransaction();
+		}
+
+		/// <summary>Begins a transaction over the objects of the given types (one transaction on the repository connection).</summary>
+		public void BeginTransaction(string[] objectTypes)
+		{
+			BeginTransaction();
 		}
 
 		public void CommitTransaction()

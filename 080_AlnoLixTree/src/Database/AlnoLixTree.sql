@@ -425,3 +425,4 @@ CREATE OR REPLACE VIEW coVarValue AS SELECT `ID` AS IDVarValue, `Content` FROM `
 CREATE OR REPLACE VIEW coRepVarVal AS SELECT `ID` AS IDRepVar, `Content` FROM `ReportingReportVariableVar`;
 CREATE OR REPLACE VIEW oPropValue AS SELECT `ID` AS IDPropValue, `BinaryValue` AS BVal FROM `SsoPropertyValue`;
 CREATE OR REPLACE VIEW oCustomSSO AS SELECT `ID` AS IDCustomSSO, `Assembly` FROM `SsoProvider`;
+CREATE OR REPLACE VIEW cCombModelRole AS SELECT `ID` AS IDCombModelRole, `IDProjectOrModel` AS IDCombModel FROM `ProjectOrModelRole` UNION SELECT `ID`, `IDAlea` FROM `ProjectOrModelRole` WHERE `IDAlea` IS NOT NULL UNION SELECT `ID`, `IDModel` FROM `ProjectOrModelRole` WHERE `IDModel` IS NOT NULL;

@@ -554,5 +554,19 @@ namespace AlnoLix.Tree
 				return collection;
 			}
 		}
+		/// <summary>
+		/// The name of the permission in a culture. The repository keeps one name per permission,
+		/// so every culture (null for the current one) gets that name.
+		/// </summary>
+		public string NameByCulture(System.Globalization.CultureInfo culture)
+		{
+			return Name;
+		}
+
+		/// <summary>The description of the permission in a culture (the one stored description).</summary>
+		public string DescriptionByCulture(System.Globalization.CultureInfo culture)
+		{
+			return Description;
+		}
 	}
 }

@@ -565,5 +565,13 @@ namespace AlnoLix.Tree
 				return collection;
 			}
 		}
+		/// <summary>
+		/// Whether the session's user holds a permission on this project, given to him directly or
+		/// through one of the project's roles (as Alea.GetInheritedPermission).
+		/// </summary>
+		public bool GetInheritedPermission(Guid PermissionID)
+		{
+			return Root().Data.HasModelPermission(this.Identification().ToString().ToUpper(), PermissionID.ToString().ToUpper());
+		}
 	}
 }

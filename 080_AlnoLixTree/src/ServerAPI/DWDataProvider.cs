@@ -165,12 +165,14 @@ namespace AlnoLix.ServerAPI.Data
 		#region selecting
 		/// <summary>Marks a column in the where clauses of the tree (DataObjectBase.WC_PREFIX).</summary>
 		internal const string COLUMN_MARK = "@@";
+		/// <summary>Place of a lock hint in the tree's sub-selects; MariaDB reads without one.</summary>
+		internal const string NOLOCK_HINT = "#NOLOCKHINT#";
 
 		private static string Where(string where)
 		{
 			if (where == null || where.Trim().Length == 0)
 				return string.Empty;
-			return " AND (" + where.Replace(COLUMN_MARK, string.Empty) + ")";
+			return " AND (" + where.Replace(COLUMN_MARK, string.Empty).Replace(NOLOCK_HINT, string.Empty) + ")";
 		}
 
 		/// <summary>

@@ -12,12 +12,18 @@ namespace AlnoLix.ObjectModel
 	{
 		private readonly IApplicationConnection parent;
 		private readonly Root root;
-		private ProjectsEx projects;
 
+		/// <summary>
+		/// Opens the object model on a root: unless the host has installed a project class factory
+		/// before, the tree creates its classes through a ClassFactoryProjectEx of this connection.
+		/// </summary>
 		public COSConnection ( IApplicationConnection parent, Root root )
 		{
 			this.parent = parent;
 			this.root = root;
+			if ( !root.Factory.IsClassFactoryProjectSet() ) {
+				root.Factory.SetClassFactoryProject( new ClassFactoryProjectEx ( this ) );
+			}
 		}
 
 		public IApplicationConnection Parent { get { return parent; } }
@@ -30,10 +36,7 @@ namespace AlnoLix.ObjectModel
 		{
 			get
 			{
-				if ( projects == null ) {
-					projects = new ProjectsEx ( null, this );
-				}
-				return projects;
+				return root.Projects as IProjects;
 			}
 		}
 	}

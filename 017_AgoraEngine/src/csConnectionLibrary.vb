@@ -1,8 +1,8 @@
 ''' <summary>
 ''' The connection library (dbLib): reads a connection string into connection details, builds
 ''' the string back from them and opens the connection through the ADO.NET provider that the
-''' details name (DbProviderFactories). The product-specific connection strings and engines are
-''' completed in the next step (issue 4).
+''' details name (DbProviderFactories). A connection that names no provider but an ODBC DSN
+''' (a data source name, or a DSN-less "Driver=...;" string) goes through ODBC.
 ''' </summary>
 Partial Friend Class csConnectionLibrary
 
@@ -14,7 +14,7 @@ Partial Friend Class csConnectionLibrary
         Dim Factory As System.Data.Common.DbProviderFactory
         Dim Connection As System.Data.IDbConnection
 
-        Factory = System.Data.Common.DbProviderFactories.GetFactory(Details.Provider)
+        Factory = ProviderFactory(Details.Provider)
         Connection = Factory.CreateConnection()
         Connection.ConnectionString = Details.ConnectionString
         Connection.Open()
@@ -25,8 +25,22 @@ Partial Friend Class csConnectionLibrary
     End Function
 
     ''' <summary>
+    ''' The provider of this name: a registered ADO.NET provider, else a provider class of this
+    ''' program of that full name (such as the settings cache, Agora.Cache.DataProvider).
+    ''' </summary>
+    Private Shared Function ProviderFactory(ByVal Provider As String) As System.Data.Common.DbProviderFactory
+        Dim ProviderType As Type = Type.GetType(Provider, False)
+        If ProviderType IsNot Nothing AndAlso GetType(System.Data.Common.DbProviderFactory).IsAssignableFrom(ProviderType) Then
+            Return CType(ProviderType.GetField("Instance").GetValue(Nothing), System.Data.Common.DbProviderFactory)
+        End If
+        Return System.Data.Common.DbProviderFactories.GetFactory(Provider)
+    End Function
+
+    ''' <summary>
     ''' Builds the connection string of the details: the raw string given to the details when
-    ''' there is one, else one made of their data source, database, user and password. Also sets
+    ''' there is one; for ODBC (no provider but a DSN) "DSN=name" or the DSN-less string given as
+    ''' the DSN, with the database, user and password; else one made of their data source,
+    ''' database, user and password. Also sets
     ''' the quotes that the engine's SQL puts around names.
     ''' </summary>
     Public Function sql_IDbConnectionStringMaker(ByRef Details As csConnectionDetails, ByVal Engine As csEngineConstants.LS_CONNECTION) As String
@@ -35,6 +49,12 @@ Partial Friend Class csConnectionLibrary
         With Details
             If .ConnectionStringRaw <> "" Then
                 .ConnectionString = .ConnectionStringRaw
+            ElseIf (.Provider = "" Or .Provider = "System.Data.Odbc") And .OdbcDSN <> "" Then
+                .Provider = "System.Data.Odbc"
+                .ConnectionString = xif(InStr(.OdbcDSN, "=") <> 0, .OdbcDSN, "DSN=" & .OdbcDSN)
+                If .Database <> "" And InStr(LCase(.ConnectionString), "database=") = 0 Then .ConnectionString &= ";Database=" & .Database
+                If .UserID <> "" Then .ConnectionString &= ";UID=" & .UserID
+                If .Password <> "" Then .ConnectionString &= ";PWD=" & .Password
             Else
                 If .ProviderHints <> "" Then Builder("Provider") = .ProviderHints
                 If .DataSource <> "" Then
@@ -90,6 +110,11 @@ Partial Friend Class csConnectionLibrary
             End Select
         Next
         Return False
+    End Function
+
+    Private Function xif(ByVal Condition As Boolean, ByVal Value1 As String, ByVal Value2 As String) As String
+        If Condition Then Return Value1
+        Return Value2
     End Function
 
 End Class

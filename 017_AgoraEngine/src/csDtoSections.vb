@@ -8,6 +8,54 @@ Public Class csDtoSystem
         Engine = pEngine
         Alchemy = pAlchemy
     End Sub
+
+    ''' <summary>
+    ''' The serialisation state as the engine's serial check left it.
+    ''' </summary>
+    Public Function SerialisationDetailsGet() As csDtoSystemSerialisation
+        Dim Details As New csDtoSystemSerialisation
+        With Engine.EngineBase.curSerialisation
+            Details.Licensee = .Licensee
+            Details.LicenseeNo = .LicenseeNo
+            Details.ExpiryDate = .ExpiryDate
+            Details.SoftwareSupplier = .SoftwareSupplier
+            Details.ModeDemo = .DemoMode
+            Details.ModeDeveloper = .DeveloperMode
+            Details.IsInvalid = .SerialKeyInvalid
+        End With
+        Return Details
+    End Function
+
+    ''' <summary>
+    ''' The engine assembly's version ("major.minor") and build ("build.revision").
+    ''' </summary>
+    Public Function AssemblyDetailsGet() As csDtoSystemAssembly
+        Dim Version As Version = GetType(csAgora).Assembly.GetName().Version
+        Return New csDtoSystemAssembly With {.Version = Version.Major & "." & Version.Minor, .VersionBuild = Version.Build & "." & Version.Revision}
+    End Function
+
+    ''' <summary>
+    ''' The data-link update folder of the server register (AGAUTOUPDATEDIR) and whether updates
+    ''' from it are forced.
+    ''' </summary>
+    Public Function DataLinkUpdateSettingsGet() As csDtoSystemDataLinkSettings
+        Dim Settings As New csDtoSystemDataLinkSettings
+        With Engine.EngineBase
+            If Not .ServerRegisterFind(LS_SERVER_REG_AUTO_UPDATE_TAG) Then
+                Settings.Directory = Trim(.curServerReg.Dtext1)
+                Settings.ForceUpdate = (.curServerReg.Dlong <> 0)
+            End If
+        End With
+        Settings.IsValidDirectory = (Settings.Directory <> "" AndAlso IO.Directory.Exists(Settings.Directory))
+        Return Settings
+    End Function
+
+    ''' <summary>
+    ''' Stores the data-link update folder and its force flag. Returns True on success.
+    ''' </summary>
+    Public Function DataLinkUpdateSettingsSet(ByVal Settings As csDtoSystemDataLinkSettings) As Boolean
+        Return Not Engine.EngineBase.ServerRegisterCommit(LS_SERVER_REG_AUTO_UPDATE_TAG, CInt(IIf(Settings.ForceUpdate, 1, 0)), Settings.Directory, "", "", "", False, csEngineBase.LS_SERVER_REG_COMMIT.IS_AUTO, False)
+    End Function
 End Class
 
 Public Class csDtoUserRemoteSecurity
@@ -30,6 +78,146 @@ Public Class csDtoSecurityView
     Friend Sub Initialize(ByRef pEngine As csEnginePublic)
         Engine = pEngine
     End Sub
+
+    ''' <summary>
+    ''' The security views of the server register with their user profiles and users.
+    ''' </summary>
+    Public Function ListGet() As csDtoSecurityViewList
+        Dim List As New csDtoSecurityViewList
+        Dim Items As New List(Of csDtoSecurityViewItem)
+        With Engine.SercurityView
+            .Find()
+            While Not .Eof
+                Items.Add(ItemGet())
+                .MoveNext()
+            End While
+        End With
+        List.Item = Items.ToArray()
+        Return List
+    End Function
+
+    ''' <summary>
+    ''' The security view at this bit position; Nothing when there is none.
+    ''' </summary>
+    Public Function Find(ByVal BitPosition As Short) As csDtoSecurityViewItem
+        For Each Item As csDtoSecurityViewItem In ListGet().Item
+            If Item.BitPosition = BitPosition Then Return Item
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The security view with this code (its description); Nothing when there is none.
+    ''' </summary>
+    Public Function Find(ByVal Code As String) As csDtoSecurityViewItem
+        For Each Item As csDtoSecurityViewItem In ListGet().Item
+            If UCase(Trim(Item.Code)) = UCase(Trim(Code)) Then Return Item
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Stores a new security view at a free bit position (set on the item). Returns True on
+    ''' success; ErrorMessage tells why not.
+    ''' </summary>
+    Public Function Create(ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
+        ErrorMessage = ""
+        If Find(pSecViewItem.Code) IsNot Nothing Then
+            ErrorMessage = Engine.Language.TransMes("@DUPLICATE", pSecViewItem.Code, Nothing, Nothing, Nothing, Nothing)
+            Return False
+        End If
+        Engine.SercurityView.Find()
+        pSecViewItem.BitPosition = Engine.SercurityView.FreeBitPosition()
+        Return Commit(pSecViewItem, ErrorMessage)
+    End Function
+
+    ''' <summary>
+    ''' Stores the security view at its bit position. Returns True on success.
+    ''' </summary>
+    Public Function Update(ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
+        ErrorMessage = ""
+        If Find(pSecViewItem.BitPosition) Is Nothing Then
+            ErrorMessage = Engine.Language.TransMes("@NOT_FOUND", pSecViewItem.Code, Nothing, Nothing, Nothing, Nothing)
+            Return False
+        End If
+        Return Commit(pSecViewItem, ErrorMessage)
+    End Function
+
+    Private Function Commit(ByVal pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
+        Dim Profiles As New List(Of String) From {""}
+        Dim Users As New List(Of String) From {""}
+        If pSecViewItem.Details IsNot Nothing AndAlso pSecViewItem.Details.Item IsNot Nothing Then
+            For Each Detail As csDtoSecurityViewDetailsItem In pSecViewItem.Details.Item
+                If Detail.Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP Then Profiles.Add(Detail.Code) Else Users.Add(Detail.Code)
+            Next
+        End If
+        Try
+            Engine.SercurityView.Commit(pSecViewItem.BitPosition, pSecViewItem.Code, Profiles.ToArray(), CShort(Profiles.Count - 1), Users.ToArray(), CShort(Users.Count - 1))
+        Catch ex As Exception
+            ErrorMessage = ex.Message
+            Return False
+        End Try
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Deletes the security view at this bit position. Returns True when it was there.
+    ''' </summary>
+    Public Function Delete(ByVal BitPosition As Short) As Boolean
+        If Find(BitPosition) Is Nothing Then Return False
+        Engine.SercurityView.Delete(BitPosition)
+        Return True
+    End Function
+
+    Public Function Delete(ByVal Code As String) As Boolean
+        Dim Item As csDtoSecurityViewItem = Find(Code)
+        If Item Is Nothing Then Return False
+        Return Delete(Item.BitPosition)
+    End Function
+
+    Private Function ItemGet() As csDtoSecurityViewItem
+        Dim Item As New csDtoSecurityViewItem
+        Dim Details As New List(Of csDtoSecurityViewDetailsItem)
+        Dim i As Short
+        Dim View As csSercurityView = Engine.SercurityView
+        With View
+            Item.Code = Trim(.Description)
+            Item.BitPosition = .BitPosition
+            Item.IsAdmin = .IsAdmin
+            For i = 1 To .UserProfileCount
+                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserProfile(i), .Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP})
+            Next
+            For i = 1 To .UserNameCount
+                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserName(i), .Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER})
+            Next
+        End With
+        Item.Details.Item = Details.ToArray()
+        Return Item
+    End Function
+End Class
+
+<Serializable()> Public Class csDtoSecurityViewDetailsItem
+    Public Enum LS_SECURITY_VIEW_CATEGORY
+        LS_SEC_VIEW_USER
+        LS_SEC_VIEW_GROUP
+    End Enum
+    Public Code As String = ""
+    Public Category As LS_SECURITY_VIEW_CATEGORY
+End Class
+
+<Serializable()> Public Class csDtoSecurityViewDetailsList
+    Public Item() As csDtoSecurityViewDetailsItem
+End Class
+
+<Serializable()> Public Class csDtoSecurityViewItem
+    Public Code As String = ""
+    Public BitPosition As Short
+    Public IsAdmin As Boolean
+    Public Details As New csDtoSecurityViewDetailsList
+End Class
+
+<Serializable()> Public Class csDtoSecurityViewList
+    Public Item() As csDtoSecurityViewItem
 End Class
 
 Public Class csDtoProduct
@@ -44,6 +232,66 @@ Public Class csDtoProduct
         Table = pTable
         Language = pLanguage
     End Sub
+
+    ''' <summary>
+    ''' The products of the engine's connection list: only the enabled ones when
+    ''' ActiveConnectionsOnly, without sub-connections when RemoveSubConnections.
+    ''' </summary>
+    Public Function ListGet(Optional ByVal GetIcons As Boolean = False, Optional ByVal BeforeLogonMode As Boolean = False, Optional ByVal ActiveConnectionsOnly As Boolean = False, Optional ByVal RemoveSubConnections As Boolean = False) As csDtoProductList
+        Dim List As New csDtoProductList
+        Dim Items As New List(Of csDtoProductItem)
+        With Engine.Connection
+            .ListFind("<ALL>", 0)
+            While Not .ListEof
+                If (.ListEnabled Or Not ActiveConnectionsOnly) And Not (RemoveSubConnections And .ListIsSubConnection) Then Items.Add(ItemGet())
+                .ListMoveNext()
+            End While
+        End With
+        List.Item = Items.ToArray()
+        Return List
+    End Function
+
+    ''' <summary>
+    ''' The product of the connection list with this code (a sub-connection as "CODE:SUB"); Nothing
+    ''' when there is none.
+    ''' </summary>
+    Public Function Find(ByVal ProductCode As String, Optional ByVal GetIcons As Boolean = False) As csDtoProductItem
+        If Not IsValid(ProductCode) Then Return Nothing
+        Return ItemGet()
+    End Function
+
+    ''' <summary>
+    ''' True when the code is a product of the connection list; the list then stands on it.
+    ''' </summary>
+    Public Function IsValid(ByVal ProductCode As String) As Boolean
+        With Engine.Connection
+            .ListFind("<ALL>", 0)
+            While Not .ListEof
+                If UCase(.ListProductCode(InStr(ProductCode, ":") <> 0)) = UCase(Trim(ProductCode)) Then Return True
+                .ListMoveNext()
+            End While
+        End With
+        Return False
+    End Function
+
+    Private Function ItemGet() As csDtoProductItem
+        Dim Item As New csDtoProductItem
+        With Engine.Connection
+            Item.Code = .ListProductCode(True)
+            Item.FentenoCode = .ListProductCode(False)
+            Item.AlriVikubCode = .ListProductSubCode
+            Item.Description = Engine.Language.TransMesPlus(.ListProductDescription)
+            Item.Version = .ListVersion
+            Item.IsVisible = .ListVisible
+            Item.IsPrimary = .ListUseAsPrimary
+            Item.Connection.IsSubConnection = .ListIsSubConnection
+            Item.Connection.Databse = .ListDatabase
+            Item.Connection.DSN = .ListDSN
+            Item.Connection.UserName = .ListUserID
+            Item.Connection.ConnectionStringDisplay = .ListConnectionStringDisplay
+        End With
+        Return Item
+    End Function
 End Class
 
 Public Class csDtoTable
@@ -54,6 +302,35 @@ Public Class csDtoTable
         Engine = pEngine
         Alchemy = pAlchemy
     End Sub
+
+    ''' <summary>
+    ''' The tables of a product's definition; Nothing when the product is not found.
+    ''' </summary>
+    Public Function ListGet(ByVal ProductCode As String) As csDtoTableList
+        Dim List As New csDtoTableList
+        Dim t As Integer
+        With Alchemy.AlchemyBase
+            If .AlchemyProductFind(ProductCode, True) Then Return Nothing
+            ReDim List.Item(curAlchemyDef.Product(.gProductCurrent).TableCount - 1)
+            For t = 1 To curAlchemyDef.Product(.gProductCurrent).TableCount
+                With curAlchemyDef.Product(.gProductCurrent).Table(t)
+                    List.Item(t - 1) = New csDtoTableItem
+                    List.Item(t - 1).CodeInternal = .InternalCode
+                    List.Item(t - 1).CodeEndUser = .UserCode
+                    List.Item(t - 1).Description = .Description
+                    List.Item(t - 1).DecriptionExtended = .ExtendedDesc
+                    List.Item(t - 1).SqlTableName = .SqlTableName
+                    List.Item(t - 1).Visible = Not .AccessDenied
+                    List.Item(t - 1).FilterGroup = .FilterGroup
+                    List.Item(t - 1).FactCategory = .FactCategory
+                    List.Item(t - 1).DimensionCategory = .DimensionCategory
+                    List.Item(t - 1).IsFact = (.FactCategory <> "")
+                    List.Item(t - 1).IsDimension = (.DimensionCategory <> "")
+                End With
+            Next
+        End With
+        Return List
+    End Function
 End Class
 
 Public Class csDtoLanguage
@@ -157,6 +434,130 @@ Public Class csDtoTreeHierarchy
     Friend Sub Initialize(ByRef pEngine As csEnginePublic)
         Engine = pEngine
     End Sub
+
+    ''' <summary>
+    ''' The node of the hierarchy (lasAG_HTREE); Nothing when there is none.
+    ''' </summary>
+    Public Function Find(ByVal Category As Integer, ByVal NodeID As Integer) As csDtoTreeHierarchyItem
+        If Engine.EngineBase.TreeFind(Category, NodeID, False) Then Return Nothing
+        Return ItemGet()
+    End Function
+
+    ''' <summary>
+    ''' The nodes under ParentID.
+    ''' </summary>
+    Public Function FindChildren(ByVal Category As Integer, ByVal ParentID As Integer) As csDtoTreeHierarchyList
+        Dim List As New csDtoTreeHierarchyList
+        Dim Items As New List(Of csDtoTreeHierarchyItem)
+        Dim Ids() As Integer = Nothing
+        Dim Count As Integer
+        Engine.EngineBase.TreeFindChildren(Category, ParentID, Ids, Count)
+        For i As Integer = 1 To Count
+            Dim Item As csDtoTreeHierarchyItem = Find(Category, Ids(i))
+            If Item IsNot Nothing Then Items.Add(Item)
+        Next
+        List.Item = Items.ToArray()
+        Return List
+    End Function
+
+    ''' <summary>
+    ''' The nodes that share the parent ParentID (its children).
+    ''' </summary>
+    Public Function FindSiblings(ByVal Category As Integer, ByVal ParentID As Integer) As csDtoTreeHierarchyList
+        Return FindChildren(Category, ParentID)
+    End Function
+
+    ''' <summary>
+    ''' Stores the nodes as new nodes; each item gets its NodeID. Returns True on success.
+    ''' </summary>
+    Public Function Add(ByRef List As csDtoTreeHierarchyList) As Boolean
+        If List Is Nothing OrElse List.Item Is Nothing Then Return True
+        Try
+            For Each Item As csDtoTreeHierarchyItem In List.Item
+                ItemSet(Item)
+                Item.NodeID = Engine.EngineBase.TreeInsert()
+            Next
+        Catch ex As Exception
+            Engine.EngineBase.SystemWarning("TreeHierarchy.Add", ex.Message)
+            Return False
+        End Try
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Stores the nodes over their rows. Returns True on success.
+    ''' </summary>
+    Public Function Update(ByRef List As csDtoTreeHierarchyList) As Boolean
+        If List Is Nothing OrElse List.Item Is Nothing Then Return True
+        For Each Item As csDtoTreeHierarchyItem In List.Item
+            ItemSet(Item)
+            Engine.EngineBase.curHTree.NodeID = Item.NodeID
+            If Engine.EngineBase.TreeUpdate() Then Return False
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Deletes the nodes. Returns True on success.
+    ''' </summary>
+    Public Function Delete(ByRef List As csDtoTreeHierarchyList) As Boolean
+        Dim Ok As Boolean = True
+        If List Is Nothing OrElse List.Item Is Nothing Then Return True
+        For Each Item As csDtoTreeHierarchyItem In List.Item
+            If Engine.EngineBase.TreeDelete(Item.Category, Item.NodeID) Then Ok = False
+        Next
+        Return Ok
+    End Function
+
+    ''' <summary>
+    ''' Deletes every node of the category. Returns True on success.
+    ''' </summary>
+    Public Function DeleteAll(ByVal Category As Integer) As Boolean
+        Return Not Engine.EngineBase.TreeDelete(Category, -1)
+    End Function
+
+    Private Sub ItemSet(ByVal Item As csDtoTreeHierarchyItem)
+        With Engine.EngineBase
+            .TreeClear()
+            .curHTree.Category = Item.Category
+            .curHTree.ParentID = Item.ParentID
+            .curHTree.NodeType = Item.NodeType
+            .curHTree.NodeSubType = Item.NodeSubType
+            .curHTree.Code = Item.Code
+            .curHTree.Title = Item.Title
+            .curHTree.Comments = Item.Comments
+            .curHTree.LinkID(1) = Item.Link1ID
+            .curHTree.LinkID(2) = Item.Link2ID
+            .curHTree.Other = Item.Other
+            .curHTree.Locked = (Item.Locked <> 0)
+            .curHTree.Password = Item.Password
+            .curHTree.Other2 = Item.Other2
+        End With
+    End Sub
+
+    Private Function ItemGet() As csDtoTreeHierarchyItem
+        Dim Item As New csDtoTreeHierarchyItem
+        With Engine.EngineBase.curHTree
+            Item.Category = .Category
+            Item.NodeID = .NodeID
+            Item.ParentID = .ParentID
+            Item.NodeType = .NodeType
+            Item.NodeSubType = .NodeSubType
+            Item.Code = .Code
+            Item.Title = .Title
+            Item.Comments = .Comments
+            Item.Link1ID = .LinkID(1)
+            Item.Link2ID = .LinkID(2)
+            Item.Other = .Other
+            Item.ModifiedBy = .ModifiedBy
+            Item.Modified = .Modified
+            Item.Locked = CShort(IIf(.Locked, 1, 0))
+            Item.Password = .Password
+            Item.Other2 = .Other2
+        End With
+        Item.InvalidCRC = Not Engine.EngineBase.TreeIsCRCValid()
+        Return Item
+    End Function
 End Class
 
 Public Class csDtoField
@@ -262,8 +663,101 @@ End Class
 
 Public Class csDtoStore
     Private Engine As csEnginePublic
+    Public Server As New csDtoStoreServer
+    Public Config As New csDtoStoreConfig
+
+    Friend Sub Initialize(ByRef pEngine As csEnginePublic)
+        Engine = pEngine
+        Server.Initialize(pEngine)
+        Config.Initialize(pEngine)
+    End Sub
+End Class
+
+''' <summary>
+''' The configuration entries of the client settings store (its Config table).
+''' </summary>
+Public Class csDtoStoreConfig
+    Private Engine As csEnginePublic
 
     Friend Sub Initialize(ByRef pEngine As csEnginePublic)
         Engine = pEngine
     End Sub
+
+    ''' <summary>
+    ''' The text of the entry (group, type and code), without its comments when RemoveComments;
+    ''' DefaultValue when there is none.
+    ''' </summary>
+    Public Function ValueGet(ByVal Group As String, ByVal Category As String, ByVal Code As String, ByVal DefaultValue As String, Optional ByVal RemoveComments As Boolean = True) As String
+        Dim Description As String = ""
+        Dim DataText As String = ""
+        If Engine.EngineBase.JetConfigFind(Group, Category, Code, Description, DataText, RemoveComments) Then Return DefaultValue
+        Return DataText
+    End Function
+End Class
+
+''' <summary>
+''' The server register (lasAG_SYSTEM) by group and code: the record's KEY_ID is Group-Code.
+''' </summary>
+Public Class csDtoStoreServer
+    Private Engine As csEnginePublic
+
+    Friend Sub Initialize(ByRef pEngine As csEnginePublic)
+        Engine = pEngine
+    End Sub
+
+    Private Shared Function KeyID(ByVal Group As String, ByVal Code As String) As String
+        Return Group & "-" & Code
+    End Function
+
+    ''' <summary>
+    ''' The record of the group and code; Nothing when there is none.
+    ''' </summary>
+    Public Function RecordGet(ByVal Group As String, ByVal Code As String) As csDtoStoreServerItem
+        Dim Item As csDtoStoreServerItem
+        With Engine.EngineBase
+            If .ServerRegisterFind(KeyID(Group, Code)) Then Return Nothing
+            Item = New csDtoStoreServerItem
+            Item.Group = Group
+            Item.Code = Code
+            Item.DataInteger = .curServerReg.Dlong
+            Item.DataText1 = RTrim(.curServerReg.Dtext1)
+            Item.DataText2 = RTrim(.curServerReg.Dtext2)
+            Item.DataText3 = RTrim(.curServerReg.Dtext3)
+            Item.DataText4 = RTrim(.curServerReg.Dtext4)
+        End With
+        Return Item
+    End Function
+
+    Public Function Find(ByVal Group As String, ByVal Code As String) As csDtoStoreServerItem
+        Return RecordGet(Group, Code)
+    End Function
+
+    ''' <summary>
+    ''' Writes the record (insert or update). Returns False on success.
+    ''' </summary>
+    Public Function RecordSet(ByVal ServerItem As csDtoStoreServerItem) As Boolean
+        With ServerItem
+            Return Engine.EngineBase.ServerRegisterCommit(KeyID(.Group, .Code), .DataInteger, .DataText1, .DataText2, .DataText3, .DataText4, False, csEngineBase.LS_SERVER_REG_COMMIT.IS_AUTO, False)
+        End With
+    End Function
+
+    ''' <summary>
+    ''' The first text of the record, or DefaultValue when there is none.
+    ''' </summary>
+    Public Function ValueGet(ByVal Group As String, ByVal Code As String, Optional ByVal DefaultValue As String = "") As String
+        Dim Item As csDtoStoreServerItem = RecordGet(Group, Code)
+        If Item Is Nothing Then Return DefaultValue
+        Return Item.DataText1
+    End Function
+
+    Public Function ValueSet(ByVal Group As String, ByVal Code As String, ByVal DataText As String) As Boolean
+        Return RecordSet(New csDtoStoreServerItem With {.Group = Group, .Code = Code, .DataText1 = DataText})
+    End Function
+
+    ''' <summary>
+    ''' Deletes the record. Returns False on success.
+    ''' </summary>
+    Public Function Delete(ByVal Group As String, ByVal Code As String) As Boolean
+        Return Engine.EngineBase.ServerRegisterDelete(KeyID(Group, Code), False)
+    End Function
 End Class

@@ -312,6 +312,10 @@ Partial Friend Class csEngineBase
                     SQLSelect = "SELECT USER"
                 Case LS_CONNECTION.IS_ORACLE
                     SQLSelect = "select username,default_tablespace from user_users"
+                Case LS_CONNECTION.IS_MYSQL
+                    ' MySQL keeps a connection's tables in its database, the schema that
+                    ' sql_TableSchemaSet looks in first.
+                    SQLSelect = "SELECT DATABASE()"
                 Case Else : Return ""
             End Select
             ConnectOpenIDataReaderPrimary(dRead, SQLSelect)

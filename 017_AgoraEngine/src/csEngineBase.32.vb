@@ -140,7 +140,23 @@ Partial Friend Class csEngineBase
 	End Function
 
 	Public Function TreeFindChildren(ByRef Category As Integer, ByRef ParentID As Integer, ByRef NodeIdList() As Integer, ByRef Count As Integer) As Boolean
-
+    ' The nodes under ParentID in NodeIdList (1 to Count). Returns True when there are none.
+    Dim Reader As IDataReader = Nothing
+    Count = 0
+    ReDim NodeIdList(0)
+    Try
+      Reader = TreeReaderOpen("SELECT NodeID FROM lasAG_HTREE WHERE Category = ? AND ParentID = ? ORDER BY NodeID", Category, ParentID)
+      While Reader.Read()
+        Count = Count + 1
+        ReDim Preserve NodeIdList(Count)
+        NodeIdList(Count) = CInt(Reader(0))
+      End While
+    Catch ex As Exception
+      SystemWarning("TreeFindChildren", ex.Message)
+    Finally
+      sql_IDataReaderClose(Reader)
+    End Try
+    Return Count = 0
 	End Function
 
   Public Sub TreeClear()
@@ -187,6 +203,7 @@ Partial Friend Class csEngineBase
       ReDim Preserve curHTree.SecMasks.Item(curHTree.SecMasks.Max)
     End If
 
+    ReDim curHTree.SecMasks.Item(curHTree.SecMasks.Count).SecMask(9)
     curHTree.SecMasks.Item(curHTree.SecMasks.Count).SecMode = _TreeDr("SecMode")
     ' Columns SecMask1 to SecMask9 fill slots 1 to 9.
     For i = 1 To 9
@@ -196,37 +213,109 @@ Partial Friend Class csEngineBase
   End Sub
 
 	Public Function TreeCustomFind(ByVal SQLcmd As String, Optional ByVal GetSecMaskInfo As Boolean = False) As Boolean
-
-
+    ' Runs a query on lasAG_HTREE and stands on its first node. Returns True when there is none.
+    sql_IDataReaderClose(_TreeDr)
+    Try
+      ConnectOpenIDataReaderPrimary(_TreeDr, SQLcmd)
+    Catch ex As Exception
+      SystemWarning("TreeCustomFind", ex.Message & vbLf & SQLcmd)
+      _TreeCustomEof = True
+      Return True
+    End Try
+    TreeCustomMoveNext()
+    Return _TreeCustomEof
 	End Function
 
 	Public Function TreeCustomEof() As Boolean
-
-
+    Return _TreeCustomEof
 	End Function
 
 	Public Sub TreeCustomMoveNext()
-
-
+    TreeClear()
+    _TreeCustomEof = True
+    If _TreeDr Is Nothing Then Exit Sub
+    If _TreeDr.IsClosed Then Exit Sub
+    If _TreeDr.Read() Then
+      _TreeCustomEof = False
+      TreeTransfer(False)
+    Else
+      sql_IDataReaderClose(_TreeDr)
+    End If
 	End Sub
 
 	Public Function TreeFind(ByRef Category As Integer, ByRef NodeID As Integer, Optional ByVal GetSecMaskInfo As Boolean = True) As Boolean
-
-
+    ' Makes the node (with its security masks) current. Returns True when there is none.
+    Dim Found As Boolean
+    TreeClear()
+    Try
+      sql_IDataReaderClose(_TreeDr)
+      _TreeDr = TreeReaderOpen("SELECT T.*, S.SecMode, S.SecMask1, S.SecMask2, S.SecMask3, S.SecMask4, S.SecMask5, S.SecMask6, S.SecMask7, S.SecMask8, S.SecMask9 FROM lasAG_HTREE T LEFT JOIN lasAG_HTREESEC S ON S.Category = T.Category AND S.NodeID = T.NodeID WHERE T.Category = ? AND T.NodeID = ? ORDER BY S.SecMode", Category, NodeID)
+      While _TreeDr.Read()
+        If Not Found Then TreeTransfer(False)
+        Found = True
+        If GetSecMaskInfo And Not IsDBNull(_TreeDr("SecMode")) Then TreeSecMaskTransfer()
+      End While
+    Catch ex As Exception
+      SystemWarning("TreeFind", ex.Message)
+      Found = False
+    Finally
+      sql_IDataReaderClose(_TreeDr)
+    End Try
+    Return Not Found
 	End Function
 
 	Public Function TreeInsert() As Integer
-
-
+    ' Stores the current node as a new node of its category; returns (and sets) its NodeID.
+    Dim Reader As IDataReader = Nothing
+    curHTree.ModifiedBy = CurUser.Code
+    curHTree.Modified = Now
+    TreeExecute("INSERT INTO lasAG_HTREE (Category, ParentID, NodeType, NodeSubType, Code, Title, Comments, Link1ID, Link2ID, Other, ModifiedBy, Modified, Locked, Password, Other2, CRC) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, 0)", _
+                curHTree.Category, curHTree.ParentID, curHTree.NodeType, curHTree.NodeSubType, curHTree.Code, curHTree.Title, curHTree.Comments, curHTree.LinkID(1), curHTree.LinkID(2), curHTree.Other, curHTree.ModifiedBy, curHTree.Modified, CShort(IIf(curHTree.Locked, 1, 0)), curHTree.Password, curHTree.Other2)
+    Try
+      Reader = TreeReaderOpen("SELECT MAX(NodeID) FROM lasAG_HTREE WHERE Category = ?", curHTree.Category)
+      Reader.Read()
+      curHTree.NodeID = CInt(Reader(0))
+    Finally
+      sql_IDataReaderClose(Reader)
+    End Try
+    curHTree.CRC = TreeBuildCRC()
+    TreeExecute("UPDATE lasAG_HTREE SET CRC = ? WHERE Category = ? AND NodeID = ?", curHTree.CRC, curHTree.Category, curHTree.NodeID)
+    TreeSecMaskUpdate()
+    Return curHTree.NodeID
 	End Function
 
 	Private Function TreeSecMaskUpdate() As Integer
-
-
+    ' Replaces the stored security masks of the current node; returns how many were written.
+    Dim i, m As Short
+    Dim Values(11) As Object
+    TreeExecute("DELETE FROM lasAG_HTREESEC WHERE Category = ? AND NodeID = ?", curHTree.Category, curHTree.NodeID)
+    For i = 1 To curHTree.SecMasks.Count
+      Values(0) = curHTree.Category
+      Values(1) = curHTree.NodeID
+      Values(2) = CShort(curHTree.SecMasks.Item(i).SecMode)
+      For m = 1 To 9
+        Values(2 + m) = 0
+        If curHTree.SecMasks.Item(i).SecMask IsNot Nothing Then Values(2 + m) = curHTree.SecMasks.Item(i).SecMask(m)
+      Next
+      TreeExecute("INSERT INTO lasAG_HTREESEC (Category, NodeID, SecMode, SecMask1, SecMask2, SecMask3, SecMask4, SecMask5, SecMask6, SecMask7, SecMask8, SecMask9) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)", Values)
+    Next
+    Return curHTree.SecMasks.Count
 	End Function
 
   Public Function TreeUpdate() As Boolean
-
+    ' Stores the current node over its row. Returns True when it failed.
+    Try
+      curHTree.ModifiedBy = CurUser.Code
+      curHTree.Modified = Now
+      curHTree.CRC = TreeBuildCRC()
+      TreeExecute("UPDATE lasAG_HTREE SET ParentID = ?, NodeType = ?, NodeSubType = ?, Code = ?, Title = ?, Comments = ?, Link1ID = ?, Link2ID = ?, Other = ?, ModifiedBy = ?, Modified = ?, Locked = ?, Password = ?, Other2 = ?, CRC = ? WHERE Category = ? AND NodeID = ?", _
+                  curHTree.ParentID, curHTree.NodeType, curHTree.NodeSubType, curHTree.Code, curHTree.Title, curHTree.Comments, curHTree.LinkID(1), curHTree.LinkID(2), curHTree.Other, curHTree.ModifiedBy, curHTree.Modified, CShort(IIf(curHTree.Locked, 1, 0)), curHTree.Password, curHTree.Other2, curHTree.CRC, curHTree.Category, curHTree.NodeID)
+      TreeSecMaskUpdate()
+      Return False
+    Catch ex As Exception
+      SystemWarning("TreeUpdate", ex.Message)
+      Return True
+    End Try
   End Function
 
   Public Function TreeDelete(ByRef Category As Integer, ByRef NodeID As Integer) As Boolean

@@ -1,3 +1,4 @@
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("Agora.Engine.Tests")>
 ' Engine internals that the csEngineBase files use and hold nowhere: the enums and structures
 ' as their callers use them.
 Partial Friend Class csEngineBase
@@ -158,30 +159,146 @@ Partial Friend Class csEngineBase
         Err.Clear()
     End Sub
 
-    ' The members below belong to the next step (issue 4): the serial check over all
-    ' connections and the tree attribute tables. Until then they refuse.
-
+    ''' <summary>
+    ''' The serial check over all connections: loads each module's serial details from the server
+    ''' register, compares the stored key with the key the details give, and marks expired,
+    ''' soon-expiring and invalid modules. A connection without a valid key runs in demo mode,
+    ''' and so does the system when its primary connection has none. The result is gathered into
+    ''' curSerialisation. Returns True when any key is invalid or expired.
+    ''' </summary>
     Public Function SerialOverallCheck() As Boolean
-        Throw New NotImplementedException("SerialOverallCheck: the next step (issue 4)")
+        Dim c, m As Short
+        Dim AnyValid As Boolean
+
+        With curSerialisation
+            .DemoMode = False
+            .SerialKeyInvalid = False
+            .ExpiredWarningRequired = False
+            .ExpirySoonWarningRequired = False
+            .ExpirySoonDays = 0
+            .ExpiryProductDescription = ""
+            .LicenseeNoIsNotUniform = False
+            .LicenseeNo = ""
+        End With
+
+        For c = 1 To curcon.Count
+            AnyValid = False
+            For m = 1 To curcon.Item(c).Serial.Modules.Count
+                If SerialModuleDetailsLoad(c, m) Or Trim(curcon.Item(c).Serial.Modules.Item(m).SerialKey) = "" Then
+                    curcon.Item(c).Serial.Modules.Item(m).SerialKeyInvalid = False
+                    curcon.Item(c).Serial.Modules.Item(m).Expired = False
+                Else
+                    Dim Key As String = SerialModuleGenerateKey(c, m)
+                    With curcon.Item(c).Serial.Modules.Item(m)
+                        .SerialKeyInvalid = (Key <> .SerialKey)
+                        .Expired = (.ExpiryDate <> DateTime.FromOADate(0) And .ExpiryDate < Today)
+                        .ExpiresSoonDays = CInt(DateDiff(DateInterval.Day, Today, .ExpiryDate))
+                        .ExpiresSoon = (.ExpiryDate <> DateTime.FromOADate(0) And Not .Expired And .ExpiresSoonDays <= .WarningNoOfDays)
+                        If Not .SerialKeyInvalid And Not .Expired Then AnyValid = True
+                        If .SerialKeyInvalid Then curSerialisation.SerialKeyInvalid = True
+                        If .Expired Then
+                            curSerialisation.ExpiredWarningRequired = True
+                            curSerialisation.ExpiryProductDescription = curcon.Item(c).ProductDesc
+                        ElseIf .ExpiresSoon Then
+                            curSerialisation.ExpirySoonWarningRequired = True
+                            curSerialisation.ExpirySoonDays = .ExpiresSoonDays
+                            curSerialisation.ExpiryProductDescription = curcon.Item(c).ProductDesc
+                        End If
+                        If .LicenseeNo <> "" Then
+                            If curSerialisation.LicenseeNo <> "" And curSerialisation.LicenseeNo <> .LicenseeNo Then curSerialisation.LicenseeNoIsNotUniform = True
+                            curSerialisation.LicenseeNo = .LicenseeNo
+                        End If
+                    End With
+                End If
+            Next
+            curcon.Item(c).Serial.DemoMode = Not AnyValid
+            If curcon.Item(c).UseAsPrimary And Not AnyValid Then curSerialisation.DemoMode = True
+        Next
+        curSerialisation.InitializeDone = True
+
+        Return curSerialisation.SerialKeyInvalid Or curSerialisation.ExpiredWarningRequired
     End Function
 
+    ''' <summary>
+    ''' The tree attributes that the query (Category, AttrID, Code, AttributeType, Description,
+    ''' ChildCount, as TreeAttrFind builds it) returns from the primary connection, 1 to Count.
+    ''' </summary>
     Public Function GetTreeAttrs(ByVal SqlCommand As String) As csEngineConstants.LS_FILE_TREE_NODE_ATTRIBUTE_STRUCTs
-        Throw New NotImplementedException("GetTreeAttrs: the next step (issue 4)")
+        Dim Result As csEngineConstants.LS_FILE_TREE_NODE_ATTRIBUTE_STRUCTs
+        Dim Reader As IDataReader = Nothing
+
+        ReDim Result.Item(0)
+        Try
+            ConnectOpenIDataReaderPrimary(Reader, SqlCommand)
+            While Reader.Read()
+                Result.Count += 1
+                Result.Max = Result.Count
+                ReDim Preserve Result.Item(Result.Count)
+                With Result.Item(Result.Count)
+                    .Category = CInt(Reader(0))
+                    .AttrID = CInt(Reader(1))
+                    .Code = RTrim(CStr(Reader(2)))
+                    .AttributeType = CType(CInt(Reader(3)), csEngineConstants.LS_FILE_ATTRIBUTE_TYPE)
+                    .Description = RTrim(CStr(Reader(4)))
+                    .ChildCount = CInt(Reader(5))
+                End With
+            End While
+        Catch ex As Exception
+            SystemWarning("GetTreeAttrs", ex.Message & vbLf & SqlCommand)
+        Finally
+            sql_IDataReaderClose(Reader)
+        End Try
+        Return Result
     End Function
 
+    ''' <summary>
+    ''' The value column of lasAG_HTREEATTRVALUE that a value goes in: DateValue for a date,
+    ''' NumberValue for a number, else StringValue.
+    ''' </summary>
+    Private Shared Function TreeAttrValueColumn(ByVal Value As Object) As String
+        If TypeOf Value Is Date Then Return "DateValue"
+        If TypeOf Value Is String OrElse Value Is Nothing Then Return "StringValue"
+        If IsNumeric(Value) Then Return "NumberValue"
+        Return "StringValue"
+    End Function
+
+    Private Function TreeAttrValueExecute(ByVal SqlCommand As String, ByVal ParamArray Values() As Object) As Integer
+        Dim Cmd As IDbCommand = curcon.Item(curcon.PrimaryIndex).db.IdbConnection.CreateCommand()
+        Try
+            sql_TableSchemaResolve(SqlCommand)
+            Cmd.CommandText = SqlCommand
+            For Each Value As Object In Values
+                Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+                Parm.Value = If(Value, DBNull.Value)
+                Cmd.Parameters.Add(Parm)
+            Next
+            Return Cmd.ExecuteNonQuery()
+        Finally
+            Cmd.Dispose()
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Stores a node's attribute value. Returns the rows written.
+    ''' </summary>
     Public Function TreeAttrValueInsert(ByVal Category As Integer, ByVal NodeID As Integer, ByVal AttrID As Integer, ByVal Value As Object) As Integer
-        Throw New NotImplementedException("TreeAttrValueInsert: the next step (issue 4)")
+        Return TreeAttrValueExecute("INSERT INTO lasAG_HTREEATTRVALUE (NodeID, AttrID, " & TreeAttrValueColumn(Value) & ") VALUES (?, ?, ?)", NodeID, AttrID, Value)
     End Function
 
+    ''' <summary>
+    ''' Replaces a node's attribute value (storing it when the node has none yet). Returns the
+    ''' rows written.
+    ''' </summary>
     Public Function TreeAttrValueUpdate(ByVal Category As Integer, ByVal NodeID As Integer, ByVal AttrID As Integer, ByVal Value As Object) As Integer
-        Throw New NotImplementedException("TreeAttrValueUpdate: the next step (issue 4)")
+        TreeAttrValueExecute("DELETE FROM lasAG_HTREEATTRVALUE WHERE NodeID = ? AND AttrID = ?", NodeID, AttrID)
+        Return TreeAttrValueInsert(Category, NodeID, AttrID, Value)
     End Function
 
 End Class
 
 ''' <summary>
 ''' State shared by every engine object of the process: the loaded product definitions, the
-''' user sessions and the sub-connection pool. Filled by the query engine (issue 4).
+''' user sessions and the sub-connection pool. Filled by the query engine.
 ''' </summary>
 Friend Module mdAlchemyThreadShared
     Friend curAlchemyDef As csAlchemyGlobal.LE_ALCHEMY_DEF_PRODUCT_STRUCT
@@ -232,28 +349,59 @@ End Class
 End Class
 
 ''' <summary>
-''' The user sessions of the process (1 to Count). Creating a session belongs to the next
-''' step (issue 4).
+''' The user sessions of the process (1 to Count).
 ''' </summary>
 <Serializable()> Friend Class csUserSessionList
     Public Count As Integer
     Public Item() As csUserSessionItem
     Public ThreadLockObject As New Object
 
+    ''' <summary>
+    ''' Gives the session for a user logon: with state caching, the inactive session that the
+    ''' same user left (marked SessionInReused, its products kept); else an inactive slot made
+    ''' new, or a new slot at the end. The caller fills it and marks it active.
+    ''' </summary>
     Public Function Add(ByVal UserCode As String, ByVal UserPassword As String, ByVal UserProfileCode As String, ByVal UserStateCaching As Boolean) As csUserSessionItem
-        Throw New NotImplementedException("csUserSessionList.Add: the next step (issue 4)")
+        Dim i As Integer
+
+        If UserStateCaching Then
+            For i = 1 To Count
+                If Item(i) IsNot Nothing AndAlso Not Item(i).Active AndAlso UCase(Item(i).UserCode) = UCase(UserCode) AndAlso Item(i).UserProfileCode = UserProfileCode Then
+                    Item(i).SessionInReused = True
+                    Return Item(i)
+                End If
+            Next
+        End If
+        For i = 1 To Count
+            If Item(i) Is Nothing OrElse (Not Item(i).Active And Not UserStateCaching) Then Exit For
+        Next
+        If i > Count Then
+            Count = i
+            ReDim Preserve Item(Count)
+        End If
+        Item(i) = New csUserSessionItem
+        Item(i).Index = i
+        Item(i).UserCode = UserCode
+        Item(i).UserProfileCode = UserProfileCode
+        Return Item(i)
     End Function
 End Class
 
 ''' <summary>
-''' The pool of sub-connections (1 to Count). Its handling belongs to the next step (issue 4).
+''' The pool of sub-connections (1 to Count).
 ''' </summary>
 <Serializable()> Friend Class csAlriVikubConnectionPoolList
     Public Count As Integer
     Public Item() As csAlriVikubConnectionPoolItem
 
+    ''' <summary>
+    ''' The ID of the pool entry at this position (1 to Count); 0 when there is none.
+    ''' </summary>
     Public Sub FindIDbyIndex(ByVal Index As Short, ByRef ID As Integer)
-        Throw New NotImplementedException("csAlriVikubConnectionPoolList.FindIDbyIndex: the next step (issue 4)")
+        ID = 0
+        If Index < 1 Or Index > Count Then Exit Sub
+        If Item(Index) Is Nothing Then Exit Sub
+        ID = Item(Index).ID
     End Sub
 End Class
 
@@ -272,21 +420,67 @@ Partial Public Class csAlchemyGlobal
 End Class
 
 ''' <summary>
-''' The page controls of paged queries: register, look up and release a page handle. Written
-''' with the query execution in the next step (issue 4); until then they refuse.
+''' The page controls of paged queries: register, look up and release a page handle. The pages
+''' of a handle are spooled to files under the temporary folder (FileNameBase &amp; page &amp; "D.dat").
 ''' </summary>
 Friend Module mdAlchemyPageControl
 
+    Private ReadOnly _PageControl As New csQyertPageControl
+
+    Private Function PageControlFind(ByVal Handle As String) As csQueryPageControlItem
+        SyncLock _PageControl
+            If _PageControl.Item Is Nothing Then Return Nothing
+            For Each Item As csQueryPageControlItem In _PageControl.Item
+                If Item IsNot Nothing AndAlso Item.Active AndAlso Item.Handle = Handle Then Return Item
+            Next
+        End SyncLock
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' A new page handle (a new one is made when Handle is empty) with the spool folder of its
+    ''' pages.
+    ''' </summary>
     Friend Function PageControlQueryRegister(ByVal Handle As String, ByVal PageSize As Integer, ByVal ManualClose As Boolean) As csQueryPageControlItem
-        Throw New NotImplementedException("PageControlQueryRegister: the next step (issue 4)")
+        Dim Item As csQueryPageControlItem
+
+        If Handle = "" Then Handle = Guid.NewGuid.ToString("N")
+        If _PageControl.FolderMain = "" Then _PageControl.FolderMain = IO.Path.Combine(IO.Path.GetTempPath(), "AgoraQueryPages")
+        Item = _PageControl.Add(PageSize, Handle, ManualClose)
+        Item.FolderBase = IO.Path.Combine(_PageControl.FolderMain, Handle)
+        IO.Directory.CreateDirectory(Item.FolderBase)
+        Item.FileNameBase = IO.Path.Combine(Item.FolderBase, "P")
+        Return Item
     End Function
 
+    ''' <summary>
+    ''' The state of a page handle: pages written so far, completed, aborted, the spool file base.
+    ''' Returns False when the handle is not (or no longer) registered.
+    ''' </summary>
     Friend Function PageControlQueryGetDetails(ByVal Handle As String, ByRef LastPageNo As Integer, ByRef Completed As Boolean, ByRef Aborted As Boolean, ByRef FileNameBase As String) As Boolean
-        Throw New NotImplementedException("PageControlQueryGetDetails: the next step (issue 4)")
+        Dim Item As csQueryPageControlItem = PageControlFind(Handle)
+        If Item Is Nothing Then Return False
+        Item.LastActivity = Now
+        LastPageNo = Item.PageCount
+        Completed = Item.Completed
+        Aborted = Item.Aborted
+        FileNameBase = Item.FileNameBase
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Releases a page handle and deletes its spooled pages. Returns False when the handle is not
+    ''' registered.
+    ''' </summary>
     Friend Function PageControlQueryRelease(ByVal Handle As String) As Boolean
-        Throw New NotImplementedException("PageControlQueryRelease: the next step (issue 4)")
+        Dim Item As csQueryPageControlItem = PageControlFind(Handle)
+        If Item Is Nothing Then Return False
+        Item.Active = False
+        Try
+            If IO.Directory.Exists(Item.FolderBase) Then IO.Directory.Delete(Item.FolderBase, True)
+        Catch
+        End Try
+        Return True
     End Function
 
 End Module
@@ -294,11 +488,11 @@ End Module
 Partial Public Class csDtoQuery
 
     ''' <summary>
-    ''' Hands a query DTO to the query engine and returns the engine's feedback. Written with the
-    ''' query engine in the next step (issue 4); until then it refuses.
+    ''' Hands a query DTO to the query engine (csAlchemyBase.AlchemyQueryTransfer) and returns the
+    ''' engine's feedback; a list whose Item is Nothing means the query was taken.
     ''' </summary>
     Friend Function TransferQueryToAlchemy(ByRef pQueryItem As csDtoQueryItem, ByVal Validation As LS_QUERY_VALIDATION, ByVal TransferOnly As Boolean) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("TransferQueryToAlchemy: the next step (issue 4)")
+        Return Alchemy.AlchemyBase.AlchemyQueryTransfer(pQueryItem, Validation, TransferOnly)
     End Function
 
 End Class
@@ -344,5 +538,34 @@ Partial Friend Class csEngineBase
         TriadComponent = ComponentID
         TriadLine = LineNo
     End Sub
+
+End Class
+
+Partial Friend Class csEngineBase
+
+    ' TreeCustomFind's cursor is at its end.
+    Private _TreeCustomEof As Boolean = True
+
+    ''' <summary>
+    ''' Opens a reader on the primary connection for SQL with ? parameters, the values in order.
+    ''' </summary>
+    Private Function TreeReaderOpen(ByVal SqlCommand As String, ByVal ParamArray Values() As Object) As IDataReader
+        Dim Cmd As IDbCommand = curcon.Item(curcon.PrimaryIndex).db.IdbConnection.CreateCommand()
+        sql_TableSchemaResolve(SqlCommand)
+        Cmd.CommandText = SqlCommand
+        For Each Value As Object In Values
+            Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+            Parm.Value = If(Value, DBNull.Value)
+            Cmd.Parameters.Add(Parm)
+        Next
+        Return Cmd.ExecuteReader()
+    End Function
+
+    ''' <summary>
+    ''' Runs SQL with ? parameters on the primary connection; returns the rows it changed.
+    ''' </summary>
+    Private Function TreeExecute(ByVal SqlCommand As String, ByVal ParamArray Values() As Object) As Integer
+        Return TreeAttrValueExecute(SqlCommand, Values)
+    End Function
 
 End Class

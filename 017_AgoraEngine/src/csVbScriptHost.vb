@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Host of the VBScript formulas of a product: holds the engine and query-engine models that the
-''' scripts see. The script run itself is part of the next step (issue 4).
+''' scripts see. The script run itself is not written yet.
 ''' </summary>
 Partial Public Class csVbScriptHost
     Friend Engine As csEnginePublic

@@ -209,6 +209,56 @@ Public Class EngineJobsTests
         Assert.That(Client.Engine.Language.Translation, [Is].EqualTo(Agora.Engine.csEngineConstants.LS_LANGUAGE.ENGLISH))
     End Sub
 
+    ''' <summary>
+    ''' Without the client settings database, the engine falls back to its local settings cache
+    ''' (Agora.Cache.DataProvider): the three cache files in the Cache folder beside the settings,
+    ''' one table each.
+    ''' </summary>
+    <Test()>
+    Public Sub WithoutTheSettingsDatabaseTheLocalCacheServes()
+        Dim Cache = Path.Combine(mDir, "Cache")
+        Dim Schema As New Dictionary(Of String, String)
+        For Each Table In {"Language", "Register", "Config"}
+            Using Source = Open(), Cmd = Source.CreateCommand()
+                Cmd.CommandText = "SELECT sql FROM sqlite_master WHERE name = '" & Table & "'"
+                Schema(Table) = CStr(Cmd.ExecuteScalar())
+            End Using
+        Next
+        StoreDelete()
+        Directory.CreateDirectory(Cache)
+        For Each Table In Schema.Keys
+            Using Con = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
+                Con.ConnectionString = "Data Source=" & Path.Combine(Cache, Table & ".cache")
+                Con.Open()
+                Using Cmd = Con.CreateCommand()
+                    Cmd.CommandText = Schema(Table)
+                    Cmd.ExecuteNonQuery()
+                End Using
+            End Using
+        Next
+        Dim Text As String
+        Using Con = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
+            Con.ConnectionString = "Data Source=" & Path.Combine(Cache, "Language.cache")
+            Con.Open()
+            Using Cmd = Con.CreateCommand()
+                Cmd.CommandText = "INSERT INTO ""Language"" (""Code"", ""Category"", ""English"") VALUES('AGORA_TEST_GREETING', '', 'Cached %%1')"
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
+            Key.SetValue("JetWorkFileDir", mDir & Path.DirectorySeparatorChar)
+        End Using
+        Try
+            Dim Client As New Agora.Engine.csAgora()
+            Text = MessagesDismissed(Function() Client.DTO.Language.TransMes("@AGORA_TEST_GREETING", "World", Nothing, Nothing, Nothing, Nothing))
+        Finally
+            Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
+                Key.DeleteValue("JetWorkFileDir", False)
+            End Using
+        End Try
+        Assert.That(Text, [Is].EqualTo("Cached World"))
+    End Sub
+
     <Test()>
     Public Sub WithoutAClientSettingsStoreTheWindowClosesItselfAsCancelled()
         Dim Messages As New List(Of String)

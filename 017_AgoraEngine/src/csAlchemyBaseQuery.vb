@@ -1,0 +1,695 @@
+' The query engine's core: the product definitions, the current query (product, table,
+' outputs and filters in curAlchemy), its SQL and its execution on the product's connection.
+Partial Public Class csAlchemyBase
+
+    ' The open result of the last Execute, read one row at a time into the output values.
+    Private _ExecuteCommand As IDbCommand
+    Private _ExecuteReader As IDataReader
+    Private _ExecuteEof As Boolean = True
+    Private _ExecuteRows As Integer
+    ' Why the last product definition could not be read.
+    Friend AlchemyProductLoadError As String = ""
+
+    Private ReadOnly Property EngineBase() As csEngineBase
+        Get
+            Return Engine.EngineBase
+        End Get
+    End Property
+
+#Region "Products"
+
+    ''' <summary>
+    ''' The connection of the current product (0 when there is none).
+    ''' </summary>
+    Public Function AlchemyConnectionIndex() As Integer
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return 0
+        Return AlchemyConnectionIndexOf(curAlchemyDef.Product(gProductCurrent).Code)
+    End Function
+
+    Private Function AlchemyConnectionIndexOf(ByVal ProductCode As String) As Short
+        Dim c As Short
+        With EngineBase.curcon
+            For c = 1 To .Count
+                If UCase(Trim(.Item(c).ProductCode)) = UCase(Trim(ProductCode)) And .Item(c).SubConnection.Id = 0 Then Return c
+            Next
+        End With
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Makes the product current, loading its definition on first use. Returns True when the
+    ''' code is no connection's product or its definition can't be read.
+    ''' </summary>
+    Public Function AlchemyProductFind(ByVal ProductCode As String, Optional ByVal Silent As Boolean = False) As Boolean
+        Dim p As Short
+
+        SyncLock curShareThreadLockObject
+            For p = 1 To curAlchemyDef.ProductCount
+                If UCase(curAlchemyDef.Product(p).Code) = UCase(Trim(ProductCode)) Then
+                    gProductCurrent = p
+                    Return False
+                End If
+            Next
+            AlchemyProductLoadError = ""
+            If AlchemyConnectionIndexOf(ProductCode) = 0 Then Return True
+            If AlchemyProductLoad(AlchemyConnectionIndexOf(ProductCode)) Then Return True
+            gProductCurrent = curAlchemyDef.ProductCount
+        End SyncLock
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Reads a product's definition from its database's catalogue (information_schema): each
+    ''' table of the connection's database is a table of the product, each column a field, with
+    ''' its type and length. Returns True on failure.
+    ''' </summary>
+    Private Function AlchemyProductLoad(ByVal ConIndex As Short) As Boolean
+        Dim Item As New LE_ALCHEMY_DEF_PRODUCT_ITEM_STRUCT
+        Dim Tables As New List(Of LE_ALCHEMY_TABLE_ITEM_STRUCT)
+        Dim Fields As New List(Of LE_ALCHEMY_FIELD_ITEM_STRUCT)
+        Dim Table As LE_ALCHEMY_TABLE_ITEM_STRUCT = Nothing
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        Dim TableName As String
+
+        Try
+            With EngineBase.curcon.Item(ConIndex)
+                If .db.IdbConnection Is Nothing Then
+                    AlchemyProductLoadError = "The connection is not open"
+                    Return True
+                End If
+                Item.Initialize()
+                Item.Code = Trim(.ProductCode)
+                Item.DisplayCode = Item.Code
+                Item.DisplayCodeNoSub = Item.Code
+                Item.Description = .ProductDesc
+                Item.Version = .Version
+                Item.Enabled = .Enabled
+                Item.Visible = .Visible
+                Item.MaxTreeLevel = 3
+                Item.ThreadLock = New Object
+
+                Using Cmd As IDbCommand = .db.IdbConnection.CreateCommand()
+                    Cmd.CommandText = "SELECT TABLE_NAME, COLUMN_NAME, DATA_TYPE, CHARACTER_MAXIMUM_LENGTH, NUMERIC_PRECISION, NUMERIC_SCALE FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = ? ORDER BY TABLE_NAME, ORDINAL_POSITION"
+                    Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+                    Parm.Value = .Database
+                    Cmd.Parameters.Add(Parm)
+                    Using Reader As IDataReader = Cmd.ExecuteReader()
+                        TableName = ""
+                        While Reader.Read()
+                            If CStr(Reader(0)) <> TableName Then
+                                If TableName <> "" Then AlchemyProductLoadTableAdd(Tables, Table, Fields)
+                                TableName = CStr(Reader(0))
+                                Table = New LE_ALCHEMY_TABLE_ITEM_STRUCT
+                                Table.InternalCode = UCase(TableName)
+                                Table.UserCode = Table.InternalCode
+                                Table.Description = TableName
+                                Table.SqlTableName = TableName
+                                Fields.Clear()
+                            End If
+                            Field = New LE_ALCHEMY_FIELD_ITEM_STRUCT
+                            Field.Code = UCase(CStr(Reader(1)))
+                            Field.Description = CStr(Reader(1))
+                            Field.SQLref = CStr(Reader(1))
+                            Field.DataType = AlchemyVarTypeOfSqlType(LCase(CStr(Reader(2))))
+                            If Not IsDBNull(Reader(3)) Then Field.MaxLength = CShort(Math.Min(CLng(Reader(3)), Short.MaxValue))
+                            If Field.MaxLength = 0 And Not IsDBNull(Reader(4)) Then Field.MaxLength = CShort(Math.Min(CLng(Reader(4)) + 2, Short.MaxValue))
+                            If Not IsDBNull(Reader(5)) Then Field.DecimalPlaces = CShort(Reader(5))
+                            Fields.Add(Field)
+                        End While
+                        If TableName <> "" Then AlchemyProductLoadTableAdd(Tables, Table, Fields)
+                    End Using
+                End Using
+            End With
+
+            Item.TableCount = CShort(Tables.Count)
+            ReDim Item.Table(Item.TableCount)
+            For t As Integer = 1 To Tables.Count
+                Item.Table(t) = Tables(t - 1)
+            Next
+            curAlchemyDef.ProductCount += 1S
+            ReDim Preserve curAlchemyDef.Product(curAlchemyDef.ProductCount)
+            curAlchemyDef.Product(curAlchemyDef.ProductCount) = Item
+            curAlchemyDef.ProductInitialized = True
+            Return False
+        Catch ex As Exception
+            AlchemyProductLoadError = ex.Message
+            EngineBase.LogMessage("AlchemyProductLoad", "Product=" & EngineBase.curcon.Item(ConIndex).ProductCode & " Error=" & ex.Message)
+            Return True
+        End Try
+    End Function
+
+    Private Sub AlchemyProductLoadTableAdd(ByVal Tables As List(Of LE_ALCHEMY_TABLE_ITEM_STRUCT), ByVal Table As LE_ALCHEMY_TABLE_ITEM_STRUCT, ByVal Fields As List(Of LE_ALCHEMY_FIELD_ITEM_STRUCT))
+        Table.ItemCount = CShort(Fields.Count)
+        ReDim Table.Item(Table.ItemCount)
+        For f As Integer = 1 To Fields.Count
+            Table.Item(f) = Fields(f - 1)
+        Next
+        Tables.Add(Table)
+    End Sub
+
+    Private Shared Function AlchemyVarTypeOfSqlType(ByVal SqlType As String) As LS_ALCHEMY_FIELD_VARTYPE
+        Select Case SqlType
+            Case "tinyint", "smallint", "mediumint", "int", "integer", "bigint", "bit"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_LONG
+            Case "decimal", "numeric", "money"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY
+            Case "float", "double", "real", "double precision"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE
+            Case "date"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_DATE
+            Case "datetime", "timestamp"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME
+            Case "time"
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_TIME
+            Case Else
+                Return LS_ALCHEMY_FIELD_VARTYPE.IS_STRING
+        End Select
+    End Function
+
+    Public Function AlchemyProductCode() As String
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return ""
+        Return curAlchemyDef.Product(gProductCurrent).Code
+    End Function
+
+    Public Function AlchemyProductDescription() As String
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return ""
+        Return curAlchemyDef.Product(gProductCurrent).Description
+    End Function
+
+#End Region
+
+#Region "Tables and fields"
+
+    ''' <summary>
+    ''' The number of the table in the current product (0 when there is none).
+    ''' </summary>
+    Public Function AlchemyTableNo(ByVal TableInternalCode As String) As Short
+        Dim t As Short
+        If gProductCurrent < 1 Then Return 0
+        With curAlchemyDef.Product(gProductCurrent)
+            For t = 1 To .TableCount
+                If UCase(.Table(t).InternalCode) = UCase(Trim(TableInternalCode)) Then Return t
+            Next
+        End With
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' Makes the table current. Returns True when the current product has no such table.
+    ''' </summary>
+    Public Function AlchemyTableFind(ByVal TableInternalCode As String, Optional ByVal IncludeSuperTable As Boolean = False, Optional ByVal IncludeHierarchies As Boolean = False) As Boolean
+        Dim t As Short = AlchemyTableNo(TableInternalCode)
+        If t = 0 Then Return True
+        curAlchemyDef.Product(gProductCurrent).TableCurrent = t
+        curAlchemy.Display.TableCode = curAlchemyDef.Product(gProductCurrent).Table(t).InternalCode
+        Return False
+    End Function
+
+    Public Function AlchemyTableDescription(Optional ByVal SuperKeysNotDefinedMode As Boolean = False) As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return .Table(.TableCurrent).Description
+        End With
+    End Function
+
+    ''' <summary>
+    ''' Finds a code path in the current product: "FIELD" in the current table, or "TABLE/FIELD"
+    ''' ("/TABLE/FIELD", "TABLE.FIELD"). Returns False when it names no field.
+    ''' </summary>
+    Private Function AlchemyCodePathResolve(ByVal CodePath As String, ByRef TableNo As Short, ByRef FieldNo As Short) As Boolean
+        Dim Parts() As String
+        Dim FieldCode As String
+        Dim f As Short
+
+        TableNo = 0 : FieldNo = 0
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return False
+        Parts = Split(Trim(CodePath).Trim("/"c).Replace("."c, "/"c), "/")
+        With curAlchemyDef.Product(gProductCurrent)
+            If Parts.Length = 1 Then
+                TableNo = .TableCurrent
+            Else
+                TableNo = AlchemyTableNo(Parts(Parts.Length - 2))
+            End If
+            If TableNo < 1 Then Return False
+            FieldCode = UCase(Parts(Parts.Length - 1))
+            For f = 1 To .Table(TableNo).ItemCount
+                If .Table(TableNo).Item(f).Code = FieldCode Then
+                    FieldNo = f
+                    Return True
+                End If
+            Next
+        End With
+        Return False
+    End Function
+
+    Private Function AlchemyFieldOf(ByVal TableNo As Short, ByVal FieldNo As Short) As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        Return curAlchemyDef.Product(gProductCurrent).Table(TableNo).Item(FieldNo)
+    End Function
+
+    ''' <summary>
+    ''' True when the code path names no field of the current product (like the engine's other
+    ''' checks, True is the failure).
+    ''' </summary>
+    Public Function AlchemyFieldCodeCheck(ByVal CodePath As String) As Boolean
+        Dim t, f As Short
+        Return Not AlchemyCodePathResolve(CodePath, t, f)
+    End Function
+
+    Public Function AlchemyFieldDescriptionWithPath(ByVal CodePath As String, Optional ByVal AppendThisDescription As String = Nothing) As String
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return AppendThisDescription
+        Return curAlchemyDef.Product(gProductCurrent).Table(t).Description & "/" & xif(AppendThisDescription <> "", AppendThisDescription, AlchemyFieldOf(t, f).Description)
+    End Function
+
+    Public Function AlchemyFieldVarTypeFromCodePath(ByVal CodePath As String) As LS_ALCHEMY_FIELD_VARTYPE
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return LS_ALCHEMY_FIELD_VARTYPE.IS_STRING
+        Return CType(AlchemyFieldOf(t, f).DataType, LS_ALCHEMY_FIELD_VARTYPE)
+    End Function
+
+    Public Function AlchemyFieldMaxLengthFromCodePath(ByVal CodePath As String) As Int16
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return 0
+        Return AlchemyFieldOf(t, f).MaxLength
+    End Function
+
+#End Region
+
+#Region "The current query"
+
+    Public Function AlchemyQueryModeGet() As csAlchemyConstants.LS_ALCHEMY_QUERY_MODE
+        Return curAlchemy.QueryMode
+    End Function
+
+    Public Sub AlchemyQueryModeSet(ByVal QueryMode As csAlchemyConstants.LS_ALCHEMY_QUERY_MODE)
+        curAlchemy.QueryMode = QueryMode
+    End Sub
+
+    ''' <summary>
+    ''' Clears the current query: the product and table choice (ClearProduct), the filters and
+    ''' the outputs, and closes an open result.
+    ''' </summary>
+    Public Sub AlchemyClear(ByVal ClearProduct As Boolean, ByVal ClearFilter As Boolean, ByVal ClearOutput As Boolean)
+        AlchemyExecuteExit()
+        If ClearProduct Then
+            gProductCurrent = 0
+            curAlchemy.Display.TableCode = ""
+        End If
+        If ClearFilter Then
+            curAlchemy.Filter.FilterCount = 0
+            ReDim curAlchemy.Filter.Item(0)
+        End If
+        If ClearOutput Then
+            curAlchemy.Output.OutputCount = 0
+            ReDim curAlchemy.Output.Item(0)
+            curAlchemy.Output.Map.Count = 0
+            ReDim curAlchemy.Output.Map.Item(0)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Adds an output column for a field of the current product. Returns False when the code path
+    ''' names no field.
+    ''' </summary>
+    Friend Function AlchemyQueryOutputAdd(ByVal CodePath As String, ByVal ExtractMode As LS_ALCHEMY_EXTRACT_MODE, ByVal SortOrder As Short, ByVal SortDirection As LS_ALCHEMY_SORT, ByVal Caption As String, Optional ByVal ReverseSign As Boolean = False) As Boolean
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return False
+        With curAlchemy.Output
+            .OutputCount += 1S
+            ReDim Preserve .Item(.OutputCount)
+            .Item(.OutputCount).CodePath = CodePath
+            .Item(.OutputCount).CodePathNo = .OutputCount
+            .Item(.OutputCount).TableNo = t
+            .Item(.OutputCount).FieldNo = f
+            .Item(.OutputCount).ExtractMode = ExtractMode
+            .Item(.OutputCount).ExtractModeOrginal = ExtractMode
+            .Item(.OutputCount).SortOrder = SortOrder
+            .Item(.OutputCount).SortDirection = SortDirection
+            .Item(.OutputCount).ExtractReverseSign = ReverseSign
+            .Item(.OutputCount).AsDescription = Caption
+            .Item(.OutputCount).ExtendedOptions = ""
+            .Map.Count = .OutputCount
+            ReDim Preserve .Map.Item(.Map.Count)
+            .Map.Item(.Map.Count).ValueIndex = .OutputCount
+            .Map.Item(.Map.Count).Header = AlchemyFieldOf(t, f).Code
+            .Map.Item(.Map.Count).IsAlias = (Caption <> "")
+            .Map.Item(.Map.Count).Caption = CStr(xif(Caption <> "", Caption, AlchemyFieldOf(t, f).Description))
+        End With
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Adds a filter on a field of the current product. Returns False when the code path names
+    ''' no field.
+    ''' </summary>
+    Friend Function AlchemyQueryFilterAdd(ByVal CodePath As String, ByVal Compare As LS_ALCHEMY_FILTER_COMPARE, ByVal Value1 As String, ByVal Value2 As String, ByVal UpperCase As Boolean) As Boolean
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return False
+        With curAlchemy.Filter
+            .FilterCount += 1S
+            ReDim Preserve .Item(.FilterCount)
+            .Item(.FilterCount).Initialize()
+            .Item(.FilterCount).CodePath = CodePath
+            .Item(.FilterCount).CodePathNo = .FilterCount
+            .Item(.FilterCount).TableNo = t
+            .Item(.FilterCount).FieldNo = f
+            .Item(.FilterCount).Compare = Compare
+            .Item(.FilterCount).Value(1) = Value1
+            .Item(.FilterCount).Value(2) = Value2
+            .Item(.FilterCount).UpperCase = UpperCase
+            .Item(.FilterCount).ExtendedOptions = ""
+            .Item(.FilterCount).ValueDisplay(1) = Value1
+            .Item(.FilterCount).ValueDisplay(2) = Value2
+            AlchemyFilterCompareOperatorsSet(.Item(.FilterCount).ValueDisplay(1), .Item(.FilterCount).ValueDisplay(2), UpperCase, Compare)
+        End With
+        Return True
+    End Function
+
+    Public Function AlchemyOutputCodePath(ByVal no As Short, Optional ByVal AdjustSystemUDOs As Boolean = True) As String
+        With curAlchemy.Output
+            Return .Item(.Map.Item(no).ValueIndex).CodePath
+        End With
+    End Function
+
+    Public Function AlchemyFieldVariableType(ByVal no As Short) As LS_ALCHEMY_FIELD_VARTYPE
+        With curAlchemy.Output.Item(curAlchemy.Output.Map.Item(no).ValueIndex)
+            Select Case .ExtractMode
+                Case LS_ALCHEMY_EXTRACT_MODE.IS_COUNT, LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_COUNT
+                    Return LS_ALCHEMY_FIELD_VARTYPE.IS_LONG
+                Case LS_ALCHEMY_EXTRACT_MODE.IS_AVERAGE, LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_AVERAGE
+                    Return LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE
+            End Select
+            Return CType(AlchemyFieldOf(.TableNo, .FieldNo).DataType, LS_ALCHEMY_FIELD_VARTYPE)
+        End With
+    End Function
+
+    Public Function AlchemyFieldMaxLength(ByVal no As Short) As Short
+        With curAlchemy.Output.Item(curAlchemy.Output.Map.Item(no).ValueIndex)
+            Return AlchemyFieldOf(.TableNo, .FieldNo).MaxLength
+        End With
+    End Function
+
+#End Region
+
+#Region "Execution"
+
+    Private Function AlchemySqlName(ByVal ConIndex As Short, ByVal Name As String) As String
+        With EngineBase.curcon.Item(ConIndex).db
+            Return .SqlQuotePrefix & Name & .SqlQuoteSuffix
+        End With
+    End Function
+
+    ''' <summary>
+    ''' Builds the SQL of the current query (outputs, filters as parameters, grouping when some
+    ''' outputs are aggregated, the sort) and the parameter values it takes.
+    ''' </summary>
+    Private Function AlchemySqlBuild(ByVal ConIndex As Short, ByVal Values As List(Of Object)) As String
+        Dim Columns As New List(Of String)
+        Dim GroupBy As New List(Of String)
+        Dim Where As New List(Of String)
+        Dim Sort As New SortedList(Of Integer, String)
+        Dim Aggregated As Boolean
+        Dim i As Short
+        Dim Product As LE_ALCHEMY_DEF_PRODUCT_ITEM_STRUCT = curAlchemyDef.Product(gProductCurrent)
+        Dim Expr, Column As String
+
+        For i = 1 To curAlchemy.Output.OutputCount
+            With curAlchemy.Output.Item(i)
+                Expr = AlchemySqlName(ConIndex, Product.Table(.TableNo).Item(.FieldNo).SQLref)
+                Select Case .ExtractMode
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_SUM : Column = "SUM(" & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_COUNT : Column = "COUNT(" & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_AVERAGE : Column = "AVG(" & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_MIN : Column = "MIN(" & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_MAX : Column = "MAX(" & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_SUM : Column = "SUM(DISTINCT " & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_COUNT : Column = "COUNT(DISTINCT " & Expr & ")"
+                    Case LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_AVERAGE : Column = "AVG(DISTINCT " & Expr & ")"
+                    Case Else
+                        Column = Expr
+                        GroupBy.Add(Expr)
+                End Select
+                If Column <> Expr Then Aggregated = True
+                Columns.Add(Column)
+                If .SortOrder > 0 And Not Sort.ContainsKey(.SortOrder) Then Sort.Add(.SortOrder, Column & CStr(xif(.SortDirection = LS_ALCHEMY_SORT.IS_DESCENDING, " DESC", "")))
+            End With
+        Next
+
+        For i = 1 To curAlchemy.Filter.FilterCount
+            With curAlchemy.Filter.Item(i)
+                Expr = AlchemySqlName(ConIndex, Product.Table(.TableNo).Item(.FieldNo).SQLref)
+                If .UpperCase Then Expr = "UPPER(" & Expr & ")"
+                Select Case .Compare
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_ALL, LS_ALCHEMY_FILTER_COMPARE.IS_NONE : Continue For
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_NULL : Where.Add(Expr & " IS NULL") : Continue For
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_NOT_NULL : Where.Add(Expr & " IS NOT NULL") : Continue For
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN : Where.Add(Expr & " BETWEEN ? AND ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN : Where.Add(Expr & " NOT BETWEEN ? AND ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL : Where.Add(Expr & " <> ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN : Where.Add(Expr & " > ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN_OR_EQUAL : Where.Add(Expr & " >= ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN : Where.Add(Expr & " < ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN_OR_EQUAL : Where.Add(Expr & " <= ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_LIKE : Where.Add(Expr & " LIKE ?")
+                    Case LS_ALCHEMY_FILTER_COMPARE.IS_NOT_LIKE : Where.Add(Expr & " NOT LIKE ?")
+                    Case Else : Where.Add(Expr & " = ?")
+                End Select
+                Values.Add(CStr(xif(.UpperCase, UCase(.Value(1)), .Value(1))))
+                If .Compare = LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN Or .Compare = LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN Then Values.Add(CStr(xif(.UpperCase, UCase(.Value(2)), .Value(2))))
+            End With
+        Next
+
+        AlchemySqlBuild = "SELECT " & String.Join(", ", Columns) & vbLf & "FROM " & AlchemySqlName(ConIndex, Product.Table(Product.TableCurrent).SqlTableName)
+        If Where.Count > 0 Then AlchemySqlBuild &= vbLf & "WHERE " & String.Join(" AND ", Where)
+        If Aggregated And GroupBy.Count > 0 Then AlchemySqlBuild &= vbLf & "GROUP BY " & String.Join(", ", GroupBy)
+        If Sort.Count > 0 Then AlchemySqlBuild &= vbLf & "ORDER BY " & String.Join(", ", Sort.Values)
+    End Function
+
+    ''' <summary>
+    ''' Runs the current query on the product's connection and stands on its first row. Returns
+    ''' True on failure, with the error and the SQL in the feedback fields. A product in demo
+    ''' mode gives no more rows than the session's transaction limit.
+    ''' </summary>
+    Public Function AlchemyExecute(ByRef SQL As String) As Boolean
+        Dim ConIndex As Short
+        Dim Values As New List(Of Object)
+        Dim Started As Date = Now
+
+        AlchemyExecuteExit()
+        curAlchemy.FeedBackSqlErrorDesc = ""
+        curAlchemy.FeedBackSqlErrorSqlcmd = ""
+        curAlchemy.FeedBackDemoMode = False
+        Try
+            ConIndex = CShort(AlchemyConnectionIndex())
+            If ConIndex = 0 Then Throw New InvalidOperationException("No product is current")
+            If curAlchemyDef.Product(gProductCurrent).TableCurrent < 1 Then Throw New InvalidOperationException("No table is current")
+            If curAlchemy.Output.OutputCount < 1 Then Throw New InvalidOperationException("The query has no output")
+            SQL = AlchemySqlBuild(ConIndex, Values)
+            curAlchemy.FeedBackSqlDebug = SQL
+            curAlchemy.Output.SQLcmd = SQL
+            _ExecuteCommand = EngineBase.curcon.Item(ConIndex).db.IdbConnection.CreateCommand()
+            _ExecuteCommand.CommandText = SQL
+            For Each Value As Object In Values
+                Dim Parm As IDbDataParameter = _ExecuteCommand.CreateParameter()
+                Parm.Value = Value
+                _ExecuteCommand.Parameters.Add(Parm)
+            Next
+            _ExecuteReader = _ExecuteCommand.ExecuteReader()
+            _ExecuteRows = 0
+            curAlchemy.FeedBackDemoMode = (curAlchemy.TransLimit > 0)
+            AlchemyExecuteRowRead()
+            curAlchemy.FeedBackQueryTimeSec = (Now - Started).TotalSeconds
+            Return False
+        Catch ex As Exception
+            curAlchemy.FeedBackSqlErrorDesc = ex.Message
+            curAlchemy.FeedBackSqlErrorSqlcmd = SQL
+            EngineBase.LogMessage("AlchemyExecute", ex.Message & vbLf & SQL)
+            AlchemyExecuteExit()
+            Return True
+        End Try
+    End Function
+
+    Private Sub AlchemyExecuteRowRead()
+        Dim i As Short
+        If _ExecuteReader Is Nothing Then
+            _ExecuteEof = True
+        ElseIf curAlchemy.TransLimit > 0 And _ExecuteRows >= curAlchemy.TransLimit Then
+            _ExecuteEof = True
+        ElseIf curAlchemy.SqlTop.LimitNumber > 0 And Not curAlchemy.SqlTop.IsPercent And _ExecuteRows >= curAlchemy.SqlTop.LimitNumber Then
+            _ExecuteEof = True
+        ElseIf Not _ExecuteReader.Read() Then
+            _ExecuteEof = True
+        Else
+            _ExecuteEof = False
+            _ExecuteRows += 1
+            For i = 1 To curAlchemy.Output.OutputCount
+                curAlchemy.Output.Item(i).Value = _ExecuteReader.GetValue(i - 1)
+                If IsDBNull(curAlchemy.Output.Item(i).Value) Then curAlchemy.Output.Item(i).Value = Nothing
+            Next
+        End If
+        If _ExecuteEof Then AlchemyExecuteExit()
+    End Sub
+
+    Public Function AlchemyExecuteEof() As Boolean
+        Return _ExecuteEof
+    End Function
+
+    Public Sub AlchemyExecuteMoveNext()
+        AlchemyExecuteRowRead()
+    End Sub
+
+    ''' <summary>
+    ''' Closes the open result; the query reads as at its end.
+    ''' </summary>
+    Public Sub AlchemyExecuteExit()
+        _ExecuteEof = True
+        If _ExecuteReader IsNot Nothing Then
+            Try
+                _ExecuteReader.Close()
+            Catch
+            End Try
+            _ExecuteReader = Nothing
+        End If
+        If _ExecuteCommand IsNot Nothing Then
+            _ExecuteCommand.Dispose()
+            _ExecuteCommand = Nothing
+        End If
+    End Sub
+
+#End Region
+
+#Region "Query buffer, top and filter operators"
+
+    ''' <summary>
+    ''' Takes a query in the engine's SQL: read by the query-language parser into a query DTO and
+    ''' handed on as AlchemyQueryTransfer takes it (for the logged-on user's session when there is
+    ''' one). ErrorMessages gets the parser's or the
+    ''' engine's feedback.
+    ''' </summary>
+    Public Function AlchemyQueryBufferSet(ByRef Buffer As String, ByRef ErrorMessages As String) As csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK
+        Dim Query As csDtoQueryItem
+        Dim FeedBack As csDtoQueryFeedBackList
+
+        ErrorMessages = ""
+        Try
+            Query = New AlriVikqlParser().ParseQueryDTO(Buffer)
+        Catch ex As Exception
+            ErrorMessages = ex.Message
+            Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_INVALID_BUFFER
+        End Try
+        FeedBack = AlchemyQueryTransfer(Query, csDtoQuery.LS_QUERY_VALIDATION.IS_ALL, Not AlchemyUserIsLoggedOn())
+        If FeedBack.Item Is Nothing Then Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_OK
+        For Each Item As csDtoQueryFeedBackItem In FeedBack.Item
+            ErrorMessages &= Item.UserMessage
+        Next
+        Select Case FeedBack.Item(0).Category
+            Case csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PRODUCT_CODE : Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_INVALID_PRODUCT_CODE
+            Case csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_TABLE_CODE : Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_INVALID_TABLE_CODE
+            Case Else : Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_INVALID_BUFFER
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The row limit of the query: a number of rows, or a percentage ("10%"); "" for none.
+    ''' </summary>
+    Public Sub AlchemyQueryTopSet(ByVal Top As String)
+        curAlchemy.SqlTop.IsPercent = (InStr(Top, "%") <> 0)
+        curAlchemy.SqlTop.LimitNumber = CInt(Val(Top))
+    End Sub
+
+    Public Function AlchemyQueryTopGet() As String
+        If curAlchemy.SqlTop.LimitNumber <= 0 Then Return ""
+        Return CStr(curAlchemy.SqlTop.LimitNumber) & CStr(xif(curAlchemy.SqlTop.IsPercent, "%", ""))
+    End Function
+
+    ''' <summary>
+    ''' The filter values as the engine keeps them for display: the comparison written into the
+    ''' values ("^" upper case first, then "&lt;&gt;", "&gt;=", "&lt;=", "&gt;" or "&lt;"
+    ''' before the first value; two values a range; a "%" a pattern).
+    ''' </summary>
+    Private Shared Sub AlchemyFilterCompareOperatorsSet(ByRef Value1 As String, ByRef Value2 As String, ByVal UpperCase As Boolean, ByVal Compare As LS_ALCHEMY_FILTER_COMPARE)
+        Select Case Compare
+            Case LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL, LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN, LS_ALCHEMY_FILTER_COMPARE.IS_NOT_LIKE : Value1 = "<>" & Value1
+            Case LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN_OR_EQUAL : Value1 = ">=" & Value1
+            Case LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN_OR_EQUAL : Value1 = "<=" & Value1
+            Case LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN : Value1 = ">" & Value1
+            Case LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN : Value1 = "<" & Value1
+        End Select
+        If Compare <> LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN And Compare <> LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN Then Value2 = ""
+        If UpperCase Then Value1 = "^" & Value1
+    End Sub
+
+    ''' <summary>
+    ''' Reads the comparison and the upper-case flag back out of two filter values kept as
+    ''' AlchemyFilterCompareOperatorsSet writes them; RemoveOperators leaves the bare values.
+    ''' </summary>
+    Public Sub AlchemyFilterCompareOperatorsGet(ByRef Value1 As String, ByRef Value2 As String, ByRef UpperCase As Boolean, ByRef Compare As LS_ALCHEMY_FILTER_COMPARE, ByVal RemoveOperators As Boolean)
+        Dim Text As String = CStr(xif(Value1 Is Nothing, "", Value1))
+        Dim Negate As Boolean
+
+        UpperCase = Text.StartsWith("^")
+        If UpperCase Then Text = Text.Substring(1)
+        Compare = LS_ALCHEMY_FILTER_COMPARE.IS_EQUAL
+        Select Case True
+            Case Text.StartsWith("<>") : Negate = True : Text = Text.Substring(2) : Compare = LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL
+            Case Text.StartsWith(">=") : Text = Text.Substring(2) : Compare = LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN_OR_EQUAL
+            Case Text.StartsWith("<=") : Text = Text.Substring(2) : Compare = LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN_OR_EQUAL
+            Case Text.StartsWith(">") : Text = Text.Substring(1) : Compare = LS_ALCHEMY_FILTER_COMPARE.IS_GREATER_THAN
+            Case Text.StartsWith("<") : Text = Text.Substring(1) : Compare = LS_ALCHEMY_FILTER_COMPARE.IS_LESS_THAN
+        End Select
+        If Value2 <> "" Then
+            Compare = CType(xif(Negate, LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN, LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN), LS_ALCHEMY_FILTER_COMPARE)
+        ElseIf InStr(Text, "%") <> 0 And (Compare = LS_ALCHEMY_FILTER_COMPARE.IS_EQUAL Or Negate) Then
+            Compare = CType(xif(Negate, LS_ALCHEMY_FILTER_COMPARE.IS_NOT_LIKE, LS_ALCHEMY_FILTER_COMPARE.IS_LIKE), LS_ALCHEMY_FILTER_COMPARE)
+        End If
+        If RemoveOperators Then Value1 = Text
+    End Sub
+
+#End Region
+
+#Region "Session, pool and code checks"
+
+    ''' <summary>
+    ''' True while the current user session of this engine is logged on.
+    ''' </summary>
+    Public Function AlchemyUserIsLoggedOn() As Boolean
+        If curUserSession Is Nothing Then Return False
+        If gUserSessionCurrent < 1 Or gUserSessionCurrent > curUserSession.Count Then Return False
+        If curUserSession.Item(gUserSessionCurrent) Is Nothing Then Return False
+        Return curUserSession.Item(gUserSessionCurrent).Active
+    End Function
+
+    ' The sub-connection of the pool that the current query uses (0 for none).
+    Private _ConnectionPoolIndex As Short
+
+    ''' <summary>
+    ''' True while the current query runs on a sub-connection of the pool.
+    ''' </summary>
+    Public Function AlchemyConnectionPoolActive() As Boolean
+        If _ConnectionPoolIndex < 1 Or curSubConnectionPool Is Nothing Then Return False
+        Return _ConnectionPoolIndex <= curSubConnectionPool.Count
+    End Function
+
+    ''' <summary>
+    ''' True (with a warning naming the caller, when one is given) when no product is current.
+    ''' </summary>
+    Public Function AlchemyProductCodeIndexCheck(Optional ByVal Caller As String = "") As Boolean
+        If gProductCurrent >= 1 And gProductCurrent <= curAlchemyDef.ProductCount Then Return False
+        If Caller <> "" Then Engine.Debug.WarningWindow(Caller, "No product is current")
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The table and field numbers of a code path in the current product. Returns True (with a
+    ''' warning naming the caller, when one is given) when it names no field.
+    ''' </summary>
+    Public Function AlchemyNo(ByVal CodePath As String, ByRef TableNo As Short, ByRef FieldNo As Short, ByVal Level As Short, ByVal Caller As String) As Boolean
+        If AlchemyCodePathResolve(CodePath, TableNo, FieldNo) Then Return False
+        If Caller <> "" Then Engine.Debug.WarningWindow(Caller, "Invalid code path '" & CodePath & "'")
+        Return True
+    End Function
+
+#End Region
+
+End Class

@@ -58,6 +58,13 @@ namespace Torvodex.ListControls
 			this.RootNode = node;
 		}
 
+		[ Browsable( false ) ]
+		public new ITreeNodeExt2	RootNode
+		{
+			get { return (ITreeNodeExt2)base.RootNode; }
+			protected set { base.RootNode = value; }
+		}
+
 		[ DefaultValue( false ) ]
 		[ Description( "Determines whether the data columns in the document can contain sub-controls." ) ]
 		[ Browsable( true ) ]

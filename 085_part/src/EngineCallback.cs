@@ -18,13 +18,13 @@ unsafe partial class EngineCallback : Torvodex.Reporting.ObjectModel.onVision.En
     {
         switch (conversion)
         {
-            case SpreadsheetFormulaConversion.ConvertFormula:
-                return ESpreadsheetFormulaConversion.ConvertFormula;
-            case SpreadsheetFormulaConversion.ConvertValue:
-                return ESpreadsheetFormulaConversion.ConvertValue;
+            case SpreadsheetFormulaConversion.CurrentToRc:
+                return ESpreadsheetFormulaConversion.CurrentToRc;
+            case SpreadsheetFormulaConversion.RcToCurrent:
+                return ESpreadsheetFormulaConversion.RcToCurrent;
         }
-        // Reached only by a value with no case above; release builds fall back to ConvertFormula.
+        // Reached only by a value with no case above; release builds fall back to CurrentToRc.
         Debug.Assert(false);
-        return ESpreadsheetFormulaConversion.ConvertFormula;
+        return ESpreadsheetFormulaConversion.CurrentToRc;
     }
 }

@@ -26,4 +26,30 @@ public interface IPageSetup
 	[MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
 	[DispId(43)]
 	void SetScale(short nMode, int nScaleFactor);
+	// Page settings the program reads and writes (the rest of the type library's members are not here).
+	short Orientation { get; set; }
+	short PaperSize { get; set; }
+	int DefaultSource { get; set; }
+	int LeftMargin { get; set; }
+	int RightMargin { get; set; }
+	int TopMargin { get; set; }
+	int BottomMargin { get; set; }
+	int HeaderMargin { get; set; }
+	int FooterMargin { get; set; }
+	bool CenterHorizontally { get; set; }
+	bool CenterVertically { get; set; }
+	string Header { get; set; }
+	string Footer { get; set; }
+	bool PrintHeaderLine { get; set; }
+	bool PrintFooterLine { get; set; }
+	bool PrintGridLines { get; set; }
+	string PrintRange { get; set; }
+	string PrintTitleRows { get; set; }
+	string PrintTitleColumns { get; set; }
+	bool PrintRowTitle { get; set; }
+	bool PrintColumnTitle { get; set; }
+	bool PrintRowTitleFirstPageOnly { get; set; }
+	bool PrintColumnTitleFirstPageOnly { get; set; }
+	short ScaleMode { get; }
+	int ScaleFactor { get; }
 }

@@ -23,5 +23,16 @@ namespace Torvodex.onVision.InteropSpreadsheet
         [System.Runtime.InteropServices.DispIdAttribute(11)]
         [System.Runtime.CompilerServices.MethodImplAttribute( System.Runtime.CompilerServices.MethodImplOptions.InternalCall|System.Runtime.CompilerServices.MethodImplOptions.PreserveSig)]
         bool ShowPrintDialog();
+
+        // Print settings the program sets (the rest of the type library's members are not here).
+        string Printer { get; set; }
+        bool PrintToFile { get; set; }
+        string PrintFileName { get; set; }
+        int PageFrom { get; set; }
+        int PageTo { get; set; }
+        int Copies { get; set; }
+        bool SortPages { get; set; }
+        bool OnlyEven { get; set; }
+        bool OnlyUneven { get; set; }
     }
 }

@@ -158,7 +158,7 @@ Public Class FentenoUpdatesControl
             If _UpdateList.Item Is Nothing Then Return
             For I1 As Integer = 0 To _UpdateList.Item.Length - 1
                 Select Case _UpdateList.Item(I1).Compare
-                    Case LS_ALCHEMY_PRODUCT_DIR_COMPARE.eUpdate
+                    Case csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.eUpdate
                         AnUpdateIsAvailable = True
 
                         ' ------------
@@ -183,7 +183,7 @@ Public Class FentenoUpdatesControl
             ' List all items that are new
             For I1 As Integer = 0 To _UpdateList.Item.Length - 1
                 Select Case _UpdateList.Item(I1).Compare
-                    Case LS_ALCHEMY_PRODUCT_DIR_COMPARE.eNew
+                    Case csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.eNew
                         AddUpdateItem(strNew, False, _UpdateList.Item(I1), I1)
                 End Select
 

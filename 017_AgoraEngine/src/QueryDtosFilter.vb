@@ -106,6 +106,13 @@ End Class
         ERROR_USER_KILLED = 401
 
         RESET_SERVICE_REQUEST = 999
+        ' Parts of a query that validation removed, as the query controls (011) report them.
+        ERROR_FIELD_REMOVED = 60
+        ERROR_FILTER_REMOVED = 61
+        ERROR_SUB_FIELDS_REMOVED = 62
+        RemovedButReloadedBecauseTableChangedTypeImportAllOutputFields = 63
+        RemovedButReloadedBecauseTableChangedTypeImportNoFields = 64
+        RemovedButReloadedBecauseTableChangedTypeImportRelevantFields = 65
     End Enum
 End Class
 

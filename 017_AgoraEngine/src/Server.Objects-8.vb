@@ -22,12 +22,22 @@ Imports System.Diagnostics
 		SERIALISATION_LICENSEE_NO_IS_NOT_UNIFORM = 14
 		SERIALISATION_EXPIRES_SOON = 15
 		INTERNAL_ERROR = 16
+		' Names the logon dialog (011) uses: the same results under its spelling, and the fatal end of
+		' a last logon attempt.
+		IS_VALID = OK
+		VA_SUCCESS = OK
+		VA_INTERNAL_ERROR = INTERNAL_ERROR
+		IS_PASSWORD_CHANGE = PASSWORD_HAS_EXPIRED
+		VA_ERROR_FATAL = 17
 	End Enum
 
 	Enum LS_USER_VALIDATE_MODE
 		NORMAL = 0
 		ADMIN_ONLY = 1
 		ADMIN_OR_NORMAL = 2
+		' Modes the logon dialog (011) asks for: its default request and the system service's logon.
+		ST_ADMIN_REQUEST = 3
+		ST_SYSTEM_SERVICE = 4
 	End Enum
 	Enum LS_USER_CATEGORY
 		NORMAL = 0

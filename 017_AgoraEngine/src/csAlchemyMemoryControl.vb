@@ -422,6 +422,43 @@ Public Class csAlchemyConstants
         IS_CONDITION_FILTER_EXCLUDE = 201
         '' Nodes
         IS_NODE = 500
+        '' Names the query and category controls (011) use
+        LS_ALCHEMY_FIELD_VARTYPE_STRING = IS_STRING
+        LS_ALCHEMY_FIELD_VARTYPE_CURRENCY = IS_CURRENCY
+        LS_ALCHEMY_FIELD_VARTYPE_PERIOD = IS_PERIOD
+        LS_ALCHEMY_FIELD_VARTYPE_INTEGER = IS_INTEGER
+        LS_ALCHEMY_FIELD_VARTYPE_LONG = IS_LONG
+        LS_ALCHEMY_FIELD_VARTYPE_SINGLE = IS_SINGLE
+        LS_ALCHEMY_FIELD_VARTYPE_DATE = IS_DATE
+        LS_ALCHEMY_FIELD_VARTYPE_TIME = IS_TIME
+        LS_ALCHEMY_FIELD_VARTYPE_PERCENT = IS_PERCENT
+        LS_ALCHEMY_FIELD_VARTYPE_DECIMAL = 600
+        LS_ALCHEMY_FIELD_VARTYPE_SHORT = 601
+        LS_ALCHEMY_FIELD_VARTYPE_DATE_CALENDAR = 602
+        LS_ALCHEMY_FIELD_VARTYPE_DATE_FISCAL = 603
+        LS_ALCHEMY_FIELD_VARTYPE_TIMESTAMP = 604
+        LS_DATATYPE_ALFANUM = IS_STRING
+        LS_DATATYPE_MONEY = IS_CURRENCY
+        LS_DATATYPE_AGORA_PERIOD = IS_PERIOD
+        LS_DATATYPE_DECIMAL = LS_ALCHEMY_FIELD_VARTYPE_DECIMAL
+        LS_DATATYPE_INT16 = LS_ALCHEMY_FIELD_VARTYPE_SHORT
+        LS_DATATYPE_INT32 = IS_LONG
+        LS_DATATYPE_INT64 = 605
+        LS_DATATYPE_SINGLE = IS_SINGLE
+        LS_DATATYPE_DATE = IS_DATE
+        LS_DATATYPE_DATETIME = IS_DATETIME
+        LS_DATATYPE_TIME = IS_TIME
+        LS_DATATYPE_TIMESPAN = 606
+        LS_DATATYPE_PERCENT = IS_PERCENT
+        Agora_DATETIME = IS_DATETIME
+        [String] = IS_STRING
+        DecimalType = LS_ALCHEMY_FIELD_VARTYPE_DECIMAL
+        Number = 607
+        BitField = 608
+        [Boolean] = 609
+        IMAGE_VARCHAR = 610
+        LARGE_VARCHAR = 611
+        TEXT_VARCHAR = 612
     End Enum
     Public Enum LS_ALCHEMY_FIELD_CUBE_CATEGORY
         IS_VALUE = 1
@@ -522,6 +559,8 @@ Public Class csAlchemyConstants
         ''' Values from 10000 to 19999 are reserved as a segment block.
         ''' </summary>
         IS_SEQMENT_END = 19999
+        '' The plain value (no aggregate), as the query controls (011) name it
+        ACT_VALUE = IS_NONE
     End Enum
     Public Enum LS_ALCHEMY_SORT
         '' default for UI and templates

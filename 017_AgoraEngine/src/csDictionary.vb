@@ -21,6 +21,7 @@ Imports System.Runtime.InteropServices
     Public Sub Clear()
         ' The current entry is replaced with the engine's blank entry, which resets every field.
         EngineBase.curdict = EngineBase.curdict_Clear
+        EngineBase.curdict.Initialize()
     End Sub
 
     Public Function Find(ByRef Code As String) As Boolean

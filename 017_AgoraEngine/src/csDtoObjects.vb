@@ -195,6 +195,7 @@ End Class
     Public Enum LS_LOOKUP_HIERARCHY_ITEM_CATEGORY
         IS_NORMAL
         IS_HEADER_ONLY
+        LS_LOOKUP_HIERARCHY_ITEM_CATEGORY_SEPARATOR = 2
     End Enum
     Public Category As csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY
     Public FilterCode As String = ""
@@ -353,6 +354,23 @@ End Class
         IS_TIME
         IS_NUMBER
         IS_STRING
+        ' Names the lookup forms (011) use: the same categories under their spelling, and the lookup
+        ' kinds the engine does not name.
+        LS_LOOKUP_CATEGORY_DYNAMIC = IS_DYNAMIC_LIST
+        LS_LOOKUP_CATEGORY_FIXED = IS_FIXED_LIST
+        CLS_LOOKUP_FIXED_LIST = IS_FIXED_LIST
+        CLS_LOOKUP_PERIODS = IS_PERIOD
+        LS_LOOKUP_CATEGORY_HIERARCHY = 100
+        LS_LOOKUP_CATEGORY_HIERARCHY_POPULATE = 101
+        LS_LOOKUP_CATEGORY_MASK_DYNAMIC = 102
+        LS_LOOKUP_CATEGORY_MASK_MAIN = 103
+        LS_LOOKUP_CATEGORY_SELECTION = 104
+        CLS_LOOKUP_GL_ACCOUNTS = 110
+        CLS_LOOKUP_GROUP_CODES = 111
+        CLS_LOOKUP_INVENTORY_STOCK_LOCATION = 112
+        CLS_LOOKUP_LAYOUT_CODES = 113
+        CLS_LOOKUP_PURCHASE_ORDER = 114
+        CLS_LOOKUP_STOCK_ITEMS = 115
     End Enum
     Public Enum LS_LOOKUP_DATATYPE
         IS_STRING
@@ -362,11 +380,15 @@ End Class
         IS_PRODUCT
         IS_DATE
         IS_TIME
+        LS_LOOKUP_DATATYPE_HIERARCHY_CODE = 100
     End Enum
     Public Enum LS_LOOKUP_SELECT_MODE
         IS_SINGLE
         IS_RANGE
         IS_MULIPLE
+        CLS_LOOKUP_SELECT_SINGLE = IS_SINGLE
+        CLS_LOOKUP_SELECT_MULTI = IS_MULIPLE
+        CLS_LOOKUP_SELECT_LIST = 3
     End Enum
     Public Enum LS_LOOKUP_DATE_SELECTION
         IS_RANGE = 0
@@ -397,11 +419,15 @@ End Class
         IS_UDO
         IS_GROUP_START
         IS_GROUP_END
+        Hierarchy = IS_HIERARCHY
+        LS_FIELD_CATEGORY_TABLEMODIFIER = IS_TABLE_MODIFIER
     End Enum
     Public Enum LS_FIELD_FILTER_MODE
         IS_RANGE
         IS_SINGLE
         IS_NOT_ALLOWED
+        LSFFM_Single = IS_SINGLE
+        LS_FIELD_FILTER_MODE_SINGLEVALUE = IS_SINGLE
     End Enum
     Public CodePath As String = ""
     Public Description As String = ""
@@ -685,6 +711,9 @@ End Class
         IS_OLD_VERSION = 3
         IS_NOT_INSTALLED = 4
         IS_INCOMPATIABLE = 5
+        ' Names the product update control (011) uses.
+        eUpdate = IS_NEW_VERSION
+        eNew = IS_NOT_INSTALLED
     End Enum
     Public Category As csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_CATEGORY
     Public Compare As csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE

@@ -606,6 +606,34 @@ Partial Public Class csDtoQuery
         IS_GREATER_THAN_EQUAL_TO = 8
         IS_LIKE = 9
         IS_NOT_LIKE = 10
+        ' Names the query controls (011) use: the same actions under their spelling, the brackets, and
+        ' the cube member selections.
+        None = IS_NONE
+        Equal = IS_EQUAL
+        LessThan = IS_LESS_THAN
+        LessThanOrEqual = IS_LESS_THAN_OR_EQUAL_TO
+        GreaterThan = IS_GREATER_THAN
+        GreaterThanOrEqual = IS_GREATER_THAN_EQUAL_TO
+        [Like] = IS_LIKE
+        NotLike = IS_NOT_LIKE
+        NotBetween = IS_NOT_BETWEEN
+        LS_QUERY_FILTER_ACTION_EQUAL = IS_EQUAL
+        LS_QUERY_FILTER_ACTION_LESSTHEN = IS_LESS_THAN
+        LS_QUERY_FILTER_ACTION_GREATERTHEN = IS_GREATER_THAN
+        BracketOpen = 20
+        BracketClose = 21
+        SELECTMEMBERS = 30
+        SELECTMEMBERSTEMP = 31
+        SELECTRANGE = 32
+        SELECTRANGESIN = 33
+        SELECTDATERANGE = 34
+        SELECTTOPMEMBERS = 35
+        EXCLUDEMEMBERS = 40
+        EXCLUDEMEMBERSTEMP = 41
+        EXCLUDERANGE = 42
+        EXCLUDERANGESIN = 43
+        EXCLUDEDATERANGE = 44
+        ActionUnknown = 99
     End Enum
 
     Public Enum LS_QUERY_FILTER_FUNCTION As Integer
@@ -623,6 +651,16 @@ Partial Public Class csDtoQuery
         IS_TASK = 5
         IS_PROMPT = 6
         IS_SHOW_HIDDEN = 7
+        ' Names the query controls (011) use.
+        LS_UNDEFINED = IS_NONE
+        QMODE_SUMMARY_LINK = IS_SUMMARY_LINK
+        QMODE_SUMMARY_REPORT = IS_SUMMARY_REPORT
+        QMODE_DETAIL_REPORT = IS_DETAIL_REPORT
+        QMODE_DETAIL_LINK = IS_DATA_LINK
+        QMODE_TASK = IS_TASK
+        LS_ENQUIRY = 8
+        StatisticalSum = 9
+        StatisticalAverage = 10
     End Enum
 
     Public Enum LS_QUERY_OUTPUT_EXTRACT_TYPE As Integer
@@ -656,6 +694,15 @@ Partial Public Class csDtoQuery
         IS_ON_COLUMNS_LOOKUP_DESC = 1021
         IS_ON_COLUMNS_LOOKUP_SHORT_DESC = 1022
         IS_SEGMENT = 10000
+        ' Names the query controls (011) use.
+        Sum = IS_SUM
+        Count = IS_COUNT
+        Average = IS_AVERAGE
+        Min_ = IS_MIN
+        Max_ = IS_MAX
+        SumDistinct = IS_DISTINCT_SUM
+        DistinctCount = IS_DISTINCT_COUNT
+        AverageDistinct = IS_DISTINCT_AVERAGE
     End Enum
 
     Public Enum LS_QUERY_OUTPUT_FUNCTION As Integer
@@ -667,6 +714,8 @@ Partial Public Class csDtoQuery
     Public Enum LS_QUERY_OUTPUT_SORT As Integer
         IS_ASCENDING = 1
         IS_DESCENDING = 2
+        SORT_ASC = IS_ASCENDING
+        SORT_DESC = IS_DESCENDING
     End Enum
 
     Public Enum LS_QUERY_TOP As Integer
@@ -741,6 +790,11 @@ End Class
         IS_SUB_TOTAL_3 = 103
         IS_SUB_TOTAL_4 = 104
         IS_SUB_TOTAL_5 = 105
+        ' Names the category control (011) uses.
+        Normal = IS_NORMAL
+        Level0 = IS_GRAND_TOTAL
+        Level1 = IS_SUB_TOTAL_1
+        Title = 2
     End Enum
     Public Category As LS_RECORDSET_ROW_CATAGORY = LS_RECORDSET_ROW_CATAGORY.IS_NORMAL
     Public Value() As Object

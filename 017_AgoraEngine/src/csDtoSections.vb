@@ -139,6 +139,16 @@ Public Class csDtoTree
         IS_SUPER_FIELD
         IS_HIERARCHY
         IS_UDO
+        ' Names the query controls (011) use.
+        FIELD = IS_NORMAL
+        LS_TREE_NODE_CATEGORY_FIELDDETAIL_STACKGROUP = IS_GROUP_START
+        LS_TREE_NODE_CATEGORY_FIELDDETAIL_STACKGROUP_EXIT = IS_GROUP_END
+        FIELD_AG = 20
+        FIELD_ETS = 21
+        FIELD_PAR = 22
+        LS_TREE_NODE_CATEGORY_TABLE = 23
+        LS_TREE_NODE_CATEGORY_JOIN_HIERARCHY = 24
+        LS_TREE_NODE_CATEGORY_LOOKUPFIELD_POPUP_VIEWER = 25
     End Enum
     Private Engine As csEnginePublic
     Private Alchemy As csAlchemyPublic
@@ -188,11 +198,16 @@ Public Class csDtoDictionary
         Dim AllCodes As Boolean = (Code = "" Or Code = "<ALL>")
 
         If AllCodes Then
+            ' The codes are read first: ItemGet finds each code on the same reader as the browse.
+            Dim Codes As New List(Of String)
             If Engine.Dictionary.Find(Code) Then Return List
             Do While Not Engine.Dictionary.Eof
-                Items.Add(ItemGet(Engine.Dictionary.Code))
+                Codes.Add(Engine.Dictionary.Code)
                 Engine.Dictionary.MoveNext()
             Loop
+            For Each EntryCode As String In Codes
+                Items.Add(ItemGet(EntryCode))
+            Next
         Else
             Items.Add(ItemGet(Code))
             If Items(0) Is Nothing Then Items.Clear()

@@ -138,6 +138,8 @@
         Dim ErrorMessage As String
 
         Try
+            ' The user the mapping belongs to (the first part of each item's password key).
+            ProductMapping.Code = UserCode
 
             'Fill DTO with User Product mappings from the engine
             With Me.Engine.Connection

@@ -259,10 +259,10 @@ ErrorHandler:
         ServerRegisterCommit(SecViewKey(BitPosition, 0), Format(Now, "yyyyMMdd"), Description, "", New String("Y"c, 40), New String("N"c, 40), False, LS_SERVER_REG_COMMIT.IS_AUTO, False)
         ValueBuffer = ""
         For i = 1 To UserProfileCount
-            ValueBuffer = ValueBuffer & LS_SERCURITY_VIEW_REG_PROFILE_CODE_TAG & UserProfiles(i)
+            ValueBuffer = ValueBuffer & LS_SERCURITY_VIEW_REG_BUFFER_SEP & LS_SERCURITY_VIEW_REG_PROFILE_CODE_TAG & UserProfiles(i)
         Next
         For i = 1 To UserCodeCount
-            ValueBuffer = ValueBuffer & LS_SERCURITY_VIEW_REG_USER_CODE_TAG & UserCodes(i)
+            ValueBuffer = ValueBuffer & LS_SERCURITY_VIEW_REG_BUFFER_SEP & LS_SERCURITY_VIEW_REG_USER_CODE_TAG & UserCodes(i)
         Next
         ' The list is cut into chunks, each closed once UniCodeStringLen passes 80 or at the last
         ' character, then given the separator and stored under indexes 1, 2, ... An empty list

@@ -271,6 +271,7 @@ Public Class csEngineConstants
         ''' </summary>
         MAX_COUNT = 15
         USE_DEFAULT = -1
+        LG_ENGLISH = ENGLISH
     End Enum
 
     Enum LS_START
@@ -543,6 +544,11 @@ Public Class csEngineConstants
         USER_MAPPED_BUT_DOES_NOT_HAVE_ADMIN_RIGHTS = 5
         MORE_THAN_ONE_GLOBAL_SECURITY_SERVICE_PRESENT = 6
         IS_CANCELLED = 9
+        ' Names the logon dialog (011) uses.
+        SS_DISABLED = IS_INACTIVE
+        SS_PASSWORD_ALLOWED = IS_ACTIVE
+        SS_SYSTEM_SERVICE_ALLOWED = 10
+        SS_SIGNON_OPENSSO_LOOPBACK = 11
     End Enum
 
     Enum LS_OPTIONS_SORT

@@ -148,7 +148,7 @@ Public Class csDtoSecurityView
         Dim Users As New List(Of String) From {""}
         If pSecViewItem.Details IsNot Nothing AndAlso pSecViewItem.Details.Item IsNot Nothing Then
             For Each Detail As csDtoSecurityViewDetailsItem In pSecViewItem.Details.Item
-                If Detail.Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP Then Profiles.Add(Detail.Code) Else Users.Add(Detail.Code)
+                If Detail.Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP Then Profiles.Add(Detail.Code) Else Users.Add(Detail.Code)
             Next
         End If
         Try
@@ -185,39 +185,15 @@ Public Class csDtoSecurityView
             Item.BitPosition = .BitPosition
             Item.IsAdmin = .IsAdmin
             For i = 1 To .UserProfileCount
-                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserProfile(i), .Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP})
+                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserProfile(i), .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP})
             Next
             For i = 1 To .UserNameCount
-                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserName(i), .Category = csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER})
+                Details.Add(New csDtoSecurityViewDetailsItem With {.Code = View.UserName(i), .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER})
             Next
         End With
         Item.Details.Item = Details.ToArray()
         Return Item
     End Function
-End Class
-
-<Serializable()> Public Class csDtoSecurityViewDetailsItem
-    Public Enum LS_SECURITY_VIEW_CATEGORY
-        LS_SEC_VIEW_USER
-        LS_SEC_VIEW_GROUP
-    End Enum
-    Public Code As String = ""
-    Public Category As LS_SECURITY_VIEW_CATEGORY
-End Class
-
-<Serializable()> Public Class csDtoSecurityViewDetailsList
-    Public Item() As csDtoSecurityViewDetailsItem
-End Class
-
-<Serializable()> Public Class csDtoSecurityViewItem
-    Public Code As String = ""
-    Public BitPosition As Short
-    Public IsAdmin As Boolean
-    Public Details As New csDtoSecurityViewDetailsList
-End Class
-
-<Serializable()> Public Class csDtoSecurityViewList
-    Public Item() As csDtoSecurityViewItem
 End Class
 
 Public Class csDtoProduct
@@ -678,101 +654,8 @@ End Class
 
 Public Class csDtoStore
     Private Engine As csEnginePublic
-    Public Server As New csDtoStoreServer
-    Public Config As New csDtoStoreConfig
-
-    Friend Sub Initialize(ByRef pEngine As csEnginePublic)
-        Engine = pEngine
-        Server.Initialize(pEngine)
-        Config.Initialize(pEngine)
-    End Sub
-End Class
-
-''' <summary>
-''' The configuration entries of the client settings store (its Config table).
-''' </summary>
-Public Class csDtoStoreConfig
-    Private Engine As csEnginePublic
 
     Friend Sub Initialize(ByRef pEngine As csEnginePublic)
         Engine = pEngine
     End Sub
-
-    ''' <summary>
-    ''' The text of the entry (group, type and code), without its comments when RemoveComments;
-    ''' DefaultValue when there is none.
-    ''' </summary>
-    Public Function ValueGet(ByVal Group As String, ByVal Category As String, ByVal Code As String, ByVal DefaultValue As String, Optional ByVal RemoveComments As Boolean = True) As String
-        Dim Description As String = ""
-        Dim DataText As String = ""
-        If Engine.EngineBase.JetConfigFind(Group, Category, Code, Description, DataText, RemoveComments) Then Return DefaultValue
-        Return DataText
-    End Function
-End Class
-
-''' <summary>
-''' The server register (lasAG_SYSTEM) by group and code: the record's KEY_ID is Group-Code.
-''' </summary>
-Public Class csDtoStoreServer
-    Private Engine As csEnginePublic
-
-    Friend Sub Initialize(ByRef pEngine As csEnginePublic)
-        Engine = pEngine
-    End Sub
-
-    Private Shared Function KeyID(ByVal Group As String, ByVal Code As String) As String
-        Return Group & "-" & Code
-    End Function
-
-    ''' <summary>
-    ''' The record of the group and code; Nothing when there is none.
-    ''' </summary>
-    Public Function RecordGet(ByVal Group As String, ByVal Code As String) As csDtoStoreServerItem
-        Dim Item As csDtoStoreServerItem
-        With Engine.EngineBase
-            If .ServerRegisterFind(KeyID(Group, Code)) Then Return Nothing
-            Item = New csDtoStoreServerItem
-            Item.Group = Group
-            Item.Code = Code
-            Item.DataInteger = .curServerReg.Dlong
-            Item.DataText1 = RTrim(.curServerReg.Dtext1)
-            Item.DataText2 = RTrim(.curServerReg.Dtext2)
-            Item.DataText3 = RTrim(.curServerReg.Dtext3)
-            Item.DataText4 = RTrim(.curServerReg.Dtext4)
-        End With
-        Return Item
-    End Function
-
-    Public Function Find(ByVal Group As String, ByVal Code As String) As csDtoStoreServerItem
-        Return RecordGet(Group, Code)
-    End Function
-
-    ''' <summary>
-    ''' Writes the record (insert or update). Returns False on success.
-    ''' </summary>
-    Public Function RecordSet(ByVal ServerItem As csDtoStoreServerItem) As Boolean
-        With ServerItem
-            Return Engine.EngineBase.ServerRegisterCommit(KeyID(.Group, .Code), .DataInteger, .DataText1, .DataText2, .DataText3, .DataText4, False, csEngineBase.LS_SERVER_REG_COMMIT.IS_AUTO, False)
-        End With
-    End Function
-
-    ''' <summary>
-    ''' The first text of the record, or DefaultValue when there is none.
-    ''' </summary>
-    Public Function ValueGet(ByVal Group As String, ByVal Code As String, Optional ByVal DefaultValue As String = "") As String
-        Dim Item As csDtoStoreServerItem = RecordGet(Group, Code)
-        If Item Is Nothing Then Return DefaultValue
-        Return Item.DataText1
-    End Function
-
-    Public Function ValueSet(ByVal Group As String, ByVal Code As String, ByVal DataText As String) As Boolean
-        Return RecordSet(New csDtoStoreServerItem With {.Group = Group, .Code = Code, .DataText1 = DataText})
-    End Function
-
-    ''' <summary>
-    ''' Deletes the record. Returns False on success.
-    ''' </summary>
-    Public Function Delete(ByVal Group As String, ByVal Code As String) As Boolean
-        Return Engine.EngineBase.ServerRegisterDelete(KeyID(Group, Code), False)
-    End Function
 End Class

@@ -7,32 +7,6 @@
 Partial Public Class csDtoSystem
 
     ''' <summary>
-    ''' The engine's version and build as csSystem reports them.
-    ''' </summary>
-    Public Function AssemblyDetailsGet() As csDtoSystemAssembly
-        Dim Item As New csDtoSystemAssembly
-        Item.Version = Engine.System.Version & ""
-        Item.VersionBuild = Engine.System.EngineVersion & ""
-        Return Item
-    End Function
-
-    ''' <summary>
-    ''' The licence details as the engine holds them after its own serial checks; nothing here
-    ''' checks or changes them.
-    ''' </summary>
-    Public Function SerialisationDetailsGet() As csDtoSystemSerialisation
-        Dim Item As New csDtoSystemSerialisation
-        Item.Licensee = Engine.System.SerialLicensee & ""
-        Item.LicenseeNo = Engine.System.SerialLicenseeNo & ""
-        Item.ExpiryDate = Engine.System.SerialExpiryDate
-        Item.SoftwareSupplier = Engine.System.SerialSoftwareSupplier & ""
-        Item.ModeDemo = Engine.System.ModeDemo
-        Item.ModeDeveloper = Engine.System.ModeDeveloper
-        Item.IsInvalid = Engine.EngineBase.curSerialisation.SerialKeyInvalid
-        Return Item
-    End Function
-
-    ''' <summary>
     ''' The client's e-mail settings (client store group LS_MAL) as the engine's e-mail
     ''' populator reads them.
     ''' </summary>
@@ -60,21 +34,6 @@ Partial Public Class csDtoSystem
         End Select
         Return Item
     End Function
-
-    ''' <summary>
-    ''' The data link auto-update folder of the server register (AGAUTOUPDATEDIR).
-    ''' </summary>
-    Public Function DataLinkUpdateSettingsGet() As csDtoSystemDataLinkSettings
-        Dim Item As New csDtoSystemDataLinkSettings
-        Item.Directory = Engine.System.AutoUpdateDirectory & ""
-        Item.ForceUpdate = Engine.System.AutoUpdateDirectoryIsForced
-        Item.IsValidDirectory = Engine.System.AutoUpdateDirectoryIsValid
-        Return Item
-    End Function
-
-    Public Sub DataLinkUpdateSettingsSet(ByRef Settings As csDtoSystemDataLinkSettings)
-        Engine.System.AutoUpdateDirectorySet(Settings.Directory, Settings.ForceUpdate)
-    End Sub
 
     ''' <summary>
     ''' The object the e-mail populator fills (it stands where the mail control was handed in).
@@ -280,152 +239,6 @@ Public Class csDtoStoreConfig
     End Function
 End Class
 
-Partial Public Class csDtoSecurityView
-
-    ''' <summary>
-    ''' The view the engine's security view list stands on, as an item.
-    ''' </summary>
-    Private Function ItemGet() As csDtoSecurityViewItem
-        Dim Item As New csDtoSecurityViewItem
-        Dim i As Short
-        With Engine.SercurityView
-            Item.Code = Trim(.Description)
-            Item.BitPosition = .BitPosition
-            Item.IsAdmin = .IsAdmin
-            For i = 1 To .UserNameCount
-                With Item.Details.Add()
-                    .Code = Engine.SercurityView.UserName(i)
-                    .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER
-                End With
-            Next
-            For i = 1 To .UserProfileCount
-                With Item.Details.Add()
-                    .Code = Engine.SercurityView.UserProfile(i)
-                    .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP
-                End With
-            Next
-        End With
-        Return Item
-    End Function
-
-    Public Function ListGet() As csDtoSecurityViewList
-        Dim List As New csDtoSecurityViewList
-        Dim Items As New List(Of csDtoSecurityViewItem)
-        If Not Engine.SercurityView.Find(0) Then
-            Do While Not Engine.SercurityView.Eof
-                Items.Add(ItemGet())
-                Engine.SercurityView.MoveNext()
-            Loop
-        End If
-        If Items.Count > 0 Then List.Item = Items.ToArray()
-        Return List
-    End Function
-
-    ''' <summary>
-    ''' The view of that name (case and outer spaces aside), or Nothing.
-    ''' </summary>
-    Public Function Find(ByVal Code As String) As csDtoSecurityViewItem
-        Dim List As csDtoSecurityViewList = ListGet()
-        If List.Item Is Nothing Then Return Nothing
-        For Each Item As csDtoSecurityViewItem In List.Item
-            If UCase(Trim(Item.Code)) = UCase(Trim(Code)) Then Return Item
-        Next
-        Return Nothing
-    End Function
-
-    Public Function Find(ByVal BitPosition As Short) As csDtoSecurityViewItem
-        If BitPosition <= 0 Then Return Nothing
-        If Engine.SercurityView.Find(BitPosition) Then Return Nothing
-        Return ItemGet()
-    End Function
-
-    ''' <summary>
-    ''' Writes the view under the bit position with its users and profiles.
-    ''' </summary>
-    Private Sub Commit(ByVal BitPosition As Short, ByRef pSecViewItem As csDtoSecurityViewItem)
-        Dim Profiles(0) As String
-        Dim Users(0) As String
-        Dim ProfileCount As Short
-        Dim UserCount As Short
-        If pSecViewItem.Details IsNot Nothing AndAlso pSecViewItem.Details.Item IsNot Nothing Then
-            For Each Detail As csDtoSecurityViewDetailsItem In pSecViewItem.Details.Item
-                If Detail Is Nothing OrElse Trim(Detail.Code) = "" Then Continue For
-                If Detail.Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP Then
-                    ProfileCount += 1S
-                    ReDim Preserve Profiles(ProfileCount)
-                    Profiles(ProfileCount) = Trim(Detail.Code)
-                Else
-                    UserCount += 1S
-                    ReDim Preserve Users(UserCount)
-                    Users(UserCount) = Trim(Detail.Code)
-                End If
-            Next
-        End If
-        Engine.SercurityView.Commit(BitPosition, Trim(pSecViewItem.Code), Profiles, ProfileCount, Users, UserCount)
-        pSecViewItem.BitPosition = BitPosition
-    End Sub
-
-    ''' <summary>
-    ''' Adds a new view on a free bit position. False, with ErrorMessage, when the name is blank or
-    ''' taken or no bit position is free.
-    ''' </summary>
-    Public Function Create(ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
-        Dim BitPosition As Short
-        ErrorMessage = ""
-        If pSecViewItem Is Nothing OrElse Trim(pSecViewItem.Code) = "" Then
-            ErrorMessage = "Security view code is blank"
-            Return False
-        End If
-        If Find(pSecViewItem.Code) IsNot Nothing Then
-            ErrorMessage = "Security view " & Trim(pSecViewItem.Code) & " already exists"
-            Return False
-        End If
-        BitPosition = Engine.SercurityView.FreeBitPosition()
-        If BitPosition <= 0 Then
-            ErrorMessage = "No free security view position"
-            Return False
-        End If
-        Commit(BitPosition, pSecViewItem)
-        Return True
-    End Function
-
-    ''' <summary>
-    ''' Rewrites an existing view, found by its bit position (or its name when that is 0).
-    ''' </summary>
-    Public Function Update(ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
-        Dim Existing As csDtoSecurityViewItem
-        ErrorMessage = ""
-        If pSecViewItem Is Nothing OrElse Trim(pSecViewItem.Code) = "" Then
-            ErrorMessage = "Security view code is blank"
-            Return False
-        End If
-        If pSecViewItem.BitPosition > 0 Then
-            Existing = Find(pSecViewItem.BitPosition)
-        Else
-            Existing = Find(pSecViewItem.Code)
-        End If
-        If Existing Is Nothing Then
-            ErrorMessage = "Security view " & Trim(pSecViewItem.Code) & " not found"
-            Return False
-        End If
-        Commit(Existing.BitPosition, pSecViewItem)
-        Return True
-    End Function
-
-    Public Function Delete(ByVal Code As String) As Boolean
-        Dim Existing As csDtoSecurityViewItem = Find(Code)
-        If Existing Is Nothing Then Return False
-        Engine.SercurityView.Delete(Existing.BitPosition)
-        Return True
-    End Function
-
-    Public Function Delete(ByVal BitPosition As Short) As Boolean
-        If Find(BitPosition) Is Nothing Then Return False
-        Engine.SercurityView.Delete(BitPosition)
-        Return True
-    End Function
-End Class
-
 Partial Public Class csDtoUserRemoteSecurity
 
     Private Function ItemGet() As csDtoUserRemoteSecItem
@@ -567,154 +380,6 @@ Partial Public Class csDtoUserRemoteSecurity
     End Function
 End Class
 
-Partial Public Class csDtoTreeHierarchy
-
-    ''' <summary>
-    ''' The engine's current tree node as an item.
-    ''' </summary>
-    Private Function ItemGet() As csDtoTreeHierarchyItem
-        Dim Item As New csDtoTreeHierarchyItem
-        With Engine.TreeHierarchy
-            Item.Category = .ItemCategory
-            Item.NodeID = .ItemNodeID
-            Item.ParentID = .ItemParentID
-            Item.NodeType = .ItemNodeType
-            Item.NodeSubType = .ItemNodeSubType
-            Item.Code = .ItemCode & ""
-            Item.Title = .ItemTitle & ""
-            Item.Comments = .ItemComments & ""
-            Item.Link1ID = .ItemLinkID(1)
-            Item.Link2ID = .ItemLinkID(2)
-            Item.Other = .ItemOther
-            Item.ModifiedBy = .ItemModifiedBy & ""
-            Item.Modified = .ItemModified
-            Item.Locked = CShort(IIf(.ItemLocked, 1, 0))
-            Item.InvalidCRC = Not .IsCRCValid()
-        End With
-        Item.Password = Engine.EngineBase.curHTree.Password & ""
-        Item.Other2 = Engine.EngineBase.curHTree.Other2
-        Return Item
-    End Function
-
-    ''' <summary>
-    ''' Puts the item into the engine's current tree node.
-    ''' </summary>
-    Private Sub ItemSet(ByVal Item As csDtoTreeHierarchyItem)
-        Engine.TreeHierarchy.Clear()
-        With Engine.TreeHierarchy
-            .ItemCategory = Item.Category
-            .ItemNodeID = Item.NodeID
-            .ItemParentID = Item.ParentID
-            .ItemNodeType = Item.NodeType
-            .ItemNodeSubType = Item.NodeSubType
-            .ItemCode = Item.Code
-            .ItemTitle = Item.Title
-            .ItemComments = Item.Comments
-            .ItemLinkID(1) = Item.Link1ID
-            .ItemLinkID(2) = Item.Link2ID
-            .ItemOther = Item.Other
-            .ItemModifiedBy = Item.ModifiedBy
-            .ItemModified = Item.Modified
-            .ItemLocked = (Item.Locked <> 0)
-        End With
-        Engine.EngineBase.curHTree.Password = Item.Password
-        Engine.EngineBase.curHTree.Other2 = Item.Other2
-    End Sub
-
-    ''' <summary>
-    ''' The node, or Nothing when the category holds no such node.
-    ''' </summary>
-    Public Function Find(ByVal Category As Integer, ByVal NodeID As Integer) As csDtoTreeHierarchyItem
-        If Engine.TreeHierarchy.Find(Category, NodeID) Then Return Nothing
-        Return ItemGet()
-    End Function
-
-    ''' <summary>
-    ''' The direct children of ParentID, through the engine's child list.
-    ''' </summary>
-    Public Function FindChildren(ByRef Category As Integer, ByRef ParentID As Integer) As csDtoTreeHierarchyList
-        Dim List As New csDtoTreeHierarchyList
-        Dim Items As New List(Of csDtoTreeHierarchyItem)
-        Dim NodeIdList() As Integer = Nothing
-        Dim Count As Integer
-        Dim Item As csDtoTreeHierarchyItem
-        Dim i As Integer
-        If Not Engine.TreeHierarchy.FindChildren(Category, ParentID, NodeIdList, Count) AndAlso NodeIdList IsNot Nothing Then
-            For i = 0 To UBound(NodeIdList)
-                If Items.Count >= Count Then Exit For
-                If NodeIdList(i) = 0 Then Continue For
-                Item = Find(Category, NodeIdList(i))
-                If Item IsNot Nothing Then Items.Add(Item)
-            Next
-        End If
-        If Items.Count > 0 Then List.Item = Items.ToArray()
-        Return List
-    End Function
-
-    ''' <summary>
-    ''' The nodes that share ParentID in the category, in the engine's hierarchy order.
-    ''' </summary>
-    Public Function FindSiblings(ByRef Category As Integer, ByRef ParentID As Integer) As csDtoTreeHierarchyList
-        Dim List As New csDtoTreeHierarchyList
-        Dim Items As New List(Of csDtoTreeHierarchyItem)
-        If Not Engine.TreeHierarchy.CustomFind("SELECT * FROM lasAG_HTREE WHERE Category=" & CInt(Category) & " AND ParentID=" & CInt(ParentID) & " ORDER BY NodeID") Then
-            Do While Not Engine.TreeHierarchy.CustomEof
-                Items.Add(ItemGet())
-                Engine.TreeHierarchy.CustomMoveNext()
-            Loop
-        End If
-        If Items.Count > 0 Then List.Item = Items.ToArray()
-        Return List
-    End Function
-
-    ''' <summary>
-    ''' Deletes the listed nodes; True when all were deleted.
-    ''' </summary>
-    Public Function Delete(ByRef List As csDtoTreeHierarchyList) As Boolean
-        Dim Done As Boolean = True
-        If List Is Nothing OrElse List.Item Is Nothing Then Return True
-        For Each Item As csDtoTreeHierarchyItem In List.Item
-            If Item Is Nothing Then Continue For
-            If Engine.TreeHierarchy.Delete(Item.Category, Item.NodeID) Then Done = False
-        Next
-        Return Done
-    End Function
-
-    Public Function DeleteAll(ByVal Category As Integer) As Boolean
-        Return Not Engine.TreeHierarchy.Delete(Category, -1)
-    End Function
-
-    ''' <summary>
-    ''' Inserts the listed nodes; each item gets the NodeID the engine gave it.
-    ''' </summary>
-    Public Function Add(ByRef List As csDtoTreeHierarchyList) As Boolean
-        Dim NodeID As Integer
-        Dim Done As Boolean = True
-        If List Is Nothing OrElse List.Item Is Nothing Then Return True
-        For Each Item As csDtoTreeHierarchyItem In List.Item
-            If Item Is Nothing Then Continue For
-            ItemSet(Item)
-            NodeID = Engine.TreeHierarchy.Insert()
-            If NodeID > 0 Then Item.NodeID = NodeID Else Done = False
-        Next
-        Return Done
-    End Function
-
-    ''' <summary>
-    ''' Writes the listed nodes (insert or update); True when all were written.
-    ''' </summary>
-    Public Function Update(ByRef List As csDtoTreeHierarchyList) As Boolean
-        Dim Done As Boolean = True
-        If List Is Nothing OrElse List.Item Is Nothing Then Return True
-        For Each Item As csDtoTreeHierarchyItem In List.Item
-            If Item Is Nothing Then Continue For
-            ItemSet(Item)
-            If Engine.TreeHierarchy.Update() Then Done = False
-        Next
-        Return Done
-    End Function
-End Class
-
 Partial Public Class csDtoProduct
 
     Public Function Uninstall(ByVal ProductCode As String) As Boolean
@@ -734,25 +399,6 @@ Partial Public Class csDtoProduct
     End Function
 
     Public Function SerializeModule(ByRef pModule As csDtoProductModuleItem) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
-    End Function
-
-    Public Function Find(ByVal ProductCode As String, ByVal GetIcons As Boolean) As csDtoProductItem
-        Throw New NotImplementedException("query engine core, issue 4")
-    End Function
-
-    ''' <summary>
-    ''' True when the product code is a valid product (the engine's check reports False then).
-    ''' </summary>
-    Public Function IsValid(ByVal ProductCode As String) As Boolean
-        Return Not Alchemy.Product.Check(ProductCode)
-    End Function
-
-    ''' <summary>
-    ''' The products; without arguments with icons, of the active connections only (the
-    ''' gateway's defaults).
-    ''' </summary>
-    Public Function ListGet(Optional ByVal GetIcons As Boolean = True, Optional ByVal BeforeLogonMode As Boolean = False, Optional ByVal ActiveConnectionsOnly As Boolean = True, Optional ByVal RemoveSubConnections As Boolean = False) As csDtoProductList
         Throw New NotImplementedException("query engine core, issue 4")
     End Function
 
@@ -792,12 +438,6 @@ Partial Public Class csDtoProduct
     End Function
 
     Public Function DirectoryListGet(ByVal SearchDirectories As String()) As csDtoProductDirectoryList
-        Throw New NotImplementedException("query engine core, issue 4")
-    End Function
-End Class
-
-Partial Public Class csDtoTable
-    Public Function ListGet(ByVal ProductCode As String) As csDtoTableList
         Throw New NotImplementedException("query engine core, issue 4")
     End Function
 End Class

@@ -248,8 +248,8 @@ Public Class EngineQueryTests
         Dim Result = Client.DTO.Query.ConvertSQLToQuery(Sql, Back)
         Assert.That(Result.Item, [Is].Null, Feedback(Result) & " / " & Sql)
         Assert.That({Back.ProductCode, Back.TableCode}, [Is].EqualTo({"Vision", "SA_CUSTOMER"}))
-        Assert.That(Back.OutputList.Item.Select(Function(o) o.CodePath & "|" & o.ExtractType.ToString), [Is].EqualTo({"Vision.SA_CUSTOMER.CUST_CODE|IS_NONE", "Vision.SA_CUSTOMER.BALANCE|IS_MAX"}))
-        Assert.That(Back.FilterList.Item.Select(Function(f) f.CodePath & "|" & f.Action.ToString & "|" & f.Value(0)), [Is].EqualTo({"Vision.SA_CUSTOMER.REGION|IS_LIKE|N%", "Vision.SA_CUSTOMER.BALANCE|IS_GREATER_THAN|100"}))
+        Assert.That(Back.OutputList.Item.Select(Function(o) o.CodePath & "|" & SqlQueryConversionTests.EnumName(o.ExtractType)), [Is].EqualTo({"Vision.SA_CUSTOMER.CUST_CODE|IS_NONE", "Vision.SA_CUSTOMER.BALANCE|IS_MAX"}))
+        Assert.That(Back.FilterList.Item.Select(Function(f) f.CodePath & "|" & SqlQueryConversionTests.EnumName(f.Action) & "|" & f.Value(0)), [Is].EqualTo({"Vision.SA_CUSTOMER.REGION|IS_LIKE|N%", "Vision.SA_CUSTOMER.BALANCE|IS_GREATER_THAN|100"}))
 
         Query.OutputList.Add("Vision.SA_CUSTOMER.NO_SUCH_FIELD")
         Assert.That(Client.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
@@ -281,14 +281,14 @@ Public Class EngineQueryTests
     Public Sub ServerStoreValuesLiveInTheServerRegister()
         Dim Client = LoggedOn()
         Assert.That(Client.DTO.Store.Server.ValueGet("AGTEST", "Colour", "none"), [Is].EqualTo("none"))
-        Assert.That(Client.DTO.Store.Server.ValueSet("AGTEST", "Colour", "green"), [Is].False)
+        Assert.That(Client.DTO.Store.Server.ValueSet("AGTEST", "Colour", "green"), [Is].True)
         Assert.That(Client.DTO.Store.Server.ValueGet("AGTEST", "Colour", "none"), [Is].EqualTo("green"))
         Using Con As New OdbcConnection(SERVER & ";Database=" & DATABASE), Cmd = Con.CreateCommand()
             Con.Open()
-            Cmd.CommandText = "SELECT DAT_TEXT1 FROM lasAG_SYSTEM WHERE KEY_ID = 'AGTEST-Colour'"
+            Cmd.CommandText = "SELECT DAT_TEXT1 FROM lasAG_SYSTEM WHERE KEY_ID = 'AGTEST:Colour'"
             Assert.That(CStr(Cmd.ExecuteScalar()).Trim, [Is].EqualTo("green"))
         End Using
-        Assert.That(Client.DTO.Store.Server.Delete("AGTEST", "Colour"), [Is].False)
+        Assert.That(Client.DTO.Store.Server.Delete("AGTEST", "Colour"), [Is].True)
         Assert.That(Client.DTO.Store.Server.RecordGet("AGTEST", "Colour"), [Is].Null)
     End Sub
 
@@ -296,7 +296,7 @@ Public Class EngineQueryTests
     Public Sub ASecurityViewIsCreatedFoundAndDeleted()
         Dim Client = LoggedOn()
         Dim View As New Agora.Engine.csDtoSecurityViewItem With {.Code = "North region"}
-        View.Details.Item = {New Agora.Engine.csDtoSecurityViewDetailsItem With {.Code = "ANNA", .Category = Agora.Engine.csDtoSecurityViewDetailsItem.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER}}
+        View.Details.Item = {New Agora.Engine.csDtoSecurityViewDetailsItem With {.Code = "ANNA", .Category = Agora.Engine.LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER}}
         Dim Message As String = ""
         Assert.That(MessagesDismissed(Function() Client.DTO.SecurityView.Create(View, Message)), [Is].True, Message & " / " & String.Join(" / ", mMessages))
         Dim Found = Client.DTO.SecurityView.Find("North region")

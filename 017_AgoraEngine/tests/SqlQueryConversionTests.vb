@@ -10,6 +10,15 @@ Imports Agora.Engine.csDtoQuery
 <TestFixture()>
 Public Class SqlQueryConversionTests
 
+    ' Some engine enums hold other spellings of a member as aliases (same value): name a value by
+    ' its first declared member, as Enum.ToString may give any of them.
+    Friend Shared Function EnumName(ByVal Value As [Enum]) As String
+        For Each Field In Value.GetType().GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If Field.GetValue(Nothing).Equals(Value) Then Return Field.Name
+        Next
+        Return Value.ToString()
+    End Function
+
     Private Shared Function Output(ByVal CodePath As String, Optional ByVal Extract As LS_QUERY_OUTPUT_EXTRACT_TYPE = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_NONE, Optional ByVal SortIndex As Short = 0) As csDtoQueryOutputItem
         Return New csDtoQueryOutputItem With {.CodePath = CodePath, .ExtractType = Extract, .SortIndex = SortIndex}
     End Function
@@ -52,11 +61,11 @@ Public Class SqlQueryConversionTests
         Assert.That(Feedback.Item, [Is].Null, Sql)
         Assert.That({Back.QueryMode, Back.ProductCode, Back.TableCode, Back.FilterList.TopMode, Back.FilterList.Top},
                     [Is].EqualTo({CObj(LS_QUERY_MODE.IS_DETAIL_REPORT), "SALES", "ORDERS", LS_QUERY_TOP.IS_PERCENT, 10}))
-        Assert.That(Back.OutputList.Item.Select(Function(O) String.Join("|", O.CodePath, O.ExtractType, O.ReverseSign, O.Alaise, O.SortIndex, O.SortMode)),
+        Assert.That(Back.OutputList.Item.Select(Function(O) String.Join("|", O.CodePath, EnumName(O.ExtractType), O.ReverseSign, O.Alaise, O.SortIndex, EnumName(O.SortMode))),
                     [Is].EqualTo({"SALES.ORDERS.CUSTOMER|IS_NONE|False||2|IS_ASCENDING",
                                   "SALES.ORDERS.AMOUNT|IS_DISTINCT_SUM|False|Total|1|IS_DESCENDING",
                                   "SALES.ORDERS.DISCOUNT|IS_MAX|True||0|IS_ASCENDING"}))
-        Assert.That(Back.FilterList.Item.Select(Function(F) String.Join("|", F.CodePath, F.Action, F.Value(0), F.Value(1))),
+        Assert.That(Back.FilterList.Item.Select(Function(F) String.Join("|", F.CodePath, EnumName(F.Action), F.Value(0), F.Value(1))),
                     [Is].EqualTo({"SALES.ORDERS.REGION|IS_EQUAL|North|",
                                   "SALES.ORDERS.DATE|IS_BETWEEN|20260101|20261231",
                                   "SALES.ORDERS.CUSTOMER|IS_LIKE|A%|",
@@ -79,7 +88,7 @@ Public Class SqlQueryConversionTests
     Public Sub PredicatesAreEncodedAsTheEngineKeepsThem()
         Dim Query = Read("SELECT * FROM [A.B.T] WHERE [a] IN (1, 'x', 2.5) OR [b] IS NULL AND [c] NOT IS NULL AND [d] NOT LIKE 'z%' AND [e] <= 3")
         Assert.That({Query.ProductCode, Query.TableCode, Query.OutputList.Item(0).CodePath}, [Is].EqualTo({"A.B", "T", "*"}))
-        Assert.That(Query.FilterList.Item.Select(Function(F) String.Join("|", F.CodePath, F.Action, F.Value(0))),
+        Assert.That(Query.FilterList.Item.Select(Function(F) String.Join("|", F.CodePath, EnumName(F.Action), F.Value(0))),
                     [Is].EqualTo({"a|IS_NONE|<<1,x,2.5", "b|IS_NONE|<IS NULL>", "c|IS_NONE|<IS NOT NULL>", "d|IS_NOT_LIKE|z%", "e|IS_LESS_THAN_OR_EQUAL_TO|3"}))
     End Sub
 
@@ -88,7 +97,7 @@ Public Class SqlQueryConversionTests
         Dim Query = Read("set querymode summary_report select top 5 [x], count(distinct [y]), [z] from [P.T] order by [z] desc, 1, y")
         Assert.That({CObj(Query.QueryMode), Query.FilterList.TopMode, Query.FilterList.Top},
                     [Is].EqualTo({CObj(LS_QUERY_MODE.IS_SUMMARY_REPORT), LS_QUERY_TOP.IS_ROWS, 5}))
-        Assert.That(Query.OutputList.Item.Select(Function(O) String.Join("|", O.CodePath, O.ExtractType, O.SortIndex, O.SortMode)),
+        Assert.That(Query.OutputList.Item.Select(Function(O) String.Join("|", O.CodePath, EnumName(O.ExtractType), O.SortIndex, EnumName(O.SortMode))),
                     [Is].EqualTo({"x|IS_NONE|2|IS_ASCENDING", "y|IS_DISTINCT_COUNT|0|IS_ASCENDING", "z|IS_NONE|1|IS_DESCENDING"}))
     End Sub
 

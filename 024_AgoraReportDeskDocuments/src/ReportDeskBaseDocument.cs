@@ -835,13 +835,13 @@ namespace Agora.ReportDesk.Documents
                     try
                     {
                         b = ReportDeskData.GetBlob((int)(decimal)a.Value, node.Category, user);
-                        b.SetBinaryData(ReportDeskBlob.MediaTypes.Text, Encoding.UTF8.GetBytes(buffer));
+                        b.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(buffer));
                         ReportDeskData.UpdateBlob(b, user);
                     }
                     catch (Exception ex)
                     {
                         // update failed
-                        b = new ReportDeskBlob(node.Category, ReportDeskBlob.MediaTypes.Text, Encoding.UTF8.GetBytes(buffer), 0);
+                        b = new ReportDeskBlob(node.Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(buffer), 0);
                         ReportDeskData.AddBlob(b, user);
                         a.SetValue(b.BlobID);
                         ReportDeskData.UpdateAttribute(node, a, user);
@@ -850,7 +850,7 @@ namespace Agora.ReportDesk.Documents
                 catch (Exception ex)
                 {
                     // We have no attribute
-                    b = new ReportDeskBlob(node.Category, ReportDeskBlob.MediaTypes.Text, Encoding.UTF8.GetBytes(buffer), 0);
+                    b = new ReportDeskBlob(node.Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(buffer), 0);
                     ReportDeskData.AddBlob(b, user);
                     a = new ReportDeskAttribute(node, ReportDeskBaseDocument.LastUsedPublishBufferAttributeCode, "Last Publish Buffer", "", b.BlobID);
                     ReportDeskData.AddAttribute(node, a, user);
@@ -884,7 +884,7 @@ namespace Agora.ReportDesk.Documents
 		/// </summary>
 		public static bool DeleteNode(ReportDeskNode node, ReportDeskUser user)
 		{
-            List<ReportDeskNode> children = ReportDeskData.GetChildNodes(node.NodeID, user, ReportDeskSecurity.SecurityModes.All);
+            List<ReportDeskNode> children = ReportDeskData.GetChildNodes(node.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
 			
 			for (int i = 0; i < children.Count; i++)
 			{
@@ -963,7 +963,7 @@ namespace Agora.ReportDesk.Documents
         public virtual ReportDeskBlob CreateDrillProfileBlob(ReportDeskNode node, ReportDeskUser user)
         {
             //create a new blob with no data as we want something back so it has a id
-            ReportDeskBlob blob = new ReportDeskBlob(100150, ReportDeskBlob.MediaTypes.Blank, new byte[0], 0);
+            ReportDeskBlob blob = new ReportDeskBlob(100150, ReportDeskBlob.MediaTypes.UncompressedBuffer, new byte[0], 0);
             ReportDeskData.AddBlob(blob, user);
 
             //create the new attribute with the value of the blob id
@@ -1208,4 +1208,89 @@ namespace Agora.ReportDesk.Documents
             throw new Exception("Dynamic Item Launching Is Not Supported");
         }
 	}
+
+    public class ReportDeskBaseDocumentDynamicMenuItem
+    {
+        private string _ID;
+        private string _Text;
+        private bool _isEnabled;
+
+        public ReportDeskBaseDocumentDynamicMenuItem(string id, string text)
+        {
+            _ID = id;
+            _Text = text;
+            _isEnabled = true;
+        }
+
+        public ReportDeskBaseDocumentDynamicMenuItem(string id, string text, bool isEnabled)
+            : this(id, text)
+        {
+            _isEnabled = isEnabled;
+        }
+
+        public bool IsEnabled { get { return _isEnabled; } }
+        public string ID { get { return _ID; } }
+        public string Text { get { return _Text; } }
+    }
+
+    /// <summary>
+    /// A text key to be translated, optionally with nested parameters that are themselves
+    /// translation requests.
+    /// </summary>
+    public class TranslationRequest
+    {
+        private String _langKey;
+        private bool _isTranslation;
+        private List<TranslationRequest> _parameters = new List<TranslationRequest>();
+        private bool _translated;
+        private String _translatedValue;
+
+        public TranslationRequest(String langKey)
+        {
+            _langKey = langKey;
+            // A key starting with "@" marks a translatable key; a null key throws here.
+            _isTranslation = langKey.StartsWith("@");
+            _translated = false;
+        }
+
+        public TranslationRequest(String langKey, bool isTranslation)
+        {
+            _langKey = langKey;
+            _isTranslation = isTranslation;
+            _translated = false;
+        }
+
+        public bool IsTranslation { get{ return _isTranslation; } }
+        public int ParameterCount { get{ return _parameters.Count; } }
+        public string LangKey { get{ return _langKey; } }
+        public String TranslatedValue {
+            get { return _translatedValue; }
+            // Assigning any value, including null, marks the request as translated.
+            set 
+            {
+                _translated = true;
+                _translatedValue = value;
+            }
+        }
+        public bool Translated { get{ return _translated; } }
+
+        public TranslationRequest AddParameter(string langKey, bool isTranslation)
+        {
+            TranslationRequest returnRequest = new TranslationRequest(langKey, isTranslation);
+            _parameters.Add(returnRequest);
+            return returnRequest;
+        }
+
+        public TranslationRequest AddParameter(TranslationRequest translation)
+        {
+            _parameters.Add(translation);
+            return translation;
+        }
+
+        public TranslationRequest GetParameterAt(int index)
+        {
+            // Throws ArgumentOutOfRangeException when index is outside 0 to ParameterCount - 1.
+            return _parameters[index];
+        }
+    }
 }

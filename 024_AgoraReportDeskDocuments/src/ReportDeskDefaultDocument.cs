@@ -86,7 +86,7 @@ namespace Agora.ReportDesk.Documents
         public override void UpdateWithFile(string filename, ReportDeskNode node, ReportDeskUser user)
         {
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-            blob.SetBinaryData(ReportDeskBlob.MediaTypes.Native, ReportDeskCommon.GetBinaryData(filename));
+            blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile, ReportDeskCommon.GetBinaryData(filename));
             ReportDeskData.UpdateBlob(blob, user);
         }
 
@@ -108,7 +108,7 @@ namespace Agora.ReportDesk.Documents
         {
             // The node is created first so its title and code can be set from the file name and
             // saved in a second update.
-            ReportDeskNode node = ReportDeskData.AddFile(Category, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.File, user);
+            ReportDeskNode node = ReportDeskData.AddFile(Category, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
             node.Title = System.IO.Path.GetFileName(filename);
             node.Code = System.IO.Path.GetFileNameWithoutExtension(filename);
             ReportDeskData.UpdateNode(node, user);

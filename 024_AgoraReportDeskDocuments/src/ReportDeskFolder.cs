@@ -43,7 +43,7 @@ namespace Agora.ReportDesk.Documents
 
         public override Icon GetIcon(ReportDeskNode node, ReportDeskUser user)
         {
-            return new CommonIconManager(GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Icons.Default Folder Closed.ico")).FindIcon(CommonIconStyle.Small);
+            return new CommonIconManager(GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Icons.Default Folder Closed.ico")).FindIcon(CommonIconStyle.Xp16);
         }
 
         public override string GetIconStoreKey(ReportDeskNode node, ReportDeskUser user)
@@ -58,7 +58,7 @@ namespace Agora.ReportDesk.Documents
         }
         public override bool GetIsAppendable(ReportDeskNode node, ReportDeskUser user)
         {
-            return ReportDeskData.HasSecurityAccess(node, user, ReportDeskSecurity.SecurityModes.Write);
+            return ReportDeskData.HasSecurityAccess(node, user, ReportDeskSecurity.SecurityModes.CanCreate);
         }
         public override string GetPortalHtml(NameValueCollection queryString, string imagePath, string sessionID, ReportDeskUser user, int pageAcross, int pageDown, bool returnBaseHTML)
         {

@@ -15,7 +15,7 @@ Public Class Admin
 
     Private Function _SessionAllocate(ByVal SessionID As String, ByVal ProcName As String, ByRef SessionIndex As Integer _
                                      , Optional ByRef ErrorMessage As String = "" _
-                                     , Optional ByVal JobCategory As LS_JOB_CAT = csManager.LS_JOB_CAT._NORMAL _
+                                     , Optional ByVal JobCategory As LS_JOB_CAT = csManager.LS_JOB_CAT.IS_LIGHT _
                                      , Optional ByVal ThrowError As Boolean = True _
                                      ) As Integer
 
@@ -138,10 +138,10 @@ Public Class Admin
 
         Try
 
-            pDtoProductList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.Product.ListGet(GetIcons, BeforeLogonMode, ActiveConnectionsOnly, RemoveSubConnections)
+            pDtoProductList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.Product.ListGet(GetIcons, BeforeLogonMode, ActiveConnectionsOnly, RemoveSubConnections)
 
             If pDtoProductList IsNot Nothing AndAlso pDtoProductList.Item IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoProductList.Item.Length, 100, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoProductList.Item.Length, 100, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -166,10 +166,10 @@ Public Class Admin
 
         Try
 
-            pDtoUserAdminList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.ListGet(GetUserMappingDetails)
+            pDtoUserAdminList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.ListGet(GetUserMappingDetails)
 
             If pDtoUserAdminList IsNot Nothing AndAlso pDtoUserAdminList.Item IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserAdminList.Item.Length, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserAdminList.Item.Length, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -194,10 +194,10 @@ Public Class Admin
 
         Try
 
-            pDtoUserAdminProductMapping = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.FindMapping(UserCode, UserProfileCode)
+            pDtoUserAdminProductMapping = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.FindMapping(UserCode, UserProfileCode)
 
             If pDtoUserAdminProductMapping IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserAdminProductMapping.Item.Length, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserAdminProductMapping.Item.Length, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -223,10 +223,10 @@ Public Class Admin
 
         Try
 
-            pDtoUserAdminItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.Find(UserCode, GetUserMappingDetails)
+            pDtoUserAdminItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.Find(UserCode, GetUserMappingDetails)
 
             If pDtoUserAdminItem IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -251,14 +251,14 @@ Public Class Admin
 
         Dim iWorkerIndex As Integer
         Dim iSessionToken As Integer
-        Dim eValidate As csDtoUser.LS_USER_VALIDATE = csDtoUser.LS_USER_VALIDATE._UNKNOWN_USER
+        Dim eValidate As csDtoUser.LS_USER_VALIDATE = csDtoUser.LS_USER_VALIDATE.NAME_NOT_FOUND
 
         iWorkerIndex = _SessionAllocate(SessionID, "UserPasswordChange", iSessionToken)
 
         Try
 
-            eValidate = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.PasswordChange(UserCode, OldPassword, NewPassword1, NewPassword2, LastAttempt, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 10, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            eValidate = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.PasswordChange(UserCode, OldPassword, NewPassword1, NewPassword2, LastAttempt, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 10, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -283,8 +283,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.Create(pUserAdminItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.Create(pUserAdminItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -309,8 +309,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.Update(pUserAdminItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.Update(pUserAdminItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -333,8 +333,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.Delete(UserCode)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.Delete(UserCode)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -357,8 +357,8 @@ Public Class Admin
 
         Try
 
-            SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogonFor(UserCode, AppId)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogonFor(UserCode, AppId)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
         Finally
@@ -377,8 +377,8 @@ Public Class Admin
 
         Try
 
-            SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogon(UserCode)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogon(UserCode)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
         Finally
@@ -397,8 +397,8 @@ Public Class Admin
 
         Try
 
-            SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogonAll()
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.ClearLogonAll()
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 2, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
         Finally
@@ -419,10 +419,10 @@ Public Class Admin
 
         Try
 
-            sUserList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationListGet(ProductCode, ModuleId, AppId)
+            sUserList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationListGet(ProductCode, ModuleId, AppId)
 
             If sUserList IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, UBound(sUserList), 1, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, UBound(sUserList), 1, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -447,10 +447,10 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationListSet(ProductCode, ModuleId, AppId, UserList)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationListSet(ProductCode, ModuleId, AppId, UserList)
 
             If UserList IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, UBound(UserList), 1, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, UBound(UserList), 1, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -475,8 +475,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationAdjust(ProductCode, ModuleId, AppId, NewMaxUserCount)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 5, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserAdmin.AllocationAdjust(ProductCode, ModuleId, AppId, NewMaxUserCount)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 5, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -501,10 +501,10 @@ Public Class Admin
 
         Try
 
-            pDtoUserProfileList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserProfile.ListGet()
+            pDtoUserProfileList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserProfile.ListGet()
 
             If pDtoUserProfileList IsNot Nothing AndAlso pDtoUserProfileList.Item IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserProfileList.Item.Length, 100, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, pDtoUserProfileList.Item.Length, 100, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -532,10 +532,10 @@ Public Class Admin
 
         Try
 
-            pDtoUserProfileItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserProfile.Find(Code)
+            pDtoUserProfileItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserProfile.Find(Code)
 
             If pDtoUserProfileItem IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -562,8 +562,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserProfile.Create(pUserProfileItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserProfile.Create(pUserProfileItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -588,8 +588,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserProfile.Update(pUserProfileItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserProfile.Update(pUserProfileItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 300, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -614,8 +614,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.UserProfile.Delete(Code, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 1, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.UserProfile.Delete(Code, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 1, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -640,7 +640,7 @@ Public Class Admin
 
         Try
 
-            pDtoUserRemoteSecItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Find(Code)
+            pDtoUserRemoteSecItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Find(Code)
 
         Catch
 
@@ -667,7 +667,7 @@ Public Class Admin
 
         Try
 
-            pDtoUserRemoteSecList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.ListGet()
+            pDtoUserRemoteSecList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.ListGet()
 
         Catch
 
@@ -694,8 +694,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Create(UserRemoteSecItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Create(UserRemoteSecItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -720,8 +720,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Update(UserRemoteSecItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Update(UserRemoteSecItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -744,8 +744,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Delete(Code)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.Delete(Code)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
 
         Catch
@@ -771,7 +771,7 @@ Public Class Admin
 
         Try
 
-            pDtoUserRemoteSecGroupItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupFind(Code)
+            pDtoUserRemoteSecGroupItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupFind(Code)
 
         Catch
 
@@ -796,7 +796,7 @@ Public Class Admin
 
         Try
 
-            pDtoUserRemoteSecurityGroupList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupListGet()
+            pDtoUserRemoteSecurityGroupList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupListGet()
 
         Catch
 
@@ -822,8 +822,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupCreate(UserRemoteSecGroupItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupCreate(UserRemoteSecGroupItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -848,8 +848,8 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupUpdate(UserRemoteSecGroupItem, ErrorMessage)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupUpdate(UserRemoteSecGroupItem, ErrorMessage)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -874,8 +874,8 @@ Public Class Admin
         Try
 
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupDelete(Code)
-            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.User.RemoteSecurity.GroupDelete(Code)
+            SharedState.Manager.SessionStatsUpdate(iSessionToken, 1, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
 
         Catch
 
@@ -900,7 +900,7 @@ Public Class Admin
 
         Try
 
-            pSecViewItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Find(Code)
+            pSecViewItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Find(Code)
 
         Catch
 
@@ -926,7 +926,7 @@ Public Class Admin
 
         Try
 
-            pSecViewItem = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Find(BitPosition)
+            pSecViewItem = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Find(BitPosition)
 
         Catch
 
@@ -952,9 +952,9 @@ Public Class Admin
 
         Try
 
-            pSecurityViewsList = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.ListGet()
+            pSecurityViewsList = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.ListGet()
             If pSecurityViewsList IsNot Nothing AndAlso pSecurityViewsList.Item IsNot Nothing Then
-                SharedState.Manager.SessionStatsUpdate(iSessionToken, pSecurityViewsList.Item.Length, 30, csDtoQuery.LS_QUERY_MODE._NORMAL)
+                SharedState.Manager.SessionStatsUpdate(iSessionToken, pSecurityViewsList.Item.Length, 30, csDtoQuery.LS_QUERY_MODE.IS_NONE)
             End If
 
         Catch
@@ -980,7 +980,7 @@ Public Class Admin
         Try
 
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Delete(Code)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Delete(Code)
 
 
         Catch
@@ -1005,7 +1005,7 @@ Public Class Admin
         Try
 
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Delete(BitPosition)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Delete(BitPosition)
 
 
         Catch
@@ -1031,7 +1031,7 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Create(pSecViewItem, ErrorMessage)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Create(pSecViewItem, ErrorMessage)
 
         Catch
 
@@ -1056,7 +1056,7 @@ Public Class Admin
 
         Try
 
-            bOK = SharedState.Manager.Worker(iWorkerIndex).oAgora.DTO.SecurityView.Update(pSecViewItem, ErrorMessage)
+            bOK = SharedState.Manager.Worker.Item(iWorkerIndex).oAgora.DTO.SecurityView.Update(pSecViewItem, ErrorMessage)
 
         Catch
 

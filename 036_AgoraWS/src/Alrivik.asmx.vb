@@ -24,7 +24,7 @@ Public Class Alrivik
     End Function
 
     Private Function _SessionAllocate(ByVal SessionID As String, ByVal ProcName As String, ByRef SessionIndex As Int32, ByRef ErrorMessage As String, _
-                                      Optional ByVal JobCategory As Agora.WS.Manager.csManager.LS_JOB_CAT = Agora.WS.Manager.csManager.LS_JOB_CAT.LongRunning, Optional ByVal ThrowError As Boolean = True) As Int32
+                                      Optional ByVal JobCategory As Agora.WS.Manager.csManager.LS_JOB_CAT = Agora.WS.Manager.csManager.LS_JOB_CAT.IS_HEAVY, Optional ByVal ThrowError As Boolean = True) As Int32
         Dim ResultIndex As Int32
         Dim SessionStatus As Agora.WS.Manager.csManager.LS_SESSION_START
         Dim SessionCheckID As String
@@ -53,8 +53,8 @@ Public Class Alrivik
         SessionIndex = SharedState.Manager.SessionIdIndexGet(SessionCheckID)
         SessionStatus = SharedState.Manager.SessionWorkerAllocate(SessionIndex, ProcName, JobCategory, ResultIndex, ErrorMessage, False)
         Select Case SessionStatus
-            Case Agora.WS.Manager.csManager.LS_SESSION_START.AttachedStatus, Agora.WS.Manager.csManager.LS_SESSION_START.Completed 'ok
-            Case Agora.WS.Manager.csManager.LS_SESSION_START.Restarted, Agora.WS.Manager.csManager.LS_SESSION_START.SessionNowActive 'problems
+            Case Agora.WS.Manager.csManager.LS_SESSION_START.OK 'ok
+            Case Agora.WS.Manager.csManager.LS_SESSION_START.ERROR_CONNECTION_FAILED 'problems
                 SharedState.Manager.Reset()
                 Throw New System.Web.Services.Protocols.SoapException(ErrorMessage & vbLf & "while calling " & ProcName, SoapException.ClientFaultCode, "XXX")
         End Select
@@ -92,7 +92,7 @@ Public Class Alrivik
         'The local one only works on the primary first page due to cookie limitations and therefore is not guaranteed
         'usually we only retrieve it once, but always set it
         Select Case SessionControl
-            Case Agora.WS.Manager.csManager.LS_SESSION_CONTROL.CookieSession
+            Case Agora.WS.Manager.csManager.LS_SESSION_CONTROL.USE_COOKIE
                 SessionID = Session.SessionID
         End Select
         SessionStart = SharedState.Manager.SessionStart(DevKey, ClientReference, SessionControl, SessionID, ErrorMessage, False)
@@ -652,7 +652,7 @@ Public Class Alrivik
         WorkerIndex = _SessionAllocate(SessionID, "LanguageSet", SesssionIndex, "")
         Try
             Select Case Language
-                Case Engine.csEngineConstants.LS_LANGUAGE.Af_za To Engine.csEngineConstants.LS_LANGUAGE.Zh_cn
+                Case Engine.csEngineConstants.LS_LANGUAGE.ENGLISH To Engine.csEngineConstants.LS_LANGUAGE.MAX_COUNT
                     SharedState.Manager.Session.Item(SesssionIndex).Language = Language
                     SharedState.Manager.SessionStatsUpdate(SesssionIndex, 1, 1)
             End Select
@@ -666,7 +666,7 @@ Public Class Alrivik
         Dim SessionIDIndex As Int32
         Dim WorkerIndex As Object
         WorkerIndex = _SessionAllocate(SessionID, "LanguageGet", SessionIDIndex, "")
-        LanguageGet = Engine.csEngineConstants.LS_LANGUAGE.Af_za
+        LanguageGet = Engine.csEngineConstants.LS_LANGUAGE.ENGLISH
         Try
             LanguageGet = SharedState.Manager.Session.Item(SessionIDIndex).Language
             SharedState.Manager.SessionStatsUpdate(SessionIDIndex, 1, 1)
@@ -869,7 +869,7 @@ Public Class Alrivik
         Try
             If SharedState.Manager.UserKilled(CInt(WorkerIndex), SesssionIndex) Then
                 pResult = New Agora.Engine.csDtoQueryFeedBackList
-                pResult.Add(Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.AccessDenied, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
+                pResult.Add(Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_USER_KILLED, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
                     "Please restart your application and try again.")
             Else
                 pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.Execute(Query, pRecordSet)
@@ -880,7 +880,7 @@ Public Class Alrivik
             End If
         Catch ex As Exception
             pResult = New Agora.Engine.csDtoQueryFeedBackList
-            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ServerError, "Web Service Error " & ex.Message)
+            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Web Service Error " & ex.Message)
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -915,7 +915,7 @@ Public Class Alrivik
         Try
             If SharedState.Manager.UserKilled(CInt(WorkerIndex), SesssionIndex) Then
                 pResult = New Agora.Engine.csDtoQueryFeedBackList
-                pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.AccessDenied, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
+                pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_USER_KILLED, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
                     "Please restart your application and try again.")
             Else
                 pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.ExecuteSQL(SQLstatement, pRecordSet)
@@ -927,7 +927,7 @@ Public Class Alrivik
             End If
         Catch ex As Exception
             pResult = New Agora.Engine.csDtoQueryFeedBackList
-            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ServerError, "Web Service Error " & ex.Message)
+            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Web Service Error " & ex.Message)
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -981,7 +981,7 @@ Public Class Alrivik
         Dim SesssionIndex As Int32
         Dim pResult As Agora.Engine.csDtoQueryFeedBackList = Nothing
         Dim WorkerIndex As Object
-        WorkerIndex = _SessionAllocate(SessionID, "QueryPageGet", SesssionIndex, "", WS.Manager.csManager.LS_JOB_CAT.Variable)
+        WorkerIndex = _SessionAllocate(SessionID, "QueryPageGet", SesssionIndex, "", WS.Manager.csManager.LS_JOB_CAT.IS_QUERY_PAGING)
         Try
             pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.PageGet(Handle, PageNo, pRecordSet, PageWasReady)
             If pRecordSet IsNot Nothing AndAlso pRecordSet.Item IsNot Nothing Then
@@ -989,7 +989,7 @@ Public Class Alrivik
             End If
         Catch ex As Exception
             pResult = New Agora.Engine.csDtoQueryFeedBackList
-            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ServerError, "Web Service Error " & ex.Message)
+            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Web Service Error " & ex.Message)
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -1001,13 +1001,13 @@ Public Class Alrivik
         Dim SesssionIndex As Int32
         Dim pResult As Agora.Engine.csDtoQueryFeedBackList = Nothing
         Dim WorkerIndex As Object
-        WorkerIndex = _SessionAllocate(SessionID, "QueryPageGet", SesssionIndex, "", WS.Manager.csManager.LS_JOB_CAT.Variable)
+        WorkerIndex = _SessionAllocate(SessionID, "QueryPageGet", SesssionIndex, "", WS.Manager.csManager.LS_JOB_CAT.IS_QUERY_PAGING)
         Try
             pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.PageHandleClose(Handle)
             SharedState.Manager.SessionStatsUpdate(SesssionIndex, 1, 1)
         Catch ex As Exception
             pResult = New Agora.Engine.csDtoQueryFeedBackList
-            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ServerError, "Web Service Error " & ex.Message)
+            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Web Service Error " & ex.Message)
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -1024,7 +1024,7 @@ Public Class Alrivik
         Try
             If SharedState.Manager.UserKilled(CInt(WorkerIndex), SesssionIndex) Then
                 pResult = New Agora.Engine.csDtoQueryFeedBackList
-                pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.AccessDenied, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
+                pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_USER_KILLED, "Your user logon has been cleared, so no further queries are possible." & vbLf & _
                     "Please restart your application and try again.")
             Else
                 pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.TemplateLoad(TemplateCode, pQuery)
@@ -1039,7 +1039,7 @@ Public Class Alrivik
             End If
         Catch ex As Exception
             pResult = New Agora.Engine.csDtoQueryFeedBackList
-            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ServerError, "Web Service Error " & ex.Message)
+            pResult.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Web Service Error " & ex.Message)
         Finally
             _SessionRelease(SesssionIndex)
         End Try

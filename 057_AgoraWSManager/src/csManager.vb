@@ -96,7 +96,7 @@ Public Class csManager
 
                 'Logoff all active users
                 '-----------------------
-                Me.Worker.Item(xWorker).oAgora.Engine.Debug.Log("Agora.WS.Reset", "Reseting Agora.WS", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.DETAIL)
+                Me.Worker.Item(xWorker).oAgora.Engine.Debug.Log("Agora.WS.Reset", "Reseting Agora.WS", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.IS_DEBUG)
                 For iCnt = 1 To Me.Session.Count
                     If Me.Session.Item(iCnt).Active Then
                         If Me.Session.Item(iCnt).UserLoggedOn Then
@@ -177,8 +177,8 @@ ExitPath:
                             .ProfileCode = Me.Session.Item(iCnt).UserProfileCode
                             .Language = Me.Session.Item(iCnt).Language
                             .LogonDone = Me.Session.Item(iCnt).UserLoggedOn
-                            .LogonKilled = Me.Session.Item(iCnt).UserKilled()
-                            .LogonKilledAt = Me.Session.Item(iCnt).UserKilledDetectedAt()
+                            .LogonKilled = Me.Session.Item(iCnt).UserKilled
+                            .LogonKilledAt = Me.Session.Item(iCnt).UserKilledDetectedAt
                             .Access.StartTime = Me.Session.Item(iCnt).Access.StartTime
                             .Access.LastTime = Me.Session.Item(iCnt).Access.LastTime
                             .Access.LastTimer = Me.Session.Item(iCnt).Access.LastTimer
@@ -188,7 +188,7 @@ ExitPath:
                             .WorkerInUseIndex = Me.Session.Item(iCnt).WorkerInUseIndex
                             .Access.DataFieldCount = Me.Session.Item(iCnt).Access.DataFieldCount
                             .Access.TransactionCount = Me.Session.Item(iCnt).Access.TransactionCount
-                            .Access.TimeoutMinutes = Me.Session.Item(iCnt).Access.TimeoutMinutes()
+                            .Access.TimeoutMinutes = Me.Session.Item(iCnt).Access.TimeoutMinutes
                             .Access.ElapsedSecSinceStart = DateDiff(DateInterval.Second, .Access.StartTime, Now)
                             .Access.ElapsedSecLastAccess = DateDiff(DateInterval.Second, .Access.LastTime, Now)
                             For iCnt2 = 0 To UBound(.Access.Queries)
@@ -471,27 +471,27 @@ Case7:
                     WorkerStart = LS_SESSION_START.ERROR_RUNTIME
                     Exit Function
                 End If
-                Select Case Me.Worker.Item(xWorkerIndex).SystemStart(xSessionItem.DevKey, Agora.Engine.csEngineConstants.LS_APPLICATION.Alchemy_WS, xWorkerIndex, ErrorMessage)
-                    Case Agora.Engine.csEngineConstants.LS_START.OK
+                Select Case Me.Worker.Item(xWorkerIndex).SystemStart(xSessionItem.DevKey, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, xWorkerIndex, ErrorMessage)
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_OK
                         If UseWorkerIndex = False Then xSessionItem.WorkerInUseIndex = -1
                         WorkerStart = LS_SESSION_START.OK
-                    Case Agora.Engine.csEngineConstants.LS_START.ERROR_CONNECTION_FAILED
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_CONNECTION_ERROR
                         xSessionItem.WorkerInUseIndex = -1
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_CONNECTION_FAILED"
                         WorkerStart = LS_SESSION_START.ERROR_CONNECTION_FAILED
-                    Case Agora.Engine.csEngineConstants.LS_START.ERROR_RUNTIME
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_RUNTIME_ERROR
                         xSessionItem.WorkerInUseIndex = -1
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_RUNTIME"
                         WorkerStart = LS_SESSION_START.ERROR_RUNTIME
-                    Case Agora.Engine.csEngineConstants.LS_START.ERROR_INVALID_LICENSE
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_PERMISSIONS_PROBLEM
                         xSessionItem.WorkerInUseIndex = -1
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_PERMISSIONS"
                         WorkerStart = LS_SESSION_START.ERROR_PERMISSIONS
-                    Case Agora.Engine.csEngineConstants.LS_START.ERROR_INSTALL_REQUIRED
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_INSTALL_REQUIRED
                         xSessionItem.WorkerInUseIndex = -1
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_INSTALL_REQUIRED"
                         WorkerStart = LS_SESSION_START.ERROR_INSTALL_REQUIRED
-                    Case Agora.Engine.csEngineConstants.LS_START.ERROR_START
+                    Case Agora.Engine.csEngineConstants.LS_START.IS_OTHER_ERROR
                         xSessionItem.WorkerInUseIndex = -1
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_START"
                         WorkerStart = LS_SESSION_START.ERROR_START
@@ -644,7 +644,7 @@ Case7:
             End With
             ReDim xKilledSessionList(0)
             xKilledSessionList(0) = 0
-            If Me.Worker.Item(WorkerIndex).oAgora.Engine.User.KilledSessionListGet(Agora.Engine.csEngineConstants.LS_APPLICATION.Alchemy_WS, xKilledSessionList, xUbound) = True Then Return False
+            If Me.Worker.Item(WorkerIndex).oAgora.Engine.User.KilledSessionListGet(Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, xKilledSessionList, xUbound) = True Then Return False
             For iCnt1 = 1 To Me.Session.Count
                 If Me.Session.Item(iCnt1).Active = True Then
                     If Me.Session.Item(iCnt1).UserLoggedOn = True And Me.Session.Item(iCnt1).LogonSessionId <> 0 Then
@@ -805,13 +805,13 @@ Case7:
                     Message = Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & _
                         ControlChars.Lf & "User is already logged on to this active session"
                     DeveloperMessage = Message
-                    Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.ERROR_RUNTIME
+                    Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
                 End If
             End If
             If _ResetInProgress = True Then
                 Message = "Can not start logon user because web service is currenty being restarted"
                 DeveloperMessage = Message
-                Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.ERROR_RUNTIME
+                Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
             End If
 
             xTimeoutMinutesConstant = TimeoutMinutes
@@ -850,7 +850,7 @@ Case7:
             If Me.Session.InitializeAlrivikGlobalDone = False Then
                 Try
                     Me.Session.InitializeAlrivikGlobalDone = True
-                    Me.Worker.Item(WorkerIndex).oAgora.Engine.Debug.Log("UserLogon", "Initialize Alrivik for first time", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.ALWAYS)
+                    Me.Worker.Item(WorkerIndex).oAgora.Engine.Debug.Log("UserLogon", "Initialize Alrivik for first time", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.IS_INFO)
 
                     SyncLock Me.Session.ThreadLockObject
                         SyncLock Me.Worker.ThreadLockObject
@@ -866,7 +866,7 @@ Case7:
                 Catch oErr
                     Message = Message & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & oErr.Message
                     DeveloperMessage = DeveloperMessage & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & oErr.Message
-                    Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.ERROR_RUNTIME
+                    Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
                 Finally
                     Me.Session.InitializeAlrivikInProgress = False
                 End Try
@@ -875,7 +875,7 @@ Case7:
                     oDummy = Me.Session.ThreadLockObject
                 End SyncLock
                 If Session.InitializeAlrivikInProgress = True Then
-                    Me.Worker.Item(WorkerIndex).oAgora.Engine.Debug.Log("UserLogon", "Session.InitializeAlrivikInProgress = True", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.WARNING)
+                    Me.Worker.Item(WorkerIndex).oAgora.Engine.Debug.Log("UserLogon", "Session.InitializeAlrivikInProgress = True", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.IS_WARNING)
                 End If
                 For iCnt = 0 To UBound(Me._ProductListCached.Item)
                     Me.Worker.Item(WorkerIndex).oAgora.Alchemy.Product.Find(Me._ProductListCached.Item(iCnt).Code)
@@ -885,7 +885,7 @@ Case7:
         Catch oError As Exception
             Message = Message & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & oError.Message
             DeveloperMessage = DeveloperMessage & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & oError.Message
-            Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.ERROR_RUNTIME
+            Return Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
         End Try
     End Function
     Private Function _UserLogonHash(ByVal WorkerIndex As Integer, ByVal UserCode As String, ByVal UserPassword As String, ByVal SessionID As String) As String
@@ -998,7 +998,7 @@ Case7:
             xStateIndex = Me.SessionIdIndexGet(xSessionsID)
             xLS = Me.SessionWorkerAllocate(xStateIndex, "QueryDataSetWithConnection", LS_JOB_CAT.IS_HEAVY, xWorker, xErrorMessage)
 
-            If Me.UserLogon(xWorker, xStateIndex, xUsername, xPassword, Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.STOP, 0, xErrorMessage, "") <> Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK Then Return xRtn
+            If Me.UserLogon(xWorker, xStateIndex, xUsername, xPassword, Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, xErrorMessage, "") <> Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK Then Return xRtn
 
             oFeedBack = Me.Worker.Item(xWorker).oAgora.DTO.Query.ExecuteSqlDotNetDataSet(SqlStatement, xRtn)
             Call Me.UserLogoff(xWorker, xStateIndex, xUsername, xErrorMessage, "")
@@ -1025,7 +1025,7 @@ Case7:
             xStateIndex = Me.Session.GetIndex(pSessionID)
             If KeepStatus = True Then
                 Me.Session.Terminated.SessionsCount = Me.Session.Terminated.SessionsCount + 1
-                Me.Session.Terminated.SessionsAccessSeconds = Me.Session.Terminated.SessionsAccessSeconds + Me.Session.Item(xStateIndex).Access.TotalSeconds()
+                Me.Session.Terminated.SessionsAccessSeconds = Me.Session.Terminated.SessionsAccessSeconds + Me.Session.Item(xStateIndex).Access.TotalSeconds
             End If
 
             With Me.Session.Item(xStateIndex)
@@ -1071,11 +1071,11 @@ ExitPath:
                 ByVal SessionIndex As Integer, _
                 ByVal TransactionCount As Long, _
                 ByVal Columns As Long, _
-                Optional ByVal QueryMode As Agora.Engine.csDtoQuery.LS_QUERY_MODE = Agora.Engine.csDtoQuery.LS_QUERY_MODE.UNDEFINED)
+                Optional ByVal QueryMode As Agora.Engine.csDtoQuery.LS_QUERY_MODE = Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_NONE)
         With Me.Session.Item(SessionIndex).Access
             .TransactionCount = .TransactionCount + TransactionCount
             .DataFieldCount = .DataFieldCount + TransactionCount * Columns
-            If QueryMode <> Agora.Engine.csDtoQuery.LS_QUERY_MODE.UNDEFINED Then
+            If QueryMode <> Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_NONE Then
                 .Queries(QueryMode).Count = .Queries(QueryMode).Count + 1
                 .Queries(QueryMode).TransactionCount = .Queries(QueryMode).TransactionCount + TransactionCount
                 .Queries(QueryMode).DataFieldCount = .Queries(QueryMode).DataFieldCount + TransactionCount * Columns

@@ -47,7 +47,7 @@ Public Class csWorkerItem
             Me.StartStatus = oAgora.Engine.System.Start("YOUR_ENGINE_START_KEY", AppID, False)
             ErrorMessage = oAgora.Engine.System.SilentRunningErrorMessage
             Select Case Me.StartStatus
-                Case LS_START.R_OK
+                Case LS_START.IS_OK
                     Me.Status = LS_WORKDER_STATUS.IS_OK
                     ' The thread index is recorded only after the engine has started.
                     oAgora.Engine.System.SessionThreadIndex = ThreatIndex
@@ -57,11 +57,11 @@ Public Class csWorkerItem
             End Select
 
             oAgora.Engine.User.Find(oAgora.Engine.User.SuperUser, False)
-            If oAgora.DTO.User.Logon("", "", csDtoUser.LS_USER_VALIDATE_MODE.TWO, 1, "", "StartUpMode") <> csDtoUser.LS_USER_VALIDATE.R_OK Then
+            If oAgora.DTO.User.Logon("", "", csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 1, "", "StartUpMode") <> csDtoUser.LS_USER_VALIDATE.OK Then
                 ErrorMessage = "Failed to logon as system user when starting new worker thread"
-                oAgora.Engine.Debug.Log(ThisMethod, ErrorMessage, LS_LOG_CATEGORY.HIGH)
+                oAgora.Engine.Debug.Log(ThisMethod, ErrorMessage, LS_LOG_CATEGORY.IS_ERROR)
                 Me.Status = LS_WORKDER_STATUS.IS_BROKEN
-                Me.StartStatus = LS_START.R_USER_LOGON_ERROR
+                Me.StartStatus = LS_START.IS_OTHER_ERROR
                 Return Me.StartStatus
             End If
 
@@ -69,22 +69,22 @@ Public Class csWorkerItem
             ' down before returning.
             If oAgora.Alchemy.System.Start Then
                 Me.Status = LS_WORKDER_STATUS.IS_BROKEN
-                Me.StartStatus = LS_START.R_ALCHEMY_START_ERROR
-                oAgora.Engine.Debug.Log(ThisMethod, "failed", LS_LOG_CATEGORY.HIGH)
+                Me.StartStatus = LS_START.IS_OTHER_ERROR
+                oAgora.Engine.Debug.Log(ThisMethod, "failed", LS_LOG_CATEGORY.IS_ERROR)
                 oAgora.Engine.System.Shutdown(AppID)
                 Return Me.StartStatus
             End If
 
-            oAgora.Engine.Debug.Log(ThisMethod, "Finished Time =" & Now.Subtract(dtStart).TotalSeconds.ToString("0.00") & " seconds", LS_LOG_CATEGORY.LOW)
+            oAgora.Engine.Debug.Log(ThisMethod, "Finished Time =" & Now.Subtract(dtStart).TotalSeconds.ToString("0.00") & " seconds", LS_LOG_CATEGORY.IS_STAT)
             Return Me.StartStatus
 
         Catch ex As Exception
-            ' Whatever step raised the exception, it is reported as R_USER_LOGON_ERROR, with
+            ' Whatever step raised the exception, it is reported as IS_OTHER_ERROR, with
             ' the exception text appended to ErrorMessage.
-            oAgora.Engine.Debug.Log(ThisMethod, ex.Message, LS_LOG_CATEGORY.HIGH)
+            oAgora.Engine.Debug.Log(ThisMethod, ex.Message, LS_LOG_CATEGORY.IS_ERROR)
             ErrorMessage = ErrorMessage & " " & ex.Message
             Me.Status = LS_WORKDER_STATUS.IS_BROKEN
-            Me.StartStatus = LS_START.R_USER_LOGON_ERROR
+            Me.StartStatus = LS_START.IS_OTHER_ERROR
             Return Me.StartStatus
         End Try
     End Function
@@ -95,7 +95,7 @@ Public Class csWorkerItem
     Public Function SystemShutdown() As Boolean
         Try
             oAgora.Alchemy.System.ShutDown()
-            Return oAgora.Engine.System.Shutdown(LS_APPLICATION.QUERY_SERVICES)
+            Return oAgora.Engine.System.Shutdown(LS_APPLICATION.IS_FENTENO_QUERY_SERVICES)
         Catch ex As Exception
             Return True
         End Try
@@ -140,22 +140,22 @@ Public Class csWorkerItem
     End Property
 
     ''' <summary>
-    ''' Maps query layer modes onto DTO modes; any other value gives Null.
+    ''' Maps query layer modes onto DTO modes; any other value gives IS_NONE.
     ''' </summary>
     Public Function QueryModeGet() As csDtoQuery.LS_QUERY_MODE
         Select Case Me.oAgora.Alchemy.System.QueryMode
-            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.DATACUBE
-                Return csDtoQuery.LS_QUERY_MODE.DATACUBE
-            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.DATACUBEPLUS
-                Return csDtoQuery.LS_QUERY_MODE.DATACUBEPLUS
-            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.ENGINE
-                Return csDtoQuery.LS_QUERY_MODE.ENGINE
-            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.OLAP
-                Return csDtoQuery.LS_QUERY_MODE.OLAP
-            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.SEARCH
-                Return csDtoQuery.LS_QUERY_MODE.SEARCH
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DATA_LINK
+                Return csDtoQuery.LS_QUERY_MODE.IS_DATA_LINK
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_LINK
+                Return csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_LINK
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_REPORT
+                Return csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DETAIL_REPORT
+                Return csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_TASK
+                Return csDtoQuery.LS_QUERY_MODE.IS_TASK
             Case Else
-                Return csDtoQuery.LS_QUERY_MODE.Null
+                Return csDtoQuery.LS_QUERY_MODE.IS_NONE
         End Select
     End Function
 

@@ -210,7 +210,7 @@ Public Class BackupFileDefinition
         Dim sPWDe As String
         Dim sPWDd As String
         Dim sNote As String
-        Dim oLS As LsAgEg10.RenverexSetup = New LsAgEg10.RenverexSetupClass()
+        Dim oLS As Agora.Engine.csSetup = New Agora.Engine.csSetup()
 
         With oLS
             .Clear()
@@ -259,7 +259,7 @@ Public Class BackupFileDefinition
     Private Function Convert_Conditions_101_To_102(ByVal cond As String) As String
         Dim sC As String
         Dim sR As String
-        Dim oLS As LsAgEg10.RenverexScript = New LsAgEg10.RenverexScriptClass()
+        Dim oLS As Agora.Engine.csScript = NewScript()
         With oLS
             .Start(cond, False)
             While Not .EOF

@@ -1,4 +1,4 @@
-Imports LsAgEg10
+Imports Agora.Engine
 
 Namespace TaskManager
 Public Class AlertExecute
@@ -41,8 +41,8 @@ Public Class AlertExecute
     Public Function Execute(ByVal id As Long) As Boolean
         Dim sL As String
         Dim sT As String
-        Dim oLP As LsAgEg10.RenverexParms = New LsAgEg10.RenverexParmsClass()
-        Dim oLS As LsAgEg10.RenverexSetup = New LsAgEg10.RenverexSetupClass()
+        Dim oLP As Agora.Engine.csParms = New Agora.Engine.csParms()
+        Dim oLS As Agora.Engine.csSetup = New Agora.Engine.csSetup()
         _id = id
         Dim oAR As AlertRequest = New AlertRequest(RequestTypes.Database)
         oAR.ComputerName = _computer
@@ -63,8 +63,8 @@ Public Class AlertExecute
     Public Function Execute() As Boolean
         Dim sL As String
         Dim sT As String
-        Dim oLP As LsAgEg10.RenverexParms = New LsAgEg10.RenverexParmsClass()
-        Dim oLS As LsAgEg10.RenverexSetup = New LsAgEg10.RenverexSetupClass()
+        Dim oLP As Agora.Engine.csParms = New Agora.Engine.csParms()
+        Dim oLS As Agora.Engine.csSetup = New Agora.Engine.csSetup()
         Dim oAR As AlertRequest = New AlertRequest(RequestTypes.Database)
 
         oAR.ComputerName = _computer

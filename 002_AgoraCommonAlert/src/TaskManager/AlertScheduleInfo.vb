@@ -1,4 +1,4 @@
-Imports LsAgEg10
+Imports Agora.Engine
 Namespace TaskManager
     '''<summary>
     '''Class to handle getting schedule information
@@ -44,7 +44,7 @@ Namespace TaskManager
             Dim u As Decimal
             request = ""
             response = ""
-            Dim ls As New LsAgEg10.RenverexScript
+            Dim ls As Agora.Engine.csScript = NewScript()
             ' Asks for at most 30 runs, starting from index 0.
             ls.Add2(request, "TaskID", _id)
             ls.Add2(request, "Index", 0)

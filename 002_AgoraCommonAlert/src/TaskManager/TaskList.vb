@@ -1,4 +1,4 @@
-Imports LsAgEg10
+Imports Agora.Engine
 Namespace TaskManager
     '''<summary>
     '''Class for getting a list of Tasks that a user has on a computer
@@ -33,9 +33,9 @@ Namespace TaskManager
             Dim TaskList As Collections.Generic.Dictionary(Of Int64, String)
             Dim TaskID As Long
             Dim desc As String
-            Dim msg As New RenverexParms
+            Dim msg As New Agora.Engine.csParms
             Dim request As String
-            Dim lp As RenverexScript
+            Dim lp As Agora.Engine.csScript
             Dim Asker As New AlertRequest(RequestTypes.Database)
             Asker.ComputerName = _computer
             Asker.Port = _port
@@ -49,7 +49,7 @@ Namespace TaskManager
             If response = "ERROR" Then
                 Return Nothing
             End If
-            lp = New RenverexScript
+            lp = NewScript()
             TaskList = New Collections.Generic.Dictionary(Of Int64, String)
             Call lp.Start(response, False)
             While Not lp.EOF()

@@ -161,7 +161,7 @@ Namespace Tasks
         Public Function Get_SendBuffer() As String
 
             Dim Buff As String = ""
-            Dim oScript As New LsAgEg10.RenverexScript
+            Dim oScript As Agora.Engine.csScript = NewScript()
             With oScript
                 .Add2(Buff, "TaskID", TaskID)
                 .Add2(Buff, "UID", UID)
@@ -195,7 +195,7 @@ Namespace Tasks
 
         Public Sub Set_SentBuffer(ByVal buff As String)
 
-            Dim oScript As New LsAgEg10.RenverexScript
+            Dim oScript As Agora.Engine.csScript = NewScript()
             With oScript
 
                 ' Fields are matched by key, so their order in the buffer does not matter, and
@@ -230,7 +230,7 @@ Namespace Tasks
 
         Public Sub Decode_Schedule_Buffer(ByVal buff As String)
 
-            Dim oScript As New LsAgEg10.RenverexScript
+            Dim oScript As Agora.Engine.csScript = NewScript()
             Dim Msg As String = ""
             Dim Sec As Integer
             Dim Tim As Date
@@ -289,7 +289,7 @@ Namespace Tasks
         ''' </summary>
         Public Sub Copy(ByVal ProcIndex As Integer)
 
-            Dim oScriptIn As New LsAgEg10.RenverexScript
+            Dim oScriptIn As Agora.Engine.csScript = NewScript()
             Dim buff As String = ""
             Dim oProc As Alert_Task_Process = Nothing
             Processes.GetProcess(ProcIndex).AppendProcessScript(buff)
@@ -658,7 +658,7 @@ Namespace Tasks
 
             Sub DecodeTaskScript(ByVal buff As String)
 
-                Dim oScriptIn As New LsAgEg10.RenverexScript
+                Dim oScriptIn As Agora.Engine.csScript = NewScript()
                 Dim Skip As Boolean
                 Dim oProc As Alert_Task_Process = Nothing
 

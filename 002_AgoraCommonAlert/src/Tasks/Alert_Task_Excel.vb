@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Drawing
-Imports LsAgEg10
+Imports Agora.Engine
 
 Namespace Tasks
 Public Class Alert_Task_Excel

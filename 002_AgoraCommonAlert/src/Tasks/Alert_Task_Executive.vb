@@ -1,5 +1,5 @@
 Imports Agora.Common
-Imports LsAgEg10
+Imports Agora.Engine
 
 Namespace Tasks
 ''' <summary>
@@ -191,7 +191,7 @@ Public Class Alert_Task_Executive
     ''' </summary>
     Public Overrides Sub AppendProcessScript(ByRef CurrentBuffer As String)
         Dim lngLoop As Integer
-        Dim oScript As New RenverexScript
+        Dim oScript As Agora.Engine.csScript = NewScript()
 
         With oScript
             Call .Add2(CurrentBuffer, "Exec Filename", Filename)

@@ -271,7 +271,7 @@ Public Class Alert_Task_Word
     ''' </summary>
     Public Overrides Sub AppendProcessScript(ByRef CurrentBuffer As String)
 
-        Dim oScript As New LsAgEg10.RenverexScript
+        Dim oScript As Agora.Engine.csScript = NewScript()
         Dim i As Integer
 
         oScript.Add2(CurrentBuffer, "Word Filename", Filename)

@@ -1,4 +1,4 @@
-Imports LsAgEg10
+Imports Agora.Engine
 
 Namespace Tasks
 
@@ -364,8 +364,8 @@ Namespace Tasks
 
         Public Overrides Sub AppendProcessScript(ByRef CurrentBuffer As String)
 
-            Dim obj As RenverexScript
-            obj = New RenverexScript
+            Dim obj As Agora.Engine.csScript
+            obj = NewScript()
             obj.Add2(CurrentBuffer, "CACHE_DEFFILENAME", _filename)
             obj.Add2(CurrentBuffer, "CACHE_USERNAME", _username)
             obj.Add2(CurrentBuffer, "CACHE_PASSWORD", oLibrary.PasswordCode("<PASSWORD_KEY>", _password))

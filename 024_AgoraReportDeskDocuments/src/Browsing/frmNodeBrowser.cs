@@ -71,7 +71,7 @@ namespace Agora.ReportDesk.Documents.Browsing
                 _root.Nodes.Add("...");
             }
             else
-                _root = BuildNode(ReportDeskData.GetNode(rootNodeID, -1, user, ReportDeskSecurity.SecurityModes.Any));
+                _root = BuildNode(ReportDeskData.GetNode(rootNodeID, -1, user, ReportDeskSecurity.SecurityModes.Read));
             
             tvNodes.Nodes.Add(_root);
             // Expanding raises BeforeExpand, which loads the first level before the dialog is
@@ -137,7 +137,7 @@ namespace Agora.ReportDesk.Documents.Browsing
             //clear the dummy child and get the actual children
             e.Node.Nodes.Clear();
 
-            List<ReportDeskNode> nodes = ReportDeskData.GetChildNodes((int)e.Node.Tag, _user, ReportDeskSecurity.SecurityModes.Any);
+            List<ReportDeskNode> nodes = ReportDeskData.GetChildNodes((int)e.Node.Tag, _user, ReportDeskSecurity.SecurityModes.Read);
             int i;
             for (i = 0; i < nodes.Count; i++)
             {

@@ -232,7 +232,7 @@ namespace Agora.ReportDesk.Documents.DrillThrough
             bw.Write(msMetaData.ToArray());
             msMetaData.Close();
 
-            blob.SetBinaryData(ReportDeskBlob.MediaTypes.Data, ms.ToArray());
+            blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, ms.ToArray());
             ms.Close();
         }
 

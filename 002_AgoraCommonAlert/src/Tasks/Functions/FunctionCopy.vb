@@ -2,7 +2,7 @@ Imports System.Drawing
 
 Namespace Tasks.Functions
 Partial Public Class FunctionCopy
-    Inherits Agora.Common.Alert.Tasks.Functions.Alert_Task_Function
+    Inherits Agora.Common.Alert.Tasks.Alert_Task_Function
 
     ''' <summary>
     ''' Both paths stay Nothing until set or decoded. Concatenating Nothing gives an empty string,

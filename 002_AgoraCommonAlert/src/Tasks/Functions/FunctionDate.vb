@@ -2,7 +2,7 @@ Imports System.Drawing
 
 Namespace Tasks.Functions
 Partial Public Class FunctionDate
-    Inherits Agora.Common.Alert.Tasks.Functions.Alert_Task_Function
+    Inherits Agora.Common.Alert.Tasks.Alert_Task_Function
 
     Private mvarFilename As String
     ''' <summary>

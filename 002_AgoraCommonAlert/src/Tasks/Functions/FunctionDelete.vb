@@ -2,7 +2,7 @@ Imports System.Drawing
 
 Namespace Tasks.Functions
 Partial Public Class FunctionDelete
-    Inherits Agora.Common.Alert.Tasks.Functions.Alert_Task_Function
+    Inherits Agora.Common.Alert.Tasks.Alert_Task_Function
 
     ''' <summary>
     ''' Nothing until set or decoded. An unset name is saved as an empty value because &amp; treats

@@ -1,0 +1,1 @@
+<%@ WebService Class="Agora.WS.Alrivik" %>

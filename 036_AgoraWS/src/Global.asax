@@ -1,0 +1,1 @@
+<%@ Application Inherits="Agora.WS.Global_asax" %>

@@ -1,6 +1,4 @@
 using System;
-using Agora.Engine.Projects;
-using Agora.Engine.Functions;
 using Agora.Athena.Datasources;
 using Agora.Common.Calculon;
 

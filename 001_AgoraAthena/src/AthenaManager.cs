@@ -62,9 +62,9 @@ namespace Agora.Athena
 			{
 				_workingDirectory = value;
 
-				if (_workingDirectory.EndsWith("\\") == false)
+				if (_workingDirectory.EndsWith(Path.DirectorySeparatorChar.ToString()) == false)
 				{
-					_workingDirectory += "\\";
+					_workingDirectory += Path.DirectorySeparatorChar;
 				}
 
 				_allowDiskAccess = true;

@@ -1,6 +1,5 @@
 using System;
 using Agora.Common;
-using Agora.Engine.Projects;
 using Agora.Athena.Datasources;
 using Agora.Common.Calculon;
 using Agora.Common.ExcelNumberFormat;

@@ -9,6 +9,7 @@ using Agora.Athena.References;
 using Agora.Athena.AutoFilterLookups.AutoFilterLookupResults;
 using Agora.Engine;
 using Agora.Gateway;
+using csAgora = Agora.Gateway.csAgora;
 
 namespace Agora.Athena.AutoFilterLookups
 {
@@ -221,7 +222,7 @@ namespace Agora.Athena.AutoFilterLookups
                     result.ProductCode = productCode;
                     result.TableCode = tableCode;
                     result.Title = "Lookup";
-                    result.SelectionMode = csDtoLookup.LS_LOOKUP_SELECT_MODE.LS_LOOKUP_SELECT_SINGLE;
+                    result.SelectionMode = csDtoLookup.LS_LOOKUP_SELECT_MODE.IS_SINGLE;
                 }
                 else
                 {
@@ -238,17 +239,17 @@ namespace Agora.Athena.AutoFilterLookups
 
                     switch(lookup.Category)
                     {
-                        case csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEG_DYNAMIC_LIST:
+                        case csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST:
                             // The "as" casts give null when Details is of another type, and the
                             // decode methods would then throw.
                             result = DecodeDynamicList(lookup.Details as csDtoLookupDynamicList);
                             break;
                         
-                        case csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEG_PERIOD:
+                        case csDtoLookup.LS_LOOKUP_CATEGORY.IS_PERIOD:
                             result = DecodePeriod(lookup.Details as csDtoLookupPeriodList);
                             break;
 
-                        case csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEG_DYNAMIC_HIERARCHY:
+                        case csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY:
                             // FilterValue[0] is the selected path that is pre-expanded in the
                             // hierarchy.
                             result =DecodeHierarchy(lookup.Details as csDtoLookupHierarchyList,grouplist.Item[0].FilterValue[0],connection.Engine,grouplist.Item[0].CodePath,wsqQuery.ProductCode,wsqQuery.TableCode);
@@ -281,7 +282,7 @@ namespace Agora.Athena.AutoFilterLookups
 
                     if (result.CurrentReferenceFrom == result.CurrentReferenceTo || result.CurrentReferenceTo.Length == 0)
                     {
-                        result.SelectionMode = csDtoLookup.LS_LOOKUP_SELECT_MODE.LS_LOOKUP_SELECT_SINGLE;
+                        result.SelectionMode = csDtoLookup.LS_LOOKUP_SELECT_MODE.IS_SINGLE;
                     }
                     else
                     {

@@ -1,5 +1,6 @@
 using System;
 using Agora.Gateway;
+using csAgora = Agora.Gateway.csAgora;
 using Agora.Engine;
 
 namespace Agora.Athena.Connections
@@ -153,7 +154,7 @@ namespace Agora.Athena.Connections
 				_Engine.System.SilentRunning=true;
 				_connectionError = "";
                 Console.WriteLine("Connecting To Engine");
-                if (!_Engine.System.SessionStart(csEngineConstants.LS_APPLICATION.kLsApplicationTextService, ref _connectionError, _connectionString, @"Athena/"+System.Net.Dns.GetHostName()))
+                if (!_Engine.System.SessionStart(csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, ref _connectionError, _connectionString, @"Athena/"+System.Net.Dns.GetHostName()))
 				{
                     
                     return false;
@@ -191,7 +192,7 @@ namespace Agora.Athena.Connections
 			Console.WriteLine("Logging On User '"+userName+"'");
 			_logonDevError = "";
 			_logonError	   = "";
-            if (_Engine.Users.Logon(userName, password, csDtoUser.LS_USER_VALIDATE_MODE.kUser, ConnectionTimeout, ref _logonError, ref _logonDevError) != csDtoUser.LS_USER_VALIDATE.kValidUser)
+            if (_Engine.Users.Logon(userName, password, csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, ConnectionTimeout, ref _logonError, ref _logonDevError) != csDtoUser.LS_USER_VALIDATE.OK)
 			{
 				return false;
 			}

@@ -60,7 +60,7 @@ namespace Agora.Athena.Datasources
         private string _storedDisplay;
         private bool _isStoredDisplay;
         private object _storedObject;
-        private Identities _storedObjectType = Identities.Double;
+        private Identities _storedObjectType = Identities.Number;
         private bool _isStoredObject;
 
         private List<AthenaCell> _presedents;
@@ -105,7 +105,7 @@ namespace Agora.Athena.Datasources
             _isStoredDisplay = true;
             _storedObject = 0.0;
             _isStoredObject = true;
-            _storedObjectType = Identities.Double;
+            _storedObjectType = Identities.Number;
 
             _presedents = new List<AthenaCell>();
             _references = new List<AthenaReferenceHolder>();
@@ -555,16 +555,16 @@ namespace Agora.Athena.Datasources
                     _storedObjectType = (Identities)br.ReadInt16();
                     switch (_storedObjectType)
                     {
-                        case Identities.Bool:
+                        case Identities.Boolean:
                             _storedObject = br.ReadBoolean();
                             break;
-                        case Identities.DateTime:
+                        case Identities.Date:
                             _storedObject = new DateTime(br.ReadInt64());
                             break;
                         case Identities.String:
                             _storedObject = br.ReadString();
                             break;
-                        case Identities.Null:
+                        case Identities.Unknown:
                             _storedObject = null;
                             break;
                         default:
@@ -745,7 +745,7 @@ namespace Agora.Athena.Datasources
 
             // Cells in a reference or number display error are saved without a stored value; the
             // getters used below would throw AthenaDisplayReferenceException for these states.
-            if (_errorType == ErrorType.ReferenceError || _hasDisplayReferenceError || _hasDisplayNumberError)
+            if (_errorType == ErrorType.Reference || _hasDisplayReferenceError || _hasDisplayNumberError)
             {
                 // This changes the live cell as well as the saved form: after saving, the cell no
                 // longer reports a stored object and will re-evaluate on next read.
@@ -760,18 +760,18 @@ namespace Agora.Athena.Datasources
 
                 switch (_storedObjectType)
                 {
-                    case Identities.Bool:
+                    case Identities.Boolean:
                         // Values are written through the typed getters rather than raw; these call
                         // EnsureValueLoaded, so saving can trigger evaluation.
                         bw.Write(this.GetBoolean());
                         break;
-                    case Identities.DateTime:
+                    case Identities.Date:
                         bw.Write(this.GetDate().Ticks);
                         break;
                     case Identities.String:
                         bw.Write(this.GetString());
                         break;
-                    case Identities.Null:
+                    case Identities.Unknown:
                         break;
                     default:
                         bw.Write(this.GetNumber());
@@ -873,7 +873,7 @@ namespace Agora.Athena.Datasources
         /// <param name="message"></param>
         internal void SetErrorMessage(string message)
         {
-            _errorType = ErrorType.Generic;
+            _errorType = ErrorType.Value;
             _errorMessage = message;
         }
 
@@ -1065,7 +1065,7 @@ namespace Agora.Athena.Datasources
             _errorMessage = "";
             _storedDisplay = "";
             _storedObject = 0.0;
-            _storedObjectType = Identities.Double;
+            _storedObjectType = Identities.Number;
             _isStoredDisplay = false;
             _isStoredObject = false;
 
@@ -1099,7 +1099,7 @@ namespace Agora.Athena.Datasources
         {
             get
             {
-                return _storedObjectType == Identities.Double && _formula.Length > 0;
+                return _storedObjectType == Identities.Number && _formula.Length > 0;
             }
         }
 
@@ -1120,7 +1120,7 @@ namespace Agora.Athena.Datasources
         {
             if (_sheet.UndoManagerProvider.UndoManager.IsLoggingUndoEvents)
             {
-                Identities valueType = Identities.Null;
+                Identities valueType = Identities.Unknown;
 
                 _sheet.UndoManagerProvider.UndoManager.Add(
                     new AthenaUndoRedoChangeEvent(_sheet.SheetID, _row, _column, this.Formula, _storedObject,
@@ -1150,7 +1150,7 @@ namespace Agora.Athena.Datasources
                     _formula = "";
                     _storedDisplay = "";
                     _storedObject = 0.0;
-                    _storedObjectType = Identities.Double;
+                    _storedObjectType = Identities.Number;
                     _isStoredDisplay = true;
                     _isStoredObject = true;
                     return;
@@ -1221,27 +1221,27 @@ namespace Agora.Athena.Datasources
                             {
                                 sb.AppendLine(list.GetExceptionAt(i).Message);
                             }
-                            SetErrorCell(sb.ToString(), "#VALUE!", false, false, ErrorType.Generic);
+                            SetErrorCell(sb.ToString(), "#VALUE!", false, false, ErrorType.Value);
                             list.ClearExceptions();
                         }
                     }
                     catch (InvalidFunctionParameterException ex)
                     {
-                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Unmapped);
+                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Name);
                     }
                     catch (UnknownReferenceException ex)
                     {
-                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Unmapped);
+                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Name);
                     }
                     catch (Exception ex)
                     {
-                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Unmapped);
+                        SetErrorCell(ex.Message, "#NAME?", false, true, ErrorType.Name);
                     }
                 }
             }
             catch (Exception ex)
             {
-                SetErrorCell(ex.Message, "#ERR!", false, true, ErrorType.Generic);
+                SetErrorCell(ex.Message, "#ERR!", false, true, ErrorType.Value);
             }
             finally
             {
@@ -1275,7 +1275,7 @@ namespace Agora.Athena.Datasources
         {
             _storedDisplay = display;
             _storedObject = 0.0;
-            _storedObjectType = Identities.Double;
+            _storedObjectType = Identities.Number;
             _isStoredDisplay = true;
             _isStoredObject = true;
             _isDirty = false;
@@ -1347,11 +1347,11 @@ namespace Agora.Athena.Datasources
         {
             // Error states are raised as exceptions so dependent formulas propagate #REF! rather
             // than reading a zero.
-            if (_hasDisplayReferenceError || _errorType == ErrorType.ReferenceError)
+            if (_hasDisplayReferenceError || _errorType == ErrorType.Reference)
             {
                 throw new AthenaDisplayReferenceException();
             }
-            if (_hasDisplayNumberError || _errorType == ErrorType.NumberError)
+            if (_hasDisplayNumberError || _errorType == ErrorType.Number)
             {
                 // Number errors also raise AthenaDisplayReferenceException here, while GetValue
                 // raises AthenaDisplayNumberException for the same state.
@@ -1363,15 +1363,15 @@ namespace Agora.Athena.Datasources
             // Null comes from error or null results; it reads as 0 rather than throwing.
             if (_storedObject == null) return 0.0;
 
-            if (_storedObjectType == Identities.Double)
+            if (_storedObjectType == Identities.Number)
             {
                 return (double)_storedObject;
             }
-            else if (_storedObjectType == Identities.Bool)
+            else if (_storedObjectType == Identities.Boolean)
             {
                 return (bool)_storedObject ? 1.0 : 0.0;
             }
-            else if (_storedObjectType == Identities.DateTime)
+            else if (_storedObjectType == Identities.Date)
             {
                 // Dates convert to spreadsheet serial numbers, honouring the workbook's 1904 date
                 // mode.
@@ -1386,11 +1386,11 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public bool GetBoolean()
         {
-            if (_hasDisplayReferenceError || _errorType == ErrorType.ReferenceError)
+            if (_hasDisplayReferenceError || _errorType == ErrorType.Reference)
             {
                 throw new AthenaDisplayReferenceException();
             }
-            if (_hasDisplayNumberError || _errorType == ErrorType.NumberError)
+            if (_hasDisplayNumberError || _errorType == ErrorType.Number)
             {
                 throw new AthenaDisplayReferenceException();
             }
@@ -1399,15 +1399,15 @@ namespace Agora.Athena.Datasources
 
             if (_storedObject == null) return false;
 
-            if (_storedObjectType == Identities.Bool)
+            if (_storedObjectType == Identities.Boolean)
             {
                 return (bool)_storedObject;
             }
-            else if (_storedObjectType == Identities.Double)
+            else if (_storedObjectType == Identities.Number)
             {
                 return (double)_storedObject != 0.0;
             }
-            else if (_storedObjectType == Identities.DateTime)
+            else if (_storedObjectType == Identities.Date)
             {
                 return ExcelFunctions.GetDateAsDouble((DateTime)_storedObject, _sheet.OptionsProvider.AthenaOptions.Is1904DateMode) != 0.0;
             }
@@ -1420,11 +1420,11 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public string GetString()
         {
-            if (_hasDisplayReferenceError || _errorType == ErrorType.ReferenceError)
+            if (_hasDisplayReferenceError || _errorType == ErrorType.Reference)
             {
                 throw new AthenaDisplayReferenceException();
             }
-            if (_hasDisplayNumberError || _errorType == ErrorType.NumberError)
+            if (_hasDisplayNumberError || _errorType == ErrorType.Number)
             {
                 throw new AthenaDisplayReferenceException();
             }
@@ -1446,11 +1446,11 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public DateTime GetDate()
         {
-            if (_hasDisplayReferenceError || _errorType == ErrorType.ReferenceError)
+            if (_hasDisplayReferenceError || _errorType == ErrorType.Reference)
             {
                 throw new AthenaDisplayReferenceException();
             }
-            if (_hasDisplayNumberError || _errorType == ErrorType.NumberError)
+            if (_hasDisplayNumberError || _errorType == ErrorType.Number)
             {
                 throw new AthenaDisplayReferenceException();
             }
@@ -1460,11 +1460,11 @@ namespace Agora.Athena.Datasources
             // Tick zero, DateTime.MinValue, stands for "no date".
             if (_storedObject == null) return new DateTime(0);
 
-            if (_storedObjectType == Identities.DateTime)
+            if (_storedObjectType == Identities.Date)
             {
                 return (DateTime)_storedObject;
             }
-            else if (_storedObjectType == Identities.Double)
+            else if (_storedObjectType == Identities.Number)
             {
                 return ExcelFunctions.GetDoubleAsDate((double)_storedObject, _sheet.OptionsProvider.AthenaOptions.Is1904DateMode);
             }
@@ -1486,8 +1486,8 @@ namespace Agora.Athena.Datasources
             // Evaluate only when no value is cached; a reference or number error set directly,
             // without its display flag, is left as is rather than recomputed.
             if (!_isStoredObject
-                && (_errorType != ErrorType.ReferenceError || _hasDisplayReferenceError)
-                && (_errorType != ErrorType.NumberError || _hasDisplayNumberError))
+                && (_errorType != ErrorType.Reference || _hasDisplayReferenceError)
+                && (_errorType != ErrorType.Number || _hasDisplayNumberError))
             {
                 // Counts re-entries during one evaluation; a circular reference re-enters this
                 // method through its references and raises the count each time.
@@ -1515,7 +1515,7 @@ namespace Agora.Athena.Datasources
                         _isStoredObject = true;
                         switch (_storedObjectType)
                         {
-                            case Identities.Bool:
+                            case Identities.Boolean:
                                 _storedObject = false;
                                 // Returning from inside the try still runs the finally, so the
                                 // undo step records the fallback value.
@@ -1523,12 +1523,12 @@ namespace Agora.Athena.Datasources
                             case Identities.String:
                                 _storedObject = "0";
                                 return;
-                            case Identities.DateTime:
+                            case Identities.Date:
                                 _storedObject = new DateTime(0);
                                 return;
-                            case Identities.Double:
-                            case Identities.Null:
-                                _storedObjectType = Identities.Double;
+                            case Identities.Number:
+                            case Identities.Unknown:
+                                _storedObjectType = Identities.Number;
                                 _storedObject = 0.0;
                                 return;
                         }
@@ -1578,7 +1578,7 @@ namespace Agora.Athena.Datasources
 
                         // The calculation engine returns doubles as decimal; unboxing requires the
                         // decimal cast before converting, or the cast throws InvalidCastException.
-                        if (_storedObjectType == Identities.Double) _storedObject = (double)((decimal)_storedObject);
+                        if (_storedObjectType == Identities.Number) _storedObject = (double)((decimal)_storedObject);
 
                         _errorType = ErrorType.None;
                         _errorMessage = "";
@@ -1587,7 +1587,7 @@ namespace Agora.Athena.Datasources
                     catch (FunctionHasNullResultException e)
                     {
                         _storedObject = null;
-                        _storedObjectType = Identities.Null;
+                        _storedObjectType = Identities.Unknown;
                         _errorType = ErrorType.Null;
                         _errorMessage = e.Message;
                         _storedDisplay = "#NULL!";
@@ -1596,7 +1596,7 @@ namespace Agora.Athena.Datasources
                     catch (System.DivideByZeroException e)
                     {
                         _storedObject = null;
-                        _errorType = ErrorType.DivideZero;
+                        _errorType = ErrorType.DivisionByZero;
                         _errorMessage = e.Message;
                         _storedDisplay = "#DIV/0!";
                         _isStoredDisplay = true;
@@ -1604,8 +1604,8 @@ namespace Agora.Athena.Datasources
                     catch (AthenaDisplayReferenceException)
                     {
                         _storedObject = null;
-                        _storedObjectType = Identities.Null;
-                        _errorType = ErrorType.ReferenceError;
+                        _storedObjectType = Identities.Unknown;
+                        _errorType = ErrorType.Reference;
                         _hasDisplayReferenceError = true;
                         _errorMessage = "";
                         _storedDisplay = "#REF!";
@@ -1614,8 +1614,8 @@ namespace Agora.Athena.Datasources
                     catch (AthenaDisplayNumberException)
                     {
                         _storedObject = null;
-                        _storedObjectType = Identities.Null;
-                        _errorType = ErrorType.NumberError;
+                        _storedObjectType = Identities.Unknown;
+                        _errorType = ErrorType.Number;
                         _hasDisplayNumberError = true;
                         _errorMessage = "There is a problem with a number used in the formula.";
                         _storedDisplay = "#NUM!";
@@ -1624,8 +1624,8 @@ namespace Agora.Athena.Datasources
                     catch (OverflowException)
                     {
                         _storedObject = null;
-                        _storedObjectType = Identities.Null;
-                        _errorType = ErrorType.NumberError;
+                        _storedObjectType = Identities.Unknown;
+                        _errorType = ErrorType.Number;
                         _hasDisplayNumberError = true;
                         _errorMessage = "There is a problem with a number used in the formula.";
                         _storedDisplay = "#NUM!";
@@ -1634,7 +1634,7 @@ namespace Agora.Athena.Datasources
                     catch (FunctionHasNotApplicableException e)
                     {
                         _storedObject = null;
-                        _storedObjectType = Identities.Null;
+                        _storedObjectType = Identities.Unknown;
                         _errorType = ErrorType.NotApplicable;
                         _errorMessage = e.Message;
                         _storedDisplay = "#N/A";
@@ -1642,7 +1642,7 @@ namespace Agora.Athena.Datasources
                     }
                     catch (Exception e)
                     {
-                        _errorType = ErrorType.Generic;
+                        _errorType = ErrorType.Value;
                         _errorMessage = e.Message;
                         _storedObject = null;
                         _storedDisplay = "#VALUE!";
@@ -1672,11 +1672,11 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public object GetValue()
         {
-            if (_hasDisplayReferenceError || _errorType == ErrorType.ReferenceError)
+            if (_hasDisplayReferenceError || _errorType == ErrorType.Reference)
             {
                 throw new AthenaDisplayReferenceException();
             }
-            if (_hasDisplayNumberError || _errorType == ErrorType.NumberError)
+            if (_hasDisplayNumberError || _errorType == ErrorType.Number)
             {
                 throw new AthenaDisplayNumberException();
             }
@@ -1690,12 +1690,12 @@ namespace Agora.Athena.Datasources
         /// </summary>
         internal void SetHasReferenceError()
         {
-            if (_sheet.UndoManagerProvider.UndoManager.IsLoggingUndoEvents && _errorType != ErrorType.ReferenceError)
+            if (_sheet.UndoManagerProvider.UndoManager.IsLoggingUndoEvents && _errorType != ErrorType.Reference)
             {
                 _sheet.UndoManagerProvider.UndoManager.Add(
                     new AthenaUndoRedoReferenceErrorEvent(_sheet.SheetID, _row, _column, BuildFormula(true)));
             }
-            _errorType = ErrorType.ReferenceError;
+            _errorType = ErrorType.Reference;
             // Freezes the current displayed formula text into _formula before references are
             // removed, since the placeholders could no longer be resolved afterwards.
             _formula = Formula;
@@ -1745,7 +1745,7 @@ namespace Agora.Athena.Datasources
             _isDirty = false;
             // A reference error short-circuits before evaluation, since reading the value would
             // throw.
-            if (_errorType == ErrorType.ReferenceError)
+            if (_errorType == ErrorType.Reference)
             {
                 return "#REF!";
             }
@@ -1816,17 +1816,17 @@ namespace Agora.Athena.Datasources
         /// <returns></returns>
         private static object ToObject(object value, ref Identities valueType)
         {
-            // The Null type marks values this method does not recognise as well as null itself.
+            // The Unknown type marks values this method does not recognise as well as null itself.
             if (value == null)
             {
-                valueType = Identities.Null;
+                valueType = Identities.Unknown;
                 return value;
             }
 
-            // Decimals from the calculation engine are stored as double for the Double type.
+            // Decimals from the calculation engine are stored as double for the Number type.
             if (value.GetType() == typeof(decimal))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 decimal val2 = (decimal)value;
 
                 return (double)val2;
@@ -1840,42 +1840,42 @@ namespace Agora.Athena.Datasources
 
             if (value.GetType() == typeof(DateTime))
             {
-                valueType = Identities.DateTime;
+                valueType = Identities.Date;
                 return value;
             }
 
             if (value.GetType() == typeof(bool))
             {
-                valueType = Identities.Bool;
+                valueType = Identities.Boolean;
                 return value;
             }
 
             if (value.GetType() == typeof(double))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 return value;
             }
 
             if (value.GetType() == typeof(int))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 return (double)(int)value;
             }
 
             if (value.GetType() == typeof(Int16))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 return (double)((Int16)value);
             }
 
             if (value.GetType() == typeof(Int64))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 return (double)((Int64)value);
             }
 
             // catch all
-            valueType = Identities.Null;
+            valueType = Identities.Unknown;
             return value;
         }
 
@@ -1894,21 +1894,21 @@ namespace Agora.Athena.Datasources
             // date or true.
             if (double.TryParse(value, out val1))
             {
-                valueType = Identities.Double;
+                valueType = Identities.Number;
                 return val1;
             }
 
             DateTime val2;
             if (DateTime.TryParse(value, out val2))
             {
-                valueType = Identities.DateTime;
+                valueType = Identities.Date;
                 return val2;
             }
 
             bool val3;
             if (bool.TryParse(value, out val3))
             {
-                valueType = Identities.Bool;
+                valueType = Identities.Boolean;
                 return val3;
             }
 
@@ -1982,7 +1982,7 @@ namespace Agora.Athena.Datasources
                 }
                 catch (Exception ex)
                 {
-                    _errorType = ErrorType.Generic;
+                    _errorType = ErrorType.Value;
                     _errorMessage = ex.Message;
                     _storedDisplay = "#SQS!";
                     _storedObject = "#SQS!";
@@ -2284,7 +2284,7 @@ namespace Agora.Athena.Datasources
         public object ResolveDate(DateTime value, ref Identities returnType, ref bool wasHandled)
         {
             wasHandled = true;
-            returnType = Identities.Double;
+            returnType = Identities.Number;
             double val = ExcelFunctions.GetDateAsDouble(value, _sheet.OptionsProvider.AthenaOptions.Is1904DateMode);
             // Returned as decimal because the calculation engine works in decimal.
             return (decimal)val ;
@@ -2294,7 +2294,7 @@ namespace Agora.Athena.Datasources
         public object ResolveBool(bool value, ref Identities returnType, ref bool wasHandled)
         {
             wasHandled = true;
-            returnType = Identities.Double;
+            returnType = Identities.Number;
             return value ? 1.0m : 0.0m;
         }
 
@@ -2317,7 +2317,7 @@ namespace Agora.Athena.Datasources
                 case ExcelDeformattedFormats.Number1:
                 case ExcelDeformattedFormats.Percentage:
 
-                    returnType = Identities.Double;
+                    returnType = Identities.Number;
                     obj = (decimal)((double)obj);
                     break;
 
@@ -2325,7 +2325,7 @@ namespace Agora.Athena.Datasources
                 case ExcelDeformattedFormats.Date2:
                 case ExcelDeformattedFormats.Date3:
 
-                    returnType = Identities.DateTime;
+                    returnType = Identities.Date;
                     break;
 
                 case ExcelDeformattedFormats.String:

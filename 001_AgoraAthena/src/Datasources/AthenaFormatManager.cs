@@ -134,7 +134,7 @@ namespace Agora.Athena.Datasources
                         {
                             // A cell that already has a format takes its decimal change from that
                             // format, looked up by the cell's index in the shared table.
-                            this.SetFormat(row, col, _formats[_cell.Format].IncreaseDecimalPlaces(), this._workbook.GetSheet(range.SheetID));
+                            this.SetFormat(row, col, Agora.Common.ExcelNumberFormat.ExcelFunctions.IncreaseDecimalPlaces(_formats[_cell.Format]), this._workbook.GetSheet(range.SheetID));
                         }
                     }
                 }
@@ -181,7 +181,7 @@ namespace Agora.Athena.Datasources
                         }
                         else
                         {
-                            this.SetFormat(row, col, _formats[_cell.Format].DecreaseDecimalPlaces(), this._workbook.GetSheet(range.SheetID));
+                            this.SetFormat(row, col, Agora.Common.ExcelNumberFormat.ExcelFunctions.DecreaseDecimalPlaces(_formats[_cell.Format]), this._workbook.GetSheet(range.SheetID));
                         }
                     }
                 }

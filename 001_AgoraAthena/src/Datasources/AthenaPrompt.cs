@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using Agora.Engine;
-using Agora.Engine.Projects;
 using Agora.Common.Calculon;
 using Agora.Athena.Perf;
 using System.IO;

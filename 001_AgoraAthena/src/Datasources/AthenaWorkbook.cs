@@ -851,8 +851,8 @@ namespace Agora.Athena.Datasources
         #region Errors
         /// <summary>
         /// Clears the logger first, so it only ever holds the result of this scan. Only defined
-        /// cells are checked. Warnings are logged at Warning level, and every other non-None error
-        /// type at Error level.
+        /// cells are checked. Every non-None error type is logged at Error level; the calculation
+        /// engine has no warning kind.
         /// </summary>
         public void ScanForErrors(AthenaLogger logger)
         {
@@ -869,8 +869,6 @@ namespace Agora.Athena.Datasources
                         if(sheet.IsCellDefined(j,k) && sheet.GetCellAt(j,k).ErrorType != ErrorType.None)
                         {
                             log = LoggingLevels.Error;
-                            if(sheet.GetCellAt(j,k).ErrorType == ErrorType.Warning)
-                                log = LoggingLevels.Warning;
                             logger.Add(new AthenaCellErrorLog(sheet.GetCellAt(j,k).ErrorMessage,"Error With Formula '"+sheet.GetCellAt(j,k).Formula+"'",sheet.GetCellAt(j,k),log));
                         }
                     }

@@ -3,8 +3,6 @@ using System.Drawing;
 using System.IO;
 using System.Runtime.CompilerServices;
 using System.Collections.Generic;
-using Agora.Athena.Blotters.RecurringTransactions;
-using Agora.Athena.Formats;
 using Agora.Athena.Functions;
 using Agora.Athena.Options;
 using Agora.Athena.References;
@@ -1100,7 +1098,7 @@ namespace Agora.Athena.Datasources
         /// </summary>
         private AthenaAutoCompleteTypes DetectRangeType(AthenaRange source) 
         {
-            Identities currentType = Identities.None;
+            Identities currentType = Identities.Unknown;
             if (source.RowCount == 1 && source.ColumnCount == 1) {
                 if (GetCellAt(source.Row1, source.Col1).GetValueType() == Identities.Date) {
                     return AthenaAutoCompleteTypes.SingleDateSelection;
@@ -1117,8 +1115,8 @@ namespace Agora.Athena.Datasources
                     } else {
                         valType = GetCellAt(i, source.Col1).GetValueType();
                         
-                        if (valType != Identities.None) {
-                            if (currentType == Identities.None) {
+                        if (valType != Identities.Unknown) {
+                            if (currentType == Identities.Unknown) {
                                 currentType = valType;
                             } else  {
                                 if (currentType != valType) {
@@ -1143,8 +1141,8 @@ namespace Agora.Athena.Datasources
                     } else {
                         valType = GetCellAt(source.Row1, i).GetValueType();
                         
-                        if (valType != Identities.None) {
-                            if (currentType == Identities.None) {
+                        if (valType != Identities.Unknown) {
+                            if (currentType == Identities.Unknown) {
                                 currentType = valType;
                             } else  {
                                 if (currentType != valType) {

@@ -51,7 +51,7 @@ namespace Agora.Athena.Functions
 
 		public override Identities ReturnType
 		{
-			get { return Identities.Text; }
+			get { return Identities.String; }
 		}
 
 		public override int ParameterDescriptionCount

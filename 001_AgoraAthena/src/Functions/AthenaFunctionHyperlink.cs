@@ -59,7 +59,7 @@ namespace Agora.Athena.Functions
 			}
             else
             {
-                _returnType = Identities.Text;
+                _returnType = Identities.String;
                 return Parameters[0].ToValue().ToString();
             }
 

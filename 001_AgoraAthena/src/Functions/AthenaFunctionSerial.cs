@@ -26,7 +26,7 @@ namespace Agora.Athena.Functions
 				{
 					providers.AddException(new InvalidFunctionParameterException(_functionName, "Only single value references are supported (Parameter " + (i+1) + ")"));
 				}
-				if(this.Parameters[i].ReturnType != Identities.Number && this.Parameters[i].ReturnType != Identities.DateTime && this.Parameters[i].ReturnType != Identities.Unknown)
+				if(this.Parameters[i].ReturnType != Identities.Number && this.Parameters[i].ReturnType != Identities.Date && this.Parameters[i].ReturnType != Identities.Unknown)
 				{
 					providers.AddException(new InvalidFunctionParameterException(_functionName, "Only the following data types are supported: number, date (Parameter " + (i+1) + ")"));
 				}
@@ -44,9 +44,9 @@ namespace Agora.Athena.Functions
             switch (this.Parameters[0].ReturnType)
             {
                 case Identities.Number:
-                    this._returnType = Identities.DateTime;
+                    this._returnType = Identities.Date;
                     return ExcelFunctions.GetDoubleAsDate((double)this.Parameters[0].ToNumberValue(), this._is1904);
-                case Identities.DateTime:
+                case Identities.Date:
                     this._returnType = Identities.Number;
                     return (decimal) ExcelFunctions.GetDateAsDouble(this.Parameters[0].ToDateTimeValue(), this._is1904);
                 case Identities.Unknown:
@@ -54,9 +54,9 @@ namespace Agora.Athena.Functions
                     switch (this.Parameters[0].ReturnType)
                     {
                         case Identities.Number:
-                            this._returnType = Identities.DateTime;
+                            this._returnType = Identities.Date;
                             return ExcelFunctions.GetDoubleAsDate((double)(decimal)o, this._is1904);
-                        case Identities.DateTime:
+                        case Identities.Date:
                             this._returnType = Identities.Number;
                             return (decimal)ExcelFunctions.GetDateAsDouble((DateTime)o, this._is1904);
                         default:

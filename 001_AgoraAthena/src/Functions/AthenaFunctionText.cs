@@ -24,7 +24,7 @@ namespace Agora.Athena.Functions
 				}
 				
 			}
-            if (this.Parameters[1].ReturnType != Identities.Text && this.Parameters[1].ReturnType != Identities.Unknown)
+            if (this.Parameters[1].ReturnType != Identities.String && this.Parameters[1].ReturnType != Identities.Unknown)
             {
                 providers.AddException(new InvalidFunctionParameterException(_functionName, "Only the following data types are supported: string (Parameter 2)"));
             }
@@ -56,12 +56,12 @@ namespace Agora.Athena.Functions
 
 			switch (this.Parameters[1].ReturnType)
 			{
-				case Identities.Text:
+				case Identities.String:
 					format = this.Parameters[1].ToStringValue();
 					break ;
 				case Identities.Unknown:
 					object o = this.Parameters[1].ToValue();
-                    if (this.Parameters[1].ReturnType == Identities.Text)
+                    if (this.Parameters[1].ReturnType == Identities.String)
                     {
 						format = (string) o;
 					} 
@@ -93,7 +93,7 @@ namespace Agora.Athena.Functions
 
 		public override Identities ReturnType
 		{
-			get { return Identities.Text; }
+			get { return Identities.String; }
 		}
 
 		public override int ParameterDescriptionCount

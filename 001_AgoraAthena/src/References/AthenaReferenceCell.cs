@@ -228,13 +228,13 @@ namespace Agora.Athena.References
 
         /// <summary>
         /// Numbers are returned as decimal; the cast assumes GetValue boxes a double whenever the
-        /// type is NUMBER, otherwise the unboxing throws.
+        /// type is Number, otherwise the unboxing throws.
         /// </summary>
         public override object ToValue()
         {
             object value = _cell.GetValue();
             Agora.Common.Calculon.Identities type = _cell.GetValueType();
-            if (type == Agora.Common.Calculon.Identities.NUMBER)
+            if (type == Agora.Common.Calculon.Identities.Number)
             {
                 return (decimal)(double)value;
             }

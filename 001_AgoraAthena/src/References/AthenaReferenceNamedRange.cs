@@ -16,7 +16,7 @@ namespace Agora.Athena.References
 
         private bool _isReferenceError;
         
-        private Agora.Common.Calculon.Identities _rtType = Agora.Common.Calculon.Identities.ERR;
+        private Agora.Common.Calculon.Identities _rtType = Agora.Common.Calculon.Identities.Unknown;
         private AthenaCell _sourceCell = null;
 
 
@@ -121,7 +121,7 @@ namespace Agora.Athena.References
             {
                 if (_isCollection)
                 {
-                    return Agora.Common.Calculon.Identities.COLLECTION;
+                    return Agora.Common.Calculon.Identities.Unknown;
                 }
 
                 return _rtType;
@@ -138,7 +138,7 @@ namespace Agora.Athena.References
             object value = cell.GetValue();
             _rtType = cell.GetValueType();
             Agora.Common.Calculon.Identities type = _rtType;
-            if (type == Agora.Common.Calculon.Identities.NUMBER)
+            if (type == Agora.Common.Calculon.Identities.Number)
             {
                 return (decimal)(double)value;
             }
@@ -189,7 +189,7 @@ namespace Agora.Athena.References
                 }
                 else
                 {
-                    return Agora.Common.Calculon.ErrorType.REF;
+                    return Agora.Common.Calculon.ErrorType.Reference;
                 }
             }
         }

@@ -78,7 +78,7 @@ namespace Agora.Athena.References
 
         /// <summary>
         /// The prompt value is always returned as a string, even though ReturnType reports
-        /// COLLECTION.
+        /// Unknown.
         /// </summary>
         public override object ToValue()
         {
@@ -98,7 +98,7 @@ namespace Agora.Athena.References
         {
             get
             {
-                return Agora.Common.Calculon.Identities.COLLECTION;
+                return Agora.Common.Calculon.Identities.Unknown;
             }
         }
         private int _indexMode = -1;

@@ -4,7 +4,6 @@ using System.IO;
 
 using Agora.Athena.Datasources;
 using Agora.Athena.Formatting;
-using Agora.Athena.Calculon;
 
 using Agora.Common.Calculon;
 using Agora.Common.ExcelNumberFormat;

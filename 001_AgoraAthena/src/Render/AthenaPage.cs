@@ -90,7 +90,7 @@ namespace Agora.Athena.Render
             _AreaName = ViewAreaName;
 
 			if (_AreaName != null) {
-				AthenaViewArea TempArea = Sheet.GetViewArea(_AreaName);
+				AthenaWorksheetViewArea TempArea = Sheet.GetViewArea(_AreaName);
 				// A view area counts its rows inclusively, so start row 3 to end row 7 gives 5
 				// rows.
 				_SheetRows = (TempArea.EndCell.Row - TempArea.StartCell.Row) + 1;
@@ -126,7 +126,7 @@ namespace Agora.Athena.Render
             _AreaName = ViewAreaName;
 
 			if (_AreaName != null) {
-                AthenaViewArea TempArea = Sheet.GetViewArea(_AreaName);
+                AthenaWorksheetViewArea TempArea = Sheet.GetViewArea(_AreaName);
 				_SheetRows = (TempArea.EndCell.Row - TempArea.StartCell.Row) + 1;
 				_SheetColumns = (TempArea.EndCell.Column - TempArea.StartCell.Column) + 1;
 			} else {
@@ -380,7 +380,7 @@ namespace Agora.Athena.Render
 			// End row and column are passed one past the area's last cell, because the scan treats
 			// the end as exclusive.
 			if (_AreaName!=null) {
-				AthenaViewArea va = Sheet.GetViewArea(_AreaName);
+				AthenaWorksheetViewArea va = Sheet.GetViewArea(_AreaName);
 							
 				calcPageLimits(
 					Sheet, 

@@ -83,7 +83,7 @@ namespace Agora.Athena.UndoControl
             // any. A DateTime is stored as its Ticks, so its Kind is not kept.
             if (_oldObject == null)
             {
-                bw.Write((Byte)Identities.Null);
+                bw.Write((Byte)Identities.Unknown);
             }
             else if (_oldObject.GetType() == typeof(double))
             {
@@ -92,7 +92,7 @@ namespace Agora.Athena.UndoControl
             }
             else if (_oldObject.GetType() == typeof(DateTime))
             {
-                bw.Write((Byte)Identities.DateTime);
+                bw.Write((Byte)Identities.Date);
                 bw.Write(((DateTime)_oldObject).Ticks);
             }
             else if (_oldObject.GetType() == typeof(string))
@@ -109,7 +109,7 @@ namespace Agora.Athena.UndoControl
             // The after value is written in the same format as the before value.
             if (_currentObject == null)
             {
-                bw.Write((Byte)Identities.Null);
+                bw.Write((Byte)Identities.Unknown);
             }
             else if (_currentObject.GetType() == typeof(double))
             {
@@ -118,7 +118,7 @@ namespace Agora.Athena.UndoControl
             }
             else if (_currentObject.GetType() == typeof(DateTime))
             {
-                bw.Write((Byte)Identities.DateTime);
+                bw.Write((Byte)Identities.Date);
                 bw.Write(((DateTime)_currentObject).Ticks);
             }
             else if (_currentObject.GetType() == typeof(string))
@@ -152,7 +152,7 @@ namespace Agora.Athena.UndoControl
                     _oldObject = br.ReadBoolean();
                     break;
 
-                case Identities.DateTime:
+                case Identities.Date:
                     _oldObject = new DateTime(br.ReadInt64());
                     break;
 
@@ -172,7 +172,7 @@ namespace Agora.Athena.UndoControl
                     _currentObject = br.ReadBoolean();
                     break;
 
-                case Identities.DateTime:
+                case Identities.Date:
                     _currentObject = new DateTime(br.ReadInt64());
                     break;
 

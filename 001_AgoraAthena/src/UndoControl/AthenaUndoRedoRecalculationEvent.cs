@@ -19,11 +19,11 @@ namespace Agora.Athena.UndoControl
         private object _oldValue;
         private object _currentValue;
         /// <summary>
-        /// The value types start as Error. A record built without SetOldDetails or
-        /// SetCurrentDetails saves as an Error type with no value bytes.
+        /// The value types start as Unknown. A record built without SetOldDetails or
+        /// SetCurrentDetails saves as an Unknown type with no value bytes.
         /// </summary>
-        private Identities _oldValueType = Identities.Error;
-        private Identities _currentValueType = Identities.Error;
+        private Identities _oldValueType = Identities.Unknown;
+        private Identities _currentValueType = Identities.Unknown;
         bool _oldHasError;
         bool _currentHasError;
         string _oldErrorMessage="";
@@ -128,12 +128,12 @@ namespace Agora.Athena.UndoControl
 
             }
 
-            // A null value is saved as an Error type with no payload, and Load turns Error back
-            // into null. This also changes the in-memory type, so Details shows Error after a
+            // A null value is saved as an Unknown type with no payload, and Load turns Unknown back
+            // into null. This also changes the in-memory type, so Details shows Unknown after a
             // save.
             if (_currentValue == null)
             {
-                _currentValueType = Identities.Error;
+                _currentValueType = Identities.Unknown;
             }
 
             // The type is written as one byte, so Identities values must fit in 0 to 255 for the
@@ -147,7 +147,7 @@ namespace Agora.Athena.UndoControl
                         bw.Write((bool)_currentValue);
                         break;
                     }
-                case Identities.DateTime:
+                case Identities.Date:
                     {
                         // A DateTime is stored as its Ticks only, so the Kind is not kept. Load
                         // rebuilds it with new DateTime(ticks).
@@ -155,7 +155,7 @@ namespace Agora.Athena.UndoControl
                         bw.Write((long)date.Ticks);
                         break;
                     }
-                case Identities.Double:
+                case Identities.Number:
                     {
                         bw.Write((double)_currentValue);
                         break;
@@ -168,7 +168,7 @@ namespace Agora.Athena.UndoControl
                     }
                 // Empty, and any type not listed here, writes nothing after the type byte. The
                 // matching read also consumes nothing.
-                case Identities.Empty:
+                case Identities.Unknown:
                     {
                         break;
                     }
@@ -187,7 +187,7 @@ namespace Agora.Athena.UndoControl
 
             if (_oldValue == null)
             {
-                _oldValueType = Identities.Error;
+                _oldValueType = Identities.Unknown;
             }
 
             bw.Write((byte)_oldValueType);
@@ -199,13 +199,13 @@ namespace Agora.Athena.UndoControl
                         bw.Write((bool)_oldValue);
                         return;
                     }
-                case Identities.DateTime:
+                case Identities.Date:
                     {
                         DateTime date = (DateTime)_oldValue;
                         bw.Write((long)date.Ticks);
                         return;
                     }
-                case Identities.Double:
+                case Identities.Number:
                     {
                         bw.Write((double)_oldValue);
                         return;
@@ -215,7 +215,7 @@ namespace Agora.Athena.UndoControl
                         bw.Write((string)_oldValue);
                         return;
                     }
-                case Identities.Empty:
+                case Identities.Unknown:
                     {
                         return;
                     }
@@ -255,12 +255,12 @@ namespace Agora.Athena.UndoControl
                         _currentValue = br.ReadBoolean();
                         break;
                     }
-                case Identities.DateTime:
+                case Identities.Date:
                     {
                         _currentValue = new DateTime(br.ReadInt64());
                         break;
                     }
-                case Identities.Double:
+                case Identities.Number:
                     {
                         _currentValue = br.ReadDouble();
                         break;
@@ -270,15 +270,10 @@ namespace Agora.Athena.UndoControl
                         _currentValue = br.ReadString();
                         break;
                     }
-                // Error carries no payload and always maps back to a null value.
-                case Identities.Error:
+                // Unknown (an error or empty value) carries no payload and always maps back to a null value.
+                case Identities.Unknown:
                     {
                         _currentValue = null;
-                        break;
-                    }
-                case Identities.Empty:
-                    {
-                       
                         break;
                     }
             }
@@ -302,12 +297,12 @@ namespace Agora.Athena.UndoControl
                         _oldValue = br.ReadBoolean();
                         return;
                     }
-                case Identities.DateTime:
+                case Identities.Date:
                     {
                         _oldValue = new DateTime(br.ReadInt64());
                         return;
                     }
-                case Identities.Double:
+                case Identities.Number:
                     {
                         _oldValue = br.ReadDouble();
                         return;
@@ -317,14 +312,9 @@ namespace Agora.Athena.UndoControl
                         _oldValue = br.ReadString();
                         return;
                     }
-                case Identities.Error:
+                case Identities.Unknown:
                     {
                         _oldValue = null;
-                        return;
-                    }
-                case Identities.Empty:
-                    {
-
                         return;
                     }
             }

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Threading;
 using Agora.Engine;
 using Agora.Gateway;
+using csAgora = Agora.Gateway.csAgora;
 
 namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
 {

@@ -13,7 +13,7 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
         private List<AthenaAFLDynamicHierarchyItem> _rootItems;
         private bool _includeDescendants;
 
-        public AthenaAFLDynamicHierarchyResult()  : base(csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEG_DYNAMIC_HIERARCHY) 
+        public AthenaAFLDynamicHierarchyResult()  : base(csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY) 
         { 
             _rootItems = new List<AthenaAFLDynamicHierarchyItem>();
         }

@@ -22,7 +22,7 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
         /// The enum type comes from the engine, so the selection mode is carried through without
         /// any translation.
         /// </summary>
-        private Agora.Engine.csDtoLookupPeriodCalTypeItem.LS_LOOKUP_PERIOD_SELECTION _SelectionMode;
+        private Agora.Engine.csDtoLookup.LS_LOOKUP_PERIOD_SELECTION _SelectionMode;
 
         public AthenaAFLPeriodCalcType()
         {
@@ -30,7 +30,7 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
         }
 
         //Public fields
-        public Agora.Engine.csDtoLookupPeriodCalTypeItem.LS_LOOKUP_PERIOD_SELECTION SelectionMode
+        public Agora.Engine.csDtoLookup.LS_LOOKUP_PERIOD_SELECTION SelectionMode
         {
             get { return _SelectionMode; }
             set { _SelectionMode = value; }

@@ -39,7 +39,7 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
 
         //Constructors
         public AthenaAFLPeriodResult()
-            : base(Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.kLsLookupCategoryPeriod)
+            : base(Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_PERIOD)
         {
             _calculationTypes = new List<AthenaAFLPeriodCalcType>();
             _reportingCodes = new List<AthenaAFLPeriodReportingCode>();

@@ -47,7 +47,7 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
         private List<AthenaAFLListColumn> _columns = new List<AthenaAFLListColumn>();
         private List<AthenaAFLListItem> _items = new List<AthenaAFLListItem>();
 
-        public AthenaAFLDynamicListResult() : base(csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEG_DYNAMIC_LIST) 
+        public AthenaAFLDynamicListResult() : base(csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST) 
         { 
         }
 

@@ -48,31 +48,30 @@ namespace Agora.Athena.Functions.SQS
         {
             switch (dType)
             {
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_INT32:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
                     return "Integer";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_INT64:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_FLOAT:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DOUBLE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
                     return "Number";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_CURRENCY:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY:
                     return "Currency";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_PERCENT:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT:
                     return "Percent";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
                     return "Date";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATETIME:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME:
                     return "DateTime";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATETIME_S:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME_SEC:
                     return "DateTimeSec";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_TIME:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
                     return "Time";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_TIME_S:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME_SEC:
                     return "TimeSec";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_STRING:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING:
                     return "String";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_WHERE_INCLUDE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_INCLUDE:
                     return "Include";
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_WHERE_EXCLUDE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CONDITION_FILTER_EXCLUDE:
                     return "Exclude";
                 default:
                     return "String";
@@ -83,21 +82,20 @@ namespace Agora.Athena.Functions.SQS
         {
             switch (dType)
             {
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_INT32:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_INT64:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_FLOAT:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DOUBLE:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_CURRENCY:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_PERCENT:
-                    return Identities.NUMBER;
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATE:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATETIME:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_DATETIME_S:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_TIME:
-                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALCHEMY_DTYPE_TIME_S:
-                    return Identities.DATE;
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT:
+                    return Identities.Number;
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME_SEC:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
+                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME_SEC:
+                    return Identities.Date;
                 default:
-                    return Identities.STRING;
+                    return Identities.String;
             }
         }
 

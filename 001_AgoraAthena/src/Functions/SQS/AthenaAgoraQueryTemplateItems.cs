@@ -37,35 +37,35 @@ namespace Agora.Athena.Functions.SQS
 			{
 				switch (this.ExtractMode)
 				{
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_SUM:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_SUM:
 						sb.Append("SUM(");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_SUM_D:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_SUM:
 						sb.Append("SUM( DISTINCT ");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_CNT:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_COUNT:
 						sb.Append("COUNT(");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_CNT_D:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_COUNT:
 						sb.Append("COUNT( DISTINCT ");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_AVG:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_AVERAGE:
 						sb.Append("AVG(");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_AVG_D:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_DISTINCT_AVERAGE:
 						sb.Append("AVG( DISTINCT ");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_MIN:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_MIN:
 						sb.Append("MIN(");
 						aggregateFunction = true;
 						break;
-					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.AGRTMODE_MAX:
+					case Engine.csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_MAX:
 						sb.Append("MAX(");
 						aggregateFunction = true;
 						break;

@@ -19,7 +19,7 @@ namespace Agora.Athena.Functions.SQS
 		private string _formula = "";
 		private string _description = "";
 		private string _defaultValue = "";
-		private csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE _dataType = csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_STRING;
+		private csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE _dataType = csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING;
 		private List<string> _embeddedReferences = new List<string>();
 
 		public AthenaFormulaSQSUDO()

@@ -15,7 +15,7 @@ namespace Agora.Athena.Functions.SQS
         #region Member Variables
         const string _functionName = "SQSLINK";
         AthenaCell _cell;
-        Identities _rtnType = Identities.Variant;
+        Identities _rtnType = Identities.Unknown;
         string _sqsCacheKey = ""; 
         
         #endregion
@@ -39,7 +39,7 @@ namespace Agora.Athena.Functions.SQS
                 // Variant is allowed here because its real type is only known once it is
                 // evaluated.
                 if ((Parameters[i].ReturnType != Identities.String) &
-                    (Parameters[i].ReturnType != Identities.Variant))
+                    (Parameters[i].ReturnType != Identities.Unknown))
                     providers.AddException(new InvalidFunctionParameterException(_functionName, "Only the following data types are supported: string (Parameter " + (i + 1).ToString() + ")"));
             }
         }
@@ -68,7 +68,7 @@ namespace Agora.Athena.Functions.SQS
                 case Identities.String:                    
                     query.Append(Parameters[0].ToStringValue());                    
                     break;
-                case Identities.Variant:
+                case Identities.Unknown:
                     object h = Parameters[0].ToValue();
                     if (Parameters[0].ReturnType == Identities.String) query.Append((string)h);
                     else throw new InvalidFunctionParameterException(_functionName, "Only the following data types are supported: string (Parameter 1)");

@@ -48,7 +48,7 @@ namespace Agora.Athena.Functions.SQS
 				switch(index)
 				{
 					case 0:
-						if (Parameters[index].ReturnType != Identities.Text && Parameters[index].ReturnType != Identities.Number)
+						if (Parameters[index].ReturnType != Identities.String && Parameters[index].ReturnType != Identities.Number)
 							providers.AddException(new InvalidFunctionParameterException(_functionName,"Only the following data types are supported: string (Parameter " + (index + 1) + ")"));
 						break;
 					default:
@@ -117,13 +117,13 @@ namespace Agora.Athena.Functions.SQS
 			
 			switch(Parameters[0].ReturnType)
 			{
-				case Identities.Text:
+				case Identities.String:
 					sqlQuery = Parameters[0].ToStringValue();
 					break;
 				case Identities.Number :
 					object val1 = Parameters[0].ToValue();
 
-					if (Parameters[0].ReturnType == Identities.Text)
+					if (Parameters[0].ReturnType == Identities.String)
 						sqlQuery = (string) val1;
 					else
 						throw new InvalidFunctionParameterException(_functionName,"Only the following data types are supported: string (Parameter 1)");
@@ -299,7 +299,7 @@ namespace Agora.Athena.Functions.SQS
 						if (_rtnType == Identities.Number && col == 0)
 						{
 							rtnValue = rs.Columns.Item[0].Header;			
-							_rtnType = Identities.Text;
+							_rtnType = Identities.String;
 						}
 						else
 							_cell.Sheet.SetFormulaAt(hrow,hcol + col,rs.Columns.Item[col].Header == null ? "" : rs.Columns.Item[col].Header, rs.Columns.Item[col].Header == null ? "" : rs.Columns.Item[col].Header);
@@ -324,7 +324,7 @@ namespace Agora.Athena.Functions.SQS
 						if (_rtnType == Identities.Number && col == 0)
 						{
 							rtnValue = rs.Columns.Item[0].Description;			
-							_rtnType = Identities.Text;
+							_rtnType = Identities.String;
 						}
 						else
 							_cell.Sheet.SetFormulaAt(hrow, hcol + col, rs.Columns.Item[col].Description, rs.Columns.Item[col].Description);
@@ -434,12 +434,11 @@ namespace Agora.Athena.Functions.SQS
 						{
 							switch(rs.Columns.Item[col].DataType)
 							{
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_SINTEGER:
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_LINTEGER:
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_FLOAT:
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_DOUBLE:
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_CURRENCY:
-								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.ALC_DECIMAL:
+								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER:
+								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
+								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE:
+								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
+								case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY:
 
 									// ResolveColumnName takes a 1-based column number, so 0-based
 									// column 0 maps to the letter A.
@@ -565,7 +564,7 @@ namespace Agora.Athena.Functions.SQS
 				if (_rtnType == Identities.Number)
 				{
 					rtnValue = "";
-					_rtnType = Identities.Text;
+					_rtnType = Identities.String;
 				}
 
 				if (_ouputLogToCell)

@@ -5,8 +5,6 @@ using System.Text;
 using Agora.Common.Calculon;
 using Agora.Common.ExcelNumberFormat;
 using Agora.Athena.Datasources;
-using Agora.Athena.Formats;
-using Agora.Athena.Misc;
 using Agora.Athena.Options;
 using Agora.Athena.Perf;
 using Agora.Athena.Render.Web;
@@ -386,7 +384,7 @@ namespace Agora.Athena.Render.Web
 					), HeadersOffset));
 
 				// Declare grouping Vars
-				AthenaGroup Group = null;
+				AthenaGrouping Group = null;
 
 				// Column Group
 				for (int c = Page.PageRangeCol1; c <= Page.PageRangeCol2; c++)
@@ -1057,7 +1055,7 @@ namespace Agora.Athena.Render.Web
 
 		private void RenderCellToolTips(AthenaCell Cell, AthenaWebRenderStylesheetCell CellStyle)
 		{
-			if ((Cell.ErrorType != ErrorType.ErrNone))
+			if ((Cell.ErrorType != ErrorType.None))
 			{
 				_renderedCellErrorCount++;
 

@@ -35,6 +35,13 @@ namespace Agora.Athena.Render.Web
             _RowStart = RowStart;
             _ColStart = ColStart;
         }
+        /// <summary>
+        /// Keeps the JSON of the cell at Row, Col of the rendered range (0-based within it).
+        /// </summary>
+        public void Append(int Row, int Col, String JSON)
+        {
+            _JSONObjectStrings[Row, Col] = JSON;
+        }
         public String ToString(AthenaWebRenderHelper RenderHelper, bool ReturnSummary)
         {
             StringBuilder _SB = new StringBuilder();

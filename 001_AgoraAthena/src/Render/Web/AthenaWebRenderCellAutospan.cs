@@ -3,9 +3,7 @@ using System.Drawing;
 using System.Text;
 
 using Agora.Athena.Datasources;
-using Agora.Athena.Calculon;
 using Agora.Athena.Formatting;
-using Agora.Athena.Parser;
 using Agora.Athena.Render.Web;
 using Agora.Common.Calculon;
 
@@ -72,7 +70,7 @@ namespace Agora.Athena.Render.Web
         {
             // Overflow is computed for non-string, non-wrapped, non-blank cells, or for any merged
             // cell regardless of content.
-            if ((Cell != null) && (((Cell.IsBlankFormula != true) && ((Cell.GetValueType() != Identities.StringValue) && (CurrentWB.FormatManager.Styles[Cell.Style].Wrap != true))) || (((CellStyle != null) && (CellStyle.MergedRows > 0)) || ((CellStyle != null) && (CellStyle.MergedCols > 0)))))
+            if ((Cell != null) && (((Cell.IsBlankFormula != true) && ((Cell.GetValueType() != Identities.String) && (CurrentWB.FormatManager.Styles[Cell.Style].Wrap != true))) || (((CellStyle != null) && (CellStyle.MergedRows > 0)) || ((CellStyle != null) && (CellStyle.MergedCols > 0)))))
             {
                 if (CellStyle != null)
                 {

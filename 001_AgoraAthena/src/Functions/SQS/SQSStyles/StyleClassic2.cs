@@ -7,7 +7,7 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
 
     using Agora.Common;
     using Agora.Athena.Datasources;
-    using Agora.Athena.AthenaFunctions;
+    using static Agora.Athena.AthenaFunctions;
     using Agora.Athena.Formatting;
 
     /// <summary>

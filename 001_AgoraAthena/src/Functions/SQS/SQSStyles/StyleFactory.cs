@@ -231,7 +231,7 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
             // a type-appropriate format and may still override it.
             switch (dataType)
             {
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
                     switch (settings.ReportStyle)
                     {
                         case AthenaSQSReportStyles.Accounting1:
@@ -254,32 +254,28 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_PERCENTAGE:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT:
                     numFormat = options.DefaultPercentageFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_BYTE:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT16:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT32:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT64:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
                     numFormat = options.DefaultNumberFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DATE:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
                     numFormat = options.DefaultDateFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DATETIME:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIMESTAMP:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME:
                     numFormat = options.DefaultDateTimeFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIME:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIMEINTERVAL:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
                     numFormat = options.DefaultTimeFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
@@ -291,67 +287,67 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
                     // The boolean tells the theme whether this is a double column. It lets the
                     // theme treat double columns differently from other numeric types. Every theme
                     // branch below passes the same values.
-                    StyleSimple.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleSimple.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Classic1:
-                    StyleClassic1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleClassic1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Classic2:
-                    StyleClassic2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleClassic2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Classic3:
-                    StyleClassic3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleClassic3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Accounting1:
-                    StyleAccounting1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleAccounting1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Accounting2:
-                    StyleAccounting2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleAccounting2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Accounting3:
-                    StyleAccounting3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleAccounting3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Accounting4:
-                    StyleAccounting4.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleAccounting4.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Colour1:
-                    StyleColour1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleColour1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Colour2:
-                    StyleColour2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleColour2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.Colour3:
-                    StyleColour3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleColour3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.List1:
-                    StyleList1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleList1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.List2:
-                    StyleList2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleList2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.List3:
-                    StyleList3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    StyleList3.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.ThreeDEffects1:
-                    Style3D1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    Style3D1.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
 
                 case AthenaSQSReportStyles.ThreeDEffects2:
-                    Style3D2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL, row, startRow, endRow);
+                    Style3D2.ApplyDetailFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, row, startRow, endRow);
                     break;
             }
 
@@ -385,7 +381,7 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
 
             switch (dataType)
             {
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
                     switch (settings.ReportStyle)
                     {
                         case AthenaSQSReportStyles.Accounting1:
@@ -404,23 +400,21 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_PERCENTAGE:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT:
                     numFormat = options.DefaultPercentageFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_BYTE:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT16:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT32:
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INT64:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER:
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
                     numFormat = options.DefaultNumberFormat;
                     style.HorizontalAlignment = AthenaAlignments.Far;
                     break;
 
                 // Only the format is set for date totals. There is no alignment change, so these
                 // cells keep the style's default horizontal alignment.
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DATETIME: numFormat = options.DefaultDateTimeFormat; break;
-                case LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DATE: numFormat = options.DefaultDateTimeFormat; break;
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME: numFormat = options.DefaultDateTimeFormat; break;
+                case LS_ALCHEMY_FIELD_VARTYPE.IS_DATE: numFormat = options.DefaultDateTimeFormat; break;
             }
 
             switch (settings.ReportStyle)
@@ -428,67 +422,67 @@ namespace Agora.Athena.Functions.SQS.SQSStyles
                 case AthenaSQSReportStyles.Simple:
                     // Unlike the detail method, no row position is passed here. The theme styles
                     // totals without knowing where they sit.
-                    StyleSimple.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleSimple.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Classic1:
-                    StyleClassic1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleClassic1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Classic2:
-                    StyleClassic2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleClassic2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Classic3:
-                    StyleClassic3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleClassic3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Accounting1:
-                    StyleAccounting1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleAccounting1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Accounting2:
-                    StyleAccounting2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleAccounting2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Accounting3:
-                    StyleAccounting3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleAccounting3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Accounting4:
-                    StyleAccounting4.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleAccounting4.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Colour1:
-                    StyleColour1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleColour1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Colour2:
-                    StyleColour2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleColour2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.Colour3:
-                    StyleColour3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleColour3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.List1:
-                    StyleList1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleList1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.List2:
-                    StyleList2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleList2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.List3:
-                    StyleList3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    StyleList3.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.ThreeDEffects1:
-                    Style3D1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    Style3D1.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
 
                 case AthenaSQSReportStyles.ThreeDEffects2:
-                    Style3D2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DBL);
+                    Style3D2.ApplyTotalsFormatting(settings, ref style, ref font, ref numFormat, dataType == LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE);
                     break;
             }
 

@@ -35,6 +35,12 @@ namespace AlnoLix.SSO
 			throw new ArgumentException("No repository '" + repositoryName + "' is registered.", "repositoryName");
 		}
 
+		/// <summary>Signs on at the database of the given registration.</summary>
+		public SSOAuthentication(IRepositoryRegistration registration, bool unused)
+			: this(registration.Database.ConnectionString, registration.Database.Type)
+		{
+		}
+
 		public SSOAuthentication(string connectionString, DatabaseProviderType providerType)
 			: this(connectionString, providerType, false)
 		{

@@ -1,6 +1,7 @@
 // Missing from the tree: Torvodex.Common.Tools.Authentication of the product's common library
-// (073 lacks it): the sign-in credentials a program keeps per repository in the registry, and the
-// sign-in providers a login control offers. They belong in 073; they stand here until 073 has them.
+// (073 holds only its login-control providers): the sign-in credentials a program keeps per
+// repository in the registry. They read the repository registrations of AlnoLix.Tools (079), which
+// 073 does not reference, so they stand here.
 using System;
 using System.Collections.Generic;
 using System.Security.Cryptography;
@@ -108,30 +109,5 @@ namespace Torvodex.Common.Tools.Authentication
 			}
 			return credentials;
 		}
-	}
-
-	/// <summary>One sign-in provider a login control offers.</summary>
-	public class COSLoginControlProvider
-	{
-		public COSLoginControlProvider(Guid providerType, string name, bool needsPassword)
-		{
-			ProviderType = providerType;
-			Name = name;
-			NeedsPassword = needsPassword;
-		}
-
-		public Guid ProviderType { get; private set; }
-		public string Name { get; private set; }
-		public bool NeedsPassword { get; private set; }
-
-		public override string ToString()
-		{
-			return Name;
-		}
-	}
-
-	/// <summary>The sign-in providers of one repository.</summary>
-	public class COSLoginControlProviders : List<COSLoginControlProvider>
-	{
 	}
 }

@@ -164,20 +164,3 @@ namespace AlnoLix.ServerLibrary
 		public SSOSecurityValidatorException(string message) : base(message) { }
 	}
 }
-
-namespace AlnoLix.Tools
-{
-	/// <summary>The repository database has a version this program does not support.</summary>
-	[Serializable]
-	public class DWCoreNotSupportedDatabaseVersionException : DWCoreException
-	{
-		public DWCoreNotSupportedDatabaseVersionException(string message) : base(message) { }
-	}
-
-	/// <summary>The database holds no repository.</summary>
-	[Serializable]
-	public class DWCoreMissingRepositoryException : DWCoreException
-	{
-		public DWCoreMissingRepositoryException(string message) : base(message) { }
-	}
-}

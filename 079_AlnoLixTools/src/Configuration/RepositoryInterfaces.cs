@@ -50,7 +50,9 @@ namespace AlnoLix.Tools.Configuration
 		OracleThin,
 		MySql,
 		SqlServer2000,
-		ActiveDirectory
+		ActiveDirectory,
+		Odp,
+		OracleDataDirect
 	}
 
 	public interface IRepositoryDatabase

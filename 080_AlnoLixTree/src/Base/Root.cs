@@ -1,5 +1,9 @@
 using System;
 using AlnoLix.ServerAPI.Data;
+using AlnoLix.Tools;
+using Dorveren.BI.Repository.Sso;
+using MySqlConnector;
+using Torvodex.Common.Tools.Authentication;
 
 namespace AlnoLix.Tree
 {
@@ -89,6 +93,57 @@ namespace AlnoLix.Tree
 			if (!Connected)
 				return false;
 			return m_Data.HasPermission(PermissionID.ToString().ToUpper());
+		}
+
+		/// <summary>
+		/// The sign-in providers of the repository in the given database, for a login control: the
+		/// built-in one (empty ID) first, then those registered in its SSO store. The repository is
+		/// reached on MariaDB whatever provider type its registration names.
+		/// </summary>
+		/// <exception cref="DWCoreMissingRepositoryException">The database holds no repository.</exception>
+		/// <exception cref="DWCoreNotSupportedDatabaseVersionException">The repository has no SSO store yet.</exception>
+		public static COSLoginControlProviders GetCOSLoginControlProviders(string connectionString, AlnoLix.Tools.Configuration.DatabaseProviderType type)
+		{
+			using (MySqlConnection connection = new MySqlConnection(connectionString))
+			{
+				connection.Open();
+				if (!TableExists(connection, "CosInfo"))
+					throw new DWCoreMissingRepositoryException("The database '" + connection.Database + "' holds no repository.");
+				if (!TableExists(connection, "SsoProvider"))
+					throw new DWCoreNotSupportedDatabaseVersionException("The repository in the database '" + connection.Database + "' has a version without sign-in providers.");
+
+				COSLoginControlProviders providers = new COSLoginControlProviders();
+				providers.Add(new COSLoginControlProvider(Guid.Empty, SsoDefinition.GetProviderName(SsoDefinition.Provider.Manual), true));
+				using (MySqlCommand cmd = new MySqlCommand("SELECT SSOType, Path FROM SsoProvider WHERE (StampStatus & @p0)=0 ORDER BY Path", connection))
+				{
+					cmd.Parameters.AddWithValue("@p0", (int)AlnoLix.ServerAPI.Database.EObjectStatus.Deleted);
+					using (MySqlDataReader dr = cmd.ExecuteReader())
+					{
+						while (dr.Read())
+						{
+							if (dr.IsDBNull(0))
+								continue;
+							Guid providerType = new Guid(dr.GetValue(0).ToString());
+							SsoDefinition.Provider provider = SsoDefinition.GetProvider(providerType);
+							string name = SsoDefinition.GetProviderName(provider);
+							if (name.Length == 0)
+								name = dr.IsDBNull(1) ? providerType.ToString() : dr.GetString(1);
+							providers.Add(new COSLoginControlProvider(providerType, name,
+								provider == SsoDefinition.Provider.Manual || provider == SsoDefinition.Provider.Ldap));
+						}
+					}
+				}
+				return providers;
+			}
+		}
+
+		private static bool TableExists(MySqlConnection connection, string table)
+		{
+			using (MySqlCommand cmd = new MySqlCommand("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema=DATABASE() AND table_name=@p0", connection))
+			{
+				cmd.Parameters.AddWithValue("@p0", table);
+				return Convert.ToInt32(cmd.ExecuteScalar()) > 0;
+			}
 		}
 
 		#region transactions

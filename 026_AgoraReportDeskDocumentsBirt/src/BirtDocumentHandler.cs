@@ -429,7 +429,7 @@ namespace Agora.ReportDesk.Documents.Birt
                     //  Get the children of the current node, to see
                     //  if there already exists an archive sub node
                     //-------------------------------------------------
-                    List<ReportDeskNode> childNodes = ReportDeskData.GetChildNodes(node.NodeID, user, Common.ReportDeskSecurity.SecurityModes.ViewOnly);
+                    List<ReportDeskNode> childNodes = ReportDeskData.GetChildNodes(node.NodeID, user, Common.ReportDeskSecurity.SecurityModes.Read);
 
                     if (childNodes.Count > 0)
                     {
@@ -485,7 +485,7 @@ namespace Agora.ReportDesk.Documents.Birt
                 //------------------------------------------
                 try
                 {
-                    List<ReportDeskNode> childNodes = ReportDeskData.GetChildNodes(node.NodeID, user, Common.ReportDeskSecurity.SecurityModes.ViewOnly);
+                    List<ReportDeskNode> childNodes = ReportDeskData.GetChildNodes(node.NodeID, user, Common.ReportDeskSecurity.SecurityModes.Read);
 
                     bool cancel = false;
                     for (int i = 0; i < childNodes.Count; i++)
@@ -550,10 +550,10 @@ namespace Agora.ReportDesk.Documents.Birt
 
                 StringBuilder argument = new StringBuilder();
 
-                argument.Append("-f " + (options.StaticFormat == NodeSubTypeOptions.Default ? "HTML" : "PDF"));
+                argument.Append("-f " + (options.StaticFormat == BirtPublishingOptions.BirtStaticPublishFormat.HTML ? "HTML" : "PDF"));
                 argument.Append(" -o \"" + System.IO.Path.GetTempPath() + @"BirtRender\" + node.NodeID + @"\Output" + "\"");
 
-                if (options.StaticFormat == BirtDocumentHandler.NodeSubTypeOptions.Default)
+                if (options.StaticFormat == BirtPublishingOptions.BirtStaticPublishFormat.HTML)
                 {
                     argument.Append(" -t HTML");
                 }
@@ -575,7 +575,7 @@ namespace Agora.ReportDesk.Documents.Birt
                 p.WaitForExit();
                 string results = p.StandardOutput.ReadToEnd();
 
-                if (options.StaticFormat == BirtDocumentHandler.NodeSubTypeOptions.Default)
+                if (options.StaticFormat == BirtPublishingOptions.BirtStaticPublishFormat.HTML)
                 {
                     if (!File.Exists(System.IO.Path.GetTempPath() + @"BirtRender\" + node.NodeID + @"\Output\Report.HTML"))
                     {
@@ -608,12 +608,12 @@ namespace Agora.ReportDesk.Documents.Birt
                     htmlReport.Replace("<map ", "<!--<map ");
                     htmlReport.Replace("</map>", "</map>-->");
 
-                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Text, Encoding.ASCII.GetBytes(htmlReport.ToString()), imageFiles.Length);
+                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.ASCII.GetBytes(htmlReport.ToString()), imageFiles.Length);
                     ReportDeskData.AddNodeAndBlob(staticNode, blob, user);
 
                     for (int i = 0; i < imageFiles.Length; i++)
                     {
-                        ReportDeskBlob imageBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Image,
+                        ReportDeskBlob imageBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer,
                             ReportDeskCommon.GetBinaryData(imageFiles[i]), 0);
                         ReportDeskData.AddBlob(imageBlob, user);
                         ReportDeskAttribute attr = new ReportDeskAttribute(staticNode, "Birt Image " + i, "Embedded Image for Static BIRT Report", System.IO.Path.GetFileName(imageFiles[i]), imageBlob.BlobID);
@@ -629,7 +629,7 @@ namespace Agora.ReportDesk.Documents.Birt
 
                     ReportDeskNode addFileNode = ReportDeskData.AddFile(BirtDocumentHandler.Category, node.NodeID, (short)NodeTypes.Static,
                         (short)StaticNodeSubTypes.PDF, Path.GetTempPath() + @"BirtRender\" + node.NodeID + @"\Output\Report.PDF",
-                        ReportDeskBlob.MediaTypes.Text, user);
+                        ReportDeskBlob.MediaTypes.UncompressedFile, user);
                      
                     addFileNode.Title = node.Title;
                     ReportDeskData.UpdateNode(addFileNode, user);
@@ -687,7 +687,7 @@ namespace Agora.ReportDesk.Documents.Birt
                     break;
             }
 
-            return new CommonIconManager(GetType().Assembly.GetManifestResourceStream(iconName)).FindIcon(CommonIconStyle.FourtyEightAs256);
+            return new CommonIconManager(GetType().Assembly.GetManifestResourceStream(iconName)).FindIcon(CommonIconStyle.Xp48);
         }
 
         //-------------------------
@@ -817,7 +817,7 @@ namespace Agora.ReportDesk.Documents.Birt
             //  Save the data to a blob
             //------------------------------
             data = System.Text.Encoding.UTF8.GetBytes(strData);
-            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Text,
+            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer,
                 data, 0);
 
             // Determine the sub type, marking
@@ -855,7 +855,7 @@ namespace Agora.ReportDesk.Documents.Birt
                 //  run the report, we convert to a supported blob
                 //  structure
                 //-------------------------------------------
-                blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Text,
+                blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer,
                     paramStorage.ToBytes(), 0);
                 ReportDeskData.AddBlob(blob, user);
                 ReportDeskData.AddAttribute(node, new ReportDeskAttribute(node,
@@ -898,7 +898,7 @@ namespace Agora.ReportDesk.Documents.Birt
                 {
                     //Failed, create it
                     blob = new ReportDeskBlob(BirtDocumentHandler.Category,
-                           ReportDeskBlob.MediaTypes.Text, null, 0);
+                           ReportDeskBlob.MediaTypes.UncompressedBuffer, null, 0);
 
                     reports.ToBlob(blob);
                     ReportDeskData.AddBlob(blob, user);
@@ -911,7 +911,7 @@ namespace Agora.ReportDesk.Documents.Birt
             {
                 //Attribute doesn't exist yet
                 ReportDeskBlob blob = new ReportDeskBlob(BirtDocumentHandler.Category,
-                       ReportDeskBlob.MediaTypes.Text, null, 0);
+                       ReportDeskBlob.MediaTypes.UncompressedBuffer, null, 0);
 
                 reports.ToBlob(blob);
                 ReportDeskData.AddBlob(blob, user);
@@ -1139,7 +1139,7 @@ namespace Agora.ReportDesk.Documents.Birt
             string imagePath, string sessionID, ReportDeskUser user, int pageAcross, int pageDown, bool returnBaseHTML)
         {
             int nodeID = int.Parse(queryString["DisplayID"]);
-            ReportDeskNode node = ReportDeskData.GetNode(nodeID, Category, user, Common.ReportDeskSecurity.SecurityModes.ViewOnly);
+            ReportDeskNode node = ReportDeskData.GetNode(nodeID, Category, user, Common.ReportDeskSecurity.SecurityModes.Read);
 
             switch ((NodeTypes)node.NodeType)
             {
@@ -1205,7 +1205,7 @@ namespace Agora.ReportDesk.Documents.Birt
 
                             //Get the node
                             ReportDeskNode linkedNode = ReportDeskData.GetNode(
-                                    links[i].LinkedNodeID, BirtDocumentHandler.Category, user, Common.ReportDeskSecurity.SecurityModes.ViewOnly);
+                                    links[i].LinkedNodeID, BirtDocumentHandler.Category, user, Common.ReportDeskSecurity.SecurityModes.Read);
 
                             //Copy Reports
                             server.AddFile(new byte[] { },
@@ -1330,7 +1330,7 @@ namespace Agora.ReportDesk.Documents.Birt
 
         public override ReportDeskNode GetPortalTreeNode(System.Collections.Specialized.NameValueCollection queryString, ReportDeskUser user, int index)
         {
-            return ReportDeskData.GetNode(int.Parse(queryString["TreeNodeID" + index]), Category, user, Common.ReportDeskSecurity.SecurityModes.ViewOnly);
+            return ReportDeskData.GetNode(int.Parse(queryString["TreeNodeID" + index]), Category, user, Common.ReportDeskSecurity.SecurityModes.Read);
         }
 
         public override string GetPortalNodeTreeImage(ReportDeskNode node, bool hasChildren, bool expanded)

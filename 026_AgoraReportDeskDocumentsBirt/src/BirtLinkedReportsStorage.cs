@@ -162,7 +162,7 @@ namespace Agora.ReportDesk.Documents.Birt
             // this line.
             w.Close();
 
-            blob.SetBinaryData(ReportDeskBlob.MediaTypes.PrivateRepresentation, memStream.ToArray());
+            blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, memStream.ToArray());
         }
 
         /// <summary>

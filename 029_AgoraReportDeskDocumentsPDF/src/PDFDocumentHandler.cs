@@ -41,12 +41,12 @@ namespace Agora.ReportDesk.Documents.PDF
 			// resource icon is loaded.
 			if (ReportDeskCommon.IsExtensionDefined(FILEEXTENSION)) 
 			{
-				return IconHandler.IconFromExtensionShell(FILEEXTENSION, IconSize.Normal);
+				return IconHandler.IconFromExtensionShell(FILEEXTENSION, IconSize.Large);
 			}
 			return new Agora.Common.Base.CommonIconManager(
 				GetType().Assembly.GetManifestResourceStream(
 				"Agora.ReportDesk.Documents.PDF.Icons.PDF.ico")).FindIcon(
-					Agora.Common.Base.CommonIconStyle.LargeXP);
+					Agora.Common.Base.CommonIconStyle.Xp32);
 		}
 
 		public override bool GetIsLaunchable(ReportDeskNode node, ReportDeskUser user) 
@@ -57,7 +57,7 @@ namespace Agora.ReportDesk.Documents.PDF
 		public override byte[] GetLaunchableFile(ReportDeskNode node, ReportDeskUser user) 
 		{
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-			return blob.GetBinaryData("BLOB_PASSWORD_PLACEHOLDER");
+			return blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER");
 		}
 
 		public override bool GetIsSaveable(ReportDeskNode node, ReportDeskUser user) 
@@ -73,7 +73,7 @@ namespace Agora.ReportDesk.Documents.PDF
 		public override void SaveFileHere(string filename, ReportDeskNode node, ReportDeskUser user) 
 		{
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-			ReportDeskCommon.WriteDataToFile(blob, filename, "BLOB_PASSWORD_PLACEHOLDER");
+			ReportDeskCommon.WriteDataToFile(blob, filename, "BLOB_SECURITY_PASSWORD_PLACEHOLDER");
 		}
 
 		public override bool GetIsUpdateable(ReportDeskNode node, ReportDeskUser user) 
@@ -89,7 +89,7 @@ namespace Agora.ReportDesk.Documents.PDF
 		public override void UpdateWithFile(string filename, ReportDeskNode node, ReportDeskUser user) 
 		{
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-			blob.SetBinaryData(ReportDeskBlob.MediaTypes.PDF, ReportDeskCommon.GetBinaryData(filename));
+			blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile, ReportDeskCommon.GetBinaryData(filename));
 			ReportDeskData.UpdateBlob(blob, user);			
 		}
 
@@ -97,7 +97,7 @@ namespace Agora.ReportDesk.Documents.PDF
 		{
 			// The stored node gets the full file name as its title and the name without extension
 			// as its code, for example "Q3 Report.pdf" and "Q3 Report", and is then saved again.
-			ReportDeskNode returned = ReportDeskData.AddFile(CATEGORY, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.PDF, user);
+			ReportDeskNode returned = ReportDeskData.AddFile(CATEGORY, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 			returned.Title = Path.GetFileName(filename);
 			returned.Code = Path.GetFileNameWithoutExtension(filename);
 			ReportDeskData.UpdateNode(returned, user);
@@ -172,7 +172,7 @@ namespace Agora.ReportDesk.Documents.PDF
 				throw new Exception("Nothing to display");
 			}
 			int nodeID = int.Parse(displayID);
-			ReportDeskNode node = ReportDeskData.GetNode(nodeID, CATEGORY, user, ReportDeskSecurity.SecurityModes.ReadOnly);
+			ReportDeskNode node = ReportDeskData.GetNode(nodeID, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
 			// Only the last part of the title becomes the file name, and ".pdf" is added when it
 			// is missing, for example "Report" becomes "Report.pdf". A null title gives just
@@ -182,7 +182,7 @@ namespace Agora.ReportDesk.Documents.PDF
 			{
 				filename += FILEEXTENSION;
 			}
-			ReportDeskCommon.WriteDataToFile(blob.GetBinaryData("BLOB_PASSWORD_PLACEHOLDER"), imagePath + filename);
+			ReportDeskCommon.WriteDataToFile(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"), imagePath + filename);
 			// The iframe path must match the folder that imagePath points to for this session; the
 			// name is escaped so spaces and symbols survive in the URL.
 			returnValue = "<iframe src=\"Images/SessionBased/" + sessionID + "/" + Uri.EscapeDataString(filename) + "\" width=100% height=100%></iframe>";
@@ -197,7 +197,7 @@ namespace Agora.ReportDesk.Documents.PDF
 				throw new Exception("Failed To Find Tree Node");
 			}
 			int nodeID = int.Parse(displayID);
-			return ReportDeskData.GetNode(nodeID, CATEGORY, user, ReportDeskSecurity.SecurityModes.ReadOnly);
+			return ReportDeskData.GetNode(nodeID, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 
 		}
 
@@ -260,7 +260,7 @@ namespace Agora.ReportDesk.Documents.PDF
 				+ ReportDeskCommon.UniqueID() 
 				+ FILEEXTENSION;
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-			ReportDeskCommon.WriteDataToFile(blob, actualPDF, "BLOB_PASSWORD_PLACEHOLDER");
+			ReportDeskCommon.WriteDataToFile(blob, actualPDF, "BLOB_SECURITY_PASSWORD_PLACEHOLDER");
 
 			helper.startPage();
 				helper.startBody(0,0,0,0);

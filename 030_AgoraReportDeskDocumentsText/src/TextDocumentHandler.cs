@@ -10,7 +10,6 @@ using System.Xml;
 using Agora.Common.Base;  
 using Agora.ReportDesk.Data;
 using Agora.ReportDesk.Common;
-using Agora.ReportDesk.Common.Portal;
 
 using Agora.ReportDesk.Documents.Text.Forms;
 using Agora.ReportDesk.Documents.Publishing;
@@ -27,7 +26,7 @@ namespace Agora.ReportDesk.Documents.Text
 		public const string  FILE_EXTENSIONS = ".txt";
 		public const string  IconKey      = "TextDocumentIcon";
 
-		private const string BLOB_KEY = "BLOB_KEY_PLACEHOLDER";
+		private const string BLOB_KEY = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
 
 		#region Installation Details
 		public override string DocumentHandlerDeveloper
@@ -72,7 +71,7 @@ namespace Agora.ReportDesk.Documents.Text
 
 		public override System.Drawing.Icon GetIcon(ReportDeskNode node, ReportDeskUser user)
 		{
-			return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Text.Icons.TextFile.ico")).FindIcon(CommonIconStyle.LargeColour16);
+			return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Text.Icons.TextFile.ico")).FindIcon(CommonIconStyle.TrueColour16);
 		}
 
 		public override ReportDeskNode AddFile(string filename, int parentNodeID, ReportDeskUser user)
@@ -88,7 +87,7 @@ namespace Agora.ReportDesk.Documents.Text
 			}
 
 			//Create the Node, and BLOB, using the information provided
-			ReportDeskNode nNode = ReportDeskData.AddFile(CATEGORY, parentNodeID, (short) ReportDeskSecurity.SecurityModes.DefaultRead, (short) ReportDeskSecurity.SecurityModes.DefaultWrite, filename, ReportDeskBlob.MediaTypes.Binary, user);
+			ReportDeskNode nNode = ReportDeskData.AddFile(CATEGORY, parentNodeID, (short) ReportDeskSecurity.SecurityModes.Read, (short) ReportDeskSecurity.SecurityModes.CanModify, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 
 			//Set the Title of it to the filename
 			nNode.Title= System.IO.Path.GetFileName(filename);
@@ -146,7 +145,7 @@ namespace Agora.ReportDesk.Documents.Text
 			//This is the reverse of the function SaveFileHere(). The repository BLOB should be replaced by the file data found at 'filename'
 			ReportDeskBlob blob;
 			blob = ReportDeskData.GetBlob(node.BlobID, node.Category, user);
-			blob.SetBinaryData(ReportDeskBlob.MediaTypes.Binary, ReportDeskCommon.GetBinaryData(filename));
+			blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile, ReportDeskCommon.GetBinaryData(filename));
 			ReportDeskData.UpdateBlob(blob, user);
 		}
 		#endregion
@@ -453,7 +452,7 @@ namespace Agora.ReportDesk.Documents.Text
 			helper.add("</DIV>");
 			helper.endPage();
 
-			blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Binary, System.Text.Encoding.UTF8.GetBytes(helper.ToString()), 0);
+			blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, System.Text.Encoding.UTF8.GetBytes(helper.ToString()), 0);
 			ReportDeskData.AddBlob(blob, user);
 
 			//Remove any old publishing information
@@ -680,10 +679,10 @@ namespace Agora.ReportDesk.Documents.Text
 
 		public override ReportDeskNode CreateNew(string title, int parentNodeID, ReportDeskUser user)
 		{
-			ReportDeskNode rdn = new ReportDeskNode(CATEGORY, parentNodeID, (short)ReportDeskSecurity.SecurityModes.DefaultRead, (short)ReportDeskSecurity.SecurityModes.DefaultWrite);
+			ReportDeskNode rdn = new ReportDeskNode(CATEGORY, parentNodeID, (short)ReportDeskSecurity.SecurityModes.Read, (short)ReportDeskSecurity.SecurityModes.CanModify);
 			rdn.Title = title;
 
-			ReportDeskBlob rdb = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Binary, new byte[] {}, 0);
+			ReportDeskBlob rdb = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, new byte[] {}, 0);
 			ReportDeskData.AddNodeAndBlob(rdn, rdb, user);
 			return rdn;
 		}

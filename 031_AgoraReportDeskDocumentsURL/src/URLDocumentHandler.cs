@@ -12,7 +12,6 @@ namespace Agora.ReportDesk.Documents.URL
 
 	using Agora.ReportDesk.Data;
 	using Agora.ReportDesk.Common;
-	using Agora.ReportDesk.Common.Resources.XPList;
 
 	/// <summary>
 	/// Summary description for URLDocumentHandler.
@@ -97,7 +96,7 @@ namespace Agora.ReportDesk.Documents.URL
 			}
 
 			// Store URL as a BLOB
-			ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.mtPlainText, item.ToBytes(), 0);
+			ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, item.ToBytes(), 0);
 			ReportDeskData.AddBlob(blob, user);
 
 			// Create a new ReportDeskData node
@@ -114,7 +113,7 @@ namespace Agora.ReportDesk.Documents.URL
 		{
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, Category, user);
 
-			return URLItem.FromBytes(blob.GetBinaryData("@Rf" + 215 + 5 + "\";æu-@G2gd"));
+			return URLItem.FromBytes(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"));
 		}
 
 		public override string GetIconStoreKey(ReportDeskNode node, ReportDeskUser user)
@@ -225,7 +224,7 @@ namespace Agora.ReportDesk.Documents.URL
 			item.URL = dlgURL.SelectedURL;
 
 			// Store URL as a BLOB
-			ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.mtPlainText, item.ToBytes(), 0);
+			ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, item.ToBytes(), 0);
 			ReportDeskData.AddBlob(blob, user);
 
 			// Create a new ReportDeskData node
@@ -268,7 +267,7 @@ namespace Agora.ReportDesk.Documents.URL
 		public override ReportDeskNode GetPortalTreeNode(NameValueCollection queryString, ReportDeskUser user, int index)
 		{
 			int nodeId = int.Parse(queryString["DisplayID"]);
-			return ReportDeskData.GetNode(nodeId, CATEGORY, user, ReportDeskSecurity.SecurityModes.ReadAccess);
+			return ReportDeskData.GetNode(nodeId, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 		}
 
 		/// <summary>
@@ -277,7 +276,7 @@ namespace Agora.ReportDesk.Documents.URL
 		public override string GetPortalHtml(NameValueCollection queryString, string imagePath, string sessionID, ReportDeskUser user, int pageAcross, int pageDown, bool returnBaseHTML)
 		{
 			int nodeId = int.Parse(queryString["DisplayID"]);
-			ReportDeskNode node = ReportDeskData.GetNode(nodeId, CATEGORY, user, ReportDeskSecurity.SecurityModes.ReadAccess);
+			ReportDeskNode node = ReportDeskData.GetNode(nodeId, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 			URLItem item = GetItem(node, user);
 
 			StringBuilder sb = new StringBuilder();

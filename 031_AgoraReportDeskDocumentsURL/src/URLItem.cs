@@ -91,7 +91,16 @@ namespace Agora.ReportDesk.Documents.URL
 		{
 			get
 			{
-                IntPtr icon = URLItem.ExtractIcon(System.Runtime.InteropServices.Marshal.GetHINSTANCE(Assembly.GetExecutingAssembly().GetModules()[0]), Environment.SystemDirectory + URLDefaultIconResource, 0);
+                IntPtr icon;
+				try
+				{
+					icon = URLItem.ExtractIcon(System.Runtime.InteropServices.Marshal.GetHINSTANCE(Assembly.GetExecutingAssembly().GetModules()[0]), Environment.SystemDirectory + URLDefaultIconResource, 0);
+				}
+				catch (DllNotFoundException)
+				{
+					// no shell32 (and no url.dll) off Windows: the system's application icon
+					return SystemIcons.Application;
+				}
 				Icon retVal = Icon.FromHandle(icon);
 				return retVal;
 			}

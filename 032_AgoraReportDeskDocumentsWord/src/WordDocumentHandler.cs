@@ -8,6 +8,7 @@ using System.Drawing;
 using System.Reflection;
 
 using Agora.Common.Base;
+using Agora.Common.Alert;
 using Agora.Common.Alert.Tasks;
 using Agora.ReportDesk.Common;
 using Agora.ReportDesk.Data;
@@ -15,8 +16,7 @@ using Agora.ReportDesk.Documents.Publishing;
 using Agora.ReportDesk.Documents.Alert;
 using Agora.ReportDesk.Documents.Word.Forms;
 using Agora.ReportDesk.Documents.Word.Publishing;
-using Agora.ReportDesk.Portal.Common;
-using Agora.ReportDesk.Common.ReportDeskSecurity;
+using static Agora.ReportDesk.Common.ReportDeskSecurity;
 
 namespace Agora.ReportDesk.Documents.Word
 {
@@ -26,7 +26,7 @@ namespace Agora.ReportDesk.Documents.Word
 		public const int CATEGORY = 100600;
 		#endregion
 		private const string FILE_EXTENSIONS = ".doc|.rtf";
-		private const string BLOB_TOKEN = "<BLOB_TOKEN_PLACEHOLDER>";
+		private const string BLOB_TOKEN = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
 
 		#region Icon Constants
 		private enum WordIcons
@@ -65,13 +65,13 @@ namespace Agora.ReportDesk.Documents.Word
 			case WordNodeTypes.WordDocument:
 			case WordNodeTypes.ArchivedWordDocument:
 			case WordNodeTypes.PublishedWordDocument:
-				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Word.ico")).FindIcon()); 
+				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Word.ico")).FindIcon(CommonIconStyle.Xp16)); 
 			case WordNodeTypes.RichTextDocument:
 			case WordNodeTypes.ArchivedRichTextDocument:
 			case WordNodeTypes.PublishedRichTextDocument:
-				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.RTF.ico")).FindIcon()); 
+				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.RTF.ico")).FindIcon(CommonIconStyle.Xp16)); 
 			case WordNodeTypes.Archives:
-				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Archives.ico")).FindIcon()); 
+				return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Archives.ico")).FindIcon(CommonIconStyle.Xp16)); 
 			default:
 				throw new Exception("Unknown Word Node Type - Cannot get dynamic icon");
 			}
@@ -91,7 +91,7 @@ namespace Agora.ReportDesk.Documents.Word
 			{
 				nodeType = (short)WordNodeTypes.RichTextDocument;
 			}
-			ReportDeskNode node = ReportDeskData.AddFile(CATEGORY, parentNodeID, nodeType, (short) DocumentCommonNodeTypes.Standard, filename, ReportDeskBlob.MediaTypes.WordDocument, user);
+			ReportDeskNode node = ReportDeskData.AddFile(CATEGORY, parentNodeID, nodeType, (short) DocumentCommonNodeTypes.Standard, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 			node.Title = Path.GetFileName(filename);
 			node.Code = HTMLProtect(node.Title);
 			ReportDeskData.UpdateNode(node, user);
@@ -152,7 +152,7 @@ namespace Agora.ReportDesk.Documents.Word
 			ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
 			// The blob is replaced wholesale with the new file's bytes. Existing published
 			// children are not regenerated here.
-			blob.SetBinaryData(ReportDeskBlob.MediaTypes.Binary, ReportDeskCommon.GetBinaryData(filename));
+			blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile, ReportDeskCommon.GetBinaryData(filename));
 			ReportDeskData.UpdateBlob(blob, user);
 		}
 		/// <summary>
@@ -311,7 +311,7 @@ namespace Agora.ReportDesk.Documents.Word
 					{
 						throw new Exception("No information about parent node");
 					}
-					return (ReportDeskData.GetNode(node.Link2ID, CATEGORY, user, SecurityModes.NodeCheck));
+					return (ReportDeskData.GetNode(node.Link2ID, CATEGORY, user, SecurityModes.Read));
 			}
 		}
 		
@@ -330,7 +330,7 @@ namespace Agora.ReportDesk.Documents.Word
 					PublishingOptions options = PublishingOptions.FromBuffer(lastPublishBuffer, defaultSettings);
 					// Colons are stripped from the timestamp, presumably so the name stays usable
 					// where colons are not allowed.
-					options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.DateTimeComplete, DateTime.Now).Replace(":","") + " - " + node.Title;
+					options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.Unknown, DateTime.Now).Replace(":","") + " - " + node.Title;
 					return options;
 				}
 			}
@@ -339,7 +339,7 @@ namespace Agora.ReportDesk.Documents.Word
 			if (ReportDeskData.NodeHasChildren(node.NodeID))
 			{
 				publishingOptions.ArchiveData = true;
-				publishingOptions.ArchiveName = "Auto Archive " + ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.DateTimeComplete, DateTime.Now);
+				publishingOptions.ArchiveName = "Auto Archive " + ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.Unknown, DateTime.Now);
 			}
 			return publishingOptions;
 		}
@@ -354,7 +354,7 @@ namespace Agora.ReportDesk.Documents.Word
 				if (republish)
 				{
 					PublishingOptions options = PublishingOptions.FromBuffer(lastPublishBuffer, defaultSettings);
-					options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.DateTimeComplete, DateTime.Now).Replace(":","") + " - " + node.Title;
+					options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.Unknown, DateTime.Now).Replace(":","") + " - " + node.Title;
 					return options;
 				}
 			}
@@ -370,7 +370,7 @@ namespace Agora.ReportDesk.Documents.Word
 				}
 				if (result == DialogResult.Yes)
 				{
-					try { publishingOptions.ArchiveName = InputBox.Show(ReportDeskCommon.ReportDeskTitle, this.TranslateValue(new TranslationRequest("@ARCHIVE_NAME"), "Archive Name"), ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.DateTimeComplete, DateTime.Now).Replace(":","") + " - " + node.Title, false, this.TranslateValue(new TranslationRequest("@OK&"), "OK&"), this.TranslateValue(new TranslationRequest("@CANCEL&"), "Cancel&"), null); }
+					try { publishingOptions.ArchiveName = InputBox.Show(ReportDeskCommon.ReportDeskTitle, this.TranslateValue(new TranslationRequest("@ARCHIVE_NAME"), "Archive Name"), ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.Unknown, DateTime.Now).Replace(":","") + " - " + node.Title, false, this.TranslateValue(new TranslationRequest("@OK&"), "OK&"), this.TranslateValue(new TranslationRequest("@CANCEL&"), "Cancel&"), null); }
 					catch  (Exception) 
 					{ 
 						throw new Exception(this.TranslateValue(new TranslationRequest("@PUBLISH_CANCEL"), "Publishing Cancelled"));
@@ -393,7 +393,7 @@ namespace Agora.ReportDesk.Documents.Word
 			ReportDeskNode newNode = null ;
 			int newArchiveID = 0;
 			// If several Archived* children exist, the last one in list order wins.
-			List<ReportDeskNode> children = ReportDeskData.GetChildNodes(node.NodeID, user, SecurityModes.NodeCheck);
+			List<ReportDeskNode> children = ReportDeskData.GetChildNodes(node.NodeID, user, SecurityModes.Read);
 			for (int i = 0; i < children.Count; i ++)
 			{
 				if ((children[i].NodeType == (int) WordNodeTypes.ArchivedRichTextDocument) || (children[i].NodeType == (int) WordNodeTypes.ArchivedWordDocument) )
@@ -506,7 +506,7 @@ namespace Agora.ReportDesk.Documents.Word
 				// swaps it for its own folder: empty for the local preview, and the session image
 				// path for the portal.
 				str = str.Replace(appendFile + "_Images/", "[AUTOGENPATH]" + appendFile + "_Images/" );
-				blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Binary, Encoding.UTF8.GetBytes(str), 0);
+				blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(str), 0);
 				File.Delete(textControlSaveSettings.SavedFile);
 
 				short NodeType = 0;
@@ -536,7 +536,7 @@ namespace Agora.ReportDesk.Documents.Word
 							// must tolerate a missing "Word Image i" attribute.
 							try 
 							{
-								blob = new ReportDeskBlob(CATEGORY,ReportDeskBlob.MediaTypes.Binary, ReportDeskCommon.GetBinaryData(files[i]),0);
+								blob = new ReportDeskBlob(CATEGORY,ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(files[i]),0);
 								ReportDeskData.AddBlob(blob, user);
 								// The attribute value holds the image blob ID, and Other holds the
 								// relative file name. Preview and portal write each image back to
@@ -594,12 +594,12 @@ namespace Agora.ReportDesk.Documents.Word
 			ReportDeskNode node;
 			if (nodeID == null)
 			{
-				node = ReportDeskData.FindNode(CATEGORY, new string[] {"NodeType", "Link2ID"}, new string[] {"=", "="}, new string[] {nodeType, nodeLink}, user, SecurityModes.NodeCheck);
+				node = ReportDeskData.FindNode(CATEGORY, new string[] {"NodeType", "Link2ID"}, new string[] {"=", "="}, new string[] {nodeType, nodeLink}, user, SecurityModes.Read);
 			}
 			else
 			{
 				// A NodeID that is not numeric makes int.Parse throw.
-				node = ReportDeskData.GetNode(int.Parse(nodeID), CATEGORY, user, SecurityModes.NodeCheck);
+				node = ReportDeskData.GetNode(int.Parse(nodeID), CATEGORY, user, SecurityModes.Read);
 			}
 			WordNodeTypes wNodeType =(WordNodeTypes) node.NodeType;
 			switch (wNodeType)
@@ -656,9 +656,9 @@ namespace Agora.ReportDesk.Documents.Word
 			string nodeID = queryString["TreeNodeID" + index];
 			if (nodeID == null)
 			{
-				return ReportDeskData.FindNode(CATEGORY, new string[] {"NodeType", "Link2ID"}, new string[] {"=", "="}, new string[] {nodeType, nodeLink}, user, SecurityModes.NodeCheck);
+				return ReportDeskData.FindNode(CATEGORY, new string[] {"NodeType", "Link2ID"}, new string[] {"=", "="}, new string[] {nodeType, nodeLink}, user, SecurityModes.Read);
 			}
-			return ReportDeskData.GetNode(int.Parse(nodeID), CATEGORY, user, SecurityModes.NodeCheck);
+			return ReportDeskData.GetNode(int.Parse(nodeID), CATEGORY, user, SecurityModes.Read);
 		}
 
 		public override bool GetPortalNodeLinkable(ReportDeskNode node, ReportDeskUser user)
@@ -770,7 +770,7 @@ namespace Agora.ReportDesk.Documents.Word
 			task.Filename = node.Title;
 			task.PublishEnabled = true;
 			
-			Agora.Common.Alert.Tasks.Alert_Task t = new Agora.Common.Alert.Tasks.Alert_Task(ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
+			Agora.Common.Alert.Tasks.Alert_Task t = new Agora.Common.Alert.Tasks.Alert_Task((double)ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
 			t.AllowOtherUserAccess = true;
 			t.CreatedBy = user.UserName;
 			t.Description = node.Title;  
@@ -833,7 +833,7 @@ namespace Agora.ReportDesk.Documents.Word
 			switch (menuItem.Key)
 			{
 				case "Re-Extract":
-					ret = new Alert_Task(ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
+					ret = new Alert_Task((double)ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
 					ret.Description = node.Title + " NetEnteprise Publish Task";
 					Alert_Task_Word newAW = new Alert_Task_Word() ;
 					ret.Processes.AddNew(newAW);
@@ -852,7 +852,7 @@ namespace Agora.ReportDesk.Documents.Word
 		#region Creating
 		public override string CreatableName{get{return "Word Document";}}
 		public override string CreatedFileExtension {get{return ".doc";}}
-		public override Image CreateIcon { get {return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Word.ico")).FindIcon()).ToBitmap(); } }
+		public override Image CreateIcon { get {return (new CommonIconManager(base.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Word.Icons.Word.ico")).FindIcon(CommonIconStyle.Xp16)).ToBitmap(); } }
 		public override bool IsCreatable{get{return true;}}
 		public override bool LaunchAfterCreate{get{return true;}}
 		/// <summary>
@@ -875,7 +875,7 @@ namespace Agora.ReportDesk.Documents.Word
 				readInt = str.ReadByte();
 			}
 
-			ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.WordDocument, memStream.ToArray(), 0);
+			ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, memStream.ToArray(), 0);
 			ReportDeskNode node = new ReportDeskNode(CATEGORY, parentNodeID, (short) WordNodeTypes.WordDocument, (short) DocumentCommonNodeTypes.Standard);
 			node.Title = title;
 			node.Code = title;

@@ -38,15 +38,15 @@ namespace Agora.ReportDesk.Documents.PowerPoint
         {
             switch (node.NodeType)
             {
-                case (int)PowerPointNodeTypes.PublishedSlide: return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream(typeof(PowerPointDocumentHandler), "Icons.PowerPointPublished.ico")).FindIcon(CommonIconStyle.Small);
-                case (int)PowerPointNodeTypes.PresenationFile: return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream(typeof(PowerPointDocumentHandler), "Icons.PowerPoint.ico")).FindIcon(CommonIconStyle.Small);
+                case (int)PowerPointNodeTypes.PublishedSlide: return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream(typeof(PowerPointDocumentHandler), "Icons.PowerPointPublished.ico")).FindIcon(CommonIconStyle.Xp16);
+                case (int)PowerPointNodeTypes.PresenationFile: return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream(typeof(PowerPointDocumentHandler), "Icons.PowerPoint.ico")).FindIcon(CommonIconStyle.Xp16);
                 default:
                     throw new Exception("Unknown PowerPoint Node Type");
             }
         }
         public override ReportDeskNode AddFile(string filename, int parentNodeID, ReportDeskUser user)//If This Returns Non Null Then You Also Did A Copy To Blob
         {
-            ReportDeskNode node = ReportDeskData.AddFile(CATEGORY, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.Excel, user);
+            ReportDeskNode node = ReportDeskData.AddFile(CATEGORY, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
             node.Title = Path.GetFileName(filename);
             node.Code = Path.GetFileNameWithoutExtension(filename);
             ReportDeskData.UpdateNode(node, user);
@@ -99,7 +99,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
         public override void SaveFileHere(string filename, ReportDeskNode node, ReportDeskUser user)
         {
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
-            ReportDeskCommon.WriteDataToFile(blob, filename, ReportDeskCommon.STANDARD_XOR_KEY);
+            ReportDeskCommon.WriteDataToFile(blob, filename, "BLOB_SECURITY_PASSWORD_PLACEHOLDER");
         }
 
         public override bool GetIsUpdateable(ReportDeskNode node, ReportDeskUser user)
@@ -115,7 +115,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
         public override void UpdateWithFile(string filename, ReportDeskNode node, ReportDeskUser user)
         {
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
-            blob.SetBinaryData(ReportDeskBlob.MediaTypes.Excel, ReportDeskCommon.GetBinaryData(filename));
+            blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile, ReportDeskCommon.GetBinaryData(filename));
             ReportDeskData.UpdateBlob(blob, user);
         }
 
@@ -127,7 +127,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
         public override byte[] GetLaunchableFile(ReportDeskNode node, ReportDeskUser user)
         {
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
-            return blob.GetBinaryData(ReportDeskCommon.STANDARD_XOR_KEY);
+            return blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER");
         }
 
         public override bool GetSupportsSubPublishing(ReportDeskNode node, ReportDeskUser user)
@@ -143,7 +143,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                     return node;
 
                 case (int)PowerPointNodeTypes.PublishedSlide:
-                    return ReportDeskData.GetNode(node.Link2ID, CATEGORY, user, ReportDeskSecurity.SecurityModes.View);
+                    return ReportDeskData.GetNode(node.Link2ID, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 
                 default:
                     throw new Exception("Unknown Node Type");
@@ -202,7 +202,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                 ReportDeskBlob blob = null;
                 ReportDeskNode nodeSlide = null;
 
-                List<ReportDeskNode> al = ReportDeskData.GetChildNodes(node.NodeID, user, ReportDeskSecurity.SecurityModes.View);
+                List<ReportDeskNode> al = ReportDeskData.GetChildNodes(node.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
 
                 //CREATE TMP NODE
                 tmpNode = new ReportDeskNode(CATEGORY, -1, 0, 0);
@@ -214,7 +214,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                 blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
 
                 //CREATE TMP FILE
-                fileName = ReportDeskCommon.WriteDataToTempFile(blob.GetBinaryData(ReportDeskCommon.STANDARD_XOR_KEY),
+                fileName = ReportDeskCommon.WriteDataToTempFile(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"),
                     ReportDeskCommon.UniqueID() + FILEEXTENSIONS);
 
                 destDir = System.IO.Path.GetTempPath() + ReportDeskCommon.UniqueID() + @"\";
@@ -249,7 +249,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                 for (int i = 1; i <= cl.SlideCount; i++)
                 {
                     ContentTitle = cl.GetSlideNameAt((short)i);
-                    blob = ReportDeskData.AddBlob(CATEGORY, destDir + "SlideImg" + i + ".jpg", 0, ReportDeskBlob.MediaTypes.Excel, user);
+                    blob = ReportDeskData.AddBlob(CATEGORY, destDir + "SlideImg" + i + ".jpg", 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 
                     nodeSlide = new ReportDeskNode(CATEGORY, tmpNode.NodeID, 1, 0);
                         nodeSlide.Title = ContentTitle;
@@ -268,7 +268,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
 
                 //CLEAN UP RESULTS
 
-                List<ReportDeskNode> alChilderns = ReportDeskData.GetChildNodes(tmpNode.NodeID, user, ReportDeskSecurity.SecurityModes.View);
+                List<ReportDeskNode> alChilderns = ReportDeskData.GetChildNodes(tmpNode.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
                 foreach (ReportDeskNode childrenNode in alChilderns)
                 {
                     childrenNode.Move(node.NodeID);
@@ -306,7 +306,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                 ReportDeskBlob blob = null;
 
                 blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
-                tmpFilename = ReportDeskCommon.WriteDataToTempFile(blob.GetBinaryData(ReportDeskCommon.STANDARD_XOR_KEY), ReportDeskCommon.UniqueID() + ".jpg");
+                tmpFilename = ReportDeskCommon.WriteDataToTempFile(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"), ReportDeskCommon.UniqueID() + ".jpg");
 
                 _frmPreview.LoadImage(tmpFilename);
                 
@@ -353,7 +353,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
 
             //PowerPoint Branch
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, CATEGORY, user);
-            ReportDeskCommon.WriteDataToFile(blob, imagePath + node.Code + ".jpg", ReportDeskCommon.STANDARD_XOR_KEY);
+            ReportDeskCommon.WriteDataToFile(blob, imagePath + node.Code + ".jpg", "BLOB_SECURITY_PASSWORD_PLACEHOLDER");
 
             StringBuilder sb = new StringBuilder();
             sb.Append(@"<DIV style=""background-color:" + ColorTranslator.ToHtml(SystemColors.Control) + @";text-align:center;vertical-align:middle;width:100%;height:100%;"" />" + "\r\n");

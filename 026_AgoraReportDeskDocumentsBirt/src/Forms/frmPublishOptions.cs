@@ -7,6 +7,7 @@ using Agora.ReportDesk.Common;
 using Agora.Gateway;
 using Agora.Common.Base;
 using Agora.Engine;
+using csAgora = Agora.Gateway.csAgora;
 using System.Net;
 
 namespace Agora.ReportDesk.Documents.Birt.Forms
@@ -321,7 +322,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
                     string responseCode = "";
                    
 
-                    if (_engine.Users.Logon(_user.UserName, ReportDeskCommon.DecryptPWD(_user.RealPassword, "<password-key-prefix>" + 12 + "<password-key-suffix>"), csDtoUser.LS_USER_VALIDATE_MODE.LS_VALIDATE_STANDARD, 999999, ref resultBuffer, ref comments) != csDtoUser.LS_USER_VALIDATE.VALIDATION_SUCCESSFUL)
+                    if (_engine.Users.Logon(_user.UserName, ReportDeskCommon.DecryptPWD(_user.RealPassword, "<password-key-prefix>" + 12 + "<password-key-suffix>"), csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 999999, ref resultBuffer, ref comments) != csDtoUser.LS_USER_VALIDATE.OK)
                     {
                         throw new Exception(resultBuffer);
                     }

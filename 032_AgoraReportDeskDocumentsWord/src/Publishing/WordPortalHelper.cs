@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using Agora.ReportDesk.Common.Portal;
 using Agora.ReportDesk.Common;
 
 namespace Agora.ReportDesk.Documents.Word.Publishing

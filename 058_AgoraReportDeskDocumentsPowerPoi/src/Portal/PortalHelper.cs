@@ -32,7 +32,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint.Portal
 			{
 				int nodeID = 0;
 				if (int.TryParse(PPNodeID, out nodeID))
-					return ReportDeskData.GetNode(nodeID, PowerPointDocumentHandler.CATEGORY, user, ReportDeskSecurity.SecurityModes.View);
+					return ReportDeskData.GetNode(nodeID, PowerPointDocumentHandler.CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 				else
 					throw new Exception("Tree Node ID Not A Valid Integer");
 			}
@@ -55,7 +55,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint.Portal
 				new string[] { "Link2ID", KEY_CODE },
 				new string[] { "=", "=" },
 				new string[] { RMP.ToString(), "N'" + strCode.Replace("'", "''") + "'" },
-				user, ReportDeskSecurity.SecurityModes.View);
+				user, ReportDeskSecurity.SecurityModes.Read);
 		}
 
 		public static string GenerateTreeURL(ReportDeskNode node, int index)
@@ -88,7 +88,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint.Portal
 				{
 					int nodeID = 0;
 					if (int.TryParse(PPNodeID, out nodeID))
-						return new ReportDeskResult(ReportDeskData.GetNode(nodeID, PowerPointDocumentHandler.CATEGORY, user, ReportDeskSecurity.SecurityModes.View));
+						return new ReportDeskResult(ReportDeskData.GetNode(nodeID, PowerPointDocumentHandler.CATEGORY, user, ReportDeskSecurity.SecurityModes.Read));
 					else
 						return new ReportDeskResult("Node ID Is Not Valid Integer");
 				}
@@ -111,7 +111,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint.Portal
 					new string[] { "Link2ID", KEY_CODE },
 					new string[] { "=", "=" },
 					new string[] { RMP.ToString(), "'" + strCode.Replace("'", "''") + "'" },
-					user, ReportDeskSecurity.SecurityModes.View));
+					user, ReportDeskSecurity.SecurityModes.Read));
 			}
 			catch (Exception ex)
 			{

@@ -57,7 +57,7 @@ public class Forms_ReportPane : System.Web.UI.Page
             if (!IsPostBack)
             {
                 //Check for direct link via query string
-                string[,] strParameters = Util.GetQueryString(Request);
+                string strParameters = Util.GetQueryString(Request);
                 int iQueryArgCount = Request.QueryString.Count;
                 // A first request with no query string leaves the tree unbuilt.
                 if (iQueryArgCount > 0)

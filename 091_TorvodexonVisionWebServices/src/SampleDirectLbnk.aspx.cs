@@ -12,6 +12,7 @@ using System.Web.UI.WebControls.WebParts;
 using AlnoLix.ServerAPI;
 using AlnoLix.Tools;
 using AlnoLix.Tree;
+using Torvodex.onVision.WSDataProvider;
 using Util = Torvodex.onVision.WebServices.Application.Classes.Util;
 
 namespace Torvodex.onVision.WebServices

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Handlers;
 using Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Handlers.FilterReports;
 using System.Web.Script.Serialization;
 using Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Exceptions;
@@ -18,11 +19,11 @@ namespace Torvodex.onVision.WebServices.Handlers.FilterReports
     internal class RequestHandler : RequestHandlerBase
     {
         public const string METADATAREQUEST_PARAM_NAME = "MetaDataRequest.FilterReports";
-        List<Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Services.Report> _results;
+        List<Report> _results;
 
         public RequestHandler()
         {
-            _results = new List<Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Services.Report>();
+            _results = new List<Report>();
         }
 
         public override string RequestParameterName
@@ -69,7 +70,7 @@ namespace Torvodex.onVision.WebServices.Handlers.FilterReports
         {
             // The result list is reset so that no reports from an earlier call are carried over if
             // this one fails.
-            _results = new List<Dorveren.BI.ApplicationStudio.WebServices.DataContracts.Services.Report>();
+            _results = new List<Report>();
             FilterReportsRequestDefinition definition = RequestDefinition as FilterReportsRequestDefinition;
             ReportMetadatas reportsMetadata;
             FilterReportsCommand command = GetFilterReportCommand(definition);

@@ -1,0 +1,4 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="Torvodex.onVision.WebServices.Default" %>
+<html><head><title>onVision</title></head><body>
+<form id="form1" runat="server">
+</form></body></html>

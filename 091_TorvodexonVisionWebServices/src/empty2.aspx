@@ -1,0 +1,5 @@
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="Torvodex.onVision.WebServices.empty2" %>
+<html><head id="Head1" runat="server"><title>onVision</title></head><body>
+<form id="form1" runat="server">
+<asp:Label ID="lbl_Loading" runat="server" />
+</form></body></html>

@@ -1,0 +1,116 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Net.Http;
+using System.Text;
+using System.Web;
+using System.Web.Script.Serialization;
+using System.Xml.Linq;
+using NUnit.Framework;
+
+namespace Torvodex.onVision.WebServices.Tests
+{
+	[TestFixture]
+	public class WebServicesTests
+	{
+		private const string Target = "\"Repository\":\"Agora\",\"Project\":\"Budget\",\"ReportCatalog\":\"Reports\"";
+		private const string SignOn = ",\"UserName\":\"alice\",\"Password\":\"secret\"";
+
+		private static Dictionary<string, object> Query(HttpClient session, string request, string json)
+		{
+			string url = "QueryMetadataHandler.ashx?" + request + "=" + HttpUtility.UrlEncode(json);
+			using (HttpResponseMessage response = session.GetAsync(url).Result)
+			{
+				string body = response.Content.ReadAsStringAsync().Result;
+				Assert.That(body, Does.StartWith("{"), body);
+				return new JavaScriptSerializer().Deserialize<Dictionary<string, object>>(body);
+			}
+		}
+
+		private static IEnumerable<Dictionary<string, object>> Items(Dictionary<string, object> answer, string name)
+		{
+			Assert.That(answer.ContainsKey(name), Is.True, new JavaScriptSerializer().Serialize(answer));
+			return ((System.Collections.ArrayList)answer[name]).Cast<Dictionary<string, object>>();
+		}
+
+		[Test]
+		public void LogOnThroughDefaultAndEmpty_ThenReportTree()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				string page = WebSite.LogOn(session);
+				StringAssert.DoesNotContain("Exception", page, page);
+				var answer = Query(session, "MetaDataRequest.ReportTree", "{" + Target + ",\"Recursive\":true}");
+				var top = Items(answer, "MetaDataResponse.ReportTree").ToList();
+				CollectionAssert.AreEqual(new[] { "Sales", "Overview" }, top.Select(n => (string)n["Name"]).ToArray());
+				var sales = (System.Collections.ArrayList)top[0]["Children"];
+				Assert.That(sales.Count, Is.EqualTo(3), "Sales: the folder Archive and two reports");
+				var archive = (Dictionary<string, object>)sales[0];
+				Assert.That(((System.Collections.ArrayList)archive["Children"]).Count, Is.EqualTo(1), "Archive: one report, loaded on demand");
+			}
+		}
+
+		[Test]
+		public void FilterReports_ByVariableValue_BelowTheFolder()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				string json = "{" + Target + SignOn + ",\"FolderUniqueName\":\"Sales\",\"Criteria\":[{\"VariableName\":\"Region\",\"VariableValue\":\"north\",\"Type\":1}]}";
+				var reports = Items(Query(session, "MetaDataRequest.FilterReports", json), "MetaDataResponse.FilterReports").ToList();
+				CollectionAssert.AreEquivalent(new[] { "Revenue", "Revenue 2025" }, reports.Select(r => (string)r["Name"]).ToArray());
+				StringAssert.Contains("reportGUID=20000000-0000-0000-0000-000000000001", (string)reports.First(r => (string)r["Name"] == "Revenue")["Url"]);
+			}
+		}
+
+		[Test]
+		public void FilterReports_WithoutReportCatalog_IsRefused()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				var answer = Query(session, "MetaDataRequest.FilterReports", "{\"Repository\":\"Agora\",\"FolderUniqueName\":\"Sales\"}");
+				Assert.That(answer.ContainsKey("MetaDataResponse.Exception"), Is.True);
+			}
+		}
+
+		private static XElement Soap(HttpClient session, string operation, string body)
+		{
+			const string ns = "http://Dorveren.PM.ApplicationStudio.WebServices.ScheduledTasks";
+			string envelope = "<s:Envelope xmlns:s=\"http://schemas.xmlsoap.org/soap/envelope/\"><s:Body><" + operation + " xmlns=\"" + ns + "\">"
+				+ body + "</" + operation + "></s:Body></s:Envelope>";
+			var content = new StringContent(envelope, Encoding.UTF8, "text/xml");
+			content.Headers.Add("SOAPAction", "\"" + ns + "/ScheduledTasksService/" + operation + "\"");
+			using (HttpResponseMessage response = session.PostAsync("ScheduledTasksService.svc", content).Result)
+			{
+				string text = response.Content.ReadAsStringAsync().Result;
+				Assert.That(text, Does.Contain("Envelope"), System.Text.RegularExpressions.Regex.Match(text, "<h1>.*?</h1>|<h2[^>]*>[^<]*</h2>|<pre[^>]*>[\\s\\S]{0,1500}").Value);
+				return XElement.Parse(text);
+			}
+		}
+
+		[Test]
+		public void ScheduledTasks_ListAndDelete()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				WebSite.LogOn(session);
+				XElement list = Soap(session, "GetScheduledTasks", string.Empty);
+				var names = list.Descendants().Where(e => e.Name.LocalName == "LocalizedName").Select(e => e.Value).ToList();
+				CollectionAssert.Contains(names, "Weekly margin", list.ToString());
+
+				XElement deleted = Soap(session, "DeleteScheduledTask", "<taskId>30000000-0000-0000-0000-000000000002</taskId>");
+				Assert.That(deleted.Descendants().First(e => e.Name.LocalName == "DeleteScheduledTaskResult").Value, Is.EqualTo("true"));
+				list = Soap(session, "GetScheduledTasks", string.Empty);
+				CollectionAssert.DoesNotContain(list.Descendants().Where(e => e.Name.LocalName == "LocalizedName").Select(e => e.Value).ToList(), "Weekly margin");
+			}
+		}
+
+		[Test]
+		public void ScheduledTasks_WithoutLogOn_FaultUserIsNotLoggedIn()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				XElement answer = Soap(session, "GetScheduledTasks", string.Empty);
+				Assert.That(answer.Descendants().Any(e => e.Name.LocalName == "UserIsNotLoggedInFault"), Is.True, answer.ToString());
+			}
+		}
+	}
+}

@@ -835,7 +835,7 @@ namespace Agora.DataProvider.V20
                 throw new Exception("Invalid Table code");
             }
 
-            csDtoQueryItem query = new csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.MANDATORY_FILTERS, productCode, "");
+            csDtoQueryItem query = new csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, productCode, "");
             superfieldCode = getSuperfieldCode(comm, query);
 
             if (superfieldCode != "")
@@ -998,7 +998,7 @@ namespace Agora.DataProvider.V20
                 throw new Exception("Invalid Table code");
             }
 
-            csDtoQueryItem query = new csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.AGORA_TABNAME, productCode, "");
+            csDtoQueryItem query = new csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, productCode, "");
 
             if (superfieldCode != "")
             {

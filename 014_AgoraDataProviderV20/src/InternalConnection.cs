@@ -12,6 +12,7 @@ using LS_APPLICATION = Agora.Engine.csEngineConstants.LS_APPLICATION;
 using LS_DEBUG_TYPE = Agora.Engine.csEngineConstants.LS_DEBUG_TYPE;
 using LS_USER_VALIDATE = Agora.Engine.csDtoUser.LS_USER_VALIDATE;
 using LS_USER_VALIDATE_MODE = Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE;
+using csAgora = Agora.Gateway.csAgora;
 
 
 namespace Agora.DataProvider.V20
@@ -203,7 +204,7 @@ namespace Agora.DataProvider.V20
 
                 mAgora.System.SilentRunning = true;
                 Log("InternalConnection: Starting Session");
-                if (!mAgora.System.SessionStart(LS_APPLICATION.ASPEN_SERVER, ref err, URL, ""))
+                if (!mAgora.System.SessionStart(LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, ref err, URL, ""))
                 {
                     throw new Exception(err);
                 }
@@ -211,9 +212,9 @@ namespace Agora.DataProvider.V20
                 Log("InternalConnection: Starting Session Complete. SessionId=[" + mSessionId + "]");
 
                 Log("InternalConnection: Logging on user:" + logUser);
-                LS_USER_VALIDATE ReturnCode = mAgora.Users.Logon(UserName, Password, LS_USER_VALIDATE_MODE.VALIDATE_BY_USER_NAME, 0, ref err, ref exc);
+                LS_USER_VALIDATE ReturnCode = mAgora.Users.Logon(UserName, Password, LS_USER_VALIDATE_MODE.NORMAL, 0, ref err, ref exc);
 
-                if (ReturnCode != LS_USER_VALIDATE.USER_VALIDATED)
+                if (ReturnCode != LS_USER_VALIDATE.OK)
                 {
                     throw new Exception("Logon failure for user '" + logUser + "'");
                 }
@@ -228,7 +229,7 @@ namespace Agora.DataProvider.V20
                 {
                     mAgora.Debug.Logging = true;
                 }
-                mAgora.Debug.Log("LsAgConnection.Open", "After Agora Start - Session Active", LS_DEBUG_TYPE.DBG_OTHER);
+                mAgora.Debug.Log("LsAgConnection.Open", "After Agora Start - Session Active", LS_DEBUG_TYPE.IS_INFO);
                 State = ConnectionState.Open;
                 Log("InternalConnection: Vision started successfully");
                 // The language is applied only after a successful start; a failed start leaves the
@@ -403,14 +404,14 @@ namespace Agora.DataProvider.V20
                     case "CHS":
                     case "ZH-CHS":
                     case "ZH-CN":
-                        returnVal = LS_LANGUAGE.CHINESE_SIMPLIFIED;
+                        returnVal = LS_LANGUAGE.CHINESE_S;
                         break;
 
                     case "CHINESE_T":
                     case "CHT":
                     case "ZH-TW":
                     case "ZH-CHT":
-                        returnVal = LS_LANGUAGE.CHINESE_TRADITIONAL;
+                        returnVal = LS_LANGUAGE.CHINESE_T;
                         break;
 
                     case "KOREAN":
@@ -421,7 +422,7 @@ namespace Agora.DataProvider.V20
 
                     case  "PORTUGUESE":
                     case "PO":
-                        returnVal = LS_LANGUAGE.PORTUGESE_BR;
+                        returnVal = LS_LANGUAGE.PORTUGUESE;
                         break;
 
                     case "INDONESIAN":
@@ -436,22 +437,22 @@ namespace Agora.DataProvider.V20
 
                     case "OTHER1":
                     case "O1":
-                        returnVal = LS_LANGUAGE.OTHER1;
+                        returnVal = LS_LANGUAGE.OTHER_1;
                         break;
 
                     case "OTHER2":
                     case "O2":
-                        returnVal = LS_LANGUAGE.OTHER2;
+                        returnVal = LS_LANGUAGE.OTHER_2;
                         break;
 
                     case "OTHER3":
                     case "O3":
-                        returnVal = LS_LANGUAGE.OTHER3;
+                        returnVal = LS_LANGUAGE.OTHER_3;
                         break;
 
                     case "OTHER4":
                     case "O4":
-                        returnVal = LS_LANGUAGE.OTHER4;
+                        returnVal = LS_LANGUAGE.OTHER_4;
                         break;
 
                     // Codes not listed exactly are matched by prefix, for example "fr-CA" gives
@@ -484,11 +485,11 @@ namespace Agora.DataProvider.V20
                         }
                         else if (k.StartsWith("ZH-C"))
                         {
-                            returnVal = LS_LANGUAGE.CHINESE_SIMPLIFIED;
+                            returnVal = LS_LANGUAGE.CHINESE_S;
                         }
                         else if (k.StartsWith("ZH-T"))
                         {
-                            returnVal = LS_LANGUAGE.CHINESE_TRADITIONAL;
+                            returnVal = LS_LANGUAGE.CHINESE_T;
                         }
                         else if (k.StartsWith("KO"))
                         {
@@ -504,7 +505,7 @@ namespace Agora.DataProvider.V20
                         }
                         else if (k.StartsWith("PT"))
                         {
-                            returnVal = LS_LANGUAGE.PORTUGESE_BR;
+                            returnVal = LS_LANGUAGE.PORTUGUESE;
                         }
                         else
                         {

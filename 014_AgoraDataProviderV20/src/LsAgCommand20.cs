@@ -265,7 +265,7 @@ namespace Agora.DataProvider.V20
                     if(!hasBlankRow)
                     {
                         csDtoRecordSetItem lastItem = result.Add();
-                        lastItem.Category = csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.RECORDSET_ROW_CATAGORY_DATA;
+                        lastItem.Category = csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_NORMAL;
                         // The row is sized to ColumnCount. Numeric and boolean columns get 0, text
                         // columns get "", and dates and the other listed types get null. Unlisted
                         // types also stay null, because a new object array starts with all nulls.
@@ -274,23 +274,22 @@ namespace Agora.DataProvider.V20
                         {
                             switch (result.Columns.Item[j].DataType)
                             {
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_INT2:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_INT4:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_BCD:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_REAL:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_F8:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_BOOLNAMED:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DECIMAL:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.Boolean:
                                     ((object[])lastItem.Value)[j] = (int)0;
                                     break;
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_VARCHAR:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_LONGVARCHAR:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LARGE_VARCHAR:
                                     ((object[])lastItem.Value)[j] = "";
                                     break;
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_NDATE:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_NTIME:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_NTIMESTAMP:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_NPATTERN:
-                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_VARTYPE_NBIGINT:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIMESTAMP:
+                                case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_DATATYPE_INT64:
                                     ((object[])lastItem.Value)[j] = null;
                                     break;
                             }

@@ -5,6 +5,7 @@ using System.Data;
 using System.Data.Common;
 using Agora.Engine;
 using Agora.Gateway;
+using LS_QUERY_FEEDBACK_CATEGORY = Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT;
 
 namespace Agora.DataProvider.V20
 {
@@ -149,7 +150,7 @@ namespace Agora.DataProvider.V20
 
                             string prod = restrictionValues[0];
 
-                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_SUPERFIELD_VALUES, prod,"");
+                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, prod,"");
 
                             string superField;
                             // The superfield code comes from the product's mandatory filters
@@ -210,7 +211,7 @@ namespace Agora.DataProvider.V20
                             String superFieldCode = superFieldValue.Split('-')[1];
                             String prodBranch = superFieldValue.Split('-')[2];
 
-                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_SUPERFIELD_VALUES, product, "");
+                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, product, "");
                             // The superfield part given by the caller is replaced by the engine's
                             // own code. Only the product and branch parts of the restriction are
                             // actually used.
@@ -251,7 +252,7 @@ namespace Agora.DataProvider.V20
                         String product1 = pTable.Split('-')[0];
                         String pBranch = pTable.Split('-')[2];
                         String pSuperfield = pTable.Split('-')[1];
-                        mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_SUPERFIELD_VALUES, product1, "");
+                        mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, product1, "");
                         pSuperfield = this.getSuperfieldCode(mQry);
 
                         // The branch is applied as a filter only when the product has a mandatory
@@ -281,7 +282,7 @@ namespace Agora.DataProvider.V20
                                 // in the full tree list, so ordinals can have gaps where non-field
                                 // nodes sit.
                                 for (int i = 0; (i < trees.Item.Length); i = (i + 1)) {
-                                    if (trees.Item[i].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.LS_NC_FIELD) {
+                                    if (trees.Item[i].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.FIELD) {
                                         // Every column is reported as a nullable nvarchar with
                                         // zero precision and scale. The real engine type is
                                         // supplied only later, through the result schema.
@@ -312,7 +313,7 @@ namespace Agora.DataProvider.V20
                                     }
                                     else {
                                         for (int j = 0; (j < trees.Item.Length); j = (j + 1)) {
-                                            if (trees.Item[j].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.LS_NC_FIELD && trees.Item[j].Description == restrictionValues[2]) {
+                                            if (trees.Item[j].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.FIELD && trees.Item[j].Description == restrictionValues[2]) {
                                                 dt.Rows.Add(new object[] { "", product1 + "-" + pSuperfield + "-" + pBranch, pColumn, trees.Item[j].Description, Convert.ToString(j), "nvarchar", trees.Item[j].Length, Convert.ToString(0), Convert.ToString(0), "YES", "" });
                                             }
                                         }
@@ -339,7 +340,7 @@ namespace Agora.DataProvider.V20
                             String product_c = pTable_c.Split('-')[0];
                             String pBranch_c = pTable_c.Split('-')[2];
                             String pSuperfield_c = pTable_c.Split('-')[1];
-                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_SUPERFIELD_VALUES, product_c, "");
+                            mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, product_c, "");
                             pSuperfield_c = this.getSuperfieldCode(mQry);
 
                             if (pSuperfield_c != "")
@@ -366,7 +367,7 @@ namespace Agora.DataProvider.V20
                                     }
                                     else {
                                         for (int j = 0; (j < trees.Item.Length); j = (j + 1)) {
-                                            if (trees.Item[j].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.LS_NC_FIELD) {
+                                            if (trees.Item[j].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.FIELD) {
                                                 dt.Rows.Add(new object[] { "", product_c + "-" + pSuperfield_c + "-" + pBranch_c, pColumn_c, trees.Item[j].Description, Convert.ToString(j) });
                                             }
                                         }
@@ -538,7 +539,7 @@ namespace Agora.DataProvider.V20
                     string errorPassword = "";
                     // Any result other than OK fails the open, and the user-side error text
                     // becomes the message.
-                    if (mAgora.Users.Logon(mUsername, mPassword, Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.LS_UV_NORMAL, 0, ref errorUser, ref errorPassword) != Agora.Engine.csDtoUser.LS_USER_VALIDATE.LS_UV_OK) {
+                    if (mAgora.Users.Logon(mUsername, mPassword, Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, ref errorUser, ref errorPassword) != Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK) {
                         throw new Exception(errorUser);
                     }
                 }
@@ -604,16 +605,14 @@ namespace Agora.DataProvider.V20
 
                 mQryFb = this.mAgora.Fenteno.Query.ExecuteSQL(sql, ref recordset);
                 this.mInternalConnection.Log("Page 1 fetch took " + DateTime.Now.Subtract(startfetch).Milliseconds + " milliseconds.)");
-                // A non-null feedback list always means failure. Transport, security, system and
-                // structure errors also mark the session Broken, so the pool can tell it apart
+                // A non-null feedback list always means failure. Transport, security and system
+                // errors also mark the session Broken, so the pool can tell it apart
                 // from a plain query error. All messages are joined into one exception.
                 if (mQryFb.Item != null) {
                     for (int i = 0; (i < mQryFb.Item.Length); i = (i + 1)) {
-                        if ((mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_DTO_ERROR || 
-                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_NEW_STRUCTURE_ERROR ||  
-                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SECURITY ||
-                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SYSTEM_ERROR ||
-                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_TRANSPORT)) {
+                        if ((mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_USER_NOT_LOGGED_ON ||
+                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.IS_ERR_SYSTEM ||
+                             mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_CONNECTION_FAILED)) {
                             mInternalConnection.State = ConnectionState.Broken;
                         }
                         error = error + mQryFb.Item[i].UserMessage + ":" +
@@ -674,7 +673,7 @@ namespace Agora.DataProvider.V20
                     if (mQryFb.Item != null) {
                         this.mAgora.Fenteno.Query.PageHandleClose(Handle);
                         for (int i = 0; (i < mQryFb.Item.Length); i = (i + 1)) {
-                            if (mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_DTO_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_NEW_STRUCTURE_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SECURITY || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SYSTEM_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_TRANSPORT) {
+                            if (mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_USER_NOT_LOGGED_ON || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.IS_ERR_SYSTEM || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_CONNECTION_FAILED) {
                                 this.mInternalConnection.State = ConnectionState.Broken;
                             }
                             error = error + mQryFb.Item[i].UserMessage + ":" + mQryFb.Item[i].DeveloperMessage + '\n';
@@ -784,7 +783,7 @@ namespace Agora.DataProvider.V20
                 if (mQryFb.Item != null) {
                     for (int i = 0; (i < mQryFb.Item.Length); i = (i + 1))
                     {
-                        if (mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_DTO_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_NEW_STRUCTURE_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SECURITY || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_SYSTEM_ERROR || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.LS_QFC_TRANSPORT) {
+                        if (mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_USER_NOT_LOGGED_ON || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.IS_ERR_SYSTEM || mQryFb.Item[i].Category == LS_QUERY_FEEDBACK_CATEGORY.ERROR_CONNECTION_FAILED) {
                             mInternalConnection.State = ConnectionState.Broken;
                         }
                         error = error + mQryFb.Item[i].UserMessage + ":" + mQryFb.Item[i].DeveloperMessage + '\n';
@@ -822,30 +821,30 @@ namespace Agora.DataProvider.V20
             switch ((int)Type) {
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_CURRENCY:
                     return new decimal().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_PickDate_FIELD_VARTYPE_DATE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
                     return new DateTime().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_PickTime_FIELD_VARTYPE_DATE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
                     return new DateTime().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_Timestamp_FIELD_VARTYPE_DATE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIMESTAMP:
                     return new Int64().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_FLOAT:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_SINGLE:
                     return 0.00.GetType();
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_INTEGER:
                     return new short().GetType();
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_LONG:
                     return new int().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_PERCENTAGE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_PERCENT:
                     return new float().GetType();
 
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_PYDate_FIELD_VARTYPE_DATE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME:
                     return new DateTime().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_BigInt_FIELD_VARTYPE_LONG:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_DATATYPE_INT64:
                     return new Int64().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_STRING_MEMO:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LARGE_VARCHAR:
                     return (' ').ToString().GetType();
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_STRING:
                     return (' ').ToString().GetType();
-                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_DOUBLE:
+                case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
                     return new float().GetType();
                 default:
                     return (' ').ToString().GetType();

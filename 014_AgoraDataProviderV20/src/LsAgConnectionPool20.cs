@@ -188,9 +188,9 @@ namespace Agora.DataProvider.V20
                                 string exc = "";
                                 try
                                 {
-                                    LS_USER_VALIDATE ReturnCode = NextAvailableConn.AgoraGateway.Users.Logon(NextAvailableConn.Username, NextAvailableConn.Password, LS_USER_VALIDATE_MODE.VALIDATE_BY_USER_NAME, 0, ref logonError, ref exc);
+                                    LS_USER_VALIDATE ReturnCode = NextAvailableConn.AgoraGateway.Users.Logon(NextAvailableConn.Username, NextAvailableConn.Password, LS_USER_VALIDATE_MODE.NORMAL, 0, ref logonError, ref exc);
 
-                                    if (ReturnCode != LS_USER_VALIDATE.USER_VALIDATED)
+                                    if (ReturnCode != LS_USER_VALIDATE.OK)
                                     {
                                         throw new Exception( logonError );
                                     }

@@ -283,7 +283,7 @@ Public Class wnStandard
             ' If the session fails to start, the button is disabled, so it cannot be retried from
             ' this window.
             If Not Common.oAgora.System.SessionStart( _
-              Global.Agora.Engine.csEngineConstants.LS_APPLICATION.Fentenoor, sError, _
+              Global.Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, sError, _
               Common.Agora_Fenteno.Url, oSystemUser) Then
                 MessageBox.Show(sError, "Error Start", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 cmFentenoUpdates.Enabled = False
@@ -295,7 +295,7 @@ Public Class wnStandard
             If Not o.Show Then
                 'failed to connect the database
                 If Not Common.oAgora.System.SessionShutdown(sError) Then
-                    Common.oAgora.Debug().ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, "Failed to shutdown")
+                    Common.oAgora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, "Failed to shutdown")
                 End If
                 Return
             End If

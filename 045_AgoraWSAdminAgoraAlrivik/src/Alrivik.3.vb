@@ -5,6 +5,7 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 Partial Public Class Alrivik
@@ -62,7 +63,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/SystemEmailSettingsGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/SystemEmailSettingsGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function SystemEmailSettingsGet(ByVal SessionID As String) As csDtoSystemEmail
         ' Invoke blocks the calling thread until the response arrives or the Timeout property
         ' inherited from the base class expires. A SOAP fault from the server surfaces here as
@@ -106,7 +107,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserLogon", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserLogon", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserLogon(ByVal SessionID As String, ByVal UserCode As String, ByVal UserPassword As String, ByVal TimeoutMinutes As Integer, ByVal Mode As LS_USER_VALIDATE_MODE, ByRef Message As String, ByRef DeveloperMessage As String) As LS_USER_VALIDATE
         ' Message and DeveloperMessage are sent in the request with their current values and
         ' are also read back from the response. The array order must match this method's
@@ -160,7 +161,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserLogoff", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserLogoff", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserLogoff(ByVal SessionID As String, ByVal UserCode As String, ByRef Message As String, ByRef DeveloperMessage As String) As Boolean
         ' This uses the same layout as UserLogon with four arguments: results(1) is Message
         ' and results(2) is DeveloperMessage.
@@ -206,7 +207,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserValidate", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserValidate", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserValidate(ByVal SessionID As String, ByVal UserCode As String, ByVal UserPassword As String, ByVal Mode As LS_USER_VALIDATE_MODE, ByVal LastAttempt As Boolean, ByRef Message As String) As LS_USER_VALIDATE
         ' UserValidate has a single ByRef parameter, so its results array has two elements: 0
         ' is the return value and 1 is Message.
@@ -248,7 +249,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserPasswordChange", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserPasswordChange", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserPasswordChange(ByVal SessionID As String, ByVal UserCode As String, ByVal OldPassword As String, ByVal NewPassword1 As String, ByVal NewPassword2 As String, ByVal LastAttempt As Boolean, ByRef ErrorMessage As String) As Boolean
         ' Both new-password values are sent exactly as given, and this client does not compare
         ' them. ErrorMessage is the only ByRef parameter and comes back in results(1).
@@ -292,7 +293,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserFind", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserFind(ByVal SessionID As String, ByVal UserCode As String) As csDtoUserItem
         Dim results() As Object = Me.Invoke("UserFind", New Object() {SessionID, UserCode})
         ' A Nothing result passes through the cast unchanged, so callers can receive Nothing
@@ -336,7 +337,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserListGet(ByVal SessionID As String) As csDtoUserList
         Dim results() As Object = Me.Invoke("UserListGet", New Object() {SessionID})
         Return CType(results(0),csDtoUserList)
@@ -374,7 +375,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserRemoteSecurityFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserRemoteSecurityFind", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserRemoteSecurityFind(ByVal SessionID As String, ByVal Code As String) As csDtoUserRemoteSecItem
         ' The second argument is sent under the element name Code, not UserCode, because the
         ' element name comes from the parameter name.
@@ -414,7 +415,7 @@ Partial Public Class Alrivik
     End Sub
     
     '''<remarks/>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Alrivik/UserRemoteSecurityListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/UserRemoteSecurityListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function UserRemoteSecurityListGet(ByVal SessionID As String) As csDtoUserRemoteSecList
         ' There is a single result element, the list object itself. Nothing comes back as
         ' Nothing rather than as an empty list.
@@ -440,3 +441,4 @@ Partial Public Class Alrivik
     End Sub
     
 End Class
+End Namespace

@@ -6,6 +6,7 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 Partial Public Class Alrivik
@@ -79,7 +80,7 @@ Partial Public Class Alrivik
     ''' parameter. Renaming a parameter, the namespace or the action URI changes the message on
     ''' the wire, and the service must expect the new form.
     ''' </summary>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/LanguageTransKeysGet", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/LanguageTransKeysGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function LanguageTransKeysGet(ByVal SessionID As String, ByRef pTransList As csDtoTranslateList) As Boolean
         ' Invoke finds the operation by this name among the methods of this class, so the
         ' string must equal the method name exactly. A SOAP fault returned by the server is
@@ -120,7 +121,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/LanguageTransMes", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/LanguageTransMes", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function LanguageTransMes(ByVal SessionID As String, ByRef LanguageKey As String) As String
         ' LanguageKey is both sent and returned. After the call it holds the server's value,
         ' and the return value is the message text.
@@ -158,7 +159,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/LanguageListGet", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/LanguageListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function LanguageListGet(ByVal SessionID As String) As csDtoLanguageList
         Dim results() As Object = Me.Invoke("LanguageListGet", New Object() {SessionID})
         Return CType(results(0),csDtoLanguageList)
@@ -191,7 +192,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/LanguageSet", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/LanguageSet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Sub LanguageSet(ByVal SessionID As String, ByVal Language As LS_LANGUAGE)
         ' The operation has no return value, so the result array is ignored. The call still
         ' blocks until the response arrives, and a fault is thrown.
@@ -228,7 +229,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/LanguageGet", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/LanguageGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function LanguageGet(ByVal SessionID As String) As LS_LANGUAGE
         ' The response holds the current language as an LS_LANGUAGE value at index 0.
         Dim results() As Object = Me.Invoke("LanguageGet", New Object() {SessionID})
@@ -262,7 +263,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/DictionaryListGet", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/DictionaryListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function DictionaryListGet(ByVal SessionID As String, ByVal Code As String) As csDtoDictionaryList
         ' Code is passed through unchanged, and the client applies no filtering of its own to
         ' the returned list.
@@ -302,7 +303,7 @@ Partial Public Class Alrivik
     ''' "DinctionaryFindDescription" the same way. They must stay identical to each other and to
     ''' the name the service publishes, or the lookup and the call fail.
     ''' </summary>
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/DinctionaryFindDescription", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/DinctionaryFindDescription", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function DinctionaryFindDescription(ByVal SessionID As String, ByVal Code As String) As String
         Dim results() As Object = Me.Invoke("DinctionaryFindDescription", New Object() {SessionID, Code})
         Return CType(results(0),String)
@@ -335,7 +336,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/DictionaryUpdate", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/DictionaryUpdate", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function DictionaryUpdate(ByVal SessionID As String, ByRef pDictionaryItem As csDtoDictionaryItem) As Boolean
         Dim results() As Object = Me.Invoke("DictionaryUpdate", New Object() {SessionID, pDictionaryItem})
         ' The item in the response replaces the one sent, so any values the server sets become
@@ -375,7 +376,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/DictionaryDelete", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/DictionaryDelete", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function DictionaryDelete(ByVal SessionID As String, ByVal Code As String) As Boolean
         Dim results() As Object = Me.Invoke("DictionaryDelete", New Object() {SessionID, Code})
         ' The delete result is whatever the server reports, and the client adds no check of
@@ -410,7 +411,7 @@ Partial Public Class Alrivik
         End If
     End Sub
     
-    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.webservice.example/Agora.WS/Alrivik/TreeHierarchyFind", RequestNamespace:="http://www.webservice.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.webservice.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/TreeHierarchyFind", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function TreeHierarchyFind(ByVal SessionID As String, ByVal Category As Integer, ByVal NodeID As Integer) As csDtoTreeHierarchyItem
         ' Category and NodeID are sent as 32-bit integers in that order, and the response's
         ' single item sits at index 0.
@@ -424,3 +425,4 @@ Partial Public Class Alrivik
     End Function
     
 End Class
+End Namespace

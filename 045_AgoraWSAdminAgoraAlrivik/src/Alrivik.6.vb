@@ -2,6 +2,7 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 Partial Public Class Alrivik
@@ -436,3 +437,4 @@ Partial Public Class Alrivik
     End Function
     
 End Class
+End Namespace

@@ -6,6 +6,7 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 Partial Public Class Alrivik
@@ -473,3 +474,4 @@ Partial Public Class Alrivik
     End Sub
 
 End Class
+End Namespace

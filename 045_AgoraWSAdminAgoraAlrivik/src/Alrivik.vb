@@ -7,6 +7,7 @@ Imports System.Diagnostics
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 <System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -14,7 +15,7 @@ Imports System.Xml.Serialization
  System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoRecordSetItem())),  _
  System.Xml.Serialization.XmlIncludeAttribute(GetType(Object())),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Web.Services.WebServiceBindingAttribute(Name:="AlrivikSoap", [Namespace]:="http://www.renverex.com.au/Agora.WS/Alrivik")>  _
+ System.Web.Services.WebServiceBindingAttribute(Name:="AlrivikSoap", [Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
 Partial Public Class Alrivik
     Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
     
@@ -334,3 +335,4 @@ Partial Public Class Alrivik
     Public Event TreeHierarchyFindChildrenCompleted As TreeHierarchyFindChildrenCompletedEventHandler
     
 End Class
+End Namespace

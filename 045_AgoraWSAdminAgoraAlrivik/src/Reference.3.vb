@@ -7,6 +7,7 @@ Imports System.Diagnostics
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 ''' <summary>
@@ -255,44 +256,6 @@ Public Class LanguageTransKeysGetCompletedEventArgs
     End Property
 End Class
 
-'''<remarks/>
-<System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42"),  _
- System.Diagnostics.DebuggerStepThroughAttribute(),  _
- System.ComponentModel.DesignerCategoryAttribute("code")>  _
-Public Class LanguageTransMesCompletedEventArgs
-    Inherits System.ComponentModel.AsyncCompletedEventArgs
-    
-    ''' <summary>
-    ''' Two strings: the message in slot 0 and LanguageKey in slot 1. Their order is the only
-    ''' thing that tells them apart.
-    ''' </summary>
-    Private results() As Object
-    
-    Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-        MyBase.New(exception, cancelled, userState)
-        Me.results = results
-    End Sub
-    
-    '''<remarks/>
-    Public ReadOnly Property Result() As String
-        Get
-            Me.RaiseExceptionIfNecessary
-            ' A missing string reads as Nothing, not as an empty string. Callers that call
-            ' string members on it need a Nothing check.
-            Return CType(Me.results(0),String)
-        End Get
-    End Property
-    
-    '''<remarks/>
-    Public ReadOnly Property LanguageKey() As String
-        Get
-            Me.RaiseExceptionIfNecessary
-            ' Result and LanguageKey are both strings, in slots 0 and 1. A swapped index
-            ' raises no cast error and just hands back the other string.
-            Return CType(Me.results(1),String)
-        End Get
-    End Property
-End Class
 
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42"),  _
@@ -1110,3 +1073,4 @@ Public Class QueryFieldDetailsGetCompletedEventArgs
         End Get
     End Property
 End Class
+End Namespace

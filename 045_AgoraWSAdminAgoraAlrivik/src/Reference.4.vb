@@ -6,91 +6,17 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
-''' <summary>
-''' This XML namespace must match the service's schema, or neither side recognises the elements.
-''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoQueryConvertDescriptonItem
-    
-    Public DescriptionWithPath As String
-    
-    Public CodePath As String
-    
-    Public Found As Boolean
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoQueryConvertDescriptonList
-    
-    Public Item() As csDtoQueryConvertDescriptonItem
-    
-    Public FoundAll As Boolean
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupDateReportingCodeItem
-    
-    Public Code As String
-    
-    Public DateValue As Date
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupDateReportingCodeList
-    
-    Public Item() As csDtoLookupDateReportingCodeItem
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupDateCurrentItem
-    
-    Public OffsetDay As Integer
-    
-    Public OffsetMonth As Integer
-    
-    Public OffsetYear As Integer
-    
-    Public ReportingPeriodCode As String
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupDateCurrent
-    
-    Public ShowTime As Boolean
-    
-    ''' <summary>
-    ''' An absent element leaves IS_RANGE, the zero member.
-    ''' </summary>
-    Public SelectionMode As LS_LOOKUP_DATE_SELECTION
-    
-    Public Item() As csDtoLookupDateCurrentItem
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupDateList
-    Inherits csDtoLookupList
-    
-    ''' <summary>
-    ''' Members inherited from csDtoLookupList are serialized ahead of this field.
-    ''' </summary>
-    Public Current As csDtoLookupDateCurrent
-    
-    Public ReportingCodes As csDtoLookupDateReportingCodeList
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupSelectionItem
-    
-    Public Value() As String
-End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-Public Class csDtoLookupSelectionList
-    
-    Public Item() As csDtoLookupSelectionItem
-End Class
 
 <System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik")>  _
 Public Class csDtoQueryFilterOptions
@@ -249,3 +175,4 @@ Public Enum LS_QUERY_FILTER_ACTION
     
     IS_NOT_LIKE = 9
 End Enum
+End Namespace

@@ -2,13 +2,14 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Alrivik
 
 
 ''' <summary>
 ''' Carries the version details of one assembly on the service side. Both values are plain
 ''' strings and are never parsed here, so compare them as text, not as numbers.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -52,7 +53,7 @@ End Class
 ''' The type name becomes the element name of each entry inside
 ''' csDtoQuerySuperFieldValueList.Item, so renaming the class changes the XML.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -85,7 +86,7 @@ End Class
 ''' <summary>
 ''' Wraps the allowed values so that the service can send them as one object.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -116,7 +117,7 @@ End Class
 ''' The list of field descriptions returned by the catalogue. Item can be Nothing, the same as
 ''' in the other list wrappers here.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -140,7 +141,7 @@ End Class
 ''' rules and attributes that govern it. Rules, Attributes, Product and Table are nested objects
 ''' and can each be Nothing when the service leaves them out.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -284,7 +285,7 @@ End Class
 ''' Boolean defaults to False when its element is missing, so a missing flag looks the same as a
 ''' denied capability.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -455,7 +456,7 @@ End Class
 ''' Presentation and lookup attributes of a field. The numeric members are Short, so each one
 ''' holds values from -32768 to 32767.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -561,7 +562,7 @@ End Class
 ''' Identifies the product and fenteno that a field belongs to. All four members are strings and
 ''' can be Nothing.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -617,7 +618,7 @@ End Class
 ''' Identifies the table that a field is read from. Code and UserCode are separate values and
 ''' neither one is derived from the other.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -676,7 +677,7 @@ End Class
 <System.Serializable(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Public Class csDtoRecordSetItem
     
@@ -716,7 +717,7 @@ End Class
 ''' Diagnostic details that come back with a record set. When Active is False, the other members
 ''' may be empty.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -769,7 +770,7 @@ End Class
 ''' The paging state of a record set. It travels inside csDtoRecordSet.Page and is Nothing when
 ''' that element is absent.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -851,7 +852,7 @@ End Class
 ''' Describes one output column of a record set. Header, Description and CodePath are
 ''' independent strings.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -938,7 +939,7 @@ End Class
 <System.Serializable(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Public Class csDtoRecordSetColumnList
     
@@ -958,7 +959,7 @@ End Class
 ''' One query result: the column descriptions, paging and debug details, and the rows
 ''' themselves. Columns, Page, Debug and Item are each Nothing when their element is absent.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1055,7 +1056,7 @@ End Class
 ''' Wraps the nodes of a tree hierarchy as one flat array. The tree shape comes only from
 ''' ParentID on each node.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1078,7 +1079,7 @@ End Class
 ''' One node in a tree hierarchy. The links to other nodes are plain Integer ids, and nothing in
 ''' this type resolves or checks them.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1306,7 +1307,7 @@ End Class
 <System.Serializable(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Public Class csDtoDictionaryItem
     
@@ -1410,7 +1411,7 @@ End Class
 ''' <summary>
 ''' Wraps the dictionary entries. Item can be Nothing.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1433,7 +1434,7 @@ End Class
 ''' One language offered by the service, with the font settings for showing it. Index and Id are
 ''' separate values.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1569,7 +1570,7 @@ End Class
 ''' The available languages together with the default one. Nothing here checks that IdDefault
 ''' matches an Id in Item.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1603,7 +1604,7 @@ End Class
 ''' Wraps one parameter value for a translation, so that parameters travel as an array of
 ''' elements.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1626,7 +1627,7 @@ End Class
 ''' One translated text, with its parameters and shortcut text. Parms can be Nothing when the
 ''' text has no parameters.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1681,7 +1682,7 @@ End Class
 ''' <summary>
 ''' The translations for one language.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -1722,7 +1723,7 @@ End Class
 <System.Serializable(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.42"),  _
- System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.com.au/Agora.WS/Alrivik"),  _
+ System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Alrivik"),  _
  System.ComponentModel.DesignerCategoryAttribute("code")>  _
 Public Class csDtoTreeRecursiveBranch
     
@@ -1748,3 +1749,4 @@ Public Class csDtoTreeRecursiveBranch
         End Set
     End Property
 End Class
+End Namespace

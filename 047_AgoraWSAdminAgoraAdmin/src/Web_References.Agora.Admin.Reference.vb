@@ -2,8 +2,9 @@ Imports System.ComponentModel
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Namespace Agora.Admin
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")>  _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.example/Agora.WS/Admin")>  _
 Partial Public Class QueryDataTableWithConnectionResponseQueryDataTableWithConnectionResult
 
   ''' <summary>
@@ -17,36 +18,13 @@ Partial Public Class QueryDataTableWithConnectionResponseQueryDataTableWithConne
   Public Any1 As System.Xml.XmlElement
 End Class
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")>  _
-Partial Public Class csDtoAdminReportProductItem
 
-  Public Description As String
-
-  Public Code As String
-
-  Public Version As String
-
-  ''' <summary>
-  ''' Date cannot be Nothing, so an absent element leaves the type's default value.
-  ''' </summary>
-  Public BuildDate As Date
-
-  Public Engine As LS_CONNECTION
-
-  Public IsTerminated As Boolean
-End Class
-
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")>  _
-Partial Public Class csDtoAdminReportProductList
-
-  Public Item() As csDtoAdminReportProductItem
-End Class
 
 ''' <summary>
 ''' XmlSerializer writes enum members by name, so renaming a member breaks the exchange with the
 ''' service, while reordering does not.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")> _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.example/Agora.WS/Admin")> _
 Public Enum LS_CONNECTION
 
   IS_NONE
@@ -90,7 +68,7 @@ Public Enum LS_CONNECTION
   IS_PLUGIN
 End Enum
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")> _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.example/Agora.WS/Admin")> _
 Public Enum LS_LANGUAGE
 
   ENGLISH
@@ -132,7 +110,7 @@ Public Enum LS_LANGUAGE
   USE_DEFAULT
 End Enum
 
-<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.vendor.example/Agora.WS/Admin")> _
+<System.Xml.Serialization.XmlTypeAttribute(Namespace:="http://www.renverex.example/Agora.WS/Admin")> _
 Public Enum LS_START
 
   IS_OK
@@ -147,3 +125,4 @@ Public Enum LS_START
 
   IS_INSTALL_REQUIRED
 End Enum
+End Namespace

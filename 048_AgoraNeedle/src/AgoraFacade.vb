@@ -186,7 +186,7 @@ Public Class ConnectionTransactionHandler
             ' Close and Open run only for the ADO connection engine. With any other engine Fix
             ' leaves the connection as it is.
             If (NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine _
-                        = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ADO) Then
+                        = csEngineConstants.LS_CONNECTION.IS_OTHER) Then
                 oItem.Connection.Close()
                 oItem.Connection.Open()
             End If
@@ -237,8 +237,8 @@ Public Class ConnectionTransactionHandler
 End Class
 
 Public Class AgoraClientFacade
-    Private _Agora As csAgora
-    Public Sub New(ByVal Agora As csAgora)
+    Private _Agora As Gateway.csAgora
+    Public Sub New(ByVal Agora As Gateway.csAgora)
         _Agora = Agora
     End Sub
     Public Function GetValue(ByVal Group As String, ByVal KeyId As String) As String
@@ -255,8 +255,8 @@ Public Class AgoraClientFacade
 End Class
 
 Public Class AgoraDebugFacade
-    Private _Agora As csAgora
-    Public Sub New(ByVal Agora As csAgora)
+    Private _Agora As Gateway.csAgora
+    Public Sub New(ByVal Agora As Gateway.csAgora)
         _Agora = Agora
     End Sub
     Public Sub Warning(ByVal ErrorText As String, ByVal ParamArray OtherText() As String)
@@ -271,7 +271,7 @@ Public Class AgoraDebugFacade
         _Agora.Debug.ShowError(NeedleMain.CallStack.GetDebugMessageLocation(1), oStringBuilder.ToString)
     End Sub
     Public Sub Log(ByVal ErrorText As String, ByVal ParamArray OtherText() As String)
-        Me.Log(Engine.csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_NORMAL, ErrorText, OtherText)
+        Me.Log(Engine.csEngineConstants.LS_DEBUG_TYPE.IS_INFO, ErrorText, OtherText)
     End Sub
     Public Sub Log(ByVal Style As Engine.csEngineConstants.LS_DEBUG_TYPE, ByVal ErrorText As String, ByVal ParamArray OtherText() As String)
         Dim oStringBuilder As New System.Text.StringBuilder
@@ -287,7 +287,7 @@ Public Class AgoraDebugFacade
         NeedleMain.oAgora.Direct.Debug.Log(NeedleMain.CallStack.GetDebugMessageLocation(1), oStringBuilder.ToString, Style)
     End Sub
     Public Sub Log(ByVal ErrorText As String, ByVal Strings As ArrayList)
-        Me.Log(Engine.csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_NORMAL, ErrorText, Strings)
+        Me.Log(Engine.csEngineConstants.LS_DEBUG_TYPE.IS_INFO, ErrorText, Strings)
     End Sub
     Public Sub Log(ByVal Style As Engine.csEngineConstants.LS_DEBUG_TYPE, ByVal ErrorText As String, ByVal Strings As ArrayList)
         Dim oStringBuilder As New System.Text.StringBuilder
@@ -312,7 +312,7 @@ Public Class AgoraFacade
     ''' Fields initialise in declaration order, so Direct must stay first because the facades
     ''' below are built from it.
     ''' </summary>
-    Public Direct As New csAgora
+    Public Direct As New Gateway.csAgora
     Public System As New AgoraSystemFacade(Direct)
     Public Debug As New AgoraDebugFacade(Direct)
     Public User As New AgoraUserFacade(Direct)

@@ -44,7 +44,7 @@ Public Partial Class AgoraFentenoFacade
 	'Debug oriented code cannot throw a message to the screen but must instead be handled from a strack trace
 
 	' Interally used variables
-	Dim _Agora As csAgora ' Agora stuff
+	Dim _Agora As Gateway.csAgora ' Agora stuff
 
 	Dim _BeginTransactionCount As Integer ' Begin transaction ID
 	Public _DebugStop As Boolean
@@ -54,7 +54,7 @@ Public Partial Class AgoraFentenoFacade
 
 #Region "1) Constructors And Destructors"
 	'---------------------------------------------------
-	Public Sub New(ByVal Agora As csAgora)
+	Public Sub New(ByVal Agora As Gateway.csAgora)
 		_Agora = Agora
 	End Sub
 #End Region
@@ -136,9 +136,9 @@ Public Partial Class AgoraFentenoFacade
 				' warning is logged and the string is still returned without one.
 				If strConnectionString.ToUpper.IndexOf("PROVIDER=") = -1 Then
 					Select Case NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListEngine
-						Case LS_CONNECTION.LS_SQL
+						Case LS_CONNECTION.IS_MSSQL
 							strConnectionString = strConnectionString + ";Provider=SQLOLEDB"
-						Case LS_CONNECTION.LS_JETENGINE
+						Case LS_CONNECTION.IS_ORACLE
 							strConnectionString = strConnectionString + ";Provider=MSDAORA"
 						Case Else
 							NeedleMain.oAgora.Debug.Warning("Unhandled database type", NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListEngine.ToString)
@@ -168,7 +168,7 @@ Public Partial Class AgoraFentenoFacade
 				Select Case NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListEngine
 
 
-					Case LS_CONNECTION.LS_SQL
+					Case LS_CONNECTION.IS_MSSQL
 						sb.Append("Provider=SQLOLEDB;")
 						sb.Append("Data Source=" + strServer + ";")
 						sb.Append("Initial Catalog=" + NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListDatabase + ";")
@@ -184,7 +184,7 @@ Public Partial Class AgoraFentenoFacade
 							sb.Append("Connection Timeout=" + intConnectionTimeOut.ToString + ";")
 						End If
 
-					Case LS_CONNECTION.LS_JETENGINE
+					Case LS_CONNECTION.IS_ORACLE
 
 						sb.Append("Provider=MSDAORA;")
 						sb.Append("Data Source=" + strServer + ";")
@@ -292,7 +292,7 @@ Public Partial Class AgoraFentenoFacade
 			' the Integer below throws, and the Catch turns it into False. On other engines the
 			' COUNT query itself fails. Any failure to open or read the result counts as absent.
 			strSQL = "SELECT COUNT(*) FROM " + TableName
-			If NeedleMain.oAgora.Direct.Fenteno.Product.ConnectionEngine = LS_CONNECTION.LS_SQL Then
+			If NeedleMain.oAgora.Direct.Fenteno.Product.ConnectionEngine = LS_CONNECTION.IS_MSSQL Then
 				strSQL = "SELECT object_id('" + TableName.Replace("'", "''") + "')"
 			End If
 			Dim rs As New ADODB.Recordset
@@ -501,11 +501,11 @@ Public Partial Class AgoraFentenoFacade
 
 		Dim strSQL As String = ""
 		Select Case NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine
-			Case Agora.Engine.csEngineConstants.LS_CONNECTION.LS_SQL
+			Case Agora.Engine.csEngineConstants.LS_CONNECTION.IS_MSSQL
 				strSQL = "SELECT GETDATE()"
-			Case Agora.Engine.csEngineConstants.LS_CONNECTION.LS_JETENGINE
+			Case Agora.Engine.csEngineConstants.LS_CONNECTION.IS_ORACLE
 				strSQL = "SELECT SYSDATE FROM DUAL"
-			Case Agora.Engine.csEngineConstants.LS_CONNECTION.LS_MYSQL
+			Case Agora.Engine.csEngineConstants.LS_CONNECTION.IS_MYSQL
 				NeedleMain.oAgora.Debug.Warning("Unhandled database type", NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine.ToString)
 				Return Date.MinValue
 		End Select
@@ -588,7 +588,7 @@ Public Partial Class AgoraFentenoFacade
 		Dim fldList As New csDtoFieldList
 		Dim qryFB As New csDtoQueryFeedBackList
 
-		qryItem.QueryMode = Engine.csDtoQuery.LS_QUERY_MODE.LS_DISPLAY
+		qryItem.QueryMode = Engine.csDtoQuery.LS_QUERY_MODE.IS_NONE
 		qryItem.ProductCode = ProductCode
 
 		qryFB = NeedleMain.oAgora.Direct.Fenteno.Query.MandatoryFiltersGet(qryItem, True, fldList)
@@ -611,7 +611,7 @@ Public Partial Class AgoraFentenoFacade
 		Dim lkpData As New csDtoLookup
 
 		Try
-			qryItem.QueryMode = Engine.csDtoQuery.LS_QUERY_MODE.LS_DISPLAY
+			qryItem.QueryMode = Engine.csDtoQuery.LS_QUERY_MODE.IS_NONE
 			qryItem.ProductCode = ProductCode
 
 			qryFB = NeedleMain.oAgora.Direct.Fenteno.Query.FieldLookupGet(qryItem, CodePath, lkpData)
@@ -654,7 +654,7 @@ Public Partial Class AgoraFentenoFacade
 				strItem = CType(Value, String)
 				' Under the JET engine an empty string is replaced by a single space. Other types
 				' pass through unchanged.
-				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.LS_JETENGINE AndAlso strItem = "" Then
+				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.IS_ORACLE AndAlso strItem = "" Then
 					strItem = " "
 				End If
 				Return strItem
@@ -682,7 +682,7 @@ Public Partial Class AgoraFentenoFacade
 
 		If Value Is Nothing Then
 			' Nothing becomes a quoted empty literal, or a quoted space under JET, never SQL NULL.
-			If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.LS_JETENGINE Then
+			If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.IS_ORACLE Then
 				Return "' '"
 			Else
 				Return "''"
@@ -695,21 +695,21 @@ Public Partial Class AgoraFentenoFacade
 				' Quotes are doubled before wrapping. For example, O'Neil becomes 'O''Neil', or
 				' N'O''Neil' on SQL Server when Unicode is enforced.
 				strItem = Value.ToString.Replace("'", "''")
-				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.LS_JETENGINE AndAlso strItem = "" Then
+				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.IS_ORACLE AndAlso strItem = "" Then
 					strItem = " "
 				End If
 				strItem = "'" + strItem + "'"
 				If Not IgnoreUnicodeEnforcement Then
 
 					Select Case NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine
-						Case Agora.Engine.csEngineConstants.LS_CONNECTION.LS_SQL
+						Case Agora.Engine.csEngineConstants.LS_CONNECTION.IS_MSSQL
 							strItem = "N" + strItem
 							' Unicode is not enforced under oracle or when JET engine is used for now
 					End Select
 				End If
 				Return strItem
 			Case "Date"
-				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.LS_MYSQL Then
+				If NeedleMain.oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = Agora.Engine.csEngineConstants.LS_CONNECTION.IS_MYSQL Then
 					' This branch uses Date.ToString, which follows the current culture.
 					strItem = "{" + Value.ToString + "}"
 				Else

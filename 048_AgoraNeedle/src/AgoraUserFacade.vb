@@ -38,13 +38,13 @@ Public Class AgoraUserFacade
         End Sub
     End Class
 
-    Private _Agora As csAgora
+    Private _Agora As Gateway.csAgora
     ''' <summary>
     ''' Holds one UserProfileCacheItem per user name, each with the rights already asked about.
     ''' </summary>
     Private _UserProfileCache As New ArrayList
 
-    Public Sub New(ByVal Agora As csAgora)
+    Public Sub New(ByVal Agora As Gateway.csAgora)
         _Agora = Agora
     End Sub
 
@@ -54,7 +54,7 @@ Public Class AgoraUserFacade
         Dim ResultText As String = ""
         Dim UserValidationCode As String = ""
 
-        Result = _Agora.Users.Logon(UserName, Password, csDtoUser.LS_USER_VALIDATE_MODE.Undefined, 0, _
+        Result = _Agora.Users.Logon(UserName, Password, csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, _
                                    ResultText, UserValidationCode)
 
         ' Only a result of zero counts as success; any other code is a failure.

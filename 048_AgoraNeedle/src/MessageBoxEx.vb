@@ -4,6 +4,22 @@
 ''' </summary>
 Public Class MessageBoxEx
 
+  ''' <summary>
+  ''' ButtonText holds the captions in order; CancelIndex is what Escape or closing the box
+  ''' answers, DefaultIndex the button that has the focus first.
+  ''' </summary>
+  Public Sub New(ByVal MessageText As String, ByVal Caption As String, ByVal ButtonText As List(Of String), ByVal Icon As Icon, ByVal CancelIndex As Integer, ByVal DefaultIndex As Integer)
+    InitializeComponent()
+    _MessageText = MessageText
+    _Caption = Caption
+    _ButtonText = ButtonText
+    _Icon = Icon
+    _CancelIndex = CancelIndex
+    _DefaultIndex = DefaultIndex
+    _ButtonSize = New Drawing.Size(75, 23)
+    Synchronise()
+  End Sub
+
   Private Sub Synchronise()
     NeedleMain.oAgora.FormTranslate(Me)
 
@@ -112,7 +128,7 @@ Public Class MessageBoxEx
     Return _Result
   End Function
 
-  Private Sub MessageBoxEx_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+  Private Sub MessageBoxEx_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
     If Not _ResultSet Then
       _Result = _CancelIndex
       _ResultSet = True
@@ -143,7 +159,7 @@ Public Class MessageBoxEx
     End If
   End Sub
 
-  Private Sub MessageBoxEx_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub MessageBoxEx_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
     If Not _DefaultButton Is Nothing Then
       _DefaultButton.Focus()
     End If

@@ -107,7 +107,7 @@ End Class
 ''' Developer diagnostics are enabled by the XML file at FileName.
 ''' </summary>
 Public Class Debug
-    Private _DeveloperFile As DeveloperDebugFileDetail
+    Private _DeveloperFile As New DeveloperDebugFileDetail
     Private Const FileName As String = "C:\LsDebugFile.xml"
     Private DTE As EnvDTE.DTE
 
@@ -118,7 +118,7 @@ Public Class Debug
     End Property
 
     ''' <summary>
-    ''' Any failure to open or read the file is swallowed, and _DeveloperFile then stays Nothing.
+    ''' Any failure to open or read the file is swallowed, and every switch of _DeveloperFile then stays off.
     ''' </summary>
     Public Sub New()
         Try
@@ -140,7 +140,7 @@ Public Class Debug
         Dim MessageText As New StringBuilder
 
         Try
-            ' Any exception, including one from DeveloperFile being Nothing, is swallowed, so this
+            ' Any exception is swallowed, so this
             ' method never throws to its caller.
             If NeedleMain.Debug.DeveloperFile.IsDevelopmentMode Then
                 MessageText.Append(Message)

@@ -97,7 +97,7 @@ Public Class WindowMetrics
         .State = f.WindowState
       End With
     Catch e As Exception
-      Debug.Diagnostic(e.Message)
+      NeedleMain.Debug.Diagnostic(e.Message)
     End Try
   End Sub
 
@@ -150,7 +150,7 @@ Public Class WindowMetrics
         .State = f.WindowState
       End With
     Catch e As Exception
-      Debug.Diagnostic(e.Message)
+      NeedleMain.Debug.Diagnostic(e.Message)
     End Try
   End Sub
 

@@ -227,7 +227,7 @@ Const EM_SETEVENTMASK As Integer = WM_USER + 69
             _EventMasks.Add(EventMaskDetail)
 
         Catch ex As Exception
-            Debug.Diagnostic(ex.Message)
+            NeedleMain.Debug.Diagnostic(ex.Message)
         End Try
 
     End Sub

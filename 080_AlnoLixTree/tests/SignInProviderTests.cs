@@ -38,6 +38,27 @@ namespace AlnoLix.Tree.Tests
 		}
 
 		[Test]
+		public void ASessionLogsOnWithAnUnexpiredTicketAndMayEditThePasswordOnlyThroughAnSsoRole()
+		{
+			string user = Guid.NewGuid().ToString().ToUpper();
+			string role = Guid.NewGuid().ToString().ToUpper();
+			Execute(TreeDatabase.ConnectionString, "INSERT INTO SsoManualUser (ID, Name) VALUES ('" + user + "', 'ticketuser');"
+				+ " INSERT INTO SsoTicket (Ticket, UserName, Expires) VALUES ('valid', 'ticketuser', NOW() + INTERVAL 1 HOUR), ('expired', 'ticketuser', NOW() - INTERVAL 1 HOUR)");
+
+			Root root = new Root();
+			Assert.That(root.Login(TreeDatabase.ConnectionString, "expired", "en"), Is.False);
+			Assert.That(root.Connected, Is.False);
+			Assert.That(root.Login(TreeDatabase.ConnectionString, "valid", "en"), Is.True);
+			Assert.That(root.Ticket, Is.EqualTo("valid"));
+			Assert.That(root.SsoManagement.HasEditPasswordRight(), Is.False);
+
+			Execute(TreeDatabase.ConnectionString, "INSERT INTO SsoRoleAuthenticationObj (ID, IDCombAuthObj, IDRole) VALUES ('" + Guid.NewGuid() + "', '" + user + "', '" + role + "');"
+				+ " INSERT INTO SsoRolePermission (ID, IDPerm, IDRole) VALUES ('" + Guid.NewGuid() + "', 'C02E701D-4A93-422A-B81E-8BB6A1250B50', '" + role + "')");
+			Assert.That(root.SsoManagement.HasEditPasswordRight(), Is.True);
+			root.Close();
+		}
+
+		[Test]
 		public void ADatabaseWithoutOrWithAnOldRepositoryIsRefused()
 		{
 			string server = TreeDatabase.ConnectionString.Replace("Database=" + TreeDatabase.Name + ";", string.Empty);

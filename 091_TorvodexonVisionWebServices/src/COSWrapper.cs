@@ -49,7 +49,8 @@ namespace Torvodex.onVision.WebServices
             }
 
             var root = new global::AlnoLix.Tree.Root();
-            root.Connect(registration.Database.ConnectionString, this.UserName);
+            if (!root.Login(registration.Database.ConnectionString, this.Ticket, System.Threading.Thread.CurrentThread.CurrentUICulture.Name))
+                throw new TORVODEXException(string.Format(Resources.Strings.Ex_CannotConnectToCOSException, this.COSName));
             m_CosRoot = new CosRoot(root);
             return m_CosRoot;
         }

@@ -25,6 +25,7 @@ namespace AlnoLix.Tree
 		private DatabaseProviders m_DatabaseProviders;
 		private AuthorizationObjects m_AuthorizationObjects;
 		private SsoManagement m_SsoManagement;
+		private string m_Ticket = string.Empty;
 
 		public Root()
 		{
@@ -45,8 +46,29 @@ namespace AlnoLix.Tree
 				m_Data.Close();
 			m_Data = new DWDataProvider(connectionString, actor);
 			m_CosID = m_Data.CosID();
+			m_Ticket = string.Empty;
 			m_CacheManager.Clear();
 		}
+
+		/// <summary>
+		/// Connects to the repository with a ticket that the sign-in service issued; the session
+		/// then acts for the ticket's user. False (and not connected) when the ticket is unknown or
+		/// has expired.
+		/// </summary>
+		public bool Login(string connectionString, string ticket, string culture)
+		{
+			Connect(connectionString, null);
+			if (!m_Data.Login(string.Empty, ticket, culture))
+			{
+				Close();
+				return false;
+			}
+			m_Ticket = ticket;
+			return true;
+		}
+
+		/// <summary>The sign-on ticket the session logged on with (empty when it connected as an actor).</summary>
+		public string Ticket { get { return m_Ticket; } }
 
 		public void Close()
 		{
@@ -135,6 +157,25 @@ namespace AlnoLix.Tree
 				}
 				return providers;
 			}
+		}
+
+		/// <summary>
+		/// The sign-in providers registered in the SSO store of the repository registered under
+		/// this name, without the built-in one.
+		/// </summary>
+		/// <exception cref="DWCoreMissingRepositoryException">No repository is registered under the name.</exception>
+		public static ISsoProviderInformations GetCustomSsoProviders(string repository)
+		{
+			AlnoLix.Tools.Configuration.IRepositoryRegistration registration = AlnoLix.Tools.Configuration.DWCoreConfiguration.Singleton.GetRepositoryRegistration(repository);
+			if (registration == null || registration.Database == null)
+				throw new DWCoreMissingRepositoryException("No repository '" + repository + "' is registered.");
+			RepositorySsoProviders providers = new RepositorySsoProviders();
+			foreach (COSLoginControlProvider provider in GetCOSLoginControlProviders(registration.Database.ConnectionString, registration.Database.Type))
+			{
+				if (provider.ProviderType != Guid.Empty)
+					providers.Add(new RepositorySsoProvider(provider.ProviderType, provider.Name, provider.NeedsPassword));
+			}
+			return providers;
 		}
 
 		private static bool TableExists(MySqlConnection connection, string table)

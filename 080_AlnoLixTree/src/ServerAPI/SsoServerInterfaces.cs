@@ -23,7 +23,10 @@ namespace AlnoLix.ServerAPI.Database
 	{
 		/// <summary>'Administrate SSO' (the id of FendeZo.ESsoPermission.AdministerSSO).</summary>
 		[AlnoLix.Tree.EnumMetaIdentification("62ABC862-6B5C-4174-8EDE-2CE541A2402E")]
-		Administrate
+		Administrate,
+		/// <summary>'Edit password' (the id of FendeZo.ESsoPermission.EditPassword).</summary>
+		[AlnoLix.Tree.EnumMetaIdentification("C02E701D-4A93-422A-B81E-8BB6A1250B50")]
+		EditPassword
 	}
 
 	/// <summary>SSO permissions of the session's user.</summary>

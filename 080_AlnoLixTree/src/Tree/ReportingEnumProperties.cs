@@ -25,6 +25,15 @@ namespace AlnoLix.Tree
 				return preferred.ReportingRole;
 			return null;
 		}
+
+		/// <summary>
+		/// Whether the session's user holds a permission on this report catalog, given to him
+		/// directly or through one of the catalog's roles (as Project.GetInheritedPermission).
+		/// </summary>
+		public bool GetInheritedPermission(Guid PermissionID)
+		{
+			return Root().Data.HasModelPermission(this.Identification().ToString().ToUpper(), PermissionID.ToString().ToUpper());
+		}
 	}
 
 	public partial class ReportingFolder

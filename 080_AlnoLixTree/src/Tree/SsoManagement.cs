@@ -33,6 +33,31 @@ namespace AlnoLix.Tree
 			get { return new SsoProviderInformations(); }
 		}
 
+		/// <summary>The settings of the SSO store (table SsoSetting); null when it holds none.</summary>
+		public SsoSetting SsoSetting
+		{
+			get
+			{
+				SsoSettings settings = new SsoSettings(null, true);
+				settings.SetRoot(m_Root);
+				settings.Init(string.Empty);
+				foreach (SsoSetting setting in settings)
+					return setting;
+				return null;
+			}
+		}
+
+		/// <summary>
+		/// Whether the session's user may change his password: he holds the SSO permission
+		/// 'Edit password' through an SSO role given to him or to one of his manual groups.
+		/// </summary>
+		public bool HasEditPasswordRight()
+		{
+			if (!m_Root.Connected)
+				return false;
+			return m_Root.Data.HasSsoPermission(AlnoLix.ServerAPI.Database.SsoPermissionType.EditPassword);
+		}
+
 		private sealed class SsoProviderInformations : ISsoProviderInformations
 		{
 			private readonly List<ISsoProviderInformation> m_List = new List<ISsoProviderInformation>();

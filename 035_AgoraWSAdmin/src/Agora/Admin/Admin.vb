@@ -22,7 +22,7 @@ Namespace Agora.Admin
     ''' </summary>
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Web.Services.WebServiceBindingAttribute(Name:="AdminSoap", [Namespace]:="http://www.renverex.com.au/Agora.WS/Admin"),  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="AdminSoap", [Namespace]:="http://www.renverex.example/Agora.WS/Admin"),  _
      System.Xml.Serialization.XmlInclude(GetType(Object())),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42")>  _
     Public Class Admin
@@ -236,7 +236,7 @@ Namespace Agora.Admin
         ''' therefore changes the message the server receives, even though every caller still
         ''' compiles.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/Ping", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/Ping", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function Ping(ByVal TestBuffer As String) As String
             ' Invoke looks up this method by the name "Ping" to read its attribute and parameter
             ' list, so the string has to stay equal to the method name. The argument array must
@@ -308,7 +308,7 @@ Namespace Agora.Admin
         ''' Takes no arguments. The action string and the wrapping element name both depend on the
         ''' name VersionBuild.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/VersionBuild", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/VersionBuild", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function VersionBuild() As String
             ' New Object(-1) {} is an array with upper bound -1, which means zero elements,
             ' matching the empty parameter list. Adding a parameter to the method means putting it
@@ -371,7 +371,7 @@ Namespace Agora.Admin
         ''' VersionFentenoBase exactly as it is, since it forms both the action and the element name
         ''' on the wire.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/VersionFentenoBase", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/VersionFentenoBase", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function VersionFentenoBase() As String
             ' The operation name string must match the method name for Invoke to find this
             ' method's attribute.
@@ -430,7 +430,7 @@ Namespace Agora.Admin
         ''' Reset sends Password as an ordinary string element in the SOAP body and has no return
         ''' value. Success is reported only by the absence of an exception.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/Reset", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/Reset", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Sub Reset(ByVal Password As String)
             ' The result array of Invoke is ignored because the operation returns nothing. A SOAP
             ' fault still surfaces as a SoapException from this line.
@@ -487,7 +487,7 @@ Namespace Agora.Admin
         ''' Takes no arguments and returns a string. Useful to check that Url and the binding reach
         ''' the service.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/HelloWorld", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/HelloWorld", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function HelloWorld() As String
             ' results(0) holds the reply string.
             Dim results() As Object = Me.Invoke("HelloWorld", New Object(-1) {})
@@ -543,7 +543,7 @@ Namespace Agora.Admin
         ''' Returns a csDtoAdminReportList. Its shape on the wire follows the serialization
         ''' attributes of that class.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/AdminSessionReportGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/AdminSessionReportGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function AdminSessionReportGet() As csDtoAdminReportList
             ' No arguments are sent. A change to the reply type must keep it deserializable as the
             ' response element.
@@ -603,7 +603,7 @@ Namespace Agora.Admin
         ''' the server sends back replaces the caller's variable. The Boolean result is separate
         ''' from that returned object.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/AdminTuneSet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/AdminTuneSet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function AdminTuneSet(ByVal Password As String, ByRef pSessionControl As csSessionControl) As Boolean
             ' Password is the first element and pSessionControl the second. Swapping their order
             ' in the array would send the password in the wrong element.
@@ -671,7 +671,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Returns an Integer and takes no arguments.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/AdminWorkersMaxGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/AdminWorkersMaxGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function AdminWorkersMaxGet() As Integer
             ' Empty argument array.
             Dim results() As Object = Me.Invoke("AdminWorkersMaxGet", New Object(-1) {})
@@ -729,7 +729,7 @@ Namespace Agora.Admin
         ''' Returns a Date built from the dateTime text in the reply. Any time zone adjustment
         ''' happens in the serializer, not here.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/ServiceStartedAt", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/ServiceStartedAt", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServiceStartedAt() As Date
             ' Empty argument array.
             Dim results() As Object = Me.Invoke("ServiceStartedAt", New Object(-1) {})
@@ -787,7 +787,7 @@ Namespace Agora.Admin
         ''' The four Boolean flags are sent as separate elements in the order declared. Swapping two
         ''' of them at a call site still compiles but changes what the server is asked for.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/ProductListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/ProductListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ProductListGet(ByVal SessionID As String, ByVal GetIcons As Boolean, ByVal BeforeLogonMode As Boolean, ByVal ActiveConnectionsOnly As Boolean, ByVal RemoveSubConnections As Boolean) As csDtoProductList
             ' The array order must match the parameter order exactly: SessionID, then GetIcons,
             ' BeforeLogonMode, ActiveConnectionsOnly and RemoveSubConnections.
@@ -845,7 +845,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' GetUserMappingDetails is sent as its own element after SessionID.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserListGet(ByVal SessionID As String, ByVal GetUserMappingDetails As Boolean) As csDtoUserAdminList
             ' Argument order: SessionID, then GetUserMappingDetails.
             Dim results() As Object = Me.Invoke("UserListGet", New Object() {SessionID, GetUserMappingDetails})
@@ -902,7 +902,7 @@ Namespace Agora.Admin
         ''' UserCode and UserProfileCode are both strings, so a call that swaps them compiles but
         ''' asks for a different mapping.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserFindMapping", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserFindMapping", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserFindMapping(ByVal SessionID As String, ByVal UserCode As String, ByVal UserProfileCode As String) As csDtoUserAdminProductMapping
             ' Order is SessionID, UserCode, UserProfileCode. The element names come from these
             ' parameter names.
@@ -959,7 +959,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Looks up one user by UserCode. GetUserMappingDetails is passed through to the server.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserFind", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserFind(ByVal SessionID As String, ByVal UserCode As String, ByVal GetUserMappingDetails As Boolean) As csDtoUserAdminItem
             ' Order is SessionID, UserCode, GetUserMappingDetails.
             Dim results() As Object = Me.Invoke("UserFind", New Object() {SessionID, UserCode, GetUserMappingDetails})
@@ -1017,7 +1017,7 @@ Namespace Agora.Admin
         ''' the reply's text replaces it. NewPassword1 and NewPassword2 are both sent as given, and
         ''' this class does not compare them.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserPasswordChange", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserPasswordChange", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserPasswordChange(ByVal SessionID As String, ByVal UserCode As String, ByVal OldPassword As String, ByVal NewPassword1 As String, ByVal NewPassword2 As String, ByVal LastAttempt As Boolean, ByRef ErrorMessage As String) As Boolean
             ' The seven values must stay in declared order. Several are strings, and a misplaced
             ' one would go into the wrong element without any error.
@@ -1084,7 +1084,7 @@ Namespace Agora.Admin
         ''' the caller's variable, so read any fields the server fills in from the variable after
         ''' the call.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserCreate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserCreate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserCreate(ByVal SessionID As String, ByRef pUserAdminItem As csDtoUserAdminItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, pUserAdminItem, ErrorMessage. The current ErrorMessage value is
             ' sent too.
@@ -1153,7 +1153,7 @@ Namespace Agora.Admin
         ''' Same in-out contract as UserCreate. The item passed in is sent, and the item in the
         ''' reply replaces it.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserUpdate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserUpdate(ByVal SessionID As String, ByRef pUserAdminItem As csDtoUserAdminItem, ByRef ErrorMessage As String) As Boolean
             ' Argument order matches UserCreate: SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserUpdate", New Object() {SessionID, pUserAdminItem, ErrorMessage})
@@ -1218,7 +1218,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Deletes by UserCode. Only the Boolean comes back, with no message.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserDelete", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserDelete", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserDelete(ByVal SessionID As String, ByVal UserCode As String) As Boolean
             ' Order is SessionID, then UserCode.
             Dim results() As Object = Me.Invoke("UserDelete", New Object() {SessionID, UserCode})
@@ -1275,7 +1275,7 @@ Namespace Agora.Admin
         ''' AppId is an LS_APPLICATION enum. The serializer writes it by member name, so a value
         ''' outside the declared members cannot be written and the call fails before it is sent.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserClearLogonFor", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserClearLogonFor", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Sub UserClearLogonFor(ByVal SessionID As String, ByVal UserCode As String, ByVal AppId As LS_APPLICATION)
             ' No return value. Order is SessionID, UserCode, AppId.
             Me.Invoke("UserClearLogonFor", New Object() {SessionID, UserCode, AppId})
@@ -1329,7 +1329,7 @@ Namespace Agora.Admin
         ''' Clears the logon of one user, UserCode, with no application argument and no return
         ''' value.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserClearLogon", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserClearLogon", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Sub UserClearLogon(ByVal SessionID As String, ByVal UserCode As String)
             ' Order is SessionID, then UserCode.
             Me.Invoke("UserClearLogon", New Object() {SessionID, UserCode})
@@ -1382,7 +1382,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Takes only SessionID and returns nothing.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserClearLogonAll", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserClearLogonAll", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Sub UserClearLogonAll(ByVal SessionID As String)
             ' A single-element argument array.
             Me.Invoke("UserClearLogonAll", New Object() {SessionID})
@@ -1436,7 +1436,7 @@ Namespace Agora.Admin
         ''' ModuleId is a Short, so only values from -32768 to 32767 can be passed. AppId follows
         ''' the same enum rule as UserClearLogonFor.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserAllocationListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserAllocationListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserAllocationListGet(ByVal SessionID As String, ByVal ProductCode As String, ByVal ModuleId As Short, ByVal AppId As LS_APPLICATION) As String()
             ' Order is SessionID, ProductCode, ModuleId, AppId.
             Dim results() As Object = Me.Invoke("UserAllocationListGet", New Object() {SessionID, ProductCode, ModuleId, AppId})
@@ -1494,7 +1494,7 @@ Namespace Agora.Admin
         ''' UserList is in-out. The array passed in is sent, and the array in the reply replaces the
         ''' caller's variable, so it may differ from what was sent.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserAllocationListSet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserAllocationListSet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserAllocationListSet(ByVal SessionID As String, ByVal ProductCode As String, ByVal ModuleId As Short, ByVal AppId As LS_APPLICATION, ByRef UserList() As String) As Boolean
             ' UserList is the fifth element, after SessionID, ProductCode, ModuleId and AppId.
             Dim results() As Object = Me.Invoke("UserAllocationListSet", New Object() {SessionID, ProductCode, ModuleId, AppId, UserList})
@@ -1557,7 +1557,7 @@ Namespace Agora.Admin
         ''' NewMaxUserCount is an Integer sent as is. This class puts no range check on it, and
         ''' ModuleId keeps the Short range.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserAllocationAdjust", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserAllocationAdjust", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserAllocationAdjust(ByVal SessionID As String, ByVal ProductCode As String, ByVal ModuleId As Short, ByVal AppId As LS_APPLICATION, ByVal NewMaxUserCount As Integer) As Boolean
             ' Order is SessionID, ProductCode, ModuleId, AppId, NewMaxUserCount.
             Dim results() As Object = Me.Invoke("UserAllocationAdjust", New Object() {SessionID, ProductCode, ModuleId, AppId, NewMaxUserCount})
@@ -1613,7 +1613,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Takes only SessionID and returns the profile list.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserProfileListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserProfileListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserProfileListGet(ByVal SessionID As String) As csDtoUserProfileList
             ' A single-element argument array.
             Dim results() As Object = Me.Invoke("UserProfileListGet", New Object() {SessionID})
@@ -1670,7 +1670,7 @@ Namespace Agora.Admin
         ''' Looks up one profile by Code. Note that the element name here is Code, not
         ''' UserProfileCode.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserProfileFind", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserProfileFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserProfileFind(ByVal SessionID As String, ByVal Code As String) As csDtoUserProfileItem
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("UserProfileFind", New Object() {SessionID, Code})
@@ -1727,7 +1727,7 @@ Namespace Agora.Admin
         ''' pUserProfileItem and ErrorMessage are both in-out, and the reply's versions replace the
         ''' caller's variables.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserProfileCreate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserProfileCreate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserProfileCreate(ByVal SessionID As String, ByRef pUserProfileItem As csDtoUserProfileItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message. The current ErrorMessage value is sent as well.
             Dim results() As Object = Me.Invoke("UserProfileCreate", New Object() {SessionID, pUserProfileItem, ErrorMessage})
@@ -1791,7 +1791,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Same in-out contract as UserProfileCreate.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserProfileUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserProfileUpdate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserProfileUpdate(ByVal SessionID As String, ByRef pUserProfileItem As csDtoUserProfileItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserProfileUpdate", New Object() {SessionID, pUserProfileItem, ErrorMessage})
@@ -1855,7 +1855,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Unlike UserDelete, this delete also returns a message through the in-out ErrorMessage.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserProfileDelete", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserProfileDelete", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserProfileDelete(ByVal SessionID As String, ByVal Code As String, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, Code, ErrorMessage.
             Dim results() As Object = Me.Invoke("UserProfileDelete", New Object() {SessionID, Code, ErrorMessage})
@@ -1916,7 +1916,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Looks up a remote security entry by Code.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityFind", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityFind(ByVal SessionID As String, ByVal Code As String) As csDtoUserRemoteSecItem
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityFind", New Object() {SessionID, Code})
@@ -1972,7 +1972,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Takes only SessionID and returns the full list of remote security entries.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityListGet(ByVal SessionID As String) As csDtoUserRemoteSecList
             ' A single-element argument array.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityListGet", New Object() {SessionID})
@@ -2029,7 +2029,7 @@ Namespace Agora.Admin
         ''' The parameter is named UserRemoteSecItem, with no p prefix, and that name is the element
         ''' name on the wire. The item and message are both in-out.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityCreate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityCreate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityCreate(ByVal SessionID As String, ByRef UserRemoteSecItem As csDtoUserRemoteSecItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityCreate", New Object() {SessionID, UserRemoteSecItem, ErrorMessage})
@@ -2094,7 +2094,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Same in-out contract as UserRemoteSecurityCreate.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityUpdate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityUpdate(ByVal SessionID As String, ByRef UserRemoteSecItem As csDtoUserRemoteSecItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityUpdate", New Object() {SessionID, UserRemoteSecItem, ErrorMessage})
@@ -2158,7 +2158,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Deletes by Code and returns only a Boolean, with no message.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityDelete", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityDelete", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityDelete(ByVal SessionID As String, ByVal Code As String) As Boolean
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityDelete", New Object() {SessionID, Code})
@@ -2214,7 +2214,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Looks up a remote security group by Code.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityGroupFind", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityGroupFind", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityGroupFind(ByVal SessionID As String, ByVal Code As String) As csDtoUserRemoteSecGroupItem
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityGroupFind", New Object() {SessionID, Code})
@@ -2270,7 +2270,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Takes only SessionID and returns all groups.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityGroupListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityGroupListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityGroupListGet(ByVal SessionID As String) As csDtoUserRemoteSecGroupList
             ' A single-element argument array.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityGroupListGet", New Object() {SessionID})
@@ -2327,7 +2327,7 @@ Namespace Agora.Admin
         ''' UserRemoteSecGroupItem and ErrorMessage are in-out. The reply's versions replace the
         ''' caller's variables.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityGroupCreate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityGroupCreate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityGroupCreate(ByVal SessionID As String, ByRef UserRemoteSecGroupItem As csDtoUserRemoteSecGroupItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityGroupCreate", New Object() {SessionID, UserRemoteSecGroupItem, ErrorMessage})
@@ -2392,7 +2392,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Same in-out contract as UserRemoteSecurityGroupCreate.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityGroupUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityGroupUpdate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityGroupUpdate(ByVal SessionID As String, ByRef UserRemoteSecGroupItem As csDtoUserRemoteSecGroupItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityGroupUpdate", New Object() {SessionID, UserRemoteSecGroupItem, ErrorMessage})
@@ -2457,7 +2457,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Deletes a group by Code and returns only a Boolean.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/UserRemoteSecurityGroupDelete", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/UserRemoteSecurityGroupDelete", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function UserRemoteSecurityGroupDelete(ByVal SessionID As String, ByVal Code As String) As Boolean
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("UserRemoteSecurityGroupDelete", New Object() {SessionID, Code})
@@ -2514,7 +2514,7 @@ Namespace Agora.Admin
         ''' Security views can be found by Code here or by BitPosition below. The two are separate
         ''' operations with different element names.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewFindByCode", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewFindByCode", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewFindByCode(ByVal SessionID As String, ByVal Code As String) As csDtoSecurityViewItem
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("SecurityViewFindByCode", New Object() {SessionID, Code})
@@ -2571,7 +2571,7 @@ Namespace Agora.Admin
         ''' BitPosition is a Short, so only values from -32768 to 32767 can be passed. This class
         ''' does not narrow that range further.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewFindByBitPosition", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewFindByBitPosition", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewFindByBitPosition(ByVal SessionID As String, ByVal BitPosition As Short) As csDtoSecurityViewItem
             ' Order is SessionID, then BitPosition.
             Dim results() As Object = Me.Invoke("SecurityViewFindByBitPosition", New Object() {SessionID, BitPosition})
@@ -2627,7 +2627,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Takes only SessionID and returns all security views.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewListGet", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewListGet(ByVal SessionID As String) As csDtoSecurityViewList
             ' A single-element argument array.
             Dim results() As Object = Me.Invoke("SecurityViewListGet", New Object() {SessionID})
@@ -2683,7 +2683,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Deletes by Code and returns only a Boolean.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewDeleteByCode", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewDeleteByCode", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewDeleteByCode(ByVal SessionID As String, ByVal Code As String) As Boolean
             ' Order is SessionID, then Code.
             Dim results() As Object = Me.Invoke("SecurityViewDeleteByCode", New Object() {SessionID, Code})
@@ -2739,7 +2739,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Deletes by BitPosition. The same Short range applies as for the find.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewDeleteByBitPosition", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewDeleteByBitPosition", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewDeleteByBitPosition(ByVal SessionID As String, ByVal BitPosition As Short) As Boolean
             ' Order is SessionID, then BitPosition.
             Dim results() As Object = Me.Invoke("SecurityViewDeleteByBitPosition", New Object() {SessionID, BitPosition})
@@ -2796,7 +2796,7 @@ Namespace Agora.Admin
         ''' pSecViewItem and ErrorMessage are in-out. The reply's versions replace the caller's
         ''' variables.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewCreate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewCreate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewCreate(ByVal SessionID As String, ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("SecurityViewCreate", New Object() {SessionID, pSecViewItem, ErrorMessage})
@@ -2860,7 +2860,7 @@ Namespace Agora.Admin
         ''' <summary>
         ''' Same in-out contract as SecurityViewCreate.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Admin/SecurityViewUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.example/Agora.WS/Admin/SecurityViewUpdate", RequestNamespace:="http://www.renverex.example/Agora.WS/Admin", ResponseNamespace:="http://www.renverex.example/Agora.WS/Admin", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function SecurityViewUpdate(ByVal SessionID As String, ByRef pSecViewItem As csDtoSecurityViewItem, ByRef ErrorMessage As String) As Boolean
             ' Order is SessionID, item, message.
             Dim results() As Object = Me.Invoke("SecurityViewUpdate", New Object() {SessionID, pSecViewItem, ErrorMessage})

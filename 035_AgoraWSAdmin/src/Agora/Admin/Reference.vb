@@ -23,7 +23,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoUserAdminPassword
         
         ''' <summary>
@@ -127,7 +127,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoUserAdminProfile
         
         Private codeField As String
@@ -161,7 +161,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoUserAdminItem
         
         Private codeField As String
@@ -264,7 +264,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoUserAdminList
         
         ''' <summary>
@@ -291,7 +291,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductModuleAppItem
         
         Private userMaxField As Integer
@@ -336,7 +336,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductModuleItem
         
         ''' <summary>
@@ -648,7 +648,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductModuleList
         
         Private itemField() As csDtoProductModuleItem
@@ -667,7 +667,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductBranding
         
         ''' <summary>
@@ -707,7 +707,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductPermissions
         
         Private demoModeField As Boolean
@@ -740,7 +740,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductConnection
         
         Private oEMtoANSIField As Boolean
@@ -844,7 +844,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductLimitations
         
         Private likeSearchesField As Boolean
@@ -948,7 +948,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductItem
         
         Private codeField As String
@@ -1134,7 +1134,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoProductList
         
         Private itemField() As csDtoProductItem
@@ -1157,7 +1157,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csSessionControl
         
         Private workersLimitMaxField As Integer
@@ -1238,7 +1238,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportProductItem
         
         Private descriptionField As String
@@ -1318,7 +1318,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportProductList
         
         Private itemField() As csDtoAdminReportProductItem
@@ -1341,7 +1341,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportSessionQueriesStats
         
         Private countField As Long
@@ -1408,7 +1408,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportActiveSession
         
         Private startTimeField As Date
@@ -1566,7 +1566,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportActiveSessionItem
         
         Private sessionIDField As String
@@ -1690,7 +1690,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportActiveSessionList
         
         ''' <summary>
@@ -1731,7 +1731,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportTerminatedSession
         
         Private sessionsCountField As Integer
@@ -1765,7 +1765,7 @@ Namespace Agora.Admin
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Admin")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.example/Agora.WS/Admin")>  _
     Public Class csDtoAdminReportSessions
         
         Private terminatedField As csDtoAdminReportTerminatedSession

@@ -231,38 +231,6 @@ Namespace Agora.Alrivik
         End Property
     End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoSystemAssembly
-        
-        Private versionField As String
-        
-        Private versionBuildField As String
-        
-        '''<remarks/>
-        Public Property Version() As String
-            Get
-                Return Me.versionField
-            End Get
-            Set
-                Me.versionField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property VersionBuild() As String
-            Get
-                Return Me.versionBuildField
-            End Get
-            Set
-                Me.versionBuildField = value
-            End Set
-        End Property
-    End Class
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
@@ -639,83 +607,7 @@ Namespace Agora.Alrivik
         End Property
     End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoLookupPeriodValueItem
-        
-        Private periodField As Integer
-        
-        Private periodDisplayField As String
-        
-        '''<remarks/>
-        Public Property Period() As Integer
-            Get
-                Return Me.periodField
-            End Get
-            Set
-                Me.periodField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property PeriodDisplay() As String
-            Get
-                Return Me.periodDisplayField
-            End Get
-            Set
-                Me.periodDisplayField = value
-            End Set
-        End Property
-    End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoLookupPeriodReportingCodeItem
-        
-        Private codeField As String
-        
-        Private currentPeriodField As Integer
-        
-        Private currentPeriodDisplayField As String
-        
-        '''<remarks/>
-        Public Property Code() As String
-            Get
-                Return Me.codeField
-            End Get
-            Set
-                Me.codeField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property CurrentPeriod() As Integer
-            Get
-                Return Me.currentPeriodField
-            End Get
-            Set
-                Me.currentPeriodField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property CurrentPeriodDisplay() As String
-            Get
-                Return Me.currentPeriodDisplayField
-            End Get
-            Set
-                Me.currentPeriodDisplayField = value
-            End Set
-        End Property
-    End Class
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
@@ -981,117 +873,8 @@ Namespace Agora.Alrivik
         End Property
     End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoLookupFixedListItem
-        
-        Private filterCodeField As String
-        
-        Private iconField() As Byte
-        
-        Private valueField() As String
-        
-        '''<remarks/>
-        Public Property FilterCode() As String
-            Get
-                Return Me.filterCodeField
-            End Get
-            Set
-                Me.filterCodeField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        <System.Xml.Serialization.XmlElementAttribute(DataType:="base64Binary")>  _
-        Public Property Icon() As Byte()
-            Get
-                Return Me.iconField
-            End Get
-            Set
-                Me.iconField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property Value() As String()
-            Get
-                Return Me.valueField
-            End Get
-            Set
-                Me.valueField = value
-            End Set
-        End Property
-    End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoLookupDynamicListItem
-        
-        Private filterCodeField As String
-        
-        Private valueField() As String
-        
-        '''<remarks/>
-        Public Property FilterCode() As String
-            Get
-                Return Me.filterCodeField
-            End Get
-            Set
-                Me.filterCodeField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property Value() As String()
-            Get
-                Return Me.valueField
-            End Get
-            Set
-                Me.valueField = value
-            End Set
-        End Property
-    End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
-    Partial Public Class csDtoLookupColumnItem
-        
-        Private descriptionField As String
-        
-        Private widthField As Short
-        
-        '''<remarks/>
-        Public Property Description() As String
-            Get
-                Return Me.descriptionField
-            End Get
-            Set
-                Me.descriptionField = value
-            End Set
-        End Property
-        
-        '''<remarks/>
-        Public Property Width() As Short
-            Get
-                Return Me.widthField
-            End Get
-            Set
-                Me.widthField = value
-            End Set
-        End Property
-    End Class
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
@@ -1114,32 +897,6 @@ Namespace Agora.Alrivik
         End Property
     End Class
     
-    '''<remarks/>
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _
-     System.SerializableAttribute(),  _
-     System.Diagnostics.DebuggerStepThroughAttribute(),  _
-     System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik"),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupPeriodValueList)),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupFixedList)),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupHierarchyList)),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupDynamicList)),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupPeriodList)),  _
-     System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoLookupDateList))>  _
-    Partial Public MustInherit Class csDtoLookupList
-        
-        Private dummyField As Integer
-        
-        '''<remarks/>
-        Public Property Dummy() As Integer
-            Get
-                Return Me.dummyField
-            End Get
-            Set
-                Me.dummyField = value
-            End Set
-        End Property
-    End Class
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"),  _

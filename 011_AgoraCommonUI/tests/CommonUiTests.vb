@@ -4,15 +4,30 @@ Imports Agora.Common.Base
 ''' <summary>
 ''' The dialogs of the common UI that open without a gateway session, each through its own Show
 ''' call, under Xvfb. The gateway runs in local mode without a session: its translation then
-''' leaves the texts as they are, and errors are logged (SilentRunning), not shown.
+''' leaves the texts as they are, and errors are logged (SilentRunning), not shown. The engine that
+''' its translation makes finds its installation and client settings store as the setup leaves
+''' them (LocalSession.InstallPrepare).
 ''' </summary>
 <TestFixture>
 Public Class CommonUiTests
 
+    Private mInstall As LocalSession
+
+    <OneTimeTearDown>
+    Public Sub InstallRemove()
+        mInstall.Stop()
+    End Sub
+
     <OneTimeSetUp>
     Public Sub InitialiseCommonUi()
+        mInstall = New LocalSession
+        mInstall.InstallPrepare()
         Dim agora As New Agora.Gateway.csAgora
         agora.System.SilentRunning = True
+        ' The gateway's client start makes the engine that its translation uses; the engine's
+        ' notice of the store it opens is dismissed.
+        Dim message As String = ""
+        Assert.That(mInstall.Dismissing(Function() agora.System.ClientStart(message)), [Is].True, message)
         CommonUIBase.Initialise(agora)
     End Sub
 

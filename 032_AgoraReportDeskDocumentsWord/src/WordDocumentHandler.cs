@@ -417,8 +417,7 @@ namespace Agora.ReportDesk.Documents.Word
 			publishedNode.Move(node.NodeID);
 			ReportDeskData.UpdateNode(publishedNode, user);
 			// When archiving, the previous publish is retyped to Published* and moved under
-			// Archives under the chosen archive name. Otherwise it is removed. Both paths assume a
-			// previous publish was found; a first publish leaves newNode null.
+			// Archives under the chosen archive name. Otherwise it is removed, if there is one.
 			if ( wordOptions.ArchiveData )
 			{
 				// The Archives folder is created on first use, then reused by later archives.
@@ -444,7 +443,7 @@ namespace Agora.ReportDesk.Documents.Word
 				newNode.Move(newArchiveID);
 				ReportDeskData.UpdateNode(newNode, user);
 			}
-			else
+			else if (newNode != null)
 			{
 				ReportDeskData.RemoveNode(newNode, user);
 			}

@@ -1,9 +1,20 @@
-// Stand-in for TX Text Control .NET (TXTextControl.StreamType): the formats the program loads and saves.
+// Stand-in for TX Text Control .NET (TXTextControl.StreamType, BinaryStreamType, StringStreamType): the formats
+// the program loads and saves.
 namespace TXTextControl
 {
     public enum StreamType
     {
         InternalUnicodeFormat,
         HTMLFormat
+    }
+
+    public enum BinaryStreamType
+    {
+        MSWord
+    }
+
+    public enum StringStreamType
+    {
+        RichTextFormat
     }
 }

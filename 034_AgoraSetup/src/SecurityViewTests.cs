@@ -22,7 +22,7 @@ namespace Agora.Setup
             this.app.logon(userName, pwd, ref err);
         }
 
-        [TestFixtureSetUp]
+        [OneTimeSetUp]
         public void constructor()
         {
             string err = "";
@@ -44,7 +44,7 @@ namespace Agora.Setup
             this.oSecurity.deleteSecurityItem("NunitViewNew", ref err);
         }
 
-        [TestFixtureTearDown]
+        [OneTimeTearDown]
         public void dispose()
         {
             string err = "";

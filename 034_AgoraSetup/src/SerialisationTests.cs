@@ -32,7 +32,7 @@ namespace Agora.Setup
         /// <summary>
         /// Constructor, this must always be run first...
         /// </summary>
-        [TestFixtureSetUp] public void constructor()
+        [OneTimeSetUp] public void constructor()
 		{
             string err = "";
 
@@ -53,7 +53,7 @@ namespace Agora.Setup
         /// <summary>
         /// Destructor call, log off and clean file system.. 
         /// </summary>
-        [TestFixtureTearDown]
+        [OneTimeTearDown]
         public void dispose()
         {
             string err = "";

@@ -94,7 +94,7 @@ namespace Agora.Setup
             this.client = client;
             // The engine reports failure through err, not by throwing, so the check below decides
             // whether the session is usable.
-            oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.ls_setup, ref err, url, client);
+            oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.LS_SETUP, ref err, url, client);
             if (err != "")
             {
                 // On Mono the raw engine text is replaced by a fixed English message and the
@@ -318,7 +318,7 @@ namespace Agora.Setup
 
             // logoff and restart session
             oAgora.System.SessionShutdown(ref err);
-            oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.ls_setup, ref err, url, client);
+            oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.LS_SETUP, ref err, url, client);
             // Only template-name mode is retried, so a user who got in by user code comes back
             // unauthenticated. isAdminLoggedOn is left unchanged.
             csDtoUser.LS_USER_VALIDATE valid = oAgora.Users.Logon(userName, password, csDtoUser.LS_USER_VALIDATE_MODE.validate_template_name, 0, ref badInfo, ref lastLogon);

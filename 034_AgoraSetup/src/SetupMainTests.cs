@@ -23,7 +23,7 @@ namespace Agora.Setup
         /// Runs once before any test: every test reuses this one app and its session, so the
         /// sign-in must succeed here or all tests fail.
         /// </summary>
-        [TestFixtureSetUp()]
+        [OneTimeSetUp()]
         public void constructor()
         {
             string sRet = "";
@@ -43,7 +43,7 @@ namespace Agora.Setup
         /// <summary>
         /// Signs off once after all tests, ending the session opened in setup.
         /// </summary>
-        [TestFixtureTearDown()]
+        [OneTimeTearDown()]
         public void dispose()
         {
             string sRet = "";

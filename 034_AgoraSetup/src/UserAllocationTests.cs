@@ -30,7 +30,7 @@ namespace Agora.Setup
         /// Runs once for the whole fixture, so all tests share one session and one allocation
         /// object.
         /// </summary>
-        [TestFixtureSetUp]
+        [OneTimeSetUp]
         public void constructor()
         {
             string sErrMsg = "";
@@ -51,7 +51,7 @@ namespace Agora.Setup
         /// <summary>
         /// Ends the shared session once all tests have run; the error text is ignored.
         /// </summary>
-        [TestFixtureTearDown]
+        [OneTimeTearDown]
         public void dispose()
         {
             string sErrMsg = "";

@@ -51,7 +51,7 @@ namespace Agora.Setup
         /// Method called when running tests. Inits Agora, logs on and
         /// creates object of type UserConfiguration to test against.
         /// </summary>
-        [TestFixtureSetUp]
+        [OneTimeSetUp]
         public void constructor()
         {
             string err="";
@@ -70,7 +70,7 @@ namespace Agora.Setup
         /// <summary>
         /// Method called when finished running tests. Cleans up object and closes connection.
         /// </summary>
-        [TestFixtureTearDown]
+        [OneTimeTearDown]
         public void dispose()
         {
             string err = "";

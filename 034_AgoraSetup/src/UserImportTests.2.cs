@@ -28,7 +28,7 @@ namespace Agora.Setup
 		}
 		
 
-		[TestFixtureSetUp] 
+		[OneTimeSetUp] 
 		public void constructor()
 		{
 			string err = "";
@@ -42,7 +42,7 @@ namespace Agora.Setup
 			Assert.AreEqual(err, "");
 		}
 
-		[TestFixtureTearDown] 
+		[OneTimeTearDown] 
 		public void dispose()
 		{
 			string err = "";

@@ -1,7 +1,6 @@
 using System;
 using Agora.Gateway;
 using Agora.Engine;
-using NUnit.Framework;
 using System.Drawing;
 using System.Collections.Specialized;
 

@@ -9,8 +9,6 @@ using System.Drawing;
 
 namespace Agora.Setup
 {
-    public delegate void UserProfileProgressMessageEventHandler(UserProfile oUserProfiles, string message);
-    public delegate void ProfileListEventHandler(UserProfile oProfile);
 
     public class UserProfile
     {

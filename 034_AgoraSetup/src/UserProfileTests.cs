@@ -25,7 +25,7 @@ namespace Agora.Setup
 			app.logon(us,ps,ref err);
 		}
 
-		[TestFixtureSetUp]
+		[OneTimeSetUp]
 		public void constructor()
 		{
 
@@ -43,7 +43,7 @@ namespace Agora.Setup
 	
 		}
 
-		[TestFixtureTearDown]
+		[OneTimeTearDown]
 		public void dispose()
 		{
 			string err = "";

@@ -56,7 +56,7 @@ namespace Agora.Setup
 
         /// </summary>
 
-        [TestFixtureSetUp]
+        [OneTimeSetUp]
 
         public void constructor()
 
@@ -108,7 +108,7 @@ namespace Agora.Setup
 
         /// </summary>
 
-        [TestFixtureTearDown]
+        [OneTimeTearDown]
 
         public void dispose()
 

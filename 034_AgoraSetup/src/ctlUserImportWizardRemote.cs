@@ -207,7 +207,7 @@ namespace Agora.Setup
 				frmUserRmtGrpSel.setSelectedUserGroup(oUserImport.defaultRemoteGroup);
 				Form formObj = frmUserRmtGrpSel;
 				// Captions are translated after the list is filled and before the dialog is shown.
-				oUserImport.oCulture.TransWindowsForm(ref formObj, csEngineConstants.LS_LANGUAGE.en_gb);
+				oUserImport.oCulture.TransWindowsForm(ref formObj, Agora.Engine.csEngineConstants.LS_LANGUAGE.EN_GB);
 				if (frmUserRmtGrpSel.ShowDialog() == DialogResult.OK)
 				{
 					// On OK the model and the text box are both updated. Cancel keeps the previous

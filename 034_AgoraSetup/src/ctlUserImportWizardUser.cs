@@ -222,7 +222,7 @@ namespace Agora.Setup
 			frmPasswordEdit.setPassword(oUserImport.defaultPassword);
 
 			Form formObj = frmPasswordEdit;
-			oUserImport.oCulture.TransWindowsForm(ref formObj, csEngineConstants.LS_LANGUAGE.en_gb);
+			oUserImport.oCulture.TransWindowsForm(ref formObj, Agora.Engine.csEngineConstants.LS_LANGUAGE.EN_GB);
 			if (frmPasswordEdit.ShowDialog() == DialogResult.OK) 
 			{
 				// Cancel leaves the existing defaultPassword untouched.
@@ -241,7 +241,7 @@ namespace Agora.Setup
 			frmProfSel.populateProfileList(oUserImport.getUserProfileList());
 			frmProfSel.setSelectedProfile(oUserImport.defaultProfile);
 			Form formObj = frmProfSel;
-			oUserImport.oCulture.TransWindowsForm(ref formObj, csEngineConstants.LS_LANGUAGE.en_gb);
+			oUserImport.oCulture.TransWindowsForm(ref formObj, Agora.Engine.csEngineConstants.LS_LANGUAGE.EN_GB);
 			if (frmProfSel.ShowDialog() == DialogResult.OK)
 			{
 				// The profile's CODE, not its description, is what gets stored and shown.

@@ -45,7 +45,7 @@ namespace Agora.Setup
 		private System.Windows.Forms.MainMenu setupMenuMain;
 
 		// --- GLOBALS
-		private Agora.Engine.SetupMain oSetup;
+		private SetupMain oSetup;
 		private ctlSetupMain      oMain;
 		private bool IsRunningWithMONO;
 

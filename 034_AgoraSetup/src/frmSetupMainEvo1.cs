@@ -775,7 +775,7 @@ namespace Agora.Setup {
                                         // instance instead of adding a panel. In web service mode
                                         // it does nothing.
                                         if (!this.oSetup.oAgora.System.WebServiceMode) {
-                                            csAgora c9 = new csAgora();
+                                            Agora.Engine.csAgora c9 = new Agora.Engine.csAgora();
                                             c9.Engine.System.ClientSetupWindow();
                                         }
                                         break;

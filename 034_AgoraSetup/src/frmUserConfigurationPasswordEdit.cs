@@ -365,7 +365,7 @@ namespace Agora.Setup
 			pwd.IsMandatory = chkMandatory.Checked;
 			pwd.ForceChange = chkForceChange.Checked;
 			pwd.IsComplex = chkForceComplex.Checked;
-			pwd.MinLength = Convert.ToInt32(txtMinLength.Value);
+			pwd.MinLength = Convert.ToInt16(txtMinLength.Value);
 
 			// Both "Never" and a day count of zero store 0, so setPassword shows either one as
 			// "Never".

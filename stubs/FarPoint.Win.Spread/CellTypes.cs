@@ -8,7 +8,13 @@ namespace FarPoint.Win.Spread.CellType
     public class GeneralCellType : ICellType { }
     public class TextCellType : ICellType { }
     public class NumberCellType : ICellType { }
-    public class CurrencyCellType : ICellType { }
+    public class CurrencyCellType : ICellType
+    {
+        public bool ShowCurrencySymbol { get; set; }
+    }
+    public class DateTimeCellType : ICellType { }
+    /// <summary>How a percent cell shows its value.</summary>
+    public class PercentFormat { }
 }
 
 namespace FarPoint.CalcEngine

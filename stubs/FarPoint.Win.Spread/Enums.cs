@@ -17,5 +17,11 @@ namespace FarPoint.Win.Spread
 
 namespace FarPoint.Win.Spread.Model
 {
+    public enum ReferenceStyle { A1, R1C1 }
     public enum NonEmptyItemFlag { Data = 1, Style = 2, Tag = 4 }
+}
+
+namespace FarPoint.Excel
+{
+    public enum ExcelSaveFlags { NoFlagsSet, SaveAsFiltered }
 }

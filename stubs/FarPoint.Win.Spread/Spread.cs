@@ -118,6 +118,8 @@ namespace FarPoint.Win.Spread
         }
 
         internal IEnumerable<KeyValuePair<long, Cell>> All { get { return _cells; } }
+
+        internal void Clear() { _cells.Clear(); }
     }
 
     public class Rows
@@ -156,6 +158,16 @@ namespace FarPoint.Win.Spread
         public Columns Columns { get; } = new Columns();
         /// <summary>The header row (or column) that shows the automatic labels; -1 for the last.</summary>
         public int AutoTextIndex { get; set; } = -1;
+        /// <summary>Header rows of the column header (columns of the row header).</summary>
+        public int RowCount { get; set; } = 1;
+    }
+
+    /// <summary>Colours and font of the grid's text tips.</summary>
+    public class TipAppearance
+    {
+        public Color BackColor { get; set; } = SystemColors.Info;
+        public Color ForeColor { get; set; } = SystemColors.InfoText;
+        public Font Font { get; set; }
     }
 
     public class GridLine
@@ -163,9 +175,50 @@ namespace FarPoint.Win.Spread
         public Color Color { get; set; } = Color.FromArgb(208, 215, 229);
     }
 
-    public class SheetView
+    public class SheetView : System.ComponentModel.ISupportInitialize
     {
         private List<CellRange> _spans = new List<CellRange>();
+        private List<CellRange> _selections = new List<CellRange>();
+
+        public ReferenceStyle ReferenceStyle { get; set; } = ReferenceStyle.A1;
+        public void BeginInit() { }
+        public void EndInit() { }
+
+        /// <summary>Back to an empty sheet of the default size.</summary>
+        public void Reset()
+        {
+            Cells.Clear();
+            ColumnHeader.Cells.Clear();
+            RowHeader.Cells.Clear();
+            _spans.Clear();
+            _selections.Clear();
+            RowCount = 500;
+            ColumnCount = 26;
+        }
+
+        public void SetValue(int row, int column, object value) { Cells[row, column].Value = value; }
+
+        public void AddSelection(int row, int column, int rowCount, int columnCount)
+        {
+            _selections.Add(new CellRange(row, column, rowCount, columnCount));
+        }
+
+        public void ClearSelection() { _selections.Clear(); }
+
+        /// <summary>Puts the selected cells on the clipboard as tab-separated lines.</summary>
+        public void ClipboardCopy()
+        {
+            var text = new System.Text.StringBuilder();
+            foreach (CellRange range in _selections)
+                for (int r = range.Row; r < range.Row + range.RowCount && r < RowCount; r++)
+                {
+                    var values = new List<string>();
+                    for (int c = range.Column; c < range.Column + range.ColumnCount && c < ColumnCount; c++)
+                        values.Add(Convert.ToString(Cells[r, c].Value));
+                    text.Append(string.Join("\t", values)).Append("\r\n");
+                }
+            if (text.Length > 0) Clipboard.SetText(text.ToString());
+        }
 
         public string SheetName { get; set; } = "Sheet1";
         public int RowCount { get; set; } = 500;
@@ -243,12 +296,39 @@ namespace FarPoint.Win.Spread
         public int Count { get { return _sheets.Count; } }
         public SheetView this[int index] { get { return _sheets[index]; } }
         public void Add(SheetView sheet) { _sheets.Add(sheet); }
+        public void AddRange(SheetView[] sheets) { _sheets.AddRange(sheets); }
         public IEnumerator GetEnumerator() { return _sheets.GetEnumerator(); }
     }
 
-    public class FpSpread : Control
+    public class FpSpread : Control, System.ComponentModel.ISupportInitialize
     {
         public SheetViewCollection Sheets { get; } = new SheetViewCollection();
+        public TipAppearance TextTipAppearance { get; set; } = new TipAppearance();
+        public int ActiveSheetIndex { get; set; }
+        public SheetView ActiveSheet { get { return Sheets[ActiveSheetIndex]; } }
+        public void BeginInit() { }
+        public void EndInit() { }
+
+        /// <summary>Empties every sheet.</summary>
+        public void Reset()
+        {
+            foreach (SheetView sheet in Sheets) sheet.Reset();
+        }
+
+        /// <summary>The stand-in has no printer: printing does nothing.</summary>
+        public void PrintSheet(int sheet) { }
+
+        /// <summary>The stand-in writes no Excel files.</summary>
+        public bool SaveExcel(string fileName, FarPoint.Excel.ExcelSaveFlags flags)
+        {
+            throw new NotSupportedException("The FarPoint Spread stand-in writes no Excel files.");
+        }
+
+        /// <summary>The stand-in writes no Spread files.</summary>
+        public void Save(string fileName, bool dataOnly)
+        {
+            throw new NotSupportedException("The FarPoint Spread stand-in writes no Spread files.");
+        }
 
         /// <summary>
         /// The stand-in reads no Spread files: it reports that the file was not loaded.

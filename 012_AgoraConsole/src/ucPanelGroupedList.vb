@@ -277,7 +277,7 @@ Public Class ucPanelGroupedList
 
 
   Private Function CreatePanelControl(ByVal HeaderText As String) As Needle.ucPanelControlListWithHeader
-    Dim ctrl As New Needle.ucPanelControlListWithHeader(Needle.ControlListHeaderStyle.Simple)
+    Dim ctrl As New Needle.ucPanelControlListWithHeader(Needle.ControlListHeaderStyle.Label)
 
     'v3.01: Replacement style solution to create a doppleganger for the control - now controlling it.
 

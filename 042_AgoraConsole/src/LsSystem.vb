@@ -308,12 +308,12 @@ Friend Module LsSystem
                 End If
             End If
             Select Case ConsoleApplication.IsLoggedOnWhenConsoleInitialises
-                Case ConsoleApplicationLogonResult.LoggedOn
+                Case ConsoleApplicationLogonResult.Succeeded
                     InitialiseConsoleApplicationPostLogon(ConsoleApplication, ApplicationTreeItem)
                     ' The logon command is added first to this item's Commands, and the logoff
                     ' handler reads it back as Commands(0).
                     ApplicationTreeItem.Commands.Add(New CommandLogOnLogOff(True, ApplicationTreeItem))
-                Case ConsoleApplicationLogonResult.LoggedOff
+                Case ConsoleApplicationLogonResult.Failed
                     ' A "..." placeholder child keeps a logged-off application expandable without
                     ' initialising it.
                     ApplicationTreeItem.ChildAdd(New ApplicationTreeItem("...", ConsoleApplication, i))
@@ -388,7 +388,7 @@ Friend Module LsSystem
             For j As Integer = 0 To .Commands.Count - 1
                 .Commands.Item(j).LanguageChange()
             Next
-            .ConsoleUpdate()
+            .UpdateConsole()
         End With
         For i As Integer = 0 To root.Nodes.Count - 1
             CType(CType(root.Nodes(i), TreeNodeExtender).ConsoleTreeItemGet, ILanguageChangable).LanguageChange()
@@ -396,7 +396,7 @@ Friend Module LsSystem
                 For j As Integer = 0 To .Commands.Count - 1
                     .Commands.Item(j).LanguageChange()
                 Next
-                .ConsoleUpdate()
+                .UpdateConsole()
             End With
         Next
         frm.Text = oAgora.Translate("@VISION_CONSOLE")

@@ -69,7 +69,7 @@ Public Class CommandLogOnLogOff
                 _ConsoleTreeItem.Expand(bIsLoggedOn, Nothing)
 
                 _ConsoleTreeItem.Extender.Synchronise()
-                _ConsoleTreeItem.Extender.ConsoleUpdate()
+                _ConsoleTreeItem.Extender.UpdateConsole()
             End If
 
             ' The state is read again after the action, so the caption shows the real outcome even

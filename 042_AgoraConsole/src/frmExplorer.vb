@@ -149,7 +149,7 @@ Public Class frmExplorer
                 Return
             End If
 
-            pTreeNode.ConsoleUpdate()
+            pTreeNode.UpdateConsole()
             Return
 
         Catch pException As System.Exception
@@ -207,7 +207,7 @@ Public Class frmExplorer
                                 oTreeNode.Synchronise()
 
                                 ' Extends the selected treenode.
-                                oTreeNode.ConsoleUpdate()
+                                oTreeNode.UpdateConsole()
 
                                 Try
                                     ' A node at index 0 with an empty full path is not selected.

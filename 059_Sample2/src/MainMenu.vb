@@ -64,7 +64,7 @@ Public Class MainMenu
                     ":" & System.Windows.Forms.SystemInformation.UserName
             ' SessionStart returns False and fills strErrorMsg on failure. Only Start is
             ' re-enabled, so the samples stay locked.
-            If oAgora.System.SessionStart(Agora.Engine.csEngineConstants.LS_APPLICATION.csEngine_WinClient, strErrorMsg, cbWebServiceURL.Text, strUser) = False Then
+            If oAgora.System.SessionStart(Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, strErrorMsg, cbWebServiceURL.Text, strUser) = False Then
                 MessageBox.Show(strErrorMsg, "Error Start", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 txSessionID.Text = ""
                 SessionID = ""
@@ -185,7 +185,7 @@ Public Class MainMenu
         For i = 1 To 2
             oAgora(i) = New Agora.Gateway.csAgora
 
-            If oAgora(i).System.SessionStart(Agora.Engine.csEngineConstants.LS_APPLICATION.csEngine_Scheduler, strErrorMsg, cbWebServiceURL.Text, "") = False Then
+            If oAgora(i).System.SessionStart(Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, strErrorMsg, cbWebServiceURL.Text, "") = False Then
                 MessageBox.Show(strErrorMsg, "Error Start", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 txSessionID.Text = ""
                 SessionID = ""
@@ -193,7 +193,7 @@ Public Class MainMenu
                 Exit Sub
             End If
             strConn(i) = oAgora(i).System.SessionID
-            If oAgora(i).Users.Logon("guest", "", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.csUserValidateModeNormal, 0, strErrorMsg, strFentenoReturn) <> Agora.Engine.csDtoUser.LS_USER_VALIDATE.csUserValidateSuccess Then
+            If oAgora(i).Users.Logon("guest", "", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, strErrorMsg, strFentenoReturn) <> Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK Then
                 MessageBox.Show(strErrorMsg, "Error User Logon", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If

@@ -172,7 +172,7 @@ Public Class wnSample1
             '
             'The following couple of lines define a summary report
             'Initialise the structure:
-            oQuery = New csDtoQueryItem(LS_QUERY_MODE.EXECUTE, "SS5", "LA")
+            oQuery = New csDtoQueryItem(LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
 
             'Set a Page
             oQuery.FilterList.PageSize = 10
@@ -256,7 +256,7 @@ Public Class wnSample1
 
     'SUMMARY_LINK_REPORT QUERY
     'The "Summary Link Query" does not differ that much from a "Summary Report Query". On this procedure we set:
-    'a) The QueryItem.Mode to LS_QUERY_MODE.EXECUTE_LINKREPORT
+    'a) The QueryItem.Mode to LS_QUERY_MODE.IS_SUMMARY_LINK
     'b) The QueryItem.OutputList to the summed amounts only
     Private Sub cmExecuteSummaryLinkQuery_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmExecuteSummaryLinkQuery.Click
         Dim i As Integer
@@ -275,7 +275,7 @@ Public Class wnSample1
 
             'ALMOST THE SAME INSTRUCTIONS ARE USED ON THE SUMMARY LINK REPORT. F.E. WE FIRST INITIALIZE THE
             'QUERY OBJECT LIKE ON THE PREVIOUS SUB
-            oQuery = New csDtoQueryItem(LS_QUERY_MODE.EXECUTE_LINKREPORT, "SS5", "LA")
+            oQuery = New csDtoQueryItem(LS_QUERY_MODE.IS_SUMMARY_LINK, "SS5", "LA")
 
             'Define the filters
             oQuery.FilterList.Add("DbC", mdSample.BusinessUnit, "")
@@ -313,7 +313,7 @@ Public Class wnSample1
     End Sub
 
     'DETAIL REPORT
-    'The "Detailed Report Query" uses the QueryItem.Mode LS_QUERY_MODE.EXECUTE_DETAILREPORT
+    'The "Detailed Report Query" uses the QueryItem.Mode LS_QUERY_MODE.IS_DETAIL_REPORT
     'and lists the single transactions with the chosen columns
     Private Sub cmDetailReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmDetailReport.Click
         Dim i As Integer
@@ -332,7 +332,7 @@ Public Class wnSample1
             cmDetailReport.Enabled = False
 
             'Initialise the structure:
-            oQuery = New csDtoQueryItem(LS_QUERY_MODE.EXECUTE_DETAILREPORT, "SS5", "LA")
+            oQuery = New csDtoQueryItem(LS_QUERY_MODE.IS_DETAIL_REPORT, "SS5", "LA")
 
 
 
@@ -465,13 +465,13 @@ Public Class wnSample1
                 Select Case rs.Item(x).Category
                     ' Any category not listed, including ones added later, falls to Case Else and
                     ' is shown in salmon.
-                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.REGULAR
+                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_NORMAL
                         'Regular rows keep the default color
-                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.TOTAL
+                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_GRAND_TOTAL
                         oItem.BackColor = System.Drawing.Color.LightGray
-                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.CUSTOM_1
+                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_1
                         oItem.BackColor = System.Drawing.Color.LightBlue
-                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.CUSTOM_2
+                    Case Agora.Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_2
                         oItem.BackColor = System.Drawing.Color.LightGreen
                     Case Else
                         oItem.BackColor = System.Drawing.Color.LightSalmon

@@ -35,7 +35,7 @@ Public Class wnSample2
         Me.trTables.Nodes.Clear()
         Try
             'SS4 returns a list of all tables in the system.
-            oQueryItem = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.Lookup, "SS4")
+            oQueryItem = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS4")
             oQueryItem.FilterList.Add("DbC", mdSample.BusinessUnit)
 
             ' The returned list only carries feedback; the table list itself is written into
@@ -51,7 +51,7 @@ Public Class wnSample2
             Else
                 'Depending on the table, list of tables would show as either a lookup fixed list or a lookup hierarchy list
                 Select Case oLookup.Category
-                    Case csDtoLookup.LS_LOOKUP_CATEGORY.FIXED_LIST
+                    Case csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_LIST
                         ' Details is read through the list type that matches Category; any other
                         ' category adds nothing.
                         oLookupListFixed = oLookup.Details
@@ -61,11 +61,11 @@ Public Class wnSample2
                             oNode(0).Tag = oLookupListFixed.Item(i).FilterCode
                         Next
 
-                    Case csDtoLookup.LS_LOOKUP_CATEGORY.HIERARCHY_LIST
+                    Case csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY, csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY
                         oLookupListHierarchy = oLookup.Details
                         For i = 0 To UBound(oLookupListHierarchy.Item)
                             n = oLookupListHierarchy.Item(i).Depth
-                            If oLookupListHierarchy.Item(i).Category = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.Separator Then
+                            If oLookupListHierarchy.Item(i).Category = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY_SEPARATOR Then
                                 ' Separator items show only their second value, with no " / "
                                 ' join.
                                 sName = oLookupListHierarchy.Item(i).Value(1)
@@ -107,7 +107,7 @@ Public Class wnSample2
 
         Try
             'SS5 returns the full details on one table in the system.
-            oQueryItem = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            oQueryItem = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             oQueryItem.FilterList.Add("DbC", mdSample.BusinessUnit, "")
 
             ' oTableitem stays Nothing until DetailsGet fills it, and it is only read when no

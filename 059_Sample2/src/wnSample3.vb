@@ -36,7 +36,7 @@ Partial Public Class wnSample3
             '       The Product is SS5
             '       the element is LA
 
-            Query = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.SELECTION, "SS5", "LA")
+            Query = New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
 
             '   Set a Filter to only Include the BusinessUnit Structure which is the only one which has any hierarchies
 
@@ -182,7 +182,7 @@ Partial Public Class wnSample3
 
                 Select Case NodeCategory
 
-                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.DATA_TABLE
+                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.LS_TREE_NODE_CATEGORY_TABLE
 
                         ' The Tag carries the CodePath that the branch load and the field detail
                         ' lookup are keyed on. The ".." child gives the plus sign and marks the
@@ -193,7 +193,7 @@ Partial Public Class wnSample3
 
                         Node = Node.Nodes.Add("..")
 
-                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.VIRTUAL_TABLE
+                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.IS_JOIN
 
                         ' Same lazy-load marker as a data table, but the text has no table code,
                         ' and brown marks it as virtual.
@@ -205,7 +205,7 @@ Partial Public Class wnSample3
 
                         Node = Node.Nodes.Add("..")
 
-                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.FIELD_GROUPING
+                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.IS_GROUP_START
 
                         ' Items that follow go under this grouping until its matching end item.
                         LastNode = LastNode + 1
@@ -213,7 +213,7 @@ Partial Public Class wnSample3
                         NodeRef(LastNode) = BranchNode.Nodes.Add(ListItem.Description)
                         NodeRef(LastNode).Tag = ListItem.CodePath
 
-                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.FIELD_GROUPING_END
+                    Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.IS_GROUP_END
 
                         ' A grouping end closes the innermost open grouping. An extra end resets
                         ' to the branch level, reports the error and carries on with the remaining
@@ -264,8 +264,8 @@ Partial Public Class wnSample3
 
                                 ' Show Duplicated fields in green
 
-                            Case Is = ListItem.Category = csDtoTree.LS_TREE_NODE_CATEGORY.LINK_LIST_REF
-                                ' LINK_LIST_REF has no case of its own above, so it reaches this
+                            Case Is = ListItem.Category = csDtoTree.LS_TREE_NODE_CATEGORY.IS_HIERARCHY
+                                ' IS_HIERARCHY has no case of its own above, so it reaches this
                                 ' branch. Here it only gets a colour.
                                 Node.ForeColor = Drawing.Color.Green
 

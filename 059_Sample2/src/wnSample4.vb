@@ -41,7 +41,7 @@ Public Class wnSample4
       ListView1.View = System.Windows.Forms.View.Details
 
       'Call the function.
-      Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.MANDATORYFILTERS, "SS5")
+      Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5")
 
       ' FeedBackList must not be Nothing. A Nothing Item array on it means no messages, and only
       ' then is FieldList shown. Any exception here is reported by the Catch below.
@@ -98,7 +98,7 @@ Public Class wnSample4
       ListView1.View = System.Windows.Forms.View.Details
 
       'Call the function.
-      Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.MANDATORYFILTERS, "SS5")
+      Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5")
       ' Restricts the defaults to the business unit held in BusinessUnit, under the "DbC" filter.
       Query.FilterList.Add("DbC", BusinessUnit)
       Query.TableCode = "CA"

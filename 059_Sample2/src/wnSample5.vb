@@ -18,7 +18,7 @@ Partial Public Class wnSample5
 
         Query = New Agora.Engine.csDtoQueryItem
         Try
-            Query.QueryMode = Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup
+            Query.QueryMode = Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT
             Query.ProductCode = "SS5"
             DisplayClear()
             Result = oAgora.Fenteno.Query.FieldLookupGet(Query, "DbC", Lookup)
@@ -44,7 +44,7 @@ Partial Public Class wnSample5
         Dim Counter As Integer
 
         Try
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             ' Ledgers are filtered by business unit only. The later lookups also fix the ledger to
             ' "A".
             Query.FilterList.Add("DbC", BusinessUnit, "")
@@ -70,7 +70,7 @@ Partial Public Class wnSample5
 
         Try
             Lookup = New Agora.Engine.csDtoLookup
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             Query.FilterList.Add("DbC", BusinessUnit, "")
             Query.FilterList.Add("/LA/Ldg", "A", "")
             Result = oAgora.Fenteno.Query.FieldLookupGet(Query, "/LA/AccCde", Lookup)
@@ -96,7 +96,7 @@ Partial Public Class wnSample5
         Dim Counter As Integer
 
         Try
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             Query.FilterList.Add("DbC", BusinessUnit, "")
             Query.FilterList.Add("/LA/Ldg", "A", "")
             DisplayClear()
@@ -180,7 +180,7 @@ Partial Public Class wnSample5
         Dim Counter As Integer
 
         Try
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             Query.FilterList.Add("DbC", BusinessUnit, "")
             Query.FilterList.Add("/LA/Ldg", "A", "")
             DisplayClear()
@@ -204,7 +204,7 @@ Partial Public Class wnSample5
         Dim Counter As Integer
 
         Try
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "SS5", "LA")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5", "LA")
             Query.FilterList.Add("DbC", BusinessUnit, "")
             Query.FilterList.Add("/LA/Ldg", "A", "")
             DisplayClear()
@@ -228,7 +228,7 @@ Partial Public Class wnSample5
         Dim Counter As Integer
 
         Try
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "MAXIMO", "LS")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "MAXIMO", "LS")
             DisplayClear()
             Result = oAgora.Fenteno.Query.FieldLookupGet(Query, "/LS/h1", Lookup)
             If Not Result.Item Is Nothing Then
@@ -273,7 +273,7 @@ Partial Public Class wnSample5
             ' unloaded and does not retry on later expands.
             e.Node.Tag = Mid$(CStr(e.Node.Tag), 1, Position - 1)
             Lookup = New Agora.Engine.csDtoLookup
-            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "MAXIMO", "LS")
+            Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "MAXIMO", "LS")
             ' Only Value(1) is set; the same "/LS/h1" key with the same query mode as the root
             ' lookup returns this parent's children.
             Lookup.Value(1) = Parent
@@ -326,7 +326,7 @@ Partial Public Class wnSample5
 
 #Region " Hierarchy "
 
-                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.Hierarchy
+                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY
                     Hierarchy = Lookup.Details
                     ' Five fixed columns, titled "0" to "4", hold FilterCode, Value(0), Value(1),
                     ' ParentCode and ChildCode in that order.
@@ -348,7 +348,7 @@ Partial Public Class wnSample5
 
 #Region " Hierarchy H1 "
 
-                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.HierarchyPrimary
+                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY
                     trSelection.Visible = True
                     ListView1.Visible = False
                     Hierarchy2 = Lookup.Details
@@ -368,7 +368,7 @@ Partial Public Class wnSample5
 
 #Region " Fixed List "
 
-                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.FixedList
+                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_FIXED_LIST
                     Fixed = Lookup.Details
                     For Counter = 0 To UBound(Fixed.Columns.Item)
                         With Fixed.Columns.Item(Counter)
@@ -393,7 +393,7 @@ Partial Public Class wnSample5
 
 #Region " Dynamic List "
 
-                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.DynamicList, Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.AssetALL
+                Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST
                     Dynamic = Lookup.Details
                     For Counter = 0 To UBound(Dynamic.Columns.Item)
                         With Dynamic.Columns.Item(Counter)
@@ -424,7 +424,7 @@ Partial Public Class wnSample5
         Dim fPrimaryKey As String
         Dim UI As Agora.CommonUI.GeneralLookup
         Dim Lookup As New Agora.Engine.csDtoLookup
-        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Dictionary, "SS5", "LA")
+        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "SS5", "LA")
         Dim fResult As Boolean
 
         Query.FilterList.Add("DbC", BusinessUnit, "")
@@ -435,7 +435,7 @@ Partial Public Class wnSample5
 
         ' This replaces the query and filters built above and blanks both values, so the dialog
         ' opens on "/LS/h1" with empty Value(0) and Value(1).
-        Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.Lookup, "MAXIMO", "LS")
+        Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "MAXIMO", "LS")
         fPrimaryKey = "/LS/h1"
         Lookup.Value(0) = ""
         Lookup.Value(1) = ""

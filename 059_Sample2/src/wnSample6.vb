@@ -25,7 +25,7 @@ Public Class wnSample6
             '
             ' Create a new query object
             oQueryItem = New csDtoQueryItem( _
-                                        csDtoQuery.LS_QUERY_MODE.QMOD_SUMLINK, "SS5", "LA")
+                                        csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_LINK, "SS5", "LA")
             '
             ' Add the filters to this query
             oQueryItem.FilterList.Add("DbC", BusinessUnit, "")
@@ -43,7 +43,7 @@ Public Class wnSample6
             '
             ' Now convert the stated GERMAN filters to the language neutral format.
             csDtoQueryFeedBackList = oAgora.Fenteno.Query.ConvertFilterValuesToNeutral( _
-                                                        csEngineConstants.LS_LANGUAGE.LS_GERMAN, _
+                                                        csEngineConstants.LS_LANGUAGE.GERMAN, _
                                                         oQueryItem)
             ' Item is Nothing when there is no feedback, and then nothing is shown.
             If Not csDtoQueryFeedBackList.Item Is Nothing Then
@@ -86,7 +86,7 @@ Public Class wnSample6
             '
             ' Create a new query object
             oQueryItem = New csDtoQueryItem( _
-                                        csDtoQuery.LS_QUERY_MODE.QMOD_SUMLINK, "SS5", "LA")
+                                        csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_LINK, "SS5", "LA")
             '
             ' Add the filters to this query
             oQueryItem.FilterList.Add("DbC", BusinessUnit, "")
@@ -104,7 +104,7 @@ Public Class wnSample6
             '
             ' Now convert the stated filters to the GERMAN language format.
             csDtoQueryFeedBackList = oAgora.Fenteno.Query.ConvertFilterValuesToLanguage( _
-                                                        csEngineConstants.LS_LANGUAGE.LS_GERMAN, _
+                                                        csEngineConstants.LS_LANGUAGE.GERMAN, _
                                                         oQueryItem)
             If Not csDtoQueryFeedBackList.Item Is Nothing Then
 
@@ -130,7 +130,7 @@ Public Class wnSample6
         Try
             '
             ' Set the language
-            oAgora.Culture.Language = csEngineConstants.LS_LANGUAGE.LS_GERMAN
+            oAgora.Culture.Language = csEngineConstants.LS_LANGUAGE.GERMAN
 
             ' The language must be set before translating, so the captions and the following
             ' message both come out in the new language.
@@ -149,7 +149,7 @@ Public Class wnSample6
         Try
             '
             ' Set the language
-            oAgora.Culture.Language = csEngineConstants.LS_LANGUAGE.LS_ENGLISH
+            oAgora.Culture.Language = csEngineConstants.LS_LANGUAGE.ENGLISH
 
             ' Same order as the German handler: set the language, translate, then show the
             ' translated message.

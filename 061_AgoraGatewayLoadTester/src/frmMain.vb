@@ -1,4 +1,4 @@
-Imports System.Threading
+﻿Imports System.Threading
 Imports Agora.Engine
 
 
@@ -16,10 +16,12 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' kernel32 Sleep blocks the calling thread for the given milliseconds; every delay in this
-    ''' form runs on the thread driving the form.
+    ''' Sleep blocks the calling thread for the given milliseconds; every delay in this form runs
+    ''' on the thread driving the form. (kernel32 is not to be had here: the framework's own sleep.)
     ''' </summary>
-    Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Public Shared Sub Sleep(ByVal dwMilliseconds As Integer)
+        Thread.Sleep(dwMilliseconds)
+    End Sub
 
     Private _PageHandle As String = ""
     Private _PageDelayIfNotReady As Integer = 0
@@ -181,10 +183,10 @@ Public Class frmMain
             ' ** Logon the User defined in panel
             UserName = Trim(TxUserCode.Text)
             Password = Trim(TxUserPassword.Text)
-            ' Only OK_User_Logged_on counts as success; every other result is treated as a
+            ' Only OK counts as success; every other result is treated as a
             ' failure.
             Select Case oAgora.Users.Logon(UserName, Password, csDtoUser.LS_USER_VALIDATE_MODE.Normal, 0, FeedBackMessage, ConfirmMessage)
-                Case csDtoUser.LS_USER_VALIDATE.OK_User_Logged_on
+                Case csDtoUser.LS_USER_VALIDATE.OK
                 Case Else
                     MessageBox.Show(FeedBackMessage, "Error User Logon", MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
                     Return False
@@ -534,9 +536,14 @@ Public Class frmMain
             If _ThreadMode Then
                 ' Created only for worker testers, with instance "ALL" on this machine; the
                 ' category named by _PERFORMANCE_CAT has to exist, and CreatePerfCounters makes
-                ' it.
-                CounterQueryPerSec = New PerformanceCounter(_PERFORMANCE_CAT, "Queries P/Sec", "ALL", My.Computer.Name)
-                CounterRecordsPerSec = New PerformanceCounter(_PERFORMANCE_CAT, "Records P/Sec", "ALL", My.Computer.Name)
+                ' it. Where the machine keeps no such counters the run goes on without them.
+                Try
+                    CounterQueryPerSec = New PerformanceCounter(_PERFORMANCE_CAT, "Queries P/Sec", "ALL", My.Computer.Name)
+                    CounterRecordsPerSec = New PerformanceCounter(_PERFORMANCE_CAT, "Records P/Sec", "ALL", My.Computer.Name)
+                Catch
+                    CounterQueryPerSec = Nothing
+                    CounterRecordsPerSec = Nothing
+                End Try
             End If
 
             ' The stop flag is checked only here, once per pass; the DoEvents calls inside the
@@ -637,7 +644,7 @@ Public Class frmMain
                     TotalLastSeconds = Now.Subtract(TotalLastMilliSeconds).TotalMilliseconds
                     ' The counters exist only in thread mode, so this test also keeps the writes
                     ' away from Nothing objects.
-                    If _ThreadMode And TotalLastSeconds <> 0 Then
+                    If _ThreadMode And TotalLastSeconds <> 0 And CounterQueryPerSec IsNot Nothing Then
                         ' Counters built with the four-argument constructor are read-only, so
                         ' ReadOnly has to be turned off before RawValue can be written.
                         CounterQueryPerSec.ReadOnly = False
@@ -1059,6 +1066,90 @@ exit_and_cleanup:
     End Sub
 
 #Region "Threads"
+    ''' <summary>
+    ''' Opens txThreadCount worker testers, each its own frmMain in thread mode with this panel's
+    ''' settings, and runs each one's query loop on a thread of its own. Returns True when no
+    ''' tester was started.
+    ''' </summary>
+    Private Shared _ThreadStartLock As New Object
+
+    Private Function StartMultipleThreads() As Boolean
+        Dim n As Integer
+
+        Try
+            _ThreadCount = CInt(Val(txThreadCount.Text))
+            If _ThreadCount < 1 Then
+                _ThreadCount = 0
+                Return True
+            End If
+
+            Try
+                CreatePerfCounters()
+            Catch
+            End Try
+
+            ReDim _Tester(_ThreadCount)
+            ReDim _Thread(_ThreadCount)
+            cmStartThreads.Enabled = False
+            cmStopThread.Visible = True
+            cmStopThread.Enabled = True
+
+            ' This panel's settings, read here on its own thread, replace each tester's loaded defaults.
+            Dim Url As String = cbWebServiceURL.Text
+            Dim Texts() As String = {TxUserCode.Text, TxUserPassword.Text, TxDelay.Text, txPageDelay.Text, txPageDelayIfNotReady.Text, _
+                                     TxParm1.Text, txParm2.Text, txParm3.Text, TxParm4.Text, TxParm5.Text, _
+                                     TxQuery1.Text, TxQuery2.Text, TxQuery3.Text, TxQuery4.Text, TxQuery5.Text, TxQuery6.Text, TxQuery7.Text, TxQuery8.Text}
+            Dim Checks() As Boolean = {CkLogonMode.Checked, CkSessionMode.Checked, ckShowProgressBar.Checked, _
+                                       ckQueryEnabled1.Checked, ckQueryEnabled2.Checked, ckQueryEnabled3.Checked, ckQueryEnabled4.Checked, _
+                                       ckQueryEnabled5.Checked, ckQueryEnabled6.Checked, ckQueryEnabled7.Checked, ckQueryEnabled8.Checked}
+            Dim Minimize As Boolean = CkMinimizeThreadWindows.Checked
+
+            For n = 1 To _ThreadCount
+                Dim Tester As New frmMain
+                Tester._ThreadMode = True
+                Tester._ThreadID = n
+                Tester._WindowTitle = _WindowTitle & " Thread " & n
+                _Tester(n) = Tester
+
+                ' Each tester's window belongs to its own thread, which runs the query loop and
+                ' then keeps the window until the supervisor closes it.
+                _Thread(n) = New Thread(Sub()
+                                            ' Windows are made one at a time: the drawing library
+                                            ' here does not take two at once.
+                                            Monitor.Enter(_ThreadStartLock)
+                                            Tester.Show()
+                                            If Minimize Then Tester.WindowState = FormWindowState.Minimized
+                                            Tester.cbWebServiceURL.Text = Url
+                                            Dim Boxes() As TextBox = {Tester.TxUserCode, Tester.TxUserPassword, Tester.TxDelay, Tester.txPageDelay, Tester.txPageDelayIfNotReady, _
+                                                                      Tester.TxParm1, Tester.txParm2, Tester.txParm3, Tester.TxParm4, Tester.TxParm5, _
+                                                                      Tester.TxQuery1, Tester.TxQuery2, Tester.TxQuery3, Tester.TxQuery4, Tester.TxQuery5, Tester.TxQuery6, Tester.TxQuery7, Tester.TxQuery8}
+                                            Dim Ticks() As CheckBox = {Tester.CkLogonMode, Tester.CkSessionMode, Tester.ckShowProgressBar, _
+                                                                       Tester.ckQueryEnabled1, Tester.ckQueryEnabled2, Tester.ckQueryEnabled3, Tester.ckQueryEnabled4, _
+                                                                       Tester.ckQueryEnabled5, Tester.ckQueryEnabled6, Tester.ckQueryEnabled7, Tester.ckQueryEnabled8}
+                                            For i As Integer = 0 To Boxes.Length - 1
+                                                Boxes(i).Text = Texts(i)
+                                            Next
+                                            For i As Integer = 0 To Ticks.Length - 1
+                                                Ticks(i).Checked = Checks(i)
+                                            Next
+                                            Application.DoEvents()
+                                            Monitor.Exit(_ThreadStartLock)
+                                            Tester.ExecuteThread()
+                                            If Not Tester.IsDisposed Then Application.Run(Tester)
+                                        End Sub)
+                _Thread(n).SetApartmentState(ApartmentState.STA)
+                _Thread(n).IsBackground = True
+                _Thread(n).Start()
+            Next
+            Return False
+
+        Catch ex As Exception
+            oAgora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
+            Return True
+        End Try
+
+    End Function
+
     Private Sub cmStartThreads_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmStartThreads.Click
         If StartMultipleThreads() Then
             Exit Sub

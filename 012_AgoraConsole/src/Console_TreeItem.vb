@@ -106,6 +106,15 @@ Public MustInherit Class ConsoleTreeItem
 
   Public MustOverride Function IsDropAllowedWithoutTarget() As Boolean Implements IDragDroppable.IsDropAllowedWithoutTarget
 
+  ''' <summary>
+  ''' Raised by an item's periodic update with the data it shows and the user it shows it for.
+  ''' </summary>
+  Public Event AgoraUpdate(ByVal Item As ConsoleTreeItem, ByVal Data As Object, ByVal UserGuid As String)
+
+  Protected Sub RaiseAgoraUpdate(ByVal Data As Object, ByVal UserGuid As String)
+    RaiseEvent AgoraUpdate(Me, Data, UserGuid)
+  End Sub
+
   Public Property Commands() As List(Of Command)
     Get
       Return Me._Commands

@@ -10,6 +10,14 @@ Imports FarPoint.Win.Spread
 ''' </summary>
 Public Class Backup
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Int32
 
     Private _WindowMetrics As WindowMetricDetail

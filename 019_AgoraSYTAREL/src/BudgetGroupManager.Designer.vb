@@ -90,7 +90,7 @@ Partial Class BudgetGroupManager
 		Me.rcsRecordIndex.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
 					Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.rcsRecordIndex.BackColor = System.Drawing.SystemColors.Control
-		Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.RecordCurrent
+		Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 		Me.rcsRecordIndex.IsAllowCommandDelete = True
 		Me.rcsRecordIndex.IsAllowCommandFirst = True
 		Me.rcsRecordIndex.IsAllowCommandGoto = True

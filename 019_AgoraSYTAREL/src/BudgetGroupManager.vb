@@ -41,6 +41,14 @@ Public Class BudgetGroupManager
 		End Get
 	End Property
 
+	''' <summary>
+	''' The dialog for one product connection of the tree.
+	''' </summary>
+	Public Sub New(ByVal ConnectionIndex As Integer)
+	    InitializeComponent()
+	    _ConnectionIndex = ConnectionIndex
+	End Sub
+
 	Private _ConnectionIndex As integer
 	Private _RecordCurrent As Integer
 	Private _SuperFieldIndex As Integer 
@@ -156,9 +164,9 @@ Public Class BudgetGroupManager
 
 				' These flags are overwritten on each SynchroniseFormFromEditItem call, using the
 				' user's permissions on the current group.
-				.IsAllowCommandNew = (Not (CurrentUser.Permissions And VbmSecurityLevelGlobal.Edit) = 0)
-				.IsAllowCommandSave = (Not (CurrentUser.Permissions And VbmSecurityLevelGlobal.Edit) = 0)
-				.IsAllowCommandDelete = ((Not (CurrentUser.Permissions And VbmSecurityLevelGlobal.Delete) = 0) And (Not _Item.Count = 0))
+				.IsAllowCommandNew = (Not (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GroupEdit) = 0)
+				.IsAllowCommandSave = (Not (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GroupEdit) = 0)
+				.IsAllowCommandDelete = ((Not (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GroupDelete) = 0) And (Not _Item.Count = 0))
 				.Refresh()
 
 			End With
@@ -212,7 +220,7 @@ Public Class BudgetGroupManager
 
 		If _RecordCurrent = 0 Then
 
-			rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit
+			rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew
 
 		End If
 
@@ -238,7 +246,7 @@ Public Class BudgetGroupManager
 
 		End If
 
-		If SYTAREL.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.UP_ADMIN_ALL) Then
+		If SYTAREL.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
 
 			' The admin profile replaces the per-group permissions with a fixed mask.
 			Level = 67108863
@@ -249,7 +257,7 @@ Public Class BudgetGroupManager
 
 			' A new record is always editable. While a new record is being saved, the flag forces
 			' the just-saved record to be judged by its stored permissions.
-			If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit And (_IsSaveInProgressNewRecord = False) Then
+			If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew And (_IsSaveInProgressNewRecord = False) Then
 
 				' new record
 
@@ -257,7 +265,7 @@ Public Class BudgetGroupManager
 
 			Else
 
-				Enabled = (Not ((Level And VbmSecurityLevelGlobal.Edit) = 0))
+				Enabled = (Not ((Level And SecuritySettings.VbmSecuritySettingsStyle.GroupEdit) = 0))
 
 			End If
 
@@ -278,7 +286,7 @@ Public Class BudgetGroupManager
 
 				End If
 
-				.IsAllowCommandDelete = ((Not (Level And VbmSecurityLevelGlobal.Delete) = 0) And (Not _Item.Count = 0))
+				.IsAllowCommandDelete = ((Not (Level And SecuritySettings.VbmSecuritySettingsStyle.GroupDelete) = 0) And (Not _Item.Count = 0))
 
 				.IsAllowCommandSave = Enabled
 
@@ -615,7 +623,7 @@ Public Class BudgetGroupManager
 		SaveCurrentRecord(e)
 		If e.Cancel Then Exit Sub
 
-		If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) Then
+		If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) Then
 
 			' The new group is assumed to be the last entry after SynchroniseItems.
 			_RecordCurrent = _Item.Count
@@ -656,7 +664,7 @@ Public Class BudgetGroupManager
 		' The selected row's Tag is a 0-based list index, so it becomes a 1-based record number.
 		RecordCurrentChange(CInt(Form.lvItem.SelectedItems(0).Tag) + 1)
 		Synchronise()
-		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.RecordCurrent
+		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 
 	End Sub
 
@@ -678,7 +686,7 @@ Public Class BudgetGroupManager
 
 		Dim Item As VbmBudgetGroupItem
 
-		If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit Then
+		If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
 
 			Item = New VbmBudgetGroupItem
 
@@ -739,13 +747,13 @@ Public Class BudgetGroupManager
 
 				Select Case e.Style
 
-					Case Needle.RecordSelector.EventArgActionStyle.NewClick
+					Case Needle.RecordSelector.EventArgActionStyle.Discard
 
 						' do nothing
 
 						Exit Sub
 
-					Case Needle.RecordSelector.EventArgActionStyle.SaveClick
+					Case Needle.RecordSelector.EventArgActionStyle.Save
 
 						SaveCurrentRecordHelperValidateAndSave(e)
 						Exit Sub
@@ -778,7 +786,7 @@ Public Class BudgetGroupManager
 
 				Select Case e.Style
 
-					Case Needle.RecordSelector.EventArgActionStyle.SaveClick
+					Case Needle.RecordSelector.EventArgActionStyle.Save
 
 						SaveCurrentRecordHelperValidateAndSave(e)
 						Exit Sub
@@ -787,7 +795,7 @@ Public Class BudgetGroupManager
 
 				' An untouched blank new record is not validated, so navigating away from it never
 				' reports errors.
-				If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) And IsEmpty() Then Exit Sub
+				If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) And IsEmpty() Then Exit Sub
 
 			End If
 
@@ -856,7 +864,7 @@ Public Class BudgetGroupManager
 
 		'-- Purpose: Add to the database
 
-		If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) Then
+		If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) Then
 
 			' New Record
 
@@ -1141,7 +1149,7 @@ Public Class BudgetGroupManager
 				ItemIsOnScreen = False
 
 				' In new-record mode every existing sibling counts as a clash candidate.
-				If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) Then
+				If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) Then
 
 					ItemIsOnScreen = True
 
@@ -1219,7 +1227,7 @@ Public Class BudgetGroupManager
 				Dim LevelUser As VbmBudgetUser
 				Dim ProfileGrantsAdminAll As Boolean
 
-				ProfileGrantsAdminAll = SYTAREL.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.UP_ADMIN_ALL)
+				ProfileGrantsAdminAll = SYTAREL.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
 
 				Select Case CInt(CType(cboParentStyle.SelectedItem, Needle.ComboBoxItem).Tag)
 
@@ -1241,7 +1249,7 @@ Public Class BudgetGroupManager
 
 							' Add permission on the parent is checked only for new records; the
 							' admin profile skips it.
-							If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) Then
+							If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) Then
 
 								LevelUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, BudgetItem.Guid)
 								If LevelUser Is Nothing Then
@@ -1254,7 +1262,7 @@ Public Class BudgetGroupManager
 
 								Else
 
-									If (LevelUser.Permissions And VbmSecurityLevelGlobal.Add) = 0 Then
+									If (LevelUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GroupAdd) = 0 Then
 
 										_IsPermissionErrorAlreadyReported = True
 										Me.ErrorProvider1.SetError(Me.txtParentName, SYTAREL.oAgora.Translate("@SEC_PERM_NOADD"))
@@ -1343,7 +1351,7 @@ Public Class BudgetGroupManager
 
 						If Not ProfileGrantsAdminAll Then
 
-							If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit) Then
+							If (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew) Then
 
 								LevelUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, BudgetGroupItem.Guid)
 								If LevelUser Is Nothing Then
@@ -1356,7 +1364,7 @@ Public Class BudgetGroupManager
 
 								Else
 
-									If (LevelUser.Permissions And VbmSecurityLevelGlobal.Add) = 0 Then
+									If (LevelUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GroupAdd) = 0 Then
 
 										_IsPermissionErrorAlreadyReported = True
 										Me.ErrorProvider1.SetError(Me.txtParentName, SYTAREL.oAgora.Translate("@SEC_PERM_NOADD"))
@@ -1370,7 +1378,7 @@ Public Class BudgetGroupManager
 							
 						End If
 
-						If (Not (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit)) Then
+						If (Not (rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew)) Then
 
 							' we are not in "New record" mode
 							' did the user change the parent?
@@ -1993,7 +2001,7 @@ Public Class BudgetGroupManager
 		If _IsIgnoreEvents Then Exit Sub
 		SynchroniseItems()
 
-		If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.CombinedBrowseAndEdit Then Exit Sub
+		If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then Exit Sub
 
 		SynchroniseEditItemFromForm()
 		Dim Record = CType(EditItem.Clone, VbmBudgetGroupItem)

@@ -13,6 +13,14 @@ Imports Agora.Console
 Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _RecordCurrent As Integer
     Private _SuperFieldIndex As Integer
@@ -171,7 +179,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry
+            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew
 
         End If
         SynchroniseFormFromEditItem(True)
@@ -199,7 +207,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
             ' A new, unsaved record uses the user-level bit 2. Just after a new record is saved,
             ' the mode is still DataEntry, so _IsSaveInProgressNewRecord forces the per-budget
             ' rights instead.
-            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry And _IsSaveInProgressNewRecord = False Then
+            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew And _IsSaveInProgressNewRecord = False Then
                 Enabled = (oUser.Permissions And 2) <> 0
             Else
                 Enabled = (BudgetPermissions And 1) <> 0
@@ -397,7 +405,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
     Private Sub rcsRecordIndex_SaveClick(ByRef e As RecordSelector.EventArgs) Handles rcsRecordIndex.SaveClick
         SaveCurrentRecord(e)
         If e.Cancel = True Then Exit Sub
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             _RecordCurrent = _Item.Count
             _IsSaveInProgressNewRecord = True
             Synchronise()
@@ -420,7 +428,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
         ' The row Tag is a 0-based index, so +1 gives the record number.
         RecordCurrentChange(CInt(oLookup.lvItem.SelectedItems(0).Tag) + 1)
         Synchronise()
-        rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Find
+        rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsBrowse
     End Sub
 
     ''' <summary>
@@ -440,7 +448,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
     ''' </summary>
     Private Function IsEdited() As Boolean
         Dim oBudgetItem As VbmBudgetItem
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             oBudgetItem = New VbmBudgetItem
         Else
             oBudgetItem = _Item.Item(_RecordCurrent - 1)
@@ -483,7 +491,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
                     Case RecordSelector.EventArgActionStyle.Save
                         SaveCurrentRecordHelperValidateAndSave(e)
                     Case Else
-                        If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry) And IsEmpty() Then Exit Sub
+                        If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew) And IsEmpty() Then Exit Sub
                         SaveCurrentRecordHelperValidateAndCheckToSave(e)
                 End Select
             End If
@@ -534,7 +542,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
     ''' </summary>
     Private Function SaveCurrentRecordHelperSave() As Boolean
         ' Save Database and Fenteno
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.DataEntry Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 
             ' Budget can span more than one ledger.
             ' Transaction needed here since we are updating both
@@ -668,7 +676,7 @@ Rollback:
                 ErrorProvider1.SetError(tbnVersion, oAgora.Translate("@INVALID_GEN", "@VALUE", tbnVersion.Text))
                 Exit Sub
             End If
-            If rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.DataEntry Then
+            If rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.IsNew Then
                 If EditItem.Version > 1 And EditItem.Version < CurrentVersion Then
                     ErrorProvider1.SetError(tbnVersion, oAgora.Translate("@BGT_ERR104"))
                     Exit Sub
@@ -873,7 +881,7 @@ Rollback:
     Public Sub RefreshData()
         If _IsIgnoreEvents Then Exit Sub
         SynchroniseItems()
-        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.DataEntry Then Exit Sub
+        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then Exit Sub
 
         SynchroniseEditItemFromForm()
         Dim oSaveEditItem As VbmBudgetItem

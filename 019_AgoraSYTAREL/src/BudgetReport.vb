@@ -34,6 +34,19 @@ Public Class BudgetReport
     Private _Workbooks As List(Of VbmBudgetFileItemHelperWorkbook)
     Private _Title As String
 
+    ''' <summary>
+    ''' Workbooks Nothing reports the node selected in the tree (and, as chosen, its descendants);
+    ''' a list reports those workbooks. TitleKey is the translation key of the title.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer, ByVal Workbooks As List(Of VbmBudgetFileItemHelperWorkbook), ByVal TitleKey As String)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+        _ConnectionClone = SytarelMain.ConnectionData(ConnectionIndex)
+        _Workbooks = Workbooks
+        _Style = If(Workbooks Is Nothing, FormStyle.BudgetReport, FormStyle.WorkbookReport)
+        _Title = oAgora.Translate(TitleKey)
+    End Sub
+
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         InitialiseForm()
         Synchronise()

@@ -74,7 +74,7 @@ Public Class CommandGridView
             Connection.FormControllers.Show(FormControllerShowStyle.GridView, Connection)
 
         Catch e As Exception
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_ERROR, e.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_ERROR, e.Message)
         End Try
 
         Return True

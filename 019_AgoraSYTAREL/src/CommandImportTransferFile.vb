@@ -91,7 +91,7 @@ Public Class CommandImportTransferFile
         Dim oRecordSet As ADODB.Recordset = Nothing
         ' A transaction is begun only on SQL Server, and the commit after Update checks the same
         ' engine. On other engines the update is not wrapped in a transaction here.
-        If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine() = csEngineConstants.LS_CONNECTION.LS_DB_SQLSERVER Then
+        If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine() = csEngineConstants.LS_CONNECTION.IS_MSSQL Then
             oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
         End If
 
@@ -107,7 +107,7 @@ Public Class CommandImportTransferFile
 
             oRecordSet.Close() : oRecordSet = Nothing
 
-            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine() = csEngineConstants.LS_CONNECTION.LS_DB_SQLSERVER Then
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine() = csEngineConstants.LS_CONNECTION.IS_MSSQL Then
                 oAgora.Fenteno.ConnectionCommit(Connection.Object)
             End If
 

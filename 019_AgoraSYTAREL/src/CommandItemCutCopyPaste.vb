@@ -211,6 +211,31 @@ Public Class CommandItemCut
 
 #End Region
 
+#Region " Execute "
+
+    ''' <summary>
+    ''' Marks the selected budget, group, workbook or stored file for a later Paste: its node turns
+    ''' grey and a node cut before turns black again.
+    ''' </summary>
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+
+        Dim oItem As ConsoleTreeItem = oConsole.GetSelectedNode.ConsoleTreeItemGet
+        If Not (TypeOf oItem Is TreeItemBudget OrElse TypeOf oItem Is TreeItemGroup OrElse TypeOf oItem Is TreeItemFileWorkbook OrElse TypeOf oItem Is TreeItemFileStoredFile) Then Return False
+
+        If CutConsoleTreeItem IsNot Nothing AndAlso CutConsoleTreeItem.Extender IsNot Nothing Then CType(CutConsoleTreeItem.Extender, TreeNode).ForeColor = Color.Black
+        CutObject = New SytarelBudgetObject(oItem)
+        CutConnectionIndex = _ConnectionIndex
+        CutConsoleTreeItem = oItem
+        If oItem.Extender IsNot Nothing Then CType(oItem.Extender, TreeNode).ForeColor = Color.Gray
+
+        Return True
+
+    End Function
+
+#End Region
+
 End Class
 
 ''' <summary>
@@ -722,6 +747,47 @@ Public Class CommandItemPaste
         Text = oNeedle.String.AccessKeyApply(_Text, _AccessKey)
 
     End Sub
+
+#End Region
+
+#Region " Execute "
+
+    ''' <summary>
+    ''' Puts the cut item in the place of the selected item of the same kind under the same
+    ''' parent (the reorder that Cut prepares), then clears the cut and redraws the tree. Anything
+    ''' else is refused.
+    ''' </summary>
+    Public Overrides Function Execute() As Boolean
+
+        If Not Connection.EnsureDisplayIsUpToDate Then Return False
+        If CutConnectionIndex <> _ConnectionIndex OrElse CutObject.Guid = "" Then Return False
+
+        Dim Target As New SytarelBudgetObject(oConsole.GetSelectedNode.ConsoleTreeItemGet)
+        If Target.Guid = "" OrElse Target.Guid = CutObject.Guid Then Return False
+        If Target.Style <> CutObject.Style OrElse Target.ParentGuid <> CutObject.ParentGuid Then Return False
+
+        Dim IsDone As Boolean
+        With Connection.Database.TableHandlers
+            Select Case CutObject.Style
+                Case VbmBudgetObjectStyle.Budget
+                    IsDone = .Budget.Reorder(CutObject.Guid, Target.Guid)
+                Case VbmBudgetObjectStyle.Group
+                    IsDone = .BudgetGroup.Reorder(CutObject.ParentGuid, CutObject.Guid, Target.Guid)
+                Case VbmBudgetObjectStyle.Workbook
+                    IsDone = .BudgetFile.Reorder(CutObject.ParentGuid, CutObject.Guid, Target.Guid, VbmBudgetFileType.Workbook)
+                Case VbmBudgetObjectStyle.StoredFile
+                    IsDone = .BudgetFile.Reorder(CutObject.ParentGuid, CutObject.Guid, Target.Guid, VbmBudgetFileType.StoredFile)
+            End Select
+        End With
+        If Not IsDone Then Return False
+
+        CutObject = Nothing
+        CutConnectionIndex = -1
+        CutConsoleTreeItem = Nothing
+        Connection.Reset(False)
+        Return True
+
+    End Function
 
 #End Region
 

@@ -62,7 +62,7 @@ Public Class CommandMainPanelCommandHandler
             Dim oUser As VbmUser = Connection.Filter.CurrentUser
             ' bSecure is True when the current filter user's profile grants full admin. It is
             ' handed to the security check together with the user.
-            Dim bSecure As Boolean = oAgora.User.ProfileGrantsAccessTo(oUser.UserName, csEngineConstants.LS_USER_PROFILE.PROFILE_FULLADMIN)
+            Dim bSecure As Boolean = oAgora.User.ProfileGrantsAccessTo(oUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
 
             If Not Connection.GEM.Active.MainPanelCommandsSecurityCheck(_GemCommand, oUser, bSecure) Then
                 SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), , , MessageBoxIcon.Error)

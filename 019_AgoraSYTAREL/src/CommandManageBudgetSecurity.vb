@@ -52,7 +52,7 @@ Public Class CommandManageBudgetSecurity
 		CurrentUser = Connection.Filter.CurrentUser
 		' Permissions is a bit set. The And is zero only when the ManageUsers bit is absent,
 		' whatever other bits the user holds.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.ManageUsers) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralSecurityManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -52,7 +52,7 @@ Public Class CommandManageFilterBasic
 		CurrentUser = Connection.Filter.CurrentUser
 		' Zero means the user lacks the CreateBasicFilters bit. The error is shown and nothing
 		' opens.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.CreateBasicFilters) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralFilterManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -51,7 +51,7 @@ Public Class CommandManageProfiles
 		CurrentUser = Connection.Filter.CurrentUser
 		' Permissions is a bit set, so other flags do not substitute. Only the ManageProfiles bit
 		' lets the manager open.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.ManageProfiles) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralProfileManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

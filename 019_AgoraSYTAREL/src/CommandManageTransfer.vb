@@ -49,7 +49,7 @@ Public Class CommandManageTransfer
 		End If
 
 		CurrentUser = Connection.Filter.CurrentUser
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.Transfer) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralTransferManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

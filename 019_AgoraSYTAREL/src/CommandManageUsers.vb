@@ -52,7 +52,7 @@ Public Class CommandManageUsers
 		CurrentUser = Connection.Filter.CurrentUser
 		' The And is zero only when the ManageUsers bit is absent, and other flags do not grant
 		' access.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.ManageUsers) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralSecurityManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -50,7 +50,7 @@ Public Class CommandManageValidation
 		CurrentUser = Connection.Filter.CurrentUser
 		' Uses the Transfer bit, the same flag CommandManageTransfer checks, so both commands are
 		' granted together.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.Transfer) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralTransferManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -51,7 +51,7 @@ Public Class CommandManageWorkbookStatus
 
 		CurrentUser = Connection.Filter.CurrentUser
 		' Zero means the ManageStatusCodes bit is absent. An error is shown and nothing opens.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.ManageStatusCodes) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralStatusCodesManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -52,7 +52,7 @@ Public Class CommandReceiveFromFileSystem
 		CurrentUser = Connection.Filter.CurrentUser
 		' Zero means the SendAndReceive bit is absent. The error is shown and the form does not
 		' open.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.SendAndReceive) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralDispatchManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -61,7 +61,7 @@ Public Class CommandReminders
 
 		CurrentUser = Connection.Filter.CurrentUser
 		' Zero means the Reminders bit is absent. An error is shown and nothing opens.
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.Reminders) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralRemindersManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

@@ -52,7 +52,7 @@ Public Class CommandReportSecurity
 		End If
 
 		CurrentUser = Connection.Filter.CurrentUser
-		If (CurrentUser.Permissions And VbmUser.PermissionSet.ManageUsers) = 0 Then
+		If (CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralSecurityManager) = 0 Then
 			SytarelMain.SafeMessage(oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 			Execute = False
 			Exit Function

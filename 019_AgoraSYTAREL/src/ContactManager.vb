@@ -119,7 +119,7 @@ Public Class ContactManager
     rcsRecordIndex.RecordCurrent = _RecordCurrent
     ' Record 0 switches the selector to add new. Nothing here switches it back; GotoClick does
     ' that itself.
-    If _RecordCurrent = 0 Then rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew
+    If _RecordCurrent = 0 Then rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew
     SynchroniseFormFromEditItem(True)
 
   End Sub
@@ -407,7 +407,7 @@ Public Class ContactManager
     ' A cancelled save leaves the form on the unsaved record, without moving the selector.
     If e.Cancel Then Exit Sub
 
-    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew Then
+    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
       ' After an add, the current record becomes the last position in the reloaded list. For
       ' example, 3 contacts plus the new one gives record 4.
       _RecordCurrent = _Item.Count
@@ -449,7 +449,7 @@ Public Class ContactManager
     RecordCurrentChange(CInt(selData.lvItem.SelectedItems(0).Tag) + 1)
     Synchronise()
     ' The mode is set explicitly because Synchronise can set add new but never clears it.
-    rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.RecordEnabled
+    rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
 
   End Sub
 #End Region
@@ -483,7 +483,7 @@ Public Class ContactManager
     Dim CheckEdit As VbmContact
 
     '-- Get the record to be compared against
-    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew Then
+    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
       CheckEdit = New VbmContact
     Else
       CheckEdit = _Item(_RecordCurrent - 1)
@@ -528,7 +528,7 @@ Public Class ContactManager
             Case Agora.Needle.RecordSelector.EventArgActionStyle.Save
               SaveCurrentRecordHelperValidateAndSave(e)
 
-            Case Agora.Needle.RecordSelector.EventArgActionStyle.Cancel
+            Case Agora.Needle.RecordSelector.EventArgActionStyle.Discard
               '-- no action
 
             Case Else
@@ -554,7 +554,7 @@ Public Class ContactManager
           If (e.Style = Agora.Needle.RecordSelector.EventArgActionStyle.Save) Then
             ' An explicit Save validates and writes even when nothing changed.
             SaveCurrentRecordHelperValidateAndSave(e)
-          ElseIf (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew) And (IsEmpty()) Then
+          ElseIf (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew) And (IsEmpty()) Then
             '-- don't save if not an explicit save AND the data is empty
           Else
             ' An unchanged existing record is only validated, never written. If the stored values
@@ -625,7 +625,7 @@ Public Class ContactManager
     '-- ------------------------------------------------------------------------------
 
     '-- Write the values to the database
-    If (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew) Then
+    If (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew) Then
 
       '-- Add a new record
       If Not Me.Connection.Database.TableHandlers.Contact.Add(EditItem) Then
@@ -740,7 +740,7 @@ Public Class ContactManager
     If Not (SytarelMain.oNeedle.FormValidation.ValidateMandatory(txtName, lblName.Text, ErrorProvider1)) Then Exit Sub
 
     ' The name uniqueness check applies only in add new mode.
-    If (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew) Then
+    If (rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew) Then
       If Not (Me.Connection.Database.TableHandlers.Contact.FindByName(txtName.Text) Is Nothing) Then
         ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@ALREADY_EXISTS", New String() {"@CONTACT", txtName.Text}))
         Exit Sub
@@ -905,7 +905,7 @@ Public Class ContactManager
     '-- Update the dynamic list
     SynchroniseItems()
 
-    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.AddNew Then
+    If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
       ' leave view unaltered since we are adding a new record
     Else
 
@@ -962,6 +962,14 @@ Public Class ContactManager
   End Sub
 
 #Region "Fields Private"
+
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
 
     Private _ConnectionIndex As Integer
     Private _RecordCurrent As Integer

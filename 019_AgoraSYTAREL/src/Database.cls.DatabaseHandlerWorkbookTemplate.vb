@@ -366,4 +366,19 @@ RollbackAndFail:
 
 #End Region
 
+    ''' <summary>
+    ''' The rows of the lookup dialog: the templates, with a first row for no template where IsInsertNone.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal SelectedGuid As String, ByVal IsInsertNone As Boolean)
+    Dim List As List(Of VbmWorkbookTemplateItem) = FindListForManager()
+    Dim Texts As List(Of String) = List.ConvertAll(Function(i) i.TemplateName)
+    Dim Guids As List(Of String) = List.ConvertAll(Function(i) i.Guid)
+    If IsInsertNone Then
+      Texts.Insert(0, SytarelMain.oAgora.Translate("@NONE"))
+      Guids.Insert(0, "")
+    End If
+    LookupDataFill(Detail, Texts, Guids, SelectedGuid)
+    End Sub
+
+
 End Class

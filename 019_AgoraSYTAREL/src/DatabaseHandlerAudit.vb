@@ -372,7 +372,7 @@ _Failed:
         End If
 
         ' Auditing follows the budget returned by Item, not a flag on the group itself.
-        If Not ItemNew.Item(Me.Connection).IsAudit Then
+        If Not ItemNew.Budget(Me.Connection).IsAudit Then
             Return True
         End If
 
@@ -387,7 +387,7 @@ _Failed:
                 Case Agora.SYTAREL.VbmBudgetGroupParentType.Budget
                     Dim oBudget As Agora.SYTAREL.VbmBudgetItem
                     ParentStyle = Agora.SYTAREL.VbmBudgetObjectStyle.Budget
-                    oBudget = ItemNew.Item(Me.Connection)
+                    oBudget = ItemNew.Budget(Me.Connection)
                     ParentGuid = oBudget.Guid
                     ParentName = oBudget.Name
 
@@ -533,7 +533,7 @@ _Failed:
             Return True
         End If
 
-        If Not ItemUpdate.Item(Me.Connection).IsAudit Then
+        If Not ItemUpdate.Budget(Me.Connection).IsAudit Then
             Return True
         End If
 
@@ -545,7 +545,7 @@ _Failed:
                 Case Agora.SYTAREL.VbmBudgetGroupParentType.Budget
                     Dim oBudget As Agora.SYTAREL.VbmBudgetItem
                     oParentStyle = Agora.SYTAREL.VbmBudgetObjectStyle.Budget
-                    oBudget = ItemUpdate.Item(Me.Connection)
+                    oBudget = ItemUpdate.Budget(Me.Connection)
                     sParentGuid = oBudget.Guid
                     sParentName = oBudget.Name
 
@@ -710,7 +710,7 @@ _Failed:
             Return True
         End If
 
-        If Not ItemNew.Item(Me.Connection).IsAudit Then
+        If Not ItemNew.Budget(Me.Connection).IsAudit Then
             Return True
         End If
 
@@ -973,7 +973,7 @@ _Failed:
             Return True
         End If
 
-        If Not ItemUpdate.Item(Me.Connection).IsAudit Then
+        If Not ItemUpdate.Budget(Me.Connection).IsAudit Then
             Return True
         End If
 

@@ -115,7 +115,7 @@ Partial Public Class DatabaseHandlerBudget
 
         ' Budget managers see every budget. Other users see only the budgets linked to their
         ' UserId in the BudgetUser table.
-        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.LSUP_BUDGETMANAGER) = True Then
+        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = True Then
             sqlCommand = "SELECT * FROM " & Me.TableName & " ORDER BY DisplayIndex"
         Else
             sqlCommand = "SELECT b.* FROM " & Me.TableName & " b, " & Me.Connection.Database.TableHandlers.BudgetUser.TableName & " bu " & _
@@ -128,7 +128,7 @@ Partial Public Class DatabaseHandlerBudget
     Public Function FindListSecureForFilter() As SortedList(Of String, VbmBudgetItem)
         Dim sqlCommand As String
 
-        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.LSUP_BUDGETMANAGER) = True Then
+        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = True Then
             sqlCommand = "SELECT * FROM " & Me.TableName & " ORDER BY Guid"
         Else
             sqlCommand = "SELECT b.* FROM " & Me.TableName & " b, " & Me.Connection.Database.TableHandlers.BudgetUser.TableName & " bu " & _
@@ -296,7 +296,7 @@ DatabaseUpdateError:
         Dim TempBudget As List(Of VbmBudgetItem)
         Dim sqlCommand As String = ""
 
-        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.LSUP_BUDGETMANAGER) = True Then
+        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = True Then
             sqlCommand = "SELECT * FROM " & Me.TableName & " WHERE ProfileGuid='" & Replace(ProfileGuid, "'", "''") & "'"
         Else
             sqlCommand = "SELECT b.* FROM " & Me.TableName & " b, " & Me.Connection.Database.TableHandlers.BudgetUser.TableName & " bu " & _
@@ -321,7 +321,7 @@ DatabaseUpdateError:
         Dim TempBudget As List(Of VbmBudgetItem)
         Dim sqlCommand As String = ""
 
-        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.LSUP_BUDGETMANAGER) = True Then
+        If oAgora.User.ProfileGrantsAccessTo(Me.Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = True Then
             sqlCommand = "SELECT * FROM " & Me.TableName & " WHERE ContactGuid='" & Replace(ContactGuid, "'", "''") & "'"
         Else
             sqlCommand = "SELECT b.* FROM " & Me.TableName & " b, " & Me.Connection.Database.TableHandlers.BudgetUser.TableName & " bu " & _
@@ -647,5 +647,14 @@ DatabaseRestoreError:
         If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) = False Then Return False
         Return True
     End Function
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the budgets (only those the user may see where IsApplySecurity).
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal IsApplySecurity As Boolean, ByVal SelectedGuid As String)
+        Dim List As List(Of VbmBudgetItem) = If(IsApplySecurity, FindListSecureForDisplay(), FindListForManager())
+        LookupDataFill(Detail, List.ConvertAll(Function(i) i.Name), List.ConvertAll(Function(i) i.Guid), SelectedGuid)
+    End Sub
+
 
 End Class

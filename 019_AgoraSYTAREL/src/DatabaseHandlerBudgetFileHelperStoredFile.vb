@@ -306,4 +306,13 @@ Public Function FindByFileGuid(ByVal FileGuid As String) As VbmBudgetFileItemHel
         Next
         Return a_Array
     End Function
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: one a file, in the manager's order.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic)
+        Dim List As List(Of VbmBudgetFileItemHelperStoredFile) = FindListForManager()
+        LookupDataFill(Detail, List.ConvertAll(Function(i) i.File.Name), List.ConvertAll(Function(i) i.File.Guid), Nothing)
+    End Sub
+
 End Class

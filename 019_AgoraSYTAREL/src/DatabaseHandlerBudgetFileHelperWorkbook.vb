@@ -143,7 +143,7 @@ ErrorHandler:
             If Not Connection.Database.TableHandlers.BudgetWorkbook.Delete(Item.Workbook) Then GoTo ErrorHandler
             If Not Connection.Database.TableHandlers.BudgetUser.Delete(Item.File.Guid, False) Then GoTo ErrorHandler
             If Not Connection.Database.TableHandlers.Notes.DeleteByFileGuid(Item.File.Guid) Then GoTo ErrorHandler
-            Dim oBudget As VbmBudgetItem = Item.ToLocalBudget(Connection)
+            Dim oBudget As VbmBudgetItem = Item.Budget(Connection)
             If Not Connection.Database.TableHandlers.Auditing.LogDelete(IsAudit, oBudget.Guid, Item.File.Name, VbmBudgetObjectStyle.Workbook) Then GoTo ErrorHandler
             Dim IsPreserveLedgerData As Boolean = True
             ' If the group is not found, the property access below throws and the delete is
@@ -363,7 +363,7 @@ ErrorHandler:
             itm.Workbook = Connection.Database.TableHandlers.BudgetWorkbook.FindByGuid(workbookFiles(i).FileGuid)
             ' The owning budget is resolved for every workbook file, so the cost grows with
             ' the total number of workbook files, not with the number of matches.
-            If itm.ToLocalBudget(Connection).Guid = BudgetItem.Guid Then rtnArray.Add(workbookFiles(i).Guid)
+            If itm.Budget(Connection).Guid = BudgetItem.Guid Then rtnArray.Add(workbookFiles(i).Guid)
         Next
         Return rtnArray
     End Function
@@ -416,11 +416,11 @@ ErrorHandler:
             If Connection.Database.TableHandlers.Contact.FindByGuid(Item.File.ContactGuid) Is Nothing Then
                 Item.File.ContactGuid = ""
                 ' Each flag is added at most once here, so += gives the same result as Or.
-                rtn += WriteSafeResult.ContactInvalidRecordCorrected
+                rtn += WriteSafeResult.InvalidContactDetected
             End If
         End If
         If Connection.Database.TableHandlers.Profile.FindByGuid(Item.File.ProfileGuid) Is Nothing Then
-            rtn += WriteSafeResult.ErrProfileInvalid
+            rtn += WriteSafeResult.InvalidProfileDetected
         End If
         Return rtn
     End Function
@@ -430,7 +430,7 @@ ErrorHandler:
         Dim intFkRecordNotPresent As WriteSafeResult = DataIntegrityCheck(Item)
         ' A missing profile stops the write before any transaction is opened. A cleared
         ' contact only adds a flag and the write goes on.
-        If intFkRecordNotPresent And WriteSafeResult.ErrProfileInvalid Then Return WriteSafeResult.ErrDatabaseError Or WriteSafeResult.ErrProfileInvalid
+        If intFkRecordNotPresent And WriteSafeResult.InvalidProfileDetected Then Return WriteSafeResult.Failed Or WriteSafeResult.InvalidProfileDetected
 
         Dim rtn As WriteSafeResult
         Dim oExisting As VbmBudgetFileItemHelperWorkbook
@@ -450,7 +450,7 @@ ErrorHandler:
                 ' inside the one opened here.
                 If Not Add(Item) Then GoTo ErrorHandler
                 If Not Connection.Database.TableHandlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Item.File.Guid, Item.File.BudgetGroupGuid) Then GoTo ErrorHandler
-                rtn = WriteSafeResult.InsertPerformed Or intFkRecordNotPresent
+                rtn = WriteSafeResult.AddedSuccessfully Or intFkRecordNotPresent
             Else
                 'Update
                 'If Content has changed (new profile) Then Delete Ledger Data in GEM
@@ -483,15 +483,15 @@ ErrorHandler:
                     ' A move between groups can also change the owning budget. In that case
                     ' the user-defined field values follow the workbook to the new budget, and
                     ' the caller is told through BudgetUpdated.
-                    If oExisting.ToLocalBudget(Connection).Guid <> Item.ToLocalBudget(Connection).Guid Then
-                        intFkRecordNotPresent = intFkRecordNotPresent Or WriteSafeResult.BudgetUpdated
-                        If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.MoveToNewBudget(New SytarelBudgetObject(Item), Item.ToLocalBudget(Connection).Guid) Then GoTo ErrorHandler
+                    If oExisting.Budget(Connection).Guid <> Item.Budget(Connection).Guid Then
+                        intFkRecordNotPresent = intFkRecordNotPresent Or WriteSafeResult.BudgetChanged
+                        If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.MoveToNewBudget(New SytarelBudgetObject(Item), Item.Budget(Connection).Guid) Then GoTo ErrorHandler
                     End If
                     ' Written whenever the group changes, in batch mode too.
                     Connection.WriteSynchronisationRecord()
                 End If
 
-                rtn = WriteSafeResult.UpdatePerformed Or intFkRecordNotPresent
+                rtn = WriteSafeResult.UpdatedSuccessfully Or intFkRecordNotPresent
             End If
         Catch ex As Exception
             SytarelMain.oAgora.Debug.Warning(ex.Message)
@@ -505,7 +505,16 @@ ErrorHandler:
         SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
         ' Any failure reports only ErrDatabaseError. Flags gathered earlier, such as a
         ' corrected contact, are dropped.
-        Return WriteSafeResult.ErrDatabaseError
+        Return WriteSafeResult.Failed
     End Function
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: one a file, in the manager's order.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic)
+        Dim List As List(Of VbmBudgetFileItemHelperWorkbook) = FindListForManager()
+        LookupDataFill(Detail, List.ConvertAll(Function(i) i.File.Name), List.ConvertAll(Function(i) i.File.Guid), Nothing)
+    End Sub
+
 
 End Class

@@ -142,7 +142,7 @@ Partial Public Class DatabaseHandlerBudgetGroup
 
     ' Administrators see every child of the parent. Other users only see groups that have a
     ' BudgetUser row with their UserId.
-    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.profileAdministrator) Then
+    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
       ' Single quotes are doubled so the guid stays inside the SQL literal.
       SqlCommand = "SELECT * FROM " & TableName & " WHERE ParentGuid='" & Replace(ParentGuid, "'", "''") & "' ORDER BY DisplayIndex"
     Else
@@ -162,7 +162,7 @@ Partial Public Class DatabaseHandlerBudgetGroup
 
     ' Administrators get every group. Other users only get groups that have a BudgetUser row with
     ' their UserId.
-    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.profileAdministrator) Then
+    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
       SqlCommand = "SELECT * FROM " & TableName & " ORDER BY Guid"
     Else
       SqlCommand = "SELECT g.* FROM " & TableName & " g, " & Connection.Database.TableHandlers.BudgetUser.TableName & " b" & _
@@ -239,11 +239,11 @@ Partial Public Class DatabaseHandlerBudgetGroup
       With Item
         Handler.AddValue(.Guid)
         Handler.AddValue(.Name)
-        Handler.AddValue(.ProfileGuid())
-        Handler.AddValue(.ParentGuid())
+        Handler.AddValue(.ProfileGuid)
+        Handler.AddValue(.ParentGuid)
         Handler.AddValue(CInt(.ParentType))
         Handler.AddValue(.IsAdjustmentGroup)
-        Handler.AddValue(.ContactGuid())
+        Handler.AddValue(.ContactGuid)
         Handler.AddValue(.DateDue)
         Handler.AddValue(.DisplayIndex)
         Handler.AddValue(.DispatchPath)
@@ -302,7 +302,7 @@ AbortAndExit:
 
     ' Administrators clear the profile on every matching group. Other users only clear it on
     ' groups linked to them through BudgetUser.
-    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.profileAdministrator) Then
+    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
       SqlCommand = "SELECT * FROM " & TableName & " WHERE ProfileGuid='" & Replace(ProfileGuid, "'", "''") & "'"
     Else
       SqlCommand = "SELECT g.* FROM " & TableName & " g, " & Connection.Database.TableHandlers.BudgetUser.TableName & " bu" & _
@@ -334,7 +334,7 @@ AbortAndExit:
 
     ' Administrators clear the contact on every matching group. Other users only clear it on
     ' groups linked to them through BudgetUser.
-    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.profileAdministrator) Then
+    If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
       SqlCommand = "SELECT * FROM " & TableName & " WHERE ContactGuid='" & Replace(ContactGuid, "'", "''") & "'"
     Else
       SqlCommand = "SELECT g.* FROM " & TableName & " g, " & Connection.Database.TableHandlers.BudgetUser.TableName & " bu" & _
@@ -577,7 +577,7 @@ AbortAndExit:
       If Not LS.IsResultValid Then Return ""
 
       'Now get the selected item from the value collection in the lookup structure
-      Return CStr(Detail.Item.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
+      Return CStr(Detail.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
     Catch ex As Exception
     End Try
 
@@ -1296,5 +1296,14 @@ AbortAndExit:
       Return False
     End Try
   End Function
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the budget groups (only those the user may see where IsApplySecurity).
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal IsApplySecurity As Boolean, ByVal SelectedGuid As String)
+    Dim List As List(Of VbmBudgetGroupItem) = If(IsApplySecurity, New List(Of VbmBudgetGroupItem)(FindListSecureForFilter().Values), FindListForManager())
+    LookupDataFill(Detail, List.ConvertAll(Function(i) i.Name), List.ConvertAll(Function(i) i.Guid), SelectedGuid)
+    End Sub
+
 
 End Class

@@ -360,4 +360,13 @@ aborted:
 
 #End Region
 
+    ''' <summary>
+    ''' The rows of the lookup dialog: the transfer (setup) files, tagged with their names.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal SelectedName As String)
+        Dim Names As List(Of String) = FindList().ConvertAll(Function(i) i.Name)
+        LookupDataFill(Detail, Names, Names, SelectedName)
+    End Sub
+
+
 End Class

@@ -340,4 +340,13 @@ PROC_RollbackTransaction:
             Return TableNameBase
         End Get
     End Property
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: one a record, in the manager's order.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal SelectedGuid As String)
+        Dim List As List(Of VbmContact) = FindListForManager()
+        LookupDataFill(Detail, List.ConvertAll(Function(i) i.Name), List.ConvertAll(Function(i) i.Guid), SelectedGuid)
+    End Sub
+
 End Class

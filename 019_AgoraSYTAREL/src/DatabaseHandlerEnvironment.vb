@@ -12,6 +12,17 @@ Public Class DatabaseHandlerEnvironment
   Inherits DatabaseHandlerBase
 
   ''' <summary>
+  ''' The Agora user the tree of this database is shown for; the engine identifies users by
+  ''' name, so this is the logged-on user's name ("" before logon).
+  ''' </summary>
+  Public ReadOnly Property AgoraUserGuid() As String
+    Get
+      If SytarelMain.User Is Nothing Then Return ""
+      Return SytarelMain.User.UserName
+    End Get
+  End Property
+
+  ''' <summary>
   ''' Nothing until LoadConfigTableScript succeeds. The Alchemy rewrite changes its entries in
   ''' place.
   ''' </summary>
@@ -205,10 +216,10 @@ CriticalError:
 
     Try
         Select Case oAgora.Direct.Fenteno.Product.ConnectionEngine
-            Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_SQL
+            Case csEngineConstants.LS_CONNECTION.IS_MSSQL
                 ' 'Test' is 4 characters and fits the 4-character column exactly.
                 oAgora.Fenteno.ConnectionExecute(Me.Connection.Object, "CREATE TABLE " & TableName & " (Name nvarchar(4))", False)
-            Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_ORACLE
+            Case csEngineConstants.LS_CONNECTION.IS_ORACLE
                 oAgora.Fenteno.ConnectionExecute(Me.Connection.Object, "CREATE TABLE " & TableName & " (Name VARCHAR2(4))", False)
         End Select
         Create = True
@@ -248,7 +259,7 @@ CriticalError:
       sb.AppendLine("Drop".PadRight(20) & Drop.ToString)
       sb.AppendLine("Write".PadRight(20) & Write.ToString)
       sb.AppendLine("Read".PadRight(20) & Query.ToString)
-      oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_ERROR, sb.ToString)
+      oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_ERROR, sb.ToString)
       Return False
     Else
       Return True
@@ -328,7 +339,7 @@ CriticalError:
       sb.AppendLine("Read".PadRight(20) & Query.ToString)
       sb.AppendLine("Delete".PadRight(20) & Drop.ToString)
 
-      oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_ERROR, sb.ToString)
+      oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_ERROR, sb.ToString)
       Return False
     Else
       Return True
@@ -350,7 +361,7 @@ CriticalError:
     Try
 
       Select Case oAgora.Direct.Fenteno.Product.ConnectionEngine
-        Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_SQL
+        Case csEngineConstants.LS_CONNECTION.IS_MSSQL
 
           Me.Connection.DatabaseSchemaName = GetSchemaName()
 
@@ -360,7 +371,7 @@ CriticalError:
 
           Return True
 
-        Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_ORACLE
+        Case csEngineConstants.LS_CONNECTION.IS_ORACLE
 
           Me.Connection.DatabaseSchemaName = GetSchemaName()
 
@@ -398,7 +409,7 @@ CriticalError:
 
     Try
       Select Case oAgora.Direct.Fenteno.Product.ConnectionEngine
-        Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_SQL
+        Case csEngineConstants.LS_CONNECTION.IS_MSSQL
 
           ' Audit means it might be on another database
           oAgora.Fenteno.ConnectionOpenRecordSet(Me.Connection.Object, rs, _
@@ -413,7 +424,7 @@ CriticalError:
 
           Return ""
 
-        Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_ORACLE
+        Case csEngineConstants.LS_CONNECTION.IS_ORACLE
 
           oAgora.Fenteno.ConnectionOpenRecordSet(Me.Connection.Object, rs, _
            "SELECT USERNAME FROM USER_USERS", _
@@ -496,7 +507,7 @@ CriticalError:
         TableNames.Add(line.Substring(11).Trim)
       ElseIf line.ToUpper.StartsWith("CREATE TABLE") Then
 
-        If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ALCHEMY Then
+        If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.IS_MSSQL Then
           ' Needs to set the connection database to make sure all versions of Gvbm are using the same db
           If _SystemDatabase = "" Then
             ' Retrieve the .MDF path

@@ -508,4 +508,13 @@ ExitSub:
 
 #End Region
 
+    ''' <summary>
+    ''' The rows of the lookup dialog: one a record, in the manager's order.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal SelectedGuid As String)
+        Dim List As List(Of VbmStatusCodeItem) = FindListForManager()
+        LookupDataFill(Detail, List.ConvertAll(Function(i) oAgora.Translate(i.Name)), List.ConvertAll(Function(i) i.Guid), SelectedGuid)
+    End Sub
+
+
 End Class

@@ -236,7 +236,7 @@ Failed:
             Else
                 ' The selected row's Tag is an index into Detail.Item, and that entry's Tag is
                 ' the value returned.
-                Return CType(Detail.Item.Item(CType(Frm.lvItem.SelectedItems(0).Tag, Integer)).Tag, String)
+                Return CType(Detail.Item(CType(Frm.lvItem.SelectedItems(0).Tag, Integer)).Tag, String)
             End If
         Catch e As Exception
             ' Cancelling the dialog or any error gives an empty string.
@@ -415,5 +415,22 @@ Failed:
         End Try
     End Function
 #End Region
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the user defined fields.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal SelectedGuid As String)
+        Dim List As List(Of VbmUserDefinedField) = FindList()
+        LookupDataFill(Detail, List.ConvertAll(Function(i) i.UdfName), List.ConvertAll(Function(i) i.Guid), SelectedGuid)
+    End Sub
+
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the given user defined fields, each row tagged with its position in Items.
+    ''' </summary>
+    Public Sub GetLookupDataForList(ByVal Items As List(Of VbmUserDefinedField), ByRef Detail As Agora.Needle.Lookup.DetailBasic)
+        LookupDataFill(Detail, Items.ConvertAll(Function(i) i.UdfName), Enumerable.Range(0, Items.Count).ToList, Nothing)
+    End Sub
+
 
 End Class

@@ -26,6 +26,14 @@ Public Class DispatchToFileSystem
 
     Private _ConnectionClone As TreeItemConnection
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
 
     '
@@ -563,7 +571,7 @@ Public Class DispatchToFileSystem
                         ' returns False. Users whose profile grants LS_GB_DEF skip the per-budget
                         ' check.
                         Select Case False
-                            Case SytarelMain.oAgora.User.ProfileGrantsAccessTo(u.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.LS_GB_DEF)
+                            Case SytarelMain.oAgora.User.ProfileGrantsAccessTo(u.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_ACCESS)
 
                                 ' With no budget user row, or with bit 4096 clear in its
                                 ' Permissions, the workbook is counted as ignored for security,
@@ -590,7 +598,7 @@ Public Class DispatchToFileSystem
                                 If IsAdjustmentWorkbooksOptionNoToAll Or IsAdjustmentWorkbooksOptionYesToAll Then
                                     IsToBeProcessed = IsAdjustmentWorkbooksOptionYesToAll
                                 Else
-                                    replyYesNo = SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", SystemIcons.Question)
+                                    replyYesNo = SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", System.Drawing.SystemIcons.Question)
                                     Select Case replyYesNo
                                         Case 0 ' Yes
                                             IsToBeProcessed = True

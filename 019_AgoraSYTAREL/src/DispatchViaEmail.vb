@@ -115,9 +115,9 @@ Public Class DispatchViaEmail
             ' The From text depends on the mail system; for MAPI it is only the profile name
             ' in angle brackets. The box is disabled, so with any other mail system it stays
             ' empty and fails the mandatory check.
-            Case LS_EMAIL_SYSTEM.MAPI
+            Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_MAPI
                 txtFrom.Text = "<" & oAgora.Direct.System.EmailSettingsGet.MAPI.ProfileName & ">"
-            Case LS_EMAIL_SYSTEM.SMTP
+            Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_SMTP
                 txtFrom.Text = oAgora.Direct.System.EmailSettingsGet.ReplyAddress
         End Select
 
@@ -605,17 +605,17 @@ Public Class DispatchViaEmail
                                     Dim bIsDispatchWorkbook As Boolean = False
 
                                     'Must determine
-                                    Dim CurrentUser As Agora.Engine.VbmUser = Me.Connection.Filter.CurrentUser
+                                    Dim CurrentUser As VbmUser = Me.Connection.Filter.CurrentUser
                                     Dim CurrentUserPermissions As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, WorkbookItem.File.Guid)
                                     ' Users with the L5_ADMIN profile skip the per-budget
                                     ' check. Everyone else needs a budget-user row whose
                                     ' Permissions include the Dispatch bit.
-                                    If Not oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.L5_ADMIN) Then
+                                    If Not oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                                         If CurrentUserPermissions Is Nothing Then
                                             SYTARELMain.MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@USER_NOACBUD") & ")")
                                             SYTARELMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                             bIsSecurityOK = False
-                                        ElseIf (CurrentUserPermissions.Permissions And VbmBudgetUserAccess.Dispatch) = 0 Then
+                                        ElseIf (CurrentUserPermissions.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDispatch) = 0 Then
                                             SYTARELMain.MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                                             SYTARELMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                             bIsSecurityOK = False
@@ -826,14 +826,14 @@ Public Class DispatchViaEmail
                                     Dim bIsDispatchWorkbook As Boolean = False
 
                                     'Must determine
-                                    Dim CurrentUser As Agora.Engine.VbmUser = Me.Connection.Filter.CurrentUser
+                                    Dim CurrentUser As VbmUser = Me.Connection.Filter.CurrentUser
                                     Dim CurrentUserPermissions As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, WorkbookItem.File.Guid)
-                                    If Not oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.L5_ADMIN) Then
+                                    If Not oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                                         If CurrentUserPermissions Is Nothing Then
                                             SYTARELMain.MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@USER_NOACBUD") & ")")
                                             SYTARELMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                             bIsSecurityOK = False
-                                        ElseIf (CurrentUserPermissions.Permissions And VbmBudgetUserAccess.Dispatch) = 0 Then
+                                        ElseIf (CurrentUserPermissions.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDispatch) = 0 Then
                                             SYTARELMain.MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                                             SYTARELMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                             bIsSecurityOK = False
@@ -985,7 +985,7 @@ Public Class DispatchViaEmail
     ''' </summary>
     Private Function DataProcessSendEmail(ByVal AddressTo As String, ByVal AttachmentFileNames As ArrayList) As Boolean
         Select Case oAgora.Direct.System.EmailSettingsGet.MailSystem
-            Case LS_EMAIL_SYSTEM.SMTP
+            Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_SMTP
                 ' MailMessage throws for an empty or malformed address, and nothing here
                 ' catches it.
                 Dim oEmailMessage As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage(txtFrom.Text, AddressTo)
@@ -1035,7 +1035,7 @@ Public Class DispatchViaEmail
                 End Try
                 Return True
 
-            Case LS_EMAIL_SYSTEM.MAPI
+            Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_MAPI
                 Try
                     'MAPI
                     Dim oMapi As New MapiHandler(AddressTo, txtSubject.Text, txtMessage.Text, AttachmentFileNames)

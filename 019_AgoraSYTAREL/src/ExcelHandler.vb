@@ -210,7 +210,7 @@ Public Class ExcelHandler
                 Return Console.ConsoleApplicationLogonResult.Failed
             End If
             If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                Return Console.ConsoleApplicationLogonResult.Failed
             End If
             AddInStatus.IsInstalledWhenAddinGetWasAttempted = False
             AddInStatus.IsInstalledWhenAddinGetWasAttempted = AddIn.Installed
@@ -221,7 +221,7 @@ Public Class ExcelHandler
                 Return Console.ConsoleApplicationLogonResult.Failed
             End If
             If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                Return Console.ConsoleApplicationLogonResult.Failed
             End If
             AddInStatus.IsInstalledWhenAddinGetWasAttempted = False
             AddInStatus.IsInstalledWhenAddinGetWasAttempted = ComAddIn.Connect
@@ -237,7 +237,7 @@ Public Class ExcelHandler
             ' IsInstalledForced lets FinishAddIn undo this on exit.
             If Not AddInStatus.IsInstalledWhenAddinGetWasAttempted Then
                 If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                    Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                    Return Console.ConsoleApplicationLogonResult.Failed
                 End If
                 If ValDouble(Application.Version) < 12 Then
                     AddIn.Installed = True
@@ -251,7 +251,7 @@ Public Class ExcelHandler
                 If XL.LogOn Then
                 Else
                     If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                        Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                        Return Console.ConsoleApplicationLogonResult.Failed
                     End If
                     AddInForceAll()
                     XL.LogOn()
@@ -261,7 +261,7 @@ Public Class ExcelHandler
 
         'now we have everything installed, try to logon
         If XL.IsLoggedOn Then
-            Return Console.ConsoleApplicationLogonResult.Success
+            Return Console.ConsoleApplicationLogonResult.Succeeded
         End If
         Return Console.ConsoleApplicationLogonResult.Failed
 
@@ -302,14 +302,14 @@ Public Class ExcelHandler
                 AddIn = FindAddinByName(VisionAddInNameFull)
                 If Not AddIn Is Nothing Then
                     If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                        Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                        Return Console.ConsoleApplicationLogonResult.Failed
                     End If
                 End If
             Else
                 ComAddIn = FindCOMAddinByName(VisionAddInNameFull12)
                 If Not ComAddIn Is Nothing Then
                     If IsMultilingualUserInterfacePackForOfficeRequired() Then
-                        Return Console.ConsoleApplicationLogonResult.LogonFileOfficeMultilingualUserInterfacePackForOfficeRequired
+                        Return Console.ConsoleApplicationLogonResult.Failed
                     End If
                 End If
             End If
@@ -319,7 +319,7 @@ Public Class ExcelHandler
         End If
 
         If XL.IsLoggedOn Then
-            Return Console.ConsoleApplicationLogonResult.Success
+            Return Console.ConsoleApplicationLogonResult.Succeeded
         Else
             Return Console.ConsoleApplicationLogonResult.Failed
         End If
@@ -628,7 +628,7 @@ Public Class ExcelHandler
         ' back to the database.
         If IsTransferInProgress Or IsDuplicateInProgress Then Exit Sub
 
-        Dim WsItem As VbmBudgetWorkbooksItem
+        Dim WsItem As VbmBudgetFileItemHelperWorkbook
         Dim BuItem As VbmBudgetUser
         Dim IsOk As Boolean
         Dim WorkbookGuid As String = ""
@@ -650,7 +650,7 @@ Public Class ExcelHandler
             If Not WsItem Is Nothing Then
 
                 Dim User As VbmUser = TiFound.Filter.CurrentUser
-                If oAgora.User.ProfileGrantsAccessTo(User.UserName, Engine.csEngineConstants.LS_USER_PROFILE.lsProfileAdministrator) Then
+                If oAgora.User.ProfileGrantsAccessTo(User.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                     IsOk = True
                 Else
                     'find the permissions in relation to this user
@@ -948,7 +948,7 @@ ExitHandler:
         End If
         CreationTime = IO.File.GetLastWriteTime(FilePath)
 
-        Dim BudgetVersion As Integer = WorkbookHelper.Version(Connection)
+        Dim BudgetVersion As Integer = WorkbookHelper.Budget(Connection).Version
 
         oAgora.Debug.Log("Excel Transfer", "Start")
 
@@ -1049,7 +1049,7 @@ TransferExit:
         If IsTransferStyleSytarelExtensionModule Then
             Dim PEx As SytarelExtensionModuleProfileDetail = Connection.Database.TableHandlers.ProfileExtend.GetDetail(WorkbookHelper.File.ProfileGuid, Connection.FentenoProductCode)
             Dim Pr As VbmProfileItem = Connection.Database.TableHandlers.Profile.FindByGuid(WorkbookHelper.File.ProfileGuid)
-            If Not Connection.GEM.Active.PostTransferProcessingInfoFileCollect(GEMInfo, TemporaryTableName, WorkbookHelper, SytarelMain.User.UserName, Pr, PEx, WorkbookHelper.Version(Connection), ws.CodeName) Then
+            If Not Connection.GEM.Active.PostTransferProcessingInfoFileCollect(GEMInfo, TemporaryTableName, WorkbookHelper, SytarelMain.User.UserName, Pr, PEx, WorkbookHelper.Budget(Connection), ws.CodeName) Then
                 Return False
             End If
         End If

@@ -89,7 +89,7 @@ Public Class Filter
 					VbmUserCurrent = VbmUserLookup
 				End If
                 ' always give superuser rights to the system administrator
-                If oAgora.User.ProfileGrantsAccessTo(VbmUserCurrent.UserName, LS_USER_PROFILE.LSP_SYSTEM_ADMINISTRATOR) Then
+                If oAgora.User.ProfileGrantsAccessTo(VbmUserCurrent.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                     VbmUserCurrent.Permissions = 67108863
                 End If
 			Catch ex As Exception
@@ -367,5 +367,13 @@ Public Class Filter
 		Click(CurrentDescription)
 	End Sub
 #End Region
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the basic filters, by description.
+    ''' </summary>
+    Public Sub GetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic)
+        LookupDataFill(Detail, Filters.ConvertAll(Function(i) i.Description), Enumerable.Range(0, Filters.Count).ToList, Nothing)
+    End Sub
+
 
 End Class

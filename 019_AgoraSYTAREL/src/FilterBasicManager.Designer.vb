@@ -90,7 +90,7 @@ Partial Class FilterBasicManager
         'rcsRecordIndex
         '
         Me.rcsRecordIndex.BackColor = System.Drawing.SystemColors.Control
-        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Record
+        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
         Me.rcsRecordIndex.IsAllowCommandDelete = True
         Me.rcsRecordIndex.IsAllowCommandFirst = True
         Me.rcsRecordIndex.IsAllowCommandGoto = True

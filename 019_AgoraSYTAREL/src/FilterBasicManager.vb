@@ -113,7 +113,7 @@ Public Class FilterBasicManager
         Me.rcsRecordIndex.RecordCurrent = Me._RecordCurrent
         ' Record 0 puts the selector into Ready mode for a new filter.
         If Me._RecordCurrent = 0 Then
-            Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready
+            Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew
         End If
         SynchroniseFormFromEditItem(True)
         Me.EnablePopupItems()
@@ -231,7 +231,7 @@ Public Class FilterBasicManager
             Handles rcsRecordIndex.SaveClick
         Me.SaveCurrentRecord(e)
         If e.Cancel Then Exit Sub
-        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready Then
+        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             ' A filter added in Ready mode is the last one, e.g. the 5th of 5 filters becomes
             ' record 5.
             Me._RecordCurrent = Me.Connection.Filter.Filters.Count
@@ -253,7 +253,7 @@ Public Class FilterBasicManager
         Me.RecordCurrentChange( _
                 CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
         Me.Synchronise()
-        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Record
+        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
     End Sub
 
     ''' <summary>
@@ -271,7 +271,7 @@ Public Class FilterBasicManager
         Dim DbItem As VbmFilterBasic
         ' In Ready mode the baseline is a fresh blank filter, so an untouched new record counts as
         ' unedited. A missing stored filter also counts as unedited.
-        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready Then
+        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             DbItem = New VbmFilterBasic
             DbItem.Expression = New FilterExpression(Me._ConnectionIndex, FilterExpressionStyleValue.Filter)
             DbItem.Expression.ExpressionLogical.InitialiseExpressions()
@@ -293,7 +293,7 @@ Public Class FilterBasicManager
             Select Case e.Style
                 Case Agora.Needle.RecordSelector.EventArgActionStyle.Save
                     Me.SaveCurrentRecordHelperValidateAndSave(e)
-                Case Agora.Needle.RecordSelector.EventArgActionStyle.Close
+                Case Agora.Needle.RecordSelector.EventArgActionStyle.Discard
                 Case Else
                     Select Case SytarelMain.SafeMessage( _
                             SytarelMain.oAgora.Translate("@RECORD_SAVECUR"), "", _
@@ -311,7 +311,7 @@ Public Class FilterBasicManager
                 Case Agora.Needle.RecordSelector.EventArgActionStyle.Save
                     Me.SaveCurrentRecordHelperValidateAndSave(e)
                 Case Else
-                    If (Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready) And Me.IsEmpty Then Exit Sub
+                    If (Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew) And Me.IsEmpty Then Exit Sub
                     Me.SaveCurrentRecordHelperValidateAndCheckToSave(e)
             End Select
         End If
@@ -338,7 +338,7 @@ Public Class FilterBasicManager
     Private Function SaveCurrentRecordHelperSave() As Boolean
         Dim SaveItem As VbmFilterBasic = CType(Me.EditItem.Clone, VbmFilterBasic)
         If SaveItem Is Nothing Then Return (False)
-        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready Then
+        If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
 
             Me.Connection.Filter.Add(SaveItem)
             ' Reloaded from the last entry, so the code relies on Add appending the new filter.
@@ -411,7 +411,7 @@ Public Class FilterBasicManager
                 Me.ErrorProvider1)) Then Exit Sub
         For Index As Integer = 0 To Me.Connection.Filter.Filters.Count - 1
             Dim Validate As Boolean = False
-            If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Ready Then
+            If Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                 Validate = True
             Else
                 Validate = (Index <> (Me._RecordCurrent - 1))

@@ -10,6 +10,17 @@ Public Class FilterExpressionBuilder
     ''' Index into SytarelMain.ConnectionData, read on every Connection access and passed on to nested
     ''' builders.
     ''' </summary>
+    ''' <summary>
+    ''' Edits a copy of Expression; FilterCopy is what Copy left for Paste in another builder.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer, ByVal Expression As FilterExpression, ByVal FilterCopy As FilterExpression)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+        EditItemOriginal = Expression
+        EditItem = CType(Expression.Clone, FilterExpression)
+        Me.FilterCopy = FilterCopy
+    End Sub
+
     Dim _ConnectionIndex As Integer
     Private EditItemOriginal As FilterExpression
     Private EditItem As FilterExpression

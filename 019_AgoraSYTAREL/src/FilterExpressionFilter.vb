@@ -574,7 +574,7 @@ Public Class FilterExpressionFilter
   ''' </summary>
   Private Function EvaluateHelperBudget(ByVal Item As SytarelBudgetObject) As Boolean
 
-    Dim b As VbmBudgetItem = Item.Item(Connection)
+    Dim b As VbmBudgetItem = Item.Budget(Connection)
 
     If b Is Nothing Then Return False
 

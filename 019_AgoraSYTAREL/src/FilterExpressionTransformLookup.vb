@@ -20,6 +20,28 @@ Partial Class FilterExpressionTransformLookup
         'Add any initialization after the InitializeComponent() call
     End Sub
 
+    ''' <summary>
+    ''' Offers the two transforms of Current (Left and Right, either Nothing where it is not
+    ''' possible) under their titles; with IsRotate the rotations of Current are shown.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer, ByVal Current As FilterExpression, ByVal Left As FilterExpression, ByVal Right As FilterExpression, _
+                   ByVal LeftTitle As String, ByVal RightTitle As String, ByVal Title As String, _
+                   ByVal ColoursCurrent As FilterExpressionColours, ByVal ColoursLeft As FilterExpressionColours, ByVal ColoursRight As FilterExpressionColours, _
+                   ByVal IsRotate As Boolean)
+        Me.New()
+        _ConnectionIndex = ConnectionIndex
+        _ExpressionCurrent = Current
+        _ExpressionLeft = Left
+        _ExpressionRight = Right
+        _ColoursCurrent = ColoursCurrent
+        _ColoursLeft = ColoursLeft
+        _ColoursRight = ColoursRight
+        _IsRotate = IsRotate
+        lblExpressionLeft.Text = LeftTitle
+        lblExpressionRight.Text = RightTitle
+        Me.Text = Title
+    End Sub
+
 #Region " Properties for base operations "
 #End Region
 

@@ -3,6 +3,15 @@ Option Strict On
 Imports Agora
 
 Public Class FilterPrompt
+    ''' <summary>
+    ''' Asks for the value of the filter Item (a prompted filter) before the filter is applied.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer, ByVal Item As FilterExpressionFilter)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+        EditItem = Item
+    End Sub
+
     Private EditItem As FilterExpressionFilter
     Private _ConnectionIndex As Integer
     Private _IsOkClicked As Boolean

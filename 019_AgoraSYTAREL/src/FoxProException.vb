@@ -16,7 +16,7 @@ Module FoxProException
         Try
             ' The check reads the product setting, not the passed connection, so the same
             ' connection is packed or skipped depending on that shared value.
-            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ACCESS_2007 Then
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.IS_ACCESS Then
                 ' Runs before the first PACK, on the same Connection.Object that every command
                 ' below uses.
                 oAgora.Fenteno.ConnectionFix(Connection.Object)
@@ -66,7 +66,7 @@ Module FoxProException
     ''' </summary>
     Public Sub PackAfterContactDelete(ByVal Connection As TreeItemConnection)
         Try
-            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ACCESS_2007 Then
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.IS_ACCESS Then
                 oAgora.Fenteno.ConnectionFix(Connection.Object)
                 Dim sSql = "PACK " & Connection.Database.TableHandlers.Contact.BackupAndRestoreName
                 If Not oAgora.Fenteno.ConnectionExecute(Connection.Object, sSql, False) Then
@@ -96,7 +96,7 @@ Module FoxProException
     ''' </summary>
     Public Sub PackAfterBudgetDelete(ByVal Connection As TreeItemConnection)
         Try
-            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ACCESS_2007 Then
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.IS_ACCESS Then
                 oAgora.Fenteno.ConnectionFix(Connection.Object)
                 Dim sSql = "PACK " & Connection.Database.TableHandlers.Budget.BackupAndRestoreName
                 If Not oAgora.Fenteno.ConnectionExecute(Connection.Object, sSql, False) Then
@@ -129,7 +129,7 @@ Module FoxProException
     ''' </summary>
     Public Sub PackAfterBudgetGroupDelete(ByVal Connection As TreeItemConnection)
         Try
-            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.LS_CONNECTION_ACCESS_2007 Then
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine = csEngineConstants.LS_CONNECTION.IS_ACCESS Then
                 oAgora.Fenteno.ConnectionFix(Connection.Object)
                 Dim sSql = "PACK " & Connection.Database.TableHandlers.BudgetGroup.BackupAndRestoreName
                 If Not oAgora.Fenteno.ConnectionExecute(Connection.Object, sSql, False) Then

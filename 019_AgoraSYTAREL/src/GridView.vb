@@ -85,6 +85,14 @@ Partial Public Class GridView
         Public Property IsMarked As Boolean
     End Structure
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _ConnectionClone As TreeItemConnection
 
@@ -425,7 +433,7 @@ Partial Public Class GridView
                 .Cells(ii, 0).Tag = ii
 
                 With Connection.Filter.CurrentUser
-                    If SytarelMain.oAgora.User.ProfileGrantsAccessTo(.UserName, csEngineConstants.LS_USER_PROFILE.LS_USERPROF_SYSADMIN) Then
+                    If SytarelMain.oAgora.User.ProfileGrantsAccessTo(.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                         ' Sets every bit from 0 to 25 (value 67108863), so every permission flag
                         ' in that range tests as granted for a system administrator.
                         Permissions = Integer.MaxValue >> 5
@@ -438,25 +446,25 @@ Partial Public Class GridView
                 End With
 
                 ' The column 1 Tag is the IsEditable flag read through TagDataColumnIndex.
-                .Cells(ii, 1).Tag = CBool((Permissions And BudgetUserPermissions.UserCanUpdate) <> 0)
+                .Cells(ii, 1).Tag = CBool((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) <> 0)
 
                 ' A read-only cell type on the whole row blocks cell editing for users without
                 ' update permission.
-                If (Permissions And BudgetUserPermissions.UserCanUpdate) = 0 Then
+                If (Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0 Then
                     TextCell = New FarPoint.Win.Spread.CellType.TextCellType
                     TextCell.ReadOnly = True
                     .Rows(ii).CellType = TextCell
                 End If
 
                 ' The column 4 Tag is the IsDeletable flag.
-                .Cells(ii, 4).Tag = CBool((Permissions And BudgetUserPermissions.UserCanDeleteBudgetFile) <> 0)
+                .Cells(ii, 4).Tag = CBool((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0)
 
                 For jj = 0 To CType(ColumnItem.DateTransferred, Integer)
                     SynchroniseGridText(ii, jj)
 
                     ' Greys cells the floating button cannot change, whether because of the column
                     ' or because of permission.
-                    If Not IsEditableColumn(jj) Or (Permissions And BudgetUserPermissions.UserCanUpdate) = 0 Then
+                    If Not IsEditableColumn(jj) Or (Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0 Then
                         .Cells(ii, jj).BackColor = System.Drawing.SystemColors.ControlLight
                         .Cells(ii, jj).ForeColor = System.Drawing.SystemColors.ControlText
                     End If
@@ -465,7 +473,7 @@ Partial Public Class GridView
                 CurrentColumnIndex = CType(ColumnItem.DateTransferred, Integer) + 1
                 For jj = 0 To _Udfs.Count - 1
                     SynchroniseGridText(ii, CurrentColumnIndex)
-                    If (Permissions And BudgetUserPermissions.UserCanUpdate) = 0 Then
+                    If (Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0 Then
                         .Cells(ii, CurrentColumnIndex).BackColor = System.Drawing.SystemColors.ControlLight
                         .Cells(ii, CurrentColumnIndex).ForeColor = System.Drawing.SystemColors.ControlText
                     End If
@@ -858,13 +866,13 @@ Partial Public Class GridView
             Dim RowIndex As Integer
             ' True lets WriteSafe take the stored processing status.
             Dim WriteResult As WriteSafeResult = WriteSafe(WorkbooksToDelete, True)
-            If CBool(WriteResult And WriteSafeResult.WriteFail) Then Exit Sub
-            If CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate) Then Connection.Filter.Evaluate()
+            If CBool(WriteResult And WriteSafeResult.Failed) Then Exit Sub
+            If CBool(WriteResult And WriteSafeResult.BudgetChanged) Then Connection.Filter.Evaluate()
 
-            IsSuccessResult = CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_ContactGuidDne)
+            IsSuccessResult = CBool(WriteResult And WriteSafeResult.InvalidContactDetected)
             ' Set when another user deleted at least one of the workbooks. The grid then refreshes
             ' workbook by workbook and drops the deleted rows.
-            IsIndeterminateResult = CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_Delete)
+            IsIndeterminateResult = CBool(WriteResult And WriteSafeResult.InvalidProfileDetected)
 
             If IsIndeterminateResult Then
                 For ii = 0 To CellRanges.Length - 1
@@ -1085,11 +1093,11 @@ Partial Public Class GridView
                 ' For the status column, False keeps the processing status that LookupStatus has
                 ' just set, instead of taking the stored one.
                 Dim WriteResult As WriteSafeResult = WriteSafe(Workbooks, ClickCellRange.Column <> CType(ColumnItem.FileStatus, Integer))
-                If CBool(WriteResult And WriteSafeResult.WriteFail) Then Exit Sub
-                If CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate) Then Connection.Filter.Evaluate()
+                If CBool(WriteResult And WriteSafeResult.Failed) Then Exit Sub
+                If CBool(WriteResult And WriteSafeResult.BudgetChanged) Then Connection.Filter.Evaluate()
 
-                IsSuccessResult = CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_ContactGuidDne)
-                IsIndeterminateResult = CBool(WriteResult And WriteSafeResult.WriteSafeInterrupt_Delete)
+                IsSuccessResult = CBool(WriteResult And WriteSafeResult.InvalidContactDetected)
+                IsIndeterminateResult = CBool(WriteResult And WriteSafeResult.InvalidProfileDetected)
             End If
 
             If IsIndeterminateResult Then
@@ -1513,31 +1521,31 @@ Partial Public Class GridView
                     RefreshWorkbookDetail(Workbooks(ii), IsAllowProcessingStatusUpdateFromOtherUser)
 
                     Dim wseResult As WriteSafeResult = Connection.Database.TableHandlers.BudgetFileWorkbookFile.WriteSafe(Workbooks(ii), True)
-                    If CBool(wseResult And WriteSafeResult.WriteSafeInterrupt_Delete) Then
-                        resultDelete = resultDelete Or WriteSafeResult.WriteSafeInterrupt_Delete
+                    If CBool(wseResult And WriteSafeResult.InvalidProfileDetected) Then
+                        resultDelete = resultDelete Or WriteSafeResult.InvalidProfileDetected
                         ' A deleted workbook does not fail the write; it is listed in the report
                         ' and marked below.
                         sb.AppendLine(SytarelMain.oAgora.Translate("@DELETE_BYOTHER") & " (" & CType(Workbooks(ii).Tag, WorkbookTagData).Path & ")")
                         DeletedWorkbooks.Add(ii)
                     Else
-                        If CBool(wseResult And WriteSafeResult.WriteFail) Then GoTo Rollback
+                        If CBool(wseResult And WriteSafeResult.Failed) Then GoTo Rollback
 
-                        If CBool(wseResult And WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate) Then
-                            If (resultFilter And WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate) = 0 Then resultFilter = WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate
-                        ElseIf (resultFilter And WriteSafeResult.WriteSafeInterrupt_FilterNeedsEvaluate) = 0 Then
-                            resultFilter = WriteSafeResult.WriteSafeInterrupt_FilterNoEvaluate
+                        If CBool(wseResult And WriteSafeResult.BudgetChanged) Then
+                            If (resultFilter And WriteSafeResult.BudgetChanged) = 0 Then resultFilter = WriteSafeResult.BudgetChanged
+                        ElseIf (resultFilter And WriteSafeResult.BudgetChanged) = 0 Then
+                            resultFilter = WriteSafeResult.NoResult
                         End If
 
                         ' Only the first missing contact is reported; the flag in resultDelete
                         ' blocks later lines.
-                        If CBool(wseResult And WriteSafeResult.WriteSafeInterrupt_ContactGuidDne) AndAlso Not CBool(resultDelete And WriteSafeResult.WriteSafeInterrupt_ContactGuidDne) Then
-                            resultDelete = resultDelete Or WriteSafeResult.WriteSafeInterrupt_ContactGuidDne
+                        If CBool(wseResult And WriteSafeResult.InvalidContactDetected) AndAlso Not CBool(resultDelete And WriteSafeResult.InvalidContactDetected) Then
+                            resultDelete = resultDelete Or WriteSafeResult.InvalidContactDetected
                             sb.AppendLine(SytarelMain.oAgora.Translate("@CONTACT_DNE") & " (" & CType(Workbooks(ii).Tag, WorkbookTagData).Path & ").")
                         End If
                     End If
 
                     ' UDF values are rewritten for each workbook whose file record was written.
-                    If CBool(wseResult And WriteSafeResult.WriteSafeInterrupt_Write) Then
+                    If CBool(wseResult And WriteSafeResult.UpdatedSuccessfully) Then
                         For jj = 0 To _Udfs.Count - 1
                             Dim udfValue As VbmUserDefinedFieldBudgetItemValue = _WorkbookUdfValues(CType(Workbooks(ii).Tag, WorkbookTagData).DataIndex)(jj)
                             If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.Update(_Udfs(jj), udfValue) Then Return Nothing
@@ -1572,7 +1580,7 @@ Partial Public Class GridView
 
 Rollback:
                 SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
-                Return WriteSafeResult.WriteFail
+                Return WriteSafeResult.Failed
 
             Finally
                 'Make sure table lock on systemmessage is not left pending

@@ -1,5 +1,13 @@
 Public Class ManageBudgetSecurity
     Private _ConnectionClone As TreeItemConnection
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _WindowMetrics As Agora.Needle.WindowMetricDetail
     Private myRootNode As Console.TreeNodeExtender
@@ -198,7 +206,7 @@ Public Class ManageBudgetSecurity
         Dim ThisNode As Needle.NeedleTreeNode = CType(e.Node, Needle.NeedleTreeNode)
         ' The node opens only if Expand returns True, and its children are resynchronised only
         ' when Synchronised comes back True.
-        If CType(ThisNode, Console.TreeNodeExtender).ConsoleTreeItemGet.Expand(Synchronised) Then
+        If CType(ThisNode, Console.TreeNodeExtender).ConsoleTreeItemGet.Expand(Synchronised, Nothing) Then
             e.Cancel = False
             If Synchronised Then
                 CType(ThisNode, Console.TreeNodeExtender).Synchronise()
@@ -778,7 +786,7 @@ Recover:
     End Sub
     Private Sub InitialiseUserList()
         SytarelMain.oConsole.StatusForm.Message = SytarelMain.oAgora.Translate("@USER_RETREIVE")
-        Me._UserList = SytarelMain.oAgora.User.ListGet(Agora.Engine.csEngineConstants.LS_USER_PROFILE.lsp_ENABLED)
+        Me._UserList = SytarelMain.oAgora.User.ListGet(Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_ACCESS)
         SytarelMain.oConsole.StatusForm.Close()
     End Sub
     Private Sub cmdReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReport.Click
@@ -976,4 +984,22 @@ Recover:
         Catch
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the users not yet in the list (code and description), tagged with the user.
+    ''' </summary>
+    Private Sub GetAddUserLookupData(ByRef Detail As Needle.Lookup.DetailBasic)
+        Dim Listed As New List(Of String)
+        For Each Line As ListViewItem In lvUsers.Items
+            Listed.Add(Line.Text)
+        Next
+        Dim Users As List(Of Engine.csDtoUserItem) = _UserList.FindAll(Function(u) Not Listed.Contains(u.Code))
+        LookupDataFill(Detail, Users.ConvertAll(Function(u) u.Code), Users, Nothing)
+        Detail.Text = SytarelMain.oAgora.Translate("@USERS")
+        Detail.ColumnHeader = New Needle.Lookup.ColumnItem() {New Needle.Lookup.ColumnItem With {.Text = SytarelMain.oAgora.Translate("@CODE"), .Width = 100}, New Needle.Lookup.ColumnItem With {.Text = SytarelMain.oAgora.Translate("@DESCRIPTION"), .Width = 200}}
+        For i As Integer = 0 To Users.Count - 1
+            Detail.Item(i).Value = New String() {Users(i).Code, Users(i).Description}
+        Next
+    End Sub
+
 End Class

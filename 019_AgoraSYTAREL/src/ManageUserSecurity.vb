@@ -37,6 +37,14 @@ Partial Public Class ManageUserSecurity
 
 #Region "   PRIVATE"
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _WindowMetrics As WindowMetricDetail
 
@@ -104,7 +112,7 @@ Partial Public Class ManageUserSecurity
     Private Sub InitialiseUsers()
         Try
             oConsole.StatusForm.Message = oAgora.Translate("@USER_RETREIVE")
-            Me._UserList = oAgora.User.ListGet(csEngineConstants.LS_USER_PROFILE.Member)
+            Me._UserList = oAgora.User.ListGet(csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_ACCESS)
             Me.SynchroniseUsers()
         Catch ex As System.Exception
             oNeedle.Debug.Diagnostic(ex.Message)

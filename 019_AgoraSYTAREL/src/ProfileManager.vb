@@ -16,6 +16,14 @@ Public Class ProfileManager
 
 #Region "Class Variables"
 
+	''' <summary>
+	''' The dialog for one product connection of the tree.
+	''' </summary>
+	Public Sub New(ByVal ConnectionIndex As Integer)
+	    InitializeComponent()
+	    _ConnectionIndex = ConnectionIndex
+	End Sub
+
 	Private _ConnectionIndex As Integer
 	Private _RecordCurrent As Integer
 	Private _SuperFieldIndex As Integer ' Assume only 1 superfield
@@ -312,7 +320,7 @@ Public Class ProfileManager
 		Me.Text = SytarelMain.oAgora.Translate("@PROFILE_MANAGE") & " [" & Connection.Text & "]"
 		Me.rcsRecordIndex.RecordCurrent = _RecordCurrent
 		If _RecordCurrent = 0 Then
-			rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes
+			rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew
 		End If
 		SynchroniseFormFromEditItem(True)
 		SynchroniseFormFromFentenoProfileDetail(FentenoProfileDetailEditItem)
@@ -565,7 +573,7 @@ ReturnFalse:
 		If e.Cancel = True Then Exit Sub
 
 		' If still in Add mode then goto the newly added record
-		If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes Then
+		If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 			' After a save in add mode, the selector moves to the last position in the
 			' reloaded list.
 			_RecordCurrent = _Item.Count
@@ -594,7 +602,7 @@ ReturnFalse:
 		' The lookup Tag is a 0-based index, and record numbers are 1-based.
 		RecordCurrentChange(CType(LookupForm.lvItem.SelectedItems.Item(0).Tag, Integer) + 1)
 		Synchronise()
-		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.EditModes
+		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 	End Sub
 
 	Private Function IsEmpty() As Boolean
@@ -609,7 +617,7 @@ ReturnFalse:
 	Private Function IsEdited() As Boolean
 
 		Dim itemBefore As VbmProfileItem
-		If Me.rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes Then
+		If Me.rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 			itemBefore = New VbmProfileItem(Connection.Database.DatabaseModelSuperFieldCount)
 		Else
 			itemBefore = _Item.Item(_RecordCurrent - 1)
@@ -641,9 +649,9 @@ ReturnFalse:
 				' ImplicitShift saves without asking. ImplicitClose drops the edits without
 				' asking. Any other action asks, and Cancel stops the move.
 				Select Case e.Style
-					Case Needle.RecordSelector.EventArgActionStyle.ImplicitShift
+					Case Needle.RecordSelector.EventArgActionStyle.Save
 						SaveCurrentRecordHelperValidateAndSave(e) : Exit Sub
-					Case Needle.RecordSelector.EventArgActionStyle.ImplicitClose
+					Case Needle.RecordSelector.EventArgActionStyle.Discard
 						Exit Sub
 					Case Else
 						Select Case SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@RECORD_SAVECUR"), "", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, Nothing)
@@ -659,12 +667,12 @@ ReturnFalse:
 			Else
 				' An unchanged record is still validated and saved on an ImplicitShift.
 				Select Case e.Style
-					Case Needle.RecordSelector.EventArgActionStyle.ImplicitShift
+					Case Needle.RecordSelector.EventArgActionStyle.Save
 						SaveCurrentRecordHelperValidateAndSave(e) : Exit Sub
 				End Select
 			End If
 			' A blank new record is left unsaved, so it produces no validation errors.
-			If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes And IsEmpty()) Then
+			If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew And IsEmpty()) Then
 				Exit Sub 							' Also OK, Must ignore this condition
 			End If
 			' An unchanged record is only validated here, and invalid fields still block the
@@ -700,7 +708,7 @@ ReturnFalse:
 		' All profile and module writes below share this transaction. Commit and rollback are
 		' on the connection object.
 		SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
-		If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes Then
+		If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 			SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
 
 			If Not Connection.Database.TableHandlers.Profile.Add(EditItem) Then GoTo ReturnFalse
@@ -1089,7 +1097,7 @@ ReturnFalse:
 			SynchroniseFentenoProfileDetailFromForm()
 
 			' Make sure a record is not in add mode
-			If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.AddModes Then
+			If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 				SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@SAVE_MUST_GEN", "@PROFILE"), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, Nothing)
 				Exit Sub
 			End If
@@ -1134,7 +1142,7 @@ ReturnFalse:
 
 		SynchroniseItems()
 		' Add mode is skipped, so a new entry in progress is left as it is.
-		If Me.rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.AddModes Then
+		If Me.rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.IsNew Then
 			SynchroniseEditItemFromForm()
 			' Unsaved form edits are kept across the reload and shown again after Synchronise.
 			ItemBeforeRefresh = EditItem.Clone

@@ -106,7 +106,7 @@ Friend Module ReceiveHelper
                                         ' Budget administrators skip the per-budget user and
                                         ' permission checks.
                                         If Not oAgora.User.ProfileGrantsAccessTo(VbsUser.UserName, _
-                                                          csEngineConstants.LS_USER_PROFILE.BUDGET_ADMINISTRATOR) Then
+                                                          csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                                             If BudgetUser Is Nothing Then
                                                 MessageCollector.AddMessage(FileNameWithPath & " " & oAgora.Translate("@RECEIVE_IGNOR") & _
                                                                             " (" & oAgora.Translate("@USER_NOACBUD") & ")")

@@ -11,6 +11,14 @@ Imports Agora.Needle
 Public Class Reminder
   Implements System.Collections.Generic.IComparer(Of VbmBudgetFileItemHelperWorkbook)
 
+  ''' <summary>
+  ''' The dialog for one product connection of the tree.
+  ''' </summary>
+  Public Sub New(ByVal ConnectionIndex As Integer)
+      InitializeComponent()
+      _ConnectionIndex = ConnectionIndex
+  End Sub
+
   Private _ConnectionIndex As Integer
   Private _WindowMetrics As WindowMetricDetail
   Private myRootNode As Agora.Console.TreeNodeExtender
@@ -100,10 +108,10 @@ Public Class Reminder
     ' The From box shows the MAPI profile name in angle brackets or the SMTP reply address; it is
     ' not editable.
     Select Case oAgora.Direct.System.EmailSettingsGet.MailSystem
-      Case LS_EMAIL_SYSTEM.LSEMAILMAPI
+      Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_MAPI
         txtFrom.Text = "<" & oAgora.Direct.System.EmailSettingsGet.MAPI.ProfileName & ">"
 
-      Case LS_EMAIL_SYSTEM.LSEMAILSMTP
+      Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_SMTP
         txtFrom.Text = oAgora.Direct.System.EmailSettingsGet.ReplyAddress
 
     End Select
@@ -560,7 +568,7 @@ Public Class Reminder
                   Dim IsOKtoProcess As Boolean = True
                   Dim oUser As VbmUser = Connection.Filter.CurrentUser
                   Dim oBudgetUser As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(oUser.UserId, oWorkbookItem.File.Guid)
-                  If Not oAgora.User.ProfileGrantsAccessTo(oUser.UserName, LS_USER_PROFILE.LSPRF_ADMINISTRATOR) Then
+                  If Not oAgora.User.ProfileGrantsAccessTo(oUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                     If oBudgetUser Is Nothing Then
                       MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@USER_NOACBUD") & ")")
                       MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
@@ -587,7 +595,7 @@ Public Class Reminder
                       If IsAdjustmentWorkbooksOptionNoToAll Or IsAdjustmentWorkbooksOptionYesToAll Then
                         IsOKtoCopy = IsAdjustmentWorkbooksOptionYesToAll
                       Else
-                        Select Case SafeMessageYesNoBothAllCancel(oAgora.Translate("@WB_PROC_ADJ?", oWorkbookItem.File.Name), "", SystemIcons.Question)
+                        Select Case SafeMessageYesNoBothAllCancel(oAgora.Translate("@WB_PROC_ADJ?", oWorkbookItem.File.Name), "", System.Drawing.SystemIcons.Question)
                           Case 0 'Yes
                             IsOKtoCopy = True
                           Case 1 'No
@@ -739,7 +747,7 @@ CancelFinished:
                   Dim IsOKtoProcess As Boolean = True
                   Dim oUser As VbmUser = Connection.Filter.CurrentUser
                   Dim oBudgetUser As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(oUser.UserId, oWorkbookItem.File.Guid)
-                  If Not oAgora.User.ProfileGrantsAccessTo(oUser.UserName, LS_USER_PROFILE.LSPRF_ADMINISTRATOR) Then
+                  If Not oAgora.User.ProfileGrantsAccessTo(oUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                     If oBudgetUser Is Nothing Then
                       MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@USER_NOACBUD") & ")")
                       MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
@@ -760,7 +768,7 @@ CancelFinished:
                       If IsAdjustmentWorkbooksOptionNoToAll Or IsAdjustmentWorkbooksOptionYesToAll Then
                         IsOKtoCopy = IsAdjustmentWorkbooksOptionYesToAll
                       Else
-                        Select Case SafeMessageYesNoBothAllCancel(oAgora.Translate("@WB_PROC_ADJ?", oWorkbookItem.File.Name), "", SystemIcons.Question)
+                        Select Case SafeMessageYesNoBothAllCancel(oAgora.Translate("@WB_PROC_ADJ?", oWorkbookItem.File.Name), "", System.Drawing.SystemIcons.Question)
                           Case 0 'Yes
                             IsOKtoCopy = True
                           Case 1 'No
@@ -881,7 +889,7 @@ CancelFinished:
 
   Private Function DataProcessSendEmail(ByVal AddressTo As String, ByVal AttachmentFileNames As System.Collections.ArrayList) As Boolean
     Select Case oAgora.Direct.System.EmailSettingsGet.MailSystem
-      Case LS_EMAIL_SYSTEM.LSEMAILSMTP
+      Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_SMTP
         ' The From address is the reply address in SMTP mode. An empty or malformed To address
         ' throws here and propagates like a send failure.
         Dim MailMessage As New System.Net.Mail.MailMessage(txtFrom.Text, AddressTo)
@@ -937,7 +945,7 @@ CancelFinished:
           Throw New Exception(ErrText.ToString)
         End Try
 
-      Case LS_EMAIL_SYSTEM.LSEMAILMAPI
+      Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_MAPI
         Try
           Dim MapiMail As New MapiHandler(AddressTo, txtSubject.Text, txtMessage.Text, AttachmentFileNames)
           MapiMail.Send()

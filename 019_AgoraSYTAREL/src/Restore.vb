@@ -7,6 +7,14 @@ Partial Public Class Restore
 
 #Region "Class Level Declarations"
 
+  ''' <summary>
+  ''' The dialog for one product connection of the tree.
+  ''' </summary>
+  Public Sub New(ByVal ConnectionIndex As Integer)
+      InitializeComponent()
+      _ConnectionIndex = ConnectionIndex
+  End Sub
+
   Private _ConnectionIndex As Integer
   Private _WindowMetrics As Agora.Needle.WindowMetricDetail
   Private ErrorProvider As ErrorProvider

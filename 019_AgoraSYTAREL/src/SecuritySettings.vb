@@ -84,7 +84,7 @@ Friend Module SecuritySettings
 
         'Add general
         If IsShowGeneral = True Then
-            ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Line)
+            ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Label)
             ctrWorkset.HeaderText = oAgora.Translate("@GENERAL")
             ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.GeneralSecurityManager), 7, 24, 20)
             ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.GeneralProfileManager), 0, 24, 20)
@@ -106,7 +106,7 @@ Friend Module SecuritySettings
         End If
 
         'Add Budget
-        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Line)
+        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Label)
         ctrWorkset.HeaderText = oAgora.Translate("@BGT_BUDGET")
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.BudgetEdit), 7, 24, 20)
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.BudgetDelete), 0, 24, 20)
@@ -117,7 +117,7 @@ Friend Module SecuritySettings
         SettingsListAddToPanel(Panel, ctrWorkset)
 
         'Add cost centre
-        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Line)
+        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Label)
         ctrWorkset.HeaderText = oAgora.Translate("@BGT_CCENTRE")
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.GroupAdd), 7, 24, 20)
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.GroupEdit), 0, 24, 20)
@@ -126,7 +126,7 @@ Friend Module SecuritySettings
         SettingsListAddToPanel(Panel, ctrWorkset)
 
         'Add workbooks
-        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Line)
+        ctrWorkset = New ucPanelControlListWithHeader(ControlListHeaderStyle.Label)
         ctrWorkset.HeaderText = oAgora.Translate("@WORKBOOK")
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.WorkbookAdd), 7, 24, 20)
         ctrWorkset.Add(CreateSecurityPanelCheckBox(VbmSecuritySettingsStyle.WorkbookEdit), 0, 24, 20)

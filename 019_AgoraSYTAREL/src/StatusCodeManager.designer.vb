@@ -100,7 +100,7 @@ Partial Class StatusCodeManager
         '
         Me.rcsRecordIndex.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.rcsRecordIndex.BackColor = System.Drawing.SystemColors.Control
-        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Is_Edit
+        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
         Me.rcsRecordIndex.IsAllowCommandDelete = True
         Me.rcsRecordIndex.IsAllowCommandFirst = True
         Me.rcsRecordIndex.IsAllowCommandGoto = True

@@ -1,5 +1,13 @@
 Public Class StatusCodeManager
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer,
             _RecordCurrent As Integer,
             _SuperFieldIndex As Integer
@@ -107,7 +115,7 @@ Public Class StatusCodeManager
         Text = oAgora.Translate("@STATUS_COD_MAN") & " [" & Connection.Text & "]"
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Is_New
+            rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew
         End If
         SynchroniseFormFromEditItem(True)
 
@@ -288,7 +296,7 @@ Public Class StatusCodeManager
         SaveCurrentRecord(e)
         If e.Cancel Then Exit Sub
 
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             ' This points at the last entry, so it assumes FindListForManager returns the newly
             ' added code last.
             _RecordCurrent = _Item.Count
@@ -320,7 +328,7 @@ Public Class StatusCodeManager
         RecordCurrentChange(CType(l.lvItem.SelectedItems(0).Tag, Integer) + 1)
         Synchronise()
 
-        rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_Edit
+        rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 
     End Sub
 
@@ -339,7 +347,7 @@ Public Class StatusCodeManager
 
         Dim CheckItem As VbmStatusCodeItem
 
-        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             ' In New mode, any value that differs from a blank item counts as an edit.
             CheckItem = New VbmStatusCodeItem
         Else
@@ -365,11 +373,11 @@ Public Class StatusCodeManager
                 Select Case e.Style
 
                     ' On close, the record is always validated and saved, with no prompt.
-                    Case Needle.RecordSelector.EventArgActionStyle.IsFinishing
+                    Case Needle.RecordSelector.EventArgActionStyle.Save
                         SaveCurrentRecordHelperValidateAndSave(e)
 
                     ' Here edits are neither saved nor prompted for.
-                    Case Needle.RecordSelector.EventArgActionStyle.IsGoto
+                    Case Needle.RecordSelector.EventArgActionStyle.Discard
 
                     Case Else
 
@@ -386,14 +394,14 @@ Public Class StatusCodeManager
                 End Select
             Else
                 ' Not _IsEdited 
-                If e.Style = Needle.RecordSelector.EventArgActionStyle.IsFinishing Then
+                If e.Style = Needle.RecordSelector.EventArgActionStyle.Save Then
                     SaveCurrentRecordHelperValidateAndSave(e)
                     ' The Finally block still clears the flag.
                     Exit Sub
                 End If
                 ' An untouched new record is skipped. Any other record must pass validation before
                 ' the user can leave it.
-                If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_New And IsEmpty() Then
+                If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew And IsEmpty() Then
                     ' Do nothing 
                 Else
                     SaveCurrentRecordHelperValidateAndCheckToSave(e)
@@ -442,7 +450,7 @@ Public Class StatusCodeManager
 
     Private Function SaveCurrentRecordHelperSave() As Boolean
 
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             If Not Connection.Database.TableHandlers.FileStatus.Add(EditItem) Then
                 Return False
             End If
@@ -524,7 +532,7 @@ Public Class StatusCodeManager
         End If
         ' Duplicate names are only checked for new records. Renaming an existing code is not
         ' checked against the other codes.
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             If Connection.Database.TableHandlers.FileStatus.FindByName(txtName.Text) IsNot Nothing Then
                 ErrorProvider1.SetError(txtName, oAgora.Translate("@ALREADY_EXISTS", New String() {"@STATUS_CODE", txtName.Text}))
                 Exit Sub
@@ -544,7 +552,7 @@ Public Class StatusCodeManager
         If Not oNeedle.FormValidation.ValidateMandatory(txtFilterCode, lblFilterCode.Text, ErrorProvider1) Then
             Exit Sub
         End If
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             If Connection.Database.TableHandlers.FileStatus.FindByFilterCode(txtFilterCode.Text) IsNot Nothing Then
                 ErrorProvider1.SetError(txtFilterCode, oAgora.Translate("@ALREADY_EXISTS", New String() {"@FILTER_CODE", txtFilterCode.Text}))
                 Exit Sub
@@ -627,7 +635,7 @@ Public Class StatusCodeManager
             Exit Sub
         End If
         SynchroniseItems()
-        If rcsRecordIndex.DisplayMode <> Needle.RecordSelector.DisplayModes.Is_New Then
+        If rcsRecordIndex.DisplayMode <> Needle.RecordSelector.DisplayModes.IsNew Then
 
             ' The user's unsaved form values are kept across the reload and put back after
             ' Synchronise.

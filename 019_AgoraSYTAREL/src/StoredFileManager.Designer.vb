@@ -123,7 +123,7 @@ Partial Class StoredFileManager
         Me.rcsRecordIndex.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.rcsRecordIndex.BackColor = System.Drawing.SystemColors.Control
-        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByClick
+        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
         Me.rcsRecordIndex.IsAllowCommandDelete = True
         Me.rcsRecordIndex.IsAllowCommandFirst = True
         Me.rcsRecordIndex.IsAllowCommandGoto = True

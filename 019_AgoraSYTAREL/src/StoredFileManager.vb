@@ -10,6 +10,14 @@ Public Class StoredFileManager
 
 
 
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _RecordCurrent As Integer
     Private _SuperFieldIndex As Integer
@@ -133,7 +141,7 @@ Public Class StoredFileManager
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         ' Record 0 means an empty list, so the selector starts in new-record mode.
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew
+            rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew
         End If
 
         SynchroniseFormFromEditItem(True)
@@ -158,7 +166,7 @@ Public Class StoredFileManager
             LastPermissions = 67108863
 
         If Enabled Then
-            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew And Not _IsSaveInProgressNewRecord Then
+            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew And Not _IsSaveInProgressNewRecord Then
                 Enabled = True
             Else
                 Enabled = ((LastPermissions And 128) <> 0)
@@ -182,7 +190,7 @@ Public Class StoredFileManager
             txtName.Text = EditItem.File.Name
             txtName.Enabled = Enabled
             ' Content can be picked only for a new record.
-            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                 cmdAssistName.Enabled = Enabled
             Else
                 cmdAssistName.Enabled = False
@@ -330,7 +338,7 @@ Public Class StoredFileManager
             SaveCurrentRecord(e)
             If e.Cancel Then Exit Sub
 
-            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                 _RecordCurrent = _Item.Count
                 Try
                     _IsSaveInProgressNewRecord = True
@@ -373,7 +381,7 @@ Public Class StoredFileManager
         ' Goto Index and Synchronise Form
         RecordCurrentChange(CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
         Synchronise()
-        rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByClick
+        rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
 
     End Sub
 
@@ -390,7 +398,7 @@ Public Class StoredFileManager
     ''' </summary>
     Private Function IsEdited() As Boolean
         Dim LastItem As VbmBudgetFileItemHelperStoredFile
-        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             LastItem = New VbmBudgetFileItemHelperStoredFile
         Else
             LastItem = _Item(_RecordCurrent - 1)
@@ -420,7 +428,7 @@ Public Class StoredFileManager
 
             If IsEdited() Then
                 Select Case e.Style
-                    Case Agora.Needle.RecordSelector.EventArgActionStyle.Code
+                    Case Agora.Needle.RecordSelector.EventArgActionStyle.Save
                         SaveCurrentRecordHelperValidateAndSave(e)
 
                     Case Agora.Needle.RecordSelector.EventArgActionStyle.None
@@ -443,11 +451,11 @@ Public Class StoredFileManager
 
             Else
                 Select Case e.Style
-                    Case Agora.Needle.RecordSelector.EventArgActionStyle.Code
+                    Case Agora.Needle.RecordSelector.EventArgActionStyle.Save
                         SaveCurrentRecordHelperValidateAndSave(e)
 
                     Case Else
-                        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew And IsEmpty() Then Exit Sub
+                        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew And IsEmpty() Then Exit Sub
 
                         SaveCurrentRecordHelperValidateAndCheckToSave(e)
 
@@ -506,7 +514,7 @@ Public Class StoredFileManager
     ''' function falls out with its default False.
     ''' </summary>
     Private Function SaveCurrentRecordHelperSave() As Boolean
-        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+        If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
             ' New files go to the end of their group: a group whose highest display index is 4
             ' gives the new file 5.
@@ -691,7 +699,7 @@ ErrorHandler:
             ' The add-permission check applies only to new records and only when IsForceAllow is
             ' False. It needs a budget-user row with the 256 bit.
             If Not IsForceAllow Then
-                If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+                If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                     ' This only applies to a prospective insert for a non-administrator - do not check for editing
                     BudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, Detail.Guid)
                     If BudgetUser Is Nothing Then
@@ -931,7 +939,7 @@ Finished:
             _IsNameErrorAlreadyReported = False
             If txtName.Text = "" Then Exit Sub
 
-            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+            If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                 Try
                     If EditItem.StoredFile.FileImage Is Nothing Then
                         If System.IO.Path.GetDirectoryName(txtName.Text) = "" Then Exit Sub
@@ -974,7 +982,7 @@ Finished:
         If _IsIgnoreEvents Then Exit Sub
 
         SynchroniseItems()
-        If rcsRecordIndex.DisplayMode <> Agora.Needle.RecordSelector.DisplayModes.FindByNew Then
+        If rcsRecordIndex.DisplayMode <> Agora.Needle.RecordSelector.DisplayModes.IsNew Then
             SynchroniseEditItemFromForm()
             Dim Backup As VbmBudgetFileItemHelperStoredFile = EditItem.Clone
             Dim NewIndex As Integer = Connection.Database.TableHandlers.BudgetFileStoredFile.FindIndexByFileGuid(_Item, EditItem.File.FileGuid)

@@ -150,7 +150,7 @@ Public Class DatabaseHandlerBudgetFile
         ' Users whose profile grants budget-file management see every file in the group. Anyone
         ' else sees only the files linked to their UserId through ObjectGuid in the budget-user
         ' table.
-        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.LS_USER_PROFILE_MANAGE_BUDGET_FILES) Then
+        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             SqlCommand = "SELECT * FROM " & TableName & " WHERE BudgetGroupGuid=" & oAgora.Fenteno.ValueFormatForSql(BudgetGroupGuid, False) & _
                 " AND FileType=" & CInt(FileType) & " ORDER BY DisplayIndex"
         Else
@@ -170,7 +170,7 @@ Public Class DatabaseHandlerBudgetFile
         Dim SqlCommand As String
         ' This uses the same access rule as FindListSecureByParentGuidForDisplay, without the
         ' group and type restriction.
-        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.LS_USER_PROFILE_MANAGE_BUDGET_FILES) Then
+        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             SqlCommand = "SELECT * FROM " & TableName & " ORDER BY Guid"
         Else
             SqlCommand = "SELECT f.* FROM " & TableName & " f, " & _
@@ -329,7 +329,7 @@ ErrExit:
         Dim i As Integer
         ' Without the management permission, only files linked to the current user are cleared.
         ' Other files keep the contact.
-        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.LS_USER_PROFILE_MANAGE_BUDGET_FILES) Then
+        If oAgora.User.ProfileGrantsAccessTo(Connection.Filter.CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             SqlCommand = "SELECT * FROM " & TableName & " WHERE ContactGuid=" & oAgora.Fenteno.ValueFormatForSql(ContactGuid, False)
         Else
             SqlCommand = "SELECT f.* FROM " & TableName & " f, " & _

@@ -1,12 +1,16 @@
 Option Explicit On
 Option Strict On
 Imports Agora.Needle
-Imports Interop.Excel
+Imports Microsoft.Office.Interop.Excel
 Imports Agora.Gateway
 Imports ADODB
 
 ''' <summary>Shared state and helpers of the Sytarel application</summary>
 Module SytarelMain
+    ''' <summary>
+    ''' The padding that fixed-width text columns return after their value; TrimEnd removes it.
+    ''' </summary>
+    Public Const vACHAR_TRIMCHARS As String = " "
 #Region "SytarelCode"
 
 #Region "Console"
@@ -676,4 +680,21 @@ Module SytarelMain
 
 #End Region
 #End Region
+
+    ''' <summary>
+    ''' Fills a lookup with one named column and one row per text; each row's Tag is the matching
+    ''' tag, and the row whose tag equals Selected starts selected.
+    ''' </summary>
+    Friend Sub LookupDataFill(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal Texts As IList(Of String), ByVal Tags As IList, ByVal Selected As Object)
+        Detail.ColumnHeader = New Agora.Needle.Lookup.ColumnItem() {New Agora.Needle.Lookup.ColumnItem With {.Text = oAgora.Translate("@NAME"), .Width = 250}}
+        Detail.IsShowHeaders = True
+        Detail.IsAutoSizeColumnLast = True
+        Detail.Item = New Agora.Needle.Lookup.DataItem(Texts.Count - 1) {}
+        For i As Integer = 0 To Texts.Count - 1
+            Detail.Item(i).Value = New String() {Texts(i)}
+            Detail.Item(i).Tag = Tags(i)
+            Detail.Item(i).IsSelected = Selected IsNot Nothing AndAlso Object.Equals(Tags(i), Selected)
+        Next
+    End Sub
+
 End Module

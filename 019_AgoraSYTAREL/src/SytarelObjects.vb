@@ -487,7 +487,7 @@ Public Class VbmUser
         '   -----------------------------------------
         '   Add Superuser status if applicable ...
         '   -----------------------------------------
-        If oAgora.User.ProfileGrantsAccessTo(Me.UserName, csEngineConstants.LS_USER_PROFILE.LS_USER_PROFILE_SUPERVISOR) = True Then
+        If oAgora.User.ProfileGrantsAccessTo(Me.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = True Then
             Description &= " [" & oAgora.Translate("@SUPERUSER") & "]"
         End If
 

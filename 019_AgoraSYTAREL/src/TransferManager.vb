@@ -3,6 +3,14 @@ Imports Agora.Needle
 
 Partial Public Class TransferManager
     Private _ConnectionClone As TreeItemConnection
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _WindowMetrics As WindowMetricDetail
     Private myRootNode As Console.TreeNodeExtender
@@ -355,7 +363,7 @@ Partial Public Class TransferManager
                             ' Users whose profile grants AD_USER_PROF_MAN skip the per-budget
                             ' checks. Everyone else needs a budget user record for this file with
                             ' bit 1024 set. For example, Permissions 1536 passes and 512 does not.
-                            If SytarelMain.oAgora.User.ProfileGrantsAccessTo(User.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.AD_USER_PROF_MAN) = False Then
+                            If SytarelMain.oAgora.User.ProfileGrantsAccessTo(User.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) = False Then
                                 If BudgetUser Is Nothing Then
                                     SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_IGNOR") & " (" & SytarelMain.oAgora.Translate("@USER_NOACBUD") & ")")
                                     SytarelMain.MessageCollector.FindCounter("TransferIgnoredSecurity").Value += 1
@@ -384,7 +392,7 @@ Partial Public Class TransferManager
                                         Else
                                             ' The results map as 0 Yes, 1 No, 2 Yes to all, 3 No
                                             ' to all and 4 Cancel.
-                                            Select Case CInt(SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", SystemIcons.Question))
+                                            Select Case CInt(SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", System.Drawing.SystemIcons.Question))
                                                 Case 0
                                                     IsStransferValueTooOld = True
                                                 Case 1

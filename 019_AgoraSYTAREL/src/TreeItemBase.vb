@@ -48,7 +48,7 @@ Public Class TreeItemBase
 
     '=================================================================================================
     'Wird von Agora aufgerufen, wenn das Benutzrtool für einen Update so oft aufgerufen wurde, wie es UpdateInterval vorsieht. Kann genutzt werden um die Items zu aktualisieren
-    Public Overrides Sub ConsoleUpdate()
+    Public Overrides Sub UpdateConsole()
         ' Periodic refresh hook. It passes on the connection's database and its Agora user guid.
         MyBase.RaiseAgoraUpdate(Connection.Database, Connection.Database.AgoraUserGuid)
     End Sub

@@ -227,14 +227,14 @@ Public Class TreeItemConnection
             Return SytarelMain.FilterComboPopup(Me.ConnectionIndex)
         End Get
     End Property
-    Public Overrides Sub ConsoleUpdate()
+    Public Overrides Sub UpdateConsole()
         Dim myPanel As ucPanelSytarelMain = Nothing
         Dim blnIsUpdated As Boolean
 
         Dim myDisplayTitleText As String
         Dim myDisplayUserText As String
 
-        oAgora.Debug.Log(LS_DEBUG_TYPE.UserTiming, "Start", "IsInitialised=" & _IsInitialised.ToString, _
+        oAgora.Debug.Log(LS_DEBUG_TYPE.IS_STATS, "Start", "IsInitialised=" & _IsInitialised.ToString, _
                                                             "ExpandCount=" & Me.ExpandCount.ToString, _
                                                             "IsForceMenuRebuild=" & Me.IsForceMenuRebuild.ToString)
 
@@ -321,7 +321,7 @@ Public Class TreeItemConnection
                 ' On failure the update stops here; the Finally below still re-enables the
                 ' icon panel events.
                 If Not EnsureDisplayIsUpToDate() Then
-                    oAgora.Debug.Log(LS_DEBUG_TYPE.Error, "EnsureDisplayIsUpToDate failure")
+                    oAgora.Debug.Log(LS_DEBUG_TYPE.IS_ERROR, "EnsureDisplayIsUpToDate failure")
                     Exit Sub
                 End If
                 ConsoleUpdateSelectedObjectDetails()
@@ -350,7 +350,7 @@ Public Class TreeItemConnection
 
                         blnIsUpdated = True
                         ConsoleApplication.WorkbookSaveManager.Clear()
-                        oAgora.Debug.Log(LS_DEBUG_TYPE.UserTiming, "Count of items", ConsoleApplication.WorkbookSaveManager.Count.ToString)
+                        oAgora.Debug.Log(LS_DEBUG_TYPE.IS_STATS, "Count of items", ConsoleApplication.WorkbookSaveManager.Count.ToString)
                     Finally
                         _IsIgnoreEvents = False
                     End Try
@@ -358,7 +358,7 @@ Public Class TreeItemConnection
             End If
 
             'UPDATE DEBUG
-            oAgora.Debug.Log(LS_DEBUG_TYPE.UserTiming, "IsUpdated=" & blnIsUpdated.ToString)
+            oAgora.Debug.Log(LS_DEBUG_TYPE.IS_STATS, "IsUpdated=" & blnIsUpdated.ToString)
 
             'GENERAL UPDATE FOR BOTH STATES
             If blnIsUpdated Then
@@ -389,7 +389,7 @@ Public Class TreeItemConnection
                     _ConsolePanelNotes.ColumnFix()
 
                 Catch ex As Exception
-                    oAgora.Debug.Log(LS_DEBUG_TYPE.Warning, "Error during update", ex.Message)
+                    oAgora.Debug.Log(LS_DEBUG_TYPE.IS_WARNING, "Error during update", ex.Message)
 
                 Finally
                     _IsIgnoreEvents = False
@@ -399,11 +399,11 @@ Public Class TreeItemConnection
             'NON-PERSISTABLE FIELDS
             If Not CutConsoleTreeItem Is Nothing Then CType(CutConsoleTreeItem.Extender, TreeNode).ForeColor = Color.Gray
         Catch ex As Exception
-            oAgora.Debug.Log(LS_DEBUG_TYPE.Warning, "Main catch all", ex.Message)
+            oAgora.Debug.Log(LS_DEBUG_TYPE.IS_WARNING, "Main catch all", ex.Message)
             oNeedle.Debug.Diagnostic(ex.Message)
         Finally
             If myPanel IsNot Nothing Then myPanel.IconPanel.IsIgnoreEvents = False
-            oAgora.Debug.Log(LS_DEBUG_TYPE.UserTiming, "End")
+            oAgora.Debug.Log(LS_DEBUG_TYPE.IS_STATS, "End")
         End Try
 
     End Sub
@@ -717,10 +717,10 @@ Public Class TreeItemConnection
         ' Find must run first, because ConnectionEngine reports on the product it found. Only
         ' MS-SQL and Oracle are accepted.
         Select Case oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine()
-            Case LS_CONNECTION.MSSQL
+            Case LS_CONNECTION.IS_MSSQL
                 _ConfigTableCategory = "MS-SQL"
 
-            Case LS_CONNECTION.ORACLE
+            Case LS_CONNECTION.IS_ORACLE
                 _ConfigTableCategory = "ORACLE"
 
             Case Else
@@ -963,7 +963,7 @@ Public Class TreeItemConnection
                         SaveFileToDatabase = myWorkbook
                     End If
                 Catch ex As Exception
-                    oAgora.Debug.Log(LS_DEBUG_TYPE.Warning, "SaveFileToDatabase", WorkbookGuid, ex.Message)
+                    oAgora.Debug.Log(LS_DEBUG_TYPE.IS_WARNING, "SaveFileToDatabase", WorkbookGuid, ex.Message)
                     Exit Function
                 End Try
 
@@ -1069,7 +1069,7 @@ Public Class TreeItemConnection
             ' With no per-budget row the mask stays 0, so delete is hidden.
             If Not myUserBudgetSecurity Is Nothing Then myPermissions = myUserBudgetSecurity.Permissions
 
-            If oAgora.User.ProfileGrantsAccessTo(myUser.UserName, LS_USER_PROFILE.ManageProfiles) Then
+            If oAgora.User.ProfileGrantsAccessTo(myUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                 ' A user whose profile grants ManageProfiles gets this fixed mask instead of
                 ' the per-budget row for the checks below.
                 myPermissions = 67108863
@@ -1089,13 +1089,13 @@ Public Class TreeItemConnection
             ' Each object style needs its own delete flag: BudgetDelete, GroupDelete or
             ' FileDelete.
             If myBudget.Style = VbmBudgetObjectStyle.Budget Then
-                myIsVisible = Not (myPermissions And VbmBudgetUserPermission.BudgetDelete) = 0
+                myIsVisible = Not (myPermissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetDelete) = 0
                 ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelDelete.Popup", myIsVisible)
             ElseIf myBudget.Style = VbmBudgetObjectStyle.Group Then
-                myIsVisible = Not (myPermissions And VbmBudgetUserPermission.GroupDelete) = 0
+                myIsVisible = Not (myPermissions And SecuritySettings.VbmSecuritySettingsStyle.GroupDelete) = 0
                 ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelDelete.Popup", myIsVisible)
             ElseIf myBudget.Style = VbmBudgetObjectStyle.Workbook Then
-                myIsVisible = Not (myPermissions And VbmBudgetUserPermission.FileDelete) = 0
+                myIsVisible = Not (myPermissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) = 0
                 ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelDelete.Popup", myIsVisible)
             End If
 
@@ -1118,20 +1118,20 @@ Public Class TreeItemConnection
             Dim mySeparatorItemRegister As Hashtable = SytarelMain.SeparatorItemRegister(Me.ConnectionIndex)
             Dim myCommandRegister As Hashtable = SytarelMain.CommandRegister(Me.ConnectionIndex)
 
-            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageProfiles", (myUser.Permissions And VbmUserPermission.ManageProfiles) <> 0)
+            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageProfiles", (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralProfileManager) <> 0)
 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.ManageStoredFiles) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralStoredFileManager) <> 0
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageStoredFiles", myIsVisible)
             Me.ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelNewStoredFile.Popup", myIsVisible)
 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.ManageUserDefinedFields) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralUserDefinedFieldsManager) <> 0
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageUserDefinedFields", myIsVisible)
-            myIsVisible = (myUser.Permissions And VbmUserPermission.ManageWorkbookTemplates) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralTemplateManager) <> 0
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageWorkbookTemplates", myIsVisible)
-            myIsVisible = (myUser.Permissions And VbmUserPermission.ManageWorkbookStatus) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralStatusCodesManager) <> 0
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelManageWorkbookStatus", myIsVisible)
 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.SecurityPanel) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralSecurityManager) <> 0
             CType(myMenuStripItemRegister("SytarelSecurityMenu.Menu"), System.Windows.Forms.ToolStripMenuItem).Visible = myIsVisible
 
             ' User, budget-user and security-report management follow the same SecurityPanel
@@ -1142,10 +1142,10 @@ Public Class TreeItemConnection
 
 
 
-            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelFilterBasic", (myUser.Permissions And VbmUserPermission.CreateFilter) <> 0)
+            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelFilterBasic", (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralFilterManager) <> 0)
 
             'Now we check for permissions on validate and transfer not just file management 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.FileValidation) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralTransferManager) <> 0
             ' Transfer is gated by FileValidation, the same flag as validation.
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelValidateWorkbooks", myIsVisible)
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelTransferWorkbooks", myIsVisible)
@@ -1153,13 +1153,13 @@ Public Class TreeItemConnection
 
             ' The separator shows if either right is held. A user with FileReceive only sees
             ' the separator and Receive, but not the Dispatch menu.
-            Dim myIsParentGroupVisible As Boolean = (myUser.Permissions And (VbmUserPermission.FileDispatch Or VbmUserPermission.FileReceive)) <> 0
+            Dim myIsParentGroupVisible As Boolean = (myUser.Permissions And (SecuritySettings.VbmSecuritySettingsStyle.GeneralDispatchManager Or SecuritySettings.VbmSecuritySettingsStyle.GeneralReceiveManager)) <> 0
 
             'SHOW SEPARATOR
             Me.SeparatorSystemSecurityApplyHelper(mySeparatorItemRegister, "SytarelSeparatorDispatchAndReceive.Menu", myIsParentGroupVisible)
             Me.SeparatorSystemSecurityApplyHelper(mySeparatorItemRegister, "SytarelSeparatorDispatchAndReceive.Popup", myIsParentGroupVisible)
 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.FileDispatch) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralDispatchManager) <> 0
 
             'OTHERS
             CType(myMenuStripItemRegister("SytarelDispatchMenu.Menu"), System.Windows.Forms.ToolStripMenuItem).Visible = myIsVisible
@@ -1173,16 +1173,16 @@ Public Class TreeItemConnection
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelDispatchViaEmail.Panel", myIsVisible)
             Me.ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelDispatchViaEmail.Popup", myIsVisible)
 
-            myIsVisible = (myUser.Permissions And VbmUserPermission.FileReminder) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralRemindersManager) <> 0
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelReminder.Menu", myIsVisible)
             Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelReminder.Panel", myIsVisible)
             Me.ContextMenuSecurityApplyHelper(myCommandRegister, myContextMenuStripItemRegister, "SytarelReminder.Popup", myIsVisible)
 
 
-            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelReceiveFromFileSystem", (myUser.Permissions And VbmUserPermission.FileReceive) <> 0)
+            Me.MenuSystemSecurityApplyHelper(myCommandRegister, myMenuStripItemRegister, myToolStripItemRegister, "SytarelReceiveFromFileSystem", (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralReceiveManager) <> 0)
 
             'BACKUP/RESTORE
-            myIsVisible = (myUser.Permissions And VbmUserPermission.BackupRestore) <> 0
+            myIsVisible = (myUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralBackupAndRestoreManager) <> 0
             ' Backup and restore share one flag, so their separator follows it too.
             myIsParentGroupVisible = myIsVisible
             Me.SeparatorSystemSecurityApplyHelper(mySeparatorItemRegister, "SytarelSeparatorBackupAndRestore.Menu", myIsParentGroupVisible)
@@ -1390,7 +1390,7 @@ Public Class TreeItemConnection
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageBudgets(Me.ConnectionIndex), "SytarelManageBudgets")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageBudgetGroups(Me.ConnectionIndex), "SytarelManageBudgetGroups")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageWorkbooks(Me.ConnectionIndex), "SytarelManageWorkbooks")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandWorkbookTemplates(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelManageWorkbookTemplates")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandWorkbookTemplates(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelManageWorkbookTemplates")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageUserDefinedFields(Me.ConnectionIndex), "SytarelManageUserDefinedFields")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageStoredFiles(Me.ConnectionIndex), "SytarelManageStoredFiles")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandManageWorkbookStatus(Me.ConnectionIndex), "SytarelManageWorkbookStatus")
@@ -1412,22 +1412,22 @@ Public Class TreeItemConnection
         ' The menu and panel variants are separate Command instances with different
         ' CommandScope. Their ids and Visible flags are therefore set independently by
         ' MenuSystemSecurityApply.
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchToFileSystem(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Menu")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchToFileSystem(CommandScope.PanelOnly, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Panel")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchViaEmail(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelDispatchViaEmail.Menu")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchViaEmail(CommandScope.PanelOnly, Me.ConnectionIndex), "SytarelDispatchViaEmail.Panel")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandReminders(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelReminder.Menu")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandReminders(CommandScope.PanelOnly, Me.ConnectionIndex), "SytarelReminder.Panel")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchToFileSystem(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Menu")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchToFileSystem(CommandScope.Panel, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Panel")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchViaEmail(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelDispatchViaEmail.Menu")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandDispatchViaEmail(CommandScope.Panel, Me.ConnectionIndex), "SytarelDispatchViaEmail.Panel")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandReminders(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelReminder.Menu")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandReminders(CommandScope.Panel, Me.ConnectionIndex), "SytarelReminder.Panel")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandReceiveFromFileSystem(Me.ConnectionIndex), "SytarelReceiveFromFileSystem")
 
 
         InitialiseSeparatorRegistersHelper(SeparatorItemRegister, "SytarelSeparatorBackupAndRestore.Menu")
         InitialiseSeparatorRegistersHelper(SeparatorItemRegister, "SytarelSeparatorBackupAndRestore.Popup")
 
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandBackup(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelBackup.Menu")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandBackup(CommandScope.PanelOnly, Me.ConnectionIndex), "SytarelBackup.Panel")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandRestore(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelRestore.Menu")
-        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandRestore(CommandScope.PanelOnly, Me.ConnectionIndex), "SytarelRestore.Panel")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandBackup(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelBackup.Menu")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandBackup(CommandScope.Panel, Me.ConnectionIndex), "SytarelBackup.Panel")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandRestore(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelRestore.Menu")
+        InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandRestore(CommandScope.Panel, Me.ConnectionIndex), "SytarelRestore.Panel")
 
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandAboutConsoleApplication(ConsoleApplication, True), "SytarelAbout")
         InitialiseMenuRegistersHelper(CommandRegister, MenuStripItemRegister, ToolStripItemRegister, New CommandAboutConsoleApplication(ConsoleApplication, False), "SytarelAboutNoIcon")
@@ -1470,9 +1470,9 @@ Public Class TreeItemConnection
         InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandItemCut(Me.ConnectionIndex), "SytarelCut.Popup")
         InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandItemPaste(Me.ConnectionIndex), "SytarelPaste.Popup")
 
-        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandDispatchToFileSystem(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Popup")
-        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandDispatchViaEmail(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelDispatchViaEmail.Popup")
-        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandReminders(CommandScope.Window Or CommandScope.PanelSelection, Me.ConnectionIndex), "SytarelReminder.Popup")
+        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandDispatchToFileSystem(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelDispatchToFileSystem.Popup")
+        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandDispatchViaEmail(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelDispatchViaEmail.Popup")
+        InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandReminders(CommandScope.MenuSystem, Me.ConnectionIndex), "SytarelReminder.Popup")
         InitialiseContextMenuRegistersHelper(CommandRegister, ContextMenuStripItemRegister, New CommandItemLinkXlFormulas(Me.ConnectionIndex), "SytarelLinkXlFormulas.Popup")
 
         If _GemAdjustmentWorkbookCommands.Count <> 0 Then
@@ -2465,7 +2465,7 @@ Public Class TreeItemConnection
     ''' </summary>
     Private Sub GemMainPanelSecurityApply()
         Dim myUser As VbmUser = Me.Filter.CurrentUser
-        Dim isUserRootAdmin As Boolean = oAgora.User.ProfileGrantsAccessTo(myUser.UserName, LS_USER_PROFILE.ManageProfiles)
+        Dim isUserRootAdmin As Boolean = oAgora.User.ProfileGrantsAccessTo(myUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
 
         Me.GEM.Active.MainPanelSecurityApply(_GemMainPanelCommands, Me.Filter.CurrentUser, isUserRootAdmin)
 

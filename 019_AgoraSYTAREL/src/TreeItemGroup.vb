@@ -159,7 +159,7 @@ Public Class TreeItemGroup
         For idx As Integer = 0 To oneGroups.Count - 1
             tiir = New TreeItemGroup(oneGroups(idx).Guid, ConnectionIndex)
             isOK = True
-            If isOK Then isOK = Connection.Filter.Item(tiir.Guid)
+            If isOK Then isOK = Connection.Filter.IsGuidVisible(tiir.Guid)
             If isOK Then
                 Me.ChildAdd(tiir)
                 If ExpandedGuids IsNot Nothing Then
@@ -176,7 +176,7 @@ Public Class TreeItemGroup
         For idx As Integer = 0 To oneWorkbooks.Count - 1
             tifw = New TreeItemFileWorkbook(oneWorkbooks(idx).File.Guid, ConnectionIndex)
             isOK = True
-            If isOK Then isOK = Connection.Filter.Item(tifw.Guid)
+            If isOK Then isOK = Connection.Filter.IsGuidVisible(tifw.Guid)
             If isOK Then
                 Me.ChildAdd(tifw)
             End If
@@ -185,7 +185,7 @@ Public Class TreeItemGroup
         For idx As Integer = 0 To oneStoredFiles.Count - 1
             tifsf = New TreeItemFileStoredFile(oneStoredFiles(idx).File.Guid, ConnectionIndex)
             isOK = True
-            If isOK Then isOK = Connection.Filter.Item(tifsf.Guid)
+            If isOK Then isOK = Connection.Filter.IsGuidVisible(tifsf.Guid)
             If isOK Then
                 Me.ChildAdd(tifsf)
             End If

@@ -4,6 +4,14 @@ Imports Agora.Engine
 Public Class UserDefinedFieldManager
 
 #Region "Window - Initialisation & Setup"
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
 
     Private _RecordCurrent As Integer
@@ -104,7 +112,7 @@ Public Class UserDefinedFieldManager
 
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Inserting
+            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew
         End If
         Me.SynchroniseFormFromEditItem(True)
     End Sub
@@ -122,7 +130,7 @@ Public Class UserDefinedFieldManager
         If BudgetUserItem IsNot Nothing Then
             PermissionsSubject = BudgetUserItem.Permissions
         End If
-        If SytarelMain.oAgora.User.ProfileGrantsAccessTo(User.Username, (csEngineConstants.LS_USER_PROFILE.LS_USER_BUDGET_USER_PROFILE_ADMIN)) Then
+        If SytarelMain.oAgora.User.ProfileGrantsAccessTo(User.Username, (csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)) Then
             PermissionsSubject = 67108863
         End If
 
@@ -288,7 +296,7 @@ Public Class UserDefinedFieldManager
     Private Sub rcsRecordIndex_SaveClick(ByRef e As Agora.Needle.RecordSelector.EventArgs) Handles rcsRecordIndex.SaveClick
         SaveCurrentRecord(e)
         If e.Cancel Then Exit Sub
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Inserting Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             ' Treats the new record as the last one: with 5 records after the save, _RecordCurrent
             ' becomes 5.
             _RecordCurrent = _Item.Count
@@ -318,7 +326,7 @@ Public Class UserDefinedFieldManager
         ' The row Tag is a 0-based index, hence the +1.
         Me.RecordCurrentChange(CInt(Lookup.lvItem.SelectedItems.Item(0).Tag) + 1)
         Me.Synchronise()
-        rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.EditingExisting
+        rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 
 
     End Sub
@@ -341,7 +349,7 @@ Public Class UserDefinedFieldManager
 
         ' A new record is compared with a blank field. An existing one is compared with its stored
         ' original in _Item.
-        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Inserting Then
+        If rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             EditedItem = New VbmUserDefinedField
         Else
             EditedItem = _Item(_RecordCurrent - 1)
@@ -394,7 +402,7 @@ Public Class UserDefinedFieldManager
                     Case Else
                         ' Dont need to check for delete here because to get to this 'Else' condition
                         ' the record can't both have to be able to be saved and deleted
-                        If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Inserting And IsEmpty()) Then
+                        If (rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew And IsEmpty()) Then
                             ' no need to ask this question as an empty new record is to be expected
                             ' and will be handled later processing wise
                         Else
@@ -436,7 +444,7 @@ Public Class UserDefinedFieldManager
 
     Private Function SaveCurrentRecordHelperSave() As Boolean
 
-        If Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Inserting Then
+        If Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
             ' The field insert and its value list are written in one transaction. Either write
             ' returning False jumps to Err and rolls both back.
             SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Me.Connection.Object)
@@ -527,7 +535,7 @@ Err:
         If Me.txtName.Enabled Then
             If Not SytarelMain.oNeedle.FormValidation.ValidateMandatory(txtName, lblName.Text, ErrorProvider1) Then Exit Sub
             ' The duplicate-name check runs only for new records.
-            If Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.Inserting Then
+            If Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
                 If Connection.Database.TableHandlers.Contact.FindByName(Me.txtName.Text) IsNot Nothing Then
                     Me.ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@EXISTS_NAM_AL%", "@BGT_UDF& &-", txtName.Text))
                     Exit Sub
@@ -626,7 +634,7 @@ Err:
         SynchroniseItems()
 
         ' A record being inserted is left untouched by a refresh.
-        If rcsRecordIndex.DisplayMode <> (Needle.RecordSelector.DisplayModes.Inserting) Then
+        If rcsRecordIndex.DisplayMode <> (Needle.RecordSelector.DisplayModes.IsNew) Then
 
             SynchroniseEditItemFromForm()
 

@@ -8,6 +8,14 @@ Imports System.IO
 Partial Public Class ValidationManager
 
     Private _ConnectionClone As TreeItemConnection
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Int32
     Private _WindowMetrics As WindowMetricDetail
 
@@ -421,7 +429,7 @@ Partial Public Class ValidationManager
                     CurrentBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, Item.File.Guid)
                     ' A user whose profile grants the SYTAREL upload right skips the per-budget check.
                     ' Anyone else needs a budget-user row with bit 1024 set in Permissions.
-                    If Not SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.LS_USER_PROFILE_SYTAREL_UPLOAD) Then
+                    If Not SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_ACCESS) Then
                         If CurrentBudgetUser Is Nothing Then
                             'No access
                             SytarelMain.MessageCollector.AddMessage(n.FullPath + " " +

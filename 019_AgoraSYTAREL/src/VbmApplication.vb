@@ -11,6 +11,14 @@ Public Class VbmApplication
 
     Inherits ConsoleApplication
 
+    ''' <summary>
+    ''' The console creates the application by its type name; it registers as SYTAREL, the name
+    ''' its setup file detail gives.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New("SYTAREL")
+    End Sub
+
     Dim _IsLoggedOn As Boolean
     Dim _Message As String
     Friend ConnectionMenuStrip As MenuStrip
@@ -83,7 +91,7 @@ Public Class VbmApplication
         Dim Allowed As Boolean
 
         Try
-            Connections = oAgora.Direct.Fenteno.Product.ListGet(True, True, True)
+            Connections = oAgora.Direct.Fenteno.Product.ListGet(True, True, True, False)
         Catch ex As Exception
             oAgora.Debug.Warning(ex.Message)
         End Try
@@ -103,7 +111,7 @@ Public Class VbmApplication
             Ok = False
             oConsole.StatusForm.Message = oAgora.Translate("@INITIALISE_GEN", "@MENU_CONNECT") & " - " & Connections.Item(i).Code
 
-            IsValid = oAgora.Direct.LocalClient.Alchemy.Product.Flags(csEngineConstants.LS_CONNECTION_FLAGS.LS_FLAG_GEN_ISACTIVE + csEngineConstants.LS_CONNECTION_FLAGS.LS_FLAG_GEN_CORRUPT, Connections.Item(i).Code)
+            IsValid = oAgora.Direct.LocalClient.Alchemy.Product.Flags(csEngineConstants.LS_CONNECTION_FLAGS.IS_SYTAREL_SUPPORTED, Connections.Item(i).Code)
 
             If IsValid Then
 
@@ -121,7 +129,7 @@ Public Class VbmApplication
                     Else
 
                         Select Case oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine
-                            Case csEngineConstants.LS_CONNECTION.LS_CONNECTION_MSSQL, csEngineConstants.LS_CONNECTION.LS_CONNECTION_PERVASIVE
+                            Case csEngineConstants.LS_CONNECTION.IS_MSSQL, csEngineConstants.LS_CONNECTION.IS_BTRIEVE
                                 If Connections.Item(i).Connection.IsSubConnection Then
                                     ' Subconnection not supported
                                     TreeItem = New TreeItemConnection(Connections.Item(i).Description & " (" & oAgora.Translate("@ACCESS_DEN") & "; " & oAgora.Translate("@CONN_SUBNOSUP") & ")", Connections.Item(i).Code, iConnection)
@@ -138,7 +146,7 @@ Public Class VbmApplication
 
                         If RequiresAccess Then
                             For iModule As Integer = 0 To UBound(Connections.Item(i).Modules.Item)
-                                Dim UsersTheGroups() As String = oAgora.Direct.Users.AllocationListGet(Connections.Item(i).Code, Connections.Item(i).Modules.Item(iModule).ModuleId, csEngineConstants.LS_APPLICATION.LS_APPLICATION_SYTAREL)
+                                Dim UsersTheGroups() As String = oAgora.Direct.Users.AllocationListGet(Connections.Item(i).Code, Connections.Item(i).Modules.Item(iModule).ModuleId, csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
 
                                 If Not UsersTheGroups Is Nothing Then
                                     For iUser As Integer = 0 To UBound(UsersTheGroups)
@@ -186,7 +194,7 @@ Public Class VbmApplication
                             If IsAutomating Then
                                 For iTask As Integer = 0 To _AutomationTaskList.TaskList.Count - 1
                                     If TreeItem.FentenoProductCode = _AutomationTaskList.TaskList(iTask).ConnectionCode Then
-                                        TreeItem.Expand(True)
+                                        TreeItem.Expand(True, Nothing)
                                         Exit For
                                     End If
                                 Next
@@ -275,7 +283,7 @@ Public Class VbmApplication
         Try
             Dim LogonResult As ConsoleApplicationLogonResult = oExcel.IsLoggedOnAddinWhenConsoleInitialises()
 
-            If LogonResult = ConsoleApplicationLogonResult.LogonSucceeded_PostLogonRequired Then
+            If LogonResult = ConsoleApplicationLogonResult.Succeeded Then
                 Return LogOnPostExcelLogon()
             Else
                 Return LogonResult
@@ -317,7 +325,7 @@ Public Class VbmApplication
 
         Dim iLogonResult As ConsoleApplicationLogonResult = oExcel.LogOn()
 
-        If iLogonResult = ConsoleApplicationLogonResult.LogonSucceeded_PostLogonRequired Then
+        If iLogonResult = ConsoleApplicationLogonResult.Succeeded Then
             iLogonResult = LogOnPostExcelLogon()
         End If
 
@@ -349,11 +357,11 @@ Public Class VbmApplication
     Private Function LogOnToAgora() As ConsoleApplicationLogonResult
         Dim Alloc As Boolean
 
-        If Not oAgora.System.ClientStart Then Return ConsoleApplicationLogonResult.LogonFailed_PostLogonRstrictred
+        If Not oAgora.System.ClientStart Then Return ConsoleApplicationLogonResult.Failed
 
         oConsole.StatusForm.Message = oAgora.Translate("@STARTING_UP")
 
-        If Not oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.LS_APPLICATION_SYTAREL) Then Return ConsoleApplicationLogonResult.LogonFailed_PostLogonRstrictred
+        If Not oAgora.System.SessionStart(csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM) Then Return ConsoleApplicationLogonResult.Failed
 
         Alloc = True
 
@@ -361,25 +369,25 @@ Public Class VbmApplication
         Alloc = Not oAgora.Direct.LocalClient.Engine.User.Find(oExcel.XL.UserName, False)
 
         If Alloc Then
-            Alloc = oAgora.Direct.LocalClient.Engine.User.ProfileGrantsAccessTo(csEngineConstants.LS_USER_PROFILE.LS_USER_GEN_BUDWRKALL)
+            Alloc = oAgora.Direct.LocalClient.Engine.User.ProfileGrantsAccessTo(csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_ACCESS)
         End If
 
         If Not Alloc Then
             SafeMessage(oAgora.Translate("@BGT_FORBIDDEN"), "", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            Return ConsoleApplicationLogonResult.LogonFailed_PostLogonRstrictred
+            Return ConsoleApplicationLogonResult.Failed
         End If
 
         oConsole.StatusForm.Message = oAgora.Translate("@LOGON")
-        If Not oAgora.User.LogOn(oExcel.XL.UserName, oExcel.XL.Password) Then Return ConsoleApplicationLogonResult.LogonFailed_PostLogonRstrictred
+        If Not oAgora.User.LogOn(oExcel.XL.UserName, oExcel.XL.Password) Then Return ConsoleApplicationLogonResult.Failed
 
         If Not CheckSerialisation() Then
             MessageForConsolePanel = oAgora.Translate("@SERIAL_EXPIRED")
-            Return ConsoleApplicationLogonResult.LogonFailed_PostLogonOpen
+            Return ConsoleApplicationLogonResult.Failed
         End If
 
         oConsole.StatusForm.Message = oAgora.Translate("@STARTING_SRDCT")
 
-        If Not oAgora.Fenteno.SystemStart Then Return ConsoleApplicationLogonResult.LogonFailed_PostLogonRstrictred
+        If Not oAgora.Fenteno.SystemStart Then Return ConsoleApplicationLogonResult.Failed
 
         User = New VbmUser
         User.UserName = oExcel.XL.UserName
@@ -392,7 +400,7 @@ Public Class VbmApplication
 
         _IsLoggedOn = True
 
-        Return ConsoleApplicationLogonResult.LogonSucceeded_PostLogonRequired
+        Return ConsoleApplicationLogonResult.Succeeded
 
 
     End Function
@@ -490,9 +498,9 @@ Public Class VbmApplication
 
     Private Sub InitialiseHashTableOther()
 
-        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("ice"), "OtherDocumentTypeIce")
-        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("doc"), "OtherDocumentTypeDoc")
-        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("xls"), "OtherDocumentTypeXls")
+        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("ice"), "OtherDocumentTypeIce", IconManager.IconStyle.Small)
+        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("doc"), "OtherDocumentTypeDoc", IconManager.IconStyle.Small)
+        oNeedle.ResourceManager.IconHashTableAppendFromIcon(IconHashTable, oNeedle.SystemIcons.GetIconAssociatedWithFileExtension("xls"), "OtherDocumentTypeXls", IconManager.IconStyle.Small)
 
     End Sub
 

@@ -361,4 +361,12 @@ Partial Public Class VbmBudgetWorkbook
     Return ""
   End Function
 
+    ''' <summary>
+    ''' The rows of the lookup dialog: the worksheets, tagged with their code names.
+    ''' </summary>
+    Private Sub GetWorksheetLookupData(ByRef Detail As Agora.Needle.Lookup.DetailBasic, ByVal Connection As TreeItemConnection, ByVal DefaultCodeName As String)
+    LookupDataFill(Detail, Worksheets.ConvertAll(Function(i) i.SheetName), Worksheets.ConvertAll(Function(i) i.CodeName), DefaultCodeName)
+    End Sub
+
+
 End Class

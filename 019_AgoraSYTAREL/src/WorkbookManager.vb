@@ -165,6 +165,14 @@ Partial Public Class WorkbookManager
     ''' <summary>
     ''' A 1-based position in _Item. 0 means a new record that is not yet in the list.
     ''' </summary>
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Int32
     Private _RecordCurrent As Int32
     Private _SuperFieldIndex As Int32
@@ -204,7 +212,7 @@ Partial Public Class WorkbookManager
         Text = oAgora.Translate("@WB_MANAGE") & " [" & Connection.Text & "]"
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = DisplayModes.Empty
+            rcsRecordIndex.DisplayMode = DisplayModes.IsNew
         End If
 
         SynchroniseFormFromEditItem(True)
@@ -231,16 +239,16 @@ Partial Public Class WorkbookManager
         End If
 
         ' User Profile Grants Access
-        If oAgora.User.ProfileGrantsAccessTo(pUser.UserName, csEngineConstants.LS_USER_PROFILE.LS_PROFILE_BUDGET_ACCESS_ALL) Then
-            pPermission = Budget.Permission.All
+        If oAgora.User.ProfileGrantsAccessTo(pUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
+            pPermission = SecuritySettings.VbmSecuritySettingsStyle.All
         End If
 
         'updated to stop edits once we have a new state of closed
         If Enabled Then
-            If rcsRecordIndex.DisplayMode = DisplayModes.Empty And Not _IsSaveInProgressNewRecord Then
+            If rcsRecordIndex.DisplayMode = DisplayModes.IsNew And Not _IsSaveInProgressNewRecord Then
                 Enabled = True
             Else
-                Enabled = Not ((pPermission And Budget.Permission.Edit) = 0)
+                Enabled = Not ((pPermission And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0)
             End If
         End If
 
@@ -276,7 +284,7 @@ Partial Public Class WorkbookManager
                         .IsAllowCommandNew = True
                     End If
 
-                    .IsAllowCommandDelete = (((pPermission And Budget.Permission.Delete) <> 0) And _Item.Count <> 0)
+                    .IsAllowCommandDelete = (((pPermission And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0) And _Item.Count <> 0)
                 End If
 
                 .IsAllowCommandSave = Enabled
@@ -286,7 +294,7 @@ Partial Public Class WorkbookManager
             ' Name
             txtName.Text = EditItem.File.Name
             txtName.Enabled = Enabled
-            If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+            If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
                 cmdAssistName.Enabled = Enabled
             Else
                 cmdAssistName.Enabled = False
@@ -364,11 +372,11 @@ Partial Public Class WorkbookManager
             End If
 
             ' updated to stop edits once we have a new state that is editable
-            If rcsRecordIndex.DisplayMode = DisplayModes.Empty And Not _IsSaveInProgressNewRecord Then
+            If rcsRecordIndex.DisplayMode = DisplayModes.IsNew And Not _IsSaveInProgressNewRecord Then
                 pEnabled = True
             Else
                 If Enabled Then
-                    pEnabled = Not ((pPermission And Budget.Permission.EditWorkbookStatus) = 0)
+                    pEnabled = Not ((pPermission And SecuritySettings.VbmSecuritySettingsStyle.WorkbookStatusChange) = 0)
                 End If
             End If
 
@@ -703,7 +711,7 @@ Partial Public Class WorkbookManager
         ' A saved new record is assumed to be last in the reloaded list.
         ' _IsSaveInProgressNewRecord makes the redraw apply the real permissions instead of
         ' new-record access.
-        If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+        If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
             ' Set to last data item in keeping with all
             _RecordCurrent = _Item.Count
             _IsSaveInProgressNewRecord = True
@@ -750,7 +758,7 @@ Partial Public Class WorkbookManager
         ' Record Got
         RecordCurrentChange(CInt(pSearchData.lvItem.SelectedItems(0).Tag) + 1)
         Synchronise()
-        rcsRecordIndex.DisplayMode = DisplayModes.Goto
+        rcsRecordIndex.DisplayMode = DisplayModes.IsBrowse
 
     End Sub
 
@@ -779,7 +787,7 @@ Partial Public Class WorkbookManager
         ' Check if user has modified the form
         Dim pEditItem As VbmBudgetFileItemHelperWorkbook
 
-        If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+        If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
             pEditItem = New VbmBudgetFileItemHelperWorkbook
         Else
             pEditItem = _Item(_RecordCurrent - 1)
@@ -835,7 +843,7 @@ Partial Public Class WorkbookManager
                 Select Case e.Style
                     Case RecordSelector.EventArgActionStyle.Save
                         SaveCurrentRecordHelperValidateAndSave(e)
-                    Case RecordSelector.EventArgActionStyle.SourceSelf
+                    Case RecordSelector.EventArgActionStyle.Discard
                         ' Record is being deleted, do no further validation or saving
                         ' Do nothing !
                     Case Else
@@ -854,7 +862,7 @@ Partial Public Class WorkbookManager
                     Case Else
                         ' A new record with nothing entered is left without validation, so moving
                         ' away from a blank new record raises no errors.
-                        If rcsRecordIndex.DisplayMode = DisplayModes.Empty And IsEmpty() Then
+                        If rcsRecordIndex.DisplayMode = DisplayModes.IsNew And IsEmpty() Then
                             ' No changes and no data entered
                             Return
                         End If
@@ -921,7 +929,7 @@ Partial Public Class WorkbookManager
         Dim pBudgetGroup As VbmBudgetGroupItem
         Dim pDeleteNewWorkbookFilename As Boolean
 
-        If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+        If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
 
             ' New sheet so not move processing required.
             ' Doesn't matter if there is a change of budget group
@@ -1214,7 +1222,7 @@ FunctionExit:
 
             ' A saved workbook must still have its workbook image. A new record may leave it empty
             ' until the file is imported.
-            If EditItem.Workbook.FileImage Is Nothing And rcsRecordIndex.DisplayMode <> DisplayModes.Empty Then
+            If EditItem.Workbook.FileImage Is Nothing And rcsRecordIndex.DisplayMode <> DisplayModes.IsNew Then
                 ErrorProvider1.SetError(txtName, oAgora.Translate("@FILE_LOADNONE"))
                 Return
             End If
@@ -1260,7 +1268,7 @@ FunctionExit:
     Private Sub ValidateBudgetGroup()
 
         Dim _user As VbmUser = Connection.Filter.CurrentUser
-        Dim AllowAddWBToAnyBudgetGroup As Boolean = oAgora.User.ProfileGrantsAccessTo(_user.UserName, csEngineConstants.LS_USER_PROFILE.LS_PROFILE_BUDGET_ACCESS_ALL)
+        Dim AllowAddWBToAnyBudgetGroup As Boolean = oAgora.User.ProfileGrantsAccessTo(_user.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
         Dim bi As VbmBudgetUser
         Dim BudgetGroupItem As VbmBudgetGroupItem
         ' Reset on every pass, so a permission error only blocks BudgetGroupChange until the next
@@ -1318,7 +1326,7 @@ FunctionExit:
             Next
 
             ' Only do this for New workbooks
-            If Not AllowAddWBToAnyBudgetGroup And rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+            If Not AllowAddWBToAnyBudgetGroup And rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
                 bi = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(_user.UserId, BudgetGroupItem.Guid)
 
                 If bi Is Nothing Then
@@ -1328,7 +1336,7 @@ FunctionExit:
                 End If
 
                 'We need permission anyway to add a file to a budget group
-                If (bi.Permissions And Budget.Permission.Add) = 0 Then
+                If (bi.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookAdd) = 0 Then
                     _IsPermissionErrorAlreadyReported = True
                     ErrorProvider1.SetError(txtBudgetGroup, oAgora.Translate("@SEC_PERM_NOADD"))
                     Return
@@ -1759,7 +1767,7 @@ FunctionExit:
                 EditItem.File.Name = System.IO.Path.GetFileName(FileName)
                 ' The workbook name is cut in the middle to 40 characters, the same limit
                 ' ValidateName applies to the file name.
-                EditItem.Workbook.Name = oNeedle.String.Truncate(System.IO.Path.GetFileName(FileName), 40, Truncate.MiddleTruncation)
+                EditItem.Workbook.Name = oNeedle.String.Truncate(System.IO.Path.GetFileName(FileName), 40, 3)
                 Return
 
             End If
@@ -1789,13 +1797,13 @@ FunctionExit:
 
             Dim pUser As VbmUser = Connection.Filter.CurrentUser
 
-            If oAgora.User.ProfileGrantsAccessTo(pUser.UserName, csEngineConstants.LS_USER_PROFILE.LS_PROFILE_BUDGET_ACCESS_ALL) Then
-                pFilter = Budget.Permission.All
+            If oAgora.User.ProfileGrantsAccessTo(pUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
+                pFilter = SecuritySettings.VbmSecuritySettingsStyle.All
             End If
 
             ' Whether the deleted status is offered in the lookup depends on the user's own
             ' permissions, not on the budget permissions.
-            pAllowWorkbookDeletedStatus = Not ((pUser.Permissions And Budget.Permission.AllowWorkbookDeletedStatus) = 0)
+            pAllowWorkbookDeletedStatus = Not ((pUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralStatusCodesManager) = 0)
             pStatusGuid = Connection.Database.TableHandlers.FileStatus.Lookup(LastStatusGuid, pAllowWorkbookDeletedStatus)
 
             If pStatusGuid = "" Then
@@ -2126,7 +2134,7 @@ FunctionExit:
                 txtName.Text &= ".xls"
             End If
 
-            If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+            If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
 
                 Try
                     If EditItem.Workbook.FileImage Is Nothing Then
@@ -2179,7 +2187,7 @@ FunctionExit:
 
         SynchroniseItems()
 
-        If rcsRecordIndex.DisplayMode = DisplayModes.Empty Then
+        If rcsRecordIndex.DisplayMode = DisplayModes.IsNew Then
             Return
         End If
 
@@ -2448,5 +2456,13 @@ FunctionExit:
     Private Shared _Instance As WorkbookManager
 
 #End Region
+
+    ''' <summary>
+    ''' The rows of the lookup dialog: the workbook's worksheets, tagged with their position in WorksheetsAll.
+    ''' </summary>
+    Private Sub GetLookupDataNotes(ByRef Detail As DetailBasic)
+        LookupDataFill(Detail, WorksheetsAll.ConvertAll(Function(i) i.SheetName), Enumerable.Range(0, WorksheetsAll.Count).ToList, Nothing)
+    End Sub
+
 
 End Class

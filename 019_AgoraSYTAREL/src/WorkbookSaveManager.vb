@@ -51,7 +51,7 @@ Public Class WorkbookSaveManager
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, "Can't clear items", ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, "Can't clear items", ex.Message)
 
         End Try
 
@@ -72,7 +72,7 @@ Public Class WorkbookSaveManager
 
             Catch ex As Exception
 
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, "Can't get count of items", ex.Message)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, "Can't get count of items", ex.Message)
 
             End Try
         End Get
@@ -284,7 +284,7 @@ Public Class WorkbookSaveManagerItem
                 If _fileImage Is Nothing Then
                     _errorMessage = "Can't convert file to byte array"
                     _isFileImageReadFailure = True
-                    oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, _errorMessage, _filepath, _fileGuid, _workbookGuid)
+                    oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, _errorMessage, _filepath, _fileGuid, _workbookGuid)
                     Return False
                 End If
 
@@ -293,7 +293,7 @@ Public Class WorkbookSaveManagerItem
                 Catch ex As Exception
                     _errorMessage = "Can't compress file image"
                     _isFileImageReadFailure = True
-                    oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, _errorMessage, _filepath, _fileGuid, _workbookGuid)
+                    oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, _errorMessage, _filepath, _fileGuid, _workbookGuid)
                     Return False
                 End Try
 
@@ -305,7 +305,7 @@ Public Class WorkbookSaveManagerItem
                 ' tries the file again.
                 _errorMessage = ex.Message
 
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, "Can't read file", _filepath, _fileGuid, _workbookGuid, ex.Message)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, "Can't read file", _filepath, _fileGuid, _workbookGuid, ex.Message)
 
                 Return False
             End Try
@@ -330,7 +330,7 @@ Public Class WorkbookSaveManagerItem
             Dim ex As Exception = Nothing
 
             If oAgora.Fenteno.ConnectionExecute(Connection, sql, ex, False) = False Then
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, ex.Message, sql)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, ex.Message, sql)
                 Return False
             End If
 
@@ -338,7 +338,7 @@ Public Class WorkbookSaveManagerItem
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, WorkbookGuid, ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, WorkbookGuid, ex.Message)
 
         End Try
 
@@ -382,7 +382,7 @@ Public Class WorkbookSaveManagerItem
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, WorkbookGuid, ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, WorkbookGuid, ex.Message)
 
         End Try
 
@@ -404,7 +404,7 @@ Public Class WorkbookSaveManagerItem
             Dim ex As Exception = Nothing
 
             If oAgora.Fenteno.ConnectionExecute(Connection, sql, ex, False) = False Then
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, ex.Message, sql)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, ex.Message, sql)
                 Return False
             End If
 
@@ -412,7 +412,7 @@ Public Class WorkbookSaveManagerItem
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, WorkbookGuid, ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, WorkbookGuid, ex.Message)
 
         End Try
 
@@ -447,21 +447,21 @@ Public Class WorkbookSaveManagerItem
             sql = sqlWhere.Replace("{name}", Replace(ConnectionDetail.SystemColumnNameLastUpdateBudgetFile, "'", "''"))
 
             If oAgora.Fenteno.ConnectionExecute(Connection, sql, ex, False) = False Then
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, ex.Message, sql)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, ex.Message, sql)
                 Return False
             End If
 
             sql = sqlWhere.Replace("{name}", Replace(ConnectionDetail.SystemColumnNameLastUpdateBudgetWorkbook, "'", "''"))
 
             If oAgora.Fenteno.ConnectionExecute(Connection, sql, ex, False) = False Then
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, ex.Message, sql)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, ex.Message, sql)
                 Return False
             End If
 
             sql = sqlWhere.Replace("{name}", Replace(ConnectionDetail.SystemColumnNameLastUpdateDisplay, "'", "''"))
 
             If oAgora.Fenteno.ConnectionExecute(Connection, sql, ex, False) = False Then
-                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, ex.Message, sql)
+                oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, ex.Message, sql)
                 Return False
             End If
 
@@ -469,7 +469,7 @@ Public Class WorkbookSaveManagerItem
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, WorkbookGuid, ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, WorkbookGuid, ex.Message)
 
         End Try
 
@@ -534,7 +534,7 @@ RollbackTransaction:
 
                     Catch ex As Exception
 
-                        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, "Error saving file", _filepath, _fileGuid, _workbookGuid, ex.Message)
+                        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, "Error saving file", _filepath, _fileGuid, _workbookGuid, ex.Message)
 
                         objConnection.RollbackTrans()
 
@@ -556,7 +556,7 @@ RollbackTransaction:
 
         Catch ex As Exception
 
-            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.FINEST, "Error saving file", _filepath, _fileGuid, _workbookGuid, ex.Message)
+            oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_DEBUG, "Error saving file", _filepath, _fileGuid, _workbookGuid, ex.Message)
 
             ' IndexOf = 0 means the message starts with this text. A login failure stops the whole
             ' queue, not just this item.

@@ -82,7 +82,7 @@ Partial Public Class WorkbookTemplateManager
         '
         Me.rcsRecordIndex.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.rcsRecordIndex.BackColor = System.Drawing.SystemColors.Control
-        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.ValueOnly
+        Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
         Me.rcsRecordIndex.IsAllowCommandDelete = True
         Me.rcsRecordIndex.IsAllowCommandFirst = True
         Me.rcsRecordIndex.IsAllowCommandGoto = True

@@ -9,6 +9,14 @@ Partial Public Class WorkbookTemplateManager
     Inherits Form
 
 #Region "Attributes"
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _RecordCurrent As Integer
     Private _SuperFieldIndex As Integer
@@ -99,7 +107,7 @@ Partial Public Class WorkbookTemplateManager
         rcsRecordIndex.RecordCurrent = _RecordCurrent
         ' With no current record the selector shows the new-record mode.
         If _RecordCurrent = 0 Then
-            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value
+            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew
         End If
 
         SynchroniseFormFromEditItem(True)
@@ -239,7 +247,7 @@ Partial Public Class WorkbookTemplateManager
                      Handles rcsRecordIndex.SaveClick
         SaveCurrentRecord(e)
         If e.Cancel Then Exit Sub
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             ' The saved new record is shown at the last position of the reloaded list, e.g. 3
             ' templates become 4 and record 4 is displayed.
             _RecordCurrent = _Item.Count
@@ -263,7 +271,7 @@ Partial Public Class WorkbookTemplateManager
             ' The Tag holds the zero-based list index, so 1 is added to get the record number.
             Call RecordCurrentChange(CType(.lvItem.SelectedItems(0).Tag, Integer) + 1)
             Call Synchronise()
-            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.ValueOnly
+            rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsBrowse
         End With
     End Sub
 
@@ -278,7 +286,7 @@ Partial Public Class WorkbookTemplateManager
         Dim DBTempItem As VbmWorkbookTemplateItem
         ' Used ONLY to check for edits in the existing record (if any)
         ' Check for a Change in the Data from Database for Current Record
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             ' In new-record mode any typed name differs from a blank item and counts as an edit.
             DBTempItem = New VbmWorkbookTemplateItem()
         Else
@@ -307,8 +315,8 @@ Partial Public Class WorkbookTemplateManager
                     Case RecordSelector.EventArgActionStyle.Save
                         Call SaveCurrentRecordHelperValidateAndSave(e)
                     Case RecordSelector.EventArgActionStyle.Delete Or _
-                         RecordSelector.EventArgActionStyle.Goto Or RecordSelector.EventArgActionStyle.Init Or _
-                         RecordSelector.EventArgActionStyle.CurrentRecordChange
+                         RecordSelector.EventArgActionStyle.Navigate Or RecordSelector.EventArgActionStyle.None Or _
+                         RecordSelector.EventArgActionStyle.Navigate
                         ' Do nothing
                     Case Else
                         Select Case SafeMessage( _
@@ -325,7 +333,7 @@ Partial Public Class WorkbookTemplateManager
                         Call SaveCurrentRecordHelperValidateAndSave(e)
                     Case Else
                         ' A new record left blank is abandoned without validation.
-                        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value And IsEmpty() Then Exit Sub
+                        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew And IsEmpty() Then Exit Sub
                         Call SaveCurrentRecordHelperValidateAndCheckToSave(e)
                 End Select
             End If
@@ -362,7 +370,7 @@ Partial Public Class WorkbookTemplateManager
     End Sub
 
     Private Function SaveCurrentRecordHelperSave() As Boolean
-        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value Then
+        If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             ' A failed insert returns False, which makes the caller cancel.
             If Not Connection.Database.TableHandlers.Templates.Add(EditItem) Then Exit Function
             Call SynchroniseItems()
@@ -404,7 +412,7 @@ Partial Public Class WorkbookTemplateManager
                 txtName.Text = txtName.Text + ".xlt"
 
             ' The text is treated as a path to import only for a new record.
-            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value Then
+            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
                 Try
                     ' With no file loaded yet, the text must name an existing file; otherwise it
                     ' is cleared and the error is flagged so ValidateName keeps it.
@@ -481,13 +489,13 @@ Partial Public Class WorkbookTemplateManager
                  "@FIELD_TOO_LONG", lblName.Text, "40")) : Exit Sub
 
             ' Duplicate names are checked only when adding a new template.
-            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value AndAlso _
+            If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew AndAlso _
                Me.Connection.Database.TableHandlers.Templates.FindByName(txtName.Text) IsNot Nothing Then _
                ErrorProvider1.SetError(txtName, oAgora.Translate("@ALREADY_EXISTS", "@WB_TMPLT", _
                                                                  txtName.Text)) : Exit Sub
 
             ' An existing record must have file content.
-            If EditItem.FileImage Is Nothing And Not rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.Value Then
+            If EditItem.FileImage Is Nothing And Not rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
                 ErrorProvider1.SetError(txtName, oAgora.Translate("@FILE_LOADNONE"))
             Else
                 ErrorProvider1.SetError(txtName, "")
@@ -570,7 +578,7 @@ Partial Public Class WorkbookTemplateManager
         Call SynchroniseItems()
 
         'is Record there? if yes set selectedrc
-        If rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.Value Then
+        If rcsRecordIndex.DisplayMode <> RecordSelector.DisplayModes.IsNew Then
             SynchroniseEditItemFromForm()
             'This Item could be removed from DB so no Error Handling
             Dim ItemSelected As VbmWorkbookTemplateItem = CType(EditItem.Clone, VbmWorkbookTemplateItem)

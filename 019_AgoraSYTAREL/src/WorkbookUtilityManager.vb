@@ -5,6 +5,14 @@ Imports Agora.Needle
 Public Class WorkbookUtilityManager
 #Region " Abort "
     Private _ConnectionClone As TreeItemConnection
+    ''' <summary>
+    ''' The dialog for one product connection of the tree.
+    ''' </summary>
+    Public Sub New(ByVal ConnectionIndex As Integer)
+        InitializeComponent()
+        _ConnectionIndex = ConnectionIndex
+    End Sub
+
     Private _ConnectionIndex As Integer
     Private _WindowMetrics As WindowMetricDetail
 
@@ -236,7 +244,7 @@ Public Class WorkbookUtilityManager
 
         frmStatus.Close()
         TransferStatusBar = Nothing
-        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_INFO, "DataProcess")
+        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, "DataProcess")
 
         ' Only the deleted-file case raises this counter. If the display can't be brought up to
         ' date the form aborts, and the tree update and finished message are skipped.
@@ -246,14 +254,14 @@ Public Class WorkbookUtilityManager
             End If
         End If
 
-        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_INFO, "DataProcess Before tree update")
+        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, "DataProcess Before tree update")
 
         oConsole.TreeUpdate()
 
         oConsole.FormActivate()
         Me.Activate()
 
-        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_INFO, "DataProcess Before safe message")
+        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, "DataProcess Before safe message")
 
         SafeMessage(oAgora.Translate("@BGT_FINISHED"), "", MessageBoxButtons.OK, MessageBoxIcon.Information, Nothing)
 
@@ -353,7 +361,7 @@ Public Class WorkbookUtilityManager
                         ' closes it without a save prompt.
                         oExcel.Application.ActiveWorkbook.Saved = True
                         oExcel.Application.ActiveWorkbook.Close(False)
-                        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.LS_DEBUG_INFO, "DataProcessNode")
+                        oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, "DataProcessNode")
 
                         ' Blocks the UI thread for 3 seconds per processed workbook, so 20
                         ' workbooks add a minute.

@@ -20,6 +20,16 @@ Public Class frmBalanceMethodManager
     ''' </summary>
     Private _IsIgnoreEvents As Boolean
 
+    ''' <summary>
+    ''' The dialog for the balance method of Connection's ledger.
+    ''' </summary>
+    Public Sub New(ByVal Connection As TreeItemConnection)
+        InitializeComponent()
+        Me.Connection = Connection
+        _WindowMetrics = New WindowMetricDetail("SYTAREL", "wmBalanceMethod" & Connection.AlchemyConnectionIndex.ToString)
+        InitialiseFormData()
+    End Sub
+
 #Region " Business Logic "
 
 
@@ -157,7 +167,7 @@ Public Class frmBalanceMethodManager
             ' form closes.
             Case Else
                 SafeMessage(oAgora.Translate("@BGT_FINISHED"), , MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Connection.FormControllers.CloseAll()
+                Connection.FormControllers.CloseAll(Nothing)
                 Connection.Reset()
                 Me.Close()
 

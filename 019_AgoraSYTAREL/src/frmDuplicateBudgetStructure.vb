@@ -25,6 +25,15 @@ Public Class frmDuplicateBudgetStructure
     Private myLabelBook As GenericStatusBarDataItem
     Private myBarBook As GenericstatusBarDataItem
 
+    ''' <summary>
+    ''' Must run before the form is shown: it names the connection whose selected budget is copied.
+    ''' </summary>
+    Public Sub InitialiseFormData(ByVal Connection As TreeItemConnection)
+        Me.Connection = Connection
+        _WindowMetrics = New WindowMetricDetail("SYTAREL", "wmDuplicateBudgetStructure" & Connection.AlchemyConnectionIndex.ToString)
+        _IsInitialised = True
+    End Sub
+
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
         'Description: Provides online help for selected form
         oAgora.HelpDisplay("SYTAREL:DuplicateBudget")

@@ -130,7 +130,7 @@ Public Class ucNotesEditor
         Item.NoteText = fpsSheet1.ActiveCell.Text
 
         ' See if there have been any changes
-        If EditItem.Equals(Item) Then Return
+        If EditItem.Equals(Item, "") Then Return
 
         ' Update the detail
         If Not Connection.Database.TableHandlers.Notes.Update(Item) Then

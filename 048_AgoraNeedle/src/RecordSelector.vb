@@ -842,6 +842,10 @@ Public Class RecordSelector
         Save
         [New]
         Delete
+        ''' <summary>
+        ''' Leave the record and drop its edits without asking.
+        ''' </summary>
+        Discard
     End Enum
 
     Public Event BeforeCurrentRecordChange(ByRef e As EventArgs)

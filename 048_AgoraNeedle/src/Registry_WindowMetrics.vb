@@ -101,6 +101,29 @@ Public Class WindowMetrics
     End Try
   End Sub
 
+  ''' <summary>
+  ''' The stored place of a form that keeps its metrics under its own name ("wm" and the form's
+  ''' name) in the group of its application (the last part of the form's namespace).
+  ''' </summary>
+  Public Function Add(ByVal f As System.Windows.Forms.Form) As WindowMetricDetail
+    Return New WindowMetricDetail(ApplicationGroup(f), "wm" & f.Name)
+  End Function
+
+  ''' <summary>
+  ''' Stores the form's present (designed) size as its metrics under KeyId, replacing any stored
+  ''' before, and returns where they are kept.
+  ''' </summary>
+  Public Function SetToDefault(ByVal f As System.Windows.Forms.Form, ByVal KeyId As String) As WindowMetricDetail
+    Dim Detail As New WindowMetricDetail(ApplicationGroup(f), KeyId)
+    SaveFromForm(f, Detail)
+    Return Detail
+  End Function
+
+  Private Shared Function ApplicationGroup(ByVal f As System.Windows.Forms.Form) As String
+    Dim Name As String = If(f.GetType.Namespace, "")
+    Return Name.Substring(Name.LastIndexOf("."c) + 1)
+  End Function
+
   Public Overloads Sub SaveFromForm(ByVal f As System.Windows.Forms.Form, ByVal wmd As WindowMetricDetail)
     SaveFromForm(f, wmd.Group, wmd.KeyId)
   End Sub

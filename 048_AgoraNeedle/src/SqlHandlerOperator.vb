@@ -7,4 +7,8 @@ Public Enum SqlHandlerOperator
   ''' </summary>
   [Equals] ' equals
   NotEquals ' not equals
+  GreaterThan
+  GreaterThanEqualTo
+  LessThan
+  LessThanEqualTo
 End Enum

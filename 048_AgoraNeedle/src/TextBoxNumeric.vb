@@ -9,6 +9,20 @@ Public Class TextBoxNumeric
 
     Public Property MaximumValue As Integer = Integer.MaxValue
 
+    ''' <summary>
+    ''' The number typed (0 when the box is empty).
+    ''' </summary>
+    Public Property IntegerValue As Integer
+        Get
+            Dim Value As Integer
+            Integer.TryParse(Me.Text, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As Integer)
+            Me.Text = Value.ToString
+        End Set
+    End Property
+
     Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
         If Not Char.IsDigit(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) Then e.Handled = True
         MyBase.OnKeyPress(e)

@@ -13,156 +13,13 @@ Imports System.IO
 <TestFixture(), Apartment(Threading.ApartmentState.STA)>
 Public Class NeedleTests
 
-    Private Const LS_REG_KEY As String = "Software\Vision\LsAgEg10"
-    Private Const SERVER As String = "Driver={MariaDB Unicode};Server=127.0.0.1;Port=3306;UID=agora;PWD=agora"
-    Private DATABASE As String
-    Private mDir As String
-    Private Needle As Agora.Needle.Main
+    Inherits NeedleSession
 
-    Private Shared Sub SqlRun(ByVal ConnectionString As String, ByVal Script As String)
-        Using Con As New OdbcConnection(ConnectionString)
-            Con.Open()
-            For Each Statement In Script.Split(";"c)
-                Dim Command = String.Join(vbLf, Statement.Split(CChar(vbLf)).Where(Function(l) Not l.Trim.StartsWith("--")))
-                If Command.Trim = "" Then Continue For
-                Using Cmd = Con.CreateCommand()
-                    Cmd.CommandText = Command
-                    Cmd.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
-    End Sub
-
-    Private Shared Function Script(ByVal Name As String) As String
-        Return File.ReadAllText(Path.Combine(TestContext.CurrentContext.TestDirectory, Name))
-    End Function
-
-    ''' <summary>
-    ''' Runs Work while a timer hands each newly opened form to Handle (on the UI thread), then
-    ''' closes any form still open so that Work always returns.
-    ''' </summary>
-    Private Shared Function WhileShown(Of T)(ByVal Handle As Action(Of Form), ByVal Work As Func(Of T)) As T
-        Dim Seen As New HashSet(Of Form)
-        For Each F As Form In Application.OpenForms
-            Seen.Add(F)
-        Next
-        Dim Ticker As New Timer With {.Interval = 200}
-        AddHandler Ticker.Tick, Sub()
-                                    For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
-                                        If Seen.Add(F) Then
-                                            Try
-                                                Handle(F)
-                                            Finally
-                                                If Not F.IsDisposed AndAlso F.Visible Then F.Close()
-                                            End Try
-                                        End If
-                                    Next
-                                End Sub
-        Ticker.Start()
-        Try
-            Return Work()
-        Finally
-            Ticker.Stop()
-            Ticker.Dispose()
-        End Try
-    End Function
-
-    Private Shared Function Member(ByVal Target As Object, ByVal Name As String) As Object
-        Dim Type = Target.GetType()
-        Do
-            Dim Field = Type.GetField(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
-            If Field IsNot Nothing Then Return Field.GetValue(Target)
-            Type = Type.BaseType
-        Loop
-    End Function
-
-    Private Shared Sub Initialise(ByVal Target As Object, ByVal Direct As Agora.Gateway.csAgora)
-        Target.GetType().GetMethod("Initialize", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Target, New Object() {Direct})
-    End Sub
-
-    <OneTimeSetUp()>
-    Public Sub EngineStart()
-        DATABASE = "AGORA_NEEDLE_TEST_" & Guid.NewGuid.ToString("N").Substring(0, 12).ToUpper
-        SqlRun(SERVER, "CREATE DATABASE " & DATABASE)
-        SqlRun(SERVER & ";Database=" & DATABASE, Script("Engine.sql") & ";" & Script("SampleProduct.sql"))
-
-        mDir = Path.Combine(Path.GetTempPath(), "agora_needle_" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(mDir)
-        Dim Store = "Data Source=" & Path.Combine(mDir, "client.db")
-        Dim Statements As New List(Of String)
-        For Each Statement In Script("ClientSettings.sql").Split(";"c)
-            Dim Command = String.Join(vbLf, Statement.Split(CChar(vbLf)).Where(Function(l) Not l.Trim.StartsWith("--")))
-            If Command.Trim <> "" Then Statements.Add(Command)
-        Next
-        For Each Row In {"ProductCode=Vision", "ProductDesc=Vision", "Engine=MYSQL", "Enabled=Yes", "Visible=Yes", "Status=0",
-                         "DSN=" & SERVER & ";Database=" & DATABASE, "Database=" & DATABASE}
-            Dim At = Row.IndexOf("="c)
-            Statements.Add("INSERT INTO ""Register"" VALUES('AL_CON', 'Vision:" & Row.Substring(0, At) & "', '" & Row.Substring(At + 1) & "')")
-        Next
-        Using Con = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
-            Con.ConnectionString = Store
-            Con.Open()
-            For Each Text As String In Statements
-                Using Cmd = Con.CreateCommand()
-                    Cmd.CommandText = Text
-                    Cmd.ExecuteNonQuery()
-                End Using
-            Next
-        End Using
-        Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
-            Key.SetValue("ClientDatabaseProvider", "Mono.Data.Sqlite")
-            Key.SetValue("ClientDatabaseConnectionString", Store)
-        End Using
-
-        Needle = New Agora.Needle.Main
-        Dim Direct = Needle.Agora.Direct
-        Direct.System.SilentRunning = True
-        Dim Message As String = ""
-        Assert.That(WhileShown(Sub(f)
-                               End Sub, Function() Direct.System.ClientStart(Message)), [Is].True, Message)
-        ' The engine's own start steps after its key check (Friend members, reached as the engine's
-        ' tests reach them), then the gateway's Fenteno objects as its session start builds them.
-        Dim Base = Member(Direct.LocalClient.Engine, "EngineBase")
-        Direct.LocalClient.Engine.System.SilentRunning = True
-        Dim Result = WhileShown(Sub(f)
-                                End Sub,
-                                Function()
-                                    Base.GetType().GetMethod("Main").Invoke(Base, Nothing)
-                                    Dim Control = Member(Base, "ec")
-                                    Control.GetType().GetField("Application").SetValue(Control, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_XL)
-                                    Return CType(Base.GetType().GetMethod("SystemStart").Invoke(Base, New Object() {False}), Agora.Engine.csEngineConstants.LS_START)
-                                End Function)
-        Assert.That(Result, [Is].EqualTo(Agora.Engine.csEngineConstants.LS_START.IS_OK), Direct.LocalClient.Engine.System.SilentRunningErrorMessage)
-        ' The session the gateway records once the engine has started.
-        Dim Session = Guid.NewGuid().ToString()
-        GetType(Agora.Gateway.csSystem).GetField("_SessionID", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Direct.System, Session)
-        Direct.LocalClient.Engine.System.SessionId = Session
-        With Direct.Fenteno
-            .System = New Agora.Gateway.csAlriVikystem : Initialise(.System, Direct)
-            .Product = New Agora.Gateway.csFentenoProduct : Initialise(.Product, Direct)
-            .Table = New Agora.Gateway.csFentenoTable : Initialise(.Table, Direct)
-            .Query = New Agora.Gateway.csFentenoQuery : Initialise(.Query, Direct)
-        End With
-        WhileShown(Of Object)(Sub(f)
-                              End Sub,
-                              Function() Direct.LocalClient.Engine.User.Create("ANNA", "Anna Analyst", "secret1", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
-    End Sub
-
-    <OneTimeTearDown()>
-    Public Sub EngineStop()
-        Try
-            SqlRun(SERVER, "DROP DATABASE IF EXISTS " & DATABASE)
-        Catch
-        End Try
-        Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
-            Key.DeleteValue("ClientDatabaseProvider", False)
-            Key.DeleteValue("ClientDatabaseConnectionString", False)
-        End Using
-        Try
-            Directory.Delete(mDir, True)
-        Catch
-        End Try
-    End Sub
+    Protected Overrides ReadOnly Property DatabasePrefix As String
+        Get
+            Return "AGORA_NEEDLE_TEST_"
+        End Get
+    End Property
 
     <Test()>
     Public Sub LookupReturnsTheChosenRow()
@@ -328,6 +185,62 @@ Public Class NeedleTests
         Assert.That(CStr(Rs.Fields(0).Value), [Is].EqualTo("Alder Trading"))
         Fenteno.RecordSetWrapup(Rs)
         Fenteno.ConnectionClose(Connection)
+    End Sub
+
+    ''' <summary>
+    ''' The statement builders of the data layer: values go as parameters (a quote in a name is
+    ''' stored as typed), an update or delete touches only the rows its WHERE values select, and a
+    ''' statement the database refuses reports False.
+    ''' </summary>
+    <Test()>
+    Public Sub SqlHandlersWriteOnlyTheSelectedRows()
+        Dim Connection As New ADODB.Connection
+        Connection.Open(SERVER & ";Database=" & DATABASE)
+        Try
+            Dim Insert As New Agora.Needle.SqlHandlerInsert("SA_CUSTOMER")
+            Insert.AddValue("C900") : Insert.AddValue("O'Brien & Sons") : Insert.AddValue("WEST") : Insert.AddValue("0", True)
+            Assert.That(Insert.Execute(Connection, "Vision"), [Is].True)
+
+            Dim Update As New Agora.Needle.SqlHandlerUpdate("SA_CUSTOMER")
+            Update.AddUpdateValue("REGION", "NORTH")
+            Update.AddWhereValue("CUST_NAME", "O'Brien & Sons")
+            Assert.That(Update.Execute(Connection, "Vision"), [Is].True)
+
+            Dim Read As New Agora.Needle.SqlHandlerSelect("SA_CUSTOMER")
+            Read.AddSelectColumnName("CUST_CODE")
+            Read.AddWhereValue("REGION", "NORTH")
+            Read.AddWhereValue("BALANCE", 100, Agora.Needle.SqlHandlerOperator.LessThan)
+            Assert.That(Read.Execute(Connection, "Vision"), [Is].True)
+            Dim Codes As New List(Of String)
+            While Not Read.EOF
+                Codes.Add(CStr(Read.GetValue(0)))
+                Read.MoveNext()
+            End While
+            Read.Finish()
+            Codes.Sort()
+            Assert.That(Codes, [Is].EqualTo({"C003", "C900"}))
+
+            Dim Delete As New Agora.Needle.SqlHandlerDelete("SA_CUSTOMER")
+            Delete.AddWhereValue("CUST_CODE", "C900")
+            Assert.That(Delete.Execute(Connection, "Vision"), [Is].True)
+            Dim Rs As ADODB.Recordset = Nothing
+            Needle.Agora.Fenteno.ConnectionOpenRecordSet(Connection, Rs, "SELECT CUST_CODE, REGION FROM SA_CUSTOMER ORDER BY CUST_CODE")
+            Dim Rows As New List(Of String)
+            Do While Not Rs.EOF
+                Rows.Add(CStr(Rs.Fields(0).Value) & ":" & CStr(Rs.Fields(1).Value))
+                Rs.MoveNext()
+            Loop
+            Needle.Agora.Fenteno.RecordSetWrapup(Rs)
+            Assert.That(Rows, [Is].EqualTo({"C001:NORTH", "C002:SOUTH", "C003:NORTH"}))
+
+            Dim Refused As New Agora.Needle.SqlHandlerDelete("SA_CUSTOMER")
+            Refused.AddWhereValue("NO_SUCH_COLUMN", 1)
+            Assert.That(Refused.Execute(Connection, "Vision"), [Is].False)
+            Assert.That(Refused.LastException, [Is].Not.Null)
+        Finally
+            Connection.Execute("DELETE FROM SA_CUSTOMER WHERE CUST_CODE = 'C900'")
+            Connection.Close()
+        End Try
     End Sub
 
 End Class

@@ -113,7 +113,7 @@ Public Class Processor
         ' Only dBASE produces a script. Every other engine gets an empty string, and the callers
         ' still execute it.
         Select Case oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine
-            Case LS_CONNECTION.lsDBASE
+            Case LS_CONNECTION.IS_DBASE
                 PosStart = CreateTableScript.ToUpper.IndexOf("PRIMARY KEY")
                 If PosStart <> -1 Then
                     PosEnd = CreateTableScript.ToUpper.IndexOf("TAG SYTAREL,")
@@ -196,13 +196,13 @@ Public Class Processor
         Dim Sql As New System.Text.StringBuilder
 
         Select Case oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine
-            Case LS_CONNECTION.lsDBASE
+            Case LS_CONNECTION.IS_DBASE
                 Sql.Append("UPDATE " & TemporaryTableNameNewRecords & vbCrLf)
                 ' Numbers rows by record position. Other engines return True and keep the
                 ' LineNumber of 0 set on insert.
                 Sql.Append("SET LineNumber=RECNO()")
 
-            Case LS_CONNECTION.lsORACLE
+            Case LS_CONNECTION.IS_ORACLE
                 Sql.Append("UPDATE " & TemporaryTableNameNewRecords & vbCrLf)
                 Sql.Append("SET LineNumber=ROWNUM")
 

@@ -19,6 +19,8 @@ namespace ADODB
         bool BOF { get; }
         int RecordCount { get; }
         Fields Fields { get; }
+        /// <summary>A field of the current row by name or position (the recordset's default member).</summary>
+        Field this[object Index] { get; }
         void Open(object Source = null, object ActiveConnection = null, CursorTypeEnum CursorType = CursorTypeEnum.adOpenUnspecified, LockTypeEnum LockType = LockTypeEnum.adLockUnspecified, int Options = -1);
         void MoveFirst();
         void MoveNext();
@@ -56,6 +58,8 @@ namespace ADODB
 
         public Fields Fields { get { return new Fields(this, OpenTable()); } }
 
+        public Field this[object Index] { get { return Fields[Index]; } }
+
         internal DataRow CurrentRow
         {
             get
@@ -81,7 +85,12 @@ namespace ADODB
             _Connection = Target as ConnectionClass;
             if (_Connection == null) throw new ArgumentException("The recordset needs an open connection.");
             if (Source == null) throw new ArgumentException("The recordset needs a statement.");
-            var Command = _Connection.CreateCommand(Source.ToString());
+            Fill(_Connection.CreateCommand(Source.ToString()));
+        }
+
+        /// <summary>Reads the rows of a prepared statement (a Command's, with its parameters).</summary>
+        internal void Fill(OdbcCommand Command)
+        {
             _Adapter = new OdbcDataAdapter(Command);
             var Table = new DataTable();
             if (MaxRecords > 0)

@@ -6,7 +6,21 @@ namespace FarPoint.Win.Spread.CellType
     }
 
     public class GeneralCellType : ICellType { }
-    public class TextCellType : ICellType { }
+    public class TextCellType : ICellType
+    {
+        public bool ReadOnly { get; set; }
+        public bool Multiline { get; set; }
+    }
+    public class ComboBoxCellType : ICellType
+    {
+        public string[] Items { get; set; } = new string[0];
+    }
+    /// <summary>Draws a column header, with the pictures of an ascending and a descending sort.</summary>
+    public class ColumnHeaderRenderer
+    {
+        public System.Drawing.Image Picture { get; set; }
+        public System.Drawing.Image PictureDown { get; set; }
+    }
     public class NumberCellType : ICellType { }
     public class CurrencyCellType : ICellType
     {

@@ -19,6 +19,8 @@ namespace FarPoint.Win.Spread.Model
 {
     public enum ReferenceStyle { A1, R1C1 }
     public enum NonEmptyItemFlag { Data = 1, Style = 2, Tag = 4 }
+    public enum SortIndicator { None, Ascending, Descending }
+    public enum SelectionPolicy { Single, Range, MultiRange }
 }
 
 namespace FarPoint.Excel

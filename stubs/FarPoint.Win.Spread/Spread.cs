@@ -44,6 +44,14 @@ namespace FarPoint.Win.Spread
         public CellVerticalAlignment VerticalAlignment { get; set; }
         public IBorder Border { get; set; }
         public ICellType CellType { get; set; }
+        public object Tag { get; set; }
+        /// <summary>The cell type used while the cell is edited.</summary>
+        public ICellType Editor { get; set; }
+
+        internal SheetView Sheet;
+        internal int RowIndex, ColumnIndex;
+        public Row Row { get { return Sheet != null ? Sheet.Rows[RowIndex] : new Row { Index = RowIndex }; } }
+        public Column Column { get { return Sheet != null ? Sheet.Columns[ColumnIndex] : new Column { Index = ColumnIndex }; } }
 
         internal Cell Clone()
         {
@@ -53,7 +61,24 @@ namespace FarPoint.Win.Spread
 
     public class Row
     {
-        public int Height { get; set; } = 20;
+        internal SheetView Sheet;
+        public int Index { get; internal set; }
+        public ICellType CellType { get; set; }
+
+        /// <summary>The height that shows every line of the row's texts.</summary>
+        public float GetPreferredHeight()
+        {
+            if (Sheet == null) return Height;
+            int Lines = 1;
+            for (int c = 0; c < Sheet.ColumnCount; c++)
+                Lines = Math.Max(Lines, Sheet.Cells[Index, c].Text.Split('\n').Length);
+            return Lines * (Sheet.DefaultStyle.Font.Height + 2) + 4;
+        }
+
+        /// <summary>Takes the row out of its sheet; the rows below move up.</summary>
+        public void Remove() { if (Sheet != null) Sheet.RemoveRows(Index, 1); }
+
+        public float Height { get; set; } = 20;
         public bool Visible { get; set; } = true;
         public bool PageBreak { get; set; }
         public string Label { get; set; } = "";
@@ -61,7 +86,25 @@ namespace FarPoint.Win.Spread
 
     public class Column
     {
-        public int Width { get; set; } = 60;
+        internal SheetView Sheet;
+        public int Index { get; internal set; }
+        public ICellType CellType { get; set; }
+        public bool AllowAutoSort { get; set; }
+        public FarPoint.Win.Spread.Model.SortIndicator SortIndicator { get; set; }
+
+        /// <summary>The width that shows the column's longest text and its header.</summary>
+        public float GetPreferredWidth()
+        {
+            if (Sheet == null) return Width;
+            Font Font = this.Font ?? Sheet.DefaultStyle.Font;
+            int Widest = TextRenderer.MeasureText(Label ?? "", Font).Width;
+            for (int r = 0; r < Sheet.RowCount; r++)
+                foreach (var Line in Sheet.Cells[r, Index].Text.Split('\n'))
+                    Widest = Math.Max(Widest, TextRenderer.MeasureText(Line, Font).Width);
+            return Widest + 6;
+        }
+
+        public float Width { get; set; } = 60;
         public bool Visible { get; set; } = true;
         public bool PageBreak { get; set; }
         public string Label { get; set; } = "";
@@ -96,6 +139,7 @@ namespace FarPoint.Win.Spread
     public class Cells
     {
         private Dictionary<long, Cell> _cells = new Dictionary<long, Cell>();
+        internal SheetView Sheet;
 
         public Cell this[int row, int column]
         {
@@ -105,7 +149,7 @@ namespace FarPoint.Win.Spread
                 Cell cell;
                 if (!_cells.TryGetValue(key, out cell))
                 {
-                    cell = new Cell();
+                    cell = new Cell { Sheet = Sheet, RowIndex = row, ColumnIndex = column };
                     _cells[key] = cell;
                 }
                 return cell;
@@ -114,7 +158,22 @@ namespace FarPoint.Win.Spread
 
         internal void Set(int row, int column, Cell cell)
         {
+            cell.RowIndex = row; cell.ColumnIndex = column;
             _cells[((long)row << 32) | (uint)column] = cell;
+        }
+
+        /// <summary>Drops the cells of the rows and moves the rows below up.</summary>
+        internal void RemoveRows(int row, int count)
+        {
+            var Moved = new Dictionary<long, Cell>();
+            foreach (var Item in _cells)
+            {
+                int r = (int)(Item.Key >> 32), c = (int)(Item.Key & 0xFFFFFFFF);
+                if (r >= row && r < row + count) continue;
+                if (r >= row + count) { r -= count; Item.Value.RowIndex = r; }
+                Moved[((long)r << 32) | (uint)c] = Item.Value;
+            }
+            _cells = Moved;
         }
 
         internal IEnumerable<KeyValuePair<long, Cell>> All { get { return _cells; } }
@@ -125,37 +184,71 @@ namespace FarPoint.Win.Spread
     public class Rows
     {
         private Dictionary<int, Row> _rows = new Dictionary<int, Row>();
+        internal SheetView Sheet;
+        internal Header Header;
         public Row this[int index]
         {
             get
             {
                 Row row;
-                if (!_rows.TryGetValue(index, out row)) { row = new Row(); _rows[index] = row; }
+                if (!_rows.TryGetValue(index, out row)) { row = new Row { Sheet = Sheet, Index = index }; _rows[index] = row; }
                 return row;
             }
+        }
+
+        /// <summary>The sheet's (or header's) row count.</summary>
+        public int Count
+        {
+            get { return Sheet != null ? Sheet.RowCount : Header != null ? Header.RowCount : _rows.Count; }
+            set { if (Sheet != null) Sheet.RowCount = value; else if (Header != null) Header.RowCount = value; }
+        }
+
+        internal void Remove(int index, int count)
+        {
+            var Moved = new Dictionary<int, Row>();
+            foreach (var Item in _rows)
+            {
+                if (Item.Key >= index && Item.Key < index + count) continue;
+                int i = Item.Key >= index + count ? Item.Key - count : Item.Key;
+                Item.Value.Index = i;
+                Moved[i] = Item.Value;
+            }
+            _rows = Moved;
         }
     }
 
     public class Columns
     {
         private Dictionary<int, Column> _columns = new Dictionary<int, Column>();
+        internal SheetView Sheet;
+        internal Header Header;
         public Column this[int index]
         {
             get
             {
                 Column column;
-                if (!_columns.TryGetValue(index, out column)) { column = new Column(); _columns[index] = column; }
+                if (!_columns.TryGetValue(index, out column)) { column = new Column { Sheet = Sheet, Index = index }; _columns[index] = column; }
                 return column;
             }
+        }
+
+        /// <summary>The sheet's (or header's) column count.</summary>
+        public int Count
+        {
+            get { return Sheet != null ? Sheet.ColumnCount : Header != null ? Header.ColumnCount : _columns.Count; }
+            set { if (Sheet != null) Sheet.ColumnCount = value; else if (Header != null) Header.ColumnCount = value; }
         }
     }
 
     /// <summary>A row or column header area: its own cells, rows and columns.</summary>
     public class Header
     {
+        public Header() { Rows.Header = this; Columns.Header = this; }
         public Cells Cells { get; } = new Cells();
         public Rows Rows { get; } = new Rows();
         public Columns Columns { get; } = new Columns();
+        /// <summary>Header columns of the row header (rows of the column header).</summary>
+        public int ColumnCount { get; set; } = 1;
         /// <summary>The header row (or column) that shows the automatic labels; -1 for the last.</summary>
         public int AutoTextIndex { get; set; } = -1;
         /// <summary>Header rows of the column header (columns of the row header).</summary>
@@ -183,6 +276,25 @@ namespace FarPoint.Win.Spread
         public ReferenceStyle ReferenceStyle { get; set; } = ReferenceStyle.A1;
         public void BeginInit() { }
         public void EndInit() { }
+
+        public SheetView() { Cells.Sheet = this; Rows.Sheet = this; Columns.Sheet = this; }
+
+        public int ActiveRowIndex { get; set; }
+        public int ActiveColumnIndex { get; set; }
+        public Cell ActiveCell { get { return Cells[ActiveRowIndex, ActiveColumnIndex]; } }
+        public Row ActiveRow { get { return Rows[ActiveRowIndex]; } }
+        public int FrozenColumnCount { get; set; }
+        public FarPoint.Win.Spread.Model.SelectionPolicy SelectionPolicy { get; set; }
+        public int SelectionCount { get { return _selections.Count; } }
+        public CellRange GetSelection(int index) { return _selections[index]; }
+        public CellRange[] GetSelections() { return _selections.ToArray(); }
+
+        internal void RemoveRows(int row, int count)
+        {
+            Cells.RemoveRows(row, count);
+            Rows.Remove(row, count);
+            RowCount = Math.Max(0, RowCount - count);
+        }
 
         /// <summary>Back to an empty sheet of the default size.</summary>
         public void Reset()
@@ -236,8 +348,8 @@ namespace FarPoint.Win.Spread
         public GridLine HorizontalGridLine { get; } = new GridLine();
         public GridLine VerticalGridLine { get; } = new GridLine();
 
-        public int GetRowHeight(int row) { return Rows[row].Height; }
-        public int GetColumnWidth(int column) { return Columns[column].Width; }
+        public int GetRowHeight(int row) { return (int)Rows[row].Height; }
+        public int GetColumnWidth(int column) { return (int)Columns[column].Width; }
         public bool GetRowVisible(int row) { return Rows[row].Visible; }
         public bool GetColumnVisible(int column) { return Columns[column].Visible; }
         public bool GetRowPageBreak(int row) { return Rows[row].PageBreak; }
@@ -306,8 +418,68 @@ namespace FarPoint.Win.Spread
         public TipAppearance TextTipAppearance { get; set; } = new TipAppearance();
         public int ActiveSheetIndex { get; set; }
         public SheetView ActiveSheet { get { return Sheets[ActiveSheetIndex]; } }
+        public SplitBoxPolicy ColumnSplitBoxPolicy { get; set; }
+        public SplitBoxPolicy RowSplitBoxPolicy { get; set; }
+        public SelectionBlockOptions SelectionBlockOptions { get; set; }
+
+        private bool _EditMode;
+        /// <summary>Starting or ending the edit of the active cell raises EditModeOn or EditModeOff.</summary>
+        public bool EditMode
+        {
+            get { return _EditMode; }
+            set
+            {
+                if (_EditMode == value) return;
+                _EditMode = value;
+                if (value) OnEditModeOn(EventArgs.Empty); else OnEditModeOff(EventArgs.Empty);
+            }
+        }
+
+        private readonly Dictionary<InputMapMode, InputMap> _InputMaps = new Dictionary<InputMapMode, InputMap>();
+        public InputMap GetInputMap(InputMapMode mode)
+        {
+            InputMap Map;
+            if (!_InputMaps.TryGetValue(mode, out Map)) { Map = new InputMap(); _InputMaps[mode] = Map; }
+            return Map;
+        }
+
+        /// <summary>The cell under a point of the active sheet, laid out from the top left by
+        /// header, column widths and row heights; -1 where the point is on a header.</summary>
+        public CellRange GetCellFromPixel(int rowViewportIndex, int columnViewportIndex, int x, int y)
+        {
+            SheetView Sheet = ActiveSheet;
+            int Column = -1, Row = -1;
+            float Left = Sheet.RowHeaderVisible ? Sheet.RowHeader.Columns[0].Width : 0;
+            for (int c = 0; c < Sheet.ColumnCount && x >= Left; c++) { if (x < Left + Sheet.Columns[c].Width) { Column = c; break; } Left += Sheet.Columns[c].Width; }
+            float Top = Sheet.ColumnHeaderVisible ? Sheet.ColumnHeader.Rows[0].Height : 0;
+            for (int r = 0; r < Sheet.RowCount && y >= Top; r++) { if (y < Top + Sheet.Rows[r].Height) { Row = r; break; } Top += Sheet.Rows[r].Height; }
+            return new CellRange(Row, Column, 1, 1);
+        }
+
+        public Rectangle GetCellRectangle(int rowViewportIndex, int columnViewportIndex, int row, int column)
+        {
+            SheetView Sheet = ActiveSheet;
+            float Left = Sheet.RowHeaderVisible ? Sheet.RowHeader.Columns[0].Width : 0;
+            for (int c = 0; c < column; c++) Left += Sheet.Columns[c].Width;
+            float Top = Sheet.ColumnHeaderVisible ? Sheet.ColumnHeader.Rows[0].Height : 0;
+            for (int r = 0; r < row; r++) Top += Sheet.Rows[r].Height;
+            return new Rectangle((int)Left, (int)Top, (int)Sheet.Columns[Math.Max(column, 0)].Width, (int)Sheet.Rows[Math.Max(row, 0)].Height);
+        }
         public void BeginInit() { }
         public void EndInit() { }
+
+        // The grid's user events; the stand-in draws no cells, so only the host's calls raise them.
+        public event CellClickEventHandler CellClick;
+        public event CellClickEventHandler CellDoubleClick;
+        public event ColumnWidthChangedEventHandler ColumnWidthChanged;
+        public event EventHandler EditModeOn;
+        public event EventHandler EditModeOff;
+
+        protected virtual void OnCellClick(CellClickEventArgs e) { CellClick?.Invoke(this, e); }
+        protected virtual void OnCellDoubleClick(CellClickEventArgs e) { CellDoubleClick?.Invoke(this, e); }
+        protected virtual void OnColumnWidthChanged(ColumnWidthChangedEventArgs e) { ColumnWidthChanged?.Invoke(this, e); }
+        protected virtual void OnEditModeOn(EventArgs e) { EditModeOn?.Invoke(this, e); }
+        protected virtual void OnEditModeOff(EventArgs e) { EditModeOff?.Invoke(this, e); }
 
         /// <summary>Empties every sheet.</summary>
         public void Reset()
@@ -337,5 +509,54 @@ namespace FarPoint.Win.Spread
         {
             return false;
         }
+    }
+
+    public delegate void CellClickEventHandler(object sender, CellClickEventArgs e);
+    public delegate void ColumnWidthChangedEventHandler(object sender, ColumnWidthChangedEventArgs e);
+
+    public class CellClickEventArgs : EventArgs
+    {
+        public CellClickEventArgs(int row, int column, bool columnHeader) { Row = row; Column = column; ColumnHeader = columnHeader; }
+        public int Row { get; private set; }
+        public int Column { get; private set; }
+        public bool ColumnHeader { get; private set; }
+    }
+
+    public class ColumnWidthChangedEventArgs : EventArgs
+    {
+        public ColumnWidthChangedEventArgs(params ColumnWidthChangeExtents[] columns) { ColumnList = columns; }
+        public ColumnWidthChangeExtents[] ColumnList { get; private set; }
+    }
+
+    public class ColumnWidthChangeExtents
+    {
+        public ColumnWidthChangeExtents(int firstColumn, int lastColumn) { FirstColumn = firstColumn; LastColumn = lastColumn; }
+        public int FirstColumn { get; private set; }
+        public int LastColumn { get; private set; }
+    }
+
+    public enum SplitBoxPolicy { AsNeeded, Always, Never }
+    [Flags] public enum SelectionBlockOptions { None = 0, Cells = 1, Rows = 2, Columns = 4, Sheet = 8 }
+    public enum InputMapMode { WhenFocused, WhenAncestorOfFocused }
+
+    public class Keystroke
+    {
+        public Keystroke(Keys keyCode, Keys modifiers) { KeyCode = keyCode; Modifiers = modifiers; }
+        public Keys KeyCode { get; private set; }
+        public Keys Modifiers { get; private set; }
+    }
+
+    /// <summary>The grid's actions that a key can be mapped to.</summary>
+    public static class SpreadActions
+    {
+        public static readonly object StartEditing = "StartEditing";
+    }
+
+    /// <summary>Keys mapped to grid actions.</summary>
+    public class InputMap
+    {
+        private readonly Dictionary<Keys, object> _Actions = new Dictionary<Keys, object>();
+        public void Put(Keystroke keystroke, object action) { _Actions[keystroke.KeyCode | keystroke.Modifiers] = action; }
+        public object Get(Keystroke keystroke) { object Action; return _Actions.TryGetValue(keystroke.KeyCode | keystroke.Modifiers, out Action) ? Action : null; }
     }
 }

@@ -1,0 +1,30 @@
+Imports Agora.Console
+
+''' <summary>
+''' Runs the automation task Validate: validates the task's workbooks
+''' (SytarelMain.AutomationTask names the object), unattended; the result is the dialog's
+''' Automate result, and its messages go to SytarelMain.AutomationLog.
+''' </summary>
+Public Class CommandAutomateManageValidation
+	Inherits Command
+
+	Private _ConnectionIndex As Integer
+
+	Public Sub New(ByVal ConnectionIndex As Integer)
+		MyBase.New()
+		_ConnectionIndex = ConnectionIndex
+	End Sub
+
+	Public Overrides Function Execute() As Boolean
+
+		SytarelMain.IsAutomating = True
+		Try
+			Dim Form As ValidationManager = ValidationManager.GetForm(_ConnectionIndex)
+			Return Form.Automate()
+		Finally
+			SytarelMain.IsAutomating = False
+		End Try
+
+	End Function
+
+End Class

@@ -1,0 +1,9 @@
+// Stand-in for Xceed.Compression's Licenser: the library's own licence key, which the stand-in keeps
+// and does not check (the program's own licence checks are elsewhere and stay in force).
+namespace Xceed.Compression
+{
+    public static class Licenser
+    {
+        public static string LicenseKey { get; set; } = "";
+    }
+}

@@ -65,6 +65,7 @@ Public Class csEngineConstants
         IS_ANY = 17
         IS_OTHER = 19
         IS_F9 = 20
+        LS_APP_BIRT = 21
         ''' <summary>
         ''' MAX_COUNT equals IS_F9, the highest code, not the number of members. Codes 14 and 17
         ''' are unused, so arrays sized 0 To MAX_COUNT have gaps.

@@ -31,7 +31,7 @@ namespace Agora.ReportDesk.Documents.Athena
         private const string PAGED_HEADER = "Excel_Sheet_Page_";
 
         private const string ConfigManagerAllowCompression = "ManagerAllowCompression";
-        private const string ConfigManagerAllowSerialzation = "ManagerAllowSerialzation";
+        private const string ConfigManagerAllowSerialzation = "ManagerAllowSerialize";
         private const string ConfigManagerIterationsUntilSerialize = "ManagerIterationsUntilSerialize";
         private const string ConfigManagerIterationsUntilCompress = "ManagerIterationsUntilCompress";
         private const string ConfigManagerIterationsUntilToDisk = "ManagerIterationsUntilToDisk";
@@ -41,8 +41,8 @@ namespace Agora.ReportDesk.Documents.Athena
         private const string ConfigSQSConnectionPoolSize = "SQSConnectionPoolSize";
         private const string ConfigSQSConnectionTimeout = "SQSConnectionTimeout";
 
-        private const string BlobKey = "<blob-key>";
-        private const string PasswordKey = "<password-key>";
+        private const string BlobKey = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
+        private const string PasswordKey = "ENCRYPTION_SECURITY_PASSWORD_PLACEHOLDER";
 
         #endregion
 
@@ -63,7 +63,7 @@ namespace Agora.ReportDesk.Documents.Athena
 
         public override Icon GetIcon(ReportDeskNode node, ReportDeskUser user)
         {
-            return (new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Athena.Icons.Athena.ico"))).FindIcon();
+            return (new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Athena.Icons.Athena.ico"))).FindIcon(CommonIconStyle.Xp32);
         }
 
         public override void LoadBrowserSettings(XmlTextReader r)
@@ -193,7 +193,7 @@ namespace Agora.ReportDesk.Documents.Athena
         public override void UpdateWithData(byte[] data, ReportDeskNode node, ReportDeskUser user)
         {
             ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID, Category, user);
-            blob.SetBinaryData(ReportDeskBlob.MediaTypes.mtApp, data);
+            blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, data);
             ReportDeskData.UpdateBlob(blob, user);
         }
 
@@ -203,15 +203,15 @@ namespace Agora.ReportDesk.Documents.Athena
 
         public override ReportDeskNode AddData(byte[] data, int parentNodeID, ReportDeskUser user)
         {
-            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.mtApp, data);
-            ReportDeskNode node = new ReportDeskNode(Category, parentNodeID);
+            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, data, 0);
+            ReportDeskNode node = new ReportDeskNode(Category, parentNodeID, 0, 0);
             ReportDeskData.AddNodeAndBlob(node, blob, user);
             return node;
         }
 
         public override ReportDeskNode AddFile(string filename, int parentNodeID, ReportDeskUser user)
         {
-            ReportDeskNode node = ReportDeskData.AddFile(Category, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.mtApp, user);
+            ReportDeskNode node = ReportDeskData.AddFile(Category, parentNodeID, 0, 0, filename, ReportDeskBlob.MediaTypes.UncompressedFile, user);
             node.Title = System.IO.Path.GetFileName(filename);
             // The code comes from the file name without its extension, passed through HTMLProtect,
             // while the title keeps the full file name.
@@ -299,7 +299,7 @@ namespace Agora.ReportDesk.Documents.Athena
             // AthenaPortalHelper.GetPortalTreeReferenceURLPart; a missing key makes int.Parse
             // throw.
             int nodeID = int.Parse(queryString["TreeNodeID" + index]);
-            return ReportDeskData.GetNode(nodeID, Category, user, ReportDeskSecurity.SecurityModes.smRead);
+            return ReportDeskData.GetNode(nodeID, Category, user, ReportDeskSecurity.SecurityModes.Read);
         }
 
         public static bool PortalEnabled = false;
@@ -436,7 +436,7 @@ namespace Agora.ReportDesk.Documents.Athena
             else
             {
                 // Get Document Blob
-                ReportDeskNode node = ReportDeskData.GetNode(int.Parse(DisplayID), Category, user);
+                ReportDeskNode node = ReportDeskData.GetNode(int.Parse(DisplayID), Category, user, ReportDeskSecurity.SecurityModes.Read);
 
                 // Properly Retrieve Blob
                 ReportDeskBlob blob;
@@ -465,7 +465,7 @@ namespace Agora.ReportDesk.Documents.Athena
             if (PageUniqueID == 0)
             {
                 // Iterate past invalid sheets
-                while (oWorkbook.GetSheetAt(PageUniqueID).Options.VisiblityMode != AthenaVisibiltyModes.amVisible)
+                while (oWorkbook.GetSheetAt(PageUniqueID).Options.VisiblityMode != AthenaVisibiltyModes.Visible)
                     PageUniqueID++;
 
                 // On last page, set it's ID as what we are opening
@@ -477,9 +477,9 @@ namespace Agora.ReportDesk.Documents.Athena
             if (isEditParamSet)
             {
                 if (isEdit)
-                    oWorkbook.AthenaOptions.CalculationMode = AthenaCalculationModes.cmManual;
+                    oWorkbook.AthenaOptions.CalculationMode = AthenaCalculationModes.Edit;
                 else
-                    oWorkbook.AthenaOptions.CalculationMode = AthenaCalculationModes.cmAutomatic;
+                    oWorkbook.AthenaOptions.CalculationMode = AthenaCalculationModes.Live;
             }
             #endregion
 
@@ -608,8 +608,8 @@ namespace Agora.ReportDesk.Documents.Athena
             // Create Empty Workbook
             AthenaWorkbook wb = new AthenaWorkbook(50, 10, user.UserName, ReportDeskCommon.DecryptPWD(user.RealPassword, PasswordKey)); // Arbritrarily (ie not many) sheets and values in them
 
-            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.mtApp, wb.ToBytes());
-            ReportDeskNode node = new ReportDeskNode(Category, parentNodeID);
+            ReportDeskBlob blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, wb.ToBytes(), 0);
+            ReportDeskNode node = new ReportDeskNode(Category, parentNodeID, 0, 0);
 
             node.Code = title;
             node.Title = title;

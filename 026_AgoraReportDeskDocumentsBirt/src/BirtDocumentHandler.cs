@@ -84,8 +84,8 @@ namespace Agora.ReportDesk.Documents.Birt
         //------------------------------------------
         //  Data Keys
         //------------------------------------------
-        private const string BlobDataKey = "BLOB_DATA_KEY_PLACEHOLDER";
-        private const string PasswordDataKey = "PASSWORD_KEY_PLACEHOLDER";
+        private const string BlobDataKey = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
+        private const string PasswordDataKey = "ENCRYPTION_SECURITY_PASSWORD_PLACEHOLDER";
 
         //------------------------------------------
         //  Command line Engine Name

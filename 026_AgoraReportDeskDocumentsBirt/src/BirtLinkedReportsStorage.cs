@@ -170,7 +170,7 @@ namespace Agora.ReportDesk.Documents.Birt
         /// </summary>
         public static BirtLinkedReportsStorage FromBlob(ReportDeskBlob blob)
         {
-            return new BirtLinkedReportsStorage(new XmlTextReader(new MemoryStream(blob.GetBinaryData("REPLACE_WITH_BLOB_KEY"))));
+            return new BirtLinkedReportsStorage(new XmlTextReader(new MemoryStream(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"))));
         }
     }
 }

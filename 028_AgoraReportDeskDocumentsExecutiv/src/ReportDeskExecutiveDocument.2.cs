@@ -19,7 +19,7 @@ namespace Agora.ReportDesk.Documents.Executive
 {
 	public partial class ReportDeskExecutiveDocument : ReportDeskBaseDocument, ReportDeskSettingsHandler
 	{
-		private const string BlobEncryptionKey = "BLOB_ENCRYPTION_KEY_PLACEHOLDER";
+		private const string BlobEncryptionKey = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
 
 		#region ReportDeskBaseDocument Overrides
 
@@ -231,7 +231,7 @@ namespace Agora.ReportDesk.Documents.Executive
                     ExtractDrillPathsFromFile(filename, node, user);
 	
 					ReportDeskBlob blob = ReportDeskData.GetBlob(node.BlobID,node.Category,user);
-					blob.SetBinaryData(ReportDeskBlob.MediaTypes.XLSDocument,ReportDeskCommon.GetBinaryData(filename));
+					blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedFile,ReportDeskCommon.GetBinaryData(filename));
 					ReportDeskData.UpdateBlob(blob,user);
                     
 					return;
@@ -313,13 +313,13 @@ namespace Agora.ReportDesk.Documents.Executive
                     try
                     {
                         blob = ReportDeskData.GetBlob((int)(decimal)drills.Value, CATEGORY, user);
-                        blob.SetBinaryData(ReportDeskBlob.MediaTypes.XMLDocument, drillDataStream.ToArray());
+                        blob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, drillDataStream.ToArray());
                         ReportDeskData.UpdateBlob(blob, user);
                     }
                     catch (Exception)
                     {
                         //couldn't retrieve or store on the old blob id so we need to create a new one
-                        blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.XMLDocument, drillDataStream.ToArray(), 0);
+                        blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, drillDataStream.ToArray(), 0);
                         ReportDeskData.AddBlob(blob, user);
                         
                         //link the new blob to the drill paths attribute we already found
@@ -330,7 +330,7 @@ namespace Agora.ReportDesk.Documents.Executive
                 catch (Exception) 
                 {
                     //couldn't get the drill paths attribute at all so we need to create a blob and an attribute
-                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.XMLDocument, drillDataStream.ToArray(), 0);
+                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, drillDataStream.ToArray(), 0);
                     ReportDeskData.AddBlob(blob, user);
                     ReportDeskData.AddAttribute(node, new ReportDeskAttribute(node, DrillPathAttributeKey, "Drill Paths For Workbook", "", (object)blob.BlobID), user);
                 }

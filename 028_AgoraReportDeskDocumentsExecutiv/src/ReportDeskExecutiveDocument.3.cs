@@ -42,7 +42,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
 			if ( ( stringValue = queryString.Get( "DisplayNodeID" ) ) != null )
 			{
-				node = ReportDeskData.GetNode( int.Parse( stringValue ), CATEGORY, user, ReportDeskSecurity.SecurityModes.View );
+				node = ReportDeskData.GetNode( int.Parse( stringValue ), CATEGORY, user, ReportDeskSecurity.SecurityModes.Read );
 			}
 			else
 			{
@@ -92,7 +92,7 @@ namespace Agora.ReportDesk.Documents.Executive
 					new string[] { "Code", "NodeSubType", "Link2ID", "Other", "Other2" }, 
 					new string[] { "=", "=", "=", ">=", ">=" }, 
 					new string[] {   "N'" + code.Replace( "'", "''" ) + "'", ""+(int)execNodeType, ""+valueInt, "0", "0" }, 
-					user, ReportDeskSecurity.SecurityModes.View );
+					user, ReportDeskSecurity.SecurityModes.Read );
 			}
 
 			// if no BlobID is there and this is a Workbook or Current or Archive then
@@ -161,7 +161,7 @@ namespace Agora.ReportDesk.Documents.Executive
 					// Header markup is stored as a UTF-8 blob whose ID is held in the "Sheet
 					// Header" attribute. Any failure, such as a missing attribute or blob, leaves
 					// the header out and is not treated as an error.
-					HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( ReportDeskData.GetBlob( (int)(decimal)nodeHeader.Value, CATEGORY, user ).GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "Images\\SessionBased\\" + sessionID + "\\" ) );
+					HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( ReportDeskData.GetBlob( (int)(decimal)nodeHeader.Value, CATEGORY, user ).GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "Images\\SessionBased\\" + sessionID + "\\" ) );
 				}
 				catch ( Exception ) { }
 			}
@@ -290,7 +290,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				// The session placeholder is replaced with a path relative to the images folder.
 				// The header and footer use a path that includes the Images prefix, so their
 				// markup is relative to a different base.
-				HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( blob.GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "SessionBased\\" + sessionID ) );
+				HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( blob.GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "SessionBased\\" + sessionID ) );
 				HtmlBuilder.endTableData();
 				if ( R )
 				{
@@ -335,7 +335,7 @@ namespace Agora.ReportDesk.Documents.Executive
 			}
 			else
 			{
-				HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( blob.GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "SessionBased\\" + sessionID ) );
+				HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( blob.GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "SessionBased\\" + sessionID ) );
 			}
 
 			if ( displayFooters )
@@ -343,7 +343,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				try
 				{
 					nodeHeader = ReportDeskData.GetAttribute( node, "Sheet Footer", user );
-					HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( ReportDeskData.GetBlob( (int)(decimal)nodeHeader.Value, CATEGORY, user ).GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "Images\\SessionBased\\" + sessionID + "\\" ) );
+					HtmlBuilder.add( System.Text.Encoding.UTF8.GetString( ReportDeskData.GetBlob( (int)(decimal)nodeHeader.Value, CATEGORY, user ).GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ) ).Replace( "[USER_SESSION_INDEX]" , "Images\\SessionBased\\" + sessionID + "\\" ) );
 				}
 				catch ( Exception ) { }
 			}
@@ -382,7 +382,7 @@ namespace Agora.ReportDesk.Documents.Executive
 								// This reuses the blob variable, so any later code in this method
 								// that reads blob sees the image blob, not the page blob.
 								blob = ReportDeskData.GetBlob( (int)(decimal)nodeHeader.Value, CATEGORY, user );
-								ReportDeskCommon.WriteDataToFile(blob.GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ), imagePath + nodeHeader.Other );
+								ReportDeskCommon.WriteDataToFile(blob.GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ), imagePath + nodeHeader.Other );
 							}
 						} catch ( Exception ) { }
 					}
@@ -403,7 +403,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							nodeHeader = ReportDeskData.GetAttribute( node, "Header Footer "+i, user );
 							imageID = (int)(decimal)nodeHeader.Value;
 							blob = ReportDeskData.GetBlob( imageID, CATEGORY, user );
-							ReportDeskCommon.WriteDataToFile(blob.GetBinaryData( "BLOB_PASSWORD_PLACEHOLDER" ), imagePath + nodeHeader.Other );
+							ReportDeskCommon.WriteDataToFile(blob.GetBinaryData( "BLOB_SECURITY_PASSWORD_PLACEHOLDER" ), imagePath + nodeHeader.Other );
 						} catch ( Exception ) { }
 					}
 				}
@@ -439,7 +439,7 @@ namespace Agora.ReportDesk.Documents.Executive
 			// A node that links to another node takes its drill profile from the linked node. That
 			// lookup applies View security for the current user.
 			if ( node.Link2ID != 0 )
-				return base.GetDrillProfileBlob(ReportDeskData.GetNode( node.Link2ID, CATEGORY, user, ReportDeskSecurity.SecurityModes.View ), user);
+				return base.GetDrillProfileBlob(ReportDeskData.GetNode( node.Link2ID, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read ), user);
 
 			return base.GetDrillProfileBlob(node, user);
 		}

@@ -27,7 +27,7 @@ namespace Agora.ReportDesk.Documents.Executive
 		/// <summary>
 		/// Key used to read the stored blob data
 		/// </summary>
-		private const string BLOB_DATA_KEY = "BLOB_DATA_KEY_PLACEHOLDER";
+		private const string BLOB_DATA_KEY = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
 
 		#region "Preview"
 
@@ -238,50 +238,50 @@ namespace Agora.ReportDesk.Documents.Executive
 				switch ((VisionExecutiveSheetCategory)node.NodeType)
 				{
 					case VisionExecutiveSheetCategory.BreakoutHeader:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Breakout Header.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Breakout Header.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.BreakoutSheet:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Breakout Sheet.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Breakout Sheet.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.Cube:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Cube.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Cube.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.Drilldown:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Drilldown.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Drilldown.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.Expand:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Expand.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Expand.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.Filter:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Filter.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Filter.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.PrimarySheet:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon(CommonIconStyle.Xp32);
 					case VisionExecutiveSheetCategory.Transactions:
-						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Transactions.ico")).FindIcon();
+						return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Transactions.ico")).FindIcon(CommonIconStyle.Xp32);
 				}
 			}
 
 			switch ((ExecSubNodeType)node.NodeSubType)
 			{
 				case ExecSubNodeType.WorkbookFile:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Workbook Closed.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Workbook Closed.ico")).FindIcon(CommonIconStyle.Xp32);
 
 				case ExecSubNodeType.Archive:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Workbook Open.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Workbook Open.ico")).FindIcon(CommonIconStyle.Xp32);
 
 				case ExecSubNodeType.Archives:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Archives.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Archives.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.Cube:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Cube.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Cube.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.Document:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Document.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Document.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.Chart:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Chart.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Chart.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.NamedRange:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Named Range.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Named Range.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.NamedRanges:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Named Ranges.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Named Ranges.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.Worksheet:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Worksheet.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Worksheet.ico")).FindIcon(CommonIconStyle.Xp32);
 				case ExecSubNodeType.Sheet:
-					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon();
+					return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon(CommonIconStyle.Xp32);
 			}
-			return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon();
+			return new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Primary Sheet.ico")).FindIcon(CommonIconStyle.Xp32);
 		}
 
 		#endregion
@@ -334,7 +334,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				LogPublishingEvent("Getting Child Nodes of Published Node");
 				// Captured before publishing starts, so this list holds only the previous children
 				// and never the nodes added below.
-				oldNodes = ReportDeskData.GetChildNodes(node.NodeID, user);
+				oldNodes = ReportDeskData.GetChildNodes(node.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
 				LogPublishingEvent("Successfully Got Child Nodes");
 
 				LogPublishingEvent("Found " + oldNodes.Count + " Nodes Underneath Published Node");
@@ -374,7 +374,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				// Only after every archive succeeds are the new children moved from the holder
 				// onto the published node; a failed UpdateNode leaves that child under the holder,
 				// where the finally block deletes it with the holder.
-				List<ReportDeskNode> pn = ReportDeskData.GetChildNodes(holderNode.NodeID, user);
+				List<ReportDeskNode> pn = ReportDeskData.GetChildNodes(holderNode.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
 
 				for (int jj = 0; jj < pn.Count; jj++)
 				{
@@ -449,7 +449,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
 						stream = new MemoryStream();
 						serializer.Serialize(stream, profiles);
-						drillBlob.SetBinaryData(ReportDeskBlob.MediaTypes.Xml, stream.ToArray());
+						drillBlob.SetBinaryData(ReportDeskBlob.MediaTypes.UncompressedBuffer, stream.ToArray());
 						ReportDeskData.UpdateBlob(drillBlob, user);
 					}
 				}
@@ -505,7 +505,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				}
 				else
 				{
-					newNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)VisionExecutiveNodeSubType.Archives);
+					newNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)ExecSubNodeType.Archives);
 					newNode.Title = archive.Description;
 					newNode.Code = archive.SID;
 					newNode.Link2ID = _relativeMountPoint;
@@ -578,12 +578,12 @@ namespace Agora.ReportDesk.Documents.Executive
 				// carry only SID and sheet ID, such as "A1-5".
 				if (sheet.IsNamedRange)
 				{
-					node = new ReportDeskNode(CATEGORY, parent.NodeID, 0, (short)VisionExecutiveNodeSubType.NamedRange);
+					node = new ReportDeskNode(CATEGORY, parent.NodeID, 0, (short)ExecSubNodeType.NamedRange);
 					node.Code = sheet.Archive.SID + "-" + sheet.SheetID + "-" + sheet.NamedRangeID;
 				}
 				else
 				{
-					node = new ReportDeskNode(CATEGORY, parent.NodeID, (short)sheet.SheetCategory, (short)VisionExecutiveNodeSubType.Sheet);
+					node = new ReportDeskNode(CATEGORY, parent.NodeID, (short)sheet.SheetCategory, (short)ExecSubNodeType.Sheet);
 					node.Code = sheet.Archive.SID + "-" + sheet.SheetID;
 				}
 

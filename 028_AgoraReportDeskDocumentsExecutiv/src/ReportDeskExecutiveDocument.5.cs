@@ -105,7 +105,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							aHtmlData = System.Text.Encoding.UTF8.GetBytes(htmlConvert.getResultHTMLBuffer());
 							// The blob records how many images belong to this page. The attributes
 							// added below give one per image.
-							htmlBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Text, aHtmlData, nCurrentHtmlPageImages);
+							htmlBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, aHtmlData, nCurrentHtmlPageImages);
 							ReportDeskData.AddBlob(htmlBlob, user);
 							htmlAttribute = new ReportDeskAttribute(node, "Page (" + iRow + "," + iCol + ")", @"Rendered Html Page", "",
 									htmlBlob.BlobID);		//	used pkid
@@ -115,7 +115,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							for (j = 1; j <= nCurrentHtmlPageImages; j++)
 							{
 								sCurrentImageFilename = htmlConvert.getImageFilename(j);
-								htmlBlob = ReportDeskData.AddBlob(Category, sCurrentImageFilename, 0, ReportDeskBlob.MediaTypes.Text, user);
+								htmlBlob = ReportDeskData.AddBlob(Category, sCurrentImageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 								htmlAttribute = new ReportDeskAttribute(node, "Page (" + iRow + "," + iCol + ") Image " + j,
 										@"Jpeg image for published html worksheet", Path.GetFileName(sCurrentImageFilename),
 										htmlBlob.BlobID);		//	used pkid
@@ -132,14 +132,14 @@ namespace Agora.ReportDesk.Documents.Executive
 					nCurrentHtmlPageImages = htmlConvert.getImageCount();
 							
 					aHtmlData = System.Text.Encoding.UTF8.GetBytes(htmlConvert.getResultHTMLBuffer());
-					htmlBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Text, aHtmlData, nCurrentHtmlPageImages);
+					htmlBlob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, aHtmlData, nCurrentHtmlPageImages);
 					ReportDeskData.AddBlob(htmlBlob, user);
 					node.BlobID = htmlBlob.BlobID;
 					
 					for (k = 1; k <= nCurrentHtmlPageImages; k++)
 					{
 						sCurrentImageFilename = htmlConvert.getImageFilename(k);
-						htmlBlob = ReportDeskData.AddBlob(Category, sCurrentImageFilename, 0, ReportDeskBlob.MediaTypes.Text, user);
+						htmlBlob = ReportDeskData.AddBlob(Category, sCurrentImageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 						// A single-page range always names its images as belonging to page (1,1),
 						// to match the multi-page naming.
 						htmlAttribute = new ReportDeskAttribute(node, "Page (1,1) Image " + k,

@@ -19,9 +19,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
     using Agora.ReportDesk.Data;
     using Agora.ReportDesk.Common;
-    using Agora.ReportDesk.Documents.Executive.Utilities;
     using Agora.ReportDesk.Documents.Executive.Publishing;
-    using img = Agora.ReportDesk.Documents.Executive.Imaging;
 
     #endregion
 
@@ -141,7 +139,7 @@ namespace Agora.ReportDesk.Documents.Executive
                                 // but a failed AddAttribute does use one.
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
 
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
@@ -197,7 +195,7 @@ namespace Agora.ReportDesk.Documents.Executive
                             {
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
                                     imageFileCnt++;
@@ -251,7 +249,7 @@ namespace Agora.ReportDesk.Documents.Executive
                             {
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
                                     imageFileCnt++;
@@ -276,7 +274,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
                     // The finished table is stored as UTF-8 text, and the "Sheet Header" attribute
                     // on the node points to it through the blob ID.
-                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Image, Encoding.UTF8.GetBytes(htm.ToString()), 0);
+                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(htm.ToString()), 0);
                     ReportDeskData.AddBlob(blob, user);
                     attr = new ReportDeskAttribute(node, "Sheet Header", "Header HTML for sheet", "", blob.BlobID);
                     ReportDeskData.AddAttribute(node, attr, user);
@@ -337,7 +335,7 @@ namespace Agora.ReportDesk.Documents.Executive
                             {
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
                                     imageFileCnt++;
@@ -389,7 +387,7 @@ namespace Agora.ReportDesk.Documents.Executive
                             {
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
                                     imageFileCnt++;
@@ -441,7 +439,7 @@ namespace Agora.ReportDesk.Documents.Executive
                             {
                                 try
                                 {
-                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Image, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
+                                    blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(imgFiles[i]), 0);
                                     ReportDeskData.AddBlob(blob, user);
                                     attr = new ReportDeskAttribute(node, "Header Footer " + imageFileCnt, "Exec Header Footer Image", htmFile + "_Images\\" + System.IO.Path.GetFileName(imgFiles[i]), blob.BlobID);
                                     imageFileCnt++;
@@ -465,7 +463,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
                     // The footer table is saved as a blob, and the "Sheet Footer" attribute on the
                     // node points to it.
-                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.Image, Encoding.UTF8.GetBytes(htm.ToString()), 0);
+                    blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, Encoding.UTF8.GetBytes(htm.ToString()), 0);
                     ReportDeskData.AddBlob(blob, user);
                     attr = new ReportDeskAttribute(node, "Sheet Footer", "Footer HTML for sheet", "", blob.BlobID);
                     ReportDeskData.AddAttribute(node, attr, user);

@@ -9,10 +9,8 @@ using Agora.ReportDesk.Common;
 using Agora.ReportDesk.Data;
 using Agora.ReportDesk.Documents;
 using Agora.ReportDesk.Documents.Executive.Publishing;
-using Agora.ReportDesk.Documents.Executive.Viewer;
 using Agora.ReportDesk.Documents.Executive.Forms;
 
-using Agora.ReportDesk.Documents.Executive.Forms.DesignTime;
 using Agora.ReportDesk.Documents.DrillThrough;
 using Xceed.Zip;
 
@@ -96,7 +94,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							}
 							imageCount = o.getImageCount();
 							buffer = Encoding.UTF8.GetBytes(o.getResultHTMLBuffer());
-							blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.HTML, buffer, imageCount);
+							blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, buffer, imageCount);
 							ReportDeskData.AddBlob(blob, user);
 							att = new ReportDeskAttribute(node, "Page (" + i + "," + j + ")", "Rendered Html Page", "", blob.BlobID);
 							ReportDeskData.AddAttribute(node, att, user);
@@ -105,7 +103,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							for (short m = 1; m <= imageCount; m++)
 							{
 								strImageFilename = o.getImageFilename(m);
-								blob = ReportDeskData.AddBlob(Category, strImageFilename, 0, ReportDeskBlob.MediaTypes.HTML, user);
+								blob = ReportDeskData.AddBlob(Category, strImageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 								att = new ReportDeskAttribute(node, "Page (" + i + "," + j + ") Image " + m, "Jpeg image for published html worksheet", Path.GetFileName(strImageFilename), blob.BlobID);
 								ReportDeskData.AddAttribute(node, att, user);
 							}
@@ -124,7 +122,7 @@ namespace Agora.ReportDesk.Documents.Executive
 					}
 					imageCount = o.getImageCount();
 					buffer = Encoding.UTF8.GetBytes(o.getResultHTMLBuffer());
-					blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.HTML, buffer, imageCount);
+					blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, buffer, imageCount);
 					ReportDeskData.AddBlob(blob, user);
 					// The single-page branch sets node.BlobID directly instead of adding a page
 					// attribute.
@@ -132,7 +130,7 @@ namespace Agora.ReportDesk.Documents.Executive
 					for (short m = 1; m <= imageCount; m++)
 					{
 						strImageFilename = o.getImageFilename(m);
-						blob = ReportDeskData.AddBlob(Category, strImageFilename, 0, ReportDeskBlob.MediaTypes.HTML, user);
+						blob = ReportDeskData.AddBlob(Category, strImageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 						att = new ReportDeskAttribute(node, "Page (1,1) Image " + m, "Jpeg image for published html worksheet", Path.GetFileName(strImageFilename), blob.BlobID);
 						ReportDeskData.AddAttribute(node, att, user);
 					}
@@ -204,7 +202,7 @@ namespace Agora.ReportDesk.Documents.Executive
 						idx++;
 					}
 				}
-				ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.HTML, null, 0);
+				ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, null, 0);
 				data.ToBlob(blob);
 				ReportDeskData.AddBlob(blob, user);
 				ReportDeskAttribute att = new ReportDeskAttribute(node, attCode, "Published Executive Meta Data", "", blob.BlobID);
@@ -539,7 +537,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				string saveToPath = ReportDeskCommon.ToLongPathName(Path.GetTempPath()) + uniqueId;
 				SaveSettings settings = new SaveSettings();
 				settings.DocumentBasePath = ReportDeskCommon.ToLongPathName(Path.GetTempPath());
-				settings.CssSaveMode = CssSaveMode.CssInternal;
+				settings.CssSaveMode = CssSaveMode.Internal;
 				txtCtrl.Save(saveToPath + ".htm", StreamType.HTMLFormat, settings);
 				txtCtrl = null;
 				textControl.Close();
@@ -568,7 +566,7 @@ namespace Agora.ReportDesk.Documents.Executive
 						// so numbering stays consecutive.
 						try
 						{
-							blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.HTML, ReportDeskCommon.GetBinaryData(files[ii]), 0);
+							blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, ReportDeskCommon.GetBinaryData(files[ii]), 0);
 							ReportDeskData.AddBlob(blob, user);
 							metaPages++;
 							att = new ReportDeskAttribute(node, "Page (1,1) Image " + metaPages, "Exec Document Image", uniqueId + "_Images\\" + Path.GetFileName(files[ii]), blob.BlobID);
@@ -586,7 +584,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				byte[] buffer = System.Text.Encoding.UTF8.GetBytes(strHtmlBuffer);
 				// metaPages now counts the stored images and is recorded as the blob's image
 				// count.
-				blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.HTML, buffer, metaPages);
+				blob = new ReportDeskBlob(Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, buffer, metaPages);
 				ReportDeskData.AddBlob(blob, user);
 				node.BlobID = blob.BlobID;
 				ReportDeskData.UpdateNode(node, user);

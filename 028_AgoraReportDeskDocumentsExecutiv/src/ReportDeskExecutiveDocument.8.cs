@@ -409,7 +409,7 @@ namespace Agora.ReportDesk.Documents.Executive
                 //Store Render Hmtl Page
                 buffer = ASCIIEncoding.UTF8.GetBytes(converter.getResultHTMLBuffer());
 
-                blob = new ReportDeskBlob(base.Category, ReportDeskBlob.MediaTypes.FilesystemText, buffer, imageCount);
+                blob = new ReportDeskBlob(base.Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, buffer, imageCount);
                 ReportDeskData.AddBlob(blob, user);
                 // Page attributes are named by row then column, such as Page (2,3). The page
                 // counts stored in Other and Other2 let readers rebuild this grid.
@@ -420,7 +420,7 @@ namespace Agora.ReportDesk.Documents.Executive
                 for (short iterator = 1; iterator <= imageCount; iterator++)
                 {
                   imageFilename = converter.getImageFilename(iterator);
-                  blob = ReportDeskData.AddBlob(base.Category, imageFilename, 0, ReportDeskBlob.MediaTypes.FilesystemText, user);
+                  blob = ReportDeskData.AddBlob(base.Category, imageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
                   attrib = new ReportDeskAttribute(node, "Page (" + y + "," + x + ") Image " + iterator, "Jpeg image for published html worksheet", Path.GetFileName(imageFilename), blob.BlobID);
                   ReportDeskData.AddAttribute(node, attrib, user);
                 }
@@ -439,7 +439,7 @@ namespace Agora.ReportDesk.Documents.Executive
 
             //Store Render Hmtl Page
             buffer = ASCIIEncoding.UTF8.GetBytes(converter.getResultHTMLBuffer());
-            blob = new ReportDeskBlob(base.Category, ReportDeskBlob.MediaTypes.FilesystemText, buffer, imageCount);
+            blob = new ReportDeskBlob(base.Category, ReportDeskBlob.MediaTypes.UncompressedBuffer, buffer, imageCount);
             ReportDeskData.AddBlob(blob, user);
             node.BlobID = blob.BlobID;
 
@@ -447,7 +447,7 @@ namespace Agora.ReportDesk.Documents.Executive
             for (short iterator = 1; iterator <= imageCount; iterator++)
             {
               imageFilename = converter.getImageFilename(iterator);
-              blob = ReportDeskData.AddBlob(base.Category, imageFilename, 0, ReportDeskBlob.MediaTypes.FilesystemText, user);
+              blob = ReportDeskData.AddBlob(base.Category, imageFilename, 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
               attrib = new ReportDeskAttribute(node, "Page (1,1) Image " + iterator, "Jpeg image for published html worksheet", Path.GetFileName(imageFilename), blob.BlobID);
               ReportDeskData.AddAttribute(node, attrib, user);
             }
@@ -654,7 +654,7 @@ namespace Agora.ReportDesk.Documents.Executive
     public override Alert_Task HandleAlertIntergrationMenuClick(ReportDeskNode node, ReportDeskUser user, AlertMenuItem menuItem, AlertIntergrationOptions options)
     {
 
-      Alert_Task task = new Alert_Task(ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
+      Alert_Task task = new Alert_Task((double) ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
       task.Description = node.Title + " NetEnteprise Publish Task";
       Alert_Task_Executive publish = new Alert_Task_Executive();
       task.Processes.AddNew(publish);
@@ -771,7 +771,7 @@ namespace Agora.ReportDesk.Documents.Executive
         task.ExtractArchiveLastSaved = saveLast;
         task.ExtractArchiveSaveName = archiveName;
 
-        Agora.Common.Alert.Tasks.Alert_Task newtask = new Alert_Task(ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
+        Agora.Common.Alert.Tasks.Alert_Task newtask = new Alert_Task((double) ReportDeskCommon.UniqueID(), user.UserName, user.UserName, "");
         newtask.AllowOtherUserAccess = true;
         newtask.CreatedBy = user.UserName;
         newtask.Description = title;
@@ -803,7 +803,7 @@ namespace Agora.ReportDesk.Documents.Executive
       get 
       {
         Agora.Common.Base.CommonIconManager iconMgr = new CommonIconManager(this.GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.Documents.Executive.Icons.Workbook Closed.ico"));
-        return iconMgr.FindIcon(CommonIconStyle.Icon).ToBitmap(); 
+        return iconMgr.FindIcon(CommonIconStyle.Xp32).ToBitmap(); 
       }
     }
 
@@ -836,7 +836,7 @@ namespace Agora.ReportDesk.Documents.Executive
         tempch = temp.ReadByte();
       }
 
-      ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.Atomic, memStream.ToArray(), 0);
+      ReportDeskBlob blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.CompressedBuffer, memStream.ToArray(), 0);
       ReportDeskNode node = new ReportDeskNode(CATEGORY, parentNodeID, 0, 0);
       node.Title = title;
       node.Code = title;
@@ -856,9 +856,9 @@ namespace Agora.ReportDesk.Documents.Executive
       // The accessors lock on the instance so handlers added or removed from different threads are
       // not lost.
       [MethodImpl(MethodImplOptions.Synchronized)]
-      add { c += value; }
+      add { _settingsChangedHandler += value; }
       [MethodImpl(MethodImplOptions.Synchronized)]
-      remove { c -= value; }
+      remove { _settingsChangedHandler -= value; }
     }
 
     #endregion

@@ -14,7 +14,6 @@ using TXTextControl;
 using Xceed.FileSystem;
 using Xceed.Zip;
 
-using Agora.Athena.Logic;
 using Agora.Common.Alert;
 
 using Agora.ReportDesk.Common;
@@ -538,7 +537,7 @@ namespace Agora.ReportDesk.Documents.Executive
 		public override ReportDeskNode AddFile(string filename, int parentNodeID, ReportDeskUser user)
 		{
 			// create a new node
-			ReportDeskNode node = ReportDeskData.AddFile(Category,parentNodeID,0,0,filename,ReportDeskBlob.MediaTypes.Compressed,user);
+			ReportDeskNode node = ReportDeskData.AddFile(Category,parentNodeID,0,0,filename,ReportDeskBlob.MediaTypes.CompressedFile,user);
 
 			// set up the new workbook node
 			node.Title = System.IO.Path.GetFileName(filename);

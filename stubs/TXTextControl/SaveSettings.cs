@@ -12,6 +12,7 @@ namespace TXTextControl
 
     public enum CssSaveMode
     {
-        ExternalUnformatted
+        ExternalUnformatted,
+        Internal
     }
 }

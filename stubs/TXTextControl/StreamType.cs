@@ -5,6 +5,7 @@ namespace TXTextControl
     public enum StreamType
     {
         InternalUnicodeFormat,
+        InternalFormat,
         HTMLFormat
     }
 

@@ -21,9 +21,12 @@ namespace TXTextControl
         private string _rtf;
         private string _plainText;
 
+        /// <summary>The formatting of the text at the caret, which the designer code sets up.</summary>
+        public Selection Selection { get; set; }
+
         public void Load(string path, StreamType streamType)
         {
-            if (streamType != StreamType.InternalUnicodeFormat)
+            if (streamType != StreamType.InternalUnicodeFormat && streamType != StreamType.InternalFormat)
                 throw new NotSupportedException("Load does not support " + streamType);
             string content = File.ReadAllText(path);
             _rtf = null;

@@ -47,11 +47,11 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         /// error. Subscribe before starting the call.
         /// </summary>
         private void OnUserListGetOperationCompleted(object arg) {
-            if ((this.UserListGetCompleted != null)) {
+            if ((this.UserListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
                 // An error or cancellation is carried in the event args rather than thrown.
                 // Reading the result from args whose Error is set throws, so check Error first.
-                this.UserListGetCompleted(this, new UserListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.UserListGetCompletedEvent(this, new UserListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -79,9 +79,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnUserRemoteSecurityFindOperationCompleted(object arg) {
-            if ((this.UserRemoteSecurityFindCompleted != null)) {
+            if ((this.UserRemoteSecurityFindCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.UserRemoteSecurityFindCompleted(this, new UserRemoteSecurityFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.UserRemoteSecurityFindCompletedEvent(this, new UserRemoteSecurityFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -105,9 +105,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnUserRemoteSecurityListGetOperationCompleted(object arg) {
-            if ((this.UserRemoteSecurityListGetCompleted != null)) {
+            if ((this.UserRemoteSecurityListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.UserRemoteSecurityListGetCompleted(this, new UserRemoteSecurityListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.UserRemoteSecurityListGetCompletedEvent(this, new UserRemoteSecurityListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -133,9 +133,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnUserRemoteSecurityGroupFindOperationCompleted(object arg) {
-            if ((this.UserRemoteSecurityGroupFindCompleted != null)) {
+            if ((this.UserRemoteSecurityGroupFindCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.UserRemoteSecurityGroupFindCompleted(this, new UserRemoteSecurityGroupFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.UserRemoteSecurityGroupFindCompletedEvent(this, new UserRemoteSecurityGroupFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -159,9 +159,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnUserRemoteSecurityGroupListGetOperationCompleted(object arg) {
-            if ((this.UserRemoteSecurityGroupListGetCompleted != null)) {
+            if ((this.UserRemoteSecurityGroupListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.UserRemoteSecurityGroupListGetCompleted(this, new UserRemoteSecurityGroupListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.UserRemoteSecurityGroupListGetCompletedEvent(this, new UserRemoteSecurityGroupListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -187,9 +187,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductListGetOperationCompleted(object arg) {
-            if ((this.ProductListGetCompleted != null)) {
+            if ((this.ProductListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductListGetCompleted(this, new ProductListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductListGetCompletedEvent(this, new ProductListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -219,9 +219,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductFindOperationCompleted(object arg) {
-            if ((this.ProductFindCompleted != null)) {
+            if ((this.ProductFindCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductFindCompleted(this, new ProductFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductFindCompletedEvent(this, new ProductFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -249,9 +249,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductIsValidOperationCompleted(object arg) {
-            if ((this.ProductIsValidCompleted != null)) {
+            if ((this.ProductIsValidCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductIsValidCompleted(this, new ProductIsValidCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductIsValidCompletedEvent(this, new ProductIsValidCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -279,9 +279,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductDirectoryListGetOperationCompleted(object arg) {
-            if ((this.ProductDirectoryListGetCompleted != null)) {
+            if ((this.ProductDirectoryListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductDirectoryListGetCompleted(this, new ProductDirectoryListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductDirectoryListGetCompletedEvent(this, new ProductDirectoryListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -323,9 +323,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductDirectoryDetailsGetOperationCompleted(object arg) {
-            if ((this.ProductDirectoryDetailsGetCompleted != null)) {
+            if ((this.ProductDirectoryDetailsGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductDirectoryDetailsGetCompleted(this, new ProductDirectoryDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductDirectoryDetailsGetCompletedEvent(this, new ProductDirectoryDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -365,9 +365,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductDirectoryComparisonOperationCompleted(object arg) {
-            if ((this.ProductDirectoryComparisonCompleted != null)) {
+            if ((this.ProductDirectoryComparisonCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductDirectoryComparisonCompleted(this, new ProductDirectoryComparisonCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductDirectoryComparisonCompletedEvent(this, new ProductDirectoryComparisonCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -400,9 +400,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductDirectoryImageGetOperationCompleted(object arg) {
-            if ((this.ProductDirectoryImageGetCompleted != null)) {
+            if ((this.ProductDirectoryImageGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductDirectoryImageGetCompleted(this, new ProductDirectoryImageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductDirectoryImageGetCompletedEvent(this, new ProductDirectoryImageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -435,9 +435,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnProductDirectoryImageSetOperationCompleted(object arg) {
-            if ((this.ProductDirectoryImageSetCompleted != null)) {
+            if ((this.ProductDirectoryImageSetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ProductDirectoryImageSetCompleted(this, new ProductDirectoryImageSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ProductDirectoryImageSetCompletedEvent(this, new ProductDirectoryImageSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -465,9 +465,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTableListGetOperationCompleted(object arg) {
-            if ((this.TableListGetCompleted != null)) {
+            if ((this.TableListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TableListGetCompleted(this, new TableListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TableListGetCompletedEvent(this, new TableListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -505,9 +505,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTableDetailsGetOperationCompleted(object arg) {
-            if ((this.TableDetailsGetCompleted != null)) {
+            if ((this.TableDetailsGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TableDetailsGetCompleted(this, new TableDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TableDetailsGetCompletedEvent(this, new TableDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -543,9 +543,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTableLookupGetOperationCompleted(object arg) {
-            if ((this.TableLookupGetCompleted != null)) {
+            if ((this.TableLookupGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TableLookupGetCompleted(this, new TableLookupGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TableLookupGetCompletedEvent(this, new TableLookupGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
     }

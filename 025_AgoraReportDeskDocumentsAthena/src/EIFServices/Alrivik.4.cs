@@ -6,12 +6,6 @@ using System.Xml.Serialization;
 
 
 namespace Agora.ReportDesk.Documents.Athena.EIFServices {
-	    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Web.Services.WebServiceBindingAttribute(Name="AlrivikSoap", Namespace="http://www.renverex.com.au/Agora.WS/Alrivik")]
-    [System.Xml.Serialization.XmlIncludeAttribute(typeof(csDtoRecordSetItem[]))]
-    [System.Xml.Serialization.XmlIncludeAttribute(typeof(object[]))]
     public partial class Alrivik : System.Web.Services.Protocols.SoapHttpClientProtocol {
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/TableLookupHiddenGet", RequestNamespace="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace="http://www.renverex.com.au/Agora.WS/Alrivik", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
 		public csDtoQueryFeedBackList TableLookupHiddenGet(string SessionID, csDtoQueryItem pQueryItem, ref csDtoLookup pLookup, bool ShowHiddenTables) {
@@ -40,9 +34,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTableLookupHiddenGetOperationCompleted(object arg) {
-            if ((this.TableLookupHiddenGetCompleted != null)) {
+            if ((this.TableLookupHiddenGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TableLookupHiddenGetCompleted(this, new TableLookupHiddenGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TableLookupHiddenGetCompletedEvent(this, new TableLookupHiddenGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -71,9 +65,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeListGetOperationCompleted(object arg) {
-            if ((this.TreeListGetCompleted != null)) {
+            if ((this.TreeListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeListGetCompleted(this, new TreeListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeListGetCompletedEvent(this, new TreeListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -104,9 +98,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeBranchListGetOperationCompleted(object arg) {
-            if ((this.TreeBranchListGetCompleted != null)) {
+            if ((this.TreeBranchListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeBranchListGetCompleted(this, new TreeBranchListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeBranchListGetCompletedEvent(this, new TreeBranchListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -138,9 +132,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeRecursiveGetOperationCompleted(object arg) {
-            if ((this.TreeRecursiveGetCompleted != null)) {
+            if ((this.TreeRecursiveGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeRecursiveGetCompleted(this, new TreeRecursiveGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeRecursiveGetCompletedEvent(this, new TreeRecursiveGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -167,9 +161,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnLanguageTransKeysGetOperationCompleted(object arg) {
-            if ((this.LanguageTransKeysGetCompleted != null)) {
+            if ((this.LanguageTransKeysGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.LanguageTransKeysGetCompleted(this, new LanguageTransKeysGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.LanguageTransKeysGetCompletedEvent(this, new LanguageTransKeysGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -196,9 +190,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnLanguageTransMesOperationCompleted(object arg) {
-            if ((this.LanguageTransMesCompleted != null)) {
+            if ((this.LanguageTransMesCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.LanguageTransMesCompleted(this, new LanguageTransMesCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.LanguageTransMesCompletedEvent(this, new LanguageTransMesCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -222,9 +216,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnLanguageListGetOperationCompleted(object arg) {
-            if ((this.LanguageListGetCompleted != null)) {
+            if ((this.LanguageListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.LanguageListGetCompleted(this, new LanguageListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.LanguageListGetCompletedEvent(this, new LanguageListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -249,9 +243,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnLanguageSetOperationCompleted(object arg) {
-            if ((this.LanguageSetCompleted != null)) {
+            if ((this.LanguageSetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.LanguageSetCompleted(this, new System.ComponentModel.AsyncCompletedEventArgs(invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.LanguageSetCompletedEvent(this, new System.ComponentModel.AsyncCompletedEventArgs(invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -275,9 +269,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnLanguageGetOperationCompleted(object arg) {
-            if ((this.LanguageGetCompleted != null)) {
+            if ((this.LanguageGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.LanguageGetCompleted(this, new LanguageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.LanguageGetCompletedEvent(this, new LanguageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -303,9 +297,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnDictionaryListGetOperationCompleted(object arg) {
-            if ((this.DictionaryListGetCompleted != null)) {
+            if ((this.DictionaryListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.DictionaryListGetCompleted(this, new DictionaryListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.DictionaryListGetCompletedEvent(this, new DictionaryListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -331,9 +325,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnDinctionaryFindDescriptionOperationCompleted(object arg) {
-            if ((this.DinctionaryFindDescriptionCompleted != null)) {
+            if ((this.DinctionaryFindDescriptionCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.DinctionaryFindDescriptionCompleted(this, new DinctionaryFindDescriptionCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.DinctionaryFindDescriptionCompletedEvent(this, new DinctionaryFindDescriptionCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -360,9 +354,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnDictionaryUpdateOperationCompleted(object arg) {
-            if ((this.DictionaryUpdateCompleted != null)) {
+            if ((this.DictionaryUpdateCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.DictionaryUpdateCompleted(this, new DictionaryUpdateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.DictionaryUpdateCompletedEvent(this, new DictionaryUpdateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -388,9 +382,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnDictionaryDeleteOperationCompleted(object arg) {
-            if ((this.DictionaryDeleteCompleted != null)) {
+            if ((this.DictionaryDeleteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.DictionaryDeleteCompleted(this, new DictionaryDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.DictionaryDeleteCompletedEvent(this, new DictionaryDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -418,9 +412,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeHierarchyFindOperationCompleted(object arg) {
-            if ((this.TreeHierarchyFindCompleted != null)) {
+            if ((this.TreeHierarchyFindCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyFindCompleted(this, new TreeHierarchyFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyFindCompletedEvent(this, new TreeHierarchyFindCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -450,9 +444,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeHierarchyFindSiblingsOperationCompleted(object arg) {
-            if ((this.TreeHierarchyFindSiblingsCompleted != null)) {
+            if ((this.TreeHierarchyFindSiblingsCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyFindSiblingsCompleted(this, new TreeHierarchyFindSiblingsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyFindSiblingsCompletedEvent(this, new TreeHierarchyFindSiblingsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         

@@ -63,9 +63,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         private void OnQueryValidateSQLOperationCompleted(object arg) {
             // If no handler is attached, the outcome is discarded without notice, including any
             // Error or cancellation.
-            if ((this.QueryValidateSQLCompleted != null)) {
+            if ((this.QueryValidateSQLCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryValidateSQLCompleted(this, new QueryValidateSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryValidateSQLCompletedEvent(this, new QueryValidateSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -107,9 +107,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryConvertQueryToSQLOperationCompleted(object arg) {
-            if ((this.QueryConvertQueryToSQLCompleted != null)) {
+            if ((this.QueryConvertQueryToSQLCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertQueryToSQLCompleted(this, new QueryConvertQueryToSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertQueryToSQLCompletedEvent(this, new QueryConvertQueryToSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -140,9 +140,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryConvertSQLToQueryOperationCompleted(object arg) {
-            if ((this.QueryConvertSQLToQueryCompleted != null)) {
+            if ((this.QueryConvertSQLToQueryCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertSQLToQueryCompleted(this, new QueryConvertSQLToQueryCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertSQLToQueryCompletedEvent(this, new QueryConvertSQLToQueryCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -184,9 +184,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         /// and indexes 1 and 2 are the two returned lists.
         /// </summary>
         private void OnQueryConvertSQLToQueryBatchOperationCompleted(object arg) {
-            if ((this.QueryConvertSQLToQueryBatchCompleted != null)) {
+            if ((this.QueryConvertSQLToQueryBatchCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertSQLToQueryBatchCompleted(this, new QueryConvertSQLToQueryBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertSQLToQueryBatchCompletedEvent(this, new QueryConvertSQLToQueryBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -214,9 +214,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnStubsQueryLookupDynamicListOperationCompleted(object arg) {
-            if ((this.StubsQueryLookupDynamicListCompleted != null)) {
+            if ((this.StubsQueryLookupDynamicListCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.StubsQueryLookupDynamicListCompleted(this, new StubsQueryLookupDynamicListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.StubsQueryLookupDynamicListCompletedEvent(this, new StubsQueryLookupDynamicListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -242,9 +242,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnStubsQueryLookupFixedListOperationCompleted(object arg) {
-            if ((this.StubsQueryLookupFixedListCompleted != null)) {
+            if ((this.StubsQueryLookupFixedListCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.StubsQueryLookupFixedListCompleted(this, new StubsQueryLookupFixedListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.StubsQueryLookupFixedListCompletedEvent(this, new StubsQueryLookupFixedListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -269,9 +269,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnStubsQueryLookupPeriodListOperationCompleted(object arg) {
-            if ((this.StubsQueryLookupPeriodListCompleted != null)) {
+            if ((this.StubsQueryLookupPeriodListCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.StubsQueryLookupPeriodListCompleted(this, new StubsQueryLookupPeriodListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.StubsQueryLookupPeriodListCompletedEvent(this, new StubsQueryLookupPeriodListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -296,9 +296,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnStubsQueryLookupDateListOperationCompleted(object arg) {
-            if ((this.StubsQueryLookupDateListCompleted != null)) {
+            if ((this.StubsQueryLookupDateListCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.StubsQueryLookupDateListCompleted(this, new StubsQueryLookupDateListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.StubsQueryLookupDateListCompletedEvent(this, new StubsQueryLookupDateListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -323,9 +323,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnStubsQueryLookupHierarchyListOperationCompleted(object arg) {
-            if ((this.StubsQueryLookupHierarchyListCompleted != null)) {
+            if ((this.StubsQueryLookupHierarchyListCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.StubsQueryLookupHierarchyListCompleted(this, new StubsQueryLookupHierarchyListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.StubsQueryLookupHierarchyListCompletedEvent(this, new StubsQueryLookupHierarchyListCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -358,9 +358,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryFieldDetailsGetOperationCompleted(object arg) {
-            if ((this.QueryFieldDetailsGetCompleted != null)) {
+            if ((this.QueryFieldDetailsGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryFieldDetailsGetCompleted(this, new QueryFieldDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryFieldDetailsGetCompletedEvent(this, new QueryFieldDetailsGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -395,9 +395,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryFieldDetailsListGetOperationCompleted(object arg) {
-            if ((this.QueryFieldDetailsListGetCompleted != null)) {
+            if ((this.QueryFieldDetailsListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryFieldDetailsListGetCompleted(this, new QueryFieldDetailsListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryFieldDetailsListGetCompletedEvent(this, new QueryFieldDetailsListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -428,9 +428,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryMandatoryFiltersGetOperationCompleted(object arg) {
-            if ((this.QueryMandatoryFiltersGetCompleted != null)) {
+            if ((this.QueryMandatoryFiltersGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryMandatoryFiltersGetCompleted(this, new QueryMandatoryFiltersGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryMandatoryFiltersGetCompletedEvent(this, new QueryMandatoryFiltersGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -461,9 +461,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQuerySuperFiltersGetOperationCompleted(object arg) {
-            if ((this.QuerySuperFiltersGetCompleted != null)) {
+            if ((this.QuerySuperFiltersGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QuerySuperFiltersGetCompleted(this, new QuerySuperFiltersGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QuerySuperFiltersGetCompletedEvent(this, new QuerySuperFiltersGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -494,9 +494,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQuerySuperFieldValuesGetOperationCompleted(object arg) {
-            if ((this.QuerySuperFieldValuesGetCompleted != null)) {
+            if ((this.QuerySuperFieldValuesGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QuerySuperFieldValuesGetCompleted(this, new QuerySuperFieldValuesGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QuerySuperFieldValuesGetCompletedEvent(this, new QuerySuperFieldValuesGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -536,9 +536,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryConvertFilterValuesToNeutralOperationCompleted(object arg) {
-            if ((this.QueryConvertFilterValuesToNeutralCompleted != null)) {
+            if ((this.QueryConvertFilterValuesToNeutralCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertFilterValuesToNeutralCompleted(this, new QueryConvertFilterValuesToNeutralCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertFilterValuesToNeutralCompletedEvent(this, new QueryConvertFilterValuesToNeutralCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
     }

@@ -6,12 +6,6 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
     using System;
     using System.Xml.Serialization;
     
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Web.Services.WebServiceBindingAttribute(Name="AlrivikSoap", Namespace="http://www.vendor.example/Agora.WS/Alrivik")]
-    [System.Xml.Serialization.XmlIncludeAttribute(typeof(csDtoRecordSetItem[]))]
-    [System.Xml.Serialization.XmlIncludeAttribute(typeof(object[]))]
     public partial class Alrivik : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertDescriptionsToCodePaths", RequestNamespace="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace="http://www.vendor.example/Agora.WS/Alrivik", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
@@ -39,9 +33,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryConvertDescriptionsToCodePathsOperationCompleted(object arg) {
-            if ((this.QueryConvertDescriptionsToCodePathsCompleted != null)) {
+            if ((this.QueryConvertDescriptionsToCodePathsCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertDescriptionsToCodePathsCompleted(this, new QueryConvertDescriptionsToCodePathsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertDescriptionsToCodePathsCompletedEvent(this, new QueryConvertDescriptionsToCodePathsCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -70,9 +64,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryConvertFilterValuesToLanguageOperationCompleted(object arg) {
-            if ((this.QueryConvertFilterValuesToLanguageCompleted != null)) {
+            if ((this.QueryConvertFilterValuesToLanguageCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryConvertFilterValuesToLanguageCompleted(this, new QueryConvertFilterValuesToLanguageCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryConvertFilterValuesToLanguageCompletedEvent(this, new QueryConvertFilterValuesToLanguageCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -103,9 +97,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryFieldLookupGetOperationCompleted(object arg) {
-            if ((this.QueryFieldLookupGetCompleted != null)) {
+            if ((this.QueryFieldLookupGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryFieldLookupGetCompleted(this, new QueryFieldLookupGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryFieldLookupGetCompletedEvent(this, new QueryFieldLookupGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -134,9 +128,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryBufferGetOperationCompleted(object arg) {
-            if ((this.QueryBufferGetCompleted != null)) {
+            if ((this.QueryBufferGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryBufferGetCompleted(this, new QueryBufferGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryBufferGetCompletedEvent(this, new QueryBufferGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -165,9 +159,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryBufferSetOperationCompleted(object arg) {
-            if ((this.QueryBufferSetCompleted != null)) {
+            if ((this.QueryBufferSetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryBufferSetCompleted(this, new QueryBufferSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryBufferSetCompletedEvent(this, new QueryBufferSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -196,9 +190,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryOutputItemAddOperationCompleted(object arg) {
-            if ((this.QueryOutputItemAddCompleted != null)) {
+            if ((this.QueryOutputItemAddCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryOutputItemAddCompleted(this, new QueryOutputItemAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryOutputItemAddCompletedEvent(this, new QueryOutputItemAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -227,9 +221,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryOutputItemsAddOperationCompleted(object arg) {
-            if ((this.QueryOutputItemsAddCompleted != null)) {
+            if ((this.QueryOutputItemsAddCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryOutputItemsAddCompleted(this, new QueryOutputItemsAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryOutputItemsAddCompletedEvent(this, new QueryOutputItemsAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -263,9 +257,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryFilterItemAddOperationCompleted(object arg) {
-            if ((this.QueryFilterItemAddCompleted != null)) {
+            if ((this.QueryFilterItemAddCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryFilterItemAddCompleted(this, new QueryFilterItemAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryFilterItemAddCompletedEvent(this, new QueryFilterItemAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -294,9 +288,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryFilterItemDeleteOperationCompleted(object arg) {
-            if ((this.QueryFilterItemDeleteCompleted != null)) {
+            if ((this.QueryFilterItemDeleteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryFilterItemDeleteCompleted(this, new QueryFilterItemDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryFilterItemDeleteCompletedEvent(this, new QueryFilterItemDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -325,9 +319,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryOutputItemDeleteOperationCompleted(object arg) {
-            if ((this.QueryOutputItemDeleteCompleted != null)) {
+            if ((this.QueryOutputItemDeleteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryOutputItemDeleteCompleted(this, new QueryOutputItemDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryOutputItemDeleteCompletedEvent(this, new QueryOutputItemDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -356,9 +350,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryOutputItemsDeleteOperationCompleted(object arg) {
-            if ((this.QueryOutputItemsDeleteCompleted != null)) {
+            if ((this.QueryOutputItemsDeleteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryOutputItemsDeleteCompleted(this, new QueryOutputItemsDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryOutputItemsDeleteCompletedEvent(this, new QueryOutputItemsDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -385,9 +379,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnServerRegisterRecordSetOperationCompleted(object arg) {
-            if ((this.ServerRegisterRecordSetCompleted != null)) {
+            if ((this.ServerRegisterRecordSetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ServerRegisterRecordSetCompleted(this, new ServerRegisterRecordSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ServerRegisterRecordSetCompletedEvent(this, new ServerRegisterRecordSetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -415,9 +409,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnServerRegisterRecordGetOperationCompleted(object arg) {
-            if ((this.ServerRegisterRecordGetCompleted != null)) {
+            if ((this.ServerRegisterRecordGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ServerRegisterRecordGetCompleted(this, new ServerRegisterRecordGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ServerRegisterRecordGetCompletedEvent(this, new ServerRegisterRecordGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -445,9 +439,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnServerRegisterListGetOperationCompleted(object arg) {
-            if ((this.ServerRegisterListGetCompleted != null)) {
+            if ((this.ServerRegisterListGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.ServerRegisterListGetCompleted(this, new ServerRegisterListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.ServerRegisterListGetCompletedEvent(this, new ServerRegisterListGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         

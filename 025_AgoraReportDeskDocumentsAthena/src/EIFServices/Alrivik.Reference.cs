@@ -14,9 +14,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         /// Error, Cancelled and UserState are copied unchanged into the typed event arguments.
         /// </summary>
         private void OnTreeHierarchyFindChildrenOperationCompleted(object arg) {
-            if ((this.TreeHierarchyFindChildrenCompleted != null)) {
+            if ((this.TreeHierarchyFindChildrenCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyFindChildrenCompleted(this, new TreeHierarchyFindChildrenCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyFindChildrenCompletedEvent(this, new TreeHierarchyFindChildrenCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -71,9 +71,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         /// Error and Cancelled before reading results.
         /// </summary>
         private void OnTreeHierarchyDeleteOperationCompleted(object arg) {
-            if ((this.TreeHierarchyDeleteCompleted != null)) {
+            if ((this.TreeHierarchyDeleteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyDeleteCompleted(this, new TreeHierarchyDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyDeleteCompletedEvent(this, new TreeHierarchyDeleteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -102,9 +102,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeHierarchyDeleteAllOperationCompleted(object arg) {
-            if ((this.TreeHierarchyDeleteAllCompleted != null)) {
+            if ((this.TreeHierarchyDeleteAllCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyDeleteAllCompleted(this, new TreeHierarchyDeleteAllCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyDeleteAllCompletedEvent(this, new TreeHierarchyDeleteAllCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -135,9 +135,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeHierarchyAddOperationCompleted(object arg) {
-            if ((this.TreeHierarchyAddCompleted != null)) {
+            if ((this.TreeHierarchyAddCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyAddCompleted(this, new TreeHierarchyAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyAddCompletedEvent(this, new TreeHierarchyAddCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -170,9 +170,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnTreeHierarchyUpdateOperationCompleted(object arg) {
-            if ((this.TreeHierarchyUpdateCompleted != null)) {
+            if ((this.TreeHierarchyUpdateCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.TreeHierarchyUpdateCompleted(this, new TreeHierarchyUpdateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.TreeHierarchyUpdateCompletedEvent(this, new TreeHierarchyUpdateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -215,9 +215,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         private void OnQueryExecuteOperationCompleted(object arg) {
             // When no handler is subscribed, the record set returned by the server is discarded
             // along with any error.
-            if ((this.QueryExecuteCompleted != null)) {
+            if ((this.QueryExecuteCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryExecuteCompleted(this, new QueryExecuteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryExecuteCompletedEvent(this, new QueryExecuteCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -246,9 +246,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         
         private void OnQueryExecuteBatchOperationCompleted(object arg) {
             // With no subscriber, a failed batch goes unreported.
-            if ((this.QueryExecuteBatchCompleted != null)) {
+            if ((this.QueryExecuteBatchCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryExecuteBatchCompleted(this, new QueryExecuteBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryExecuteBatchCompletedEvent(this, new QueryExecuteBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -285,9 +285,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         private void OnQueryExecuteSQLOperationCompleted(object arg) {
             // Error and Cancelled must be checked before results are read, because a failed call
             // still arrives here.
-            if ((this.QueryExecuteSQLCompleted != null)) {
+            if ((this.QueryExecuteSQLCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryExecuteSQLCompleted(this, new QueryExecuteSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryExecuteSQLCompletedEvent(this, new QueryExecuteSQLCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -319,9 +319,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryExecuteSQLBatchOperationCompleted(object arg) {
-            if ((this.QueryExecuteSQLBatchCompleted != null)) {
+            if ((this.QueryExecuteSQLBatchCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryExecuteSQLBatchCompleted(this, new QueryExecuteSQLBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryExecuteSQLBatchCompletedEvent(this, new QueryExecuteSQLBatchCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -362,9 +362,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         private void OnQueryLookupSQLGroupingOperationCompleted(object arg) {
             // The grouping list and the returned SQL list both reach the handler through the
             // single Results array.
-            if ((this.QueryLookupSQLGroupingCompleted != null)) {
+            if ((this.QueryLookupSQLGroupingCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryLookupSQLGroupingCompleted(this, new QueryLookupSQLGroupingCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryLookupSQLGroupingCompletedEvent(this, new QueryLookupSQLGroupingCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -416,9 +416,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         private void OnQueryPageGetOperationCompleted(object arg) {
             // The Results array keeps the same order as the synchronous call: feedback, record
             // set, then the ready flag.
-            if ((this.QueryPageGetCompleted != null)) {
+            if ((this.QueryPageGetCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryPageGetCompleted(this, new QueryPageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryPageGetCompletedEvent(this, new QueryPageGetCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -446,9 +446,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryPageHandleCloseOperationCompleted(object arg) {
-            if ((this.QueryPageHandleCloseCompleted != null)) {
+            if ((this.QueryPageHandleCloseCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryPageHandleCloseCompleted(this, new QueryPageHandleCloseCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryPageHandleCloseCompletedEvent(this, new QueryPageHandleCloseCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -482,9 +482,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryExecuteTemplateOperationCompleted(object arg) {
-            if ((this.QueryExecuteTemplateCompleted != null)) {
+            if ((this.QueryExecuteTemplateCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryExecuteTemplateCompleted(this, new QueryExecuteTemplateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryExecuteTemplateCompletedEvent(this, new QueryExecuteTemplateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -520,9 +520,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryTemplateLoadOperationCompleted(object arg) {
-            if ((this.QueryTemplateLoadCompleted != null)) {
+            if ((this.QueryTemplateLoadCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryTemplateLoadCompleted(this, new QueryTemplateLoadCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryTemplateLoadCompletedEvent(this, new QueryTemplateLoadCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -550,9 +550,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         }
         
         private void OnQueryValidateOperationCompleted(object arg) {
-            if ((this.QueryValidateCompleted != null)) {
+            if ((this.QueryValidateCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryValidateCompleted(this, new QueryValidateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryValidateCompletedEvent(this, new QueryValidateCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
         
@@ -593,9 +593,9 @@ namespace Agora.ReportDesk.Documents.Athena.EIFServices {
         /// Without a subscriber, the cleaned query and any error are dropped.
         /// </summary>
         private void OnQueryValidateAndCleanOperationCompleted(object arg) {
-            if ((this.QueryValidateAndCleanCompleted != null)) {
+            if ((this.QueryValidateAndCleanCompletedEvent != null)) {
                 System.Web.Services.Protocols.InvokeCompletedEventArgs invokeArgs = ((System.Web.Services.Protocols.InvokeCompletedEventArgs)(arg));
-                this.QueryValidateAndCleanCompleted(this, new QueryValidateAndCleanCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
+                this.QueryValidateAndCleanCompletedEvent(this, new QueryValidateAndCleanCompletedEventArgs(invokeArgs.Results, invokeArgs.Error, invokeArgs.Cancelled, invokeArgs.UserState));
             }
         }
     }

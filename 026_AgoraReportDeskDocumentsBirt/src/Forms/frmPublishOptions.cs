@@ -322,7 +322,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
                     string responseCode = "";
                    
 
-                    if (_engine.Users.Logon(_user.UserName, ReportDeskCommon.DecryptPWD(_user.RealPassword, "<password-key-prefix>" + 12 + "<password-key-suffix>"), csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 999999, ref resultBuffer, ref comments) != csDtoUser.LS_USER_VALIDATE.OK)
+                    if (_engine.Users.Logon(_user.UserName, ReportDeskCommon.DecryptPWD(_user.RealPassword, "ENCRYPTION_SECURITY_PASSWORD_PLACEHOLDER"), csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 999999, ref resultBuffer, ref comments) != csDtoUser.LS_USER_VALIDATE.OK)
                     {
                         throw new Exception(resultBuffer);
                     }

@@ -210,28 +210,28 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 				case XLBorderLineStyles.DashDot:
 				case XLBorderLineStyles.MediumDashDot:
 				case XLBorderLineStyles.SlantedDashDot:
-					ab.Style = AthenaBorderStyles.Style5;
+					ab.Style = AthenaBorderStyles.DashDot;
 					break;
 				case XLBorderLineStyles.DashDotDot:
 				case XLBorderLineStyles.MediumDashDotDot:
-					ab.Style = AthenaBorderStyles.Style6;
+					ab.Style = AthenaBorderStyles.DashDotDot;
 					break;
-				case XLBorderLineStyles.Dash:
+				case XLBorderLineStyles.Dashed:
 				case XLBorderLineStyles.MediumDashed:
-					ab.Style = AthenaBorderStyles.Style2;
+					ab.Style = AthenaBorderStyles.Dash;
 					break;
-				case XLBorderLineStyles.Dot:
-					ab.Style = AthenaBorderStyles.Style3;
+				case XLBorderLineStyles.Dotted:
+					ab.Style = AthenaBorderStyles.Dot;
 					break;
 				case XLBorderLineStyles.Double:
-					ab.Style = AthenaBorderStyles.Style4;
+					ab.Style = AthenaBorderStyles.Double;
 					break;
 				case XLBorderLineStyles.None:
 				case XLBorderLineStyles.Thin:
 				case XLBorderLineStyles.Medium:
 				case XLBorderLineStyles.Thick:
 				case XLBorderLineStyles.Hair:
-					ab.Style = AthenaBorderStyles.Style1;
+					ab.Style = AthenaBorderStyles.Solid;
 					break;
 			}
 
@@ -239,23 +239,23 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 			{
 				case XLBorderLineStyles.None:
 				case XLBorderLineStyles.Thin:
-				case XLBorderLineStyles.Dash:
-				case XLBorderLineStyles.Dot:
+				case XLBorderLineStyles.Dashed:
+				case XLBorderLineStyles.Dotted:
 				case XLBorderLineStyles.Double:
 				case XLBorderLineStyles.Hair:
 				case XLBorderLineStyles.DashDot:
 				case XLBorderLineStyles.DashDotDot:
 				case XLBorderLineStyles.SlantedDashDot:
-					ab.Width = AthenaBorderWidths.Width0;
+					ab.Width = AthenaBorderWidths.Thin;
 					break;
 				case XLBorderLineStyles.Medium:
 				case XLBorderLineStyles.MediumDashed:
 				case XLBorderLineStyles.MediumDashDot:
 				case XLBorderLineStyles.MediumDashDotDot:
-					ab.Width = AthenaBorderWidths.Width1;
+					ab.Width = AthenaBorderWidths.Medium;
 					break;
 				case XLBorderLineStyles.Thick:
-					ab.Width = AthenaBorderWidths.Width2;
+					ab.Width = AthenaBorderWidths.Thick;
 					break;
 			}
 
@@ -287,7 +287,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             Agora.Common.XLSharp.Read.Records.Escher.Global.EscherBStoreContainer bStoreContainer = null;
 
             for (int i = 0; i < _XLReader.GlobalEscherData.Count; i++)
-                if (_XLReader.GlobalEscherData[i].Type == 0xF001)
+                if ((int) _XLReader.GlobalEscherData[i].Type == 0xF001)
                 {
                     bStoreContainer = _XLReader.GlobalEscherData[i] as Agora.Common.XLSharp.Read.Records.Escher.Global.EscherBStoreContainer;
                     break;
@@ -325,25 +325,13 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
                                 skipHeader = 0x3d;
                                 compressed = false;
                                 break;
-                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.EMFCompressed:
-                                skipHeader = 94;
-                                compressed = true;
-                                break;
-                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.JPEG:
+                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.Jpeg:
                                 skipHeader = 0x3d;
                                 compressed = false;
                                 break;
-                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.JPEGCompressed:
-                                skipHeader = 94;
-                                compressed = true;
-                                break;
-                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.PNG:
+                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.Png:
                                 skipHeader = 0x3d;
                                 compressed = false;
-                                break;
-                            case Agora.Common.XLSharp.Read.Records.Escher.Global.XLBlipTypes.PNGCompressed:
-                                skipHeader = 94;
-                                compressed = true;
                                 break;
                             default:
                                 continue;
@@ -561,7 +549,9 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
                                     sheet.SetLinkURLAt(rowIndex, colIndex, _XLReader.WorkSheets[i].GetCell(rowIndex, colIndex).LinkURL);
                                 }
 
-                                sheet.SetFormatAt(rowIndex, colIndex, _workbook.FormatManager.Formats.Find(_XLReader.WorkSheets[i].GetCell(rowIndex, colIndex).FormatString));
+                                // Excel's "General" is Athena's empty format (the formatter would show the word).
+                                string formatString = _XLReader.WorkSheets[i].GetCell(rowIndex, colIndex).FormatString;
+                                sheet.SetFormatAt(rowIndex, colIndex, _workbook.FormatManager.Formats.Find(formatString == "General" ? "" : formatString));
                             }
                         }
                     }
@@ -583,8 +573,8 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
                         case XLVisibilityFlags.Hidden:
                             sheet.Options.VisiblityMode = AthenaVisibiltyModes.Hidden;
                             break;
-                        case XLVisibilityFlags.Neither:
-                            sheet.Options.VisiblityMode = AthenaVisibiltyModes.Both;
+                        case XLVisibilityFlags.VeryHidden:
+                            sheet.Options.VisiblityMode = AthenaVisibiltyModes.VeryHidden;
                             break;
                         case XLVisibilityFlags.Visible:
                             sheet.Options.VisiblityMode = AthenaVisibiltyModes.Visible;
@@ -598,15 +588,15 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 		{
 			switch (Alignment)
 			{
-				case XLHorizontalAlignments.Center:
+				case XLHorizontalAlignments.Centre:
 				case XLHorizontalAlignments.CenterAcrossSelection:
 					return AthenaAlignments.Center;
 				case XLHorizontalAlignments.Right:
-					return AthenaAlignments.Right;
+					return AthenaAlignments.Far;
 				case XLHorizontalAlignments.Left:
-					return AthenaAlignments.Left;
+					return AthenaAlignments.Near;
 				default:
-					return AthenaAlignments.General;
+					return AthenaAlignments.Auto;
 			}
 		}
 
@@ -614,13 +604,13 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 		{
 			switch (Alignment)
 			{
-				case XLVerticalAlignments.Center:
+				case XLVerticalAlignments.Centre:
 					return AthenaAlignments.Center;
 				case XLVerticalAlignments.Top:
 				case XLVerticalAlignments.Justify:
-					return AthenaAlignments.Top;
+					return AthenaAlignments.Near;
 				default:
-					return AthenaAlignments.Bottom;
+					return AthenaAlignments.Far;
 			}
 		}
 

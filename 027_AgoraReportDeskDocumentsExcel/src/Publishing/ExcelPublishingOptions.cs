@@ -7,7 +7,6 @@ using Agora.ReportDesk.Documents.Publishing;
 using System.Windows.Forms;
 using System.IO;
 using Agora.ReportDesk.Data;
-using jxl.read.biff;
 
 namespace Agora.ReportDesk.Documents.Excel.Publishing
 {
@@ -36,7 +35,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             options.IsPublishStatic = true;
             // Archiving is turned on by default only when the node already has children.
             options.ArchiveWorkbook = ReportDeskData.NodeHasChildren( node.NodeID );
-            options.ArchiveName = "Auto Archive - " + ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.CurrentSQLServer, DateTime.Now);
+            options.ArchiveName = "Auto Archive - " + ReportDeskCommon.MakeDatabaseSafe(ReportDeskAccess.Hint, DateTime.Now);
             options.Options.AllowCellComments = true;
             options.Options.AllowGrouping = true;
             options.Options.AllowImages = true;
@@ -537,7 +536,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             r.XmlResolver = null;
             // Default archive name is the current time with colons removed; an Archive element in
             // StaticOptions replaces it.
-            options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.CurrentSQLServer, DateTime.Now).Replace(":", "");
+            options.ArchiveName = ReportDeskCommon.MakeDatabaseSafe(ReportDeskAccess.Hint, DateTime.Now).Replace(":", "");
 
             while (r.Read())
             {

@@ -145,7 +145,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 			}
 
 			// The default archive name is the date text with colons removed.
-			this.txtArchiveName.Text = ReportDeskCommon.MakeDatabaseSafe(ReportDeskDBHints.IncludeDate,DateTime.Now).Replace(":","");
+			this.txtArchiveName.Text = ReportDeskCommon.MakeDatabaseSafe(ReportDeskAccess.Hint,DateTime.Now).Replace(":","");
 
 			// Archiving is offered only when the node has children.
 			chkEnableArchive.Enabled = ReportDeskData.NodeHasChildren(node.NodeID);

@@ -114,7 +114,7 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
 			// Plain nodes are referenced by NodeID and sub-typed nodes by Link2ID. Index 2 gives
 			// "&TreeRMP2=..&TreeCode2=..&TreeExecNodeType2=..", so several nodes can sit in one
 			// address.
-			if(node.NodeSubType == ReportDeskNodeSubTypes.NoSubType)
+			if(node.NodeSubType == 0)
 				result +="&"+ QueryStringKey_TreeRelativeMountPoint + index + "="+ node.NodeID;
 			else
 				result +="&"+ QueryStringKey_TreeRelativeMountPoint + index + "="+ node.Link2ID;

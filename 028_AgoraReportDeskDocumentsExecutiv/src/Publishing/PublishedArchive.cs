@@ -6,11 +6,8 @@ using System.Xml;
 using Agora.Engine;
 
 using Agora.ReportDesk.Common;
-using Agora.ReportDesk.Documents.Cube;
 using Agora.ReportDesk.Documents.DrillThrough;
 using Agora.ReportDesk.Documents.Publishing;
-using Agora.ReportDesk.Documents.Sheet;
-using Agora.ReportDesk.Documents.Workbook;
 
 namespace Agora.ReportDesk.Documents.Executive.Publishing
 {
@@ -88,7 +85,7 @@ namespace Agora.ReportDesk.Documents.Executive.Publishing
                 // enum without a range check.
                 if (this._outputs[i].ExtractType < 0)
                 {
-                    item.ExtractType = csDtoQuery.LS_QUERY_OUTPUT_EXTRACT_TYPE.cqoNone;
+                    item.ExtractType = csDtoQuery.LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_NONE;
                 }
                 else
                 {

@@ -1,0 +1,31 @@
+using System.Windows.Forms;
+
+namespace Agora.ReportDesk.Documents.Executive.Forms
+{
+	/// <summary>
+	/// Holds the web browser that shows a published sheet; the handler moves the browser into the
+	/// preview panel.
+	/// </summary>
+	public class frmPreview : Form
+	{
+		private WebBrowser wbPreview;
+
+		public frmPreview()
+		{
+			wbPreview = new WebBrowser();
+			wbPreview.Dock = DockStyle.Fill;
+			Controls.Add(wbPreview);
+			Text = "Preview";
+		}
+
+		public WebBrowser getWebBrowser()
+		{
+			return wbPreview;
+		}
+
+		public void navigate2(string filename)
+		{
+			wbPreview.Navigate(filename);
+		}
+	}
+}

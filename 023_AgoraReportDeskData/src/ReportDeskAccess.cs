@@ -113,9 +113,9 @@ namespace Agora.ReportDesk.Data
 
 			DbCommandBuilder builder = Factory.CreateCommandBuilder();
 			builder.DataAdapter = adap;
-			adap.InsertCommand = builder.GetInsertCommand(true);
-			adap.UpdateCommand = builder.GetUpdateCommand(true);
-			adap.DeleteCommand = builder.GetDeleteCommand(true);
+			adap.InsertCommand = builder.GetInsertCommand();
+			adap.UpdateCommand = builder.GetUpdateCommand();
+			adap.DeleteCommand = builder.GetDeleteCommand();
 			return adap;
 		}
 

@@ -64,6 +64,12 @@ namespace Agora.ReportDesk.Data.Tests
 			Assert.AreEqual(4, ReportDeskData.GetSecurity(read, _admin).Count);
 			Assert.AreEqual("From\\Report O'Brien", ReportDeskData.GetPathToRoot(read, _admin));
 
+			byte[] changed = Encoding.UTF8.GetBytes("changed report");
+			ReportDeskBlob stored = ReportDeskData.GetBlob(read.BlobID, Document, _admin);
+			stored.SetBinaryData(ReportDeskBlob.MediaTypes.StreamingCompressedBuffer, changed);
+			ReportDeskData.UpdateBlob(stored, _admin);
+			CollectionAssert.AreEqual(changed, ReportDeskData.GetBlob(read.BlobID, Document, _tester).GetBinaryData(BlobPassword));
+
 			read.Move(to.NodeID);
 			ReportDeskData.UpdateNode(read, _admin);
 			Assert.AreEqual(0, ReportDeskData.GetChildNodes(from.NodeID, _admin, ReportDeskSecurity.SecurityModes.Read).Count);

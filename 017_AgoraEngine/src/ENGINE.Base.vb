@@ -316,9 +316,7 @@ AutoUpdateDone:
                     ec.dbLib.sql_IDbConnectionStringMaker(jet.db, LS_CONNECTION.IS_NONE)
                     ec.dbLib.sql_IDbConnectionOpen(jet.db)
                 End If
-                If IsMONO() Then
-                    MessageBox.Show(DD, "MONO OPEN WITH CONNECTION STRING")
-                End If
+                IsMonoDebug(DD, "MONO OPEN WITH CONNECTION STRING")
             Else
 
                 'Deault setting is to connect to the ACCESS database

@@ -1138,7 +1138,10 @@ One:
                 Return False
             End Try
 
-            Return Engine.User.PasswordChange(mUserCodeGood, mUserPasswordGood, mUserPasswordNew1, mUserPasswordNew2, LastAttempt, ErrorMessage)
+            PasswordChange = Engine.User.PasswordChange(mUserCodeGood, mUserPasswordGood, mUserPasswordNew1, mUserPasswordNew2, LastAttempt, ErrorMessage)
+            ' The user cache still holds the old password: it is read again at the next logon.
+            If PasswordChange Then _UserCacheList.LastUpdated = Nothing
+            Return PasswordChange
 
         Catch ex As Exception
             ErrorMessage = ex.Message

@@ -89,8 +89,16 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyQueryModeFilter(ByVal QueryMode As csAlchemyConstants.LS_ALCHEMY_QUERY_MODE) As Object
         Throw New NotImplementedException("AlchemyQueryModeFilter: not written yet")
     End Function
+    ''' <summary>
+    ''' Sets the session state again for every product with a session override script; True when
+    ''' one fails.
+    ''' </summary>
     Public Function AlchemyProductSessionStatesRefresh() As Boolean
-        Throw New NotImplementedException("AlchemyProductSessionStatesRefresh: not written yet")
+        For i As Short = 1 To curAlchemyDef.ProductCount
+            Dim Script As String = curAlchemyDef.Product(i).ControlTags.SessionOverride.ScriptBuffer
+            If Script <> "" AndAlso AlchemyProductSessionStatesSet(Script) Then Return True
+        Next
+        Return False
     End Function
     Public Function AlchemyOutputValuesToBuffer(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Boolean
         Throw New NotImplementedException("AlchemyOutputValuesToBuffer: not written yet")
@@ -206,8 +214,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyUserKilled() As Boolean
         Throw New NotImplementedException("AlchemyUserKilled: not written yet")
     End Function
+    ''' <summary>
+    ''' True while the current user session is logged on with administrator rights.
+    ''' </summary>
     Public Function AlchemyUserIsAdmin() As Object
-        Throw New NotImplementedException("AlchemyUserIsAdmin: not written yet")
+        Return AlchemyUserIsLoggedOn() AndAlso curUserSession.Item(gUserSessionCurrent).IsAdmin
     End Function
     Public Function AlchemyTransLimitSet(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyTransLimitSet: not written yet")
@@ -248,8 +259,14 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyTableAccessDenied(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
         Throw New NotImplementedException("AlchemyTableAccessDenied: not written yet")
     End Function
+    ''' <summary>
+    ''' Starts the query engine on the started engine with a clear query; True (failure) while the
+    ''' engine itself has not been started.
+    ''' </summary>
     Public Function AlchemyStart() As Boolean
-        Throw New NotImplementedException("AlchemyStart: not written yet")
+        If Not Engine.System.Started Then Return True
+        AlchemyClear(True, True, True)
+        Return False
     End Function
     Public Function AlchemySqlTableExists(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemySqlTableExists: not written yet")
@@ -260,8 +277,12 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySqlFilter(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemySqlFilter: not written yet")
     End Function
+    ''' <summary>
+    ''' Closes an open result and clears the query, as before the next AlchemyStart.
+    ''' </summary>
     Public Function AlchemyShutdown() As Object
-        Throw New NotImplementedException("AlchemyShutdown: not written yet")
+        AlchemyClear(True, True, True)
+        Return Nothing
     End Function
     Public Function AlchemyShowDetailsStateSet(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyShowDetailsStateSet: not written yet")

@@ -487,11 +487,8 @@
             End If
 
 
-            If Me.Engine.User.Delete(Code) Then
-                Return True
-            Else
-                Return False
-            End If
+            ' The engine's Delete answers True when it failed, as its Create and Update do.
+            Return Not Me.Engine.User.Delete(Code)
 
 
         Catch ex As Exception

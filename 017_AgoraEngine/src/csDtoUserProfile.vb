@@ -417,6 +417,9 @@ Public Class csDtoUserProfile
                     Return False
                 End If
 
+                ' No product list (an Item of Nothing) is an empty one, as Find gives it where
+                ' every connection is primary.
+                If .Settings.Products.Item Is Nothing Then .Settings.Products.Item = {}
                 ' All products are checked for a user code before anything is written, so this
                 ' error leaves the stored profile untouched.
                 For IdCon = 0 To UBound(.Settings.Products.Item)

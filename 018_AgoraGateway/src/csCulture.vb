@@ -290,6 +290,8 @@ Public Class csCulture
       End If
       If _Agora.System.WebServiceMode Then
         Dim pTransList As New Engine.csDtoTranslateList
+        ' In the session's language, as the form and control translations send it.
+        pTransList.LangaugeId = _Agora.Culture.Language
         ' Parameters fill Parms positions 0 to 4 in the order p1 to p5. ReDim Preserve grows the
         ' array by one slot per supplied value.
         Dim item = pTransList.Add(LanguageKey)

@@ -112,6 +112,20 @@ Public Class LocalSession
             Key.SetValue("ClientDatabaseProvider", "Mono.Data.Sqlite")
             Key.SetValue("ClientDatabaseConnectionString", Store)
             Key.SetValue("ProgInstallDir", mDir)
+            ' Mono writes registry changes to its store a few seconds later; a served engine reads them now.
+            Key.Flush()
+        End Using
+    End Sub
+
+    ''' <summary>Runs one statement on the client settings store (SQLite) that InstallPrepare made.</summary>
+    Public Sub ClientRun(ByVal Statement As String)
+        Using Con = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
+            Con.ConnectionString = "Data Source=" & Path.Combine(mDir, "client.db")
+            Con.Open()
+            Using Cmd = Con.CreateCommand()
+                Cmd.CommandText = Statement
+                Cmd.ExecuteNonQuery()
+            End Using
         End Using
     End Sub
 
@@ -164,6 +178,24 @@ Public Class LocalSession
         NUnit.Framework.Assert.That(Result, NUnit.Framework.Is.EqualTo(Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer & " / " & String.Join(" / ", S.Messages))
         Return S
     End Function
+
+    ''' <summary>
+    ''' Started, with the engine's super user (system / secret0, "Super" profile) made as the setup
+    ''' makes it, and logged on through the gateway as the administrator.
+    ''' </summary>
+    Public Shared Function AdminLoggedOn() As LocalSession
+        Dim S = Start()
+        S.SuperUserCreate()
+        Dim Message As String = "", Developer As String = ""
+        Dim Result = S.Dismissing(Function() S.Client.Users.Logon("system", "secret0", Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_ONLY, 0, Message, Developer))
+        NUnit.Framework.Assert.That(Result, NUnit.Framework.Is.EqualTo(Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer & " / " & String.Join(" / ", S.Messages))
+        Return S
+    End Function
+
+    Public Sub SuperUserCreate()
+        Dim Engine = Client.LocalClient.Engine
+        Dismissing(Function() Engine.User.Create(Engine.User.SuperUser, "System", "secret0", Engine.User.ProfileUserSUPER, True, 0, "", 0, False, False))
+    End Sub
 
     Public Sub [Stop]()
         Try

@@ -14,6 +14,15 @@ Friend NotInheritable Class WebService
     Private ReadOnly mPort As Integer
 
     Friend Sub New()
+        Me.New(Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Behind, where given, is a module of this test assembly that the copy's web.config loads
+    ''' (with this assembly in its bin/); the copy also holds the pages under the upper-case names
+    ''' that the gateway asks for, as a Windows server finds them in any case.
+    ''' </summary>
+    Friend Sub New(ByVal Behind As Type)
         Dim Tests = TestContext.CurrentContext.TestDirectory
         Dim Source = Path.GetFullPath(Path.Combine(Tests, "..", "..", "..", "src"))
         mRoot = Path.Combine(Path.GetTempPath(), "agora_ws_test_" & Guid.NewGuid.ToString("N"))
@@ -24,6 +33,15 @@ Friend NotInheritable Class WebService
         For Each Name In Directory.GetFiles(Path.Combine(Source, "bin"))
             File.Copy(Name, Path.Combine(mRoot, "bin", Path.GetFileName(Name)))
         Next
+        If Behind IsNot Nothing Then
+            For Each Name In {"Alrivik.asmx", "Admin.asmx"}
+                File.Copy(Path.Combine(Source, Name), Path.Combine(mRoot, Name.ToUpper()))
+            Next
+            File.Copy(Behind.Assembly.Location, Path.Combine(mRoot, "bin", Path.GetFileName(Behind.Assembly.Location)))
+            Dim Config = Path.Combine(mRoot, "web.config")
+            File.WriteAllText(Config, File.ReadAllText(Config).Replace("</system.web>",
+                "<httpModules><add name=""" & Behind.Name & """ type=""" & Behind.FullName & ", " & Behind.Assembly.GetName().Name & """ /></httpModules></system.web>"))
+        End If
 
         Dim Probe As New TcpListener(IPAddress.Loopback, 0)
         Probe.Start()
@@ -50,6 +68,21 @@ Friend NotInheritable Class WebService
         Next
         Throw New InvalidOperationException("The web host did not start on port " & mPort)
     End Sub
+
+    ''' <summary>The address that a client's session URL names.</summary>
+    Friend ReadOnly Property Url As String
+        Get
+            Return "http://127.0.0.1:" & mPort
+        End Get
+    End Property
+
+    ''' <summary>What the module given to New wrote when it failed.</summary>
+    Friend ReadOnly Property GateLog As String
+        Get
+            Dim Log = Path.Combine(mRoot, "gate.log")
+            Return If(File.Exists(Log), File.ReadAllText(Log), "")
+        End Get
+    End Property
 
     ''' <summary>
     ''' Posts Method with the given parameter elements to Page; a SOAP fault comes back as the

@@ -4690,7 +4690,7 @@ namespace AlnoLix.Tree
             ProjectCalculation obj = m_Root.Cache.GetObject(ID) as ProjectCalculation;
             if (obj == null)
             {
-                obj = m_FactoryProject.CreateProjectCalculation(Parent, ReadOnly);
+                obj = (m_FactoryList != null ? m_FactoryList.CreateProjectCalculation(Parent, ReadOnly) : m_FactoryProject.CreateProjectCalculation(Parent, ReadOnly));
                 if (obj != null)
                 {
                     m_ObjectCountProject++;
@@ -4723,7 +4723,7 @@ namespace AlnoLix.Tree
         }
         internal ProjectCalculations CreateProjectCalculations(DataObjectBase Parent, bool ReadOnly)
         {
-            ProjectCalculations obj = m_FactoryProject.CreateProjectCalculations(Parent, ReadOnly);
+            ProjectCalculations obj = (m_FactoryList != null ? m_FactoryList.CreateProjectCalculations(Parent, ReadOnly) : m_FactoryProject.CreateProjectCalculations(Parent, ReadOnly));
             if (obj != null)
             {
                 m_ObjectCountProject++;
@@ -4938,7 +4938,7 @@ namespace AlnoLix.Tree
             ProjectDataSource obj = m_Root.Cache.GetObject(ID) as ProjectDataSource;
             if (obj == null)
             {
-                obj = m_FactoryProject.CreateProjectDataSource(Parent, ReadOnly);
+                obj = (m_FactoryDatabaseSource != null ? m_FactoryDatabaseSource.CreateProjectDataSource(Parent, ReadOnly) : m_FactoryProject.CreateProjectDataSource(Parent, ReadOnly));
                 if (obj != null)
                 {
                     m_ObjectCountProject++;
@@ -5003,7 +5003,7 @@ namespace AlnoLix.Tree
         }
         internal ProjectDataSources CreateProjectDataSources(DataObjectBase Parent, bool ReadOnly)
         {
-            ProjectDataSources obj = m_FactoryProject.CreateProjectDataSources(Parent, ReadOnly);
+            ProjectDataSources obj = (m_FactoryDatabaseSource != null ? m_FactoryDatabaseSource.CreateProjectDataSources(Parent, ReadOnly) : m_FactoryProject.CreateProjectDataSources(Parent, ReadOnly));
             if (obj != null)
             {
                 m_ObjectCountProject++;
@@ -5134,7 +5134,7 @@ namespace AlnoLix.Tree
             ProjectList obj = m_Root.Cache.GetObject(ID) as ProjectList;
             if (obj == null)
             {
-                obj = m_FactoryProject.CreateProjectList(Parent, ReadOnly);
+                obj = (m_FactoryList != null ? m_FactoryList.CreateProjectList(Parent, Guid.Empty, ReadOnly) : m_FactoryProject.CreateProjectList(Parent, ReadOnly));
                 if (obj != null)
                 {
                     m_ObjectCountProject++;
@@ -5199,7 +5199,7 @@ namespace AlnoLix.Tree
         }
         internal ProjectLists CreateProjectLists(DataObjectBase Parent, bool ReadOnly)
         {
-            ProjectLists obj = m_FactoryProject.CreateProjectLists(Parent, ReadOnly);
+            ProjectLists obj = (m_FactoryList != null ? m_FactoryList.CreateProjectLists(Parent, ReadOnly) : m_FactoryProject.CreateProjectLists(Parent, ReadOnly));
             if (obj != null)
             {
                 m_ObjectCountProject++;
@@ -5698,7 +5698,7 @@ namespace AlnoLix.Tree
             ProjectStringHierarchy obj = m_Root.Cache.GetObject(ID) as ProjectStringHierarchy;
             if (obj == null)
             {
-                obj = m_FactoryProject.CreateProjectStringHierarchy(Parent, ReadOnly);
+                obj = (m_FactoryStringHierarchy != null ? m_FactoryStringHierarchy.CreateProjectStringHierarchy(Parent, ReadOnly) : m_FactoryProject.CreateProjectStringHierarchy(Parent, ReadOnly));
                 if (obj != null)
                 {
                     m_ObjectCountProject++;
@@ -5734,7 +5734,7 @@ namespace AlnoLix.Tree
             ProjectStringHierarchyMember obj = m_Root.Cache.GetObject(ID) as ProjectStringHierarchyMember;
             if (obj == null)
             {
-                obj = m_FactoryProject.CreateProjectStringHierarchyMember(Parent, ReadOnly);
+                obj = (m_FactoryStringHierarchy != null ? m_FactoryStringHierarchy.CreateProjectStringHierarchyMember(Parent, ReadOnly) : m_FactoryProject.CreateProjectStringHierarchyMember(Parent, ReadOnly));
                 if (obj != null)
                 {
                     m_ObjectCountProject++;
@@ -5767,7 +5767,7 @@ namespace AlnoLix.Tree
         }
         internal ProjectStringHierarchyMembers CreateProjectStringHierarchyMembers(DataObjectBase Parent, bool ReadOnly)
         {
-            ProjectStringHierarchyMembers obj = m_FactoryProject.CreateProjectStringHierarchyMembers(Parent, ReadOnly);
+            ProjectStringHierarchyMembers obj = (m_FactoryStringHierarchy != null ? m_FactoryStringHierarchy.CreateProjectStringHierarchyMembers(Parent, ReadOnly) : m_FactoryProject.CreateProjectStringHierarchyMembers(Parent, ReadOnly));
             if (obj != null)
             {
                 m_ObjectCountProject++;
@@ -5779,7 +5779,7 @@ namespace AlnoLix.Tree
         }
         internal ProjectStringHierarchys CreateProjectStringHierarchys(DataObjectBase Parent, bool ReadOnly)
         {
-            ProjectStringHierarchys obj = m_FactoryProject.CreateProjectStringHierarchys(Parent, ReadOnly);
+            ProjectStringHierarchys obj = (m_FactoryStringHierarchy != null ? m_FactoryStringHierarchy.CreateProjectStringHierarchys(Parent, ReadOnly) : m_FactoryProject.CreateProjectStringHierarchys(Parent, ReadOnly));
             if (obj != null)
             {
                 m_ObjectCountProject++;

@@ -24,11 +24,52 @@ namespace Torvodex.List.Executor
         void Transform(ServerListModel list, CalculationParameters parameters, DatabaseDescriptor descriptor);
     }
 
+    /// <summary>Reads the members a list names, up to the factory's limit.</summary>
+    public interface IListExecutor
+    {
+        IList<string> GetMembers(IEnumerable<string> uniqueNames);
+    }
+
+    /// <summary>What a host tells the list executors (nothing yet).</summary>
+    public interface IListExecutorCallback
+    {
+    }
+
     /// <summary>Creates the list executors and transformers of the object model.</summary>
     public class ListExecutorFactory
     {
         private readonly IObjectModelRoot root;
         private readonly object callback;
+        private int maximumListElements;
+        private bool limitEnabled;
+
+        /// <summary>Sets how many members a list yields at the most (when enabled).</summary>
+        public void SetMaximumListElements(int count, bool enabled)
+        {
+            maximumListElements = count;
+            limitEnabled = enabled;
+        }
+
+        public IListExecutor GetServerListExecutor(IOlapDatabase database) { return new LimitedListExecutor(this); }
+        public IListExecutor GetOlapMetaDataListExecutor(Torvodex.Reporting.DatabaseObjectModel.IOlapMetaDataMember root) { return new LimitedListExecutor(this); }
+        public IListExecutor GetCustomListExecutor(Torvodex.Reporting.DatabaseObjectModel.Custom.ICustomHierarchy hierarchy) { return new LimitedListExecutor(this); }
+        public IListExecutor GetClientListExecutor() { return new LimitedListExecutor(this); }
+        public IListExecutor GetRelationalListExecutor() { return new LimitedListExecutor(this); }
+        public IListExecutor GetDataLinkListExecutor(Torvodex.Reporting.DatabaseObjectModel.DataLink.IDataLinkDatabase database) { return new LimitedListExecutor(this); }
+        public IListExecutor GetBISListExecutor(Torvodex.Reporting.DatabaseObjectModel.BIS.IBISDatabase database) { return new LimitedListExecutor(this); }
+
+        private sealed class LimitedListExecutor : IListExecutor
+        {
+            private readonly ListExecutorFactory factory;
+            public LimitedListExecutor(ListExecutorFactory factory) { this.factory = factory; }
+            public IList<string> GetMembers(IEnumerable<string> uniqueNames)
+            {
+                var members = new List<string>(uniqueNames);
+                if (factory.limitEnabled && members.Count > factory.maximumListElements)
+                    members.RemoveRange(factory.maximumListElements, members.Count - factory.maximumListElements);
+                return members;
+            }
+        }
 
         public ListExecutorFactory(IObjectModelRoot root, object callback)
         {

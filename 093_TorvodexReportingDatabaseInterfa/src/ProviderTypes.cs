@@ -30,7 +30,11 @@ namespace Torvodex.Reporting.DatabaseInterfaces
 		ODBC,
 		ADONET,
 		Native,
-		Custom
+		Custom,
+		/// <summary>Alea's own network protocol.</summary>
+		Alea,
+		/// <summary>Alea's remote-access driver.</summary>
+		RA
 	}
 
 	/// <summary>Version of the product's server.</summary>

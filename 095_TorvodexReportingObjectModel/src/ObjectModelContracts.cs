@@ -15,12 +15,7 @@ namespace Torvodex.Reporting.ObjectModel
         Excel
     }
 
-    public interface IReportBase
-    {
-        string Name { get; }
-    }
-
-    public interface IReport : IReportBase
+    public interface IReport : onVision.IReportBase
     {
         IReportCatalog Catalog { get; }
     }
@@ -107,6 +102,17 @@ namespace Torvodex.Reporting.ObjectModel
         string Value { get; set; }
         bool LoadXml(XmlLoader loader, ContextObjectIDManager updater);
         void SaveXml(XmlBuilder builder);
+    }
+}
+
+namespace Torvodex.Reporting.ObjectModel.onVision
+{
+    /// <summary>A report or report template of a catalog as the onVision client handles it.</summary>
+    public interface IReportBase
+    {
+        Guid ID { get; }
+        string Name { get; }
+        string UniqueName { get; }
     }
 }
 

@@ -12,7 +12,7 @@ namespace AlnoLix.Tree
 	/// workflow status (new, checked out, deleted), change tracking, lazy refresh from the
 	/// database and Checkout / Update / Checkin.
 	/// </summary>
-	public abstract class DataObjectBase : ITreeBase
+	public abstract partial class DataObjectBase : ITreeBase
 	{
 		/// <summary>
 		/// Marks the column names in where clauses of the collections; the data provider puts the

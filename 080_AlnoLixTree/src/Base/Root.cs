@@ -194,6 +194,11 @@ namespace AlnoLix.Tree
 		}
 
 		/// <summary>Begins a transaction over the objects of the given types (one transaction on the repository connection).</summary>
+		public void BeginTransaction(string objectType)
+		{
+			BeginTransaction(new string[] { objectType });
+		}
+
 		public void BeginTransaction(string[] objectTypes)
 		{
 			BeginTransaction();

@@ -1,4 +1,6 @@
+using System;
 using System.Collections;
+using System.Collections.Generic;
 using Torvodex.Reporting.DatabaseInterfaces;
 
 namespace Torvodex.Reporting.DatabaseObjectModel.Olap
@@ -28,30 +30,41 @@ namespace Torvodex.Reporting.DatabaseObjectModel.Olap
         bool HasUnaryOperator { get; }
     }
 
-    public interface IHierarchy
+    public interface IHierarchy : IHierarchyBase
     {
-        string UniqueName { get; }
         IEnumerable Levels { get; }
+        string DisplayFolder { get; }
+        IEnumerable<INamedSet> NamedSets { get; }
     }
 
-    public interface IDimension
+    public interface IDimension : INamedDbObject
     {
-        string UniqueName { get; }
         DimensionType DimensionType { get; }
         IEnumerable Hierarchies { get; }
+        IEnumerable<INamedSet> NamedSets { get; }
     }
 
     public interface IDimensions : IEnumerable
     {
     }
 
-    public interface ICube
+    public interface ICube : INamedDbObject
     {
         IDimensions Dimensions { get; }
         IDimensions MeasureDimensions { get; }
+        CubeType CubeType { get; }
+        DateTime LastSchemaUpdate { get; }
+        DateTime LastDataUpdate { get; }
+        CubeWritableState IsWritable { get; }
+        IEnumerable<IKPI> KPIs { get; }
+        SapVariables SapVariables { get; }
+        bool ValidateMember(string member);
+        bool ValidateMember(string member, string dimension, string hierarchy, IOlapMemberInfo info);
+        bool IsMemberUniqueName(string memberUniqueName);
+        bool GetMemberUNamefromCaption(string memberCaption, out string memberUName, out string hierarchyUName);
     }
 
-    public interface ICubes
+    public interface ICubes : IEnumerable
     {
         ICube this[string name] { get; }
     }

@@ -176,6 +176,9 @@ namespace Torvodex.List.Executor.ListObjectModel
             this.Version = "1";
         }
 
+        [XmlElement("CubeUName")]
+        public TypedString CubeUName { get; set; }
+
         [XmlElement("Alias")]
         public TypedString Alias
         {
@@ -210,6 +213,31 @@ namespace Torvodex.List.Executor.ListObjectModel
             var writer = new System.IO.StringWriter();
             new XmlSerializer(typeof(ServerListModel)).Serialize(writer, this);
             return writer.ToString();
+        }
+    }
+}
+
+namespace Torvodex.List.Executor.ListObjectModel
+{
+    /// <summary>A list read through a DataLink (relational query) alias.</summary>
+    public class DataLinkListModel : CustomListModel
+    {
+        public TypedString Alias { get; set; }
+
+        public override string Serialize()
+        {
+            return Alias == null ? string.Empty : Alias.Value;
+        }
+    }
+
+    /// <summary>A list read from a BIS export service of an alias.</summary>
+    public class BISListModel : CustomListModel
+    {
+        public TypedString Alias { get; set; }
+
+        public override string Serialize()
+        {
+            return Alias == null ? string.Empty : Alias.Value;
         }
     }
 }

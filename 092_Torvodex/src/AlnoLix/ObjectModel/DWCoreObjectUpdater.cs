@@ -32,6 +32,14 @@ namespace AlnoLix.ObjectModel
 			return obj.IsNew;
 		}
 
+		/// <summary>What the current user may do with the child collections of a project: read, and add with the Edit permission.</summary>
+		public static CollectionPermissionAccess GetChildrenPermissions ( Project project )
+		{
+			CollectionPermissionAccess access = CollectionPermissionAccess.Read;
+			if ( project.GetInheritedPermission ( PermissionID.ObjectPermission.Edit ) ) access |= CollectionPermissionAccess.Add;
+			return access;
+		}
+
 		public static void CheckOut ( DataObjectBase obj )
 		{
 			obj.Checkout ( true );

@@ -131,6 +131,17 @@ namespace AlnoLix.ObjectModel
 		event EventHandler< EventArgs > Refreshed;
 	}
 
+	/// <summary>A repository collection of named objects with its add and refresh events.</summary>
+	public interface INamedRepositoryObjects< T, TEventArgs > : IRepositoryObjects, IEnumerable< T >
+	{
+		T this[ Guid guid ] { get; }
+		T this[ string name ] { get; }
+		CollectionPermissionAccess Permission { get; }
+		bool Refresh ();
+		event EventHandler< TEventArgs > Added;
+		event EventHandler< EventArgs > Refreshed;
+	}
+
 	/// <summary>A connection to one repository (its COS): the projects and the security subsystem.</summary>
 	public interface ICOSConnection
 	{
@@ -150,6 +161,12 @@ namespace AlnoLix.ObjectModel
 		}
 
 		public T Item
+		{
+			get { return item; }
+		}
+
+		/// <summary>The added object (the name the OLAP model's handlers read it under).</summary>
+		public T Object
 		{
 			get { return item; }
 		}

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using AlnoLix.ObjectModel;
 using Torvodex.Reporting.DatabaseInterfaces;
+using Torvodex.List;
 
 namespace Torvodex.Olap.ObjectModel
 {

@@ -13,6 +13,7 @@ using AlnoLix.Tree;
 
 using Torvodex.Olap.ObjectModel.Events;
 using Torvodex.Common.ObjectModel;
+using Torvodex.List;
 using DWCore_DataCollectionBase = AlnoLix.Tree.DataCollectionBase;
 
 namespace Torvodex.Olap.ObjectModel

@@ -59,6 +59,57 @@ namespace Torvodex.Reporting.Common
 		IContextObject Find ( ContextObjectID id, IContextObject context );
 	}
 
+	/// <summary>A property of a context object that formulas read (e.g. "Text").</summary>
+	public interface IContextObjectProperty
+	{
+		string Name { get; }
+		IContextObject Parent { get; }
+	}
+
+	public interface IContextObjectProperties : IEnumerable< IContextObjectProperty >
+	{
+		int Count { get; }
+		IContextObjectProperty this[ int index ] { get; }
+		IContextObjectProperty this[ string name ] { get; }
+	}
+
+	public class ContextObjectProperty : IContextObjectProperty
+	{
+		private readonly IContextObject parent;
+		private readonly string name;
+
+		public ContextObjectProperty ( IContextObject parent, string name )
+		{
+			this.parent = parent;
+			this.name = name;
+		}
+
+		public string Name { get { return name; } }
+		public IContextObject Parent { get { return parent; } }
+	}
+
+	/// <summary>The namespace a kind of context object is named in within formulas.</summary>
+	public sealed class ContextObjectNamespace
+	{
+		private readonly ContextObjectType type;
+
+		internal ContextObjectNamespace ( ContextObjectType type )
+		{
+			this.type = type;
+		}
+
+		public string Name { get { return type.ToString (); } }
+		public string FullName { get { return type.ToString (); } }
+	}
+
+	public static class ContextObjectNamespaces
+	{
+		public static ContextObjectNamespace GetNamespace ( ContextObjectType type )
+		{
+			return new ContextObjectNamespace ( type );
+		}
+	}
+
 	/// <summary>Kind of a <see cref="StringID"/>.</summary>
 	public enum StringIDType
 	{
@@ -112,7 +163,17 @@ namespace Torvodex.Reporting.Common
 	/// <summary>
 	/// The application log of an object model: entries go to the trace listeners of the process.
 	/// </summary>
-	public class ApplicationLog
+	/// <summary>The application log as the object model's libraries write to it.</summary>
+	public interface IApplicationLog
+	{
+		void Write ( LogLevel level, LogId id, string text );
+		void Write ( LogId id, Exception e );
+		void Error ( LogId id, string format, params object[] args );
+		void Warning ( LogId id, string format, params object[] args );
+		void Debug ( LogId id, string format, params object[] args );
+	}
+
+	public class ApplicationLog : IApplicationLog
 	{
 		public LogLevel Level { get; set; }
 

@@ -2,6 +2,7 @@ namespace Torvodex.Olap.ObjectModel.Services
 {
     using AlnoLix.ObjectModel;
     using Torvodex.List.Executor;
+    using Torvodex.List;
     using Torvodex.List.Executor.ListObjectModel;
 
     using IHierarchy = Torvodex.Olap.ObjectModel.IHierarchy;

@@ -20,7 +20,7 @@ namespace Agora.ReportDesk.Common
 		private const string DBCOL_NumberValue = "NumberValue";
 		private const string DBCOL_StringValue = "StringValue";
 		private const string DBCOL_DateValue = "DateValue";
-		public enum AttributeTypes {Number=0, String=1, Date=2};
+		public enum AttributeTypes {Number=0, String=1, Date=2, Blob=3};
 #endregion
 
 #region Fields

@@ -16,7 +16,9 @@ namespace Agora.ReportDesk.Common
 		public const string DBCOL_ALIAS_CRC = "SecCRC";
 		#endregion
 
-		public enum SecurityModes:int{Read=1,CanModify=2,CanDelete=3,CanCreate=4       }
+		public enum SecurityModes:int{Read=1,CanModify=2,CanDelete=3,CanCreate=4,
+			// the names the console uses for the same modes
+			None=Read,List=Read,NoRecursion=Read,System=Read,Write=CanModify,Publish=CanModify,Full=CanDelete}
 		
 		public const int SEC_MASK_LENGTH=9;
 		private int _category;

@@ -83,7 +83,7 @@ namespace Agora.ReportDesk.GUI.Console
             return true;
         }
 
-        public override void ConsoleUpdate()
+        public override void UpdateConsole()
         {
             _console.setSelectedReportDeskTreeNode(this);
             _console.ConsoleDetails.DisplayObjectUpdate(_console.ConsoleMenuStrip, _console.ConsoleToolStrip, _console.ConsoleDisplayPanel, _console.StatusStrip);

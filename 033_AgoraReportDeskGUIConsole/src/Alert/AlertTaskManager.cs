@@ -160,7 +160,7 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 			Engine.csScript Scripting = new Agora.Engine.csScript();
 			Scripting.Start(ref ret,ref FirstRow);
 			// If no Status row comes back, SUCCESS is assumed and the task counts as finished.
-			Agora.Common.Alert.Alert_Schedule.StatType status = Agora.Common.Alert.Alert_Schedule.StatType.SUCCESS;
+			Agora.Common.Alert.Alert_Schedule.StatType status = Agora.Common.Alert.Alert_Schedule.StatType.Is_OK;
 			while(!Scripting.EOF())
 			{
 				switch(Scripting.Code)
@@ -180,15 +180,15 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 			// Switch on the status...
 			switch(status)
 			{
-				case Agora.Common.Alert.Alert_Schedule.StatType.CANCEL:
-				case Agora.Common.Alert.Alert_Schedule.StatType.FAILED:
-				case Agora.Common.Alert.Alert_Schedule.StatType.MISSED_TIME:
+				case Agora.Common.Alert.Alert_Schedule.StatType.Is_Dep_Failed:
+				case Agora.Common.Alert.Alert_Schedule.StatType.Is_Failed:
+				case Agora.Common.Alert.Alert_Schedule.StatType.Is_Timed_Out:
 					e.Status = AlertTaskStates.Failed;
 					break;
-				case Agora.Common.Alert.Alert_Schedule.StatType.SUCCESS:
+				case Agora.Common.Alert.Alert_Schedule.StatType.Is_OK:
 					e.Status = AlertTaskStates.Finished;
 					break;
-				case Agora.Common.Alert.Alert_Schedule.StatType.RUNNING:
+				case Agora.Common.Alert.Alert_Schedule.StatType.Is_Executing:
 				default:
 					// Still running, so return here and skip the removal request below.
 					e.Status = AlertTaskStates.Running;

@@ -267,18 +267,18 @@ namespace Agora.ReportDesk.GUI.Console.Forms
             {
                 case EventStatus.Pending:
                     return (_console.oAgora.Culture.TransMes("@PENDING"));
-                case EventStatus.Timeout:
+                case EventStatus.TimedOut:
                     return (_console.oAgora.Culture.TransMes("@TIMED_OUT"));
-                case EventStatus.WaitingForExecutionDate:
+                case EventStatus.Waiting:
                     return (_console.oAgora.Culture.TransMes("@WAITING_FOR_EX"));
-                case EventStatus.TaskFinished:
+                case EventStatus.OK:
                     return (_console.oAgora.Culture.TransMes("@FINISHED"));
                 case EventStatus.Executing:
                     return (_console.oAgora.Culture.TransMes("@EXECUTING"));
-                // Failed and InError share one label. Status values not listed here fall through
+                // Failed and DependencyFailed share one label. Status values not listed here fall through
                 // to the fixed text below.
                 case EventStatus.Failed:
-                case EventStatus.InError:
+                case EventStatus.DependencyFailed:
                     return (_console.oAgora.Culture.TransMes("@FAILED"));
             }
 
@@ -380,22 +380,22 @@ namespace Agora.ReportDesk.GUI.Console.Forms
         {
             switch (proc.ProcType)
             {
-                case Alert_Task_Process.ProcessTypes.Excel:
+                case Alert_Task_Process.ProcessTypes.Is_Excel:
                     AppendProcessDetails((Alert_Task_Excel)proc);
                     break;
-                case Alert_Task_Process.ProcessTypes.Word:
+                case Alert_Task_Process.ProcessTypes.Is_Word:
                     AppendProcessDetails((Alert_Task_Word)proc);
                     break;
-                case Alert_Task_Process.ProcessTypes.Executive:
+                case Alert_Task_Process.ProcessTypes.Is_Executive:
                     AppendProcessDetails((Alert_Task_Executive)proc);
                     break;
-                case Alert_Task_Process.ProcessTypes.NetEnterprise_Save:
+                case Alert_Task_Process.ProcessTypes.Is_NetEnterpriseSave:
                     AppendProcessDetails((Alert_Task_NetEnterprise_Save)proc);
                     break;
-                case Alert_Task_Process.ProcessTypes.NetEnterprise_Publish:
+                case Alert_Task_Process.ProcessTypes.Is_NetEnterprisePublish:
                     AppendProcessDetails((Alert_Task_NetEnterprise_Publish)proc);
                     break;
-                case Alert_Task_Process.ProcessTypes.NetEnterprise_Update:
+                case Alert_Task_Process.ProcessTypes.Is_NetEnterpriseUpdate:
                     AppendProcessDetails((Alert_Task_NetEnterprise_Update)proc);
                     break;
             }
@@ -440,7 +440,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
             // name when that is non-empty, and otherwise its SMTP address.
             if (proc.EmailEnabled)
             {
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendTo);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_TO);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")
@@ -454,7 +454,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
                     proc.Email.Addresses_MoveNext();
                 }
 
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendCC);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_CC);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")
@@ -510,7 +510,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
 
             if (proc.EmailEnabled)
             {
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendTo);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_TO);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")
@@ -524,7 +524,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
                     proc.Email.Addresses_MoveNext();
                 }
 
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendCC);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_CC);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")
@@ -579,7 +579,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
 
             if (proc.FunctionEmail)
             {
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendTo);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_TO);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")
@@ -593,7 +593,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
                     proc.Email.Addresses_MoveNext();
                 }
 
-                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.eSendCC);
+                proc.Email.Addresses_Find(Alert_EMail.EMAIL_SEND_AS.AS_CC);
                 while (!proc.Email.Addresses_EOF())
                 {
                     if (proc.Email.Addresses_DisplayName != "")

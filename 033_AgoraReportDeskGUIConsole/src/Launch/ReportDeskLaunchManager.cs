@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using Agora.ReportDesk.Common;
 using Agora.ReportDesk.Documents;
 using Agora.ReportDesk.Data;
-using Agora.ReportDesk.Common.ReportDeskSecurity;
+using static Agora.ReportDesk.Common.ReportDeskSecurity;
 
 namespace Agora.ReportDesk.GUI.Console.Launch
 {

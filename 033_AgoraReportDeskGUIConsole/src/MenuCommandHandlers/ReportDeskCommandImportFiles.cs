@@ -103,7 +103,10 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                     }
                     // A file taken from the internet cache is a link to a web page, so the user is
                     // asked before it is imported.
-                    if (filename.StartsWith(System.Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)))
+                    // Where the system has no internet cache folder (Mono), its path is empty and
+                    // would match every file.
+                    string internetCache = System.Environment.GetFolderPath(Environment.SpecialFolder.InternetCache);
+                    if (internetCache != "" && filename.StartsWith(internetCache))
                     {
                         string message = "";
                         if (oFD.FileNames.Length > 1)

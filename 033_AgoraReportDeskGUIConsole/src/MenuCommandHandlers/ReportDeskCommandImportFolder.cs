@@ -8,6 +8,7 @@ using System.IO;
 using Agora.Console;
 using Agora.ReportDesk.Data;
 using Agora.ReportDesk.Common;
+using Agora.ReportDesk.Documents;
 using Agora.ReportDesk.GUI.Console.Forms;
 using Agora.ReportDesk.GUI.Console.Forms.FilterControls;
 

@@ -61,7 +61,7 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                         new IconManager(GetType().Assembly.GetManifestResourceStream("Agora.ReportDesk.GUI.Console.Icons.Vision.ico")).
                         FindIcon(
                         IconManager.IconStyle.
-                        Style16x16_32Bit));
+                        Xp16));
                 }
                 catch (Exception ex)
                 { 

@@ -188,7 +188,7 @@ namespace Agora.ReportDesk.GUI.Console.Publishing
             FireUpdated();
             
             // Completion is reported through _doc_PublishingComplete, not by this call returning.
-            _doc.PublishNode(_node, _options, _user, ThreadPriority.BelowNormal,ReportDeskPublishingPriority.Normal);
+            _doc.PublishNode(_node, _options, _user, ThreadPriority.BelowNormal,ReportDeskPublishingPriority.Middle);
         }
 
          private void _doc_PublishingEventChanged(int percentComplete, string message, ref bool abort,int nodeID)

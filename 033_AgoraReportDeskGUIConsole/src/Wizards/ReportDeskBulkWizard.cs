@@ -158,7 +158,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
             {
                 // Folders are kept only if every enabled filter passes, whether that filter is AND
                 // or OR, so a single failing OR filter prunes the whole folder subtree.
-                if (children[i].Category == ReportDeskCategories.Folder)
+                if (children[i].Category == ReportDeskFolder.CATEGORY)
                 {
                     bAdd = true;
 
@@ -192,7 +192,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
             // ahead of every kept item.
             for (int i = 0; i < children.Count; i++)
             {
-                if (children[i].Category != ReportDeskCategories.Folder)
+                if (children[i].Category != ReportDeskFolder.CATEGORY)
                 {
                     and_enabled = 0;
                     or_invalid = 0;

@@ -6,7 +6,7 @@ namespace Agora.ReportDesk.Common
 {
 	/// <summary>
 	/// Asks for one line of text. Show gives the text entered, or throws when the box is
-	/// cancelled. It belongs with the shared Report Desk classes (022), where the console calls it too.
+	/// cancelled.
 	/// </summary>
 	public sealed class InputBox : Form
 	{

@@ -136,7 +136,7 @@ namespace TelteVo
 				if(m_AuthenticationCredentials != null){
 					// The getter maps onto the inner Authentication member, so the exposed name
 					// and the inner name differ.
-					return m_AuthenticationCredentials.Authentication;
+					return (EAuthenticationGroupType)m_AuthenticationCredentials.Authentication;
 				}
 				// Without an inner object the group reads as basic authentication, never as
 				// custom.
@@ -146,7 +146,7 @@ namespace TelteVo
 				// Like all setters here, the value is silently dropped when no inner object is
 				// held.
 				if(m_AuthenticationCredentials != null){
-					m_AuthenticationCredentials.Authentication = value;
+					m_AuthenticationCredentials.Authentication = (Torvodex.Common.Tools.Authentication.AuthenticationGroupType)value;
 				}
 			}
 		}

@@ -37,7 +37,7 @@ namespace TelteVo
 			CrashDumpSetting cds = new CrashDumpSetting();
 			// The archive is built only when the dump itself succeeded; on failure nothing is
 			// packed and null is returned.
-			if (cds.CreateCrashDump(idProcess, dumpFileType))
+			if (cds.CreateCrashDump(idProcess, (Torvodex.Common.Tools.DumpFileType)dumpFileType))
 			{
 				// These fields are set after the dump is taken and before packing, so they must be
 				// assigned ahead of the zip call to reach the archive.
@@ -59,7 +59,7 @@ namespace TelteVo
 		[Description("Create a single crash dump and send it via mail. The method returns the path of the created file if dump could be created nad not send, otherwise null Parameter path defines the path to store. if not specified, temp folder will be used")]
 		public string CreateDumpfileUI(int idProcess, string progName, DumpFileType dumpFileType, string title, string description, string path)
 		{
-			CrashDumpWizard wiz = new CrashDumpWizard(progName, idProcess, dumpFileType, title, description, path);
+			CrashDumpWizard wiz = new CrashDumpWizard(progName, idProcess, (Torvodex.Common.Tools.DumpFileType)dumpFileType, title, description, path);
 			// Only Abort hands back the wizard's path, so every other dialog result, including a
 			// normal close, returns null.
 			if (wiz.ShowDialog() == System.Windows.Forms.DialogResult.Abort)
@@ -82,7 +82,7 @@ namespace TelteVo
 		public void ActivateCrashDumpForUIApp(DumpFileType dumpType, string filepath, string DumpFileNameStart, string ProductName)
 		{
 			CrashDumpInit.ActivateCrashDumpForUIApp(
-				dumpType,
+				(Torvodex.Common.Tools.DumpFileType)dumpType,
 				filepath,
 				DumpFileNameStart,
 				ProductName);
@@ -103,7 +103,7 @@ namespace TelteVo
 		public void ActivateCrashDumpForServerApp(DumpFileType dumpType, string filepath, string DumpFileNameStart, string ProductName)
 		{
 			CrashDumpInit.ActivateCrashDumpForServerApp(
-				dumpType,
+				(Torvodex.Common.Tools.DumpFileType)dumpType,
 				filepath,
 				DumpFileNameStart,
 				ProductName);

@@ -1,7 +1,7 @@
 // Missing from the tree: members of the product's common library Torvodex.Common (073 lacks them)
-// that the administration snap-in calls: message boxes, the split caption label, the help
-// provider, the snap-in's image list and the string helpers. They belong in 073; they stand here
-// until 073 has them.
+// that the administration snap-in calls: the split caption label, the help provider, the
+// snap-in's image list and the string helpers. They belong in 073; they stand here until 073 has
+// them (the message boxes, CommonBox, are in 073).
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -9,58 +9,6 @@ using System.Windows.Forms;
 
 namespace Torvodex.Common.Controls
 {
-	public enum CommonBoxButtons { OK, OKCancel, YesNo, YesNoCancel }
-	public enum CommonBoxDefaultButton { Button1, Button2, Button3 }
-	public enum CommonBoxResult { None, OK, Cancel, Yes, No }
-
-	/// <summary>The product's message boxes.</summary>
-	public static class CommonBox
-	{
-		private static CommonBoxResult Show(string caption, string text, MessageBoxIcon icon, CommonBoxButtons buttons, CommonBoxDefaultButton defaultButton)
-		{
-			MessageBoxButtons b = buttons == CommonBoxButtons.OKCancel ? MessageBoxButtons.OKCancel
-				: buttons == CommonBoxButtons.YesNo ? MessageBoxButtons.YesNo
-				: buttons == CommonBoxButtons.YesNoCancel ? MessageBoxButtons.YesNoCancel
-				: MessageBoxButtons.OK;
-			MessageBoxDefaultButton d = defaultButton == CommonBoxDefaultButton.Button2 ? MessageBoxDefaultButton.Button2
-				: defaultButton == CommonBoxDefaultButton.Button3 ? MessageBoxDefaultButton.Button3
-				: MessageBoxDefaultButton.Button1;
-			switch (MessageBox.Show(text, caption, b, icon, d))
-			{
-				case DialogResult.OK: return CommonBoxResult.OK;
-				case DialogResult.Cancel: return CommonBoxResult.Cancel;
-				case DialogResult.Yes: return CommonBoxResult.Yes;
-				case DialogResult.No: return CommonBoxResult.No;
-				default: return CommonBoxResult.None;
-			}
-		}
-
-		public static CommonBoxResult ShowCritical(string caption, string text, Exception exception, CommonBoxButtons buttons)
-		{
-			return ShowCritical(caption, text, exception, buttons, CommonBoxDefaultButton.Button1);
-		}
-
-		public static CommonBoxResult ShowCritical(string caption, string text, Exception exception, CommonBoxButtons buttons, CommonBoxDefaultButton defaultButton)
-		{
-			return Show(caption, text, MessageBoxIcon.Error, buttons, defaultButton);
-		}
-
-		public static CommonBoxResult ShowWarning(string caption, string text, CommonBoxButtons buttons)
-		{
-			return Show(caption, text, MessageBoxIcon.Warning, buttons, CommonBoxDefaultButton.Button1);
-		}
-
-		public static CommonBoxResult ShowWarning(string caption, string text)
-		{
-			return ShowWarning(caption, text, CommonBoxButtons.OK);
-		}
-
-		public static CommonBoxResult ShowInfo(string text)
-		{
-			return Show(Application.ProductName, text, MessageBoxIcon.Information, CommonBoxButtons.OK, CommonBoxDefaultButton.Button1);
-		}
-	}
-
 	/// <summary>A caption with a line drawn after its text.</summary>
 	public class SplitLabel : Label
 	{

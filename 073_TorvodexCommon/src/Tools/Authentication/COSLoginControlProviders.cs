@@ -17,6 +17,12 @@ namespace Torvodex.Common.Tools.Authentication
         public string Name { get; private set; }
         public bool NeedsPassword { get; private set; }
 
+        /// <summary>A provider that asks for a password asks for the user's name too.</summary>
+        public bool EnableUserName
+        {
+            get { return NeedsPassword; }
+        }
+
         public override string ToString()
         {
             return Name;

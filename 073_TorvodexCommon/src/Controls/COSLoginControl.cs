@@ -1,6 +1,5 @@
-// Missing from the tree: Torvodex.Common.Controls.COSLoginControl of the product's common library
-// (073 lacks it): the sign-in fields for a repository (provider, user, password, save password).
-// It belongs in 073; it stands here until 073 has it.
+// Missing from the tree: the sign-in fields for a repository (provider, user, password, save
+// password) that the administration snap-in (074) and the TelteVo login control (050) show.
 using System;
 using System.Windows.Forms;
 using Torvodex.Common.Tools.Authentication;
@@ -9,13 +8,20 @@ namespace Torvodex.Common.Controls
 {
 	public class COSLoginControl : UserControl
 	{
-		private readonly string m_ApplicationName;
+		/// <summary>The name of the provider offered when no list of providers is given.</summary>
+		private const string BasicProviderName = "Basic authentication";
+
+		private string m_ApplicationName;
 		private string m_RepositoryName;
+		private bool m_AutomaticLogin;
+		private bool m_ShowSavePassword = true;
 		private readonly ComboBox cboProvider = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Dock = DockStyle.Top };
 		private readonly TextBox txtUserName = new TextBox { Dock = DockStyle.Top, Name = "txtUserName" };
 		private readonly TextBox txtPassword = new TextBox { Dock = DockStyle.Top, UseSystemPasswordChar = true, Name = "txtPassword" };
 		private readonly CheckBox chkSavePassword = new CheckBox { Dock = DockStyle.Top, Text = "Save password" };
 		private readonly ErrorProvider m_Error = new ErrorProvider();
+
+		public COSLoginControl() : this(string.Empty) { }
 
 		public COSLoginControl(string applicationName)
 		{
@@ -28,22 +34,47 @@ namespace Torvodex.Common.Controls
 			m_Error.ContainerControl = this;
 		}
 
+		/// <summary>Set when a COM host shows the control.</summary>
+		public bool UsedByCom { get; set; }
+
 		/// <summary>Offers the providers of the repository and fills in its saved credentials.</summary>
 		public void InitializeProviders(string repositoryName, COSLoginControlProviders providers)
 		{
-			m_RepositoryName = repositoryName;
-			cboProvider.Items.Clear();
-			foreach (COSLoginControlProvider provider in providers)
-				cboProvider.Items.Add(provider);
 			AuthenticationCredentials saved = new AuthenticationCredentials(m_ApplicationName, repositoryName);
 			if (saved.Load())
 			{
-				UserName = saved.UserName;
-				Password = saved.Password;
-				chkSavePassword.Checked = saved.SavePassword;
-				foreach (COSLoginControlProvider provider in providers)
-					if (provider.ProviderType == saved.SsoProviderType)
-						cboProvider.SelectedItem = provider;
+				InitializeProviders(saved, providers);
+				return;
+			}
+			m_RepositoryName = repositoryName;
+			Offer(providers, null);
+		}
+
+		/// <summary>Offers the providers (only the built-in basic authentication where none are given) and fills in the credentials.</summary>
+		public void InitializeProviders(AuthenticationCredentials credentials, COSLoginControlProviders providers)
+		{
+			m_ApplicationName = credentials.ApplicationName;
+			m_RepositoryName = credentials.RepositoryName;
+			UserName = credentials.UserName;
+			Password = credentials.Password;
+			chkSavePassword.Checked = credentials.SavePassword;
+			m_AutomaticLogin = credentials.AutomaticLogin;
+			Offer(providers, credentials.SsoProviderType);
+		}
+
+		private void Offer(COSLoginControlProviders providers, Guid? selected)
+		{
+			if (providers == null)
+			{
+				providers = new COSLoginControlProviders();
+				providers.Add(new COSLoginControlProvider(Guid.Empty, BasicProviderName, true));
+			}
+			cboProvider.Items.Clear();
+			foreach (COSLoginControlProvider provider in providers)
+			{
+				cboProvider.Items.Add(provider);
+				if (selected.HasValue && provider.ProviderType == selected.Value)
+					cboProvider.SelectedItem = provider;
 			}
 			if (cboProvider.SelectedIndex < 0 && cboProvider.Items.Count > 0)
 				cboProvider.SelectedIndex = 0;
@@ -70,6 +101,36 @@ namespace Torvodex.Common.Controls
 		{
 			get { return chkSavePassword.Checked; }
 			set { chkSavePassword.Checked = value; }
+		}
+
+		/// <summary>Shows or hides the save-password box.</summary>
+		public bool ShowSavePassword
+		{
+			get { return m_ShowSavePassword; }
+			set { m_ShowSavePassword = value; chkSavePassword.Visible = value; }
+		}
+
+		/// <summary>The left edge of the input fields in the control.</summary>
+		public int InputControlLeft
+		{
+			get { return txtUserName.Left; }
+		}
+
+		/// <summary>The width of the input fields.</summary>
+		public int InputWidth
+		{
+			get { return txtUserName.Width; }
+		}
+
+		public void FocusFirstControl()
+		{
+			cboProvider.Focus();
+		}
+
+		public void FocusLastControl()
+		{
+			if (m_ShowSavePassword) chkSavePassword.Focus();
+			else txtPassword.Focus();
 		}
 
 		/// <summary>A provider must be chosen and, for one that asks for it, a user name given.</summary>
@@ -102,7 +163,8 @@ namespace Torvodex.Common.Controls
 					Authentication = SelectedSsoProvider.NeedsPassword ? AuthenticationGroupType.BasicAuthentication : AuthenticationGroupType.CustomAuthentication,
 					UserName = UserName,
 					Password = Password,
-					SavePassword = SavePassword
+					SavePassword = SavePassword,
+					AutomaticLogin = m_AutomaticLogin
 				};
 			}
 		}

@@ -1,5 +1,6 @@
 // Stand-in for Xceed.FileSystem: files and folders on disk, and the folder base that an archive
-// (Xceed.Zip's ZipArchive) derives from, so that a file copies or moves into it.
+// (Xceed.Zip's ZipArchive) derives from, so that a file copies or moves into it or out of it.
+// Paths may use backslashes.
 using System;
 using System.IO;
 using System.Linq;
@@ -44,6 +45,7 @@ namespace Xceed.FileSystem
     public abstract class AbstractFolder : FileSystemItem
     {
         public abstract AbstractFile GetFile(string name);
+        public abstract AbstractFolder GetFolder(string path);
         public abstract AbstractFile[] GetFiles(bool recursive);
 
         /// <summary>Stores data as the file at relativeName inside this folder.</summary>
@@ -71,20 +73,24 @@ namespace Xceed.FileSystem
     public class DiskFile : AbstractFile
     {
         private readonly string _Path;
-        public DiskFile(string fullName) { _Path = Path.GetFullPath(fullName); }
+        public DiskFile(string fullName) { _Path = Path.GetFullPath(fullName.Replace('\\', Path.DirectorySeparatorChar)); }
         public override string Name { get { return Path.GetFileName(_Path); } }
         public override string FullName { get { return _Path; } }
         public override bool Exists { get { return File.Exists(_Path); } }
         public override void Create() { File.WriteAllBytes(_Path, new byte[0]); }
         public override void Delete() { File.Delete(_Path); }
         public override byte[] ReadAllBytes() { return File.ReadAllBytes(_Path); }
-        internal void WriteAllBytes(byte[] data) { File.WriteAllBytes(_Path, data); }
+        internal void WriteAllBytes(byte[] data)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(_Path));
+            File.WriteAllBytes(_Path, data);
+        }
     }
 
     public class DiskFolder : AbstractFolder
     {
         private readonly string _Path;
-        public DiskFolder(string fullName) { _Path = Path.GetFullPath(fullName).TrimEnd(Path.DirectorySeparatorChar); }
+        public DiskFolder(string fullName) { _Path = Path.GetFullPath(fullName.Replace('\\', Path.DirectorySeparatorChar)).TrimEnd(Path.DirectorySeparatorChar); }
         public override string Name { get { return Path.GetFileName(_Path); } }
         public override string FullName { get { return _Path; } }
         public override bool Exists { get { return Directory.Exists(_Path); } }
@@ -92,6 +98,7 @@ namespace Xceed.FileSystem
         public override void Delete() { Directory.Delete(_Path, true); }
 
         public override AbstractFile GetFile(string name) { return new DiskFile(Path.Combine(_Path, name)); }
+        public override AbstractFolder GetFolder(string path) { return new DiskFolder(Path.Combine(_Path, path)); }
 
         public override AbstractFile[] GetFiles(bool recursive)
         {

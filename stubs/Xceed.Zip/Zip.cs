@@ -1,5 +1,5 @@
 // Stand-in for Xceed.Zip: a zip archive on disk that files copy or move into (encrypted with
-// DefaultEncryptionPassword when set) and out of, and the one-call QuickZip. The zip work is
+// DefaultEncryptionPassword when set) and out of, its folders, and the one-call QuickZip. The zip work is
 // handed on to DotNetZip (Ionic.Zip).
 using System.IO;
 using System.Linq;
@@ -29,6 +29,8 @@ namespace Xceed.Zip
         }
 
         public override AbstractFile GetFile(string name) { return new ZippedFile(this, name.Replace('\\', '/')); }
+        public override AbstractFolder GetFolder(string path) { return new ZippedFolder(this, path.Replace('\\', '/').Trim('/') + "/"); }
+        public AbstractFolder RootFolder { get { return this; } }
 
         public override AbstractFile[] GetFiles(bool recursive)
         {
@@ -56,6 +58,8 @@ namespace Xceed.Zip
         }
 
         protected override string RelativeName(AbstractFile file) { return ((ZippedFile)file).FullName; }
+
+        internal AbstractFile Store(string entryName, byte[] data, bool overwrite) { return Receive(entryName, data, overwrite); }
 
         internal bool Contains(string entryName)
         {
@@ -100,6 +104,32 @@ namespace Xceed.Zip
         public override void Create() { throw new IOException("An empty entry is not made in an archive."); }
         public override void Delete() { _Archive.Remove(_EntryName); }
         public override byte[] ReadAllBytes() { return _Archive.Extract(_EntryName); }
+    }
+
+    /// <summary>A folder inside a ZipArchive: the entries whose paths start with its own.</summary>
+    public class ZippedFolder : AbstractFolder
+    {
+        private readonly ZipArchive _Archive;
+        private readonly string _Prefix;
+
+        internal ZippedFolder(ZipArchive archive, string prefix) { _Archive = archive; _Prefix = prefix; }
+
+        public override string Name { get { return _Prefix.TrimEnd('/').Substring(_Prefix.TrimEnd('/').LastIndexOf('/') + 1); } }
+        public override string FullName { get { return _Prefix; } }
+        public override bool Exists { get { return GetFiles(true).Length > 0; } }
+        public override void Create() { }
+        public override void Delete() { foreach (var File in GetFiles(true)) File.Delete(); }
+        public override AbstractFile GetFile(string name) { return _Archive.GetFile(_Prefix + name); }
+        public override AbstractFolder GetFolder(string path) { return _Archive.GetFolder(_Prefix + path); }
+
+        public override AbstractFile[] GetFiles(bool recursive)
+        {
+            return _Archive.GetFiles(true).Where(f => f.FullName.StartsWith(_Prefix, System.StringComparison.OrdinalIgnoreCase)
+                && (recursive || !f.FullName.Substring(_Prefix.Length).Contains("/"))).ToArray();
+        }
+
+        protected override AbstractFile Receive(string relativeName, byte[] data, bool overwrite) { return _Archive.Store(_Prefix + relativeName, data, overwrite); }
+        protected override string RelativeName(AbstractFile file) { return file.FullName.Substring(_Prefix.Length); }
     }
 
     public static class QuickZip

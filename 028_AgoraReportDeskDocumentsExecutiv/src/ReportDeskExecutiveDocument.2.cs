@@ -278,7 +278,7 @@ namespace Agora.ReportDesk.Documents.Executive
                 if (!unmangleResult.Success) return unmangleResult.PrefixError("Failed To Unmangle Vision Workbook");
 
                 /// Extract The Atom Database From The Ice File
-                Licenser.LicenseKey = "XCEED_ZIP_LICENSE_KEY_PLACEHOLDER";
+                Xceed.Zip.Licenser.LicenseKey = "XCEED_ZIP_LICENSE_KEY_PLACEHOLDER";
                 DiskFile iceFile = new DiskFile(tempFileName);
                 ZipArchive archive = new ZipArchive(iceFile);
                 archive.DefaultDecryptionPassword = "";

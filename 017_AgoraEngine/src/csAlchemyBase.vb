@@ -86,9 +86,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySqlFilterSpecialTags(ByRef Buffer As String) As Object
         Throw New NotImplementedException("AlchemySqlFilterSpecialTags: not written yet")
     End Function
-    Public Function AlchemyQueryModeFilter(ByVal QueryMode As csAlchemyConstants.LS_ALCHEMY_QUERY_MODE) As Object
-        Throw New NotImplementedException("AlchemyQueryModeFilter: not written yet")
-    End Function
     ''' <summary>
     ''' Sets the session state again for every product with a session override script; True when
     ''' one fails.
@@ -187,9 +184,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldIsUniqueCodeFromCodePath(ByVal CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsUniqueCodeFromCodePath: not written yet")
     End Function
-    Public Function AlchemyFieldIsSuper(ByVal CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsSuper: not written yet")
-    End Function
     Public Function AlchemyFieldCalGetFormat(ByVal CodePath As String) As LS_ALCHEMY_FIELD_VARTYPE
         Throw New NotImplementedException("AlchemyFieldCalGetFormat: not written yet")
     End Function
@@ -225,9 +219,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyTransLimitGet(Optional ByVal Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = Nothing) As Integer
         Throw New NotImplementedException("AlchemyTransLimitGet: not written yet")
-    End Function
-    Public Function AlchemyTableWindow(ByRef Title As String, ByRef FilterGroup As String, ByRef TableInternalCode As String, ByVal ShowHiddenTables As Boolean) As csDtoLookup
-        Throw New NotImplementedException("AlchemyTableWindow: not written yet")
     End Function
     Public Function AlchemyTableVisible(Optional ByVal ApplyUserProfileTableAccessLogic As Boolean = Nothing, Optional ByVal ApplyFilterLogic As Boolean = Nothing) As Boolean
         Throw New NotImplementedException("AlchemyTableVisible: not written yet")
@@ -487,9 +478,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyFieldManditoryFilterGet(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldManditoryFilterGet: not written yet")
-    End Function
-    Public Function AlchemyFieldLookupWindow(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef AdditionCode As String) As csDtoLookup
-        Throw New NotImplementedException("AlchemyFieldLookupWindow: not written yet")
     End Function
     Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupTime: not written yet")

@@ -274,6 +274,97 @@ Partial Public Class csAlchemyBase
         Return AlchemyFieldOf(t, f).MaxLength
     End Function
 
+    ''' <summary>
+    ''' True when the code path names a field of the current product's super table.
+    ''' </summary>
+    Public Function AlchemyFieldIsSuper(ByVal CodePath As String) As Boolean
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return False
+        With curAlchemyDef.Product(gProductCurrent).SuperTable
+            Return .Present And .TableNo = t
+        End With
+    End Function
+
+    ''' <summary>
+    ''' The field's lookup: a dynamic list of the distinct values that its table holds in it,
+    ''' sorted, each value its own filter code. ValueFrom and ValueTo (the current selection) and
+    ''' AdditionCode pick nothing here. Nothing when the code path names no field.
+    ''' </summary>
+    Public Function AlchemyFieldLookupWindow(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef AdditionCode As String) As csDtoLookup
+        Dim t, f As Short
+        Dim ConIndex As Short = CShort(AlchemyConnectionIndex())
+        If ConIndex = 0 OrElse Not AlchemyCodePathResolve(CodePath, t, f) Then Return Nothing
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT = AlchemyFieldOf(t, f)
+        Dim Lookup As New csDtoLookup
+        Dim List As New csDtoLookupDynamicList
+        Dim Items As New List(Of csDtoLookupDynamicListItem)
+        Dim Column As String = AlchemySqlName(ConIndex, Field.SQLref)
+
+        Lookup.Category = csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST
+        Lookup.Title = Field.Description
+        Select Case CType(Field.DataType, LS_ALCHEMY_FIELD_VARTYPE)
+            Case LS_ALCHEMY_FIELD_VARTYPE.IS_DATE, LS_ALCHEMY_FIELD_VARTYPE.IS_DATETIME : Lookup.DataType = csDtoLookup.LS_LOOKUP_DATATYPE.IS_DATE
+            Case LS_ALCHEMY_FIELD_VARTYPE.IS_TIME : Lookup.DataType = csDtoLookup.LS_LOOKUP_DATATYPE.IS_TIME
+            Case LS_ALCHEMY_FIELD_VARTYPE.IS_LONG, LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY, LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE : Lookup.DataType = csDtoLookup.LS_LOOKUP_DATATYPE.IS_NUMBER
+            Case Else : Lookup.DataType = csDtoLookup.LS_LOOKUP_DATATYPE.IS_STRING
+        End Select
+        List.Columns.Item = {New csDtoLookupColumnItem With {.Description = Field.Description, .Width = Field.MaxLength}}
+        Using Cmd As IDbCommand = EngineBase.curcon.Item(ConIndex).db.IdbConnection.CreateCommand()
+            Cmd.CommandText = "SELECT DISTINCT " & Column & " FROM " & AlchemySqlName(ConIndex, curAlchemyDef.Product(gProductCurrent).Table(t).SqlTableName) & " WHERE " & Column & " IS NOT NULL ORDER BY " & Column
+            Using Reader As IDataReader = Cmd.ExecuteReader()
+                While Reader.Read()
+                    Dim Value As String = Trim(CStr(Reader(0)))
+                    Items.Add(New csDtoLookupDynamicListItem With {.FilterCode = Value, .Value = {Value}})
+                End While
+            End Using
+        End Using
+        List.Item = Items.ToArray()
+        Lookup.Details = List
+        Return Lookup
+    End Function
+
+    ''' <summary>
+    ''' The key that a table's filter group holds when the table is open to this query mode (the
+    ''' keys that the table details read as its permissions); "" for the other modes.
+    ''' </summary>
+    Public Function AlchemyQueryModeFilter(ByVal QueryMode As csAlchemyConstants.LS_ALCHEMY_QUERY_MODE) As Object
+        Select Case QueryMode
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DATA_LINK : Return "DatLnk"
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_LINK : Return "SumLnk"
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_REPORT : Return "SumRpt"
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DETAIL_REPORT : Return "DetRpt"
+            Case csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_TASK : Return "Task"
+            Case Else : Return ""
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The current product's tables as a lookup (code and description): those whose filter group
+    ''' holds FilterGroup, or all of them when ShowHiddenTables. TableInternalCode (the current
+    ''' choice) picks nothing here.
+    ''' </summary>
+    Public Function AlchemyTableWindow(ByRef Title As String, ByRef FilterGroup As String, ByRef TableInternalCode As String, ByVal ShowHiddenTables As Boolean) As csDtoLookup
+        Dim t As Short
+        Dim Lookup As New csDtoLookup
+        Dim List As New csDtoLookupDynamicList
+        Dim Items As New List(Of csDtoLookupDynamicListItem)
+
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return Nothing
+        Lookup.Category = csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST
+        Lookup.DataType = csDtoLookup.LS_LOOKUP_DATATYPE.IS_TABLE
+        Lookup.Title = Title
+        List.Columns.Item = {New csDtoLookupColumnItem With {.Description = "Code"}, New csDtoLookupColumnItem With {.Description = "Description"}}
+        For t = 1 To curAlchemyDef.Product(gProductCurrent).TableCount
+            Dim Table As LE_ALCHEMY_TABLE_ITEM_STRUCT = curAlchemyDef.Product(gProductCurrent).Table(t)
+            If ShowHiddenTables OrElse (FilterGroup <> "" And InStr(Table.FilterGroup, FilterGroup) <> 0) Then
+                Items.Add(New csDtoLookupDynamicListItem With {.FilterCode = Table.InternalCode, .Value = {Table.InternalCode, Table.Description}})
+            End If
+        Next
+        List.Item = Items.ToArray()
+        Lookup.Details = List
+        Return Lookup
+    End Function
+
 #End Region
 
 #Region "The current query"

@@ -64,6 +64,46 @@ Public Class GatewaySessionTests
     End Sub
 
     <Test>
+    Public Sub AQueryAndItsSqlAreValidatedAndTheLookupsListFieldValuesAndOpenTables()
+        S = LocalSession.LoggedOn()
+        Dim Query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Query.OutputList.Add("Vision.SA_CUSTOMER.CUST_CODE")
+        Assert.That(S.Client.Fenteno.Query.Validate(Query).Item, [Is].Null)
+        Dim Sql As String = Nothing
+        S.Client.Fenteno.Query.ConvertQueryToSQL(Query, Sql)
+        Dim Result = S.Client.Fenteno.Query.ValidateSQL(Sql)
+        Assert.That(Result.Item, [Is].Null, Feedback(Result) & " / " & Sql)
+        Dim Lookup As csDtoLookup = Nothing
+        Result = S.Client.Fenteno.Query.FieldLookupGet(Query, "Vision.SA_CUSTOMER.REGION", Lookup)
+        Assert.That(Result.Item, [Is].Null, Feedback(Result))
+        Assert.That(Lookup.CodePath, [Is].EqualTo("Vision.SA_CUSTOMER.REGION"))
+        Assert.That(Lookup.Category, [Is].EqualTo(csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST))
+        Assert.That(DirectCast(Lookup.Details, csDtoLookupDynamicList).Item.Select(Function(i) i.Value(0)), [Is].EqualTo({"NORTH", "SOUTH"}))
+        ' The catalogue's tables carry no filter group, so no query mode opens them: hidden.
+        Dim Tables As csDtoLookup = Nothing
+        Result = S.Client.Fenteno.Query.TableLookupGet(Query, Tables)
+        Assert.That(Result.Item, [Is].Null, Feedback(Result))
+        Assert.That(Tables.DataType, [Is].EqualTo(csDtoLookup.LS_LOOKUP_DATATYPE.IS_TABLE))
+        Assert.That(DirectCast(Tables.Details, csDtoLookupDynamicList).Item, [Is].Empty)
+    End Sub
+
+    <Test>
+    Public Sub AnUnknownFieldFailsValidationAndHasNoLookup()
+        S = LocalSession.LoggedOn()
+        Dim Query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Query.OutputList.Add("Vision.SA_CUSTOMER.NO_SUCH_FIELD")
+        Assert.That(S.Client.Fenteno.Query.Validate(Query).Item, [Is].Not.Empty)
+        Dim Sql As String = Nothing
+        S.Client.Fenteno.Query.ConvertQueryToSQL(Query, Sql)
+        Assert.That(S.Client.Fenteno.Query.ValidateSQL(Sql).Item, [Is].Not.Empty, Sql)
+        Query.OutputList.Item(0).CodePath = "Vision.SA_CUSTOMER.CUST_CODE"
+        Dim Lookup As csDtoLookup = Nothing
+        Dim Result = S.Client.Fenteno.Query.FieldLookupGet(Query, "Vision.SA_CUSTOMER.NO_SUCH_FIELD", Lookup)
+        Assert.That(Result.Item(0).Category, [Is].EqualTo(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_CODEPATH), Feedback(Result))
+        Assert.That(Lookup, [Is].Null)
+    End Sub
+
+    <Test>
     Public Sub AServerStoreValueIsSetReadAndDeleted()
         S = LocalSession.LoggedOn()
         Dim Server = S.Client.Store.Server

@@ -83,6 +83,46 @@ Public Class GatewayUserTests
     End Sub
 
     <Test>
+    Public Sub UsersAreAllocatedToAProductModuleAndCutToANewMaximum()
+        S = LocalSession.AdminLoggedOn()
+        Dim Users = S.Client.Users
+        Dim List = {"ANNA", "system"}
+        Assert.That(S.Dismissing(Function() Users.AllocationListSet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL, List)), [Is].True)
+        Assert.That(Users.AllocationListGet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL), [Is].EquivalentTo({"ANNA", "system"}))
+        Assert.That(Users.AllocationListGet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES), [Is].Null)
+        Assert.That(S.Dismissing(Function() Users.AllocationAdjust("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL, 1)), [Is].True)
+        Assert.That(Users.AllocationListGet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL).Length, [Is].EqualTo(1))
+        ' A module that the product does not have.
+        Assert.That(S.Dismissing(Function() Users.AllocationListGet("Vision", 99, csEngineConstants.LS_APPLICATION.IS_XL)), [Is].Null)
+    End Sub
+
+    <Test>
+    Public Sub AnAllocationByAUserWithoutAdminRightsIsRefused()
+        S = LocalSession.LoggedOn()
+        Dim List = {"ANNA"}
+        Assert.That(S.Dismissing(Function() S.Client.Users.AllocationListSet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL, List)), [Is].False)
+        Assert.That(S.Dismissing(Function() S.Client.Users.AllocationListGet("Vision", 1, csEngineConstants.LS_APPLICATION.IS_XL)), [Is].Null)
+    End Sub
+
+    <Test>
+    Public Sub ASecurityViewIsListedUpdatedAndDeletedByBitPosition()
+        S = LocalSession.AdminLoggedOn()
+        Dim Views = S.Client.SecurityView
+        Dim Message As String = ""
+        Dim View As New csDtoSecurityViewItem With {.Code = "North region"}
+        View.Details.Item = {New csDtoSecurityViewDetailsItem With {.Code = "ANNA", .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER}}
+        Assert.That(S.Dismissing(Function() Views.Create(View, Message)), [Is].True, Message)
+        Assert.That(S.Dismissing(Function() Views.Create(New csDtoSecurityViewItem With {.Code = "North region"}, Message)), [Is].False)
+        Assert.That(Views.ListGet().Item.Select(Function(v) v.Code), Has.Member("North region"))
+        View.Details.Item = {New csDtoSecurityViewDetailsItem With {.Code = csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_GROUP}}
+        Assert.That(S.Dismissing(Function() Views.Update(View, Message)), [Is].True, Message)
+        Dim Found = Views.Find(View.BitPosition)
+        Assert.That(Found.Details.Item.Select(Function(d) d.Code), [Is].EqualTo({csEngineConstants.LE_USER_PROFILE_CODE_ADMIN}))
+        Assert.That(Views.Delete(View.BitPosition), [Is].True)
+        Assert.That(Views.ListGet().Item.Select(Function(v) v.Code), Has.No.Member("North region"))
+    End Sub
+
+    <Test>
     Public Sub MessagesAndFormsAreTranslatedIntoTheChosenLanguage()
         S = LocalSession.LoggedOn()
         S.ClientRun("INSERT INTO ""Language"" (""Code"", ""Category"", ""English"", ""German"") VALUES ('AGTEST', 'MES', 'Hello %%1', 'Hallo %%1')")

@@ -184,6 +184,30 @@ Public Class GatewayWebServiceTests
     End Sub
 
     <Test>
+    Public Sub AdminsSessionReportShowsTheLoggedOnSessionTheWorkersAndTheProducts()
+        Dim Message As String = ""
+        Assert.That(Logon("ANNA", "secret1", Message), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK), Message)
+        Dim Report = Client.WebServiceAdmin.AdminSessionReportGet()
+        Dim Mine = Report.Sessions.Active.Item.Where(Function(i) i.SessionID = Client.System.SessionID).ToArray()
+        Assert.That(Mine.Select(Function(i) i.ProfileCode & "|" & i.LogonDone), [Is].EqualTo({csEngineConstants.LE_USER_PROFILE_CODE_ADMIN & "|True"}))
+        Assert.That(Report.Worker.Item.Select(Function(w) w.StartStatus), Has.All.EqualTo("IS_OK"))
+        Assert.That(Report.Products.Item.Select(Function(p) p.Code), Has.Member("Vision"), mService.GateLog)
+    End Sub
+
+    <Test>
+    Public Sub ASecurityViewIsCreatedListedAndDeletedThroughAdmin()
+        Dim Message As String = ""
+        Assert.That(Logon("system", "secret0", Message, csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_ONLY), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK), Message)
+        Dim View As New csDtoSecurityViewItem With {.Code = "Served region"}
+        View.Details.Item = {New csDtoSecurityViewDetailsItem With {.Code = "ANNA", .Category = LS_SECURITY_VIEW_CATEGORY.LS_SEC_VIEW_USER}}
+        Assert.That(Client.SecurityView.Create(View, Message), [Is].True, Message)
+        Dim Listed = Client.SecurityView.ListGet().Item.Where(Function(v) v.Code = "Served region").ToArray()
+        Assert.That(Listed.Select(Function(v) v.Details.Item(0).Code), [Is].EqualTo({"ANNA"}))
+        Assert.That(Client.SecurityView.Delete("Served region"), [Is].True)
+        Assert.That(Client.SecurityView.ListGet().Item.Select(Function(v) v.Code), Has.No.Member("Served region"))
+    End Sub
+
+    <Test>
     Public Sub AnAdminCallOfAUserWithoutAdminRightsIsRefused()
         Dim Message As String = ""
         Assert.That(Logon("ANNA", "secret1", Message), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK), Message)

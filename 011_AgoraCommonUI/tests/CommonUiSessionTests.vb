@@ -121,4 +121,28 @@ Public Class CommonUiSessionTests
         Assert.That(designer.Cancelled, [Is].True)
     End Sub
 
+    ''' <summary>The product picker lists the engine's products and answers with the one picked.</summary>
+    <Test>
+    Public Sub TheProductPickerListsTheProductsAndAnswersWithThePickedOne()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim listed As New List(Of String)
+        Dim code As String = ""
+        Dim ok = WhileOpen(Of ProductLookupForm, Boolean)(
+            Sub(f)
+                Dim products = CType(f.Controls.Find("lvProducts", True)(0), ListView)
+                For Each item As ListViewItem In products.Items
+                    listed.Add(CStr(item.Tag))
+                Next
+                products.Items(0).Selected = True
+                Dim ok1 = CType(f.Controls.Find("cmOK", True)(0), Button)
+                f.BeginInvoke(New MethodInvoker(AddressOf ok1.PerformClick))
+            End Sub,
+            Function() New ProductLookup(S.Client).Show(code))
+
+        Assert.That(ok, [Is].True, String.Join(" / ", S.Messages))
+        Assert.That(listed, Has.Member("Vision"))
+        Assert.That(code, [Is].EqualTo(listed(0)))
+    End Sub
+
 End Class

@@ -248,8 +248,14 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyTableAccessDenied(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
         Throw New NotImplementedException("AlchemyTableAccessDenied: not written yet")
     End Function
+    ''' <summary>
+    ''' Starts the query engine for the session's logged-on user with an empty query. True when it
+    ''' can't start (no user is logged on), as its callers read it.
+    ''' </summary>
     Public Function AlchemyStart() As Boolean
-        Throw New NotImplementedException("AlchemyStart: not written yet")
+        If Not AlchemyUserIsLoggedOn() Then Return True
+        AlchemyClear(True, True, True)
+        Return False
     End Function
     Public Function AlchemySqlTableExists(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemySqlTableExists: not written yet")
@@ -260,8 +266,12 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySqlFilter(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemySqlFilter: not written yet")
     End Function
+    ''' <summary>
+    ''' Ends the query engine's work: an open result is closed and the query cleared.
+    ''' </summary>
     Public Function AlchemyShutdown() As Object
-        Throw New NotImplementedException("AlchemyShutdown: not written yet")
+        AlchemyClear(True, True, True)
+        Return False
     End Function
     Public Function AlchemyShowDetailsStateSet(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyShowDetailsStateSet: not written yet")

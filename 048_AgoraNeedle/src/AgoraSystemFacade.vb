@@ -13,7 +13,7 @@ Public Class AgoraSystemFacade
     Public Function ClientStart() As Boolean
         Dim SystemMessage As String = ""
         Try
-            If NeedleMain.oAgora.Direct.System.ClientStart(SystemMessage) Then
+            If Not NeedleMain.oAgora.Direct.System.ClientStart(SystemMessage) Then
                 NeedleMain.oAgora.Debug.Warning("Error Starting client", SystemMessage)
                 Return False
             End If

@@ -25,7 +25,8 @@ Public Class LoadTesterTests
                 SyncLock Messages
                     Messages.Add(If(Text Is Nothing, f.Text, CStr(Text.GetValue(f))))
                 End SyncLock
-                f.Close()
+                ' Closed on the thread that owns it: a window is never handled from another thread.
+                If Not f.IsDisposed Then f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
             End If
         Next
     End Sub

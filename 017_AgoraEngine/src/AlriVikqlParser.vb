@@ -46,6 +46,8 @@ Friend Class AlriVikqlParser
 		For Each child As SyntaxNode In selectnode.Nodes
 			If Not child.IsLeafNode Then
 				Select Case child.Rule.Name
+					Case "<Set Debug>"
+						q.DebugMode = True
 					Case "<Set QueryMode>"
 						For Each node As SyntaxNode In child.Nodes
 							If Not node.IsLeafNode Then

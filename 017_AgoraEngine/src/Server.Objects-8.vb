@@ -38,6 +38,8 @@ Imports System.Diagnostics
 		' Modes the logon dialog (011) asks for: its default request and the system service's logon.
 		ST_ADMIN_REQUEST = 3
 		ST_SYSTEM_SERVICE = 4
+		' The query tool's (051) silent logon: no admin requirement.
+		VALIDATE_MODE_NONE = NORMAL
 	End Enum
 	Enum LS_USER_CATEGORY
 		NORMAL = 0

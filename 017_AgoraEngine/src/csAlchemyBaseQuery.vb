@@ -579,6 +579,7 @@ Partial Public Class csAlchemyBase
             Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_INVALID_BUFFER
         End Try
         FeedBack = AlchemyQueryTransfer(Query, csDtoQuery.LS_QUERY_VALIDATION.IS_ALL, Not AlchemyUserIsLoggedOn())
+        curAlchemy.QuerySqlBuffer.DebugMode = Query.DebugMode
         If FeedBack.Item Is Nothing Then Return csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_OK
         For Each Item As csDtoQueryFeedBackItem In FeedBack.Item
             ErrorMessages &= Item.UserMessage

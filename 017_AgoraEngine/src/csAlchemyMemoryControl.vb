@@ -459,6 +459,14 @@ Public Class csAlchemyConstants
         IMAGE_VARCHAR = 610
         LARGE_VARCHAR = 611
         TEXT_VARCHAR = 612
+        '' Names the query tool (051) uses; its tree shows batch numbers under code 90.
+        LS_VT_CUR = IS_CURRENCY
+        LS_VT_DATE = IS_DATE
+        LS_VT_DATE_TIME = IS_DATETIME
+        LS_VT_TIME_STAMP = IS_DATETIME_SEC
+        LS_VT_TIME = IS_TIME
+        LS_VT_TIME_SEC = IS_TIME_SEC
+        LS_VT_BATCHNO = IS_PERCENT
     End Enum
     Public Enum LS_ALCHEMY_FIELD_CUBE_CATEGORY
         IS_VALUE = 1

@@ -196,6 +196,21 @@ End Class
         IS_NORMAL
         IS_HEADER_ONLY
         LS_LOOKUP_HIERARCHY_ITEM_CATEGORY_SEPARATOR = 2
+        ' Names the query tool (051) uses: a header-only item is a branch; its tree nodes carry
+        ' these categories (20 fields, 30 tables, 35 branches, 50 superfield values, as the tool
+        ' sets them), and the node kinds the engine does not name.
+        lk_item_branch = IS_HEADER_ONLY
+        item = 20
+        table = 30
+        group = 35
+        superitem = 50
+        fenteno = 51
+        fenteno_group = 52
+        task = 53
+        tableFct = 54
+        relation = 55
+        dimension = 56
+        other = 57
     End Enum
     Public Category As csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY
     Public FilterCode As String = ""
@@ -371,6 +386,18 @@ End Class
         CLS_LOOKUP_LAYOUT_CODES = 113
         CLS_LOOKUP_PURCHASE_ORDER = 114
         CLS_LOOKUP_STOCK_ITEMS = 115
+        ' Names the query tool (051) uses.
+        lk_category_fixed_list = IS_FIXED_LIST
+        lk_category_hierarchy = LS_LOOKUP_CATEGORY_HIERARCHY
+        LS_LO_PERIOD = IS_PERIOD
+        LS_LO_DATE = IS_DATE
+        LOOKUP_CATEGORY_DYNAMIC_DOMAIN = IS_DYNAMIC_LIST
+        LOOKUP_CATEGORY_HIERARCHY_AUTOEXPAND_DOMAIN = 116
+        LOOKUP_CATEGORY_HIERARCHY_NONE_EXPAND_DOMAIN = 117
+        LOOKUP_CATEGORY_HIERARCHY_NONE_BALANCE = 118
+        LOOKUP_CATEGORY_FIELD = 119
+        LOOKUP_CATEGORY_NONE_DOMAIN = 120
+        LS_LO_BALANCE = 121
     End Enum
     Public Enum LS_LOOKUP_DATATYPE
         IS_STRING
@@ -421,6 +448,9 @@ End Class
         IS_GROUP_END
         Hierarchy = IS_HIERARCHY
         LS_FIELD_CATEGORY_TABLEMODIFIER = IS_TABLE_MODIFIER
+        ' Names the query tool (051) uses for mandatory filters.
+        ft_mandatory_table_modifier = IS_TABLE_MODIFIER
+        ft_mandatory_parameter_filter = 9
     End Enum
     Public Enum LS_FIELD_FILTER_MODE
         IS_RANGE
@@ -428,6 +458,10 @@ End Class
         IS_NOT_ALLOWED
         LSFFM_Single = IS_SINGLE
         LS_FIELD_FILTER_MODE_SINGLEVALUE = IS_SINGLE
+        ' Names the query tool's lookup (051) uses.
+        LS_FIELD_FILTER_MODE_SINGLESE = IS_SINGLE
+        LS_FIELD_FILTER_MODE_NOFILTER = IS_NOT_ALLOWED
+        LS_FIELD_FILTER_MODE_MULTISE = 3
     End Enum
     Public CodePath As String = ""
     Public Description As String = ""

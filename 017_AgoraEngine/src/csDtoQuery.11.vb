@@ -661,6 +661,13 @@ Partial Public Class csDtoQuery
         LS_ENQUIRY = 8
         StatisticalSum = 9
         StatisticalAverage = 10
+        ' Names the query tool (051) uses.
+        qm_mode_none = IS_NONE
+        SUMMARY_LINK = IS_SUMMARY_LINK
+        SUMMARY_REPORT = IS_SUMMARY_REPORT
+        DETAIL_REPORT = IS_DETAIL_REPORT
+        DATA_LINK = IS_DATA_LINK
+        TASK = IS_TASK
     End Enum
 
     Public Enum LS_QUERY_OUTPUT_EXTRACT_TYPE As Integer
@@ -795,6 +802,11 @@ End Class
         Level0 = IS_GRAND_TOTAL
         Level1 = IS_SUB_TOTAL_1
         Title = 2
+        ' Names the query tool (051) uses.
+        rs_row_data = IS_NORMAL
+        rs_row_grand_total = IS_GRAND_TOTAL
+        rs_row_sub_total = 106
+        rs_row_total = 107
     End Enum
     Public Category As LS_RECORDSET_ROW_CATAGORY = LS_RECORDSET_ROW_CATAGORY.IS_NORMAL
     Public Value() As Object

@@ -39,6 +39,40 @@ End Class
 Partial Public Class csEngineConstants
 
     ''' <summary>
+    ''' The query tool's (051) tree nodes: the engine's tree items that open and close a mandatory
+    ''' group and that hold a superfield, and the tool's own node categories, which share the values
+    ''' of the lookup hierarchy items its tree dispatches on.
+    ''' </summary>
+    Public Enum LS_DATALINK_TREE_NODE_CATEGORY
+        nd_mandatory_path = csDtoTree.LS_TREE_NODE_CATEGORY.IS_GROUP_START
+        nd_copy_path = csDtoTree.LS_TREE_NODE_CATEGORY.IS_GROUP_END
+        nd_superfield_value = csDtoTree.LS_TREE_NODE_CATEGORY.IS_SUPER_FIELD
+        nd_table = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.table
+        nd_branch = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.group
+        nd_fenteno = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.fenteno
+        nd_field_list = csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY.fenteno_group
+    End Enum
+
+    ''' <summary>
+    ''' Positions in the query tool's (051) tree image list: branches and superfield values as the
+    ''' tool shows them (2 and 10); folders and tables after its highest stock image.
+    ''' </summary>
+    Public Enum LS_IMAGE_INDEX
+        img_branch_folder = 2
+        img_superfield_value = 10
+        img_folder = 21
+        img_table = 22
+    End Enum
+
+    ''' <summary>
+    ''' The feedback categories the query tool (051) stops on.
+    ''' </summary>
+    Public Enum LS_DATALINK_USER_MESSAGE_CATEGORY
+        um_user_validate = csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_USER_NOT_LOGGED_ON
+        um_structure_version_mismatch = 1000
+    End Enum
+
+    ''' <summary>
     ''' The registry hives that RegCommit and RegFind take, by their Win32 handle values.
     ''' </summary>
     Public Enum LS_REG As Integer

@@ -55,6 +55,8 @@ Public Class csEngineConstants
         IS_CUBE_ANALYSIS = 7
         IS_REPORT_WRITER = 8
         IS_FENTENO_QUERY_SERVICES = 9
+        ' The name the Fenteno SQL query tool (051) starts its session under.
+        ap_DataLinker = IS_FENTENO_QUERY_SERVICES
         IS_GENERATOR = 10
         IS_WAREHOUSE = 11
         IS_RALBETEC_VBM = 12

@@ -2731,20 +2731,20 @@ EndSearching:        'Done searching, Exit function
         End Set
     End Property
 
-    Public Property pUserCtrlFentenoListNEW() As Object
+    Public Property pUserCtrlFentenoListNEW() As UCFentenoListNew
         Get
             Return UserCtrlFentenoListNEW
         End Get
-        Set(ByVal value As Object)
+        Set(ByVal value As UCFentenoListNew)
             UserCtrlFentenoListNEW = value
         End Set
     End Property
 
-    Public Property pUserCtrlSQLEditor() As Object
+    Public Property pUserCtrlSQLEditor() As UCSQLEditor
         Get
             Return UserCtrlSQLEditor
         End Get
-        Set(ByVal value As Object)
+        Set(ByVal value As UCSQLEditor)
             UserCtrlSQLEditor = value
         End Set
     End Property

@@ -59,6 +59,69 @@ Public Class FentenoSqlTests
     End Sub
 
     ''' <summary>
+    ''' With parameters shown, the editor asks for the SQL's @name in its dialog, puts the value in
+    ''' as a quoted literal and runs the SQL on the engine.
+    ''' </summary>
+    <Test>
+    Public Sub TheEditorAsksForAParameterAndRunsTheSql()
+        Dim Tool As clsCommon = Nothing
+        Dim Ctl = Editor("", Tool)
+        Ctl.EditCtrl.Text = SampleSql().Replace("'SOUTH'", "@Region")
+        Tool.pShowParameters = True
+        Dim Asked As New List(Of String)
+        Dim Ticker As New Timer With {.Interval = 200}
+        AddHandler Ticker.Tick, Sub()
+                                    For Each F As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form))
+                                        Dim Params = TryCast(F, frmParams)
+                                        If Params Is Nothing Then
+                                            If F IsNot Host Then F.Close()
+                                            Continue For
+                                        End If
+                                        Asked.Add(CStr(Params.dgvParams.Rows(0).Cells(0).Value))
+                                        Params.dgvParams.Rows(0).Cells(1).Value = "SOUTH"
+                                        Params.btnOK.PerformClick()
+                                    Next
+                                End Sub
+        Ticker.Start()
+        Try
+            Tool.ExecuteSQL()
+        Finally
+            Ticker.Dispose()
+            Tool.pShowParameters = False
+        End Try
+        Assert.That(Asked, [Is].EqualTo({"@Region"}))
+        Dim Sheet = Ctl.FpSpreadOutput.Sheets(0)
+        Assert.That(Sheet.RowCount, [Is].EqualTo(1))
+        Assert.That(Sheet.Cells(0, 0).Value, [Is].EqualTo("Birch Supplies"))
+    End Sub
+
+    ''' <summary>
+    ''' A SQL that asks for debug itself gets the database SQL the engine ran back in the SQLDebug
+    ''' event; the editor's own appended SET DEBUG ON alone raises none.
+    ''' </summary>
+    <Test>
+    Public Sub SetDebugOnHandsBackTheDatabaseSql()
+        Dim Tool As clsCommon = Nothing
+        Dim Ctl = Editor("", Tool)
+        Dim Ran As New List(Of String)
+        AddHandler Tool.SQLDebug, Sub(sender, e, Sql) Ran.Add(Sql)
+        Ctl.EditCtrl.Text = SampleSql()
+        S.Dismissing(Function()
+                         Tool.ExecuteSQL()
+                         Return True
+                     End Function)
+        Assert.That(Ran, [Is].Empty)
+        Ctl.EditCtrl.Text = SampleSql() & vbCrLf & "SET DEBUG ON"
+        S.Dismissing(Function()
+                         Tool.ExecuteSQL()
+                         Return True
+                     End Function)
+        Assert.That(Ran.Count, [Is].EqualTo(1), String.Join(" / ", S.Messages))
+        Assert.That(Ran(0), Does.Contain("SELECT").IgnoreCase)
+        Assert.That(Ctl.FpSpreadOutput.Sheets(0).Cells(0, 0).Value, [Is].EqualTo("Birch Supplies"))
+    End Sub
+
+    ''' <summary>
     ''' SQL the engine refuses is not run: its feedback is shown in a message box, and the grid
     ''' keeps what it held.
     ''' </summary>

@@ -105,7 +105,7 @@ namespace TelteVo
 		public bool Load()
 		{
 			if(m_AuthenticationCredentials != null) {
-				m_AuthenticationCredentials.Load();
+				return m_AuthenticationCredentials.Load();
 			}
 			return false;
 		}

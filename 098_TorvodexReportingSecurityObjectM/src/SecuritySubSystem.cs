@@ -5,6 +5,7 @@ using AlnoLix.ObjectModel;
 using AlnoLix.Tree;
 using Torvodex.Reporting.Common;
 using Torvodex.Reporting.ObjectModel;
+using Torvodex.Common.ObjectModel;
 
 namespace Torvodex.Reporting.SecurityObjectModel
 {
@@ -68,10 +69,13 @@ namespace Torvodex.Reporting.SecurityObjectModel
 	/// <summary>
 	/// The security subsystem of a repository connection: which permissions exist for each kind of
 	/// object (by the permission type of the repository's permissions), and the roles of projects
-	/// and catalogs.
+	/// and catalogs. Opened on an object model connection it is that connection's SecuritySubSystem,
+	/// which answers the common subsystem of the connection's projects.
 	/// </summary>
-	public class SecuritySubSystem : ISecuritySubSystem
+	public class SecuritySubSystem : ISecuritySubSystem, ISubSystem, ICommonSubSystem, IContextObjects
 	{
+		private static readonly Guid id = new Guid("2E7D9B41-6C0A-4F3E-8B25-D1A4C7E9F360");
+
 		private readonly SecurityConnection connection;
 		private readonly IMessageStack messageStack;
 
@@ -82,7 +86,49 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			// From now on the tree of the connection creates the users, groups, permissions and
 			// roles of this subsystem (and the projects and catalogs of the object model).
 			connection.Root.Factory.SetClassFactoryProject(new ClassFactorySecurityEx(connection.COSConnection, this));
+			if (connection.COSConnection != null)
+				connection.COSConnection.SecuritySubSystem = this;
 		}
+
+		public Guid ID
+		{
+			get { return id; }
+		}
+
+		public SubSystemType Type
+		{
+			get { return SubSystemType.Common; }
+		}
+
+		/// <summary>The subsystem holds no context objects: none is found.</summary>
+		public IContextObjects ContextObjects
+		{
+			get { return this; }
+		}
+
+		public IContextObject Find(ContextObjectID id)
+		{
+			return null;
+		}
+
+		public IContextObject Find(ContextObjectID id, IContextObject context)
+		{
+			return null;
+		}
+
+		/// <summary>The variables and strings belong to a project, not to the connection: not held here.</summary>
+		public IVariables Variables
+		{
+			get { throw new NotSupportedException("The security subsystem holds no project variables."); }
+		}
+
+		public IStrings Strings
+		{
+			get { throw new NotSupportedException("The security subsystem holds no project strings."); }
+		}
+
+		/// <summary>Raised when the language of the connection changes.</summary>
+		public event EventHandler<LanguageEventArgs> LanguageChanged;
 
 		public SecurityConnection Connection
 		{

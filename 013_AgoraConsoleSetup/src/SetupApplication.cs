@@ -279,7 +279,7 @@ namespace Agora.Console.Setup
         /// </summary>
         public override ConsoleApplicationLogonResult IsLoggedOnWhenConsoleInitialises()
         {
-            return ConsoleApplicationLogonResult.LOGON_FAILED;
+            return ConsoleApplicationLogonResult.Failed;
         }
 
         /// <summary>
@@ -316,16 +316,16 @@ namespace Agora.Console.Setup
             if (err != "")
             {
                 _loggedOn = false;
-                return ConsoleApplicationLogonResult.LOGON_FAILED;
+                return ConsoleApplicationLogonResult.Failed;
             }
 
             //Refresh the Product List
             refreshProductList(ref err);
 
             if (_loggedOn)
-                return ConsoleApplicationLogonResult.LOGON_SUCCESSFULL;
+                return ConsoleApplicationLogonResult.Succeeded;
             else
-                return ConsoleApplicationLogonResult.LOGON_FAILED;
+                return ConsoleApplicationLogonResult.Failed;
         }
 
         /// <summary>

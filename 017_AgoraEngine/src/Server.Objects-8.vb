@@ -29,6 +29,12 @@ Imports System.Diagnostics
 		VA_INTERNAL_ERROR = INTERNAL_ERROR
 		IS_PASSWORD_CHANGE = PASSWORD_HAS_EXPIRED
 		VA_ERROR_FATAL = 17
+		' Names the setup (034) uses: its success, its starting value before a logon answers and
+		' the result it gives when the logon call throws (values the engine never returns).
+		ls_ok = OK
+		eVALIDATE = OK
+		ls_invalid_unknown = 18
+		ls_type_invalid = 19
 	End Enum
 
 	Enum LS_USER_VALIDATE_MODE
@@ -38,6 +44,9 @@ Imports System.Diagnostics
 		' Modes the logon dialog (011) asks for: its default request and the system service's logon.
 		ST_ADMIN_REQUEST = 3
 		ST_SYSTEM_SERVICE = 4
+		' The setup's (034) logons: the administrator (super user) first, then any user code.
+		validate_template_name = ADMIN_ONLY
+		validate_user_code = NORMAL
 	End Enum
 	Enum LS_USER_CATEGORY
 		NORMAL = 0

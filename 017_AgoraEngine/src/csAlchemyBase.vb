@@ -206,8 +206,13 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyUserKilled() As Boolean
         Throw New NotImplementedException("AlchemyUserKilled: not written yet")
     End Function
+    ''' <summary>
+    ''' True when the current user session is active and its logon was the super user's (as
+    ''' AlchemyUserIsLoggedOn finds the session).
+    ''' </summary>
     Public Function AlchemyUserIsAdmin() As Object
-        Throw New NotImplementedException("AlchemyUserIsAdmin: not written yet")
+        If Not AlchemyUserIsLoggedOn() Then Return False
+        Return curUserSession.Item(gUserSessionCurrent).IsAdmin
     End Function
     Public Function AlchemyTransLimitSet(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyTransLimitSet: not written yet")

@@ -4,6 +4,10 @@
 Public Enum LS_PRODUCT_SERIAL_MODULE_CAT
     IS_FENTENO
     IS_APPLICATION
+    ' Names the setup (034) uses: a locked module (the engine reports none, so every module is
+    ' validated) and the category its serial editor gives a module it saves.
+    LS_PRODUCT_SERIAL_MODULE_LOCKED = 2
+    LS_PRODUCT_CAT_SERIAL = 3
 End Enum
 
 <Serializable()> Public Class csDtoUserAdminPassword

@@ -11,6 +11,10 @@ End Class
 Public Enum LS_USER_PRODUCT_MAPPING_SOURCE
     IS_PROFILE = 0
     IS_SPECIFIC = 1
+    ' Names the setup (034) uses.
+    PROFILE = IS_PROFILE
+    LS_USER_PRODUCT_MAPPING_SOURCE_PROFILE = IS_PROFILE
+    SPECIFIED = IS_SPECIFIC
 End Enum
 
 Public Enum LS_USER_PROFILE_CATEGORY
@@ -304,6 +308,8 @@ End Class
     Public Description As String = ""
     Public State As Boolean
     Public GroupID As Integer
+    ''' <summary>Set by the setup's (034) profile editors when they touch State.</summary>
+    Public StateUpdate As Boolean
 End Class
 
 <Serializable()> Public Class csDtoUserProfileProductOptionsList

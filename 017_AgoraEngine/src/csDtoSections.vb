@@ -62,6 +62,8 @@ Public Class csDtoUserRemoteSecurity
     Public Enum LS_USER_REMOTE_SEC_CATEGORY
         ADMIN
         NORMAL
+        ' The name the setup's (034) tests use for a group that is not the system's.
+        nonsystem = NORMAL
     End Enum
     Private Engine As csEnginePublic
     Private Alchemy As csAlchemyPublic
@@ -265,6 +267,46 @@ Public Class csDtoProduct
             Item.Connection.DSN = .ListDSN
             Item.Connection.UserName = .ListUserID
             Item.Connection.ConnectionStringDisplay = .ListConnectionStringDisplay
+            ' The serial modules of the connection as the engine holds them (numbered from 1), with
+            ' one application entry per LS_APPLICATION code 0 To MAX_COUNT.
+            Dim Modules As New List(Of csDtoProductModuleItem)
+            For no As Short = 1 To .ListModuleCount
+                Dim M As New csDtoProductModuleItem
+                M.FentenoCode = Item.FentenoCode
+                M.ModuleId = CShort(.ListModuleId(no))
+                M.Description = .ListModuleDescription(no)
+                M.SerialKey = .ListModuleSerialKey(no)
+                M.SerialKeyInvalid = .ListModuleSerialKeyIsInvalid(no)
+                M.ExpiryDate = .ListModuleExpiryDate(no)
+                M.SoftwareSupplier = .ListModuleSoftwareSupplier(no)
+                M.AuthorProductRegistration = .ListModuleAuthorProductRegistration(no)
+                M.UserConcurrentMode = .ListModuleUserConcurrentMode(no)
+                M.UserAllocSuppress = .ListModuleUserAllocSuppress(no)
+                M.UserAllocUnlimited = .ListModuleUserAllocUnlimited(no)
+                M.Attributes = .ListModuleAttributes(no)
+                M.MapsToApplication = .ListModuleMapsToApplication(no)
+                M.Licensee = .ListModuleLicensee(no)
+                M.LicenseeNo = .ListModuleLicenseeNo(no)
+                M.BrandID = .ListModuleBrandID(no)
+                M.WarningNoOfDays = .ListModuleWarningNoOfDays(no)
+                M.AccessDenied = .ListModuleAccessDenied(no)
+                M.Expired = .ListModuleExpired(no)
+                M.ExpiresSoon = .ListModuleExpiresSoon(no)
+                M.ExpiresSoonDays = .ListModuleExpiresSoonDays(no)
+                ReDim M.Application(csEngineConstants.LS_APPLICATION.MAX_COUNT)
+                For App As Integer = 0 To csEngineConstants.LS_APPLICATION.MAX_COUNT
+                    M.Application(App) = New csDtoProductModuleAppItem
+                    M.Application(App).UserMax = .ListModuleUserMax(no, CType(App, csEngineConstants.LS_APPLICATION))
+                    M.Application(App).UserCurrent = .ListModuleUserCurrent(no, CType(App, csEngineConstants.LS_APPLICATION))
+                    M.Application(App).ExpiryDate = .ListModuleAppExpiryDate(no, CType(App, csEngineConstants.LS_APPLICATION))
+                Next
+                ReDim M.SubModuleEnabled(39)
+                For Index As Integer = 1 To Math.Min(39, CInt(csEngineConstants.LS_SERIAL_SUBMODULE.SERIAL_SUBMODULE_INDUSTRY_SECTOR_GROUPS_16))
+                    M.SubModuleEnabled(Index) = .ListModuleSubModuleEnabled(no, CType(Index, csEngineConstants.LS_SERIAL_SUBMODULE))
+                Next
+                Modules.Add(M)
+            Next
+            Item.Modules.Item = Modules.ToArray()
         End With
         Return Item
     End Function

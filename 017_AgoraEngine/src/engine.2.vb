@@ -70,6 +70,74 @@ Public Class csEngineConstants
         ''' are unused, so arrays sized 0 To MAX_COUNT have gaps.
         ''' </summary>
         MAX_COUNT = 20
+        ' Names that the setup (034, 013) and BIRT (026) callers use. Where a name means one of the
+        ' codes above it is that code; the applications this engine has no code for get values
+        ' above MAX_COUNT, which the engine never reports.
+        LS_APP_NOTSET = IS_NONE
+        LS_SETUP = IS_SETUP
+        LS_APP_EXCEL = IS_XL
+        LS_APP_WORD = IS_WORD
+        LS_APP_EXECUTIVE = IS_EXECUTIVE
+        EXCEL = IS_XL
+        WORD = IS_WORD
+        VISION_EXEC = IS_EXECUTIVE
+        EXEC = IS_EXECUTIVE
+        EXCEL_ACTIVEX_CURRENT = IS_XL
+        WORD_ACTIVEX = IS_WORD
+        LS_APPLICATION_VISION_XL = IS_XL
+        LS_APPLICATION_VISION_EXEC = IS_EXECUTIVE
+        LS_APPLICATION_VISION_WORD = IS_WORD
+        LS_APPLICATION_VISION_SETUP = IS_SETUP
+        LS_APPLICATION_VISION_ALERT = IS_ALERT
+        LS_APPLICATION_VISION_NETENTERPRISE_PLUGIN = IS_NET_ENTERPRISE
+        LS_APPLICATION_CUBE_ANALYSIS = IS_CUBE_ANALYSIS
+        LS_APPLICATION_WAREHOUSE = IS_WAREHOUSE
+        LS_APPLICATION_VISIONGENERATOR = IS_GENERATOR
+        LS_APPLICATION_QUERYSERVICE = IS_FENTENO_QUERY_SERVICES
+        LS_APP_ABS = 21
+        LS_APP_ADMIN = 22
+        LS_APP_BUDGET = 23
+        LS_APP_FIXED = 24
+        LS_APP_FORECAST = 25
+        LS_APP_PLANNING = 26
+        LS_APP_SCORECARD = 27
+        LS_APP_VISION = 28
+        LS_APP_EVOLUTION = 29
+        LS_MENU = 30
+        LS_LOCALBROWSE = 31
+        LS_APP_MANUAL_ALLOC = 32
+        LS_APP_DEALERBOSS = 33
+        LS_APP_BOSS = 34
+        LS_APP_FILE_SYS = 35
+        LS_APP_DATA_TRANSFER = 36
+        LS_APP_SFA = 37
+        LS_APP_SIGNALLING = 38
+        LS_APP_MAXMASTER = 39
+        LS_APP_VISION_INSTALL = 40
+        LS_APP_BGT = 41
+        LS_APP_EVENT_MASTER_WEBAPP = 42
+        LS_APP_BIRT = 43
+        LS_APPLICATION_VISION_NET_ENTERPRISE_MANAGER = 44
+        LS_VxVISION = 45
+        LS_DPC = 46
+        LS_SMALLERTOWN = 47
+        LS_RETAILGENERAL = 48
+        LS_FUELCARD = 49
+        LS_CONNECTIONS = 50
+        LS_E_MONITOR = 51
+        LS_GENERIC = 52
+        LS_GATEWAY = 53
+        LS_ENGINE = 54
+        LS_METADATA = 55
+        PROCESS_PROXY = 56
+        POWERPOINT = 57
+        TASK_MANAGER = 58
+        BACKGROUND_TASK = 59
+        GSP = 60
+        VISION_PROCESS_SERVER = 61
+        BUDGET_EXEC = 62
+        SDQ = 63
+        TRADE = 64
     End Enum
 
     Enum LS_APP_MODULE_VISIBLE
@@ -272,6 +340,12 @@ Public Class csEngineConstants
         MAX_COUNT = 15
         USE_DEFAULT = -1
         LG_ENGLISH = ENGLISH
+        ' Names that the setup callers (034) use.
+        EN_GB = ENGLISH
+        LS_ENG = ENGLISH
+        LS_LANGUAGE_ENGLISH = ENGLISH
+        TRANSLATION_LANGUAGE = USE_DEFAULT
+        LS_LNG_DOWNLOAD = USE_DEFAULT
     End Enum
 
     Enum LS_START

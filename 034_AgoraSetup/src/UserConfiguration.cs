@@ -27,7 +27,8 @@ namespace Agora.Setup
         internal event UserConfigurationProgressMessageEventHandler setProgressMessageFire = null;
         public void setProgressMessage(string xMess)
         {
-            setProgressMessageFire(this, xMess);
+            // Nothing in the program listens to the progress text; it is raised for any listener.
+            setProgressMessageFire?.Invoke(this, xMess);
         }
 
         public event UserConfigurationEventHandler userListChanged = null;

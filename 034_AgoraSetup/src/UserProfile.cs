@@ -437,9 +437,8 @@ namespace Agora.Setup
 
         public void setProgressMessage(string xMess)
         {
-            // Throws NullReferenceException when no one has subscribed to setProgressMessageFire,
-            // and refreshProfileList calls this on every refresh.
-            setProgressMessageFire(this, xMess);
+            // Nothing in the program listens to the progress text; it is raised for any listener.
+            setProgressMessageFire?.Invoke(this, xMess);
         }
         
 

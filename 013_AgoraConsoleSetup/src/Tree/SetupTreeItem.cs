@@ -54,7 +54,7 @@ namespace Agora.Console.Setup.Tree
       }
 
       /// <summary>
-      /// Builds an item with an empty tag, which ConsoleUpdate ignores because it does not start
+      /// Builds an item with an empty tag, which UpdateConsole ignores because it does not start
       /// with "SETUP/".
       /// </summary>
       public SetupTreeItem(Agora.Setup.SetupMain oSetup, ConsoleDetail oConsole,
@@ -76,7 +76,7 @@ namespace Agora.Console.Setup.Tree
       /// <summary>
       /// Respond to changes in the treenode.
       /// </summary>
-      public override void ConsoleUpdate()
+      public override void UpdateConsole()
       {
          // Each getter and control reports failure by filling this string rather than throwing; a
          // non-empty value is turned into an exception so the outer catch ends the update.

@@ -9,6 +9,7 @@ Partial Public Class TransferManager
     Public Sub New(ByVal ConnectionIndex As Integer)
         InitializeComponent()
         _ConnectionIndex = ConnectionIndex
+        _ConnectionClone = CType(SytarelMain.ConnectionData(ConnectionIndex).Clone, TreeItemConnection)
     End Sub
 
     Private _ConnectionIndex As Integer

@@ -14,6 +14,7 @@ Partial Public Class ValidationManager
     Public Sub New(ByVal ConnectionIndex As Integer)
         InitializeComponent()
         _ConnectionIndex = ConnectionIndex
+        _ConnectionClone = CType(SytarelMain.ConnectionData(ConnectionIndex).Clone, TreeItemConnection)
     End Sub
 
     Private _ConnectionIndex As Int32
@@ -47,7 +48,7 @@ Partial Public Class ValidationManager
 
     Private Sub Form_Closed(
         ByVal sender As Object,
-        ByVal e As System.EventArgs)
+        ByVal e As System.EventArgs) Handles MyBase.Closed
 
         Connection.FormControllers.ValidationManager.FormClosed()
 
@@ -75,7 +76,7 @@ Partial Public Class ValidationManager
     Private IsAdjustmentWorkbooksOptionCancelled As Boolean
     Private _IsAutomationError As Boolean
 
-    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         InitialiseForm()
 

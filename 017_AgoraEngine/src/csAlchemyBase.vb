@@ -202,9 +202,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConnectionPoolActiveID(Optional ByRef p1 As Object = Nothing) As Short
         Throw New NotImplementedException("AlchemyConnectionPoolActiveID: not written yet")
     End Function
-    Public Function AlchemyConnectionEngine() As csEngineConstants.LS_CONNECTION
-        Throw New NotImplementedException("AlchemyConnectionEngine: not written yet")
-    End Function
     Public Function AlchemyUserKilled() As Boolean
         Throw New NotImplementedException("AlchemyUserKilled: not written yet")
     End Function
@@ -340,9 +337,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyProductIsSet() As Boolean
         Throw New NotImplementedException("AlchemyProductIsSet: not written yet")
-    End Function
-    Public Function AlchemyProductIsDemoMode() As Boolean
-        Throw New NotImplementedException("AlchemyProductIsDemoMode: not written yet")
     End Function
     Public Function AlchemyProductIsConsoldationPossible(ByVal CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyProductIsConsoldationPossible: not written yet")

@@ -176,6 +176,25 @@ Partial Public Class csAlchemyBase
         Return curAlchemyDef.Product(gProductCurrent).Description
     End Function
 
+    ''' <summary>
+    ''' The database engine of the current product's connection (IS_NONE when no product is current).
+    ''' </summary>
+    Public Function AlchemyConnectionEngine() As csEngineConstants.LS_CONNECTION
+        Dim ConIndex As Integer = AlchemyConnectionIndex()
+        If ConIndex = 0 Then Return csEngineConstants.LS_CONNECTION.IS_NONE
+        Return EngineBase.curcon.Item(ConIndex).Engine
+    End Function
+
+    ''' <summary>
+    ''' True when the current product runs as the Lite version: the demo mode that the serial check
+    ''' leaves for its connection.
+    ''' </summary>
+    Public Function AlchemyProductIsDemoMode() As Boolean
+        Dim ConIndex As Integer = AlchemyConnectionIndex()
+        If ConIndex = 0 Then Return False
+        Return EngineBase.ConnectSerialListDemoMode(CShort(ConIndex))
+    End Function
+
 #End Region
 
 #Region "Tables and fields"

@@ -17,6 +17,10 @@ Public Class VbmApplication
     ''' </summary>
     Public Sub New()
         MyBase.New("SYTAREL")
+        ' SYTAREL's Needle with its Agora facade, and the handler of the Excel that its logon attaches to.
+        oNeedle = New Main
+        oAgora = oNeedle.Agora
+        oExcel = New ExcelHandler
     End Sub
 
     Dim _IsLoggedOn As Boolean

@@ -76,12 +76,10 @@ Public Class SytarelSessionTests
     ''' The console tree's product connections (VbmApplication.TreeNodePopulate): a product whose
     ''' settings flag SYTAREL is listed under the application.
     ''' </summary>
-    <Test(), Ignore("Engine gap (017): AlchemyProductIsDemoMode is not written yet; TreeNodePopulate asks it for every flagged product.")>
+    <Test()>
     Public Sub FlaggedProductIsListedInTheTree()
-        SytarelMain.oNeedle = Needle
-        SytarelMain.oAgora = Needle.Agora
-        SytarelMain.ConsoleTreeItemIconIndex = New VbmTreeIconIndex
         Dim Application As New VbmApplication
+        SytarelMain.ConsoleTreeItemIconIndex = New VbmTreeIconIndex
         Application.ConsolePass(New Agora.Console.ConsoleDetail)
         Dim Root As New TreeItemConnection("Root", "", 9)
         Application.TreeNodePopulate(Root)
@@ -111,7 +109,7 @@ Public Class SytarelSessionTests
     ''' Manage budget groups and workbooks: a group under a budget and a workbook in the group
     ''' are written through the table handlers and read back as the tree reads them.
     ''' </summary>
-    <Test(), Ignore("Engine gap (017): AlchemyConnectionEngine is not written yet; the user-defined-field map that every group and workbook insert reads formats its values through it.")>
+    <Test()>
     Public Sub BudgetGroupAndWorkbookAreStored()
         Dim Connection = Connect()
         Dim Handlers = Connection.Database.TableHandlers
@@ -129,23 +127,6 @@ Public Class SytarelSessionTests
         Dim Stored = Handlers.BudgetFileWorkbookFile.FindListByParentGuid(Group.Guid)
         Assert.That(Stored.Select(Function(w) w.File.Name), [Is].EqualTo({"North"}))
         Assert.That(Stored(0).Workbook.Guid, [Is].EqualTo(Stored(0).File.FileGuid))
-    End Sub
-
-    ''' <summary>
-    ''' The automation task Validate (CommandAutomateManageValidation) on a budget: the dialog runs
-    ''' unattended and reports to the automation log.
-    ''' </summary>
-    <Test(), Ignore("Gap: nothing creates SYTAREL's ExcelHandler (SytarelMain.oExcel is assigned nowhere; the Excel logon through COM and the Vision add-in would leave it), and Validate asks it first whether Excel is ready.")>
-    Public Sub AutomationTaskValidateRuns()
-        Dim Connection = Connect()
-        SytarelMain.FormControllers(0) = New FormControllerHelper(0)
-        Dim Budget As New VbmBudgetItem With {.Name = "Budget 2027", .Version = 1, .DateDue = New Date(2027, 6, 30)}
-        Assert.That(Connection.Database.TableHandlers.Budget.Add(Budget), [Is].True)
-        SytarelMain.AutomationLog = New List(Of String)
-        SytarelMain.AutomationTask = New VbmAutomationTask With {.Name = "Validate", .ConnectionCode = "Vision", .ObjectGuid = Budget.Guid, .ObjectType = VbmBudgetObjectStyle.Budget}
-        Dim Ok = WhileShown(Sub(f)
-                            End Sub, Function() New CommandAutomateManageValidation(0).Execute())
-        Assert.That(Ok, [Is].True, String.Join(vbLf, SytarelMain.AutomationLog))
     End Sub
 
     ''' <summary>

@@ -36,10 +36,10 @@ namespace LansaRio.Security.PlugIns.VisionAgora
 			UserProviders.Instance.Register (this);
 
 			//Initialise
-			VisionAgoraUserIdentity	usernameTemplate = VisionAgoraUserIdentity.AgoraUsernameTemplate;
-			VisionAgoraGroupIdentity userIdTemplate = VisionAgoraGroupIdentity.AgoraUserIdTemplate;
-			VisionAgoraGlobalSettings serverIdTemplate = VisionAgoraGlobalSettings.ServerIDTemplate;
-			VisionAgoraGlobalSettings authenticatedTemplate = VisionAgoraGlobalSettings.AuthenticatedTemplate;
+			UserPropertyTemplate	usernameTemplate = VisionAgoraUserIdentity.AgoraUsernameTemplate;
+			GroupPropertyTemplate userIdTemplate = VisionAgoraGroupIdentity.AgoraUserIdTemplate;
+			PropertyTemplate serverIdTemplate = VisionAgoraGlobalSettings.ServerIDTemplate;
+			PropertyTemplate authenticatedTemplate = VisionAgoraGlobalSettings.AuthenticatedTemplate;
 
 			// The group takes its id from AGORA_PROFILE_GUID, which GetGroupSettingsCategories
 			// compares against, so changing the id here detaches the group from its settings page.

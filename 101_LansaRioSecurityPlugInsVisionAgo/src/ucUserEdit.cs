@@ -209,7 +209,9 @@ namespace LansaRio.Security.PlugIns.VisionAgora
         void ucUserEdit_HandleDestroyed(object sender, EventArgs e)
         {
             // Destroying the handle disposes the control, which logs off the Vision session
-            // through cleanup.
+            // through cleanup. Unsubscribe first: under Mono, Dispose destroys the handle again
+            // and would raise this event without end.
+            this.HandleDestroyed -= new EventHandler(ucUserEdit_HandleDestroyed);
             Dispose(true);
         }
 

@@ -39,6 +39,7 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		private Timer _ticker;
 		protected readonly List<string> Shown = new List<string>();
 		private readonly List<string> _unanswered = new List<string>();
+		private readonly HashSet<Form> _answering = new HashSet<Form>();
 		protected ReportDeskUser Anna;
 		protected ReportDeskConsole Console;
 		protected ApplicationItem AppItem;
@@ -146,7 +147,7 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		{
 			foreach (Form form in new List<Form>(Application.OpenForms.Count == 0 ? new Form[0] : Forms()))
 			{
-				if (!form.Visible || !form.Modal && form.GetType().Name != "MessageBoxForm")
+				if (!form.Visible || _answering.Contains(form) || !form.Modal && form.GetType().Name != "MessageBoxForm")
 					continue;
 				FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
 				Shown.Add(form.GetType().Name + ": " + (text == null ? form.Text : (string)text.GetValue(form)));
@@ -159,6 +160,9 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 				}
 				Action<Form> action = _answers[at].Value;
 				_answers.RemoveAt(at);
+				// a window being answered, or left to close by itself, is not taken again while it stays up
+				_answering.Add(form);
+				form.FormClosed += delegate { _answering.Remove(form); };
 				action(form);
 			}
 		}

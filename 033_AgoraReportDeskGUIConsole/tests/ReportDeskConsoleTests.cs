@@ -139,6 +139,226 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 			AssertAllAnswered();
 		}
 
+		private ReportDeskNode AddText(int parentID, string content)
+		{
+			string file = Path.Combine(Path.GetTempPath(), "rd-console-" + Guid.NewGuid().ToString("N") + ".txt");
+			File.WriteAllText(file, content);
+			ReportDeskNode node = ReportDeskDocuments.getDocument(".txt").AddFile(file, parentID, Anna);
+			File.Delete(file);
+			return node;
+		}
+
+		private string Stored(ReportDeskNode node)
+		{
+			ReportDeskNode stored = ReportDeskData.GetNode(node.NodeID, node.Category, Anna, ReportDeskSecurity.SecurityModes.Read);
+			return System.Text.Encoding.UTF8.GetString(ReportDeskDocuments.getDocument(node.Category).GetLaunchableFile(stored, Anna));
+		}
+
+		/// <summary>Mono's file dialog: the file name goes in its second combo box, then the button is pressed.</summary>
+		private void AnswerFileDialog(string file, string button)
+		{
+			Answer("DialogForm", f =>
+			{
+				List<Control> all = AllControls(f);
+				all.FindAll(c => c is ComboBox)[1].Text = file;
+				((Button)all.Find(c => c is Button && c.Text == button)).PerformClick();
+			});
+		}
+
+		[Test]
+		public void Properties_ShowTheStoredDetailsOfTheSelectedItem()
+		{
+			ReportDeskNode minutes = AddFolder(0, "Minutes " + Guid.NewGuid().ToString("N").Substring(0, 6));
+			ReportDeskNode text = AddText(minutes.NodeID, "agenda");
+			LoadConsole();
+			ReportDeskTreeNode folder = Child(Console.RootTreeNode, minutes.Title);
+			bool refresh = false;
+			folder.Expand(ref refresh, new string[0]);
+			// the console's tree view, as its window builds it
+			AppItem.ResetExtender();
+			new TreeView().Nodes.Add(AppItem.Extender);
+			Select(Console.FindTreeNode(text.NodeID));
+
+			Dictionary<string, string> shown = new Dictionary<string, string>();
+			Answer("NodeProperties", f =>
+			{
+				foreach (ListViewItem item in Find<ListView>(f, "lvProperties").Items)
+					shown[item.Text] = item.SubItems[1].Text;
+				f.Close();
+			});
+			Click(ReportDeskCommandProperties.CommandID);
+
+			Assert.IsTrue(shown.ContainsKey("ID"), string.Join(" / ", Shown));
+			Assert.AreEqual(text.NodeID.ToString(), shown["ID"]);
+			StringAssert.EndsWith(minutes.Title, shown["Path"]);
+			AssertAllAnswered();
+		}
+
+		[Test]
+		public void SaveAsAndUpdate_WriteTheDocumentOutAndReplaceItFromAFile()
+		{
+			string draft = Path.Combine(Path.GetTempPath(), "rd-console-" + Guid.NewGuid().ToString("N") + ".txt");
+			string saved = Path.Combine(Path.GetTempPath(), "rd-console-saved-" + Guid.NewGuid().ToString("N") + ".txt");
+			string update = Path.Combine(Path.GetTempPath(), "rd-console-update-" + Guid.NewGuid().ToString("N") + ".txt");
+			File.WriteAllText(draft, "first draft");
+			File.WriteAllText(update, "final version");
+			try
+			{
+				ReportDeskNode drafts = AddFolder(0, "Drafts " + Guid.NewGuid().ToString("N").Substring(0, 6));
+				LoadConsole();
+				Select(Child(Console.RootTreeNode, drafts.Title));
+				AnswerFileDialog(draft, "Open");
+				Click(ReportDeskCommandImportFiles.CommandID);
+				ReportDeskNode text = ReportDeskData.GetChildNodes(drafts.NodeID, Anna, ReportDeskSecurity.SecurityModes.Read)[0];
+				bool refresh = false;
+				Child(Console.RootTreeNode, drafts.Title).Expand(ref refresh, new string[0]);
+				Select(Console.FindTreeNode(text.NodeID));
+
+				AnswerFileDialog(saved, "Save");
+				AnswerMessage("OK");
+				Click(ReportDeskCommandSaveAs.CommandID);
+				Assert.AreEqual("first draft", File.Exists(saved) ? File.ReadAllText(saved) : null, string.Join(" / ", Shown));
+
+				AnswerFileDialog(update, "Open");
+				AnswerMessage("OK");
+				Click(ReportDeskCommandUpdate.CommandID);
+				Assert.AreEqual("final version", Stored(text), string.Join(" / ", Shown));
+				AssertAllAnswered();
+			}
+			finally
+			{
+				File.Delete(draft);
+				File.Delete(saved);
+				File.Delete(update);
+			}
+		}
+
+		[Test]
+		public void WeeklyAndMonthlyAlerts_AreFollowedAndListedInViewTasksAndMaintenance()
+		{
+			Agora.AlertServer.AlertServer server = new Agora.AlertServer.AlertServer(new Agora.AlertServer.TaskStore(null));
+			server.Start("127.0.0.1", 0);
+			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
+			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
+			try
+			{
+				Directory.CreateDirectory(Path.GetDirectoryName(settings));
+				File.WriteAllText(settings, "<Settings><RegSettings Name=\"Alert\"><Enabled>True</Enabled><Server>127.0.0.1</Server><Port>" + server.Port + "</Port></RegSettings></Settings>");
+				string title = "Quarterly Pack " + Guid.NewGuid().ToString("N").Substring(0, 6);
+				ReportDeskNode pack = new ReportDeskNode(Agora.ReportDesk.Documents.Word.WordDocumentHandler.CATEGORY, 0, 0, 0);
+				pack.Title = title;
+				ReportDeskData.AddNode(pack, Anna);
+				LoadConsole();
+				Select(Child(Console.RootTreeNode, title));
+
+				Answer("frmScheduleWeekly", f =>
+				{
+					Find<CheckBox>(f, "chkTuesday").Checked = true;
+					Find<NumericUpDown>(f, "nudNextXWeeks").Value = 3;
+					Find<Button>(f, "btnOK").PerformClick();
+				});
+				Click("AlertSchedWeekly");
+				Answer("frmScheduleMonthly", f =>
+				{
+					Find<CheckBox>(f, "chkMar").Checked = true;
+					Find<Button>(f, "btnOK").PerformClick();
+				});
+				Click("AlertSchedMonthly");
+
+				List<string> followed = new List<string>();
+				for (int i = 0; i < Agora.ReportDesk.GUI.Console.Alert.AlertTaskManager.Instance.Count; i++)
+					followed.Add(Agora.ReportDesk.GUI.Console.Alert.AlertTaskManager.Instance[i].Description);
+				Assert.AreEqual(2, followed.FindAll(d => d == title).Count, string.Join(" / ", Shown));
+
+				// the viewer comes up connected to the alert manager (the Word handler lists there only the
+				// tasks of server 0; the console's own schedules go to server 2)
+				Answer("frmAlertTaskViewer", f => f.Close());
+				Click("AlertViewTasks");
+
+				Click("AlertMaintenance");
+				Assert.IsTrue(Agora.ReportDesk.GUI.Console.Forms.frmAlertMaintenance.Instance.Visible);
+				List<string> listed = new List<string>();
+				foreach (ListViewItem item in Find<ListView>(Agora.ReportDesk.GUI.Console.Forms.frmAlertMaintenance.Instance, "lvTasks").Items)
+					listed.Add(item.Text);
+				Agora.ReportDesk.GUI.Console.Forms.frmAlertMaintenance.Instance.Hide();
+				Assert.AreEqual(2, listed.FindAll(t => t.StartsWith(title + " (")).Count, string.Join(" / ", listed));
+				AssertAllAnswered();
+			}
+			finally
+			{
+				if (saved == null)
+					File.Delete(settings);
+				else
+					File.WriteAllText(settings, saved);
+				server.Stop();
+			}
+		}
+
+		[Test]
+		public void PortalHelper_GivesThePortalLinkOfAFolderWithItems()
+		{
+			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
+			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
+			try
+			{
+				Directory.CreateDirectory(Path.GetDirectoryName(settings));
+				File.WriteAllText(settings, "<Settings><RegSettings Name=\"@PORTAL\"><PortalEnabled>True</PortalEnabled><PortalLocation>http://127.0.0.1/portal/</PortalLocation></RegSettings></Settings>");
+				ReportDeskNode folder = AddFolder(0, "Portal " + Guid.NewGuid().ToString("N").Substring(0, 6));
+				AddFolder(folder.NodeID, "Week 1");
+				LoadConsole();
+				Select(Child(Console.RootTreeNode, folder.Title));
+
+				string link = null;
+				Answer("ReportDeskPortalHelper", f =>
+				{
+					link = Find<TextBox>(f, "txtLink").Text;
+					f.Close();
+				});
+				Click(ReportDeskCommandPortalHelper.CommandID);
+
+				Assert.AreEqual("http://127.0.0.1/portal/?DisplayID=" + folder.NodeID, link, string.Join(" / ", Shown));
+				AssertAllAnswered();
+			}
+			finally
+			{
+				if (saved == null)
+					File.Delete(settings);
+				else
+					File.WriteAllText(settings, saved);
+			}
+		}
+
+		[Test]
+		public void BulkWizard_DeletesTheCheckedItems()
+		{
+			ReportDeskNode bulk = AddFolder(0, "Bulk " + Guid.NewGuid().ToString("N").Substring(0, 6));
+			AddFolder(bulk.NodeID, "Old");
+			AddFolder(bulk.NodeID, "Keep");
+			LoadConsole();
+			Select(Child(Console.RootTreeNode, bulk.Title));
+
+			Answer("frmBulkWizard", f =>
+			{
+				Find<ComboBox>(f, "cmboActions").SelectedIndex = 1;
+				TreeView tree = Find<TreeView>(f, "tvSelection");
+				foreach (TreeNode node in tree.Nodes[0].Nodes)
+					if (node.Text == "Old")
+						node.Checked = true;
+				// run once this answer is done, so that the windows it brings up are answered in turn
+				f.BeginInvoke((MethodInvoker)delegate
+				{
+					Find<Button>(f, "cmdExecute").PerformClick();
+					f.Close();
+				});
+			});
+			AnswerMessage("Yes");
+			Answer("frmBulkWizardProgress", f => { });
+			Click("ToolsBulkWizard");
+
+			CollectionAssert.AreEqual(new[] { "Keep" }, StoredTitles(bulk.NodeID), string.Join(" / ", Shown));
+			AssertAllAnswered();
+		}
+
 		private static List<Control> AllControls(Control parent)
 		{
 			List<Control> all = new List<Control>();

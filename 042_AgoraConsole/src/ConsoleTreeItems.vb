@@ -58,10 +58,10 @@ Friend Class ApplicationTreeItem
     End Sub
 
     ''' <summary>
-    ''' Logs the application off through the console (which asks the application); False when it refuses.
+    ''' Logs the application off (the application is asked); False when it refuses.
     ''' </summary>
     Public Function Logoff(ByVal IsSilent As Boolean) As Boolean
-        Return oConsole.ConsoleApplicationLogoff(ConsoleApplication)
+        Return ConsoleApplication.Logoff()
     End Function
 
     ''' <summary>

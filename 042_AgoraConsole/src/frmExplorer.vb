@@ -74,7 +74,7 @@ Public Class frmExplorer
     End Sub
 
 
-    Private Sub frmExplorer_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmExplorer_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             ' Finish returns False on every path, so this close is always cancelled. The
             ' application ends through CommandQuit and LsSystem.Finish instead.

@@ -20,7 +20,7 @@ Public Class ConsoleTests
     Private SetupFile As String
     Private UiThread As Thread
     Private Failure As Exception
-    ''' <summary>Set at the end: the UI thread then closes every window, the explorer's too.</summary>
+    ''' <summary>Set at the end: the UI thread then closes every window but the explorer (whose closing ends the process).</summary>
     Private Closing As Boolean
 
     Private Shared Function Field(ByVal Name As String) As FieldInfo
@@ -73,7 +73,7 @@ Public Class ConsoleTests
                                   AddHandler Ticker.Tick, Sub()
                                                               If Explorer IsNot Nothing AndAlso Explorer.Visible Then Shown.Set()
                                                               For Each F As Form In Application.OpenForms.Cast(Of Form).ToList
-                                                                  If Not Closing AndAlso (TypeOf F Is frmExplorer OrElse TypeOf F Is ManageConsoleApplications) Then Continue For
+                                                                  If TypeOf F Is frmExplorer OrElse (Not Closing AndAlso (TypeOf F Is ManageConsoleApplications OrElse F.GetType().Name = "frmAbout")) Then Continue For
                                                                   Dim Text = F.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                                                   If Not Closing Then Session.Messages.Add(F.Text & ": " & If(Text Is Nothing, "", CStr(Text.GetValue(F))))
                                                                   F.Close()
@@ -100,7 +100,7 @@ Public Class ConsoleTests
     Public Sub ConsoleStop()
         Try
             Closing = True
-            UiThread.Join(20000)
+            UiThread.Join(2000)
         Finally
             File.Delete(SetupFile)
             File.Delete(Path.Combine(BinDir, "Installed.vcal"))
@@ -165,6 +165,67 @@ Public Class ConsoleTests
              End Sub)
         Assert.That(Listed, [Is].EqualTo({"Test Application"}))
         Assert.That(Applications(), [Is].EqualTo({"Test Application"}))
+    End Sub
+
+    Private Shared Function ApplicationNode() As ConsoleTreeItem
+        Dim Item As ConsoleTreeItem = Nothing
+        OnUi(Sub() Item = CType(Tree().Nodes(0).Nodes(0), TreeNodeExtender).ConsoleTreeItemGet)
+        Return Item
+    End Function
+
+    ''' <summary>Help > About (the menu item) shows the About box with the console's name.</summary>
+    <Test()>
+    Public Sub HelpAboutShowsTheConsole()
+        Dim Shown As String = Nothing
+        OnUi(Sub()
+                 Dim Ticker As New System.Windows.Forms.Timer With {.Interval = 200}
+                 AddHandler Ticker.Tick, Sub()
+                                             For Each F In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name = "frmAbout").ToList
+                                                 Ticker.Stop()
+                                                 Shown = F.Controls.Find("lblProductName", True)(0).Text
+                                                 F.Close()
+                                             Next
+                                         End Sub
+                 Ticker.Start()
+                 Dim Help = Explorer.Controls.OfType(Of MenuStrip).Single().Items.OfType(Of ToolStripMenuItem).Single(Function(i) i.Name = "ConsoleManagerParentBarHelp")
+                 Help.DropDownItems.OfType(Of ToolStripItem).Single(Function(i) i.Name = "ConsoleManagerMenuItemAbout").PerformClick()
+                 Ticker.Dispose()
+             End Sub)
+        Assert.That(Shown, [Does].StartWith(CStr(Field("ProjectDisplayName").GetValue(Nothing)) & " ("))
+    End Sub
+
+    ''' <summary>The application's Log off leaves a collapsed "..." under it; Log on brings its own items back.</summary>
+    <Test()>
+    Public Sub ApplicationLogOffAndOn()
+        Dim Item = ApplicationNode()
+        Dim Application = CType(CType(Item, Object).ConsoleApplication, ConsoleApplication)
+        Assert.That(Application.IsLoggedOn, [Is].True)
+        OnUi(Sub() Assert.That(Item.Commands(0).Execute(), [Is].True))
+        Assert.That(Application.IsLoggedOn, [Is].False)
+        OnUi(Sub() Assert.That(Tree().Nodes(0).Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text), [Is].EqualTo({"..."})))
+        OnUi(Sub() Assert.That(Item.Commands(0).Execute(), [Is].True))
+        Assert.That(Application.IsLoggedOn, [Is].True)
+        OnUi(Sub() Assert.That(Tree().Nodes(0).Nodes(0).Nodes.Count, [Is].EqualTo(0)))
+    End Sub
+
+    ''' <summary>
+    ''' Closing the explorer window exits as File > Exit does: the applications are asked first, and
+    ''' while one refuses to finish the window stays open. (Where all agree the console ends its
+    ''' process, which a test in this process can't watch; started on its own, the console stops at
+    ''' the engine's key check.)
+    ''' </summary>
+    <Test()>
+    Public Sub ClosingTheWindowIsRefusedWhileAnApplicationMayNotFinish()
+        TestApplication.FinishAsked = 0
+        TestApplication.IsFinishRefused = True
+        Try
+            OnUi(Sub() Explorer.Close())
+            Thread.Sleep(500)
+            Assert.That(TestApplication.FinishAsked, [Is].EqualTo(1))
+            OnUi(Sub() Assert.That(Explorer.Visible, [Is].True))
+        Finally
+            TestApplication.IsFinishRefused = False
+        End Try
     End Sub
 
     Private Shared Function Automate(ByVal ApplicationName As String) As String()

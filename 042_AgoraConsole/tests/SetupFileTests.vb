@@ -3,7 +3,7 @@ Public Class SetupFileTests
 
     Private Shared ReadOnly BinDir As String = TestContext.CurrentContext.TestDirectory
 
-    ''' <summary>What the generator's handler writes, the console's handler reads back (the shipped empty setup included).</summary>
+    ''' <summary>What the generator's handler writes, the console's handler reads back.</summary>
     <Test>
     Public Sub SetupFileRoundTrip()
         Dim target As String = Path.Combine(Path.GetTempPath(), "agora_console_roundtrip.vcsf")
@@ -15,7 +15,26 @@ Public Class SetupFileTests
         Dim back = h.Read(target)
         Assert.That(back.Count, [Is].EqualTo(1))
         Assert.That(back(0).TypeName, [Is].EqualTo("App.Main"))
-        Assert.That(h.Read(Path.Combine(BinDir, "Console.vcsf")).Count, [Is].EqualTo(0))
         File.Delete(target)
+    End Sub
+
+    ''' <summary>The shipped setup file lists the console applications that build; from the repository root (the README's start) each assembly holds its setup detail.</summary>
+    <Test>
+    Public Sub ShippedSetupFileNamesTheBuiltApplications()
+        Dim h As New Agora.Console.VisionConsoleSetupFileHandler
+        Dim Shipped = h.Read(Path.Combine(BinDir, "Console.vcsf"))
+        Assert.That(Shipped.Select(Function(d) d.NameInternal), [Is].EqualTo({"ReportDesk", "SYTAREL"}))
+        Dim Here = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Path.GetFullPath(Path.Combine(BinDir, "../../../.."))
+        Try
+            For Each d In Shipped
+                Dim Detail = h.ExtractVisionConsoleSetupFileDetailFromDll(d.AssemblyFile)
+                Assert.That(Detail, [Is].Not.Null, d.AssemblyFile)
+                Assert.That(Detail.NameInternal, [Is].EqualTo(d.NameInternal))
+                Assert.That(Detail.TypeName, [Is].EqualTo(d.TypeName))
+            Next
+        Finally
+            Environment.CurrentDirectory = Here
+        End Try
     End Sub
 End Class

@@ -3,7 +3,8 @@ Imports Agora.Console
 ''' <summary>
 ''' The tests' own console application (a plug-in as 013, 019 and 033 are; none of those builds yet):
 ''' the setup detail the console and the generator look for by the assembly's name, and the
-''' application it names. Its automation run writes the task's rows back through the console.
+''' application it names. Its automation run writes the task's rows back through the console; it logs
+''' off and on when asked, and refuses to finish while a test says so.
 ''' </summary>
 Public Class VisionConsoleSetupFileDetail
     Implements IVisionConsoleSetupFileDetail
@@ -44,6 +45,7 @@ Public Class TestApplication
 
     Private _Console As ConsoleDetail
     Private _Task As AutomationTaskFileForApplications
+    Private _IsLoggedOn As Boolean = True
 
     Public Sub New()
         MyBase.New("TestApplication")
@@ -61,10 +63,12 @@ Public Class TestApplication
     End Function
 
     Public Overrides Function Logon() As ConsoleApplicationLogonResult
+        _IsLoggedOn = True
         Return ConsoleApplicationLogonResult.Succeeded
     End Function
 
     Public Overrides Function Logoff() As Boolean
+        _IsLoggedOn = False
         Return True
     End Function
 
@@ -73,9 +77,17 @@ Public Class TestApplication
 
     Public Overrides ReadOnly Property IsLoggedOn As Boolean
         Get
-            Return True
+            Return _IsLoggedOn
         End Get
     End Property
+
+    Public Shared IsFinishRefused As Boolean
+    Public Shared FinishAsked As Integer
+
+    Public Overrides Function IsFinishAllowed() As Boolean
+        FinishAsked += 1
+        Return Not IsFinishRefused
+    End Function
 
     Public Overrides Sub Finish()
     End Sub

@@ -23,7 +23,7 @@ Public Class SetupFileTests
     Public Sub ShippedSetupFileNamesTheBuiltApplications()
         Dim h As New Agora.Console.VisionConsoleSetupFileHandler
         Dim Shipped = h.Read(Path.Combine(BinDir, "Console.vcsf"))
-        Assert.That(Shipped.Select(Function(d) d.NameInternal), [Is].EqualTo({"ReportDesk", "SYTAREL"}))
+        Assert.That(Shipped.Select(Function(d) d.NameInternal), [Is].EqualTo({"ReportDesk", "SYTAREL", "VSetup"}))
         Dim Here = Environment.CurrentDirectory
         Environment.CurrentDirectory = Path.GetFullPath(Path.Combine(BinDir, "../../../.."))
         Try

@@ -6,7 +6,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoQueryFilterItem
         Inherits Object
 
@@ -92,7 +92,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoQueryOuputList
         Inherits Object
 
@@ -134,7 +134,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoQueryOutputTotalsList
         Inherits Object
 
@@ -165,7 +165,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoQueryOutputSubTotals
         Inherits Object
 
@@ -185,7 +185,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoQueryOutputItem
         Inherits Object
 
@@ -359,7 +359,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeHierarchyList
         Inherits Object
 
@@ -379,7 +379,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeHierarchyItem
         Inherits Object
 
@@ -575,7 +575,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoDictionaryItem
         Inherits Object
 
@@ -672,7 +672,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoDictionaryList
         Inherits Object
 
@@ -692,7 +692,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoLanguageItem
         Inherits Object
 
@@ -811,7 +811,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoLanguageList
         Inherits Object
 
@@ -842,7 +842,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTranslationParms
         Inherits Object
 
@@ -862,7 +862,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTranslationItem
         Inherits Object
 
@@ -915,7 +915,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTranslateList
         Inherits Object
 
@@ -946,7 +946,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeRecursiveBranch
         Inherits Object
 
@@ -977,7 +977,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeRecursiveItem
         Inherits Object
 
@@ -1096,7 +1096,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeRecursiveList
         Inherits Object
 
@@ -1204,7 +1204,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeItemTableDetails
         Inherits Object
 
@@ -1246,7 +1246,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeItem
         Inherits Object
 
@@ -1409,7 +1409,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeListTableDetails
         Inherits Object
 
@@ -1462,7 +1462,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeListProductDetails
         Inherits Object
 
@@ -1515,7 +1515,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTreeList
         Inherits Object
 
@@ -1568,7 +1568,7 @@ Namespace Agora.WS.Fenteno
     System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "2.0.50727.42"), _
     System.SerializableAttribute(), _
     System.ComponentModel.DesignerCategoryAttribute("code"), _
-    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.alrivik.example/Agora.WS/Alrivik")> _
+    System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Public Class csDtoTablePermissions
         Inherits Object
 

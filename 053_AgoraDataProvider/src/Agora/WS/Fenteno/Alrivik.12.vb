@@ -38,7 +38,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/TreeHierarchyAdd", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/TreeHierarchyAdd", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function TreeHierarchyAdd(ByVal SessionID As String, ByRef List As csDtoTreeHierarchyList) As Boolean
             ' This blocks the calling thread until the response arrives or the proxy's Timeout
             ' passes. A SOAP fault from the service is thrown here as an exception, and no value
@@ -92,7 +92,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/TreeHierarchyUpdate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/TreeHierarchyUpdate", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function TreeHierarchyUpdate(ByVal SessionID As String, ByRef List As csDtoTreeHierarchyList) As Boolean
             Dim results() As Object = Me.Invoke("TreeHierarchyUpdate", New Object() {SessionID, List})
             ' As with the add call, the service's version of the list replaces the caller's
@@ -138,7 +138,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryExecute", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryExecute", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryExecute(ByVal SessionID As String, ByVal Query As csDtoQueryItem, ByRef pRecordSet As csDtoRecordSet) As csDtoQueryFeedBackList
             ' pRecordSet is sent in the request as well as replaced from the response. Any content
             ' it holds adds to the message.
@@ -186,7 +186,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryExecuteBatch", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryExecuteBatch", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryExecuteBatch(ByVal SessionID As String, ByVal QueryList As csDtoQueryList) As csDtoRecordSetList
             ' With no ByRef parameters, the response array carries only the return value at index
             ' 0.
@@ -229,7 +229,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryExecuteSQL", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryExecuteSQL", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryExecuteSQL(ByVal SessionID As String, ByVal SQLstatement As String, ByRef pRecordSet As csDtoRecordSet) As csDtoQueryFeedBackList
             ' The SQL text is sent as given. This proxy does not check or alter it.
             Dim results() As Object = Me.Invoke("QueryExecuteSQL", New Object() {SessionID, SQLstatement, pRecordSet})
@@ -274,7 +274,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryExecuteSQLBatch", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryExecuteSQLBatch", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryExecuteSQLBatch(ByVal SessionID As String, ByRef QuerySqlList As csDtoQuerySqlList) As csDtoRecordSetList
             ' The query list is sent in full and may come back changed. It is read from index 1
             ' after the call.
@@ -322,7 +322,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryLookupSQLGrouping", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryLookupSQLGrouping", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryLookupSQLGrouping(ByVal SessionID As String, ByRef pQuerySqlList As csDtoQuerySqlList, ByVal TargetParmTag As String, ByVal Delimiter As String) As csDtoQueryLookupSQLGroupingList
             ' TargetParmTag and Delimiter are sent only. The query list is the one value returned
             ' besides the grouping result.
@@ -370,7 +370,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryPageGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryPageGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryPageGet(ByVal SessionID As String, ByVal Handle As String, ByVal PageNo As Integer, ByRef pRecordSet As csDtoRecordSet, ByRef PageWasReady As Boolean) As csDtoQueryFeedBackList
             ' The array is serialized by position against this method's parameters, so its order
             ' must match the signature. pRecordSet and PageWasReady are sent to the service as
@@ -425,7 +425,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryPageHandleClose", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryPageHandleClose", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryPageHandleClose(ByVal SessionID As String, ByVal Handle As String) As csDtoQueryFeedBackList
             ' Only the feedback list comes back. The handle string is sent but is not returned or
             ' changed.

@@ -12,7 +12,7 @@ Namespace Agora.WS.Fenteno
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryExecuteTemplate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryExecuteTemplate", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryExecuteTemplate(ByVal SessionID As String, ByVal TemplateCode As String, ByRef pRecordSet As csDtoRecordSet) As csDtoQueryFeedBackList
             ' Invoke finds the operation by this string among this class's methods that carry
             ' SoapDocumentMethodAttribute, so the string has to match this method's name. The
@@ -85,7 +85,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryTemplateLoad", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryTemplateLoad", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryTemplateLoad(ByVal SessionID As String, ByVal TemplateCode As String, ByRef Query As csDtoQueryItem) As csDtoQueryFeedBackList
             ' Query is sent as well as received. Whatever the caller passes goes into the request
             ' before the loaded template replaces it.
@@ -135,7 +135,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryValidate", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryValidate", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryValidate(ByVal SessionID As String, ByVal Query As csDtoQueryItem) As csDtoQueryFeedBackList
             ' Query is sent but only slot 0 is read. Any change the server makes to the query is
             ' not returned, unlike QueryValidateAndClean, which passes it ByRef.
@@ -178,7 +178,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryValidateAndClean", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryValidateAndClean", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryValidateAndClean(ByVal sessionID As String, ByRef query As csDtoQueryItem) As csDtoQueryFeedBackList
             ' These parameter names are lower case, unlike SessionID and Query in the other
             ' operations. Because they become element names, the service expects sessionID and
@@ -226,7 +226,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryValidateSQL", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryValidateSQL", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryValidateSQL(ByVal SessionID As String, ByVal SqlStatement As String) As csDtoQueryFeedBackList
             ' Both inputs are plain strings. The statement is not returned, only feedback in slot
             ' 0.
@@ -268,7 +268,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertQueryToSQL", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertQueryToSQL", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertQueryToSQL(ByVal SessionID As String, ByRef pQueryItem As csDtoQueryItem, ByRef SQLstatement As String) As csDtoQueryFeedBackList
             ' SQLstatement is sent in the request as well as read back. Whatever text the caller
             ' holds travels with the query.
@@ -321,7 +321,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertSQLToQuery", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertSQLToQuery", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertSQLToQuery(ByVal SessionID As String, ByVal SqlStatement As String, ByRef Query As csDtoQueryItem) As csDtoQueryFeedBackList
             ' Query is sent along with the statement. Only the returned query in slot 1 reaches
             ' the caller.
@@ -366,7 +366,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertSQLToQueryBatch", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertSQLToQueryBatch", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertSQLToQueryBatch(ByVal SessionID As String, ByRef pQuerySqlList As csDtoQuerySqlList, ByRef pQueryList As csDtoQueryList) As csDtoQueryFeedBackList
             ' Both lists are sent and both are replaced from the reply. Slot 1 is the SQL list and
             ' slot 2 is the query list.
@@ -417,7 +417,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertSQLToQueryNoValidation", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertSQLToQueryNoValidation", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertSQLToQueryNoValidation(ByVal sessionID As String, ByRef sql As String, ByRef query As csDtoQueryItem) As csDtoQueryFeedBackList
             ' Here the SQL text is also returned and replaces the caller's string, in slot 1 ahead
             ' of the query in slot 2.
@@ -466,7 +466,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertSQLToQueryNoValidationBatch", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertSQLToQueryNoValidationBatch", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertSQLToQueryNoValidationBatch(ByVal sessionID As String, ByRef sql() As String, ByRef query() As csDtoQueryItem) As csDtoQueryFeedBackList
             ' This operation blocks the calling thread until the reply arrives. Both arrays are
             ' replaced by the ones read from the response, not filled in place.

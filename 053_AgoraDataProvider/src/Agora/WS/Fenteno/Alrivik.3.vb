@@ -50,7 +50,7 @@ Namespace Agora.WS.Fenteno
         Public Event QuerySuperFiltersGetCompleted As QuerySuperFiltersGetCompletedEventHandler
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QuerySuperFieldValuesGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QuerySuperFieldValuesGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QuerySuperFieldValuesGet(ByVal SessionID As String, ByVal ProductCode As String, ByRef pQuerySuperFieldValueList As csDtoQuerySuperFieldValueList) As csDtoQueryFeedBackList
             ' This name string must match the method's own name, because Invoke reads the SOAP
             ' action and namespaces from the attribute on the method with that name. The array
@@ -112,7 +112,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertFilterValuesToNeutral", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertFilterValuesToNeutral", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertFilterValuesToNeutral(ByVal SessionID As String, ByVal CurrentLanguage As LS_LANGUAGE, ByRef pQueryItem As csDtoQueryItem) As csDtoQueryFeedBackList
             ' The values go in the order the service expects: session, language, then query item.
             Dim results() As Object = Me.Invoke("QueryConvertFilterValuesToNeutral", New Object() {SessionID, CurrentLanguage, pQueryItem})
@@ -162,7 +162,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertDescriptionsToCodePaths", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertDescriptionsToCodePaths", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertDescriptionsToCodePaths(ByVal SessionID As String, ByVal SQLstatement As String, ByRef ConvertList As csDtoQueryConvertDescriptonList) As csDtoQueryFeedBackList
             ' The SQL text travels as a plain string element in the SOAP body. Only ConvertList
             ' comes back as an extra response part.
@@ -211,7 +211,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryConvertFilterValuesToLanguage", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryConvertFilterValuesToLanguage", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryConvertFilterValuesToLanguage(ByVal SessionID As String, ByVal ToLanguage As LS_LANGUAGE, ByRef pQueryItem As csDtoQueryItem) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryConvertFilterValuesToLanguage", New Object() {SessionID, ToLanguage, pQueryItem})
             ' Index 1 is the query item returned with its filter values in ToLanguage. It replaces

@@ -17,7 +17,7 @@ Namespace Agora.WS.Fenteno
         ''' match the service's contract exactly. A mismatch in any of them stops the server from
         ''' dispatching the call or the client from reading the reply.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortNew", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortNew", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortNew(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer) As csDtoQueryFeedBackList
             ' The name passed to Invoke must equal the name of this attributed method, because the
             ' SOAP metadata is looked up by that name. The array order must follow the parameter
@@ -91,7 +91,7 @@ Namespace Agora.WS.Fenteno
         ''' Uses the same pattern as QueryOutputItemSortNew: the query is in/out, the result is a
         ''' feedback list, and index is sent without any range check on the client.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortModeChange", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortModeChange", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortModeChange(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer) As csDtoQueryFeedBackList
             ' The operation name must match this method's name exactly, and the Begin and Async
             ' variants below repeat the same literal. Renaming the method means changing all of
@@ -133,7 +133,7 @@ Namespace Agora.WS.Fenteno
         ''' Uses the same in/out query pattern as QueryOutputItemSortNew. The client applies no
         ''' bounds check to index, so whether it is valid for a move is decided only by the service.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortMoveNext", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortMoveNext", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortMoveNext(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryOutputItemSortMoveNext", New Object() {sessionID, query, index})
             query = CType(results(1),csDtoQueryItem)
@@ -173,7 +173,7 @@ Namespace Agora.WS.Fenteno
         ''' fourth. The client does not check count for zero or a negative value; the service alone
         ''' decides what they mean.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortMoveNextMultiple", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortMoveNextMultiple", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortMoveNextMultiple(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer, ByVal count As Integer) As csDtoQueryFeedBackList
             ' The order of the array entries (session, query, index, count) must match this
             ' method's parameter order.
@@ -217,7 +217,7 @@ Namespace Agora.WS.Fenteno
         ''' <summary>
         ''' Uses the same in/out query pattern as QueryOutputItemSortNew.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortMovePrevious", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortMovePrevious", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortMovePrevious(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryOutputItemSortMovePrevious", New Object() {sessionID, query, index})
             query = CType(results(1),csDtoQueryItem)
@@ -256,7 +256,7 @@ Namespace Agora.WS.Fenteno
         ''' This is the mirror of QueryOutputItemSortMoveNextMultiple, and the same rule applies:
         ''' count is passed through without checks.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortMovePreviousMultiple", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortMovePreviousMultiple", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortMovePreviousMultiple(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer, ByVal count As Integer) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryOutputItemSortMovePreviousMultiple", New Object() {sessionID, query, index, count})
             query = CType(results(1),csDtoQueryItem)
@@ -295,7 +295,7 @@ Namespace Agora.WS.Fenteno
         ''' Uses the same in/out query pattern as QueryOutputItemSortNew. The server's updated query
         ''' replaces the caller's reference in the blocking and End forms.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryOutputItemSortCancel", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryOutputItemSortCancel", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryOutputItemSortCancel(ByVal sessionID As String, ByRef query As csDtoQueryItem, ByVal index As Integer) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryOutputItemSortCancel", New Object() {sessionID, query, index})
             query = CType(results(1),csDtoQueryItem)
@@ -334,7 +334,7 @@ Namespace Agora.WS.Fenteno
         ''' The sql text is in/out. The rewritten text replaces the caller's string, and the
         ''' returned feedback list reports the outcome.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryUpdateSqlWithReferenceValues", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryUpdateSqlWithReferenceValues", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryUpdateSqlWithReferenceValues(ByVal sessionID As String, ByRef sql As String, ByVal referenceName() As String, ByVal referenceValue() As String) As csDtoQueryFeedBackList
             ' The names and values go out as two separate arrays, and the client does not check
             ' that their lengths match. Either array may be Nothing; what the service does in that
@@ -385,7 +385,7 @@ Namespace Agora.WS.Fenteno
         ''' Takes only the session and the sql text. The text is in/out, and whatever the service
         ''' sends back overwrites the caller's string in the blocking and End forms.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryUpdateSqlWithReferenceNames", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryUpdateSqlWithReferenceNames", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryUpdateSqlWithReferenceNames(ByVal sessionID As String, ByRef sql As String) As csDtoQueryFeedBackList
             Dim results() As Object = Me.Invoke("QueryUpdateSqlWithReferenceNames", New Object() {sessionID, sql})
             ' Index 1 holds the SQL text returned by the service. Index 0 holds the feedback list.

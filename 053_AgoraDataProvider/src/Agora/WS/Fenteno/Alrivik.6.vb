@@ -10,7 +10,7 @@ Namespace Agora.WS.Fenteno
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryGetReferenceNames", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryGetReferenceNames", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryGetReferenceNames(ByVal sessionID As String, ByRef sql As String, ByRef referenceName() As String) As csDtoQueryFeedBackList
             ' Invoke finds the operation by this string among this class's methods that carry a
             ' SoapDocumentMethodAttribute, so the string must stay equal to the method name. With
@@ -78,7 +78,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterRecordSet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterRecordSet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterRecordSet(ByVal SessionID As String, ByRef pItem As csDtoStoreServerItem) As Boolean
             ' Both the request and the response carry the item, so the response yields an item in
             ' results(1) as well as the Boolean in results(0).
@@ -135,7 +135,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterRecordGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterRecordGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterRecordGet(ByVal SessionID As String, ByVal Group As String, ByVal Code As String) As csDtoStoreServerItem
             ' Group and Code select the record on the server. This class does no checking of them
             ' and passes them on exactly as given.
@@ -177,7 +177,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterListGet(ByVal SessionID As String, ByVal Group As String, ByVal Code As String) As csDtoStoreServerList
             ' This takes the same three keys as ServerRegisterRecordGet, but the response is read
             ' as a csDtoStoreServerList.
@@ -217,7 +217,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterValueGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterValueGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterValueGet(ByVal SessionID As String, ByVal Group As String, ByVal Code As String, ByVal DefaultValue As String) As String
             ' DefaultValue travels to the server with the lookup. This class does no substitution
             ' of its own and returns whatever string results(0) holds.
@@ -257,7 +257,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterValueSet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterValueSet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterValueSet(ByVal SessionID As String, ByVal Group As String, ByVal Code As String, ByVal Value As String) As Boolean
             ' The Boolean comes from the server, and this class treats neither True nor False as
             ' an error. A caller that needs to know whether the write took effect must check the
@@ -298,7 +298,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/ServerRegisterDelete", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/ServerRegisterDelete", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function ServerRegisterDelete(ByVal SessionID As String, ByVal Group As String, ByVal Code As String) As Boolean
             ' As with ServerRegisterValueSet, a False result is returned rather than thrown. An
             ' exception here means the call itself failed, not that the delete was refused.
@@ -338,7 +338,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/HelloWorld", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/HelloWorld", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function HelloWorld() As String
             ' New Object(-1) {} is an empty array, because VB array bounds are upper bounds. The
             ' operation sends no parameters.
@@ -378,7 +378,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/Ping", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/Ping", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function Ping(ByVal TestBuffer As String) As String
             ' TestBuffer is sent as the only element of the request, and whatever string the
             ' server returns is passed straight back.
@@ -418,7 +418,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/VersionBuild", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/VersionBuild", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function VersionBuild() As String
             ' This takes no parameters. The server's string in results(0) is returned as is.
             Dim results() As Object = Me.Invoke("VersionBuild", New Object(-1) {})
@@ -457,7 +457,7 @@ Namespace Agora.WS.Fenteno
         End Sub
         
         '''<remarks/>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/VersionFentenoBase", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/VersionFentenoBase", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function VersionFentenoBase() As String
             ' This takes no parameters, like VersionBuild, but names a separate server operation
             ' with its own SOAP action.

@@ -10,7 +10,7 @@ Namespace Agora.WS.Fenteno
      System.Xml.Serialization.XmlIncludeAttribute(GetType(csDtoRecordSetItem())), _
       System.Xml.Serialization.XmlIncludeAttribute(GetType(Object())), _
      System.ComponentModel.DesignerCategoryAttribute("code"), _
-     System.Web.Services.WebServiceBindingAttribute(Name:="AlrivikSoap", [Namespace]:="http://www.renverex.com.au/Agora.WS/Alrivik")> _
+     System.Web.Services.WebServiceBindingAttribute(Name:="AlrivikSoap", [Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")> _
     Partial Public Class Alrivik
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
 

@@ -71,7 +71,7 @@ Namespace Agora.WS.Fenteno
         ''' or changing its letter case, changes the XML on the wire. The action URI and the
         ''' namespaces must equal the service's values exactly.
         ''' </summary>
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/StubsQueryLookupDynamicList", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/StubsQueryLookupDynamicList", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function StubsQueryLookupDynamicList() As csDtoLookupDynamicList
             ' A zero-length array means the request carries no parameters. Adding an argument here
             ' without a matching parameter on the service breaks the request.
@@ -110,7 +110,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/StubsQueryLookupFixedList", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/StubsQueryLookupFixedList", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function StubsQueryLookupFixedList() As csDtoLookupFixedList
             Dim results() As Object = Me.Invoke("StubsQueryLookupFixedList", New Object(-1) {})
             Return CType(results(0),csDtoLookupFixedList)
@@ -143,7 +143,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/StubsQueryLookupPeriodList", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/StubsQueryLookupPeriodList", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function StubsQueryLookupPeriodList() As csDtoLookupPeriodList
             Dim results() As Object = Me.Invoke("StubsQueryLookupPeriodList", New Object(-1) {})
             Return CType(results(0),csDtoLookupPeriodList)
@@ -176,7 +176,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/StubsQueryLookupDateList", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/StubsQueryLookupDateList", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function StubsQueryLookupDateList() As csDtoLookupDateList
             Dim results() As Object = Me.Invoke("StubsQueryLookupDateList", New Object(-1) {})
             Return CType(results(0),csDtoLookupDateList)
@@ -209,7 +209,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/StubsQueryLookupHierarchyList", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/StubsQueryLookupHierarchyList", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function StubsQueryLookupHierarchyList() As csDtoLookupHierarchyList
             Dim results() As Object = Me.Invoke("StubsQueryLookupHierarchyList", New Object(-1) {})
             Return CType(results(0),csDtoLookupHierarchyList)
@@ -242,7 +242,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryFieldDetailsGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryFieldDetailsGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryFieldDetailsGet(ByVal SessionID As String, ByVal Query As csDtoQueryItem, ByVal CodePath As String, ByRef FieldItem As csDtoFieldItem) As csDtoQueryFeedBackList
             ' FieldItem is ByRef, so it is sent with the request as well as received. Whatever the
             ' caller passes goes to the service as input.
@@ -287,7 +287,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryFieldDetailsListGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryFieldDetailsListGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryFieldDetailsListGet(ByVal SessionID As String, ByVal Query As csDtoQueryItem, ByRef CodePathList As csDtoFieldCodePathList, ByRef pFieldList As csDtoFieldList) As csDtoQueryFeedBackList
             ' CodePathList and pFieldList are both sent and returned. Index 1 maps to CodePathList
             ' and index 2 to pFieldList, following the parameter order.
@@ -330,7 +330,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QueryMandatoryFiltersGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QueryMandatoryFiltersGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QueryMandatoryFiltersGet(ByVal SessionID As String, ByVal pQueryItem As csDtoQueryItem, ByRef pFieldList As csDtoFieldList) As csDtoQueryFeedBackList
             ' pFieldList is sent as input and replaced by the service's list at index 1. The
             ' caller's list object is not updated in place.
@@ -367,7 +367,7 @@ Namespace Agora.WS.Fenteno
             End If
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.renverex.com.au/Agora.WS/Alrivik/QuerySuperFiltersGet", RequestNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", ResponseNamespace:="http://www.renverex.com.au/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://www.vendor.example/Agora.WS/Alrivik/QuerySuperFiltersGet", RequestNamespace:="http://www.vendor.example/Agora.WS/Alrivik", ResponseNamespace:="http://www.vendor.example/Agora.WS/Alrivik", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
         Public Function QuerySuperFiltersGet(ByVal SessionID As String, ByVal pQueryItem As csDtoQueryItem, ByRef pFieldList As csDtoFieldList) As csDtoQueryFeedBackList
             ' This has the same layout as QueryMandatoryFiltersGet. Index 0 is the feedback list,
             ' and index 1 replaces pFieldList.
@@ -423,7 +423,7 @@ Namespace Agora.WS.Fenteno
      System.SerializableAttribute(),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.com.au/Agora.WS/Alrivik")>  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
     Public Class csDtoQuerySuperFieldValueList
         
         ''' <summary>

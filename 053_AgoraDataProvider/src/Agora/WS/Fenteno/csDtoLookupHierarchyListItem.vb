@@ -14,7 +14,7 @@ Namespace Agora.WS.Fenteno
  System.SerializableAttribute(),  _
  System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.renverex.com.au/Agora.WS/Alrivik")>  _
+ System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.vendor.example/Agora.WS/Alrivik")>  _
 Public Class csDtoLookupHierarchyListItem
     
     Private categoryField As LS_LOOKUP_HIERARCHY_ITEM_CATEGORY

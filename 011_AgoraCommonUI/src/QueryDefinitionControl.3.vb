@@ -183,7 +183,7 @@ Partial Public Class QueryDefinitionControl
                 ' comment.
                 Try
                     Dim cellCellStyle As New DataGridViewImageCell
-                    cellCellStyle.Value = filterItem.Icon
+                    cellCellStyle.Value = filterItem.Icon.ToBitmap
                     ' Replacing a cell drops its Tag, so the new image cell copies it over.
                     ' Without this the row would lose its filter item, and FilterItemGet would
                     ' return Nothing for it.

@@ -115,15 +115,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConnectionPoolIndexSet(ByVal ConnectionID As Short, Optional ByRef AutoRelease As Boolean = Nothing) As Boolean
         Throw New NotImplementedException("AlchemyConnectionPoolIndexSet: not written yet")
     End Function
-    Public Function AlchemyTableFilterGroup() As String
-        Throw New NotImplementedException("AlchemyTableFilterGroup: not written yet")
-    End Function
-    Public Function AlchemyTableDescriptionExtended(Optional ByVal SuperKeysNotDefinedMode As Boolean = Nothing) As String
-        Throw New NotImplementedException("AlchemyTableDescriptionExtended: not written yet")
-    End Function
-    Public Function AlchemyTableCodeUser() As String
-        Throw New NotImplementedException("AlchemyTableCodeUser: not written yet")
-    End Function
     Public Function AlchemySqlFilterPlatformTags(ByRef Buffer As String) As Object
         Throw New NotImplementedException("AlchemySqlFilterPlatformTags: not written yet")
     End Function
@@ -223,26 +214,14 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyTableVisible(Optional ByVal ApplyUserProfileTableAccessLogic As Boolean = Nothing, Optional ByVal ApplyFilterLogic As Boolean = Nothing) As Boolean
         Throw New NotImplementedException("AlchemyTableVisible: not written yet")
     End Function
-    Public Function AlchemyTableSqlTableName(Optional ByVal ResolveControlTags As Boolean = Nothing) As String
-        Throw New NotImplementedException("AlchemyTableSqlTableName: not written yet")
-    End Function
     Public Function AlchemyTableMoveNext() As Object
         Throw New NotImplementedException("AlchemyTableMoveNext: not written yet")
     End Function
     Public Function AlchemyTableGetDetails(ByRef TableInternalCode As String, ByRef TableUserCode As String, ByRef Description As String) As Boolean
         Throw New NotImplementedException("AlchemyTableGetDetails: not written yet")
     End Function
-    Public Function AlchemyTableFactCategory() As String
-        Throw New NotImplementedException("AlchemyTableFactCategory: not written yet")
-    End Function
     Public Function AlchemyTableEof() As Boolean
         Throw New NotImplementedException("AlchemyTableEof: not written yet")
-    End Function
-    Public Function AlchemyTableDimensionCategory() As String
-        Throw New NotImplementedException("AlchemyTableDimensionCategory: not written yet")
-    End Function
-    Public Function AlchemyTableCodeInternal() As String
-        Throw New NotImplementedException("AlchemyTableCodeInternal: not written yet")
     End Function
     Public Function AlchemyTableCodeCheck(ByRef TableInternalCode As String) As Boolean
         Throw New NotImplementedException("AlchemyTableCodeCheck: not written yet")
@@ -472,12 +451,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyFieldRelatedFieldFromCodePath(ByVal CodePath As String) As Object
         Throw New NotImplementedException("AlchemyFieldRelatedFieldFromCodePath: not written yet")
-    End Function
-    Public Function AlchemyFieldManditoryFilterStart(Optional ByRef SuperFieldsPlease As Boolean = Nothing) As Object
-        Throw New NotImplementedException("AlchemyFieldManditoryFilterStart: not written yet")
-    End Function
-    Public Function AlchemyFieldManditoryFilterGet(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldManditoryFilterGet: not written yet")
     End Function
     Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupTime: not written yet")

@@ -213,6 +213,112 @@ Partial Public Class csAlchemyBase
         End With
     End Function
 
+    Public Function AlchemyTableCodeInternal() As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return .Table(.TableCurrent).InternalCode
+        End With
+    End Function
+
+    ''' <summary>
+    ''' The current table's filter group: the query modes and actions it is open to.
+    ''' </summary>
+    Public Function AlchemyTableFilterGroup() As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return If(.Table(.TableCurrent).FilterGroup, "")
+        End With
+    End Function
+
+    Public Function AlchemyTableSqlTableName(Optional ByVal ResolveControlTags As Boolean = True) As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return .Table(.TableCurrent).SqlTableName
+        End With
+    End Function
+
+    Public Function AlchemyTableFactCategory() As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return If(.Table(.TableCurrent).FactCategory, "")
+        End With
+    End Function
+
+    Public Function AlchemyTableDimensionCategory() As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return If(.Table(.TableCurrent).DimensionCategory, "")
+        End With
+    End Function
+
+    Public Function AlchemyTableCodeUser() As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return .Table(.TableCurrent).UserCode
+        End With
+    End Function
+
+    ''' <summary>
+    ''' The current table's extended description: the one its owners define ("" when none).
+    ''' </summary>
+    Public Function AlchemyTableDescriptionExtended(Optional ByVal SuperKeysNotDefinedMode As Boolean = False) As String
+        If gProductCurrent < 1 Then Return ""
+        With curAlchemyDef.Product(gProductCurrent)
+            If .TableCurrent < 1 Then Return ""
+            Return If(.Table(.TableCurrent).ExtendedDesc, "")
+        End With
+    End Function
+
+    ' The mandatory filters that AlchemyFieldManditoryFilterStart listed, handed out one at a time.
+    Private _ManditoryFilters As New List(Of String)
+    Private _ManditoryFilterNext As Integer
+
+    ''' <summary>
+    ''' Starts the list of the current query's mandatory filters: with SuperFieldsPlease the fields
+    ''' of the product's super table first, then the fields of the current table marked mandatory,
+    ''' each as a code path PRODUCT.TABLE.FIELD.
+    ''' </summary>
+    Public Function AlchemyFieldManditoryFilterStart(Optional ByRef SuperFieldsPlease As Boolean = False) As Object
+        Dim f As Short
+        _ManditoryFilters.Clear()
+        _ManditoryFilterNext = 0
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return Nothing
+        With curAlchemyDef.Product(gProductCurrent)
+            If SuperFieldsPlease And .SuperTable.Present And .SuperTable.TableNo > 0 Then
+                For f = 1 To .Table(.SuperTable.TableNo).ItemCount
+                    _ManditoryFilters.Add(.Code & "." & .Table(.SuperTable.TableNo).InternalCode & "." & .Table(.SuperTable.TableNo).Item(f).Code)
+                Next
+            End If
+            If .TableCurrent > 0 Then
+                For f = 1 To .Table(.TableCurrent).ItemCount
+                    If .Table(.TableCurrent).Item(f).Manditory <> 0 Then
+                        _ManditoryFilters.Add(.Code & "." & .Table(.TableCurrent).InternalCode & "." & .Table(.TableCurrent).Item(f).Code)
+                    End If
+                Next
+            End If
+        End With
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The next mandatory filter in CodePath; True (and CodePath "") when the list is done.
+    ''' </summary>
+    Public Function AlchemyFieldManditoryFilterGet(ByRef CodePath As String) As Boolean
+        If _ManditoryFilterNext >= _ManditoryFilters.Count Then
+            CodePath = ""
+            Return True
+        End If
+        CodePath = _ManditoryFilters(_ManditoryFilterNext)
+        _ManditoryFilterNext += 1
+        Return False
+    End Function
+
     ''' <summary>
     ''' Finds a code path in the current product: "FIELD" in the current table, or "TABLE/FIELD"
     ''' ("/TABLE/FIELD", "TABLE.FIELD"). Returns False when it names no field.

@@ -24,7 +24,8 @@ Friend NotInheritable Class WebService
     ''' </summary>
     Friend Sub New(ByVal Behind As Type)
         Dim Tests = TestContext.CurrentContext.TestDirectory
-        Dim Source = Path.GetFullPath(Path.Combine(Tests, "..", "..", "..", "src"))
+        ' The web service's folder, from this part's tests or from a client part's tests (NNN_Part/tests/bin/Debug).
+        Dim Source = Path.GetFullPath(Path.Combine(Tests, "..", "..", "..", "..", "036_AgoraWS", "src"))
         mRoot = Path.Combine(Path.GetTempPath(), "agora_ws_test_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Path.Combine(mRoot, "bin"))
         For Each Name In {"web.config", "Global.asax", "Alrivik.asmx", "Admin.asmx"}

@@ -48,29 +48,41 @@ Public Class MainMenuTests
         End Using
     End Sub
 
-    <Test, Explicit("needs the Agora web service (036)")>
+    ''' <summary>
+    ''' The web service (036) served here behind the licence gate, as 036's own tests serve it: the
+    ''' sample database with its user ANNA, and the served copy's workers prepared by PassedGate.
+    ''' </summary>
+    <Test>
     Public Sub SessionWithAQuery()
-        Using fm As New MainMenu
-            fm.Show()
-            fm.cbWebServiceURL.Text = TestContext.Parameters.Get("AlrivikUrl", "http://127.0.0.1:8080/Alrivik.asmx")
-            fm.txUserCode.Text = TestContext.Parameters.Get("User", fm.txUserCode.Text)
-            fm.txUserPassword.Text = TestContext.Parameters.Get("Password", fm.txUserPassword.Text)
+        Dim Local = Global.Agora.WS.Tests.LocalSession.Start()
+        Try
+            ' The super user that every worker logs on as at its start.
+            Local.SuperUserCreate()
+            Using Service As New Global.Agora.WS.Tests.WebService(GetType(Global.Agora.WS.Tests.PassedGate)), fm As New MainMenu
+                fm.Show()
+                fm.cbWebServiceURL.Text = Service.Url & "/Alrivik.asmx"
+                fm.txUserCode.Text = "ANNA"
+                fm.txUserPassword.Text = "secret1"
 
-            Assert.That(CloseMessages(Sub() fm.cmSessionStart.PerformClick()), [Is].Empty)
-            Assert.That(fm.txSessionID.Text, [Is].Not.Empty)
-            Assert.That(fm.gbSamples.Enabled, [Is].True)
+                Assert.That(CloseMessages(Sub() fm.cmSessionStart.PerformClick()), [Is].Empty, Service.GateLog)
+                Assert.That(fm.txSessionID.Text, [Is].Not.Empty)
+                Assert.That(fm.gbSamples.Enabled, [Is].True)
 
-            Using Sample As New wnSample1
-                Sample.Show()
-                Assert.That(CloseMessages(Sub() Sample.cmSqlExecute.PerformClick()), [Is].Empty)
-                Assert.That(Sample.ListView1.Items.Count, [Is].GreaterThan(0))
-                CloseMessages(Sub() Sample.Close())
+                Using Sample As New wnSample1
+                    Sample.Show()
+                    Sample.TxSQL.Text = "SET QUERYMODE DETAIL_REPORT" & vbLf & "SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER] ORDER BY 1 ASC"
+                    Assert.That(CloseMessages(Sub() Sample.cmSqlExecute.PerformClick()), [Is].Empty)
+                    Assert.That(Sample.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text), [Is].EqualTo({"C001", "C002", "C003"}))
+                    CloseMessages(Sub() Sample.Close())
+                End Using
+
+                Assert.That(CloseMessages(Sub() fm.cmSessionEnd.PerformClick()), [Is].Empty)
+                Assert.That(fm.gbSamples.Enabled, [Is].False)
+                Assert.That(fm.cmSessionStart.Enabled, [Is].True)
             End Using
-
-            Assert.That(CloseMessages(Sub() fm.cmSessionEnd.PerformClick()), [Is].Empty)
-            Assert.That(fm.gbSamples.Enabled, [Is].False)
-            Assert.That(fm.cmSessionStart.Enabled, [Is].True)
-        End Using
+        Finally
+            Local.Stop()
+        End Try
     End Sub
 
     <Test>

@@ -183,7 +183,7 @@ Public Class csDtoSecurityView
         Dim i As Short
         Dim View As csSercurityView = Engine.SercurityView
         With View
-            Item.Code = Trim(.Description)
+            Item.Code = RTrim(.Description)
             Item.BitPosition = .BitPosition
             Item.IsAdmin = .IsAdmin
             For i = 1 To .UserProfileCount

@@ -27,7 +27,7 @@ namespace Agora.Setup
         {
             string err = "";
             this.app = new SetupMain(ref err);
-            this.app.SessionStart(ref err, this.app.nUnitURL, "");
+            this.app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
             
             Assert.AreEqual(err, "");
 

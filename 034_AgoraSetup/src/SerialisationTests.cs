@@ -40,7 +40,7 @@ namespace Agora.Setup
 
             // Connects to the scripting server at nUnitURL. Every other test depends on this setup
             // succeeding.
-            app.SessionStart(ref err, app.nUnitURL, ""); //trigger the machine to connect to scripting server
+            app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
             Assert.AreEqual(err, "");
 
             logon(); //Login with default super user

@@ -28,7 +28,7 @@ namespace Agora.Setup
         {
             string sRet = "";
             app = new SetupMain(ref sRet);
-            app.SessionStart(ref sRet, app.nUnitURL, "");
+            app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
             Assert.AreEqual(sRet, "");
             // The failed sign-in runs before the good one, so the session ends up signed in with
             // the blank password and not left in a rejected state.

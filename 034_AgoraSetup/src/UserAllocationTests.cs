@@ -38,7 +38,7 @@ namespace Agora.Setup
             app = new SetupMain(ref sErrMsg);
             // The session must start before logon, and both must succeed before the allocation
             // object is requested.
-            app.SessionStart(ref sErrMsg, app.nUnitURL, "");
+            app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
             Assert.AreEqual(sErrMsg, "");
 
             logon();

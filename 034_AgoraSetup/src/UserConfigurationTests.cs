@@ -57,7 +57,7 @@ namespace Agora.Setup
             string err="";
             app = new SetupMain(ref err);
             // The session is opened against the server address configured for the NUnit runs.
-            app.SessionStart(ref err, app.nUnitURL, "");
+            app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
             Assert.AreEqual(err, "");
             this.logon();
             oUserConfig = app.getUserConfigurationObject(ref err);

@@ -31,7 +31,7 @@ namespace Agora.Setup
 
 			string err = "";
 			app = new SetupMain(ref err);
-			app.SessionStart(ref err, app.nUnitURL ,"");
+			app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
 			Assert.AreEqual(err,"");
 			logon();
 			oUserProfile = app.getUserProfileObject(ref err);

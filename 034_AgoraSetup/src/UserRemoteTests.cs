@@ -72,7 +72,7 @@ namespace Agora.Setup
 
             //Session starts
 
-            app.SessionStart(ref ostrError, app.nUnitURL, "");
+            app = Agora.Setup.Tests.SetupSession.Open(); // behind the licence gate, on a local engine session
 
             Assert.AreEqual(ostrError, "");
 

@@ -1,9 +1,10 @@
+extern alias console;
 using System;
 using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Runtime.Serialization;
-using Agora.Console;
+using console::Agora.Console;
 using Agora.Gateway.Tests;
 using NUnit.Framework;
 

@@ -91,10 +91,7 @@ Public Class MainMenuTests
                     Tick.Start()
                     fm.cmSessionStart.PerformClick()
                 End Using
-                ' Open fault of the gateway (018) in web-service mode, left to its issue: the logon dialog's
-                ' start (011 UserLogon) shows two "csLibrary.CloneObject: There is an error in XML document"
-                ' boxes; the logon, start and query go on.
-                Assert.That(Messages.Where(Function(m) Not m.StartsWith("Agora.Gateway.csLibrary.CloneObject")), [Is].Empty, Service.GateLog)
+                Assert.That(Messages, [Is].Empty, Service.GateLog)
                 Assert.That(fm.txSessionID.Text, [Is].Not.Empty)
                 Assert.That(fm.gbSamples.Enabled, [Is].True)
 

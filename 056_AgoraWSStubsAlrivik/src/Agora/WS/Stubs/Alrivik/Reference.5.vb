@@ -1024,6 +1024,12 @@ Namespace Global.Agora.WS.Stubs.Alrivik
 
         '''<remarks/>
         ADMIN_OR_NORMAL
+
+        '''<remarks/>
+        ST_ADMIN_REQUEST
+
+        '''<remarks/>
+        ST_SYSTEM_SERVICE
     End Enum
 
     ''' <summary>

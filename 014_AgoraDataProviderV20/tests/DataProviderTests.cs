@@ -64,6 +64,20 @@ namespace Agora.DataProvider.V20.Tests
         }
 
         [Test]
+        public void ASchemaOnlyReaderReturnsTheColumns()
+        {
+            var Con = Opened();
+            var Cmd = Con.CreateCommand();
+            Cmd.CommandText = "SELECT [Vision.SA_CUSTOMER.CUST_CODE], [Vision.SA_CUSTOMER.CUST_NAME] FROM [Vision.SA_CUSTOMER]\n" +
+                "SET QUERYMODE DETAIL_REPORT";
+            using (var Reader = Cmd.ExecuteReader(CommandBehavior.SchemaOnly))
+            {
+                Assert.That(Reader.FieldCount, Is.EqualTo(2));
+                Assert.That(Reader.GetName(0), Does.Contain("CUST_CODE"));
+            }
+        }
+
+        [Test]
         public void GetSchemaListsTheProductsAndTheirTables()
         {
             var Con = Opened();

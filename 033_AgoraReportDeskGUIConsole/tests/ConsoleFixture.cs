@@ -39,7 +39,9 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		private Timer _ticker;
 		protected readonly List<string> Shown = new List<string>();
 		private readonly List<string> _unanswered = new List<string>();
-		private readonly HashSet<Form> _answering = new HashSet<Form>();
+		// the windows being answered, with the tick their answer was handed on
+		private readonly Dictionary<Form, int> _answering = new Dictionary<Form, int>();
+		private int _ticks;
 		protected ReportDeskUser Anna;
 		protected ReportDeskConsole Console;
 		protected ApplicationItem AppItem;
@@ -145,10 +147,24 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 
 		private void AnswerShownForms()
 		{
+			_ticks++;
 			foreach (Form form in new List<Form>(Application.OpenForms.Count == 0 ? new Form[0] : Forms()))
 			{
-				if (!form.Visible || _answering.Contains(form) || !form.Modal && form.GetType().Name != "MessageBoxForm")
+				if (!form.Visible || !form.Modal && form.GetType().Name != "MessageBoxForm")
 					continue;
+				int since;
+				if (_answering.TryGetValue(form, out since))
+				{
+					// a window being answered, or left to close by itself, is not taken again while it stays up;
+					// one still up after half a minute is closed, so that the test fails instead of hanging
+					if (_ticks - since > 200)
+					{
+						_unanswered.Add(form.GetType().Name + " still up after its answer");
+						_answering.Remove(form);
+						form.Close();
+					}
+					continue;
+				}
 				FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
 				Shown.Add(form.GetType().Name + ": " + (text == null ? form.Text : (string)text.GetValue(form)));
 				int at = _answers.FindIndex(a => a.Key == form.GetType().Name);
@@ -160,10 +176,10 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 				}
 				Action<Form> action = _answers[at].Value;
 				_answers.RemoveAt(at);
-				// a window being answered, or left to close by itself, is not taken again while it stays up
-				_answering.Add(form);
+				_answering[form] = _ticks;
 				form.FormClosed += delegate { _answering.Remove(form); };
-				action(form);
+				// after this tick, so that a window the answer brings up is taken by the next one
+				form.BeginInvoke(action, form);
 			}
 		}
 

@@ -125,6 +125,8 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 			LoadConsole();
 			Select(Child(Console.RootTreeNode, "Forecasts"));
 
+			// Mono's file dialog opens on the desktop folder and stops on a message box where there is none
+			Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop));
 			// Mono's file dialog: the file name box is its second combo box
 			Answer("DialogForm", f =>
 			{

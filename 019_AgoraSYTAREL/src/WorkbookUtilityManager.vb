@@ -11,6 +11,7 @@ Public Class WorkbookUtilityManager
     Public Sub New(ByVal ConnectionIndex As Integer)
         InitializeComponent()
         _ConnectionIndex = ConnectionIndex
+        _ConnectionClone = CType(SytarelMain.ConnectionData(ConnectionIndex).Clone, TreeItemConnection)
     End Sub
 
     Private _ConnectionIndex As Integer
@@ -41,7 +42,7 @@ Public Class WorkbookUtilityManager
         Me.Close()
     End Sub
 
-    Private Sub Form_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Connection.FormControllers.WorkbookUtilityManager.FormClosed()
         _Instance = Nothing
         Me.Dispose()
@@ -54,7 +55,7 @@ Public Class WorkbookUtilityManager
     End Property
 #End Region
 
-    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitialiseForm()
         Synchronise()
     End Sub

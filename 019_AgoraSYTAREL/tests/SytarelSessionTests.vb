@@ -157,4 +157,171 @@ Public Class SytarelSessionTests
         Assert.That(Modules.Fenteno, [Is].Null)
     End Sub
 
+    ''' <summary>
+    ''' Automation task RecalculateAll as the console hands it on (VbmApplication's task detail,
+    ''' then its task run): SYTAREL starts Excel and logs on silently to its Vision add-in, opens
+    ''' each workbook under the task's budget from its stored image, has the add-in recalculate
+    ''' it, saves and closes it, and reports success in the task's result.
+    ''' </summary>
+    <Test()>
+    Public Sub AutomationRecalculateAllRecalculatesTheBudgetsWorkbooks()
+        Dim Application As New VbmApplication
+        Dim Console As New Agora.Console.ConsoleDetail
+        Dim Result As List(Of String) = Nothing
+        AddHandler Console._AutomationTaskWriteErrorFile, Sub(Details) Result = Details
+        Application.ConsolePass(Console)
+        ' The temporary folder that the application's Initialise makes for the workbooks it opens.
+        Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "Renverex", "SYTAREL"))
+
+        ' A budget with a group and a blank workbook, made in an earlier session with its own Excel.
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Budget As New VbmBudgetItem With {.Name = "Budget 2027", .Version = 1, .DateDue = New Date(2027, 6, 30)}
+        Assert.That(Handlers.Budget.Add(Budget) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
+        Dim Group As New VbmBudgetGroupItem With {.Name = "Costs", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
+        Assert.That(Handlers.BudgetGroup.Add(Group) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Group, Group.Guid, Budget.Guid), [Is].True)
+        Dim Workbook As New VbmBudgetFileItemHelperWorkbook
+        SytarelMain.oExcel.Application = New Microsoft.Office.Interop.Excel.ApplicationClass
+        Workbook.Workbook.FileImage = SytarelMain.oExcel.GetBlankWorkbook
+        SytarelMain.oExcel.Application = Nothing
+        Workbook.Workbook.Name = "South.xlsx"
+        Workbook.File.Name = "South.xlsx"
+        Workbook.File.BudgetGroupGuid = Group.Guid
+        Assert.That(Handlers.BudgetFileWorkbookFile.Add(Workbook) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Workbook.File.Guid, Group.Guid), [Is].True)
+
+        ' The Vision add-in that Excel loads at start-up: the macros that SYTAREL runs. Its
+        ' recalculation works on the open workbook it is given by name.
+        Dim Excel As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
+        Dim AddInUser = ""
+        Dim Recalculated As New List(Of String)
+        Dim AddInLoad As Action(Of Microsoft.Office.Interop.Excel.ApplicationClass) =
+            Sub(Xl)
+                Excel = Xl
+                Xl.Macros("LsAgXLB.SilentLogon") = Function(a)
+                                                       AddInUser = CStr(a(0))
+                                                       Return Nothing
+                                                   End Function
+                Xl.Macros("LsAgXLB.UserName") = Function(a) AddInUser
+                Xl.Macros("AgXLB_RecalculateSpecial") = Function(a)
+                                                            Dim Book = Xl.Workbooks(a(2))
+                                                            Book.Activate()
+                                                            Recalculated.Add(a(0) & " " & a(1) & " " & Book.Name)
+                                                            Return Nothing
+                                                        End Function
+            End Sub
+        AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        Dim Task As New Agora.Console.AutomationTaskFileForApplications With {
+            .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Language|0"},
+            .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|RecalculateAll", "ObjectGuid|" & Budget.Guid, "ObjectType|0"}}}
+        Try
+            Assert.That(Application.AutomationTaskDetailPass(Task), [Is].True)
+        Finally
+            RemoveHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        End Try
+        Assert.That(AddInUser, [Is].EqualTo("ANNA"))
+
+        ' The connection's first expand as done: the filter evaluated, its children the budgets.
+        Connection.Filter.Evaluate()
+        Connection.SynchroniseChildrenFromDatabase()
+        GetType(TreeItemConnection).GetField("_IsInitialised", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Connection, True)
+        Dim OpenBooks = Excel.Workbooks.Count
+
+        Assert.That(Application.AutomationTaskProcess(), [Is].True)
+
+        Assert.That(Result.Take(2), [Is].EqualTo({"Succeeded", "Task 0 Succeeded"}), String.Join(" / ", Result))
+        Assert.That(Recalculated, [Is].EqualTo({"0 Workbook 0South.xlsx"}), String.Join(" / ", Result))
+        Assert.That(Excel.Workbooks.Count, [Is].EqualTo(OpenBooks))
+    End Sub
+
+    ''' <summary>
+    ''' Logon's Excel step (ExcelHandler.LogOn, before the session start): SYTAREL starts Excel,
+    ''' finds the Vision add-in among its COM add-ins and has it log on; the add-in's user is then
+    ''' the one SYTAREL logs on with.
+    ''' </summary>
+    <Test()>
+    Public Sub LogonStartsExcelAndLogsOnThroughTheVisionAddIn()
+        Dim Application As New VbmApplication
+        SytarelMain.oNeedle = Needle
+        SytarelMain.oAgora = Needle.Agora
+        ' The Vision add-in, installed: its logon macro is where the user logs on.
+        Dim AddInUser = ""
+        Dim AddInLoad As Action(Of Microsoft.Office.Interop.Excel.ApplicationClass) =
+            Sub(Xl)
+                Xl.COMAddIns.Add(New Microsoft.Office.Core.COMAddInClass(ExcelHandler.VisionAddInNameFull12) With {.Connect = True})
+                Xl.Macros("LsAgXLB.Logon") = Function(a)
+                                                 AddInUser = "ANNA"
+                                                 Return Nothing
+                                             End Function
+                Xl.Macros("LsAgXLB.UserName") = Function(a) AddInUser
+            End Sub
+        AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        Try
+            Assert.That(SytarelMain.oExcel.LogOn, [Is].EqualTo(Agora.Console.ConsoleApplicationLogonResult.Succeeded))
+        Finally
+            RemoveHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        End Try
+        Assert.That(SytarelMain.oExcel.XL.UserName, [Is].EqualTo("ANNA"))
+        Assert.That(SytarelMain.oExcel.Application.Visible, [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' Budget report print: a budget's report lines (its details, then those of each group and
+    ''' workbook below it, each on a page of its own) and the pages they print on.
+    ''' </summary>
+    <Test()>
+    Public Sub BudgetReportPrintsTheBudgetAndEachDescendantOnItsOwnPage()
+        ' The console that the application was passed.
+        SytarelMain.oConsole = New Agora.Console.ConsoleDetail
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Budget As New VbmBudgetItem With {.Name = "Budget 2028", .Version = 3, .DateDue = New Date(2028, 6, 30)}
+        Assert.That(Handlers.Budget.Add(Budget) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
+        Dim Group As New VbmBudgetGroupItem With {.Name = "Travel", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
+        Assert.That(Handlers.BudgetGroup.Add(Group) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Group, Group.Guid, Budget.Guid), [Is].True)
+        Dim Workbook As New VbmBudgetFileItemHelperWorkbook
+        Workbook.Workbook.FileImage = {1, 2, 3}
+        Workbook.File.Name = "West.xlsx"
+        Workbook.File.BudgetGroupGuid = Group.Guid
+        Assert.That(Handlers.BudgetFileWorkbookFile.Add(Workbook) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Workbook.File.Guid, Group.Guid), [Is].True)
+        Connection.Filter.Evaluate()
+        Connection.SynchroniseChildrenFromDatabase()
+        ' The report form's tree of the connection.
+        Dim Tree As New TreeView
+        Tree.Nodes.Add(New Agora.Console.TreeNodeExtender(Connection))
+        Dim Item = Enumerable.Range(0, Connection.ChildCount).Select(Function(i) CType(Connection.ChildGet(i), TreeItemBudget)).Single(Function(b) b.Guid = Budget.Guid)
+
+        Dim Lines As New Queue(Of BudgetReportPrintCommand)
+        CType(Item, IBudgetReportDocumentPrintable).UpdateQueue(Lines, True, False, False)
+
+        Dim Values = Lines.Where(Function(l) l.Style = BudgetReportDocumentLineStyle.Text2Column).Select(Function(l) l.Value).ToList
+        Assert.That(Values, Has.Member("Budget 2028").And.Member("3").And.Member("Travel").And.Member("West.xlsx"))
+        Assert.That(Values, Has.Member("Vision\Budget 2028"))
+        Assert.That(New PagePrinter(Lines).PageCount, [Is].EqualTo(3))
+    End Sub
+
+    ''' <summary>
+    ''' The report's pages as a print controller asks for them, drawn on a page-sized bitmap (there
+    ''' is no printer here).
+    ''' </summary>
+    Private Class PagePrinter
+        Inherits BudgetReportPrintDocument
+
+        Public Sub New(ByVal Lines As Queue(Of BudgetReportPrintCommand))
+            MyBase.New(Lines)
+        End Sub
+
+        Public Function PageCount() As Integer
+            Using Page As New Drawing.Bitmap(850, 1100), Graphics = Drawing.Graphics.FromImage(Page)
+                OnBeginPrint(New Drawing.Printing.PrintEventArgs)
+                Dim Count = 0
+                Do
+                    Dim e As New Drawing.Printing.PrintPageEventArgs(Graphics, New Drawing.Rectangle(100, 100, 650, 900), New Drawing.Rectangle(0, 0, 850, 1100), Nothing)
+                    OnPrintPage(e)
+                    Count += 1
+                    If Not e.HasMorePages Then Return Count
+                Loop
+            End Using
+        End Function
+    End Class
+
 End Class

@@ -152,8 +152,12 @@ Const EM_SETEVENTMASK As Integer = WM_USER + 69
         Dim WindowText As New StringBuilder
 
         ' With a zero parent, GetTopWindow returns the topmost top-level window, where the walk
-        ' starts.
-        Handle = GetTopWindow(0&)
+        ' starts. Off Windows user32 has no window list to walk, and no window is found.
+        Try
+            Handle = GetTopWindow(0&)
+        Catch ex As Exception When TypeOf ex Is EntryPointNotFoundException OrElse TypeOf ex Is DllNotFoundException
+            Handle = 0
+        End Try
 
         While Handle <> 0
             Framehandle = New System.IntPtr(Handle)

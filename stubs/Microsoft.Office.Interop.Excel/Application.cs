@@ -37,6 +37,18 @@ namespace Microsoft.Office.Interop.Excel
         public IDictionary<string, Func<object[], object>> Macros { get; } =
             new Dictionary<string, Func<object[], object>>(StringComparer.OrdinalIgnoreCase);
 
+        /// <summary>
+        /// Stand-in only: raised by each Excel as it starts, so that the host loads into it the add-ins
+        /// that Excel loads at start-up (their macros into Macros), also into an Excel that the program
+        /// starts itself (CreateObject, new Application).
+        /// </summary>
+        public static event Action<ApplicationClass> Started;
+
+        public ApplicationClass()
+        {
+            Started?.Invoke(this);
+        }
+
         public object Run([Optional] object Macro,
             [Optional] object Arg1, [Optional] object Arg2, [Optional] object Arg3, [Optional] object Arg4, [Optional] object Arg5,
             [Optional] object Arg6, [Optional] object Arg7, [Optional] object Arg8, [Optional] object Arg9, [Optional] object Arg10,

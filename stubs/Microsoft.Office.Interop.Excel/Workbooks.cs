@@ -184,7 +184,8 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
-        public string Name { get { return Path.GetFileName(FullName); } }
+        /// <summary>The file name, also of a Windows path (backslashes) as the program writes them.</summary>
+        public string Name { get { return Path.GetFileName(FullName.Replace('\\', '/')); } }
         public string FullName { get; private set; }
         public Sheets Sheets { get { return _sheets; } }
         public Sheets Worksheets { get { return _sheets; } }

@@ -200,7 +200,8 @@ Public Class GeneralLookupForm
                             myItem = Nothing
                         Next
                     End If
-                Case csDtoLookup.LS_LOOKUP_CATEGORY.CLS_LOOKUP_STOCK_ITEMS, _
+                Case csDtoLookup.LS_LOOKUP_CATEGORY.LS_LOOKUP_CATEGORY_DYNAMIC, _
+                     csDtoLookup.LS_LOOKUP_CATEGORY.CLS_LOOKUP_STOCK_ITEMS, _
                      csDtoLookup.LS_LOOKUP_CATEGORY.CLS_LOOKUP_GL_ACCOUNTS, _
                      csDtoLookup.LS_LOOKUP_CATEGORY.CLS_LOOKUP_PURCHASE_ORDER, _
                      csDtoLookup.LS_LOOKUP_CATEGORY.CLS_LOOKUP_INVENTORY_STOCK_LOCATION

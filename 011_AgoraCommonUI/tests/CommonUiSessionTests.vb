@@ -86,8 +86,6 @@ Public Class CommonUiSessionTests
 
     ''' <summary>
     ''' The designer's SQL tab with a query built through the gateway: its SQL shown and run there.
-    ''' (The designer's own grids are filled from the engine's mandatory-filter enumeration, which
-    ''' the engine does not hold yet.)
     ''' </summary>
     <Test>
     Public Sub TheQueryDesignersSqlTabShowsAndRunsABuiltQuery()
@@ -119,6 +117,107 @@ Public Class CommonUiSessionTests
         Assert.That(errorShown, [Is].False, String.Join(" / ", S.Messages))
         Assert.That(rows, [Is].EqualTo({"Birch Supplies"}))
         Assert.That(designer.Cancelled, [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' A field dragged from the designer's field tree onto its output grid (what the tree's
+    ''' ItemDrag hands to DoDragDrop, dropped there) shows as an output row with its description
+    ''' and data type, and goes into the designer's query.
+    ''' </summary>
+    <Test>
+    Public Sub AFieldDraggedToTheDesignersOutputGridShowsItsDescriptionAndType()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        query.OutputList.Add("SA_CUSTOMER.CUST_NAME")
+        Dim sql As String = Nothing
+        Assert.That(S.Client.Fenteno.Query.ConvertQueryToSQL(query, sql).Item, [Is].Null)
+
+        Dim designer As New QueryDefinitionForm With {.SQL = sql}
+        Dim rows As New List(Of String), designed As String = "", shown As Integer
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f)
+                Dim c = f.ucQueryDefinition
+                Dim node = c.SelectionTreeGetNode("SA_CUSTOMER.BALANCE")
+                c.tvSelection.SelectedNode = node
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                Dim itemType = GetType(QueryDefinitionControl).GetNestedType("qdDragDropItem", Reflection.BindingFlags.NonPublic)
+                Dim item = Activator.CreateInstance(itemType)
+                itemType.GetProperty("Source").SetValue(item, [Enum].Parse(itemType.GetProperty("Source").PropertyType, "Selection"))
+                itemType.GetProperty("FieldItem").SetValue(item, GetType(QueryDefinitionControl).GetMethod("GetFieldItem", flags).Invoke(c, {node.Name}))
+                Dim drop As New DragEventArgs(New DataObject(item), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)
+                GetType(Control).GetMethod("OnDragDrop", flags).Invoke(c.dgvOutput, {drop})
+                For Each row As DataGridViewRow In c.dgvOutput.Rows
+                    ' The row's output item (on its first cell) and the texts its cells show.
+                    Dim output = row.Cells(0).Tag
+                    Dim description = CStr(output.GetType().GetProperty("Description").GetValue(output))
+                    Dim field = CType(output.GetType().GetProperty("FieldItem").GetValue(output), csDtoFieldItem)
+                    rows.Add(description & " " & CInt(field.DataType))
+                    If row.Cells.Cast(Of DataGridViewCell).Any(Function(cell) Equals(cell.Value, description)) Then shown += 1
+                Next
+                designed = c.SQL
+                f.cmdCancel.PerformClick()
+            End Sub,
+            Function() designer.ShowDialog())
+
+        Assert.That(rows, [Is].EqualTo({"SA_CUSTOMER/CUST_NAME " & CInt(csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING),
+                                        "SA_CUSTOMER/BALANCE " & CInt(csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY)}), String.Join(" / ", S.Messages))
+        Assert.That(shown, [Is].EqualTo(2))
+        Assert.That(designed, Does.Contain("BALANCE"))
+    End Sub
+
+    ''' <summary>
+    ''' A general lookup on a field through the gateway lists the values that its table holds, and
+    ''' answers with the one picked.
+    ''' </summary>
+    <Test>
+    Public Sub AGeneralLookupListsAFieldsValuesAndAnswersWithThePickedOne()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Dim lookup As New csDtoLookup With {.Value = {"", ""}}
+        Dim listed As New List(Of String)
+        Dim ok = WhileOpen(Of GeneralLookupForm, Boolean)(
+            Sub(f)
+                For Each item As ListViewItem In f.LvLookup.Items
+                    listed.Add(CStr(item.Tag))
+                Next
+                f.LvLookup.Items(listed.IndexOf("SOUTH")).Selected = True
+                f.BeginInvoke(New MethodInvoker(AddressOf f.cmOK.PerformClick))
+            End Sub,
+            Function() New GeneralLookup(S.Client).Show(query, "SA_CUSTOMER.REGION", lookup))
+
+        Assert.That(ok, [Is].True, String.Join(" / ", S.Messages))
+        Assert.That(listed, [Is].EqualTo({"NORTH", "SOUTH"}))
+        Assert.That(lookup.Value(0), [Is].EqualTo("SOUTH"))
+    End Sub
+
+    ''' <summary>
+    ''' The categories tree's list (what FentenoCategoriesControl.DisplayTree puts under each
+    ''' product) through the gateway: the catalogue's categories, their tables and each table's
+    ''' fields in display order, with the product's SQL on its table (the catalogue as an import of
+    ''' Category.xml leaves it). The control itself shows only products other than the primary
+    ''' one, and the engine here has no other.
+    ''' </summary>
+    <Test>
+    Public Sub TheCategoriesListHoldsTheCataloguesCategoriesTablesAndFields()
+        S = LocalSession.LoggedOn()
+        LocalSession.SqlRun(LocalSession.SERVER & ";Database=" & S.DATABASE,
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', '', 'Group', 1, 'Receivables');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('SA_CUSTOMER', 'CU', 'RECEIVABLES', 'Table', 1, 'Customers');" &
+            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('SA_CUSTOMER.BALANCE', 'SA_CUSTOMER', 'BALANCE', 2, 'CURRENCY', 'Balance');" &
+            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('SA_CUSTOMER.CUST_NAME', 'SA_CUSTOMER', 'CUST_NAME', 1, 'STRING', 'Name');" &
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('Vision/SA_CUSTOMER', 'Vision', 'SA_CUSTOMER', 0, '<SeedSQL>SELECT CUST_NAME FROM SA_CUSTOMER</SeedSQL>')")
+
+        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("Vision", False))
+
+        Assert.That(list, [Is].Not.Null, String.Join(" / ", S.Messages))
+        Dim category = list.Item.Single()
+        Dim table = category.Item.Single()
+        Assert.That({category.CodeUser, category.Description, table.CodeUser, table.Description}, [Is].EqualTo({"AR", "Receivables", "CU", "Customers"}))
+        Assert.That(table.Type, [Is].EqualTo(csDtoCategoryTableItem.LS_FENTENO_CATEGORY_TYPE.IS_TABLE))
+        Assert.That(table.Fields.Item.Select(Function(f) f.Description & " " & f.DataType.ToString()), [Is].EqualTo({"Name " & csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING.ToString(), "Balance " & csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY.ToString()}))
+        Assert.That(table.Alrivik.Item.Single().SeedSQL, [Is].EqualTo("SELECT CUST_NAME FROM SA_CUSTOMER"))
     End Sub
 
     ''' <summary>The product picker lists the engine's products and answers with the one picked.</summary>

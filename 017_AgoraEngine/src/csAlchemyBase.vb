@@ -52,9 +52,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyControlTagsGetBetween(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyControlTagsGetBetween: not written yet")
     End Function
-    Public Function AlchemyLookupCode(ByRef CodePath As String) As String
-        Throw New NotImplementedException("AlchemyLookupCode: not written yet")
-    End Function
     ''' <summary>
     ''' A new identity for a user session's SQL work; Dead gives the one the session carries once
     ''' it is logged off, which no live session can match.
@@ -100,15 +97,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyOutputValuesToBuffer(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Boolean
         Throw New NotImplementedException("AlchemyOutputValuesToBuffer: not written yet")
     End Function
-    Public Function AlchemyLookupIndex(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
-        Throw New NotImplementedException("AlchemyLookupIndex: not written yet")
-    End Function
-    Public Function AlchemyLookupCategory(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As LS_ALCHEMY_LOOKUP
-        Throw New NotImplementedException("AlchemyLookupCategory: not written yet")
-    End Function
-    Public Function AlchemyFieldIsCalculated(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsCalculated: not written yet")
-    End Function
     Public Function AlchemyConvToEnglish(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyConvToEnglish: not written yet")
     End Function
@@ -133,9 +121,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyProductConvertOEMtoANSI() As Boolean
         Throw New NotImplementedException("AlchemyProductConvertOEMtoANSI: not written yet")
     End Function
-    Public Function AlchemyProductCodeBase() As String
-        Throw New NotImplementedException("AlchemyProductCodeBase: not written yet")
-    End Function
     Public Function AlchemyPeriodCurrentPeriod() As Integer
         Throw New NotImplementedException("AlchemyPeriodCurrentPeriod: not written yet")
     End Function
@@ -151,12 +136,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyLookupDescription(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyLookupDescription: not written yet")
     End Function
-    Public Function AlchemyIsSqlSegmentPossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsSqlSegmentPossible: not written yet")
-    End Function
-    Public Function AlchemyIsSqlLikePossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsSqlLikePossible: not written yet")
-    End Function
     Public Function AlchemyFilterDefaultValuesGet(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String) As Object
         Throw New NotImplementedException("AlchemyFilterDefaultValuesGet: not written yet")
     End Function
@@ -166,14 +145,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFilterAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object) As Object
         Throw New NotImplementedException("AlchemyFilterAdd: not written yet")
     End Function
-    Public Function AlchemyFieldRange(ByVal CodePath As String) As LS_ALCHEMY_FIELD_RANGE
-        Throw New NotImplementedException("AlchemyFieldRange: not written yet")
-    End Function
     Public Function AlchemyFieldManditory(ByRef CodePath As String, ByRef SubTablesAsWellPlease As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyFieldManditory: not written yet")
-    End Function
-    Public Function AlchemyFieldIsUniqueCodeFromCodePath(ByVal CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsUniqueCodeFromCodePath: not written yet")
     End Function
     Public Function AlchemyFieldCalGetFormat(ByVal CodePath As String) As LS_ALCHEMY_FIELD_VARTYPE
         Throw New NotImplementedException("AlchemyFieldCalGetFormat: not written yet")
@@ -207,21 +180,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyTransLimitGet(Optional ByVal Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = Nothing) As Integer
         Throw New NotImplementedException("AlchemyTransLimitGet: not written yet")
-    End Function
-    Public Function AlchemyTableVisible(Optional ByVal ApplyUserProfileTableAccessLogic As Boolean = Nothing, Optional ByVal ApplyFilterLogic As Boolean = Nothing) As Boolean
-        Throw New NotImplementedException("AlchemyTableVisible: not written yet")
-    End Function
-    Public Function AlchemyTableMoveNext() As Object
-        Throw New NotImplementedException("AlchemyTableMoveNext: not written yet")
-    End Function
-    Public Function AlchemyTableGetDetails(ByRef TableInternalCode As String, ByRef TableUserCode As String, ByRef Description As String) As Boolean
-        Throw New NotImplementedException("AlchemyTableGetDetails: not written yet")
-    End Function
-    Public Function AlchemyTableEof() As Boolean
-        Throw New NotImplementedException("AlchemyTableEof: not written yet")
-    End Function
-    Public Function AlchemyTableCodeCheck(ByRef TableInternalCode As String) As Boolean
-        Throw New NotImplementedException("AlchemyTableCodeCheck: not written yet")
     End Function
     Public Function AlchemyTableAccessDenied(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
         Throw New NotImplementedException("AlchemyTableAccessDenied: not written yet")
@@ -434,18 +392,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFilterCheckValues(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
         Throw New NotImplementedException("AlchemyFilterCheckValues: not written yet")
     End Function
-    Public Function AlchemyFieldTableModifierRequired(ByRef CodePath As String, ByRef TableModCodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldTableModifierRequired: not written yet")
-    End Function
-    Public Function AlchemyFieldTableModifierIs(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldTableModifierIs: not written yet")
-    End Function
-    Public Function AlchemyFieldSQLType(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldSQLType: not written yet")
-    End Function
-    Public Function AlchemyFieldRelatedFieldFromCodePath(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldRelatedFieldFromCodePath: not written yet")
-    End Function
     Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupTime: not written yet")
     End Function
@@ -461,9 +407,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldLookupNumber(ByRef PassValueFrom As String, ByRef PassValueTo As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef MaxLength As Short, ByRef SingleMode As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyFieldLookupNumber: not written yet")
     End Function
-    Public Function AlchemyFieldLevel(ByVal CodePath As String) As Int16
-        Throw New NotImplementedException("AlchemyFieldLevel: not written yet")
-    End Function
     Public Function AlchemyFieldIsRequiredInOutputAll(ByVal CodePath As String, ByVal LevelCutOff As Int16) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsRequiredInOutputAll: not written yet")
     End Function
@@ -473,20 +416,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldIsPlaceHolder(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsPlaceHolder: not written yet")
     End Function
-    Public Function AlchemyFieldIsLookupDriver(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsLookupDriver: not written yet")
-    End Function
     Public Function AlchemyFieldIsJoinLookup(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsJoinLookup: not written yet")
-    End Function
-    Public Function AlchemyFieldIsHierarchyPossible(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsHierarchyPossible: not written yet")
-    End Function
-    Public Function AlchemyFieldIsHierarchy(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsHierarchy: not written yet")
-    End Function
-    Public Function AlchemyFieldIsHeader(ByVal CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsHeader: not written yet")
     End Function
     Public Function AlchemyFieldIsGroup(ByVal CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsGroup: not written yet")
@@ -494,14 +425,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldIsFilterOnceOnly(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsFilterOnceOnly: not written yet")
     End Function
-    Public Function AlchemyFieldIsCombinationFieldFromCodePath(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldIsCombinationFieldFromCodePath: not written yet")
-    End Function
     Public Function AlchemyFieldIHasLookup(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldIHasLookup: not written yet")
-    End Function
-    Public Function AlchemyFieldHasGroupFilter(ByVal CodePath As String, ByRef GroupFilterCode As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldHasGroupFilter: not written yet")
     End Function
     Public Function AlchemyFieldHasFixedLookup(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldHasFixedLookup: not written yet")
@@ -509,32 +434,17 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldExtendedOptionsDisplayGet(ByVal ExtendedOptions As String, ByVal Category As Integer) As String
         Throw New NotImplementedException("AlchemyFieldExtendedOptionsDisplayGet: not written yet")
     End Function
-    Public Function AlchemyFieldExtendedBuffer(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldExtendedBuffer: not written yet")
-    End Function
-    Public Function AlchemyFieldDescriptionFromCodePath(ByVal CodePath As String) As String
-        Throw New NotImplementedException("AlchemyFieldDescriptionFromCodePath: not written yet")
-    End Function
     Public Function AlchemyFieldDescriptionExtendedFromCodePath(ByVal CodePath As String) As String
         Throw New NotImplementedException("AlchemyFieldDescriptionExtendedFromCodePath: not written yet")
     End Function
     Public Function AlchemyFieldDescription(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyFieldDescription: not written yet")
     End Function
-    Public Function AlchemyFieldDecimalPlacesFromCodePath(ByVal CodePath As String) As Int16
-        Throw New NotImplementedException("AlchemyFieldDecimalPlacesFromCodePath: not written yet")
-    End Function
-    Public Function AlchemyFieldConvAndCheck(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldConvAndCheck: not written yet")
-    End Function
     Public Function AlchemyFieldCodePathNo(ByRef FrontEndCodePathKey As String) As Int16
         Throw New NotImplementedException("AlchemyFieldCodePathNo: not written yet")
     End Function
     Public Function AlchemyFieldCodeCheckPartialTreeMode(ByVal CodePath As String, ByRef TreeView1 As Object) As Boolean
         Throw New NotImplementedException("AlchemyFieldCodeCheckPartialTreeMode: not written yet")
-    End Function
-    Public Function AlchemyFieldCateoryCodeFromCodePath(ByVal CodePath As String) As Object
-        Throw New NotImplementedException("AlchemyFieldCateoryCodeFromCodePath: not written yet")
     End Function
     Public Function AlchemyFieldCalWindow(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldCalWindow: not written yet")
@@ -595,9 +505,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyConnectionPoolActiveConnectionString(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyConnectionPoolActiveConnectionString: not written yet")
-    End Function
-    Public Function AlchemyCodePathGetTable(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyCodePathGetTable: not written yet")
     End Function
     Public Function AlchemyBaseKeyGetIndex(ByRef FrontEndCodePathKey As String) As Int16
         Throw New NotImplementedException("AlchemyBaseKeyGetIndex: not written yet")

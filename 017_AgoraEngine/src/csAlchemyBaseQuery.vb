@@ -61,7 +61,7 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' Reads a product's definition from its database's catalogue (information_schema): each
     ''' table of the connection's database is a table of the product, each column a field, with
-    ''' its type and length. Returns True on failure.
+    ''' its type and length, filtered by range. Returns True on failure.
     ''' </summary>
     Private Function AlchemyProductLoad(ByVal ConIndex As Short) As Boolean
         Dim Item As New LE_ALCHEMY_DEF_PRODUCT_ITEM_STRUCT
@@ -110,6 +110,7 @@ Partial Public Class csAlchemyBase
                             Field.Code = UCase(CStr(Reader(1)))
                             Field.Description = CStr(Reader(1))
                             Field.SQLref = CStr(Reader(1))
+                            Field.FilterRange = LS_ALCHEMY_FIELD_RANGE.IS_RANGE
                             Field.DataType = AlchemyVarTypeOfSqlType(LCase(CStr(Reader(2))))
                             If Not IsDBNull(Reader(3)) Then Field.MaxLength = CShort(Math.Min(CLng(Reader(3)), Short.MaxValue))
                             If Field.MaxLength = 0 And Not IsDBNull(Reader(4)) Then Field.MaxLength = CShort(Math.Min(CLng(Reader(4)) + 2, Short.MaxValue))
@@ -904,6 +905,318 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyNo(ByVal CodePath As String, ByRef TableNo As Short, ByRef FieldNo As Short, ByVal Level As Short, ByVal Caller As String) As Boolean
         If AlchemyCodePathResolve(CodePath, TableNo, FieldNo) Then Return False
         If Caller <> "" Then Engine.Debug.WarningWindow(Caller, "Invalid code path '" & CodePath & "'")
+        Return True
+    End Function
+
+#End Region
+
+#Region "Field details, lookups and the table cursor"
+
+    ''' <summary>
+    ''' The definition of the field that a code path names in the current product; False (and an
+    ''' empty field) when it names none.
+    ''' </summary>
+    Private Function AlchemyFieldFind(ByVal CodePath As String, ByRef Field As LE_ALCHEMY_FIELD_ITEM_STRUCT, Optional ByRef TableNo As Short = 0) As Boolean
+        Dim f As Short
+        Field = New LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyCodePathResolve(CodePath, TableNo, f) Then Return False
+        Field = AlchemyFieldOf(TableNo, f)
+        Return True
+    End Function
+
+    Public Function AlchemyFieldDescriptionFromCodePath(ByVal CodePath As String) As String
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return ""
+        Return Field.Description
+    End Function
+
+    Public Function AlchemyFieldDecimalPlacesFromCodePath(ByVal CodePath As String) As Int16
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return Field.DecimalPlaces
+    End Function
+
+    ''' <summary>
+    ''' The level of the field in its table's tree: 1 for a field of the table itself (the
+    ''' definition read from the catalogue holds no joins to go deeper); 0 when the code path names
+    ''' no field.
+    ''' </summary>
+    Public Function AlchemyFieldLevel(ByVal CodePath As String) As Int16
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return 0
+        Return 1
+    End Function
+
+    ''' <summary>
+    ''' True when the field's group filter holds the keyword (Sum, Special, SuppressOutput,
+    ''' TableModifier ...).
+    ''' </summary>
+    Public Function AlchemyFieldHasGroupFilter(ByVal CodePath As String, ByRef GroupFilterCode As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Or GroupFilterCode = "" Then Return False
+        Return InStr(1, Field.GroupFilter, GroupFilterCode, CompareMethod.Text) <> 0
+    End Function
+
+    Public Function AlchemyFieldExtendedBuffer(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return If(Field.ExtendedAttributes, "")
+    End Function
+
+    Public Function AlchemyFieldIsUniqueCodeFromCodePath(ByVal CodePath As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return Field.IsUniqueCode
+    End Function
+
+    Public Function AlchemyFieldIsCombinationFieldFromCodePath(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return Field.IsCombinationField
+    End Function
+
+    Public Function AlchemyFieldCateoryCodeFromCodePath(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return If(Field.CategoryCode, "")
+    End Function
+
+    Public Function AlchemyFieldRelatedFieldFromCodePath(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return If(Field.RelatedField, "")
+    End Function
+
+    ''' <summary>
+    ''' The field's SQL type (LE_ALCHEMY_SQLTYPE): plain, join, join lookup, group start or end,
+    ''' hierarchy, user defined output.
+    ''' </summary>
+    Public Function AlchemyFieldSQLType(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return CType(Field.SQLType, LE_ALCHEMY_SQLTYPE)
+    End Function
+
+    ''' <summary>
+    ''' How the field may be filtered: by range, by a single value, or not at all (also when the
+    ''' code path names no field).
+    ''' </summary>
+    Public Function AlchemyFieldRange(ByVal CodePath As String) As LS_ALCHEMY_FIELD_RANGE
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return LS_ALCHEMY_FIELD_RANGE.IS_DENIED
+        Return CType(Field.FilterRange, LS_ALCHEMY_FIELD_RANGE)
+    End Function
+
+    ''' <summary>
+    ''' A header is a node of the field tree that holds no value of its own.
+    ''' </summary>
+    Public Function AlchemyFieldIsHeader(ByVal CodePath As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return False
+        Return Field.DataType = LS_ALCHEMY_FIELD_VARTYPE.IS_NODE
+    End Function
+
+    ''' <summary>
+    ''' A calculated field is a user defined output of the dictionary.
+    ''' </summary>
+    Public Function AlchemyFieldIsCalculated(ByRef CodePath As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return False
+        Return Field.SQLType = LE_ALCHEMY_SQLTYPE.IS_USER_DEFINED_OUTPUT
+    End Function
+
+    ''' <summary>
+    ''' True for the dictionary's own hierarchy fields (unless AgoraHierarchiesOnly) and for fields
+    ''' that one of the product's hierarchies is built on.
+    ''' </summary>
+    Public Function AlchemyFieldIsHierarchy(ByRef CodePath As Object, ByRef AgoraHierarchiesOnly As Object, ByRef QuickCheck As Object) As Boolean
+        Dim t, f, ht, hf As Short
+        If Not AlchemyCodePathResolve(CStr(CodePath), t, f) Then Return False
+        If Not CBool(AgoraHierarchiesOnly) And AlchemyFieldOf(t, f).SQLType = LE_ALCHEMY_SQLTYPE.IS_HIERARCHY Then Return True
+        With curAlchemyDef.Product(gProductCurrent).Hierarchies
+            For h As Integer = 1 To .Count
+                If AlchemyCodePathResolve(.Item(h).CodePath, ht, hf) AndAlso ht = t And hf = f Then Return True
+            Next
+        End With
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' A hierarchy can be built on a plain code field: a string that is no join, group, header
+    ''' or user defined output.
+    ''' </summary>
+    Public Function AlchemyFieldIsHierarchyPossible(ByRef CodePath As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return False
+        If Field.DataType <> LS_ALCHEMY_FIELD_VARTYPE.IS_STRING Then Return False
+        Select Case CType(Field.SQLType, LE_ALCHEMY_SQLTYPE)
+            Case LE_ALCHEMY_SQLTYPE.IS_JOIN, LE_ALCHEMY_SQLTYPE.IS_JOIN_XML, LE_ALCHEMY_SQLTYPE.IS_JOIN_LOOKUP, LE_ALCHEMY_SQLTYPE.IS_START, LE_ALCHEMY_SQLTYPE.IS_END, LE_ALCHEMY_SQLTYPE.IS_USER_DEFINED_OUTPUT
+                Return False
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' A table modifier is a field of the product's super table marked TableModifier.
+    ''' </summary>
+    Public Function AlchemyFieldTableModifierIs(ByRef CodePath As String) As Boolean
+        Return AlchemyFieldIsSuper(CodePath) AndAlso AlchemyFieldHasGroupFilter(CodePath, LS_ALCHEMY_FIELD_TABLE_MODIFIER_KEYWORD)
+    End Function
+
+    ''' <summary>
+    ''' True (with the modifier's code path) when the product has table modifiers and the field is
+    ''' not on the super table itself: its values then depend on the modifier's value.
+    ''' </summary>
+    Public Function AlchemyFieldTableModifierRequired(ByRef CodePath As String, ByRef TableModCodePath As String) As Boolean
+        Dim t, f As Short
+        If Not AlchemyCodePathResolve(CodePath, t, f) Then Return False
+        With curAlchemyDef.Product(gProductCurrent)
+            If Not .SuperTable.TableModifiersPresent Or .SuperTable.TableNo < 1 Or .SuperTable.TableNo = t Then Return False
+            For m As Short = 1 To .Table(.SuperTable.TableNo).ItemCount
+                If InStr(1, .Table(.SuperTable.TableNo).Item(m).GroupFilter, LS_ALCHEMY_FIELD_TABLE_MODIFIER_KEYWORD, CompareMethod.Text) <> 0 Then
+                    TableModCodePath = .Table(.SuperTable.TableNo).InternalCode & "." & .Table(.SuperTable.TableNo).Item(m).Code
+                    Return True
+                End If
+            Next
+        End With
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' True when a lookup of the product reads this field's value: its SQL names the field's code
+    ''' as a tag ({CODE}).
+    ''' </summary>
+    Public Function AlchemyFieldIsLookupDriver(ByRef CodePath As String) As Boolean
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CodePath, Field) Then Return False
+        With curAlchemyDef.Product(gProductCurrent).Lookup
+            For l As Integer = 1 To .Count
+                If InStr(1, .Table(l).SQLcmd, "{" & Field.Code & "}", CompareMethod.Text) <> 0 Then Return True
+            Next
+        End With
+        Return False
+    End Function
+
+    Public Function AlchemyFieldConvAndCheck(ByVal CodePath As String) As Object
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return If(Field.ConvAndCheck, "")
+    End Function
+
+    ''' <summary>
+    ''' The internal code of the table that holds the code path's field ("" when none).
+    ''' </summary>
+    Public Function AlchemyCodePathGetTable(ByRef CodePath As Object, ByRef IsJoin As Object) As Object
+        Dim t As Short
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        If Not AlchemyFieldFind(CStr(CodePath), Field, t) Then Return ""
+        Return curAlchemyDef.Product(gProductCurrent).Table(t).InternalCode
+    End Function
+
+    ''' <summary>
+    ''' The lookup code of the field ("" when it has no lookup).
+    ''' </summary>
+    Public Function AlchemyLookupCode(ByRef CodePath As String) As String
+        Dim Field As LE_ALCHEMY_FIELD_ITEM_STRUCT
+        AlchemyFieldFind(CodePath, Field)
+        Return If(Field.Lookup, "")
+    End Function
+
+    ''' <summary>
+    ''' The index of a lookup of the current product in LookupIndex; True (with a warning naming
+    ''' the caller, when one is given) when there is none.
+    ''' </summary>
+    Public Function AlchemyLookupIndex(ByRef LookupCode As Object, ByRef LookupIndex As Object, ByRef Caller As Object) As Object
+        With curAlchemyDef.Product(gProductCurrent).Lookup
+            For l As Short = 1 To .Count
+                If UCase(.Table(l).Code) = UCase(Trim(CStr(LookupCode))) Then
+                    LookupIndex = l
+                    Return False
+                End If
+            Next
+        End With
+        If CStr(Caller) <> "" Then Engine.Debug.WarningWindow(CStr(Caller), "Invalid lookup code '" & CStr(LookupCode) & "'")
+        Return True
+    End Function
+
+    Public Function AlchemyLookupCategory(ByRef LookupCode As Object, ByRef LookupIndex As Object, ByRef Caller As Object) As LS_ALCHEMY_LOOKUP
+        Dim l As Object = 0
+        If CBool(AlchemyLookupIndex(LookupCode, l, Caller)) Then Return LS_ALCHEMY_LOOKUP.IS_NONE
+        LookupIndex = l
+        Return CType(curAlchemyDef.Product(gProductCurrent).Lookup.Table(CShort(l)).Category, LS_ALCHEMY_LOOKUP)
+    End Function
+
+    ''' <summary>
+    ''' LIKE filters and segments (SUBSTRING) are possible on every SQL database that a product is
+    ''' connected to; not without a current product.
+    ''' </summary>
+    Public Function AlchemyIsSqlLikePossible() As Boolean
+        Return AlchemyConnectionEngine() <> csEngineConstants.LS_CONNECTION.IS_NONE
+    End Function
+
+    Public Function AlchemyIsSqlSegmentPossible() As Boolean
+        Return AlchemyConnectionEngine() <> csEngineConstants.LS_CONNECTION.IS_NONE
+    End Function
+
+    ''' <summary>
+    ''' The current product's code without a sub code: its main product code.
+    ''' </summary>
+    Public Function AlchemyProductCodeBase() As String
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return ""
+        Return If(curAlchemyDef.Product(gProductCurrent).DisplayCodeNoSub, curAlchemyDef.Product(gProductCurrent).Code)
+    End Function
+
+    ''' <summary>
+    ''' True when the current product has no such table (like the engine's other checks, True is
+    ''' the failure).
+    ''' </summary>
+    Public Function AlchemyTableCodeCheck(ByRef TableInternalCode As String) As Boolean
+        Return AlchemyTableNo(TableInternalCode) = 0
+    End Function
+
+    ''' <summary>
+    ''' The user code and description of a table of the current product; True when there is no
+    ''' such table.
+    ''' </summary>
+    Public Function AlchemyTableGetDetails(ByRef TableInternalCode As String, ByRef TableUserCode As String, ByRef Description As String) As Boolean
+        Dim t As Short = AlchemyTableNo(TableInternalCode)
+        If t = 0 Then Return True
+        TableUserCode = curAlchemyDef.Product(gProductCurrent).Table(t).UserCode
+        Description = curAlchemyDef.Product(gProductCurrent).Table(t).Description
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The table cursor (AlchemyTableFind, then MoveNext) stands past the product's last table.
+    ''' </summary>
+    Public Function AlchemyTableEof() As Boolean
+        If gProductCurrent < 1 Or gProductCurrent > curAlchemyDef.ProductCount Then Return True
+        With curAlchemyDef.Product(gProductCurrent)
+            Return .TableCurrent < 1 Or .TableCurrent > .TableCount
+        End With
+    End Function
+
+    Public Function AlchemyTableMoveNext() As Object
+        If AlchemyTableEof() Then Return Nothing
+        With curAlchemyDef.Product(gProductCurrent)
+            .TableCurrent += 1S
+            If .TableCurrent <= .TableCount Then curAlchemy.Display.TableCode = .Table(.TableCurrent).InternalCode
+        End With
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The current table can be shown: not denied, nor (ApplyUserProfileTableAccessLogic) among
+    ''' the product's tables denied to the user (a comma list), and (ApplyFilterLogic) open to the
+    ''' current query mode.
+    ''' </summary>
+    Public Function AlchemyTableVisible(Optional ByVal ApplyUserProfileTableAccessLogic As Boolean = True, Optional ByVal ApplyFilterLogic As Boolean = True) As Boolean
+        If AlchemyTableEof() Then Return False
+        With curAlchemyDef.Product(gProductCurrent)
+            If .Table(.TableCurrent).AccessDenied Then Return False
+            If ApplyUserProfileTableAccessLogic AndAlso Array.IndexOf(Split(UCase(If(.TableAccessDeniedInternalCodes, "")), ","), UCase(.Table(.TableCurrent).InternalCode)) >= 0 Then Return False
+            If ApplyFilterLogic AndAlso InStr(.Table(.TableCurrent).FilterGroup, CStr(AlchemyQueryModeFilter(curAlchemy.QueryMode))) = 0 Then Return False
+        End With
         Return True
     End Function
 

@@ -40,8 +40,45 @@ Public Class csDtoCategory
     ''' Get a list of SQL categories based on a certain Product Code.
     ''' </summary>
     Public Function ListGet(Optional ByVal ProductCode As String = "", Optional ByVal DevelopmentMode As Boolean = False) As csDtoCategoryList
-        Return Nothing
+        Dim CategoryList As New csDtoCategoryList
+        Dim MyRecordset As IDataReader = Nothing
+
+        ' The catalogue (lasAG_CatTables, lasAG_CatFields, lasAG_CatSQL) is read as the last import
+        ' of Category.xml left it: the header groups, their tables, each table's fields, then the
+        ' product's SQL. A list without items when it holds no header group; Nothing when reading
+        ' it fails.
+        _DevelopmentMode = DevelopmentMode
+        Try
+            _DatabaseImportSyncCheck(ProductCode, DevelopmentMode)
+            If Not _TableRootGet(CategoryList, MyRecordset) Then Return CategoryList
+            For Each Item As csDtoCategoryTableItem In CategoryList.Item
+                _TableFieldsGet(Item, MyRecordset)
+            Next
+            _AlriVikQLGet(CategoryList, MyRecordset, ProductCode)
+            Return CategoryList
+        Catch ex As Exception
+            Engine.Debug.WarningWindow(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
+            Return Nothing
+        Finally
+            If MyRecordset IsNot Nothing Then MyRecordset.Close()
+        End Try
     End Function
+
+    ''' <summary>
+    ''' Reads the fields of every table below (and including) a catalogue item, in display order.
+    ''' </summary>
+    Private Sub _TableFieldsGet(ByRef CategoryTableItem As csDtoCategoryTableItem, ByRef MyRecordset As IDataReader)
+        If CategoryTableItem.Type = csDtoCategoryTableItem.LS_FENTENO_CATEGORY_TYPE.IS_TABLE Then
+            _DatabaseOpenRecordSet("SELECT * FROM lasAG_CatFields WHERE TableCode = ? ORDER BY DisplayOrder", MyRecordset, CategoryTableItem.Code)
+            Do While MyRecordset.Read
+                _FieldTransfer(CategoryTableItem.Fields.Add, MyRecordset)
+            Loop
+        End If
+        If CategoryTableItem.Item Is Nothing Then Exit Sub
+        For Each Item As csDtoCategoryTableItem In CategoryTableItem.Item
+            _TableFieldsGet(Item, MyRecordset)
+        Next
+    End Sub
 
     Private Function _CreateAttributeString(ByRef Doc As XmlDocument, ByRef NodeElement As XmlElement, Code As String, Value As String) As XmlAttribute
         ' Appends the new attribute to NodeElement and also returns it, so callers may ignore the
@@ -429,7 +466,21 @@ Public Class csDtoCategory
         End Try
     End Sub
 
-    Private Function _DatabaseOpenRecordSet(ByVal SQLcmd As String, ByRef MyRecordset As IDataReader) As Boolean
+    ''' <summary>
+    ''' Opens a reader on the primary connection for SQL with ? parameters, the values in order;
+    ''' the reader passed in is closed first.
+    ''' </summary>
+    Private Function _DatabaseOpenRecordSet(ByVal SQLcmd As String, ByRef MyRecordset As IDataReader, ByVal ParamArray Values() As Object) As Boolean
+        If MyRecordset IsNot Nothing Then MyRecordset.Close()
+        MyRecordset = Nothing
+        Dim Cmd As IDbCommand = Engine.Connection.IDbConnectionObject(Engine.Connection.GetIndexPrimary()).CreateCommand()
+        Cmd.CommandText = SQLcmd
+        For Each Value As Object In Values
+            Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+            Parm.Value = Value
+            Cmd.Parameters.Add(Parm)
+        Next
+        MyRecordset = Cmd.ExecuteReader()
         Return False
     End Function
 

@@ -443,16 +443,118 @@ Partial Public Class csDtoProduct
 End Class
 
 Partial Public Class csDtoTree
+    ''' <summary>
+    ''' The nodes below a node of the query's table: pCodePath "" (or the table's code) gives the
+    ''' table's own fields, each with the details that the field details of the query give it; a
+    ''' field's code path gives what lies below it (nothing: the definition read from the
+    ''' catalogue holds no joins). Header fields only with IncludeHeader.
+    ''' </summary>
     Public Function ListBranchGet(ByRef pQueryItem As csDtoQueryItem, ByVal pCodePath As String, ByRef pTreeList As csDtoTreeList, ByVal IncludeHeader As Boolean) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim FeedBack As New csDtoQueryFeedBackList
+        Dim Items As New List(Of csDtoTreeItem)
+        pTreeList = New csDtoTreeList
+        Try
+            FeedBack = Query.TransferQueryToAlchemy(pQueryItem, csDtoQuery.LS_QUERY_VALIDATION.IS_LEVEL_3_TABLE, True)
+            If FeedBack.Item IsNot Nothing Then Return FeedBack
+            With Alchemy.AlchemyBase
+                pTreeList.Product.Code = .AlchemyProductCode()
+                pTreeList.Product.FentenoCode = .AlchemyProductCodeBase()
+                pTreeList.Product.AlriVikubCode = Alchemy.Product.SubCode
+                pTreeList.Product.Description = .AlchemyProductDescription()
+                pTreeList.Table.Code = .AlchemyTableCodeInternal()
+                pTreeList.Table.UserCode = .AlchemyTableCodeUser()
+                pTreeList.Table.Description = .AlchemyTableDescription()
+                pTreeList.Table.DescriptionExtended = .AlchemyTableDescriptionExtended()
+                pTreeList.QueryMode = pQueryItem.QueryMode
+                If pCodePath <> "" And UCase(pCodePath) <> UCase(pTreeList.Table.Code) Then Return FeedBack
+                Dim Table As LE_ALCHEMY_TABLE_ITEM_STRUCT = curAlchemyDef.Product(.gProductCurrent).Table(curAlchemyDef.Product(.gProductCurrent).TableCurrent)
+                For f As Integer = 1 To Table.ItemCount
+                    Dim Field As csDtoFieldItem = Nothing
+                    Query.FieldTranferDetails(Table.InternalCode & "." & Table.Item(f).Code, pQueryItem.QueryMode, Field)
+                    If Field.Rules.IsHeader And Not IncludeHeader Then Continue For
+                    Dim Item As New csDtoTreeItem
+                    Item.CodePathParent = pCodePath
+                    Item.CodePath = Field.CodePath
+                    Item.Description = Field.Description
+                    Item.DescriptionWithPath = Field.DescriptionWithPath
+                    Item.Category = TreeCategoryOf(Field.Category)
+                    Item.Table.Code = Field.Table.Code
+                    Item.Table.UserCode = Field.Table.UserCode
+                    Item.Table.Description = Field.Table.Description
+                    Item.Depth = Field.Attributes.Depth
+                    Item.IsMeasure = Field.Attributes.IsMeasure
+                    Item.IsSpecial = Field.Attributes.IsSpecial
+                    Item.IsJoin = Field.Rules.IsJoin
+                    Item.IsHeader = Field.Rules.IsHeader
+                    Item.DataType = Field.DataType
+                    Item.Length = Field.Attributes.MaxLength
+                    Item.LookupCategory = Field.Attributes.LookupCategory
+                    Items.Add(Item)
+                Next
+            End With
+            If Items.Count > 0 Then pTreeList.Item = Items.ToArray()
+        Catch ex As Exception
+            FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Internal error " & ex.Message, "", pQueryItem.ProductCode)
+        End Try
+        Return FeedBack
     End Function
 
+    Private Shared Function TreeCategoryOf(ByVal Category As csDtoFieldItem.LS_FIELD_CATEGORY) As LS_TREE_NODE_CATEGORY
+        Select Case Category
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_JOIN : Return LS_TREE_NODE_CATEGORY.IS_JOIN
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_JOIN_LOOKUP : Return LS_TREE_NODE_CATEGORY.IS_JOIN_LOOKUP
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_GROUP_START : Return LS_TREE_NODE_CATEGORY.IS_GROUP_START
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_GROUP_END : Return LS_TREE_NODE_CATEGORY.IS_GROUP_END
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_SUPER_FIELD, csDtoFieldItem.LS_FIELD_CATEGORY.IS_TABLE_MODIFIER : Return LS_TREE_NODE_CATEGORY.IS_SUPER_FIELD
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_HIERARCHY : Return LS_TREE_NODE_CATEGORY.IS_HIERARCHY
+            Case csDtoFieldItem.LS_FIELD_CATEGORY.IS_UDO : Return LS_TREE_NODE_CATEGORY.IS_UDO
+            Case Else : Return LS_TREE_NODE_CATEGORY.IS_NORMAL
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The top nodes of the query's table, headers included.
+    ''' </summary>
     Public Function ListGet(ByRef pQueryItem As csDtoQueryItem, ByRef pTreeList As csDtoTreeList) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Return ListBranchGet(pQueryItem, "", pTreeList, True)
     End Function
 
+    ''' <summary>
+    ''' The query's table with all its nodes, each with the branch below it (empty: the
+    ''' definition read from the catalogue holds no joins), to DepthLimit levels (0 for all).
+    ''' </summary>
     Public Function ListRecursiveGet(ByRef pQueryItem As csDtoQueryItem, ByRef pTreeRecursiveList As csDtoTreeRecursiveList, Optional ByVal DepthLimit As Short = 0) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim TreeList As csDtoTreeList = Nothing
+        Dim FeedBack As csDtoQueryFeedBackList = ListBranchGet(pQueryItem, "", TreeList, True)
+        Dim Items As New List(Of csDtoTreeRecursiveItem)
+        pTreeRecursiveList = New csDtoTreeRecursiveList
+        If FeedBack.Item IsNot Nothing Then Return FeedBack
+        pTreeRecursiveList.ProductCode = TreeList.Product.Code
+        pTreeRecursiveList.TableCode = TreeList.Table.Code
+        pTreeRecursiveList.TableUserCode = TreeList.Table.UserCode
+        pTreeRecursiveList.TableDescription = TreeList.Table.Description
+        pTreeRecursiveList.TableVisible = Alchemy.AlchemyBase.AlchemyTableVisible(True, False)
+        pTreeRecursiveList.QueryMode = TreeList.QueryMode
+        pTreeRecursiveList.DepthLimit = DepthLimit
+        If TreeList.Item IsNot Nothing Then
+            For Each Node As csDtoTreeItem In TreeList.Item
+                Dim Item As New csDtoTreeRecursiveItem
+                Item.CodePath = Node.CodePath
+                Item.Description = Node.Description
+                Item.DescriptionWithPath = Node.DescriptionWithPath
+                Item.Category = Node.Category
+                Item.IsMeasure = Node.IsMeasure
+                Item.IsSpecial = Node.IsSpecial
+                Item.IsJoin = Node.IsJoin
+                Item.DataType = Node.DataType
+                Item.Length = Node.Length
+                Item.Item.TableCode = Node.Table.Code
+                Items.Add(Item)
+            Next
+            pTreeRecursiveList.Item = Items.ToArray()
+        End If
+        pTreeRecursiveList.NodeCount = Items.Count
+        Return FeedBack
     End Function
 End Class
 

@@ -352,6 +352,55 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub FieldDetailsAndTheFieldTreeFollowTheTablesDefinition()
+        Dim Client = LoggedOn()
+        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Dim Field As Agora.Engine.csDtoFieldItem = Nothing
+        Assert.That(Client.DTO.Query.FieldDetailsGet(Query, "SA_CUSTOMER.BALANCE", Field).Item, [Is].Null)
+        ' A filterable numeric field: a range filter with comparisons and several values, looked up as a number.
+        Assert.That({Field.Description, Field.DescriptionWithPath, Field.Table.Code}, [Is].EqualTo({"BALANCE", "SA_CUSTOMER/BALANCE", "SA_CUSTOMER"}))
+        Assert.That({CInt(Field.DataType), CInt(Field.Attributes.DecimalPlaces), CInt(Field.Attributes.Depth)}, [Is].EqualTo({CInt(Agora.Engine.csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY), 2, 0}))
+        Assert.That({Field.Rules.FilterMode, Field.Attributes.LookupCategory}, [Is].EqualTo({Agora.Engine.csDtoFieldItem.LS_FIELD_FILTER_MODE.IS_RANGE, Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_NUMBER}))
+        Assert.That({Field.Rules.AllowOutput, Field.Rules.AllowComparisonOperators, Field.Rules.AllowMultipleFilters, Field.Rules.AllowALL}, [Is].EqualTo({True, True, True, True}))
+        Assert.That(Client.DTO.Query.FieldDetailsGet(Query, "SA_CUSTOMER.NO_SUCH_FIELD", Field).Item(0).Category, [Is].EqualTo(Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INVALID_CODE_PATH))
+
+        Dim Tree As Agora.Engine.csDtoTreeList = Nothing
+        Assert.That(Client.DTO.Tree.ListGet(Query, Tree).Item, [Is].Null)
+        Assert.That(Tree.Item.Select(Function(i) i.CodePath), [Is].EqualTo({"SA_CUSTOMER.CUST_CODE", "SA_CUSTOMER.CUST_NAME", "SA_CUSTOMER.REGION", "SA_CUSTOMER.BALANCE"}))
+        ' Below a field there is nothing (no joins), and an unknown table is refused.
+        Assert.That(Client.DTO.Tree.ListBranchGet(Query, "SA_CUSTOMER.REGION", Tree, True).Item, [Is].Null)
+        Assert.That(Tree.Item, [Is].Null)
+        Query.TableCode = "NO_SUCH_TABLE"
+        Assert.That(Client.DTO.Tree.ListGet(Query, Tree).Item(0).Category, [Is].EqualTo(Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_TABLE_CODE))
+    End Sub
+
+    <Test()>
+    Public Sub TheCategoryListPlacesEachTableOnceAndEndsACycle()
+        Dim Client = LoggedOn()
+        SqlRun(SERVER & ";Database=" & DATABASE,
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('SALES', 'S', NULL, 'Group', 1, 'Sales');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', 'SALES', 'Group', 1, 'Receivables');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('SA_CUSTOMER', 'CU', 'RECEIVABLES', 'Table', 1, 'Customers');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('SA_CUSTOMER', 'CU', 'SALES', 'Table', 2, 'Customers again');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('SALES', 'S', 'RECEIVABLES', 'Group', 2, 'Back to the root')")
+        Dim List = MessagesDismissed(Function() Client.DTO.Category.ListGet("Vision"))
+        Dim Shown As New List(Of String)
+        Dim Walk As Action(Of Agora.Engine.csDtoCategoryTableItem, String) = Nothing
+        Walk = Sub(Item, Indent)
+                   Shown.Add(Indent & Item.Code)
+                   If Item.Item IsNot Nothing Then
+                       For Each Child In Item.Item
+                           Walk(Child, Indent & "-")
+                       Next
+                   End If
+               End Sub
+        For Each Item In List.Item
+            Walk(Item, "")
+        Next
+        Assert.That(Shown, [Is].EqualTo({"SALES", "-RECEIVABLES", "-SA_CUSTOMER"}), String.Join(" / ", mMessages))
+    End Sub
+
+    <Test()>
     Public Sub TheEnginesSqlTextExecutesAndReturnsRows()
         Dim Client = LoggedOn()
         Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")

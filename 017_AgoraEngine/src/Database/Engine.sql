@@ -103,3 +103,55 @@ CREATE TABLE IF NOT EXISTS lasAG_RDSTATE (
   DAT_LONG INT NOT NULL DEFAULT 0,
   DAT_TEXT1 VARCHAR(255) NOT NULL DEFAULT ''
 );
+-- The report catalogue that csDtoCategory reads (the columns of its _DatabaseCreate).
+CREATE TABLE IF NOT EXISTS lasAG_CatTables (
+  TableCode VARCHAR(20) NOT NULL,
+  TableCodeUser VARCHAR(20) NOT NULL,
+  ParentTableCode VARCHAR(20),
+  NodeType VARCHAR(20) NOT NULL,
+  DisplayOrder INT,
+  IsHidden INT,
+  IsFact INT,
+  IsDimension INT,
+  DimensionCat VARCHAR(30),
+  FactCat VARCHAR(30),
+  Description NVARCHAR(200),
+  Explanation NVARCHAR(200),
+  Misc VARCHAR(200),
+  Other1 VARCHAR(100),
+  Other2 INT
+);
+CREATE TABLE IF NOT EXISTS lasAG_CatFields (
+  CodePath VARCHAR(60) NOT NULL,
+  TableCode VARCHAR(20) NOT NULL,
+  FieldCode VARCHAR(20) NOT NULL,
+  DisplayOrder INT,
+  DataType VARCHAR(20),
+  Length FLOAT,
+  Category VARCHAR(30),
+  Category2 INT,
+  IsOptional INT,
+  Attributes VARCHAR(200),
+  Description NVARCHAR(200),
+  DefaultValue NVARCHAR(100),
+  Validation NVARCHAR(255),
+  ValidationMessage NVARCHAR(100),
+  Explanation NVARCHAR(200),
+  Other1 VARCHAR(100),
+  Other2 INT,
+  Other3 FLOAT
+);
+CREATE TABLE IF NOT EXISTS lasAG_CatSQL (
+  UniqueCode VARCHAR(40),
+  ProductCode VARCHAR(20),
+  TableCode VARCHAR(20),
+  Version VARCHAR(15),
+  Customized INT,
+  Modified DATETIME,
+  SeedSQL TEXT,
+  Attributes VARCHAR(200),
+  Other1 VARCHAR(100),
+  Other2 VARCHAR(20),
+  Other3 INT,
+  Other4 FLOAT
+);

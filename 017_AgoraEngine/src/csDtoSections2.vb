@@ -394,13 +394,105 @@ Partial Public Class csDtoProduct
         Return True
     End Function
 
+    ''' <summary>
+    ''' Checks a module's serial details before they are stored: the module must be one of its
+    ''' product's, and its serial key must be the key the engine's serial check gives for those
+    ''' details. A blank key is no serialisation (the serial check runs such a module in demo
+    ''' mode) and passes. False, with ErrorMessage, when the details would be refused.
+    ''' </summary>
     Public Function SerializeFentenoValidation(ByRef pModule As csDtoProductModuleItem, ByRef ErrorMessage As String) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim ConIndex, ModuleIndex As Short
+        ErrorMessage = ""
+        If Not SerialModuleIndexGet(pModule, ConIndex, ModuleIndex) Then
+            ErrorMessage = Engine.Language.TransMes("@NOT_FOUND%", "@MODULE", CStr(If(pModule Is Nothing, 0, pModule.ModuleId)))
+            Return False
+        End If
+        If Trim(pModule.SerialKey) = "" Then Return True
+        ' The details go onto a copy of the module (arrays of its own) for the key, and the
+        ' module as it stood is put back.
+        Dim Saved = Engine.EngineBase.curcon.Item(ConIndex).Serial.Modules.Item(ModuleIndex)
+        Dim Trial = Saved
+        Trial.UserMax = CType(Saved.UserMax.Clone(), Integer())
+        Trial.AppExpiryDate = CType(Saved.AppExpiryDate.Clone(), Date())
+        Trial.SubModuleEnabled = CType(Saved.SubModuleEnabled.Clone(), Boolean())
+        Dim Key As String
+        Try
+            Engine.EngineBase.curcon.Item(ConIndex).Serial.Modules.Item(ModuleIndex) = Trial
+            SerialModuleDetailsPut(pModule, ConIndex, ModuleIndex)
+            Key = Engine.EngineBase.SerialModuleGenerateKey(ConIndex, ModuleIndex)
+        Finally
+            Engine.EngineBase.curcon.Item(ConIndex).Serial.Modules.Item(ModuleIndex) = Saved
+        End Try
+        If Key <> Trim(pModule.SerialKey) Then
+            ErrorMessage = Engine.Language.TransMes("@VIS_SERIAL_INV")
+            Return False
+        End If
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Stores a module's serial details in the server register (the engine's
+    ''' SerialModuleDetailsSave), then runs the serial check again, so that the engine's
+    ''' products show them as it reads them back. False when the module is none of its product's.
+    ''' </summary>
     Public Function SerializeModule(ByRef pModule As csDtoProductModuleItem) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim ConIndex, ModuleIndex As Short
+        If Not SerialModuleIndexGet(pModule, ConIndex, ModuleIndex) Then Return False
+        SerialModuleDetailsPut(pModule, ConIndex, ModuleIndex)
+        Engine.EngineBase.SerialModuleDetailsSave(ConIndex, ModuleIndex)
+        Engine.EngineBase.SerialOverallCheck()
+        Return True
     End Function
+
+    ''' <summary>
+    ''' The connection of the module's product (FentenoCode; a main connection, no sub-connection)
+    ''' and the module's number in it (by ModuleId), both from 1; False when there is none.
+    ''' </summary>
+    Private Function SerialModuleIndexGet(ByVal pModule As csDtoProductModuleItem, ByRef ConIndex As Short, ByRef ModuleIndex As Short) As Boolean
+        If pModule Is Nothing Then Return False
+        With Engine.EngineBase.curcon
+            For ConIndex = 1 To .Count
+                If UCase(Trim(.Item(ConIndex).ProductCode)) = UCase(Trim(pModule.FentenoCode)) And .Item(ConIndex).SubConnection.Id = 0 Then
+                    For ModuleIndex = 1 To .Item(ConIndex).Serial.Modules.Count
+                        If .Item(ConIndex).Serial.Modules.Item(ModuleIndex).ModuleId = pModule.ModuleId Then Return True
+                    Next
+                    Return False
+                End If
+            Next
+        End With
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Puts the DTO's serial details onto the engine's module, the way csDtoProduct.ListGet reads
+    ''' them off it: one application entry per LS_APPLICATION code (the register holds codes 1 to
+    ''' 20), the sub-module flags by their index. Entries the DTO does not carry stay as they are.
+    ''' </summary>
+    Private Sub SerialModuleDetailsPut(ByVal pModule As csDtoProductModuleItem, ByVal ConIndex As Short, ByVal ModuleIndex As Short)
+        With Engine.EngineBase.curcon.Item(ConIndex).Serial.Modules.Item(ModuleIndex)
+            .SerialKey = Trim(pModule.SerialKey & "")
+            .ExpiryDate = pModule.ExpiryDate
+            .SoftwareSupplier = pModule.SoftwareSupplier & ""
+            .AuthorProductRegistration = pModule.AuthorProductRegistration & ""
+            .UserConcurrentMode = pModule.UserConcurrentMode
+            .Licensee = pModule.Licensee & ""
+            .LicenseeNo = pModule.LicenseeNo & ""
+            .BrandID = pModule.BrandID
+            If pModule.WarningNoOfDays > 0 Then .WarningNoOfDays = pModule.WarningNoOfDays
+            If pModule.Application IsNot Nothing Then
+                For App As Integer = 1 To Math.Min(UBound(pModule.Application), UBound(.UserMax))
+                    If pModule.Application(App) Is Nothing Then Continue For
+                    .UserMax(App) = pModule.Application(App).UserMax
+                    .AppExpiryDate(App) = pModule.Application(App).ExpiryDate
+                Next
+            End If
+            If pModule.SubModuleEnabled IsNot Nothing Then
+                For Index As Integer = 1 To Math.Min(UBound(pModule.SubModuleEnabled), Math.Min(39, CInt(csEngineConstants.LS_SERIAL_SUBMODULE.SERIAL_SUBMODULE_INDUSTRY_SECTOR_GROUPS_16)))
+                    .SubModuleEnabled(Index) = pModule.SubModuleEnabled(Index)
+                Next
+            End If
+        End With
+    End Sub
 
     ''' <summary>
     ''' Runs the SQL on the current product's connection.

@@ -40,6 +40,15 @@ namespace Agora.Setup
 
         public csDtoUserRemoteSecItem getRemoteUser(string code, ref string err)
         {
+            csDtoUserRemoteSecItem user = findRemoteUser(code, ref err);
+            if (user == null && err == "") err = "The remote user " + code + " does not exist";
+            return user;
+        }
+
+        // the user, or null without an error when there is none
+        private csDtoUserRemoteSecItem findRemoteUser(string code, ref string err)
+        {
+            err = "";
             try
             {
                 return this.oAgora.RemoteSecurity.Find(code);
@@ -54,9 +63,9 @@ namespace Agora.Setup
         public void createRemoteUser(csDtoUserRemoteSecItem user, ref string err)
         {
             string code = user.Code;
-            if (getRemoteUser(code, ref err) != null)
+            if (findRemoteUser(code, ref err) != null)
                 err = "The remote user " + code + " already exists";
-            else if (this.oUtilities.addRemoteUser(ref user, ref err) && err == "")
+            else if (err == "" && this.oUtilities.addRemoteUser(ref user, ref err) && err == "")
                 remoteUsersChanged();
             else if (err == "")
                 err = "The remote user " + code + " could not be created";
@@ -65,7 +74,7 @@ namespace Agora.Setup
         public void modifyRemoteUser(csDtoUserRemoteSecItem user, ref string err)
         {
             string code = user.Code;
-            if (getRemoteUser(code, ref err) == null)
+            if (findRemoteUser(code, ref err) == null)
             {
                 if (err == "") createRemoteUser(user, ref err);
             }
@@ -77,7 +86,7 @@ namespace Agora.Setup
 
         public void removeRemoteUser(string code, ref string err)
         {
-            if (getRemoteUser(code, ref err) == null)
+            if (findRemoteUser(code, ref err) == null)
             {
                 if (err == "") err = "The remote user " + code + " does not exist";
             }
@@ -105,6 +114,15 @@ namespace Agora.Setup
 
         public csDtoUserRemoteSecGroupItem getRemoteGroup(string code, ref string err)
         {
+            csDtoUserRemoteSecGroupItem group = findRemoteGroup(code, ref err);
+            if (group == null && err == "") err = "The remote group " + code + " does not exist";
+            return group;
+        }
+
+        // the group, or null without an error when there is none
+        private csDtoUserRemoteSecGroupItem findRemoteGroup(string code, ref string err)
+        {
+            err = "";
             try
             {
                 return this.oAgora.RemoteSecurity.GroupFind(code);
@@ -119,9 +137,9 @@ namespace Agora.Setup
         public void createRemoteUserGroup(csDtoUserRemoteSecGroupItem group, ref string err)
         {
             string code = group.Code;
-            if (getRemoteGroup(code, ref err) != null)
+            if (findRemoteGroup(code, ref err) != null)
                 err = "The remote group " + code + " already exists";
-            else if (this.oUtilities.addRemoteGroup(ref group, ref err) && err == "")
+            else if (err == "" && this.oUtilities.addRemoteGroup(ref group, ref err) && err == "")
                 remoteGroupsChanged();
             else if (err == "")
                 err = "The remote group " + code + " could not be created";
@@ -130,7 +148,7 @@ namespace Agora.Setup
         public void modifyRemoteUserGroup(csDtoUserRemoteSecGroupItem group, ref string err)
         {
             string code = group.Code;
-            if (getRemoteGroup(code, ref err) == null)
+            if (findRemoteGroup(code, ref err) == null)
             {
                 if (err == "") createRemoteUserGroup(group, ref err);
             }
@@ -142,7 +160,7 @@ namespace Agora.Setup
 
         public void removeRemoteGroup(string code, ref string err)
         {
-            if (getRemoteGroup(code, ref err) == null)
+            if (findRemoteGroup(code, ref err) == null)
             {
                 if (err == "") err = "The remote group " + code + " does not exist";
             }

@@ -123,6 +123,61 @@ namespace Agora.Setup.Tests
         }
 
         [Test]
+        public void LicenceFileImportPutsTheExportedSerialDetailsBackIntoTheEngine()
+        {
+            string err = "";
+            var Serial = App.getSerialisationObject(ref err);
+            var Module = Serial.getProductModule("Vision", 1, ref err);
+            Assert.AreEqual("", err);
+            // Details without a serial key (the engine then runs the product as it stands, in demo mode).
+            Module.Licensee = "Alder Trading";
+            Module.SoftwareSupplier = "Birch Software";
+            Module.ExpiryDate = new DateTime(2030, 6, 30);
+            Run(() => { Serial.saveModuleSerialisation(Module, ref err); return 0; });
+            Assert.AreEqual("", err, string.Join(" / ", Session.Messages));
+            Assert.AreEqual("Alder Trading", Serial.getProductModule("Vision", 1, ref err).Licensee);
+            string File_ = Path.Combine(Path.GetTempPath(), "agora_setup_" + Guid.NewGuid().ToString("N") + "_LSS.Lic");
+            try
+            {
+                Run(() => { Serial.writeSerialisationToDisk(File_, "", "", ref err); return 0; });
+                Assert.AreEqual("", err);
+                Module.Licensee = "Cedar Works";
+                Module.ExpiryDate = new DateTime(2031, 1, 31);
+                Run(() => { Serial.saveModuleSerialisation(Module, ref err); return 0; });
+                Assert.AreEqual("Cedar Works", Serial.getProductModule("Vision", 1, ref err).Licensee);
+
+                Run(() => { Serial.readSerialisationFromDisk(File_, true, ref err); return 0; });
+                Assert.AreEqual("", err, string.Join(" / ", Session.Messages));
+            }
+            finally
+            {
+                File.Delete(File_);
+            }
+            // As the engine reads its server register again.
+            var Back = new Serialisation(App.oAgora, ref err).getProductModule("Vision", 1, ref err);
+            Assert.AreEqual("Alder Trading", Back.Licensee);
+            Assert.AreEqual("Birch Software", Back.SoftwareSupplier);
+            Assert.AreEqual(new DateTime(2030, 6, 30), Back.ExpiryDate);
+            Assert.IsFalse(Back.SerialKeyInvalid);
+        }
+
+        [Test]
+        public void ModuleWithASerialKeyThatDoesNotFitItsDetailsIsRefused()
+        {
+            string err = "";
+            var Serial = App.getSerialisationObject(ref err);
+            var Module = Serial.getProductModule("Vision", 1, ref err);
+            string Licensee = Module.Licensee;
+            Module.Licensee = "Dogwood Ltd";
+            Module.SerialKey = "NOT-A-KEY";
+            Run(() => { Serial.saveModuleSerialisation(Module, ref err); return 0; });
+            Assert.AreNotEqual("", err);
+            var Back = new Serialisation(App.oAgora, ref err).getProductModule("Vision", 1, ref err);
+            Assert.AreEqual(Licensee, Back.Licensee);
+            Assert.AreEqual("", Back.SerialKey);
+        }
+
+        [Test]
         public void MenuAndMainControlOpenWithTheSetupTree()
         {
             var Menu = Run(() => App.createMenu());

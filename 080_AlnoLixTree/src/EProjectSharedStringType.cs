@@ -24,5 +24,7 @@ namespace AlnoLix.Tree
 		ScheduleName ,
 		[EnumMetaIdentification("7BA2856E-C4EB-4CFE-8483-02060888E2B8")]
 		ObjectDescription ,
+		/// <summary>A string of the base string table (new strings of the string table dialog).</summary>
+		BaseString ,
 	}
 }

@@ -139,6 +139,7 @@ namespace Torvodex.ListControls
 			{
 				_document = ld;
 				ld.AttachView(this);
+				ld.VisibleCountChanged += Document_VisibleCountChanged;
 			}
 		}
 

@@ -1,4 +1,5 @@
 namespace Torvodex.onVision.Forms {
+using Torvodex.Reporting.ObjectModel;
 using Torvodex.Reporting.ObjectModel.onVision;
 using AlnoLix.ObjectModel;
 using Torvodex.Common.Tools;

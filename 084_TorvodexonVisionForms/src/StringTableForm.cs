@@ -8,9 +8,8 @@ namespace Torvodex.onVision.Forms
   using Torvodex.Common.Controls;
   using Torvodex.Reporting.Common;
   using Resources;
-  using Torvodex.Reporting.ObjectModel.Core;
+  using Torvodex.Reporting.Controls;
   using Torvodex.Common.ObjectModel;
-  using Torvodex.Reporting.ObjectModel.Olap;
   using AlnoLix.ObjectModel;
   using Torvodex.Reporting.OlapObjectModel;
   using AlnoLix.Controls;

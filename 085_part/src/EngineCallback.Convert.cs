@@ -7,4 +7,9 @@ unsafe partial class EngineCallback
     {
         return m_pCallback->ConvertFormula(formula, SpreadsheetFormulaConversionToUnmanaged(conversion));
     }
+
+    public bool CheckObjectName(string newName, string oldName)
+    {
+        return m_pCallback->CheckObjectName(newName, oldName);
+    }
 }

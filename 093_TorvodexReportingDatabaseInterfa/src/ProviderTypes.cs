@@ -34,7 +34,13 @@ namespace Torvodex.Reporting.DatabaseInterfaces
 		/// <summary>Alea's own network protocol.</summary>
 		Alea,
 		/// <summary>Alea's remote-access driver.</summary>
-		RA
+		RA,
+		/// <summary>Alea over TCP (its own network protocol, as the alias dialogs name it).</summary>
+		ALEA_OVER_TCP = Alea,
+		/// <summary>Alea loaded into the client's process.</summary>
+		ALEA_IN_PROCESS,
+		/// <summary>Analysis Services reached through the SQL Server client (its HTTPS data pump takes certificates).</summary>
+		Microsoft_SQL_Server
 	}
 
 	/// <summary>Version of the product's server.</summary>

@@ -20,6 +20,7 @@ namespace Torvodex.Reporting.Forms
     using AG = Agora.Gateway;
     using V2 = AlnoLix.Tree.Node.V2;
     using AlnoLix.Tools;
+    using SortOrder = System.Windows.Forms.SortOrder;
 
     public partial class OpenSaveAsDialog : Form
     {

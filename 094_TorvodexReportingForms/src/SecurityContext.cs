@@ -58,13 +58,13 @@ namespace Torvodex.Reporting.Forms
 		public bool AddPermission(IPermission permission)
 		{
 			AssureOwnPermissions();
-			return permissions.Add(permission);
+			return permissions.Add(permission) != null;
 		}
 
 		public bool RemovePermission(IPermission permission)
 		{
 			AssureOwnPermissions();
-			return permissions.Delete(permission);
+			return permissions.Remove(permission);
 		}
 
 		/// <summary>
@@ -77,12 +77,12 @@ namespace Torvodex.Reporting.Forms
 			{
 				// Read before permissions is replaced, since afterwards it refers to the new empty
 				// set.
-				IPermissions parentPermissions = permissions.Permissions;
+				IPermission[] parentPermissions = System.Linq.Enumerable.ToArray(permissions);
 				IPermissions allowedPermissions = objectPermissions.AvailablePermissions;
 				permissions = CreateOwnPermissions();
 				foreach (IPermission parentPermission in parentPermissions)
 				{
-					if (allowedPermissions[parentPermission.ID] != null)
+					if (allowedPermissions.Contains(parentPermission.ID))
 					{
 						permissions.Add(parentPermission);
 					}

@@ -18,16 +18,41 @@ namespace Torvodex.Reporting.ObjectModel
     public interface IReport : onVision.IReportBase
     {
         IReportCatalog Catalog { get; }
+        string LocalizedName { get; }
+        string Description { get; }
+        ReportLocation ReportLocation { get; }
+        object Parent { get; }
     }
 
     public interface IReportCollection : IEnumerable
     {
         int Count { get; }
+        ObjectPermissionEnum Permission { get; }
     }
 
     public interface IFolder
     {
         string Name { get; }
+        Guid ID { get; }
+        string LocalizedName { get; }
+        string Description { get; }
+        string UniqueName { get; }
+        string UniquePath { get; }
+        FolderTypeEnum FolderType { get; }
+        MapPermission Permission { get; }
+        IFolder Parent { get; }
+        IFolderCollection Folders { get; }
+        IReportCollection Reports { get; }
+        /// <summary>The reports of the folder and of all its subfolders.</summary>
+        IEnumerable<onVision.IReportBase> AllReports { get; }
+        onVision.IReportCatalog Catalog { get; }
+        onVision.IHistories History { get; }
+        CheckStatus CheckStatus { get; }
+        /// <summary>The check-out states of the folder and all its contents, combined.</summary>
+        CheckStatus CheckStatusRecursive { get; }
+        /// <summary>The permissions the user has on the folder and all its contents alike.</summary>
+        onVision.RepositoryPermission PermissionRecursive { get; }
+        bool CanCheckOut(CheckOutFlag flag);
     }
 
     public interface IFolderCollection : IEnumerable
@@ -39,6 +64,8 @@ namespace Torvodex.Reporting.ObjectModel
     public interface IReportCatalog
     {
         string Name { get; }
+        string UniqueName { get; }
+        IFolderCollection Folders { get; }
         IProject Parent { get; }
     }
 
@@ -77,23 +104,17 @@ namespace Torvodex.Reporting.ObjectModel
         IReportVariable Add(string uniqueName, string description, string value, bool isPersistent);
     }
 
-    /// <summary>The context a report is evaluated in (its report definition's context object).</summary>
-    public interface IReportContext
-    {
-        IContextObject ContextObject { get; }
-    }
-
     /// <summary>A stored result of a report with the variable values it was made with.</summary>
     public class ReportSnapshot
     {
-        public ReportSnapshot(IReport parent, IReportContext reportDefinitionContext)
+        public ReportSnapshot(IReport parent, onVision.IReportContext reportDefinitionContext)
         {
             Parent = parent;
             ReportDefinitionContext = reportDefinitionContext;
         }
 
         public IReport Parent { get; private set; }
-        public IReportContext ReportDefinitionContext { get; private set; }
+        public onVision.IReportContext ReportDefinitionContext { get; private set; }
     }
 
     public interface IReportSnapshotParameter
@@ -107,12 +128,27 @@ namespace Torvodex.Reporting.ObjectModel
 
 namespace Torvodex.Reporting.ObjectModel.onVision
 {
+    /// <summary>The context a report is evaluated in (its report definition's context object).</summary>
+    public interface IReportContext
+    {
+        IContextObject ContextObject { get; }
+        /// <summary>The variables of the report evaluated in this context.</summary>
+        IReportVariables ReportVariables { get; }
+    }
+
     /// <summary>A report or report template of a catalog as the onVision client handles it.</summary>
     public interface IReportBase
     {
         Guid ID { get; }
         string Name { get; }
         string UniqueName { get; }
+        string LocalizedName { get; }
+        ReportType Type { get; }
+        /// <summary>The folder the report lies in.</summary>
+        IFolder Parent { get; }
+        IHistories History { get; }
+        CheckStatus CheckStatus { get; }
+        bool CanCheckOut(CheckOutFlag flag);
     }
 }
 
@@ -134,6 +170,17 @@ namespace Torvodex.Reporting.ObjectModel.Internal
                 ReportingsEx reportings = base.Parent as ReportingsEx;
                 return reportings == null ? null : reportings.parentProject as IProject;
             }
+        }
+
+        public string UniqueName
+        {
+            get { return Name; }
+        }
+
+        /// <summary>The catalog's folders, where the repository's folder collection serves them.</summary>
+        public IFolderCollection Folders
+        {
+            get { return ReportingFolders as IFolderCollection; }
         }
     }
 }
@@ -264,6 +311,8 @@ namespace Torvodex.Reporting.ObjectModel.onVision.Engine
     public interface IEngineCallback
     {
         string ConvertFormula(string formula, SpreadsheetFormulaConversion conversion);
+        /// <summary>Whether a drawing object of the engine may be renamed from oldName to newName (no other object holds that name).</summary>
+        bool CheckObjectName(string newName, string oldName);
     }
 
     public class EngineAddedEventArgs : EventArgs

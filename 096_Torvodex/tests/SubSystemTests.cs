@@ -40,6 +40,9 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
         {
             private readonly IObjectModelRoot root = new ObjectModelRoot(new Application(), null);
             public IObjectModelRoot Parent { get { return root; } }
+            AlnoLix.ObjectModel.ICOSConnection IApplicationConnection.Connection { get { return null; } }
+            public AlnoLix.ObjectModel.IProject Project { get { return null; } }
+            public bool LogOut() { return true; }
         }
 
         private class Bridge : IDatabaseDriverBridge

@@ -127,6 +127,18 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			get { throw new NotSupportedException("The security subsystem holds no project strings."); }
 		}
 
+		/// <summary>The language belongs to a project's strings: none is held here.</summary>
+		public ILanguage Language
+		{
+			get { return null; }
+		}
+
+		/// <summary>Shared media belong to a project: none are held here.</summary>
+		public System.Collections.Generic.IEnumerable<ISharedMedium> SharedMedia
+		{
+			get { throw new NotSupportedException("The security subsystem holds no shared media."); }
+		}
+
 		/// <summary>Raised when the language of the connection changes.</summary>
 		public event EventHandler<LanguageEventArgs> LanguageChanged;
 

@@ -53,8 +53,9 @@ namespace AxTorvodex.onVision.InteropSpreadsheet
 		public void SetMainWnd(int hwnd) { MainWnd = hwnd; }
 		public void SetSession(int session, int engine) { Session = session; }
 		public void ClosePrintPreview(int reserved) { }
-		public void PrintPreview() { }
-		public void RemoveToolBarButtonGroups() { }
+		/// <summary>The preview needs the engine's page layout; the stand-in opens none.</summary>
+		public bool PrintPreview() { return false; }
+		public void RemoveToolBarButtonGroups(bool file, bool print, bool view, bool close) { }
 		public void HandleCommand(int command) { }
 
 		public void DestroyReport()
@@ -113,6 +114,9 @@ namespace AxTorvodex.onVision.InteropSpreadsheet
 			public IPageSetup PageSetup { get { return this; } }
 			public int Print() { return -1; }
 			public int PrintPreview() { return -1; }
+
+			/// <summary>The report XML is written by the engine; the stand-in has none.</summary>
+			public object GetReportXml() { throw new InvalidOperationException("No report engine: the sheet holds no calculated report."); }
 			public bool ShowPageDialog() { return false; }
 
 			public void SetScale(short nMode, int nScaleFactor)

@@ -21,6 +21,12 @@ public struct IEngineCallback
 	{
 		return formula;
 	}
+
+	/// <summary>Whether no other drawing object of the engine holds newName; without an engine there are no drawing objects, so any name is free.</summary>
+	public bool CheckObjectName(string newName, string oldName)
+	{
+		return true;
+	}
 }
 
 /// <summary>The native callbacks of the reporting bridge (variable notifications of the host).</summary>

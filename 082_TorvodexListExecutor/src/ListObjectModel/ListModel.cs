@@ -66,6 +66,10 @@ namespace Torvodex.List.Executor.ListObjectModel
             set { type = value; }
         }
 
+        /// <summary>The caption shown for the value (a member's or level's caption).</summary>
+        [XmlIgnore]
+        public string Caption { get; set; }
+
         public static implicit operator string(TypedString typedString)
         {
             return typedString == null ? null : typedString.Value;
@@ -112,6 +116,23 @@ namespace Torvodex.List.Executor.ListObjectModel
         {
             get { return members; }
             set { members = value; }
+        }
+
+        /// <summary>The selection steps a member-selection dialog builds (members, levels, ranges…).</summary>
+        [XmlIgnore]
+        public GenericList<Selection> Selections { get; set; }
+
+        /// <summary>A copy with its own member and selection lists.</summary>
+        public StructureSelection Clone()
+        {
+            StructureSelection copy = new StructureSelection();
+            copy.members = new List<string>(members);
+            if (Selections != null)
+            {
+                copy.Selections = new GenericList<Selection>();
+                copy.Selections.AddRange(Selections);
+            }
+            return copy;
         }
     }
 
@@ -224,6 +245,10 @@ namespace Torvodex.List.Executor.ListObjectModel
     {
         public TypedString Alias { get; set; }
 
+        /// <summary>Whether the row number serves as the member index (else the first column does).</summary>
+        [XmlAttribute("RowNumberAsIndex")]
+        public bool RowNumberAsIndex { get; set; }
+
         public override string Serialize()
         {
             return Alias == null ? string.Empty : Alias.Value;
@@ -238,6 +263,27 @@ namespace Torvodex.List.Executor.ListObjectModel
         public override string Serialize()
         {
             return Alias == null ? string.Empty : Alias.Value;
+        }
+    }
+
+    /// <summary>A list read from the rows of a report's result table.</summary>
+    [XmlRoot("RelationalList")]
+    public class RelationalListModel : CustomListModel
+    {
+        public RelationalListModel()
+        {
+            this.Version = "1";
+        }
+
+        /// <summary>Whether the line number serves as the member index (else the first column does).</summary>
+        [XmlAttribute("LineNumberAsIndex")]
+        public bool LineNumberAsIndex { get; set; }
+
+        public override string Serialize()
+        {
+            var writer = new System.IO.StringWriter();
+            new XmlSerializer(typeof(RelationalListModel)).Serialize(writer, this);
+            return writer.ToString();
         }
     }
 }

@@ -4,10 +4,10 @@ using System;
 namespace Torvodex.ListControls
 {
 	/// <summary>Where a document keeps its node data.</summary>
-	public enum DocDataMode { Internal, External, Citation }
+	public enum DocDataMode { Internal, External, Citation, Sender }
 
 	/// <summary>Sorting order of a document.</summary>
-	public enum SortOrder { None, Ascending, Descending }
+	public enum SortOrder { None, Ascending, Descending, Ascend = Ascending }
 
 	/// <summary>How a view uses its document.</summary>
 	public enum DocViewRelation { ViewIsPrimary, ViewIsRegistered, DocIsShared }
@@ -29,7 +29,17 @@ namespace Torvodex.ListControls
 		NodeDragOut = 0x200,
 		NodeMove = 0x400,
 		NodeCopyAndMove = 0x800,
-		ContinueEditWhenInvalidate = 0x1000
+		ContinueEditWhenInvalidate = 0x1000,
+		/// <summary>Labels (node texts) and columns may be edited.</summary>
+		CanEditLabelExt = NodeEdit | ColumnEdit,
+		/// <summary>Sub-controls (combo boxes, check boxes) of the columns can be used.</summary>
+		Subcontrol = 0x2000,
+		Add = NodeAdd,
+		Edit = NodeEdit | ColumnEdit,
+		Delete = NodeDelete,
+		Node_Reorder = NodeMove,
+		/// <summary>Every kind of edit.</summary>
+		Full = NodeEdit | ColumnEdit | NodeAdd | NodeDelete | NodeDragIn | NodeDragOut | NodeMove | NodeCopyAndMove
 	}
 
 	/// <summary>Kind of a data column cell.</summary>

@@ -40,6 +40,8 @@ namespace Torvodex.ListControls
 		int VisibleCount { get; }
 		ITreeNodeCollection GetSelection();
 		void RemoveAll();
+		/// <summary>Drops the document's own error mark.</summary>
+		void RemoveError();
 		bool Update { get; set; }
 	}
 

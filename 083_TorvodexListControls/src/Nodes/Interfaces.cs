@@ -11,8 +11,10 @@ namespace Torvodex.ListControls
 	public interface INode
 	{
 		int ID { get; set; }
-		int Index { get; }
-		int Level { get; }
+		/// <summary>The position among the siblings; setting it moves the node there.</summary>
+		int Index { get; set; }
+		/// <summary>The depth below the root; setting a smaller value moves the node out to that depth.</summary>
+		int Level { get; set; }
 		INode Parent { get; }
 		int ChildCount { get; }
 		bool Visible { get; set; }
@@ -24,18 +26,21 @@ namespace Torvodex.ListControls
 	}
 
 	/// <summary>A collection of nodes.</summary>
-	public interface INodeCollection : IEnumerable
+	public interface INodeCollection : IEnumerable, IEnumerable<ITreeNode>
 	{
 		int Count { get; }
+		ITreeNode this[int index] { get; }
 	}
 
 	/// <summary>A node of a list or tree document.</summary>
-	public interface ITreeNode : INode
+	public interface ITreeNode : INode, IEnumerable<ITreeNode>
 	{
 		string Text { get; set; }
 		new ITreeNode Parent { get; }
 		ITreeNode this[int index] { get; }
 		object UserData { get; set; }
+		/// <summary>The object that fills and answers for the node (e.g. a pane object).</summary>
+		object Provider { get; set; }
 		bool Opened { get; set; }
 		bool Selected { get; set; }
 		bool Active { get; set; }
@@ -53,6 +58,8 @@ namespace Torvodex.ListControls
 		ITreeNode AddChild(TreeItem item, int level);
 		void RemoveChilds(bool notify);
 		void Remove();
+		/// <summary>Moves the node (with its children) under newParent at the given index.</summary>
+		void MoveNode(ITreeNode newParent, int index);
 		void CollapseChildren();
 	}
 
@@ -76,6 +83,18 @@ namespace Torvodex.ListControls
 		Color ItemColor { get; set; }
 		ColumnType GetColumnType(int columnID);
 		void SetColumnType(int columnID, ColumnType type);
+		FontStyle ItemFontStyle { get; set; }
+		/// <summary>The items a Combo column offers, and the one chosen.</summary>
+		void SetComboItems(int columnID, IEnumerable items);
+		void SetComboSelectedItem(int columnID, object item);
+		object GetComboSelectedItem(int columnID);
+		/// <summary>Drops the error marks of the node.</summary>
+		void RemoveErrors();
+		/// <summary>The number of data columns of the node.</summary>
+		int ColumnCount { get; }
+		/// <summary>Checks or unchecks the check box of a CheckBox column.</summary>
+		void SetCheckBoxCheck(int columnID, bool check);
+		bool IsCheckBoxChecked(int columnID);
 	}
 
 	/// <summary>A collection of tree nodes, e.g. the selection of a document.</summary>

@@ -22,8 +22,31 @@ namespace Torvodex.ListControls
 		internal Node ParentNode { get { return _parent; } }
 		internal List<Node> ChildList { get { return _childs; } }
 		public int ChildCount { get { return _childs.Count; } }
-		public int Index { get { return _parent == null ? 0 : _parent._childs.IndexOf(this); } }
-		public int Level { get { return _parent == null ? -1 : _parent.Level + 1; } }
+		public int Index
+		{
+			get { return _parent == null ? 0 : _parent._childs.IndexOf(this); }
+			set
+			{
+				if (_parent == null || value < 0 || value >= _parent._childs.Count) return;
+				_parent._childs.Remove(this);
+				_parent._childs.Insert(value, this);
+			}
+		}
+
+		public int Level
+		{
+			get { return _parent == null ? -1 : _parent.Level + 1; }
+			set
+			{
+				// Moving out: the node follows the ancestor it leaves.
+				while (Level > value && value >= 0 && _parent != null && _parent._parent != null)
+				{
+					Node parent = _parent;
+					parent.RemoveChild(this);
+					parent._parent.InsertChild(this, parent.Index + 1);
+				}
+			}
+		}
 
 		public bool Visible
 		{
@@ -186,6 +209,8 @@ namespace Torvodex.ListControls
 		{
 			return _nodes.FirstOrDefault(n => n.ID == id);
 		}
+
+		public ITreeNode this[int index] { get { return (ITreeNode)_nodes[index]; } }
 
 		public IEnumerator GetEnumerator() { return _nodes.GetEnumerator(); }
 		IEnumerator<ITreeNode> IEnumerable<ITreeNode>.GetEnumerator() { return _nodes.OfType<ITreeNode>().GetEnumerator(); }

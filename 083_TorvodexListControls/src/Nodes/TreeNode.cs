@@ -25,6 +25,7 @@ namespace Torvodex.ListControls
 		public ListDocBase Document { get { return _document; } }
 		public string Text { get; set; }
 		public object UserData { get; set; }
+		public object Provider { get; set; }
 		public string ToolTip { get; set; }
 		public int StandardIcon { get; set; }
 		public int OpenedIcon { get; set; }
@@ -49,6 +50,13 @@ namespace Torvodex.ListControls
 			set
 			{
 				if (IsOpen == value) return;
+				// The views of the document may fill the branch first, or keep it closed.
+				if (value && _document != null)
+				{
+					ListControlCancelEventArgs e = new ListControlCancelEventArgs(this);
+					foreach (ListViewBase view in _document.Views) view.OnBranchOpening(e);
+					if (e.Cancel) return;
+				}
 				IsOpen = value;
 				if (_document != null) _document.OnVisibleCountChanged();
 			}
@@ -172,6 +180,23 @@ namespace Torvodex.ListControls
 			foreach (TreeNode child in ChildList.Cast<TreeNode>().ToList())
 				child.Remove(false);
 			if (notify && _document != null) _document.OnVisibleCountChanged();
+		}
+
+		public void MoveNode(ITreeNode newParent, int index)
+		{
+			Node target = (Node)newParent;
+			if (ParentNode != null) ParentNode.RemoveChild(this);
+			target.InsertChild(this, index);
+		}
+
+		public IEnumerator<ITreeNode> GetEnumerator()
+		{
+			return ChildList.OfType<ITreeNode>().ToList().GetEnumerator();
+		}
+
+		System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
+		{
+			return GetEnumerator();
 		}
 
 		public void Remove()
@@ -303,6 +328,9 @@ namespace Torvodex.ListControls
 	public class TreeNodeExt2 : TreeNodeExt, ITreeNodeExt2
 	{
 		private readonly Dictionary<int, ColumnType> _types = new Dictionary<int, ColumnType>();
+		private readonly Dictionary<int, bool> _checked = new Dictionary<int, bool>();
+		private readonly Dictionary<int, List<object>> _comboItems = new Dictionary<int, List<object>>();
+		private readonly Dictionary<int, object> _comboSelected = new Dictionary<int, object>();
 		private readonly Dictionary<int, SubControlData> _subControls = new Dictionary<int, SubControlData>();
 		private readonly List<int> _selectedColumns = new List<int>();
 		private readonly List<ErrorDescription> _errors = new List<ErrorDescription>();
@@ -347,6 +375,45 @@ namespace Torvodex.ListControls
 		public void SetColumnType(int columnID, ColumnType type)
 		{
 			_types[columnID] = type;
+		}
+
+		public FontStyle ItemFontStyle { get; set; }
+
+		public void SetComboItems(int columnID, System.Collections.IEnumerable items)
+		{
+			_comboItems[columnID] = items == null ? new List<object>() : items.Cast<object>().ToList();
+		}
+
+		public void SetComboSelectedItem(int columnID, object item)
+		{
+			_comboSelected[columnID] = item;
+		}
+
+		public object GetComboSelectedItem(int columnID)
+		{
+			object item;
+			return _comboSelected.TryGetValue(columnID, out item) ? item : null;
+		}
+
+		public void RemoveErrors()
+		{
+			_errors.Clear();
+		}
+
+		public int ColumnCount
+		{
+			get { return ColumnIDs.Count(); }
+		}
+
+		public void SetCheckBoxCheck(int columnID, bool check)
+		{
+			_checked[columnID] = check;
+		}
+
+		public bool IsCheckBoxChecked(int columnID)
+		{
+			bool check;
+			return _checked.TryGetValue(columnID, out check) && check;
 		}
 
 		internal void SetSubControl(int columnID, SubControlData data)

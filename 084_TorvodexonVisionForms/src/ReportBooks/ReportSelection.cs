@@ -7,11 +7,10 @@ using Torvodex.ListControls;
 using Torvodex.onVision.Forms.Resources;
 using Torvodex.Reporting.Common;
 using Torvodex.Reporting.Common.Exceptions;
-using Torvodex.Reporting.Common.Toolbars;
+using Torvodex.Common.Tools;
 using Torvodex.Reporting.Controls;
 using Torvodex.Reporting.ObjectModel;
 using Torvodex.Reporting.ObjectModel.onVision;
-using Torvodex.onVision.ObjectModel.Client;
 
 namespace Torvodex.onVision.Forms.ReportBooks
 {

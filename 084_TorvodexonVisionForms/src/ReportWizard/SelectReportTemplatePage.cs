@@ -7,7 +7,6 @@ namespace Torvodex.onVision.Forms.ReportWizard
   using Torvodex.Reporting.Controls;
   using Resources;
   using Torvodex.Reporting.Forms;
-  using Torvodex.Reporting.ObjectModel.Core;
   using Torvodex.Reporting.ObjectModel.onVision;
   using Torvodex.Reporting.OlapObjectModel;
   using Torvodex.Common.ObjectModel;

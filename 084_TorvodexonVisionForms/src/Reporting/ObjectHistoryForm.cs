@@ -9,6 +9,7 @@ using AlnoLix.ServerAPI;
 using AlnoLix.Tools;
 using Torvodex.ListControls;
 using Torvodex.Reporting.Common;
+using Torvodex.Reporting.ObjectModel;
 using Torvodex.Reporting.ObjectModel.onVision;
 
 using Torvodex.Common.Tools;

@@ -2,10 +2,10 @@
 namespace Torvodex.onVision.Forms.Settings
 {
   using System;
-  using Common.Extenders;
-  using Reporting.Common.Extenders;
-  using Reporting.Controls;
-  using Reporting.ObjectModel.onVision;
+  using Torvodex.Reporting.Common;
+  using Torvodex.Reporting.Common.Extenders;
+  using Torvodex.Reporting.Controls;
+  using Torvodex.Reporting.ObjectModel.onVision;
   using Resources;
 
   /// <summary>

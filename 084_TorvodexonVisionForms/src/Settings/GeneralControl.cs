@@ -4,12 +4,12 @@ namespace Torvodex.onVision.Forms.Settings
   using System;
   using System.Windows.Forms;
   using DWCore.ObjectModel;
-  using Common.Extenders;
   using DWCore.Services;
   using ObjectModel;
-  using Reporting.Common.Extenders;
-  using Reporting.Controls;
-  using Reporting.ObjectModel.onVision;
+  using Torvodex.Reporting.Common;
+  using Torvodex.Reporting.Common.Extenders;
+  using Torvodex.Reporting.Controls;
+  using Torvodex.Reporting.ObjectModel.onVision;
   using Resources;
 
   /// <summary>

@@ -45,6 +45,8 @@ namespace Torvodex.onVision.InteropSpreadsheet
 		IPageSetup PageSetup { get; }
 		int Print();
 		int PrintPreview();
+		/// <summary>The calculated report of the sheet as XML.</summary>
+		object GetReportXml();
 	}
 
 	public interface Worksheet : IWorksheet

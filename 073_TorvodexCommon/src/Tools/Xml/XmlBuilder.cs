@@ -42,6 +42,13 @@ namespace Torvodex.Common.Tools.Xml
 			stack.Push(stack.Peek().AppendChild(document.CreateElement(name)));
 		}
 
+		/// <summary>Begins an element that holds the value as its text; EndElement closes it.</summary>
+		public void BeginElement<T>(string name, T value)
+		{
+			BeginElement(name);
+			if (value != null) stack.Peek().InnerText = ToText(value);
+		}
+
 		public void EndElement()
 		{
 			stack.Pop();

@@ -84,6 +84,26 @@ namespace Torvodex.Common.Tools.Xml
 			if (stack.Count > 1) stack.Pop();
 		}
 
+		/// <summary>Calls action for each child element, with that child selected, until it returns false.</summary>
+		public void ForEachChildElement(Func<bool> action)
+		{
+			foreach (XmlElement child in stack.Peek().ChildNodes.OfType<XmlElement>().ToList())
+			{
+				stack.Push(child);
+				try
+				{
+					if (!action())
+					{
+						return;
+					}
+				}
+				finally
+				{
+					stack.Pop();
+				}
+			}
+		}
+
 		/// <summary>Calls action once for each child element, with that child selected.</summary>
 		public void ForEachChildElement(Action action)
 		{

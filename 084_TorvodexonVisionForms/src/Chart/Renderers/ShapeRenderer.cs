@@ -9,6 +9,7 @@ using Torvodex.onVision.Forms.Chart.Interfaces.Renderers;
 using Torvodex.onVision.Forms.Chart.Interiors;
 using Torvodex.onVision.Forms.Chart.Shapes;
 using Point=System.Drawing.Point;
+using Cutting = Torvodex.onVision.Forms.Chart.Interiors.Cutting;
 
 namespace Torvodex.onVision.Forms.Chart.Renderers
 {

@@ -95,11 +95,21 @@ namespace AlnoLix.ObjectModel
 	public interface IRepositoryObject
 	{
 		Guid ID { get; }
+		/// <summary>Reads the object again from the repository.</summary>
+		bool Refresh ();
+		/// <summary>Deletes the object from the repository.</summary>
+		bool Delete ();
 	}
 
 	public interface IRepositoryObjects
 	{
 		int Count { get; }
+	}
+
+	/// <summary>Repository objects of one kind, found by their id.</summary>
+	public interface IRepositoryObjects< T > : IRepositoryObjects, IEnumerable< T >
+	{
+		T this[ Guid id ] { get; }
 	}
 
 	public interface IProject : IRepositoryObject

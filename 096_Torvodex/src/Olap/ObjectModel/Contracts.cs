@@ -66,6 +66,12 @@ namespace Torvodex.Olap.ObjectModel
         bool ReportLanguageDependant { get; }
         bool Login();
         bool Logout();
+        /// <summary>The login settings of the current user.</summary>
+        IDatabaseAliasUserSettings CurrentUserSettings { get; }
+        event EventHandler<DatabaseAliasLoggingInEventArgs> LoggingIn;
+        /// <summary>Raised when a login fails, with the reason.</summary>
+        event EventHandler<DatabaseAliasLoggedInFailedEventArgs> LoggedInFailed;
+        event EventHandler<EventArgs> Deleted;
     }
 
     public interface IOlapDatabaseAlias : IDatabaseAlias
@@ -78,10 +84,11 @@ namespace Torvodex.Olap.ObjectModel
     {
     }
 
-    public interface IDatabaseAliases : IEnumerable
+    public interface IDatabaseAliases : IEnumerable<IDatabaseAlias>
     {
         int Count { get; }
         IDatabaseAlias this[string uniqueName] { get; }
+        event EventHandler<DatabaseAliasEventArgs> Added;
     }
 
     /// <summary>What the database behind an alias supports.</summary>
@@ -152,6 +159,7 @@ namespace Torvodex.Olap.ObjectModel
     public interface IHierarchy : IOlapObject
     {
         IDimension Parent { get; }
+        ILevels Levels { get; }
         ISets Sets { get; }
         ICalculations Calculations { get; }
     }
@@ -350,6 +358,13 @@ namespace Torvodex.Olap.ObjectModel
         string UniqueName { get; }
         Torvodex.List.ListType Type { get; }
         IContextObject ContextObject { get; }
+        /// <summary>The list's definition; null where the list holds none.</summary>
+        Torvodex.List.Executor.ListObjectModel.ListModel Model { get; }
+        /// <summary>The columns the list's definition names.</summary>
+        IEnumerable<Torvodex.List.Executor.ListObjectModel.TypedString> Columns { get; }
+        IListDataReader Calculate(bool withData);
+        event EventHandler<EventArgs> Updated;
+        event EventHandler<EventArgs> Refreshed;
     }
 
     public interface ILists : IEnumerable
@@ -406,11 +421,15 @@ namespace Torvodex.Olap.ObjectModel
         string Description { get; }
         IProject Parent { get; }
         IDatabaseAliases DatabaseAliases { get; }
+        IDatabaseProviders Providers { get; }
+        IDatabaseProviderTypes ProviderTypes { get; }
         ILists Lists { get; }
         ILists VariableLists { get; }
         IStringHierarchyCollection StringHierarchies { get; }
         void ClearCache(IDatabaseAlias alias, bool onlyVolatile);
         object GetService(Type serviceType);
+        /// <summary>The client cache of member data read from the OLAP servers.</summary>
+        Torvodex.Reporting.OlapObjectModel.ClientCache.Cache ClientCache { get; }
     }
 
     /// <summary>The settings and bridges a host hands to the OLAP subsystem.</summary>
@@ -449,6 +468,7 @@ namespace Torvodex.List
         DataLink = 16,
         BIS = 32,
         Global = 256,
-        Local = 512
+        Local = 512,
+        Report = 1024
     }
 }

@@ -167,6 +167,12 @@ namespace Torvodex.Olap.ObjectModel
             }
         }
 
+        /// <summary>The levels of the hierarchy, as far as its database describes them.</summary>
+        public ILevels Levels
+        {
+            get { return inner.Levels as ILevels; }
+        }
+
         /// <summary>The calculations of the alias that belong to this hierarchy.</summary>
         public ICalculations Calculations
         {

@@ -18,7 +18,7 @@ namespace Torvodex.Olap.ObjectModel
     /// logged in to. The alias type is the name of its provider type (Alea, AS, …), the driver the
     /// "Driver" key of its connection string (XMLA when absent).
     /// </summary>
-    internal sealed class DatabaseAlias : ProjectDataSource, ISapDatabaseAlias
+    internal sealed class DatabaseAlias : ProjectDataSource, ISapDatabaseAlias, IDatabaseAliasUserSettings
     {
         private object database;
         private string effectiveConnectionString;
@@ -133,6 +133,26 @@ namespace Torvodex.Olap.ObjectModel
 
         public string Password { get; set; }
 
+        public bool Connect { get; set; }
+
+        public bool HasSufficientLoginInfo
+        {
+            get { return !string.IsNullOrEmpty(UserName); }
+        }
+
+        public IDatabaseAliasUserSettings CurrentUserSettings
+        {
+            get { return this; }
+        }
+
+        public event EventHandler<DatabaseAliasLoggedInFailedEventArgs> LoggedInFailed;
+
+        private void OnLoggedInFailed(DatabaseAliasLoggedInFailedEventArgs.LogInErrorType error, string message)
+        {
+            if (LoggedInFailed != null)
+                LoggedInFailed(this, new DatabaseAliasLoggedInFailedEventArgs(this, error, message));
+        }
+
         /// <summary>The database logged in to; null while not connected.</summary>
         public object Database
         {
@@ -143,6 +163,10 @@ namespace Torvodex.Olap.ObjectModel
         {
             get { return database != null; }
         }
+
+        public event EventHandler<DatabaseAliasLoggingInEventArgs> LoggingIn;
+
+        public event EventHandler<EventArgs> Deleted;
 
         /// <summary>Opens the database through the subsystem's database factory.</summary>
         public bool Login()
@@ -161,12 +185,33 @@ namespace Torvodex.Olap.ObjectModel
             {
                 return false;
             }
+            if (LoggingIn != null)
+            {
+                DatabaseAliasLoggingInEventArgs e = new DatabaseAliasLoggingInEventArgs(this, string.IsNullOrEmpty(UserName));
+                LoggingIn(this, e);
+                if (e.Cancel)
+                {
+                    if (e.NeedLoginInfo)
+                        OnLoggedInFailed(DatabaseAliasLoggedInFailedEventArgs.LogInErrorType.NotSufficientLoginInfo, null);
+                    return false;
+                }
+            }
             if (effectiveConnectionString == null)
             {
                 RefreshConnectionString();
             }
-            database = subSystem.DatabaseFactory.Open(UniqueName, Descriptor, effectiveConnectionString, UserName, Password);
+            try
+            {
+                database = subSystem.DatabaseFactory.Open(UniqueName, Descriptor, effectiveConnectionString, UserName, Password);
+            }
+            catch (Exception ex)
+            {
+                OnLoggedInFailed(DatabaseAliasLoggedInFailedEventArgs.LogInErrorType.ProviderProviderMessage, ex.Message);
+                return false;
+            }
             cubes = null;
+            if (!Connected)
+                OnLoggedInFailed(DatabaseAliasLoggedInFailedEventArgs.LogInErrorType.ProviderError, null);
             return Connected;
         }
 
@@ -311,6 +356,8 @@ namespace Torvodex.Olap.ObjectModel
         {
         }
 
+        public event EventHandler<DatabaseAliasEventArgs> Added;
+
         public new IDatabaseAlias this[string uniqueName]
         {
             get { return base[uniqueName] as IDatabaseAlias; }
@@ -321,6 +368,14 @@ namespace Torvodex.Olap.ObjectModel
             foreach (object alias in (DataCollectionBase)this)
             {
                 yield return alias;
+            }
+        }
+
+        IEnumerator<IDatabaseAlias> IEnumerable<IDatabaseAlias>.GetEnumerator()
+        {
+            foreach (object alias in (DataCollectionBase)this)
+            {
+                yield return (IDatabaseAlias)alias;
             }
         }
     }
@@ -346,13 +401,14 @@ namespace Torvodex.Olap.ObjectModel
         bool IsODBO { get; }
     }
 
-    public interface IDatabaseProviders : IEnumerable
+    public interface IDatabaseProviders : IEnumerable<IDatabaseProvider>
     {
         int Count { get; }
     }
 
-    public interface IDatabaseProviderTypes : IEnumerable
+    public interface IDatabaseProviderTypes : IEnumerable<IDatabaseProviderType>
     {
+        IDatabaseProviderType Add(IDatabaseProvider provider, string uniqueName, string caption, string description);
     }
 
     internal sealed class DatabaseProviderEx : IDatabaseProvider
@@ -402,7 +458,12 @@ namespace Torvodex.Olap.ObjectModel
             get { return providers.Count; }
         }
 
-        public IEnumerator GetEnumerator()
+        public IEnumerator<IDatabaseProvider> GetEnumerator()
+        {
+            return providers.GetEnumerator();
+        }
+
+        IEnumerator IEnumerable.GetEnumerator()
         {
             return providers.GetEnumerator();
         }

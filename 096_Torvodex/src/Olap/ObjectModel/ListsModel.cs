@@ -92,6 +92,36 @@ namespace Torvodex.Olap.ObjectModel
             DWCoreObjectUpdater.Delete(this, new string[] { ProjectList.ObjectName() });
             return true;
         }
+
+        /// <summary>The repository row of a project list holds no definition.</summary>
+        public Torvodex.List.Executor.ListObjectModel.ListModel Model
+        {
+            get { return null; }
+        }
+
+        public IEnumerable<Torvodex.List.Executor.ListObjectModel.TypedString> Columns
+        {
+            get { return Enumerable.Empty<Torvodex.List.Executor.ListObjectModel.TypedString>(); }
+        }
+
+        /// <summary>A project list is calculated by the executor of its owner, not by itself.</summary>
+        public IListDataReader Calculate(bool withData)
+        {
+            throw new NotSupportedException("Project list " + Name + " is calculated through its owner's list executor.");
+        }
+
+        public event EventHandler<EventArgs> Updated
+        {
+            add { }
+            remove { }
+        }
+
+        /// <summary>A project list row is read with its collection; it is never refreshed alone.</summary>
+        public event EventHandler<EventArgs> Refreshed
+        {
+            add { }
+            remove { }
+        }
     }
 
     /// <summary>The lists of the project.</summary>

@@ -412,7 +412,9 @@ namespace Torvodex.Common.ObjectModel
     public enum StringType
     {
         Label,
-        Text
+        Text,
+        /// <summary>Strings of the string table that no object owns.</summary>
+        FreeString
     }
 
     /// <summary>A string of the string table of the project.</summary>
@@ -420,6 +422,16 @@ namespace Torvodex.Common.ObjectModel
     {
         Guid ID { get; }
         string Name { get; }
+        /// <summary>The text in the current language.</summary>
+        string LocalizedText { get; }
+        /// <summary>Reads the string again (after it was edited).</summary>
+        bool Refresh();
+    }
+
+    /// <summary>The language a project's strings are shown in.</summary>
+    public interface ILanguage : IRepositoryObjectServiceProvider
+    {
+        Guid ID { get; }
     }
 
     public interface IStrings : IEnumerable
@@ -443,6 +455,10 @@ namespace Torvodex.Common.ObjectModel
     {
         IVariables Variables { get; }
         IStrings Strings { get; }
+        /// <summary>The current language; null where none is set.</summary>
+        ILanguage Language { get; }
+        /// <summary>The pictures, icons, sounds and movies of the project.</summary>
+        System.Collections.Generic.IEnumerable<ISharedMedium> SharedMedia { get; }
         event EventHandler<LanguageEventArgs> LanguageChanged;
     }
 

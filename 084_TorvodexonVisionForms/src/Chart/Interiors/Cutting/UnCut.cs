@@ -70,6 +70,13 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting
     }
 
     /// <summary>
+    /// An uncut area has no state to restore from a memento.
+    /// </summary>
+    public override void SetMemento(Memento memento)
+    {
+    }
+
+    /// <summary>
     /// Executes code only in debug mode.
     /// </summary>
     public override void DebugValidate()

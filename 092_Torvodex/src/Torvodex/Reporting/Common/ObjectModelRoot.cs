@@ -48,6 +48,8 @@ namespace Torvodex.Reporting.Common
 	{
 		ContextObjectID ID { get; }
 		ContextObjectType Type { get; }
+		/// <summary>The name the object is shown with in formulas.</summary>
+		string ContextName { get; }
 		/// <summary>The object model object (variable, list, report …) behind the context object.</summary>
 		object InnerObject { get; }
 	}
@@ -286,5 +288,11 @@ namespace Torvodex.Reporting.Common
 	public interface IApplicationConnection
 	{
 		IObjectModelRoot Parent { get; }
+		/// <summary>The repository connection the application logged in with.</summary>
+		ICOSConnection Connection { get; }
+		/// <summary>The project the application works in.</summary>
+		IProject Project { get; }
+		/// <summary>Logs the connection out; false where the logout failed.</summary>
+		bool LogOut ();
 	}
 }

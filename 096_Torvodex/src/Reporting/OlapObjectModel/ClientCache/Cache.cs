@@ -12,6 +12,12 @@ namespace Torvodex.Reporting.OlapObjectModel.ClientCache
 
         /// <summary>The data kept for the context, or null.</summary>
         public abstract string Get(CachedContext context);
+
+        /// <summary>Whether the cache keeps data.</summary>
+        public abstract bool Active { get; }
+
+        /// <summary>Removes the cached objects whose last use the predicate picks; the number removed.</summary>
+        public abstract int RemoveUnusedObjects(Func<DateTime, bool> lastUsed);
     }
 
     /// <summary>
@@ -52,6 +58,37 @@ namespace Torvodex.Reporting.OlapObjectModel.ClientCache
         {
             string path = PathOf(context);
             return callback.ClientCacheEnabled && File.Exists(path) ? File.ReadAllText(path) : null;
+        }
+
+        public override bool Active
+        {
+            get { return callback.ClientCacheEnabled; }
+        }
+
+        public override int RemoveUnusedObjects(Func<DateTime, bool> lastUsed)
+        {
+            if (!Directory.Exists(directory))
+            {
+                return 0;
+            }
+            int count = 0;
+            foreach (string path in Directory.GetFiles(directory, "*.cache"))
+            {
+                if (!lastUsed(File.GetLastWriteTime(path)))
+                {
+                    continue;
+                }
+                try
+                {
+                    File.Delete(path);
+                    count++;
+                }
+                catch (IOException e)
+                {
+                    log.Write(LogId.OlapSubSystem, e);
+                }
+            }
+            return count;
         }
 
         private string PathOf(CachedContext context)

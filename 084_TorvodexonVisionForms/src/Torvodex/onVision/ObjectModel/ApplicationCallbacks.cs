@@ -1,0 +1,28 @@
+namespace Torvodex.onVision.ObjectModel
+{
+  using Torvodex.List.Executor;
+
+  /// <summary>
+  /// The callbacks of the onVision host (the native client) that the application hands on to
+  /// its sessions.
+  /// </summary>
+  public interface IOVApplicationCallbacks
+  {
+  }
+
+  /// <summary>Hands the list executors' calls on to the host's callbacks.</summary>
+  public sealed class ListExecutorCallback : IListExecutorCallback
+  {
+    private readonly IOVApplicationCallbacks callbacks;
+
+    public ListExecutorCallback(IOVApplicationCallbacks callbacks)
+    {
+      this.callbacks = callbacks;
+    }
+
+    public IOVApplicationCallbacks Callbacks
+    {
+      get { return callbacks; }
+    }
+  }
+}

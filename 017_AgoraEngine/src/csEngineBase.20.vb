@@ -356,6 +356,8 @@ NextStep:
                 Exit Function
             End If
         End If
+        ' MySQL and MariaDB read a backslash in a literal as an escape; doubled, the text is stored as given.
+        If curcon.Item(curcon.PrimaryIndex).Engine = LS_CONNECTION.IS_MYSQL Then Return (SQLtext & "").Replace("\", "\\").Replace("'", "''")
 
         If InStr(1, SQLtext, "'") = 0 Then
             Scp = SQLtext

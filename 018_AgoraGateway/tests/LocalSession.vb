@@ -46,8 +46,10 @@ Public Class LocalSession
     ''' </summary>
     Public Function Dismissing(Of T)(ByVal Work As Func(Of T)) As T
         Dim Ticker As New Timer With {.Interval = 200}
+        Dim Before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
         AddHandler Ticker.Tick, Sub()
                                     For Each F As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form))
+                                        If Before.Contains(F) Then Continue For
                                         Dim Field = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                         Messages.Add(F.Text & ": " & If(Field Is Nothing, "", CStr(Field.GetValue(F))))
                                         F.Close()

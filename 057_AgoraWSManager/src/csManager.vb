@@ -849,10 +849,11 @@ Case7:
             '-------------------------------------------
             If Me.Session.InitializeAlrivikGlobalDone = False Then
                 Try
-                    Me.Session.InitializeAlrivikGlobalDone = True
                     Me.Worker.Item(WorkerIndex).oAgora.Engine.Debug.Log("UserLogon", "Initialize Alrivik for first time", Agora.Engine.csEngineBaseGlobals.LS_LOG_CATEGORY.IS_INFO)
 
                     SyncLock Me.Session.ThreadLockObject
+                        ' set under the lock: a logon that sees it done waits on this lock until the product list is cached
+                        Me.Session.InitializeAlrivikGlobalDone = True
                         SyncLock Me.Worker.ThreadLockObject
                             Me.Session.InitializeAlrivikInProgress = True
                             Me._ProductListCached = Me.Worker.Item(WorkerIndex).oAgora.DTO.Product.ListGet(False)

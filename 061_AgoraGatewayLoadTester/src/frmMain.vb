@@ -647,22 +647,29 @@ Public Class frmMain
                     If _ThreadMode And TotalLastSeconds <> 0 And CounterQueryPerSec IsNot Nothing Then
                         ' Counters built with the four-argument constructor are read-only, so
                         ' ReadOnly has to be turned off before RawValue can be written.
-                        CounterQueryPerSec.ReadOnly = False
-                        ' The same value goes to this tester's own instance, named by its ThreadID
-                        ' as text, and then to "ALL". RawValue replaces rather than adds, so "ALL"
-                        ' holds whichever tester wrote last, not a total. RawValue is a Long, so
-                        ' the rate is rounded to a whole number.
-                        CounterQueryPerSec.InstanceName = _ThreadID
-                        CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
-                        CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
-                        CounterQueryPerSec.InstanceName = "ALL"
-                        CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
+                        Try
+                            CounterQueryPerSec.ReadOnly = False
+                            ' The same value goes to this tester's own instance, named by its ThreadID
+                            ' as text, and then to "ALL". RawValue replaces rather than adds, so "ALL"
+                            ' holds whichever tester wrote last, not a total. RawValue is a Long, so
+                            ' the rate is rounded to a whole number.
+                            CounterQueryPerSec.InstanceName = _ThreadID
+                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
+                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
+                            CounterQueryPerSec.InstanceName = "ALL"
+                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
 
-                        CounterRecordsPerSec.ReadOnly = False
-                        CounterRecordsPerSec.InstanceName = _ThreadID
-                        CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
-                        CounterRecordsPerSec.InstanceName = "ALL"
-                        CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
+                            CounterRecordsPerSec.ReadOnly = False
+                            CounterRecordsPerSec.InstanceName = _ThreadID
+                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
+                            CounterRecordsPerSec.InstanceName = "ALL"
+                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
+                        Catch
+                            ' Where the machine takes no writes to these counters (Mono keeps none of its
+                            ' own), the run goes on without them.
+                            CounterQueryPerSec = Nothing
+                            CounterRecordsPerSec = Nothing
+                        End Try
 
                         ' ** Flip HeartBeat (0 or 1)
                         _HeartBeat = Not _HeartBeat
@@ -1071,8 +1078,6 @@ exit_and_cleanup:
     ''' settings, and runs each one's query loop on a thread of its own. Returns True when no
     ''' tester was started.
     ''' </summary>
-    Private Shared _ThreadStartLock As New Object
-
     Private Function StartMultipleThreads() As Boolean
         Dim n As Integer
 
@@ -1094,50 +1099,53 @@ exit_and_cleanup:
             cmStopThread.Visible = True
             cmStopThread.Enabled = True
 
-            ' This panel's settings, read here on its own thread, replace each tester's loaded defaults.
-            Dim Url As String = cbWebServiceURL.Text
-            Dim Texts() As String = {TxUserCode.Text, TxUserPassword.Text, TxDelay.Text, txPageDelay.Text, txPageDelayIfNotReady.Text, _
-                                     TxParm1.Text, txParm2.Text, txParm3.Text, TxParm4.Text, TxParm5.Text, _
-                                     TxQuery1.Text, TxQuery2.Text, TxQuery3.Text, TxQuery4.Text, TxQuery5.Text, TxQuery6.Text, TxQuery7.Text, TxQuery8.Text}
-            Dim Checks() As Boolean = {CkLogonMode.Checked, CkSessionMode.Checked, ckShowProgressBar.Checked, _
-                                       ckQueryEnabled1.Checked, ckQueryEnabled2.Checked, ckQueryEnabled3.Checked, ckQueryEnabled4.Checked, _
-                                       ckQueryEnabled5.Checked, ckQueryEnabled6.Checked, ckQueryEnabled7.Checked, ckQueryEnabled8.Checked}
-            Dim Minimize As Boolean = CkMinimizeThreadWindows.Checked
-
             For n = 1 To _ThreadCount
-                Dim Tester As New frmMain
-                Tester._ThreadMode = True
-                Tester._ThreadID = n
-                Tester._WindowTitle = _WindowTitle & " Thread " & n
-                _Tester(n) = Tester
+                ' Every tester's window is made and drawn on this form's thread, where the
+                ' supervisor's stop handles it; only its query loop runs on a thread of its own
+                ' (frmMain_Load lets that thread use the window's controls).
+                _Tester(n) = New frmMain
+                With _Tester(n)
+                    ._ThreadMode = True
+                    ._ThreadID = n
+                    ._WindowTitle = _WindowTitle & " Thread " & n
+                    .Show()
+                    If CkMinimizeThreadWindows.Checked Then .WindowState = FormWindowState.Minimized
 
-                ' Each tester's window belongs to its own thread, which runs the query loop and
-                ' then keeps the window until the supervisor closes it.
-                _Thread(n) = New Thread(Sub()
-                                            ' Windows are made one at a time: the drawing library
-                                            ' here does not take two at once.
-                                            Monitor.Enter(_ThreadStartLock)
-                                            Tester.Show()
-                                            If Minimize Then Tester.WindowState = FormWindowState.Minimized
-                                            Tester.cbWebServiceURL.Text = Url
-                                            Dim Boxes() As TextBox = {Tester.TxUserCode, Tester.TxUserPassword, Tester.TxDelay, Tester.txPageDelay, Tester.txPageDelayIfNotReady, _
-                                                                      Tester.TxParm1, Tester.txParm2, Tester.txParm3, Tester.TxParm4, Tester.TxParm5, _
-                                                                      Tester.TxQuery1, Tester.TxQuery2, Tester.TxQuery3, Tester.TxQuery4, Tester.TxQuery5, Tester.TxQuery6, Tester.TxQuery7, Tester.TxQuery8}
-                                            Dim Ticks() As CheckBox = {Tester.CkLogonMode, Tester.CkSessionMode, Tester.ckShowProgressBar, _
-                                                                       Tester.ckQueryEnabled1, Tester.ckQueryEnabled2, Tester.ckQueryEnabled3, Tester.ckQueryEnabled4, _
-                                                                       Tester.ckQueryEnabled5, Tester.ckQueryEnabled6, Tester.ckQueryEnabled7, Tester.ckQueryEnabled8}
-                                            For i As Integer = 0 To Boxes.Length - 1
-                                                Boxes(i).Text = Texts(i)
-                                            Next
-                                            For i As Integer = 0 To Ticks.Length - 1
-                                                Ticks(i).Checked = Checks(i)
-                                            Next
-                                            Application.DoEvents()
-                                            Monitor.Exit(_ThreadStartLock)
-                                            Tester.ExecuteThread()
-                                            If Not Tester.IsDisposed Then Application.Run(Tester)
-                                        End Sub)
-                _Thread(n).SetApartmentState(ApartmentState.STA)
+                    ' This panel's settings replace the tester's loaded defaults.
+                    .cbWebServiceURL.Text = cbWebServiceURL.Text
+                    .TxUserCode.Text = TxUserCode.Text
+                    .TxUserPassword.Text = TxUserPassword.Text
+                    .TxDelay.Text = TxDelay.Text
+                    .txPageDelay.Text = txPageDelay.Text
+                    .txPageDelayIfNotReady.Text = txPageDelayIfNotReady.Text
+                    .TxParm1.Text = TxParm1.Text
+                    .txParm2.Text = txParm2.Text
+                    .txParm3.Text = txParm3.Text
+                    .TxParm4.Text = TxParm4.Text
+                    .TxParm5.Text = TxParm5.Text
+                    .TxQuery1.Text = TxQuery1.Text
+                    .TxQuery2.Text = TxQuery2.Text
+                    .TxQuery3.Text = TxQuery3.Text
+                    .TxQuery4.Text = TxQuery4.Text
+                    .TxQuery5.Text = TxQuery5.Text
+                    .TxQuery6.Text = TxQuery6.Text
+                    .TxQuery7.Text = TxQuery7.Text
+                    .TxQuery8.Text = TxQuery8.Text
+                    .CkLogonMode.Checked = CkLogonMode.Checked
+                    .CkSessionMode.Checked = CkSessionMode.Checked
+                    .ckShowProgressBar.Checked = ckShowProgressBar.Checked
+                    .ckQueryEnabled1.Checked = ckQueryEnabled1.Checked
+                    .ckQueryEnabled2.Checked = ckQueryEnabled2.Checked
+                    .ckQueryEnabled3.Checked = ckQueryEnabled3.Checked
+                    .ckQueryEnabled4.Checked = ckQueryEnabled4.Checked
+                    .ckQueryEnabled5.Checked = ckQueryEnabled5.Checked
+                    .ckQueryEnabled6.Checked = ckQueryEnabled6.Checked
+                    .ckQueryEnabled7.Checked = ckQueryEnabled7.Checked
+                    .ckQueryEnabled8.Checked = ckQueryEnabled8.Checked
+                End With
+                Application.DoEvents()
+
+                _Thread(n) = New Thread(AddressOf _Tester(n).ExecuteThread)
                 _Thread(n).IsBackground = True
                 _Thread(n).Start()
             Next

@@ -197,7 +197,7 @@ Public Class CommonUiSessionTests
     ''' product) through the gateway: the catalogue's categories, their tables and each table's
     ''' fields in display order, with the product's SQL on its table (the catalogue as an import of
     ''' Category.xml leaves it). The control itself shows only products other than the primary
-    ''' one, and the engine here has no other.
+    ''' one (its own test below seeds a second).
     ''' </summary>
     <Test>
     Public Sub TheCategoriesListHoldsTheCataloguesCategoriesTablesAndFields()
@@ -218,6 +218,43 @@ Public Class CommonUiSessionTests
         Assert.That(table.Type, [Is].EqualTo(csDtoCategoryTableItem.LS_FENTENO_CATEGORY_TYPE.IS_TABLE))
         Assert.That(table.Fields.Item.Select(Function(f) f.Description & " " & f.DataType.ToString()), [Is].EqualTo({"Name " & csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING.ToString(), "Balance " & csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY.ToString()}))
         Assert.That(table.Alrivik.Item.Single().SeedSQL, [Is].EqualTo("SELECT CUST_NAME FROM SA_CUSTOMER"))
+    End Sub
+
+    ''' <summary>
+    ''' The categories control, joined to the gateway and its tree drawn, shows each product beside the
+    ''' primary one (here "ss4", as a DataLink install leaves it) with the catalogue's category, its
+    ''' table and the table's fields in display order below it.
+    ''' </summary>
+    <Test>
+    Public Sub TheCategoriesControlShowsTheSecondProductsCategoryTableAndFields()
+        S = LocalSession.LoggedOn("ss4")
+        LocalSession.SqlRun(LocalSession.SERVER & ";Database=" & S.DATABASE,
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', '', 'Group', 1, 'Receivables');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('CA', 'CA', 'RECEIVABLES', 'Table', 1, 'Accounts');" &
+            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.NAME', 'CA', 'NAME', 2, 'STRING', 'Name');" &
+            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.CODE', 'CA', 'CODE', 1, 'STRING', 'Code')")
+        CommonUIBase.Initialise(S.Client)
+        Dim shown As New List(Of String)
+        Using form As New Form, control As New FentenoCategoriesControl
+            form.Controls.Add(control)
+            form.Show()
+            control.Initialize(S.Client)
+            S.Dismissing(Function()
+                             control.DisplayTree()
+                             Return True
+                         End Function)
+            Dim walk As Action(Of TreeNodeCollection, String) = Nothing
+            walk = Sub(nodes, above)
+                       For Each node As TreeNode In nodes
+                           shown.Add(above & node.Text)
+                           walk(node.Nodes, above & node.Text & " > ")
+                       Next
+                   End Sub
+            walk(control.tvTables.Nodes, "")
+        End Using
+
+        Assert.That(shown, [Is].EqualTo({"SS4", "SS4 > AR  Receivables", "SS4 > AR  Receivables > CA  Accounts",
+                                         "SS4 > AR  Receivables > CA  Accounts > Code", "SS4 > AR  Receivables > CA  Accounts > Name"}), String.Join(" / ", S.Messages))
     End Sub
 
     ''' <summary>The product picker lists the engine's products and answers with the one picked.</summary>

@@ -21,6 +21,7 @@ Public Class LocalSession
     Public Messages As New List(Of String)
     Private mDir As String
     Private mSaved As New Dictionary(Of String, Object)
+    Private mProductDatabase As String
 
     Public Shared Sub SqlRun(ByVal ConnectionString As String, ByVal Script As String)
         Using Con As New OdbcConnection(ConnectionString)
@@ -119,6 +120,42 @@ Public Class LocalSession
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A second product beside Vision as a DataLink install leaves it, for the engine to find at its
+    ''' start: its product definition file (Code.PRO, in the layout the engine's ConnectSettingsLoad
+    ''' reads; description Code in capitals) in a DataLink folder under the engine's settings folder
+    ''' (HKLM JetWorkFileDir, in the install folder), and its own database, with one table, on the
+    ''' MariaDB server. It has no module file, so the engine gives it its one default module, 1. Stop
+    ''' puts the registry value back and drops the database.
+    ''' </summary>
+    Public Sub ProductPrepare(ByVal Code As String)
+        mProductDatabase = "AGORA_GATEWAY_TEST_" & Code.ToUpper & "_" & Guid.NewGuid.ToString("N").Substring(0, 12).ToUpper
+        SqlRun(SERVER, "CREATE DATABASE " & mProductDatabase)
+        SqlRun(SERVER & ";Database=" & mProductDatabase, "CREATE TABLE CA (CODE VARCHAR(10) NOT NULL PRIMARY KEY, NAME VARCHAR(60) NOT NULL DEFAULT '')")
+        Dim Settings = Path.Combine(mDir, "Settings")
+        Dim DataLink = Path.Combine(Settings, "LsAlchemy", Code.ToUpper)
+        Directory.CreateDirectory(DataLink)
+        Using W As New BinaryWriter(File.Create(Path.Combine(DataLink, Code & ".PRO")))
+            Dim Text = Sub(t As String)
+                           W.Write(CShort(t.Length))
+                           W.Write(t.ToCharArray())
+                       End Sub
+            Text("RENVEREX ALCHEMY PRODUCT DEF") : Text("1") : W.Write(CShort(0))
+            Text(Code) : Text(Code.ToUpper) : Text("1") : Text("MYSQL") : W.Write(4) : Text("") : W.Write(3)
+            Text(SERVER & ";Database=" & mProductDatabase) : Text(mProductDatabase) : Text("agora") : Text("")
+            W.Write(0) : Text("") : W.Write(DateTime.Now.ToOADate())
+            For i = 1 To 8 : Text("") : Next
+            W.Write(DateTime.Now.ToOADate()) : W.Write(0)
+            W.Write(0) : W.Write(0) : W.Write(CShort(0))
+            For i = 1 To 20 : W.Write(CShort(0)) : Next
+        End Using
+        Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
+            If Not mSaved.ContainsKey("JetWorkFileDir") Then mSaved("JetWorkFileDir") = Key.GetValue("JetWorkFileDir")
+            Key.SetValue("JetWorkFileDir", Settings & "/")
+            Key.Flush()
+        End Using
+    End Sub
+
     ''' <summary>Runs one statement on the client settings store (SQLite) that InstallPrepare made.</summary>
     Public Sub ClientRun(ByVal Statement As String)
         Using Con = DbProviderFactories.GetFactory("Mono.Data.Sqlite").CreateConnection()
@@ -132,11 +169,13 @@ Public Class LocalSession
     End Sub
 
     ''' <summary>
-    ''' Prepared, then a gateway session in local mode as a passed key check leaves it, with ANNA made.
+    ''' Prepared (with a second product, Product, where one is named), then a gateway session in local
+    ''' mode as a passed key check leaves it, with ANNA made.
     ''' </summary>
-    Public Shared Function Start() As LocalSession
+    Public Shared Function Start(Optional ByVal Product As String = Nothing) As LocalSession
         Dim S As New LocalSession
         S.InstallPrepare()
+        If Product IsNot Nothing Then S.ProductPrepare(Product)
         S.Client = New Global.Agora.Gateway.csAgora
         Dim Direct = S.Client
         Direct.System.SilentRunning = True
@@ -172,9 +211,9 @@ Public Class LocalSession
         Return S
     End Function
 
-    ''' <summary>Started, and ANNA logged on through the gateway.</summary>
-    Public Shared Function LoggedOn() As LocalSession
-        Dim S = Start()
+    ''' <summary>Started (with a second product, Product, where one is named), and ANNA logged on through the gateway.</summary>
+    Public Shared Function LoggedOn(Optional ByVal Product As String = Nothing) As LocalSession
+        Dim S = Start(Product)
         Dim Message As String = "", Developer As String = ""
         Dim Result = S.Dismissing(Function() S.Client.Users.Logon("ANNA", "secret1", Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, Message, Developer))
         NUnit.Framework.Assert.That(Result, NUnit.Framework.Is.EqualTo(Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer & " / " & String.Join(" / ", S.Messages))
@@ -202,6 +241,10 @@ Public Class LocalSession
     Public Sub [Stop]()
         Try
             SqlRun(SERVER, "DROP DATABASE IF EXISTS " & DATABASE)
+        Catch
+        End Try
+        Try
+            If mProductDatabase IsNot Nothing Then SqlRun(SERVER, "DROP DATABASE IF EXISTS " & mProductDatabase)
         Catch
         End Try
         Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)

@@ -30,15 +30,14 @@ namespace Agora.Setup.Tests
 
         /// <summary>The first commit's fixtures' session start: the session of the fixture before ends here,
         /// the last one at the end of the run (SetupSessionEnd). What their server held beside the super
-        /// user stands: the second product "ss4" (ProductPrepare) and the remote-security group and user
-        /// "guest". Their calls go to the setup straight, so while the fixture runs a timer on its thread
+        /// user stands: the second product "ss4" as a DataLink install leaves it (LocalSession.ProductPrepare)
+        /// and the remote-security group and user "guest". Their calls go to the setup straight, so while the fixture runs a timer on its thread
         /// closes the message boxes and dialogs that come up (their texts go to the session's Messages); and
         /// the folder c:\temp that their licence-file tests write to stands.</summary>
         public static SetupMain Open()
         {
             Close();
-            ProductPrepare();
-            var App = Started(out Last);
+            var App = Started(out Last, "ss4");
             var S = Last;
             // The remote-security group and user "guest" as the administrator (system, no password) makes them:
             // the gateway keeps a remote user's password protected under the administrator's key.
@@ -88,53 +87,6 @@ namespace Agora.Setup.Tests
             TempMade = null;
             if (LicenceLink != null) unlink(LicenceLink);
             LicenceLink = null;
-            if (ProductDir == null) return;
-            using (var Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(REG_KEY))
-            {
-                if (JetSaved == null) Key.DeleteValue("JetWorkFileDir", false); else Key.SetValue("JetWorkFileDir", JetSaved);
-            }
-            try { LocalSession.SqlRun(LocalSession.SERVER, "DROP DATABASE IF EXISTS " + ProductDatabase); } catch { }
-            Directory.Delete(ProductDir, true);
-            ProductDir = null;
-        }
-
-        private const string REG_KEY = @"Software\Vision\LsAgEg10";
-        private static string ProductDir, ProductDatabase;
-        private static object JetSaved;
-
-        /// <summary>
-        /// The second product "ss4" that the first commit's fixtures expect beside Vision, as a DataLink
-        /// install leaves it: its product definition file (ss4.PRO, in the layout the engine's
-        /// ConnectSettingsLoad reads) in a DataLink folder under the engine's settings folder
-        /// (HKLM JetWorkFileDir), and its database, with one table, on the MariaDB server. It has no
-        /// module file, so the engine gives it its one default module, 1.
-        /// </summary>
-        private static void ProductPrepare()
-        {
-            ProductDatabase = "AGORA_SETUP_SS4_" + Guid.NewGuid().ToString("N").Substring(0, 12).ToUpper();
-            LocalSession.SqlRun(LocalSession.SERVER, "CREATE DATABASE " + ProductDatabase);
-            LocalSession.SqlRun(LocalSession.SERVER + ";Database=" + ProductDatabase, "CREATE TABLE CA (CODE VARCHAR(10) NOT NULL PRIMARY KEY, NAME VARCHAR(60) NOT NULL DEFAULT '')");
-            ProductDir = Path.Combine(Path.GetTempPath(), "agora_setup_" + Guid.NewGuid().ToString("N"));
-            string DataLink = Path.Combine(ProductDir, "LsAlchemy", "SS4");
-            Directory.CreateDirectory(DataLink);
-            using (var W = new BinaryWriter(File.Create(Path.Combine(DataLink, "ss4.PRO"))))
-            {
-                Action<string> Text = t => { W.Write((short)t.Length); W.Write(t.ToCharArray()); };
-                Text("RENVEREX ALCHEMY PRODUCT DEF"); Text("1"); W.Write((short)0);
-                Text("ss4"); Text("SS4"); Text("1"); Text("MYSQL"); W.Write(4); Text(""); W.Write(3);
-                Text(LocalSession.SERVER + ";Database=" + ProductDatabase); Text(ProductDatabase); Text("agora"); Text("");
-                W.Write(0); Text(""); W.Write(DateTime.Now.ToOADate());
-                for (int i = 0; i < 8; i++) Text("");
-                W.Write(DateTime.Now.ToOADate()); W.Write(0);
-                W.Write(0); W.Write(0); W.Write((short)0);
-                for (int i = 0; i < 20; i++) W.Write((short)0);
-            }
-            using (var Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(REG_KEY))
-            {
-                JetSaved = Key.GetValue("JetWorkFileDir");
-                Key.SetValue("JetWorkFileDir", ProductDir + "/");
-                Key.Flush();
-            }
         }
 
         public static SetupMain Open(out LocalSession Session)
@@ -149,10 +101,10 @@ namespace Agora.Setup.Tests
         }
 
         /// <summary>The facade with its session started, as its SessionStart leaves it: no one logged on.</summary>
-        private static SetupMain Started(out LocalSession Session)
+        private static SetupMain Started(out LocalSession Session, string Product = null)
         {
             string err = "";
-            var S = LocalSession.Start();
+            var S = LocalSession.Start(Product);
             Session = S;
             // The super user as the install leaves it: the administrator profile, no password.
             S.Dismissing(() => S.Client.LocalClient.Engine.User.Create(csEngineConstants.LE_USER_NAME_SUPERUSER, "System", "", csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, false, 0, "", 0, false, false));

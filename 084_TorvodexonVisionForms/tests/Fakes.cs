@@ -120,6 +120,8 @@ namespace Torvodex.onVision.Forms.Tests
         public IHistories History { get; private set; }
         public CheckStatus CheckStatus { get { return CheckStatus.CheckIn; } }
         public bool CanCheckOut(CheckOutFlag flag) { return true; }
+        public IReportSettings Settings { get { return null; } }
+        public IReportContext FindContext(Torvodex.Reporting.Base.EngineContextID context) { return null; }
     }
 
     /// <summary>The connection of a session: the application, no project data (the string table is empty).</summary>

@@ -269,6 +269,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs
             this.Controls.Add(this.groupBox1);
             this.Name = "ButtonTabControl";
             resources.ApplyResources(this, "$this");
+            this.Load += new System.EventHandler(this.ButtonTabControl_Load);
             this.groupBox2.ResumeLayout(false);
             this.groupBox1.ResumeLayout(false);
             this.groupBox1.PerformLayout();
@@ -281,8 +282,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs
         #endregion
 
         /// <summary>
-        /// Repeats the constructor setup and replaces the error provider; it runs only if wired to
-        /// a Load event.
+        /// Repeats the constructor setup when the control loads and replaces the error provider.
         /// </summary>
         private void ButtonTabControl_Load(object sender, System.EventArgs e)
         {
@@ -314,7 +314,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs
         /// </summary>
         private void buttonStringTable_Click(object sender, System.EventArgs e)
         {
-            StringTableForm dialog = new StringTableForm(parent.Connection, StringTableMode.SelectStrings);
+            StringTableForm dialog = new StringTableForm(parent.Connection, StringTableMode.SelectString);
             Torvodex.Common.ObjectModel.IStrings stringRepos = (Torvodex.Common.ObjectModel.IStrings)this.parent.Session.Connection.Connection.CommonSubSystem.Strings;
             Torvodex.Common.ObjectModel.IString currString = ((IRepositoryObjects<Torvodex.Common.ObjectModel.IString>)stringRepos)[this.drawButtonObject.Data.TextGuid];
 

@@ -4,11 +4,12 @@ using System.Runtime.InteropServices;
 using Torvodex.onVision.Application;
 using Torvodex.Reporting.ObjectModel.onVision;
 using Torvodex.Reporting.ObjectModel.onVision.Engine;
+using Torvodex.Reporting.Base;
 
 internal unsafe partial class ManagedCallbacksContainer : INativeCallback, ISpreadsheetCallbackRetriever, ICalculationCallback, IDialogCallback, IDisposable {
   private COVSession* m_pSession;
   private CUIBridgeCallbacks* m_pUCallbacks;
-  private Dictionary<Torvodex.Reporting.ObjectModel.onVision.Engine.EngineID, SpreadsheetCallback> m_pSpreadsheetCallbacks;
+  private Dictionary<Torvodex.Reporting.Base.EngineID, SpreadsheetCallback> m_pSpreadsheetCallbacks;
   private IReportBase loadedReport;
   private IReportContext loadedReportContext;
   private ValueType lastReportContextTimeStamp;
@@ -111,7 +112,7 @@ internal unsafe partial class ManagedCallbacksContainer : INativeCallback, ISpre
   {
     m_pSession = pSession;
     m_pUCallbacks = pUCallbacks;
-    m_pSpreadsheetCallbacks = new Dictionary<Torvodex.Reporting.ObjectModel.onVision.Engine.EngineID, SpreadsheetCallback>();
+    m_pSpreadsheetCallbacks = new Dictionary<Torvodex.Reporting.Base.EngineID, SpreadsheetCallback>();
     loadedReport = null;
     loadedReportContext = null;
     lastReportContextTimeStamp = null;

@@ -17,6 +17,7 @@ namespace Torvodex.Reporting.ObjectModel
 
     public interface IReport : onVision.IReportBase
     {
+        onVision.IReportStyle Style { get; }
         IReportCatalog Catalog { get; }
         string LocalizedName { get; }
         string Description { get; }
@@ -50,6 +51,10 @@ namespace Torvodex.Reporting.ObjectModel
         CheckStatus CheckStatus { get; }
         /// <summary>The check-out states of the folder and all its contents, combined.</summary>
         CheckStatus CheckStatusRecursive { get; }
+        /// <summary>Whether the folder is a root folder of its catalog.</summary>
+        bool IsRootFolder { get; }
+        /// <summary>The points of view (IPointOfView) a point-of-view folder holds.</summary>
+        IEnumerable PointOfViews { get; }
         /// <summary>The permissions the user has on the folder and all its contents alike.</summary>
         onVision.RepositoryPermission PermissionRecursive { get; }
         bool CanCheckOut(CheckOutFlag flag);
@@ -134,6 +139,8 @@ namespace Torvodex.Reporting.ObjectModel.onVision
         IContextObject ContextObject { get; }
         /// <summary>The variables of the report evaluated in this context.</summary>
         IReportVariables ReportVariables { get; }
+        /// <summary>The report objects (IReportObject) of the report in this context.</summary>
+        System.Collections.IEnumerable ReportObjects { get; }
     }
 
     /// <summary>A report or report template of a catalog as the onVision client handles it.</summary>
@@ -149,6 +156,9 @@ namespace Torvodex.Reporting.ObjectModel.onVision
         IHistories History { get; }
         CheckStatus CheckStatus { get; }
         bool CanCheckOut(CheckOutFlag flag);
+        IReportSettings Settings { get; }
+        /// <summary>The report's context in that engine page.</summary>
+        IReportContext FindContext(Torvodex.Reporting.Base.EngineContextID context);
     }
 }
 

@@ -30,5 +30,12 @@ namespace Torvodex.Reporting.ObjectModel.onVision
         IReportCatalogSettings Settings { get; }
 
         IScheduledTasks ScheduledTasks { get; }
+
+        SpecialPermission SpecialPermission { get; }
+
+        IFolderCollection Folders { get; }
+
+        /// <summary>The reports of all folders of the catalog.</summary>
+        System.Collections.Generic.IEnumerable<IReportBase> AllReports { get; }
     }
 }

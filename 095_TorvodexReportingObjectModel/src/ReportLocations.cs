@@ -19,7 +19,15 @@ namespace Torvodex.Reporting.ObjectModel
         Standard,
         Link,
         Snapshot,
-        Cube
+        Cube,
+        // The names the onVision client reads report kinds by.
+        Normal = Report,
+        AdHoc = AdHocReport,
+        ReportTemplate = Template,
+        ReportLink = Link,
+        XSLT = 100,
+        ReportLibraryLink,
+        LibraryReport
     }
 
     /// <summary>Where a report is kept: in the repository or as a file on disk.</summary>
@@ -38,7 +46,8 @@ namespace Torvodex.Reporting.ObjectModel
         Global,
         Local,
         Templates,
-        MyReports
+        MyReports,
+        POVFolder
     }
 
     /// <summary>What the user may do with a folder's contents.</summary>
@@ -65,5 +74,34 @@ namespace Torvodex.Reporting.ObjectModel
     public interface ILinkedReport : IReport
     {
         string FileFullPath { get; }
+    }
+}
+
+namespace Torvodex.Reporting.ObjectModel
+{
+    public static class FolderTypes
+    {
+        extension(IFolder folder)
+        {
+            /// <summary>The folder's kind (the name the onVision client reads it by).</summary>
+            public FolderTypeEnum Type
+            {
+                get { return folder.FolderType; }
+            }
+        }
+    }
+}
+
+namespace Torvodex.Reporting.Controls
+{
+    /// <summary>What the client opens at start-up (kept in the catalog settings).</summary>
+    public enum StartupMode
+    {
+        None,
+        LastOpenedReport,
+        Report,
+        // The names the onVision main window reads the mode by.
+        OpenReport = Report,
+        RestoreLastSessionsReport = LastOpenedReport
     }
 }

@@ -1,5 +1,5 @@
 // Namespaces the files import of which they use no type (yet).
-namespace Torvodex.Reporting.Panes.Events { }
+// (Torvodex.Reporting.Panes.Events: Events/PaneEvents.cs)
 namespace Torvodex.Reporting.Common.Util { }
 namespace Torvodex.Reporting.Common.Diagnostics.Exceptions { }
 namespace Torvodex.Reporting.Panes.DatabasePane.Nodes { }

@@ -128,12 +128,12 @@ namespace AxTorvodex.onVision.InteropSpreadsheet
 			public short Orientation { get; set; } = 1;
 			public short PaperSize { get; set; }
 			public int DefaultSource { get; set; }
-			public int LeftMargin { get; set; }
-			public int RightMargin { get; set; }
-			public int TopMargin { get; set; }
-			public int BottomMargin { get; set; }
-			public int HeaderMargin { get; set; }
-			public int FooterMargin { get; set; }
+			public float LeftMargin { get; set; }
+			public float RightMargin { get; set; }
+			public float TopMargin { get; set; }
+			public float BottomMargin { get; set; }
+			public float HeaderMargin { get; set; }
+			public float FooterMargin { get; set; }
 			public bool CenterHorizontally { get; set; }
 			public bool CenterVertically { get; set; }
 			public string Header { get; set; }

@@ -115,6 +115,18 @@ public struct ISpreadsheetCallback
 		m_iLastMenuSelection = selectedIndex;
 	}
 
+	/// <summary>Enters the ids the engine's report refers to into the updater; an engine without a report refers to none.</summary>
+	public bool GetReportDependencies(object updater)
+	{
+		return true;
+	}
+
+	/// <summary>Rewrites the report's references through the updater; an engine without a report has none to rewrite.</summary>
+	public bool UpdateReportDependencies(object updater, bool generateNewObjectIDs)
+	{
+		return true;
+	}
+
 	/// <summary>The host's pick-list dialog; without a host the definition stays as it is.</summary>
 	public void ShowPickListDialog(ref string definition, bool editMode)
 	{
@@ -213,6 +225,13 @@ public unsafe struct CUIBridgeCallbacks
 	public IAdaptPrintCallback* GetAdaptPrintCallback(uint idEngine)
 	{
 		return m_pAdaptPrintCallback;
+	}
+
+	/// <summary>The host's HTML export of a spreadsheet; this host has no exporter, so nothing is written.</summary>
+	public bool ExportReportToHtml(IntPtr spreadsheet, out string result)
+	{
+		result = null;
+		return false;
 	}
 }
 

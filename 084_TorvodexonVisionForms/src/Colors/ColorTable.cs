@@ -10,6 +10,7 @@ namespace Torvodex.onVision.Forms.Colors
     {
         int Count { get; }
         Color this[int index] { get; }
+        Color GetColor(int index);
     }
 
     /// <summary>A palette held as a list of colours.</summary>
@@ -33,6 +34,11 @@ namespace Torvodex.onVision.Forms.Colors
         public Color this[int index]
         {
             get { return _colors[index]; }
+        }
+
+        public Color GetColor(int index)
+        {
+            return this[index];
         }
     }
 

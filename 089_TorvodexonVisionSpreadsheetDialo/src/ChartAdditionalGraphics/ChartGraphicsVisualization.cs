@@ -6,6 +6,7 @@ using Torvodex.Common.ObjectModel;
 using Torvodex.onVision.Application;
 using Torvodex.onVision.Forms.Colors;
 using Torvodex.Reporting.Common;
+using Torvodex.Reporting.Base;
 using Torvodex.Reporting.ObjectModel.onVision;
 using Torvodex.Reporting.ObjectModel.onVision.Engine;
 using Torvodex.onVision.SpreadsheetDialogs.ChartAdditionalGraphics.Model;

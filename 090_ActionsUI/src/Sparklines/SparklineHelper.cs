@@ -2,6 +2,7 @@ namespace Sparklines {
   using Torvodex.onVision.Application;
   using Torvodex.onVision.SpreadsheetDialogs.Sparklines;
   using Torvodex.Reporting.ObjectModel.onVision.Engine;
+  using Torvodex.Reporting.Base;
   using SpreadsheetToolbar;
   using System;
   using System.Runtime.ExceptionServices;
@@ -11,7 +12,7 @@ namespace Sparklines {
     private ISparklineToolbarCallbacks* _callbacks;
     private SparklineToolbar _toolbar;
     private COVSession* _session;
-    private Torvodex.Reporting.ObjectModel.onVision.Engine.EngineContextID _engineContextID;
+    private Torvodex.Reporting.Base.EngineContextID _engineContextID;
     private EventHandler<SparklineGroupEventArgs> _modelChanged;
     private EventHandler _sparklineDelete;
 

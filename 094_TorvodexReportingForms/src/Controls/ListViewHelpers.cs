@@ -7,12 +7,6 @@ using Torvodex.Reporting.ObjectModel.onVision;
 
 namespace Torvodex.Reporting.Controls
 {
-    /// <summary>Commands a list-view toolbar carries out on its view itself.</summary>
-    public enum ListViewCommands
-    {
-        Remove
-    }
-
     /// <summary>
     /// A toolbar for a list view: buttons of the caller's commands, handed to its callback, and
     /// buttons of ListViewCommands, carried out on the view the toolbar is attached to.

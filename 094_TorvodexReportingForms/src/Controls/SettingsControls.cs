@@ -24,14 +24,6 @@ namespace Torvodex.Reporting.Forms.Settings
 
 namespace Torvodex.Reporting.Controls
 {
-    /// <summary>What the client opens at start-up.</summary>
-    public enum StartupMode
-    {
-        None,
-        LastOpenedReport,
-        Report
-    }
-
     /// <summary>The report the client opens at start-up; Modified tells the host to store it.</summary>
     public class StartupReportInfo
     {

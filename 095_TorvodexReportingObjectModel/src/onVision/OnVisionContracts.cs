@@ -56,6 +56,7 @@ namespace Torvodex.Reporting.ObjectModel.onVision
     /// <summary>A link to a report of another folder.</summary>
     public interface IReportLink : IReportBase
     {
+        IReportStyle Style { get; }
     }
 
     /// <summary>A stored result (snapshot) of a report.</summary>
@@ -125,6 +126,12 @@ namespace Torvodex.Reporting.ObjectModel.onVision
     }
 
     /// <summary>A report book: reports printed or exported together.</summary>
+    /// <summary>A folder of report books.</summary>
+    public interface IBookFolder
+    {
+        string Name { get; }
+    }
+
     public interface IBook : IReportBase
     {
         /// <summary>Whether the book can be delivered dynamically (burst by a report's parameter).</summary>
@@ -142,7 +149,14 @@ namespace Torvodex.Reporting.ObjectModel.onVision
     {
         PDF_Portable,
         XLS,
-        HTML
+        HTML,
+        XLSX,
+        // The names the onVision client exports by.
+        PDF = PDF_Portable,
+        HTML4 = HTML,
+        Html = HTML,
+        Excel = XLS,
+        ExcelXml = XLSX
     }
 
     public enum ReportLayoutMode
@@ -231,6 +245,50 @@ namespace Torvodex.Reporting.ObjectModel.onVision
         bool SaveReportsAutomatically { get; set; }
         CellReferenceMode CellReferenceMode { get; set; }
         CalculationMode CalculationMode { get; set; }
+        Torvodex.Reporting.Controls.StartupMode StartupMode { get; set; }
+        string StartReportUName { get; set; }
+        ContentOpenMode ReportPaneSelectionMode { get; set; }
+        /// <summary>0: reports export to xlsx, else to xls.</summary>
+        int DefaultReportExportType { get; set; }
+        bool EnableSplashing { get; set; }
+    }
+
+    /// <summary>Whether a single or a double click in the report pane opens the object.</summary>
+    public enum ContentOpenMode
+    {
+        SingleClick,
+        DoubleClick
+    }
+
+    /// <summary>Rights of the user in a catalog beyond the object permissions.</summary>
+    [Flags]
+    public enum SpecialPermission
+    {
+        None = 0,
+        EditScheduleTask = 1
+    }
+
+    public enum ReportCalculationMode
+    {
+        Calculated,
+        NotCalculated
+    }
+
+    public enum ReportCalculationArea
+    {
+        All,
+        ObservationsOnly
+    }
+
+    /// <summary>How a report calculates and writes back.</summary>
+    public interface IReportSettings
+    {
+        bool CalculateActionConditions { get; }
+        ReportCalculationMode CalculationMode { get; }
+        ReportCalculationArea CalculationArea { get; }
+        bool UseImmediateWriteback { get; }
+        int WritebackBehaviorEffective { get; }
+        bool EditParameterValues { get; }
     }
 
     /// <summary>How cell references are written in formulas: A1 or R1C1.</summary>

@@ -7,7 +7,10 @@ namespace Torvodex.Reporting.Panes
 	public enum PaneCommand
 	{
 		NodePreview,
-		NodeProperties
+		NodeProperties,
+		Design,
+		Properties,
+		Preview
 	}
 
 	public class PaneCommandEventArgs : EventArgs
@@ -20,10 +23,12 @@ namespace Torvodex.Reporting.Panes
 
 		public PaneCommand Command { get; private set; }
 		public object Data { get; private set; }
+		/// <summary>The object the command is for (the command's data).</summary>
+		public object CurrentObject { get { return Data; } }
 	}
 
 	/// <summary>A docking pane of the main window: a tree of pane objects in a list view.</summary>
-	public abstract class Pane : IDisposable
+	public abstract class Pane : System.Windows.Forms.UserControl
 	{
 		private readonly IApplicationContext context;
 
@@ -46,7 +51,13 @@ namespace Torvodex.Reporting.Panes
 				this.Command(sender, e);
 		}
 
-		public virtual void Dispose()
+		public new virtual void Dispose()
+		{
+			base.Dispose();
+		}
+
+		/// <summary>Clears the pane's selection.</summary>
+		public virtual void Deselect()
 		{
 		}
 	}
@@ -85,6 +96,12 @@ namespace Torvodex.Reporting.Panes
 		{
 			PaneObjectBase selected = this.document.SelectedObject;
 			return selected == null ? null : selected.Object as TData;
+		}
+
+		public override void Deselect()
+		{
+			foreach (Torvodex.ListControls.ITreeNode node in this.document.GetSelection())
+				node.Selected = false;
 		}
 
 		public override void Dispose()

@@ -163,6 +163,12 @@ namespace Torvodex.Reporting.Panes.ReportPane
         /// Stores the connection on the document before expanding the catalog, so the catalog can
         /// use it.
         /// </summary>
+        /// <summary>Shows the catalog of a connection that logged in before the pane was created.</summary>
+        protected void ShowConnection(IApplicationConnection connection) {
+            (this.Document as ReportPaneDocument).ApplicationConnection = connection;
+            (this.Document.RootNode[0].Provider as Nodes.ReportCatalog).Expand(connection);
+        }
+
         private void ApplicationContext_LoggedIn(object sender, LoggedInOutEventArgs e) {
             //Force update of pane document since it just got connected (Client)
             (this.Document as ReportPaneDocument).ApplicationConnection = e.Connection;

@@ -6,7 +6,8 @@ namespace Torvodex.Reporting.Panes.ReportPane
 	/// <summary>What the report pane asks its host to do.</summary>
 	public enum ReportPaneCommands
 	{
-		OpenReport
+		OpenReport,
+		Import
 	}
 
 	public class ReportPaneCommandEventArgs : EventArgs
@@ -27,7 +28,14 @@ namespace Torvodex.Reporting.Panes.ReportPane
 		None = 0,
 		ReportCatalog = 1,
 		Folder = 2,
-		Report = 3
+		Report = 3,
+		Catalog = ReportCatalog,
+		BookFolder = 4,
+		Book = 5,
+		ScheduledTasks = 6,
+		MineScheduledTasks = 7,
+		AllScheduledTasks = 8,
+		ScheduledTask = 9
 	}
 
 	/// <summary>The report tree of the pane: the catalog of the connection, its folders and their reports.</summary>

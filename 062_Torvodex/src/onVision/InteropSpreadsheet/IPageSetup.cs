@@ -30,12 +30,12 @@ public interface IPageSetup
 	short Orientation { get; set; }
 	short PaperSize { get; set; }
 	int DefaultSource { get; set; }
-	int LeftMargin { get; set; }
-	int RightMargin { get; set; }
-	int TopMargin { get; set; }
-	int BottomMargin { get; set; }
-	int HeaderMargin { get; set; }
-	int FooterMargin { get; set; }
+	float LeftMargin { get; set; }
+	float RightMargin { get; set; }
+	float TopMargin { get; set; }
+	float BottomMargin { get; set; }
+	float HeaderMargin { get; set; }
+	float FooterMargin { get; set; }
 	bool CenterHorizontally { get; set; }
 	bool CenterVertically { get; set; }
 	string Header { get; set; }

@@ -32,6 +32,9 @@ namespace AlnoLix.ObjectModel
 
 		public ISubSystem SecuritySubSystem { get; set; }
 
+		/// <summary>The login the connection was opened with; the repository's own (legacy) login unless the host sets another.</summary>
+		public IAuthentication Authentication { get; set; } = new Authentication ( SsoType.Legacy );
+
 		public IProjects Projects
 		{
 			get

@@ -158,6 +158,38 @@ namespace AlnoLix.ObjectModel
 		IApplicationConnection Parent { get; }
 		IProjects Projects { get; }
 		ISubSystem SecuritySubSystem { get; }
+		/// <summary>How the user logged in to the repository.</summary>
+		IAuthentication Authentication { get; }
+	}
+
+	/// <summary>The kinds of login to the repository (single sign-on providers).</summary>
+	public enum SsoType
+	{
+		Legacy,
+		Windows,
+		Ldap
+	}
+
+	public interface IAuthentication
+	{
+		SsoType Type { get; }
+	}
+
+	/// <summary>The login of a repository connection.</summary>
+	public sealed class Authentication : IAuthentication
+	{
+		public Authentication ( SsoType type )
+		{
+			Type = type;
+		}
+
+		public SsoType Type { get; private set; }
+	}
+
+	/// <summary>The object permissions under the names the clients test them by.</summary>
+	public static class Permission
+	{
+		public const ObjectPermissionAccess Create = ObjectPermissionAccess.Add;
 	}
 
 	/// <summary>Event argument carrying an object just added to a collection.</summary>

@@ -104,6 +104,8 @@ namespace Torvodex.Olap.ObjectModel
     {
         int Number { get; }
         long Cardinality { get; }
+        /// <summary>The hierarchy the level belongs to.</summary>
+        IHierarchy Parent { get; }
     }
 
     public interface ILevels : IEnumerable

@@ -154,9 +154,16 @@ namespace Torvodex.Olap.ObjectModel
 
     public interface IHierarchies : IOlapObjects<IHierarchy>
     {
+        /// <summary>The hierarchy at that position; null outside the collection.</summary>
+        IHierarchy this[int index] { get; }
     }
 
-    public interface IHierarchy : IOlapObject
+    /// <summary>What the previews show the members of: a hierarchy of a dimension.</summary>
+    public interface IHierarchyBase : IOlapObject
+    {
+    }
+
+    public interface IHierarchy : IHierarchyBase
     {
         IDimension Parent { get; }
         ILevels Levels { get; }
@@ -363,8 +370,33 @@ namespace Torvodex.Olap.ObjectModel
         /// <summary>The columns the list's definition names.</summary>
         IEnumerable<Torvodex.List.Executor.ListObjectModel.TypedString> Columns { get; }
         IListDataReader Calculate(bool withData);
+        /// <summary>Writes the list's changes to the repository.</summary>
+        bool Update();
+        /// <summary>Reads the list again from the repository, dropping its changes.</summary>
+        bool Refresh();
         event EventHandler<EventArgs> Updated;
         event EventHandler<EventArgs> Refreshed;
+    }
+
+    /// <summary>A list of the project (not of one report).</summary>
+    public interface IGlobalList : IList
+    {
+    }
+
+    /// <summary>A point of view: the global list whose member a point-of-view folder's reports start with.</summary>
+    public interface IPointOfView
+    {
+        IGlobalList List { get; }
+    }
+
+    /// <summary>A list read from a relational database.</summary>
+    public interface IRelationalList : IList
+    {
+    }
+
+    /// <summary>A list read through a data link.</summary>
+    public interface IDataLinkList : IList
+    {
     }
 
     public interface ILists : IEnumerable
@@ -469,6 +501,12 @@ namespace Torvodex.List
         BIS = 32,
         Global = 256,
         Local = 512,
-        Report = 1024
+        Report = 1024,
+        // The names the onVision panes test list kinds by.
+        ClientList = Client,
+        RelationalList = Relational,
+        DatalinkList = DataLink,
+        GlobalList = Global,
+        LocalList = Local
     }
 }

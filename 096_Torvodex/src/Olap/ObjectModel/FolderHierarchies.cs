@@ -13,6 +13,11 @@ namespace Torvodex.Olap.ObjectModel
     {
         private HierarchyFolder folder;
 
+        public IHierarchy this[int index]
+        {
+            get { return System.Linq.Enumerable.ElementAtOrDefault(this, index); }
+        }
+
         /// <summary>
         /// Constructor
         /// </summary>

@@ -87,6 +87,11 @@ namespace Torvodex.Olap.ObjectModel
             }
         }
 
+        public bool Refresh()
+        {
+            return Refresh(false);
+        }
+
         public new bool Delete()
         {
             DWCoreObjectUpdater.Delete(this, new string[] { ProjectList.ObjectName() });

@@ -221,6 +221,11 @@ namespace Torvodex.Olap.ObjectModel
             get { return uniqueName == null ? null : Items[uniqueName]; }
         }
 
+        public TWrapper this[int index]
+        {
+            get { return System.Linq.Enumerable.ElementAtOrDefault(this, index); }
+        }
+
         public bool Refresh()
         {
             items = null;

@@ -6,6 +6,7 @@ namespace Torvodex.Reporting.ObjectModel.onVision
     public interface IReportTemplate : IReportBase
     {
         IReportTemplateParameters ReportParameters { get; }
+        IReportStyle Style { get; }
     }
 
     /// <summary>The settings a template hands to the reports made from it.</summary>

@@ -8,6 +8,10 @@ namespace Torvodex.onVision.ObjectModel
   /// </summary>
   public interface IOVApplicationCallbacks
   {
+    Torvodex.onVision.Application.INativeCallback Native { get; }
+    Torvodex.onVision.Application.IDialogCallback Dialogs { get; }
+    void Init(Torvodex.onVision.Application.INativeCallback native, Torvodex.onVision.Application.ISpreadsheetCallbackRetriever retriever, Torvodex.onVision.Application.ICalculationCallback calculation, Torvodex.onVision.Application.IDialogCallback dialogs);
+    Torvodex.onVision.Application.ISpreadsheetCallback GetSpreadsheetCallback(Torvodex.Reporting.Base.EngineID engine);
   }
 
   /// <summary>Hands the list executors' calls on to the host's callbacks.</summary>

@@ -58,7 +58,8 @@ namespace Torvodex.Reporting.Common
 	/// <summary>What the application log times.</summary>
 	public enum TimeId
 	{
-		AliasesConnect
+		AliasesConnect,
+		FrontEndSpreadsheetReportLoad
 	}
 
 	public static class ApplicationLogTiming
@@ -70,6 +71,11 @@ namespace Torvodex.Reporting.Common
 		public static IDisposable Time(this ApplicationLog log, TimeId id, string text)
 		{
 			return new Timing(log, id, text);
+		}
+
+		public static IDisposable Time(this ApplicationLog log, TimeId id, string format, params object[] args)
+		{
+			return new Timing(log, id, string.Format(format, args));
 		}
 
 		private sealed class Timing : IDisposable

@@ -284,7 +284,8 @@ Public Class FentenoCategoriesControl
 
         For X As Integer = 0 To TableItem.Alrivik.Item.Length - 1
 
-            If TableItem.Alrivik.Item(X).ProductCode = FentenoCode Then
+            ' The engine gives each seed's product code in capitals.
+            If TableItem.Alrivik.Item(X).ProductCode = FentenoCode.ToUpper Then
 
                 If TypeName(txSQLstatement.Tag) = "csDtoCategoryTableItem" Then
                     Dim QCategoryTemp As csDtoCategoryTableItem = txSQLstatement.Tag

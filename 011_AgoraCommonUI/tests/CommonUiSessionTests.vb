@@ -257,6 +257,37 @@ Public Class CommonUiSessionTests
                                          "SS4 > AR  Receivables > CA  Accounts > Code", "SS4 > AR  Receivables > CA  Accounts > Name"}), String.Join(" / ", S.Messages))
     End Sub
 
+    ''' <summary>
+    ''' The categories control saves the seed SQL typed for a table of the second product (its table
+    ''' node selected, Save clicked) through the gateway: the product's category list read back holds
+    ''' the new SQL, marked customised.
+    ''' </summary>
+    <Test>
+    Public Sub TheCategoriesControlSavesATablesSeedSql()
+        S = LocalSession.LoggedOn("ss4")
+        LocalSession.SqlRun(LocalSession.SERVER & ";Database=" & S.DATABASE,
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', '', 'Group', 1, 'Receivables');" &
+            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('CA', 'CA', 'RECEIVABLES', 'Table', 1, 'Accounts');" &
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('SS4/CA', 'ss4', 'CA', 0, '<SeedSQL>SELECT CODE, NAME FROM CA</SeedSQL>')")
+        CommonUIBase.Initialise(S.Client)
+        Using form As New Form, control As New FentenoCategoriesControl
+            form.Controls.Add(control)
+            form.Show()
+            control.Initialize(S.Client)
+            S.Dismissing(Function()
+                             control.DisplayTree()
+                             control.tvTables.SelectedNode = control.tvTables.Nodes(0).Nodes(0).Nodes(0)
+                             control.txSQLstatement.Text = "SELECT CODE, NAME FROM CA ORDER BY NAME"
+                             control.cmSave.PerformClick()
+                             Return True
+                         End Function)
+        End Using
+
+        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
+        Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
+        Assert.That({seed.SeedSQL, CStr(seed.Customised)}, [Is].EqualTo({"SELECT CODE, NAME FROM CA ORDER BY NAME", "True"}), String.Join(" / ", S.Messages))
+    End Sub
+
     ''' <summary>The product picker lists the engine's products and answers with the one picked.</summary>
     <Test>
     Public Sub TheProductPickerListsTheProductsAndAnswersWithThePickedOne()

@@ -33,7 +33,7 @@ Public Class csDtoCategory
     '''' <returns>'True if successful.</returns>
     '''' <remarks>If return value is true then the new statement will be retrievable through _AlriVikQLGet.</remarks>
     Public Function UpdateSQL(ByRef Item As csDtoCategoryFentenoItem) As Boolean
-        _DatabaseProductSQLUpdate(Nothing, Item, False)
+        Return _DatabaseProductSQLUpdate(Nothing, Item, False)
     End Function
 
     ''' <summary>
@@ -498,8 +498,15 @@ Public Class csDtoCategory
     End Function
 
 
+    ''' <summary>
+    ''' A cursor on the table's columns, without rows (an import's rows are written by parameter
+    ''' SQL); it fails when the table is missing.
+    ''' </summary>
     Private Function _DatabaseGetUpdateableRecordSet(ByVal TableName As String) As IDataReader
-        Return Nothing
+        Dim MyRecordset As IDataReader = Nothing
+        _DatabaseOpenRecordSet("SELECT * FROM " & TableName & " WHERE 1 = 0", MyRecordset)
+        MyRecordset.Read()
+        Return MyRecordset
     End Function
 
     Private Sub _DatabaseSQLGroom(ByVal DatabaseType As LS_CONNECTION, ByRef Buffer As String)
@@ -919,8 +926,42 @@ Public Class csDtoCategory
     End Function
 
 
+    ''' <summary>
+    ''' Writes a product's SQL for one table to lasAG_CatSQL, seed and combination SQL tagged in
+    ''' SeedSQL as _AlriVikQLGet reads them. AddNewRecord adds the row (the import, after its
+    ''' delete); otherwise the product's row for the table is updated, or added when it has none.
+    ''' rs is the import's cursor on the table; the values go in as parameters.
+    ''' </summary>
     Private Function _DatabaseProductSQLUpdate(ByRef rs As IDataReader, ByRef Item As csDtoCategoryFentenoItem, ByVal AddNewRecord As Boolean) As Boolean
-        Return False
+        Dim AlriVikQL As String = "<SeedSQL>" & Item.SeedSQL & "</SeedSQL><CombSQL>" & Item.CombinationSQL & "</CombSQL>"
+        Dim Customized As Integer = If(Item.Customised, 1, 0)
+        Try
+            If Not AddNewRecord AndAlso CInt(_DatabaseCommand("SELECT COUNT(*) FROM lasAG_CatSQL WHERE ProductCode = ? AND TableCode = ?", Item.ProductCode, Item.TableCode).ExecuteScalar()) > 0 Then
+                _DatabaseCommand("UPDATE lasAG_CatSQL SET UniqueCode = ?, Version = ?, Customized = ?, Modified = ?, SeedSQL = ?, Attributes = ? WHERE ProductCode = ? AND TableCode = ?",
+                                 Item.UniqueCode, Item.Version, Customized, Item.ModifiedDate, AlriVikQL, Item.Attributes, Item.ProductCode, Item.TableCode).ExecuteNonQuery()
+            Else
+                _DatabaseCommand("INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Version, Customized, Modified, SeedSQL, Attributes) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
+                                 Item.UniqueCode, Item.ProductCode, Item.TableCode, Item.Version, Customized, Item.ModifiedDate, AlriVikQL, Item.Attributes).ExecuteNonQuery()
+            End If
+            Return True
+        Catch ex As Exception
+            Engine.Debug.WarningWindow(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message & vbLf & "UniqueCode=" & Item.UniqueCode)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A command on the primary connection for SQL with ? parameters, the values in order.
+    ''' </summary>
+    Private Function _DatabaseCommand(ByVal SQLcmd As String, ByVal ParamArray Values() As Object) As IDbCommand
+        Dim Cmd As IDbCommand = Engine.Connection.IDbConnectionObject(Engine.Connection.GetIndexPrimary()).CreateCommand()
+        Cmd.CommandText = SQLcmd
+        For Each Value As Object In Values
+            Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+            Parm.Value = If(Value, DBNull.Value)
+            Cmd.Parameters.Add(Parm)
+        Next
+        Return Cmd
     End Function
 
     Private Function _DatabaseImportXmlSQL(ByVal Directory As String, ByVal ProductCode As String, ByVal ClearCustomized As Boolean) As Boolean
@@ -969,7 +1010,7 @@ Public Class csDtoCategory
                 Try
                     Item = New csDtoCategoryFentenoItem
                     Item.ProductCode = ProductCode
-                    Item.TableCode = _GroomSpaces(NodeTable.Attributes.Item("Code").Value)
+                    Item.TableCode = _GroomSpaces(NodeTable.Attributes("Code").Value)
                     Item.UniqueCode = Item.ProductCode & "/" & Item.TableCode
                     Item.Customised = False
                     Item.ModifiedDate = Now
@@ -982,7 +1023,7 @@ Public Class csDtoCategory
                     Catch ex As Exception
                     End Try
                     Try
-                        Item.Version = _GroomSpaces(NodeTable.Attributes.Item("Version").Value)
+                        Item.Version = _GroomSpaces(NodeTable.Attributes("Version").Value)
                     Catch ex As Exception
                     End Try
 

@@ -400,6 +400,35 @@ Public Class EngineQueryTests
         Assert.That(Shown, [Is].EqualTo({"SALES", "-RECEIVABLES", "-SA_CUSTOMER"}), String.Join(" / ", mMessages))
     End Sub
 
+    ''' <summary>
+    ''' A product's seed SQL saved for a table updates that product's row alone, a second save with
+    ''' the same text adds no row, and a table the product has no row for gets one.
+    ''' </summary>
+    <Test()>
+    Public Sub SavingSeedSqlUpdatesTheProductsOwnRowOnceAndAddsAMissingOne()
+        Dim Client = LoggedOn()
+        SqlRun(SERVER & ";Database=" & DATABASE,
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('VISION/SA_CUSTOMER', 'Vision', 'SA_CUSTOMER', 0, '<SeedSQL>SELECT 1</SeedSQL>');" &
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('OTHER/SA_CUSTOMER', 'Other', 'SA_CUSTOMER', 0, '<SeedSQL>SELECT 2</SeedSQL>')")
+        For Each TableCode In {"SA_CUSTOMER", "SA_CUSTOMER", "SA_REGION"}
+            Dim Item As New Agora.Engine.csDtoCategoryFentenoItem With {.ProductCode = "VISION", .TableCode = TableCode, .UniqueCode = "VISION/" & TableCode, .SeedSQL = "SELECT 3", .Customised = True, .ModifiedDate = Now}
+            Assert.That(MessagesDismissed(Function() Client.DTO.Category.UpdateSQL(Item)), [Is].True, String.Join(" / ", mMessages))
+        Next
+        Dim Rows As New List(Of String)
+        Using Con As New OdbcConnection(SERVER & ";Database=" & DATABASE), Cmd = Con.CreateCommand()
+            Con.Open()
+            Cmd.CommandText = "SELECT ProductCode, TableCode, Customized, SeedSQL FROM lasAG_CatSQL ORDER BY ProductCode, TableCode"
+            Using Reader = Cmd.ExecuteReader()
+                Do While Reader.Read()
+                    Rows.Add(Reader.GetString(0).ToUpper & " " & Reader.GetString(1) & " " & Reader.GetInt32(2) & " " & Reader.GetString(3))
+                Loop
+            End Using
+        End Using
+        Assert.That(Rows, [Is].EqualTo({"OTHER SA_CUSTOMER 0 <SeedSQL>SELECT 2</SeedSQL>",
+                                        "VISION SA_CUSTOMER 1 <SeedSQL>SELECT 3</SeedSQL><CombSQL></CombSQL>",
+                                        "VISION SA_REGION 1 <SeedSQL>SELECT 3</SeedSQL><CombSQL></CombSQL>"}))
+    End Sub
+
     <Test()>
     Public Sub TheEnginesSqlTextExecutesAndReturnsRows()
         Dim Client = LoggedOn()

@@ -95,7 +95,9 @@ namespace ADODB
             }
             var Result = new RecordsetClass();
             Result.Open(CommandText, this);
-            return Result.HasColumns ? Result : null;
+            if (Result.HasColumns) return Result;
+            Result.Close();
+            return null;
         }
 
         public int BeginTrans()

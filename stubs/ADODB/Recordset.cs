@@ -91,12 +91,18 @@ namespace ADODB
         /// <summary>Reads the rows of a prepared statement (a Command's, with its parameters).</summary>
         internal void Fill(OdbcCommand Command)
         {
-            _Adapter = new OdbcDataAdapter(Command);
             var Table = new DataTable();
-            if (MaxRecords > 0)
-                _Adapter.Fill(0, MaxRecords, Table);
-            else
-                _Adapter.Fill(Table);
+            // The statement that read the rows is freed at once; one left to the finalizer is freed on
+            // its thread and can stall the driver while the connection is in use. Update gets a copy.
+            using (var Reading = new OdbcDataAdapter(Command))
+            {
+                if (MaxRecords > 0)
+                    Reading.Fill(0, MaxRecords, Table);
+                else
+                    Reading.Fill(Table);
+            }
+            _Adapter = new OdbcDataAdapter((OdbcCommand)((ICloneable)Command).Clone());
+            Command.Dispose();
             _Table = Table;
             _Position = 0;
         }
@@ -130,7 +136,7 @@ namespace ADODB
         {
             OpenTable();
             _Table = null;
-            if (_Adapter != null) { _Adapter.Dispose(); _Adapter = null; }
+            if (_Adapter != null) { _Adapter.SelectCommand.Dispose(); _Adapter.Dispose(); _Adapter = null; }
         }
 
         private DataTable OpenTable()

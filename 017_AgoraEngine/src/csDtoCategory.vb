@@ -685,8 +685,41 @@ Public Class csDtoCategory
     End Function
 
 
+    ''' <summary>
+    ''' Writes one field of a table in Category.xml to lasAG_CatFields, as _FieldTransfer reads it
+    ''' back: the element's Code attribute is the FieldCode (CodePath "TABLE.FIELD"), and its
+    ''' DataType, Length, IsOptional, Description, Explanation, DefaultValue, Validation and
+    ''' ValidationMessage attributes, where given, the columns of those names. A field code seen
+    ''' before in the same table is skipped, so the first occurrence wins. FieldRs is the import's
+    ''' cursor on the table; the values go in as parameters.
+    ''' </summary>
     Private Function _DatabaseImportFields(ByRef FieldItem As XmlNode, ByVal DisplayOrder As Integer, ByVal TableCode As String, ByRef FieldRs As IDataReader, ByRef FieldCodeList As String) As Boolean
-        Return False
+        Dim FieldCode As String = ""
+        Try
+            If FieldItem.NodeType <> XmlNodeType.Element Then Return True
+            Dim Field As XmlElement = FieldItem
+
+            ' A missing Code attribute throws here, and the field is skipped with a warning.
+            FieldCode = _GroomSpaces(FieldItem.Attributes("Code").Value)
+            If InStr(FieldCodeList, vbTab & FieldCode & vbTab) Then Return False
+            FieldCodeList &= vbTab & FieldCode & vbTab
+
+            _DatabaseCommand("INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Length, IsOptional, Description, Explanation, DefaultValue, Validation, ValidationMessage)" &
+                             " VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                             TableCode & "." & FieldCode, TableCode, FieldCode, DisplayOrder,
+                             _GroomSpaces(Field.GetAttribute("DataType")),
+                             Val(Field.GetAttribute("Length")),
+                             If(Engine.EngineBase.IsYes(Field.GetAttribute("IsOptional")), 1, 0),
+                             _GroomSpaces(Field.GetAttribute("Description")),
+                             _GroomSpaces(Field.GetAttribute("Explanation")),
+                             _GroomSpaces(Field.GetAttribute("DefaultValue")),
+                             _GroomSpaces(Field.GetAttribute("Validation")),
+                             _GroomSpaces(Field.GetAttribute("ValidationMessage"))).ExecuteNonQuery()
+            Return True
+        Catch ex As Exception
+            Engine.Debug.WarningWindow(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message & vbLf & "TableCode=" & TableCode & vbLf & "FieldCode=" & FieldCode)
+            Return False
+        End Try
     End Function
 
     Private Function _DatabaseImportTable(ByRef TableItem As XmlNode,
@@ -710,7 +743,7 @@ Public Class csDtoCategory
 
             ' A missing Code, ParentCode or NodeType attribute gives Nothing here, and .Value then
             ' throws. The table is skipped with a warning.
-            TableCode = Trim(TableItem.Attributes.Item("Code").Value)
+            TableCode = Trim(TableItem.Attributes("Code").Value)
             If TableCodeList <> "" Then
                 ' Tab delimiters stop a partial code match. A TableCode seen earlier in this
                 ' import is skipped, so the first occurrence wins.
@@ -720,9 +753,9 @@ Public Class csDtoCategory
             End If
             TableCodeList &= vbTab & TableCode & vbTab
 
-            TableCodeParent = _GroomSpaces(TableItem.Attributes.Item("ParentCode").Value)
+            TableCodeParent = _GroomSpaces(TableItem.Attributes("ParentCode").Value)
             ' Any NodeType other than TABLE is stored as "Group".
-            NodeType = Trim(TableItem.Attributes.Item("NodeType").Value).ToUpper
+            NodeType = Trim(TableItem.Attributes("NodeType").Value).ToUpper
             If NodeType = "TABLE" Then
                 TableNodeType = "Table"
             ElseIf NodeType = "GROUP" Then
@@ -731,7 +764,22 @@ Public Class csDtoCategory
                 TableNodeType = "Group"
             End If
 
+            ' The other columns come from attributes of the same names (CodeUser for TableCodeUser),
+            ' each optional: a missing one is stored blank, or 0 for a flag.
+            Dim Table As XmlElement = TableItem
+            TableCodeUser = _GroomSpaces(Table.GetAttribute("CodeUser"))
             Try
+                _DatabaseCommand("INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, IsHidden, IsFact, IsDimension, DimensionCat, FactCat, Description, Explanation, Misc)" &
+                                 " VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                                 TableCode, TableCodeUser, TableCodeParent, TableNodeType, DisplayOrder,
+                                 If(Engine.EngineBase.IsYes(Table.GetAttribute("IsHidden")), 1, 0),
+                                 If(Engine.EngineBase.IsYes(Table.GetAttribute("IsFact")), 1, 0),
+                                 If(Engine.EngineBase.IsYes(Table.GetAttribute("IsDimension")), 1, 0),
+                                 _GroomSpaces(Table.GetAttribute("DimensionCat")),
+                                 _GroomSpaces(Table.GetAttribute("FactCat")),
+                                 _GroomSpaces(Table.GetAttribute("Description")),
+                                 _GroomSpaces(Table.GetAttribute("Explanation")),
+                                 _GroomSpaces(Table.GetAttribute("Misc"))).ExecuteNonQuery()
             Catch ex As Exception
                 Engine.Debug.WarningWindow(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message & vbLf & "TableCode=" & TableCode)
             End Try
@@ -745,6 +793,7 @@ Public Class csDtoCategory
                     _DatabaseImportFields(FieldItem, FieldDisplayOrder, TableCode, FieldRs, Buffer)
                 Next FieldItem
             End If
+            Return True
 
         Catch ex As Exception
             Engine.Debug.WarningWindow(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message & vbLf & "TableCode=" & TableCode)

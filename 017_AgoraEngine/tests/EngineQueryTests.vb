@@ -401,6 +401,40 @@ Public Class EngineQueryTests
     End Sub
 
     ''' <summary>
+    ''' The catalogue is imported from the engine's Settings\LsAlchemy\Category.xml when the
+    ''' category list is asked for: a header group, a table below it and the table's fields come
+    ''' back as the file gives them.
+    ''' </summary>
+    <Test()>
+    Public Sub TheCategoryListImportsCategoryXml()
+        Directory.CreateDirectory(Path.Combine(mDir, "LsAlchemy"))
+        File.WriteAllText(Path.Combine(mDir, "LsAlchemy", "Category.xml"),
+            "<Category><Tables>" &
+            "<Table Code=""SALES"" ParentCode="""" NodeType=""Group"" CodeUser=""S"" Description=""Sales""/>" &
+            "<Table Code=""SA_CUSTOMER"" ParentCode=""SALES"" NodeType=""Table"" CodeUser=""CU"" Description=""Customers"" IsFact=""Yes"">" &
+            "<Fields><Field Code=""CUST_CODE"" DataType=""String"" Length=""10"" Description=""Code""/>" &
+            "<Field Code=""BALANCE"" DataType=""Currency"" Description=""Balance"" IsOptional=""Yes""/></Fields></Table>" &
+            "</Tables></Category>")
+        Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
+            Key.SetValue("JetWorkFileDir", mDir & Path.DirectorySeparatorChar)
+        End Using
+        Dim List As Agora.Engine.csDtoCategoryList
+        Try
+            Dim Client = LoggedOn()
+            List = MessagesDismissed(Function() Client.DTO.Category.ListGet("Vision"))
+        Finally
+            Using Key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LS_REG_KEY)
+                Key.DeleteValue("JetWorkFileDir", False)
+            End Using
+        End Try
+        Assert.That(List.Item.Select(Function(g) g.Code & "|" & g.Description & "|" & SqlQueryConversionTests.EnumName(g.Type)), [Is].EqualTo({"SALES|Sales|IS_HEADER"}), String.Join(" / ", mMessages))
+        Dim Table = List.Item(0).Item.Single()
+        Assert.That({Table.Code, Table.CodeUser, Table.Description, SqlQueryConversionTests.EnumName(Table.Type), CStr(Table.IsFact)}, [Is].EqualTo({"SA_CUSTOMER", "CU", "Customers", "IS_TABLE", "True"}))
+        Assert.That(Table.Fields.Item.Select(Function(f) f.CodePath & "|" & SqlQueryConversionTests.EnumName(f.DataType) & "|" & f.Length & "|" & f.OptionalValue),
+                    [Is].EqualTo({"SA_CUSTOMER.CUST_CODE|IS_STRING|10|False", "SA_CUSTOMER.BALANCE|IS_CURRENCY|0|True"}))
+    End Sub
+
+    ''' <summary>
     ''' A product's seed SQL saved for a table updates that product's row alone, a second save with
     ''' the same text adds no row, and a table the product has no row for gets one.
     ''' </summary>

@@ -227,31 +227,19 @@ Public Class CommonUiSessionTests
     ''' </summary>
     <Test>
     Public Sub TheCategoriesControlShowsTheSecondProductsCategoryTableAndFields()
-        S = LocalSession.LoggedOn("ss4")
-        LocalSession.SqlRun(LocalSession.SERVER & ";Database=" & S.DATABASE,
-            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', '', 'Group', 1, 'Receivables');" &
-            "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('CA', 'CA', 'RECEIVABLES', 'Table', 1, 'Accounts');" &
-            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.NAME', 'CA', 'NAME', 2, 'STRING', 'Name');" &
-            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.CODE', 'CA', 'CODE', 1, 'STRING', 'Code')")
-        CommonUIBase.Initialise(S.Client)
         Dim shown As New List(Of String)
-        Using form As New Form, control As New FentenoCategoriesControl
-            form.Controls.Add(control)
-            form.Show()
-            control.Initialize(S.Client)
-            S.Dismissing(Function()
-                             control.DisplayTree()
-                             Return True
-                         End Function)
-            Dim walk As Action(Of TreeNodeCollection, String) = Nothing
-            walk = Sub(nodes, above)
-                       For Each node As TreeNode In nodes
-                           shown.Add(above & node.Text)
-                           walk(node.Nodes, above & node.Text & " > ")
-                       Next
-                   End Sub
-            walk(control.tvTables.Nodes, "")
-        End Using
+        CategoriesControlOnSs4("INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.NAME', 'CA', 'NAME', 2, 'STRING', 'Name');" &
+            "INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.CODE', 'CA', 'CODE', 1, 'STRING', 'Code')",
+            Sub(control)
+                Dim walk As Action(Of TreeNodeCollection, String) = Nothing
+                walk = Sub(nodes, above)
+                           For Each node As TreeNode In nodes
+                               shown.Add(above & node.Text)
+                               walk(node.Nodes, above & node.Text & " > ")
+                           Next
+                       End Sub
+                walk(control.tvTables.Nodes, "")
+            End Sub)
 
         Assert.That(shown, [Is].EqualTo({"SS4", "SS4 > AR  Receivables", "SS4 > AR  Receivables > CA  Accounts",
                                          "SS4 > AR  Receivables > CA  Accounts > Code", "SS4 > AR  Receivables > CA  Accounts > Name"}), String.Join(" / ", S.Messages))
@@ -264,11 +252,32 @@ Public Class CommonUiSessionTests
     ''' </summary>
     <Test>
     Public Sub TheCategoriesControlSavesATablesSeedSql()
+        CategoriesControlOnSs4("INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('SS4/CA', 'ss4', 'CA', 0, '<SeedSQL>SELECT CODE, NAME FROM CA</SeedSQL>')",
+            Sub(control)
+                S.Dismissing(Function()
+                                 control.tvTables.SelectedNode = control.tvTables.Nodes(0).Nodes(0).Nodes(0)
+                                 control.txSQLstatement.Text = "SELECT CODE, NAME FROM CA ORDER BY NAME"
+                                 control.cmSave.PerformClick()
+                                 Return True
+                             End Function)
+            End Sub)
+
+        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
+        Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
+        Assert.That({seed.SeedSQL, CStr(seed.Customised)}, [Is].EqualTo({"SELECT CODE, NAME FROM CA ORDER BY NAME", "True"}), String.Join(" / ", S.Messages))
+    End Sub
+
+    ''' <summary>
+    ''' The categories control on a form, joined to a session with the second product "ss4" whose
+    ''' catalogue holds the category AR (Receivables) with its table CA (Accounts) and the rows of
+    ''' MoreSql, its tree drawn; then handed to Work.
+    ''' </summary>
+    Private Sub CategoriesControlOnSs4(ByVal MoreSql As String, ByVal Work As Action(Of FentenoCategoriesControl))
         S = LocalSession.LoggedOn("ss4")
         LocalSession.SqlRun(LocalSession.SERVER & ";Database=" & S.DATABASE,
             "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('RECEIVABLES', 'AR', '', 'Group', 1, 'Receivables');" &
             "INSERT INTO lasAG_CatTables (TableCode, TableCodeUser, ParentTableCode, NodeType, DisplayOrder, Description) VALUES ('CA', 'CA', 'RECEIVABLES', 'Table', 1, 'Accounts');" &
-            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('SS4/CA', 'ss4', 'CA', 0, '<SeedSQL>SELECT CODE, NAME FROM CA</SeedSQL>')")
+            MoreSql)
         CommonUIBase.Initialise(S.Client)
         Using form As New Form, control As New FentenoCategoriesControl
             form.Controls.Add(control)
@@ -276,16 +285,10 @@ Public Class CommonUiSessionTests
             control.Initialize(S.Client)
             S.Dismissing(Function()
                              control.DisplayTree()
-                             control.tvTables.SelectedNode = control.tvTables.Nodes(0).Nodes(0).Nodes(0)
-                             control.txSQLstatement.Text = "SELECT CODE, NAME FROM CA ORDER BY NAME"
-                             control.cmSave.PerformClick()
                              Return True
                          End Function)
+            Work(control)
         End Using
-
-        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
-        Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
-        Assert.That({seed.SeedSQL, CStr(seed.Customised)}, [Is].EqualTo({"SELECT CODE, NAME FROM CA ORDER BY NAME", "True"}), String.Join(" / ", S.Messages))
     End Sub
 
     ''' <summary>The product picker lists the engine's products and answers with the one picked.</summary>

@@ -473,14 +473,7 @@ Public Class csDtoCategory
     Private Function _DatabaseOpenRecordSet(ByVal SQLcmd As String, ByRef MyRecordset As IDataReader, ByVal ParamArray Values() As Object) As Boolean
         If MyRecordset IsNot Nothing Then MyRecordset.Close()
         MyRecordset = Nothing
-        Dim Cmd As IDbCommand = Engine.Connection.IDbConnectionObject(Engine.Connection.GetIndexPrimary()).CreateCommand()
-        Cmd.CommandText = SQLcmd
-        For Each Value As Object In Values
-            Dim Parm As IDbDataParameter = Cmd.CreateParameter()
-            Parm.Value = Value
-            Cmd.Parameters.Add(Parm)
-        Next
-        MyRecordset = Cmd.ExecuteReader()
+        MyRecordset = _DatabaseCommand(SQLcmd, Values).ExecuteReader()
         Return False
     End Function
 

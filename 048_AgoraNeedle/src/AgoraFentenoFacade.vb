@@ -353,9 +353,7 @@ Public Partial Class AgoraFentenoFacade
 			If _DebugStop Then Stop
 
 			Dim ex As Exception = Nothing
-			ConnectionOpenRecordSet(Connection, rs, sqlCommand, ex, IsCommitRequired, CursorType, MaxRecords, LockType, CursorLocation, ForceDisconnectedRecordSet)
-
-			Return ex Is Nothing
+			Return ConnectionOpenRecordSet(Connection, rs, sqlCommand, ex, IsCommitRequired, CursorType, MaxRecords, LockType, CursorLocation, ForceDisconnectedRecordSet)
 
 		Catch
 			Return False

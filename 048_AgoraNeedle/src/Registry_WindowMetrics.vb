@@ -87,7 +87,7 @@ Public Class WindowMetrics
     Try
       ' rcNormalPosition holds the restored bounds even while the form is maximised, so saving a
       ' maximised form keeps its normal size.
-      WindowManagement.GetWindowPlacement(f.Handle, oPlacement)
+      PlacementGet(f, oPlacement)
 
       With _Data
         .Top = oPlacement.rcNormalPosition.Top
@@ -99,6 +99,24 @@ Public Class WindowMetrics
     Catch e As Exception
       NeedleMain.Debug.Diagnostic(e.Message)
     End Try
+  End Sub
+
+  ''' <summary>
+  ''' The form's placement from user32; under Mono, which has no user32, its normal (restored)
+  ''' bounds from the form itself.
+  ''' </summary>
+  Private Shared Sub PlacementGet(ByVal f As System.Windows.Forms.Form, ByRef oPlacement As WindowManagement.WINDOWPLACEMENT)
+    If Not oAgora.IsRunningOnMONO Then
+      WindowManagement.GetWindowPlacement(f.Handle, oPlacement)
+      Exit Sub
+    End If
+    Dim Normal As Rectangle = If(f.WindowState = System.Windows.Forms.FormWindowState.Normal, f.Bounds, f.RestoreBounds)
+    With oPlacement.rcNormalPosition
+      .Left = Normal.Left
+      .Top = Normal.Top
+      .Right = Normal.Right
+      .Bottom = Normal.Bottom
+    End With
   End Sub
 
   ''' <summary>
@@ -165,7 +183,7 @@ Public Class WindowMetrics
   Private Sub SynchroniseDataFromStatusForm(ByVal f As System.Windows.Forms.Form)
     Dim oPlacement As WindowManagement.WINDOWPLACEMENT
     Try
-      WindowManagement.GetWindowPlacement(f.Handle, oPlacement)
+      PlacementGet(f, oPlacement)
 
       With _Data
         .Top = oPlacement.rcNormalPosition.Top

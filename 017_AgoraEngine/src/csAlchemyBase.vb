@@ -20,7 +20,7 @@ Partial Public Class csAlchemyBase
     End Structure
 
     Friend Structure LE_ALCHEMY_GUI_GEN_LOOKUP_CUSTOM_STRUCT
-        Dim Value As String
+        Dim Value() As String
     End Structure
 
     Friend Structure LE_ALCHEMY_GUI_GEN_LOOKUP_STRUCT
@@ -37,9 +37,6 @@ Partial Public Class csAlchemyBase
 
     Friend curAlchemyGUI As LE_ALCHEMY_GUI_STRUCT
 
-    Public Function AlchemyConvEnglishCodeToUserLocal(ByVal TableNo As Object, ByVal FieldNo As Object, ByVal Code As String, ByRef Message As String, ByVal ConvAndCheckLink As Object) As Boolean
-        Throw New NotImplementedException("AlchemyConvEnglishCodeToUserLocal: not written yet")
-    End Function
 
     Public Function xif(ByVal Condition As Boolean, ByVal Value1 As Object, ByVal Value2 As Object) As Object
         If Condition Then Return Value1
@@ -59,9 +56,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySessionID(ByVal Dead As Boolean) As String
         Return CStr(xif(Dead, "DEAD-", "")) & Guid.NewGuid.ToString("N").ToUpper
     End Function
-    Public Function AlchemyDisplayFilter(ByRef p1 As Object) As String
-        Throw New NotImplementedException("AlchemyDisplayFilter: not written yet")
-    End Function
     Public Function AlchemyConvPeriodLocal(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyConvPeriodLocal: not written yet")
     End Function
@@ -73,9 +67,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyConnectionPoolAutoRelease() As Object
         Throw New NotImplementedException("AlchemyConnectionPoolAutoRelease: not written yet")
-    End Function
-    Public Function AlchemySqlTableGetName(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemySqlTableGetName: not written yet")
     End Function
     Public Function AlchemySqlSplitStatement(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemySqlSplitStatement: not written yet")
@@ -133,9 +124,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyOutputExtractTypeSegmentGet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentGet: not written yet")
     End Function
-    Public Function AlchemyLookupDescription(ByRef p1 As Object, ByRef p2 As Object) As String
-        Throw New NotImplementedException("AlchemyLookupDescription: not written yet")
-    End Function
     Public Function AlchemyFilterDefaultValuesGet(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String) As Object
         Throw New NotImplementedException("AlchemyFilterDefaultValuesGet: not written yet")
     End Function
@@ -144,12 +132,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyFilterAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object) As Object
         Throw New NotImplementedException("AlchemyFilterAdd: not written yet")
-    End Function
-    Public Function AlchemyFieldManditory(ByRef CodePath As String, ByRef SubTablesAsWellPlease As Boolean) As Boolean
-        Throw New NotImplementedException("AlchemyFieldManditory: not written yet")
-    End Function
-    Public Function AlchemyFieldCalGetFormat(ByVal CodePath As String) As LS_ALCHEMY_FIELD_VARTYPE
-        Throw New NotImplementedException("AlchemyFieldCalGetFormat: not written yet")
     End Function
     Public Function AlchemyConvToLocal(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyConvToLocal: not written yet")
@@ -181,9 +163,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyTransLimitGet(Optional ByVal Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = Nothing) As Integer
         Throw New NotImplementedException("AlchemyTransLimitGet: not written yet")
     End Function
-    Public Function AlchemyTableAccessDenied(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
-        Throw New NotImplementedException("AlchemyTableAccessDenied: not written yet")
-    End Function
     ''' <summary>
     ''' Starts the query engine on the started engine with a clear query; True (failure) while the
     ''' engine itself has not been started.
@@ -193,14 +172,8 @@ Partial Public Class csAlchemyBase
         AlchemyClear(True, True, True)
         Return False
     End Function
-    Public Function AlchemySqlTableExists(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemySqlTableExists: not written yet")
-    End Function
     Public Function AlchemySqlFilterAll(ByRef SQLcmd As String) As Object
         Throw New NotImplementedException("AlchemySqlFilterAll: not written yet")
-    End Function
-    Public Function AlchemySqlFilter(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemySqlFilter: not written yet")
     End Function
     ''' <summary>
     ''' Closes an open result and clears the query, as before the next AlchemyStart.
@@ -275,9 +248,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyProductIsSet() As Boolean
         Throw New NotImplementedException("AlchemyProductIsSet: not written yet")
     End Function
-    Public Function AlchemyProductIsConsoldationPossible(ByVal CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyProductIsConsoldationPossible: not written yet")
-    End Function
     Public Function AlchemyProductIncludeFileDirectory(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyProductIncludeFileDirectory: not written yet")
     End Function
@@ -344,9 +314,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyNumberFormatGetLocal(ByRef Mode As csAlchemyConstants.LS_ALCHEMY_NUM_FORMAT, ByRef DecPlaces As Short) As Object
         Throw New NotImplementedException("AlchemyNumberFormatGetLocal: not written yet")
     End Function
-    Public Function AlchemyLookupAllowsALL(ByRef p1 As Object, ByRef p2 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyLookupAllowsALL: not written yet")
-    End Function
     Public Function AlchemyIsTopRowsPossible() As Boolean
         Throw New NotImplementedException("AlchemyIsTopRowsPossible: not written yet")
     End Function
@@ -365,23 +332,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyHelp(ByRef HelpKey As String) As Object
         Throw New NotImplementedException("AlchemyHelp: not written yet")
     End Function
-    Public Function AlchemyGuiMessage(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyGuiMessage: not written yet")
-    End Function
     Public Function AlchemyGenLookupCusWinSqlGuiSend(ByRef ValueFrom As String, ByRef ValueTo As String) As Boolean
         Throw New NotImplementedException("AlchemyGenLookupCusWinSqlGuiSend: not written yet")
     End Function
     Public Function AlchemyGenLookupCusPartialSetLimit(ByRef Value As Integer) As Object
         Throw New NotImplementedException("AlchemyGenLookupCusPartialSetLimit: not written yet")
-    End Function
-    Public Function AlchemyGenLookupCusMoveNext() As Object
-        Throw New NotImplementedException("AlchemyGenLookupCusMoveNext: not written yet")
-    End Function
-    Public Function AlchemyGenLookupCusFind(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As Object
-        Throw New NotImplementedException("AlchemyGenLookupCusFind: not written yet")
-    End Function
-    Public Function AlchemyGenLookupCusEOF() As Boolean
-        Throw New NotImplementedException("AlchemyGenLookupCusEOF: not written yet")
     End Function
     Public Function AlchemyFilterIsSqlLikeSearch(ByRef FilterValue As String) As Boolean
         Throw New NotImplementedException("AlchemyFilterIsSqlLikeSearch: not written yet")
@@ -398,68 +353,14 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFieldLookupString(ByRef PassValueFrom As String, ByRef PassValueTo As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef MaxLength As Short, ByRef SingleMode As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyFieldLookupString: not written yet")
     End Function
-    Public Function AlchemyFieldLookupSQLFilter(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyFieldLookupSQLFilter: not written yet")
-    End Function
     Public Function AlchemyFieldLookupPeriodBasic(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupPeriodBasic: not written yet")
     End Function
     Public Function AlchemyFieldLookupNumber(ByRef PassValueFrom As String, ByRef PassValueTo As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef MaxLength As Short, ByRef SingleMode As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyFieldLookupNumber: not written yet")
     End Function
-    Public Function AlchemyFieldIsRequiredInOutputAll(ByVal CodePath As String, ByVal LevelCutOff As Int16) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsRequiredInOutputAll: not written yet")
-    End Function
-    Public Function AlchemyFieldIsRelativePeriodFilter(ByVal CodePath As String, ByVal ValueFrom As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsRelativePeriodFilter: not written yet")
-    End Function
-    Public Function AlchemyFieldIsPlaceHolder(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsPlaceHolder: not written yet")
-    End Function
-    Public Function AlchemyFieldIsJoinLookup(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsJoinLookup: not written yet")
-    End Function
-    Public Function AlchemyFieldIsGroup(ByVal CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsGroup: not written yet")
-    End Function
-    Public Function AlchemyFieldIsFilterOnceOnly(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIsFilterOnceOnly: not written yet")
-    End Function
-    Public Function AlchemyFieldIHasLookup(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldIHasLookup: not written yet")
-    End Function
-    Public Function AlchemyFieldHasFixedLookup(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldHasFixedLookup: not written yet")
-    End Function
     Public Function AlchemyFieldExtendedOptionsDisplayGet(ByVal ExtendedOptions As String, ByVal Category As Integer) As String
         Throw New NotImplementedException("AlchemyFieldExtendedOptionsDisplayGet: not written yet")
-    End Function
-    Public Function AlchemyFieldDescriptionExtendedFromCodePath(ByVal CodePath As String) As String
-        Throw New NotImplementedException("AlchemyFieldDescriptionExtendedFromCodePath: not written yet")
-    End Function
-    Public Function AlchemyFieldDescription(ByRef p1 As Object, ByRef p2 As Object) As String
-        Throw New NotImplementedException("AlchemyFieldDescription: not written yet")
-    End Function
-    Public Function AlchemyFieldCodePathNo(ByRef FrontEndCodePathKey As String) As Int16
-        Throw New NotImplementedException("AlchemyFieldCodePathNo: not written yet")
-    End Function
-    Public Function AlchemyFieldCodeCheckPartialTreeMode(ByVal CodePath As String, ByRef TreeView1 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyFieldCodeCheckPartialTreeMode: not written yet")
-    End Function
-    Public Function AlchemyFieldCalWindow(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldCalWindow: not written yet")
-    End Function
-    Public Function AlchemyFieldCalGetFormula(ByRef CodePath As String) As String
-        Throw New NotImplementedException("AlchemyFieldCalGetFormula: not written yet")
-    End Function
-    Public Function AlchemyFieldCalGetDescription(ByRef CodePath As String) As String
-        Throw New NotImplementedException("AlchemyFieldCalGetDescription: not written yet")
-    End Function
-    Public Function AlchemyFieldCalGetAllowFilter(ByRef CodePath As String) As Boolean
-        Throw New NotImplementedException("AlchemyFieldCalGetAllowFilter: not written yet")
-    End Function
-    Public Function AlchemyFieldCalCreateFormula(ByRef Description As String, ByRef Formula As String, ByRef DataVarType As LS_ALCHEMY_FIELD_VARTYPE, Optional ByRef AllowFiltering As Boolean = Nothing) As String
-        Throw New NotImplementedException("AlchemyFieldCalCreateFormula: not written yet")
     End Function
     Public Function AlchemyExtractTypeDescriptionGet(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyExtractTypeDescriptionGet: not written yet")
@@ -485,9 +386,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyControlTagsProductControlTagsSql(ByRef p1 As Object) As Boolean
         Throw New NotImplementedException("AlchemyControlTagsProductControlTagsSql: not written yet")
     End Function
-    Public Function AlchemyControlTagsFuncSum(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyControlTagsFuncSum: not written yet")
-    End Function
     Public Function AlchemyControlTagsFind(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyControlTagsFind: not written yet")
     End Function
@@ -505,15 +403,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyConnectionPoolActiveConnectionString(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyConnectionPoolActiveConnectionString: not written yet")
-    End Function
-    Public Function AlchemyBaseKeyGetIndex(ByRef FrontEndCodePathKey As String) As Int16
-        Throw New NotImplementedException("AlchemyBaseKeyGetIndex: not written yet")
-    End Function
-    Public Function AlchemyBaseKeyGetExtractType(ByRef FrontEndCodePathKey As String) As LS_ALCHEMY_EXTRACT_MODE
-        Throw New NotImplementedException("AlchemyBaseKeyGetExtractType: not written yet")
-    End Function
-    Public Function AlchemyBaseKeyGet(ByRef FrontEndCodePathKey As String) As String
-        Throw New NotImplementedException("AlchemyBaseKeyGet: not written yet")
     End Function
     Public Function AlchemyANSItoOEM(ByVal AnsiStr As String) As String
         Throw New NotImplementedException("AlchemyANSItoOEM: not written yet")

@@ -127,6 +127,7 @@ Partial Public Class csAlchemyBase
             For t As Integer = 1 To Tables.Count
                 Item.Table(t) = Tables(t - 1)
             Next
+            AlchemyProductLoadDictionary(ConIndex, Item)
             curAlchemyDef.ProductCount += 1S
             ReDim Preserve curAlchemyDef.Product(curAlchemyDef.ProductCount)
             curAlchemyDef.Product(curAlchemyDef.ProductCount) = Item

@@ -125,6 +125,12 @@ Public Class GatewayFieldTests
             Assert.That({.IsRequiredInOutputAll("SA_ORDER.QTY", 1), .IsRequiredInOutputAll("SA_ORDER.QTY", 0)}, [Is].EqualTo({True, False}))
             Assert.That({.IsPlaceHolder("SA_ORDER.UE_###"), .IsPlaceHolder("SA_ORDER.QTY")}, [Is].EqualTo({True, False}))
             Assert.That({.IsGroup("SA_ORDER.QTY"), .IsJoinLookup("SA_ORDER.REGION"), .Manditory("SA_ORDER.QTY", True)}, [Is].EqualTo({False, False, False}))
+            Assert.That({.IsRelativePeriod("SA_ORDER.ORDER_DATE", "#(-3)"), .IsRelativePeriod("SA_ORDER.ORDER_DATE", "1month(-3),1.5years(#)"),
+                         .IsRelativePeriod("SA_ORDER.ORDER_DATE", "2024-01-31"), .IsRelativePeriod("SA_ORDER.QTY", "#")}, [Is].EqualTo({True, True, False, False}))
+            ' In partial tree mode only the tree's own fields pass the check (True is the failure).
+            Dim Tree As New Windows.Forms.TreeView
+            Tree.Nodes.Add("SA_ORDER.QTY", "Qty")
+            Assert.That({.CodeCheckPartialTreeMode("SA_ORDER.QTY", Tree), .CodeCheckPartialTreeMode("SA_ORDER.PRICE", Tree), .CodeCheckPartialTreeMode("SA_ORDER.PRICE", Nothing)}, [Is].EqualTo({False, True, False}))
         End With
     End Sub
 

@@ -46,9 +46,6 @@ Partial Public Class csAlchemyBase
         Return Value2
     End Function
 
-    Public Function AlchemyControlTagsResolveAll(ByRef Buffer As String) As Object
-        Throw New NotImplementedException("AlchemyControlTagsResolveAll: not written yet")
-    End Function
     Public Function AlchemyControlTagsGetBetween(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyControlTagsGetBetween: not written yet")
     End Function
@@ -65,23 +62,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConvPeriodLocal(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyConvPeriodLocal: not written yet")
     End Function
-    Public Function AlchemyConnectionPoolObjectCurrent(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolObjectCurrent: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolGetDetails(Optional ByVal ConnectionID As Short = Nothing) As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolGetDetails: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolAutoRelease() As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolAutoRelease: not written yet")
-    End Function
     Public Function AlchemySqlTableGetName(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemySqlTableGetName: not written yet")
     End Function
     Public Function AlchemySqlSplitStatement(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemySqlSplitStatement: not written yet")
-    End Function
-    Public Function AlchemySqlFilterSpecialTags(ByRef Buffer As String) As Object
-        Throw New NotImplementedException("AlchemySqlFilterSpecialTags: not written yet")
     End Function
     ''' <summary>
     ''' Sets the session state again for every product with a session override script; True when
@@ -100,23 +85,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConvToEnglish(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyConvToEnglish: not written yet")
     End Function
-    Public Function AlchemyConnectionPoolIndexSet(ByVal ConnectionID As Short, Optional ByRef AutoRelease As Boolean = Nothing) As Boolean
-        Throw New NotImplementedException("AlchemyConnectionPoolIndexSet: not written yet")
-    End Function
-    Public Function AlchemySqlFilterPlatformTags(ByRef Buffer As String) As Object
-        Throw New NotImplementedException("AlchemySqlFilterPlatformTags: not written yet")
-    End Function
-    Public Function AlchemySqlFilterExceptions(ByRef Buffer As String) As Object
-        Throw New NotImplementedException("AlchemySqlFilterExceptions: not written yet")
-    End Function
     Public Function AlchemyQueryBufferGet(ByRef Buffer As String, ByRef NoCrLfFormat As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyQueryBufferGet: not written yet")
     End Function
     Public Function AlchemyProductTransMes(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As String
         Throw New NotImplementedException("AlchemyProductTransMes: not written yet")
-    End Function
-    Public Function AlchemyProductIncludeFile(ByRef Directory As String, ByRef ProductName As String, ByRef Buffer As String) As Boolean
-        Throw New NotImplementedException("AlchemyProductIncludeFile: not written yet")
     End Function
     Public Function AlchemyProductConvertOEMtoANSI() As Boolean
         Throw New NotImplementedException("AlchemyProductConvertOEMtoANSI: not written yet")
@@ -154,18 +127,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConvToLocal(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyConvToLocal: not written yet")
     End Function
-    Public Function AlchemyConvFindIndex(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvFindIndex: not written yet")
-    End Function
-    Public Function AlchemyConvDatabaseCodeFromUserLocal(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyConvDatabaseCodeFromUserLocal: not written yet")
-    End Function
-    Public Function AlchemyConvDatabaseCodeEnglish(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyConvDatabaseCodeEnglish: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolActiveID(Optional ByRef p1 As Object = Nothing) As Short
-        Throw New NotImplementedException("AlchemyConnectionPoolActiveID: not written yet")
-    End Function
     Public Function AlchemyUserKilled() As Boolean
         Throw New NotImplementedException("AlchemyUserKilled: not written yet")
     End Function
@@ -195,9 +156,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemySqlTableExists(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemySqlTableExists: not written yet")
-    End Function
-    Public Function AlchemySqlFilterAll(ByRef SQLcmd As String) As Object
-        Throw New NotImplementedException("AlchemySqlFilterAll: not written yet")
     End Function
     Public Function AlchemySqlFilter(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemySqlFilter: not written yet")
@@ -245,41 +203,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyProductSetFirstAvailable() As Boolean
         Throw New NotImplementedException("AlchemyProductSetFirstAvailable: not written yet")
     End Function
-    Public Function AlchemyProductSessionStatesSet(ByRef Buffer As String) As Boolean
-        Throw New NotImplementedException("AlchemyProductSessionStatesSet: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableTreeAdd(ByRef TableInternalCode As String, ByRef Description As String, ByRef FilterGroup As String, Optional ByRef AdjustLevelUp As Short = Nothing) As Boolean
-        Throw New NotImplementedException("AlchemyProductModifyTableTreeAdd: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableStart() As Object
-        Throw New NotImplementedException("AlchemyProductModifyTableStart: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableHierachyInsertAtSet(ByRef Value As String) As Object
-        Throw New NotImplementedException("AlchemyProductModifyTableHierachyInsertAtSet: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableFieldInsert(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object, ByRef p8 As Object, ByRef p9 As Object, ByRef p10 As Object, ByRef p11 As Object, ByRef p12 As Object, ByRef p13 As Object, ByRef p14 As Object, ByRef p15 As Object, ByRef p16 As Object, ByRef p17 As Object, ByRef p18 As Object, ByRef p19 As Object) As String
-        Throw New NotImplementedException("AlchemyProductModifyTableFieldInsert: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableFieldAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object, ByRef p8 As Object, ByRef p9 As Object, ByRef p10 As Object, ByRef p11 As Object, ByRef p12 As Object, ByRef p13 As Object, ByRef p14 As Object, ByRef p15 As Object, ByRef p16 As Object, ByRef p17 As Object) As String
-        Throw New NotImplementedException("AlchemyProductModifyTableFieldAdd: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableExecute(Optional ByRef NoFieldPresentMode As Boolean = Nothing) As Boolean
-        Throw New NotImplementedException("AlchemyProductModifyTableExecute: not written yet")
-    End Function
-    Public Function AlchemyProductModifyTableAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object, ByRef p8 As Object, ByRef p9 As Object, ByRef p10 As Object, ByRef p11 As Object, ByRef p12 As Object, ByRef p13 As Object, ByRef p14 As Object, ByRef p15 As Object) As String
-        Throw New NotImplementedException("AlchemyProductModifyTableAdd: not written yet")
-    End Function
-    Public Function AlchemyProductModifyReSync() As Object
-        Throw New NotImplementedException("AlchemyProductModifyReSync: not written yet")
-    End Function
     Public Function AlchemyProductIsSet() As Boolean
         Throw New NotImplementedException("AlchemyProductIsSet: not written yet")
     End Function
     Public Function AlchemyProductIsConsoldationPossible(ByVal CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyProductIsConsoldationPossible: not written yet")
-    End Function
-    Public Function AlchemyProductIncludeFileDirectory(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyProductIncludeFileDirectory: not written yet")
     End Function
     Public Function AlchemyProductIconFileName(Optional ByRef Index As Short = Nothing) As String
         Throw New NotImplementedException("AlchemyProductIconFileName: not written yet")
@@ -482,29 +410,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConvPeriodSmart(ByRef PeriodValue As String, ByRef YearPeriod As Integer) As Boolean
         Throw New NotImplementedException("AlchemyConvPeriodSmart: not written yet")
     End Function
-    Public Function AlchemyControlTagsProductControlTagsSql(ByRef p1 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyControlTagsProductControlTagsSql: not written yet")
-    End Function
     Public Function AlchemyControlTagsFuncSum(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyControlTagsFuncSum: not written yet")
-    End Function
-    Public Function AlchemyControlTagsFind(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyControlTagsFind: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolOff() As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolOff: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolDelete(ByVal ConnectionID As Short) As Boolean
-        Throw New NotImplementedException("AlchemyConnectionPoolDelete: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolAdd(ByVal Provider As String, ByVal ConnectionString As String, Optional ByRef Engine As csEngineConstants.LS_CONNECTION = Nothing, Optional ByRef TimeOut As Integer = Nothing) As Short
-        Throw New NotImplementedException("AlchemyConnectionPoolAdd: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolActiveEngine(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolActiveEngine: not written yet")
-    End Function
-    Public Function AlchemyConnectionPoolActiveConnectionString(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyConnectionPoolActiveConnectionString: not written yet")
     End Function
     Public Function AlchemyBaseKeyGetIndex(ByRef FrontEndCodePathKey As String) As Int16
         Throw New NotImplementedException("AlchemyBaseKeyGetIndex: not written yet")

@@ -825,7 +825,7 @@ Errs:
     ''' Nothing after any failure.
     ''' </summary>
     Public Function ConnectionPoolObjectGet(ByVal ConnectionID As Short, ByRef ConObject As Object) As Boolean
-        Dim Conn As System.Data.IDbConnection
+        Dim Conn As csConnectionDetails
 
         Try
             ConObject = Nothing
@@ -843,7 +843,7 @@ Errs:
     ''' Returns Nothing on failure after showing a warning.
     ''' </summary>
     Public Function ConnectionPoolObjectGet2(ByVal ConnectionID As Short) As csCompatibleComAdoDbConnection
-        Dim Conn As System.Data.IDbConnection
+        Dim Conn As csConnectionDetails
 
         Try
             Conn = AlchemyBase.AlchemyConnectionPoolGetDetails(ConnectionID)
@@ -892,7 +892,7 @@ Errs:
     ''' </summary>
     Public Function ConnectionExecute(ByVal SQLcmd As String, Optional ByRef CommitRequired As Boolean = False, Optional ByRef Options As Integer = -1) As Integer
         If AlchemyBase.AlchemyConnectionPoolActive() Then
-            AlchemyBase.Engine.Connection.ExecuteIDbCommand(CShort(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND)), SQLcmd, False, True)
+            AlchemyBase.Engine.Connection.ExecuteIDbCommandWithObject(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND), SQLcmd, CommitRequired)
             AlchemyBase.AlchemyConnectionPoolAutoRelease()
         Else
             AlchemyBase.Engine.Connection.ExecuteIDbCommand(AlchemyBase.AlchemyConnectionIndex, SQLcmd, False, True)
@@ -905,7 +905,7 @@ Errs:
     ''' </summary>
     Public Function ConnectionGetObject() As csCompatibleComAdoDbConnection
         Try
-            Dim ConnAdoNet As System.Data.IDbConnection = AlchemyBase.AlchemyConnectionPoolGetDetails(-1)
+            Dim ConnAdoNet As csConnectionDetails = AlchemyBase.AlchemyConnectionPoolGetDetails(-1)
             Dim NewConnection As New csCompatibleComAdoDbConnection(ConnAdoNet)
             Return NewConnection
         Catch Excep As Exception

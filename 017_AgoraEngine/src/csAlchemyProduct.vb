@@ -539,7 +539,7 @@ L0:
         If AlchemyBase.AlchemyConnectionPoolActive Then
             ' Mirrors ConnectionOpenRecordSet. The pool's current command entry is used and
             ' then released, and otherwise the product's connection index is used.
-            AlchemyBase.Engine.Connection.ExecuteIDbCommand(CType(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND), Short), SQLcmd, False, True)
+            AlchemyBase.Engine.Connection.ExecuteIDbCommandWithObject(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND), SQLcmd)
             AlchemyBase.AlchemyConnectionPoolAutoRelease()
         Else
             AlchemyBase.Engine.Connection.ExecuteIDbCommand(AlchemyBase.AlchemyConnectionIndex(), SQLcmd)

@@ -509,8 +509,16 @@ Partial Public Class csDtoProduct
         Return Alchemy.ControlTags.ConnectionPoolActive()
     End Function
 
+    ''' <summary>
+    ''' Runs a control-tag section (the engine's AlchemyControlTagsProductControlTagsSql) on the
+    ''' current product, else on the product of the primary connection. True when it ran without
+    ''' a failure.
+    ''' </summary>
     Public Function ControlTagSectionExecute(ByVal Buffer As String) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        With Alchemy.AlchemyBase
+            If .AlchemyProductCodeIndexCheck() AndAlso .AlchemyProductFind(Engine.EngineBase.curcon.Item(Engine.EngineBase.curcon.PrimaryIndex).ProductCode, True) Then Return False
+            Return Not .AlchemyControlTagsProductControlTagsSql(Buffer)
+        End With
     End Function
 
     Public Function DirectoryImageGet(ByRef Item As csDtoProductDirectoryItem) As Boolean

@@ -319,7 +319,7 @@ Errs:
                     ControlTag = Mid$(Buffer, Index, (CloseIndex - Index + 1))
 
                     ' Mid from position Len("{Tag#") = 5 drops "{Tag" but keeps the closing
-                    ' brace, so "{TagAB}" is looked up as "AB}".
+                    ' brace ("{TagAB}" gives "AB}"); Find's last argument (True) drops it.
                     NewValue = AlchemyBase.AlchemyControlTagsFind(Mid$(ControlTag, Len("{Tag#")), "", False, True)
                     Buffer = Replace(Buffer, ControlTag, NewValue)
                 End If

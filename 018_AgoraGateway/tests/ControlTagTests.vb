@@ -63,12 +63,14 @@ Public Class ControlTagTests
                        Return If(IsDBNull(Value) OrElse Value Is Nothing, "", CStr(Value))
                    End Function
         Dim Own = Read("SELECT CONNECTION_ID()")
+        S.Client.Fenteno.Product.ConnectionExecute("SET @own = 3")
+        Assert.That(Read("SELECT @own"), [Is].EqualTo("3"))
 
         Dim Id = Tags.ConnectionPoolAdd("", "")
         Assert.That(Id, [Is].GreaterThan(0S), Warnings)
         Assert.That(Tags.ConnectionPoolIndexSet(Id, False), [Is].False)
         Assert.That(Tags.ConnectionPoolActiveID(), [Is].EqualTo(Id))
-        Tags.ConnectionExecute("SET @pooled = 7")
+        S.Client.Fenteno.Product.ConnectionExecute("SET @pooled = 7")
         Assert.That(Read("SELECT CONNECTION_ID()"), [Is].Not.EqualTo(Own))
         Assert.That(Read("SELECT @pooled"), [Is].EqualTo("7"))
         Assert.That(S.Client.Fenteno.Product.ConnectionPoolsActive(), [Is].True)

@@ -378,7 +378,7 @@ Errs:
                 If mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).LogonDone Then
                     If mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Count <> mdAlchemyThreadShared.curAlchemyDef.ProductCount Then
                         AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & "-User", AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user session product count mismatch " & CodeHold2)
-                    ElseIf Not mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code = mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code Then
+                    ElseIf Not UCase(mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code) = UCase(mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code) Then
                         AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & "-User", AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user control tag and global fenteno definition indexes do not match" & CodeHold2)
                     Else
                         With mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).ControlTags
@@ -538,7 +538,7 @@ GlobalSearchDone:
             ' product list, so the two lists must line up entry for entry. If the counts or
             ' the codes differ, the user list is skipped and the search falls through to
             ' overrides and global tags.
-            If Not mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code = mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code Then
+            If Not UCase(mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code) = UCase(mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code) Then
                 AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user control tag and global fenteno definition indexes do not match" & KeyHold2)
                 GoTo ExitPoint
             End If

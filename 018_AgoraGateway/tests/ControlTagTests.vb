@@ -36,6 +36,8 @@ Public Class ControlTagTests
                       "SELECT COUNT(*) AS REGIONCOUNT FROM SA_CUSTOMER WHERE REGION = '{TagREGION}'"
         Assert.That(S.Client.Fenteno.Product.ControlTagSectionExecute(Section), [Is].True, Warnings)
         Assert.That({TagValue("TOPNAME"), TagValue("REGION"), TagValue("REGIONCOUNT")}, [Is].EqualTo({"Alder Trading", "NORTH", "2"}))
+        ' The user session's products (codes in capitals) line up with the definition's.
+        Assert.That(Warnings, Does.Not.Contain("do not match"))
 
         Assert.That(Tags.SessionStateSet("SELECT 'SOUTH' AS REGION"), [Is].False, Warnings)
         Assert.That(TagValue("region"), [Is].EqualTo("SOUTH"))

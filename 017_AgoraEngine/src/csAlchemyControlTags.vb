@@ -319,7 +319,7 @@ Errs:
                     ControlTag = Mid$(Buffer, Index, (CloseIndex - Index + 1))
 
                     ' Mid from position Len("{Tag#") = 5 drops "{Tag" but keeps the closing
-                    ' brace, so "{TagAB}" is looked up as "AB}".
+                    ' brace ("{TagAB}" gives "AB}"); Find's last argument (True) drops it.
                     NewValue = AlchemyBase.AlchemyControlTagsFind(Mid$(ControlTag, Len("{Tag#")), "", False, True)
                     Buffer = Replace(Buffer, ControlTag, NewValue)
                 End If
@@ -378,7 +378,7 @@ Errs:
                 If mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).LogonDone Then
                     If mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Count <> mdAlchemyThreadShared.curAlchemyDef.ProductCount Then
                         AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & "-User", AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user session product count mismatch " & CodeHold2)
-                    ElseIf Not mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code = mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code Then
+                    ElseIf Not UCase(mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code) = UCase(mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code) Then
                         AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & "-User", AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user control tag and global fenteno definition indexes do not match" & CodeHold2)
                     Else
                         With mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).ControlTags
@@ -538,7 +538,7 @@ GlobalSearchDone:
             ' product list, so the two lists must line up entry for entry. If the counts or
             ' the codes differ, the user list is skipped and the search falls through to
             ' overrides and global tags.
-            If Not mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code = mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code Then
+            If Not UCase(mdAlchemyThreadShared.curUserSession.Item(AlchemyBase.gUserSessionCurrent).Product.Item(AlchemyBase.gProductCurrent).Code) = UCase(mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Code) Then
                 AlchemyBase.Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, AlchemyBase.AlchemyProductDescription & vbLf & "Internal error user control tag and global fenteno definition indexes do not match" & KeyHold2)
                 GoTo ExitPoint
             End If
@@ -825,7 +825,7 @@ Errs:
     ''' Nothing after any failure.
     ''' </summary>
     Public Function ConnectionPoolObjectGet(ByVal ConnectionID As Short, ByRef ConObject As Object) As Boolean
-        Dim Conn As System.Data.IDbConnection
+        Dim Conn As csConnectionDetails
 
         Try
             ConObject = Nothing
@@ -843,7 +843,7 @@ Errs:
     ''' Returns Nothing on failure after showing a warning.
     ''' </summary>
     Public Function ConnectionPoolObjectGet2(ByVal ConnectionID As Short) As csCompatibleComAdoDbConnection
-        Dim Conn As System.Data.IDbConnection
+        Dim Conn As csConnectionDetails
 
         Try
             Conn = AlchemyBase.AlchemyConnectionPoolGetDetails(ConnectionID)
@@ -892,7 +892,7 @@ Errs:
     ''' </summary>
     Public Function ConnectionExecute(ByVal SQLcmd As String, Optional ByRef CommitRequired As Boolean = False, Optional ByRef Options As Integer = -1) As Integer
         If AlchemyBase.AlchemyConnectionPoolActive() Then
-            AlchemyBase.Engine.Connection.ExecuteIDbCommand(CShort(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND)), SQLcmd, False, True)
+            AlchemyBase.Engine.Connection.ExecuteIDbCommandWithObject(AlchemyBase.AlchemyConnectionPoolObjectCurrent(-1, csAlchemyBase.LS_CONNECTION_POOL_OBJECT.IS_ADO_NET_COMMAND), SQLcmd, CommitRequired)
             AlchemyBase.AlchemyConnectionPoolAutoRelease()
         Else
             AlchemyBase.Engine.Connection.ExecuteIDbCommand(AlchemyBase.AlchemyConnectionIndex, SQLcmd, False, True)
@@ -905,7 +905,7 @@ Errs:
     ''' </summary>
     Public Function ConnectionGetObject() As csCompatibleComAdoDbConnection
         Try
-            Dim ConnAdoNet As System.Data.IDbConnection = AlchemyBase.AlchemyConnectionPoolGetDetails(-1)
+            Dim ConnAdoNet As csConnectionDetails = AlchemyBase.AlchemyConnectionPoolGetDetails(-1)
             Dim NewConnection As New csCompatibleComAdoDbConnection(ConnAdoNet)
             Return NewConnection
         Catch Excep As Exception

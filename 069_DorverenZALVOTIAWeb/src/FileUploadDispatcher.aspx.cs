@@ -1,7 +1,11 @@
 using System;
 using System.IO;
+using System.Security.Principal;
 using System.Text;
 using System.Web;
+using Dorveren.ZALVOTIA.SharePoint.Publish;
+using Dorveren.ZALVOTIA.Web.Handlers;
+using Dorveren.ZALVOTIA.Web.Models;
 using Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile;
 using LansaRio.Common.Util.Logging;
 
@@ -17,7 +21,8 @@ namespace Dorveren.ZALVOTIA.Web {
 		protected void Page_Load(object sender, EventArgs e) {
 			try {
 				HttpFileCollection files = Request.Files;
-				string fileName = Path.GetFileName(Request["ReportFileName"]);
+				string reportFileName = Request["ReportFileName"];
+				string fileName = Path.GetFileName(reportFileName);
 				s_log.Debug("Received report file name to store: " + fileName);
 				HttpPostedFile content = Request.Files[0];
 				Stream stream = content.InputStream;
@@ -31,8 +36,30 @@ namespace Dorveren.ZALVOTIA.Web {
 				_guid = mgr.StoreReportFileIntoLocal(contentBytes, fileName);
 				s_log.Debug("Store file on local disk successfully, guid: " + _guid);
 				_success = "true";
+				Session[HandlerBase.ITEM_SESSION_KEY] = GetSourceItem(reportFileName, fileName);
 			} catch (Exception ex) {
 				s_log.Error("Failed to upload file", ex);
+			}
+		}
+
+		/// <summary>
+		/// The report's item in SharePoint, when the name it is sent under is its address there, with the
+		/// versioning of its library: the source that a live report is published over and whose version
+		/// CheckSourceVersion answers. A report from elsewhere has none.
+		/// </summary>
+		private SharePointListItem GetSourceItem(string url, string fileName) {
+			SharePointListItem item = new SharePointListItem { FileName = fileName, Url = url };
+			try {
+				WindowsImpersonationContext context = ((WindowsIdentity) User.Identity).Impersonate();
+				try {
+					item.VersionType = new PublishHelper().RetrieveVersionType(url.Substring(0, url.LastIndexOf('/') + 1));
+				} finally {
+					context.Undo();
+				}
+				return item;
+			} catch (Exception ex) {
+				s_log.Debug("The report file is not in SharePoint: " + url + " (" + ex.Message + ")");
+				return null;
 			}
 		}
 	}

@@ -80,7 +80,7 @@ namespace Dorveren.ZALVOTIA.Web.Tests
             foreach (string file in Directory.GetFiles(source))
             {
                 string ext = Path.GetExtension(file).ToLowerInvariant();
-                if (ext == ".config" || ext == ".aspx" || ext == ".asax" || ext == ".asmx" || ext == ".dll" || ext == ".exe")
+                if (ext == ".config" || ext == ".aspx" || ext == ".asax" || ext == ".asmx" || ext == ".dll" || ext == ".exe" || ext == ".xla")
                     File.Copy(file, Path.Combine(target, Path.GetFileName(file)));
             }
             foreach (string dir in new[] { "bin", "_vti_bin" })

@@ -14,7 +14,7 @@ namespace Dorveren.ZALVOTIA.Web.Tests
     /// ICE engine stand-in (stubs/LsAgEx10p1) and a SharePoint stand-in (stubs/SharePointServices).
     /// </summary>
     [TestFixture]
-    public class ZalvotiaWebTests
+    public partial class ZalvotiaWebTests
     {
         private const string USER = "alice";
         private const string PASSWORD = "secret";

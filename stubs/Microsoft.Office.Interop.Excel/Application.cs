@@ -1,8 +1,10 @@
 // Stand-in for Excel's Application object (Microsoft.Office.Interop.Excel). Excel itself is not rebuilt.
-// Run calls a macro that the host program has loaded into this stand-in, as Excel runs a macro of an
-// open workbook or add-in (.xla); a macro that is not loaded fails as it does in Excel.
+// Run calls a macro that the host program has loaded into this stand-in, or one of an add-in workbook
+// (.xla) that was opened and has a stand-in of its own, as Excel runs a macro of an open workbook or
+// add-in; a macro that is not loaded fails as it does in Excel.
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Reflection;
 using System.Runtime.InteropServices;
 
@@ -46,7 +48,33 @@ namespace Microsoft.Office.Interop.Excel
 
         public ApplicationClass()
         {
+            _workbooks = new Workbooks(this);
             Started?.Invoke(this);
+        }
+
+        /// <summary>
+        /// Stand-in only: the stand-in reads no add-in (.xla, .xlam) files, so an add-in workbook that is
+        /// opened is played by the assembly of its name from the program's folder (LsAgXLB.xla by
+        /// LsAgXLB.dll): each IAddInWorkbook class there is made for the opened workbook, and its macros
+        /// are run as Excel runs an add-in's: as "'LsAgXLB.xla'!Name", "LsAgXLB.xla!Name", "LsAgXLB.Name"
+        /// (the add-in's project) or "Name". An add-in with no such assembly has no macros here.
+        /// </summary>
+        internal void LoadAddIn(Workbook book)
+        {
+            string extension = Path.GetExtension(book.Name);
+            if (!string.Equals(extension, ".xla", StringComparison.OrdinalIgnoreCase) && !string.Equals(extension, ".xlam", StringComparison.OrdinalIgnoreCase))
+                return;
+            string project = Path.GetFileNameWithoutExtension(book.Name);
+            Assembly assembly;
+            try { assembly = Assembly.Load(project); }
+            catch (FileNotFoundException) { return; }
+            foreach (Type type in assembly.GetExportedTypes())
+            {
+                if (type.IsAbstract || !typeof(IAddInWorkbook).IsAssignableFrom(type)) continue;
+                foreach (KeyValuePair<string, Func<object[], object>> macro in ((IAddInWorkbook)Activator.CreateInstance(type)).Open(this, book))
+                    foreach (string name in new[] { "'" + book.Name + "'!" + macro.Key, book.Name + "!" + macro.Key, project + "." + macro.Key, macro.Key })
+                        Macros[name] = macro.Value;
+            }
         }
 
         public object Run([Optional] object Macro,
@@ -71,5 +99,15 @@ namespace Microsoft.Office.Interop.Excel
                 throw new COMException("Cannot run the macro '" + name + "'. The macro may not be available in this workbook or all macros may be disabled.", CannotRunMacro);
             return body(args);
         }
+    }
+
+    /// <summary>
+    /// Stand-in only: the macros of an add-in workbook, which the stand-in can't read from its file
+    /// (see ApplicationClass.LoadAddIn).
+    /// </summary>
+    public interface IAddInWorkbook
+    {
+        /// <summary>The add-in's macros by name, for the Excel that opened the add-in's workbook.</summary>
+        IDictionary<string, Func<object[], object>> Open(ApplicationClass excel, Workbook book);
     }
 }

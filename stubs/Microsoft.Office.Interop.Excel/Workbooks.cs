@@ -46,7 +46,7 @@ namespace Microsoft.Office.Interop.Excel
     [ProgId("Excel.Application")]
     public partial class ApplicationClass
     {
-        private readonly Workbooks _workbooks = new Workbooks();
+        private readonly Workbooks _workbooks;
 
         public Workbooks Workbooks { get { return _workbooks; } }
         public bool DisplayAlerts { get; set; } = true;
@@ -67,6 +67,9 @@ namespace Microsoft.Office.Interop.Excel
     public class Workbooks : IEnumerable
     {
         private readonly List<Workbook> _books = new List<Workbook>();
+        private readonly ApplicationClass _excel;
+
+        internal Workbooks(ApplicationClass excel) { _excel = excel; }
 
         /// <summary>Opens a workbook file; a file that does not exist fails as it does in Excel.</summary>
         public Workbook Open(string Filename, [Optional] object UpdateLinks, [Optional] object ReadOnly, [Optional] object Format,
@@ -79,6 +82,7 @@ namespace Microsoft.Office.Interop.Excel
             Workbook book = new WorkbookClass(Filename, this);
             _books.Add(book);
             Active = book;
+            _excel.LoadAddIn(book);
             return book;
         }
 

@@ -25,6 +25,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.ExcelPlugin {
             try {
                 s_log.Debug("Open file {0}", excelFileName);
                 book = books.Open(excelFileName);
+                ExcelFileHelper.LoadPlugIn(ExcelFileHelper.PlugInFile, xl, books);
                 // User validation runs before any sheet is read, so a rejected user yields no
                 // worksheet list.
                 new ExcelMacroExecutor().ValidateUser(user, password, xl, books, book);

@@ -51,6 +51,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.ExcelPlugin {
             _Workbook book = null;
             try {
                 ExcelFileHelper.Initialise(ref xl, ref books, ref book, excelFileName);
+                ExcelFileHelper.LoadPlugIn(ExcelFileHelper.PlugInFile, xl, books);
                 ValidateUser(option.VisionUser, option.VisionPassword, xl, books, book);
                 if (option.ExecuteFlag == ExcelExecuteFlag.Workbook) {
                     s_log.Debug("Recalculate the workbook {0}...", book.Name);

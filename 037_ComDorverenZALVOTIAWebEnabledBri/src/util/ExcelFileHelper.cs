@@ -1,4 +1,5 @@
 using System;
+using System.Configuration;
 using LansaRio.Common.Util.Logging;
 using Microsoft.Office.Interop.Excel;
 using System.IO;
@@ -28,6 +29,15 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.util
             oBooks = oExcel.Workbooks;
             s_log.Debug("Opening the excel file {0}...", excelFileName);
             oBook = oBooks.Open(excelFileName, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value);
+        }
+
+        /// <summary>
+        /// The Vision add-in (LsAgXLB.xla) whose macros the jobs run: the host's appSettings key
+        /// "ExcelFileHelper.PlugInFile", a path from the program's folder.
+        /// </summary>
+        internal static string PlugInFile
+        {
+            get { return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings["ExcelFileHelper.PlugInFile"]); }
         }
 
         internal static void LoadPlugIn(string xlaFile, Microsoft.Office.Interop.Excel.Application oExcel, Microsoft.Office.Interop.Excel.Workbooks oBooks)

@@ -43,9 +43,9 @@ namespace Dorveren.ZALVOTIA.Web {
 		}
 
 		/// <summary>
-		/// The report's item in SharePoint, when the name it is sent under is its address there, with the
-		/// versioning of its library: the source that a live report is published over and whose version
-		/// CheckSourceVersion answers. A report from elsewhere has none.
+		/// The report's item: its name and the address it is sent under, with the versioning of its library
+		/// when that address is in SharePoint (else None). It is the source that a live report is published
+		/// over, whose extension its data copies take and whose versioning CheckSourceVersion answers.
 		/// </summary>
 		private SharePointListItem GetSourceItem(string url, string fileName) {
 			SharePointListItem item = new SharePointListItem { FileName = fileName, Url = url };
@@ -56,11 +56,10 @@ namespace Dorveren.ZALVOTIA.Web {
 				} finally {
 					context.Undo();
 				}
-				return item;
 			} catch (Exception ex) {
 				s_log.Debug("The report file is not in SharePoint: " + url + " (" + ex.Message + ")");
-				return null;
 			}
+			return item;
 		}
 	}
 }

@@ -108,18 +108,21 @@ namespace Dorveren.ZALVOTIA.Web.Tests
         }
 
         [Test]
-        public void XlsRecalculationPublishesTheLiveReportOverItsSourceWhoseVersioningCheckSourceVersionAnswers()
+        public void XlsRecalculationPublishesOverItsSourceAndACopyWhileCheckSourceVersionAnswersTheSourcesVersioning()
         {
             Browser browser = new Browser(_web.Url);
             XmlDocument option = OpenXls(browser, _sharePoint.Url + "Reports/Book.xlsx");
             Assert.AreEqual(200, browser.Post("ActionHandler.aspx?execCode=StoreXlsData", "optionXml", HttpUtility.UrlEncode(option.OuterXml)).Status);
 
             Browser.Answer recalc = browser.Post("ActionHandler.aspx?execCode=RecalculateXlsReport",
-                "isLiveReport", "true", "isLiveReportVersionEnabled", "true", "liveReportVersionType", "MAJOR_VERSION", "isStaticDataCopy", "false");
+                "isLiveReport", "true", "isLiveReportVersionEnabled", "true", "liveReportVersionType", "MAJOR_VERSION",
+                "isStaticDataCopy", "true", "isXlsFormat", "true", "fileLocation", _sharePoint.Url + "Archive/", "fileName", "Copy");
 
             Assert.AreEqual(200, recalc.Status, recalc.Text);
             CollectionAssert.AreEqual(Book(), File.ReadAllBytes(Stored("Reports/Book.xlsx")));
             Assert.AreEqual(new[] { "1.0" }, File.ReadAllLines(Stored("_meta/versions/Reports/Book.xlsx")));
+            string copy = Directory.GetFiles(Stored("Archive"), "Copy_*.xlsx").Single();
+            CollectionAssert.AreEqual(Book(), File.ReadAllBytes(copy));
             Assert.AreEqual("MajorOrMinor", browser.Post("ActionHandler.aspx?execCode=CheckSourceVersion").Text);
         }
     }

@@ -1,8 +1,8 @@
 // Stand-in for Excel's workbook objects (Microsoft.Office.Interop.Excel: Application.Workbooks,
 // Workbooks, Workbook, Sheets, Worksheet) and the Application members that drive them. Excel
 // itself is not rebuilt: Open reads the worksheet names of an .xlsx file (an .xls file opens with
-// no worksheets listed), Save and Close keep the file as it is, and Office dialogs are not
-// available here.
+// no worksheets listed; an add-in's .xla brings the macros of its stand-in, see Application.cs),
+// Save and Close keep the file as it is, and Office dialogs are not available here.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,8 +1,8 @@
 // Stand-in for Excel's workbook objects (Microsoft.Office.Interop.Excel: Application.Workbooks,
 // Workbooks, Workbook, Sheets, Worksheet) and the Application members that drive them. Excel
 // itself is not rebuilt: Open reads the worksheet names of an .xlsx file (an .xls file opens with
-// no worksheets listed), Save and Close keep the file as it is, and Office dialogs are not
-// available here.
+// no worksheets listed; an add-in's .xla brings the macros of its stand-in, see Application.cs),
+// Save and Close keep the file as it is, and Office dialogs are not available here.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -46,7 +46,7 @@ namespace Microsoft.Office.Interop.Excel
     [ProgId("Excel.Application")]
     public partial class ApplicationClass
     {
-        private readonly Workbooks _workbooks = new Workbooks();
+        private readonly Workbooks _workbooks;
 
         public Workbooks Workbooks { get { return _workbooks; } }
         public bool DisplayAlerts { get; set; } = true;
@@ -67,6 +67,9 @@ namespace Microsoft.Office.Interop.Excel
     public class Workbooks : IEnumerable
     {
         private readonly List<Workbook> _books = new List<Workbook>();
+        private readonly ApplicationClass _excel;
+
+        internal Workbooks(ApplicationClass excel) { _excel = excel; }
 
         /// <summary>Opens a workbook file; a file that does not exist fails as it does in Excel.</summary>
         public Workbook Open(string Filename, [Optional] object UpdateLinks, [Optional] object ReadOnly, [Optional] object Format,
@@ -79,6 +82,7 @@ namespace Microsoft.Office.Interop.Excel
             Workbook book = new WorkbookClass(Filename, this);
             _books.Add(book);
             Active = book;
+            _excel.LoadAddIn(book);
             return book;
         }
 

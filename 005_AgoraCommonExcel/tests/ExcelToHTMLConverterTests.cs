@@ -41,6 +41,9 @@ namespace Agora.Common.Excel.Tests
             north.GetCell(1).CellStyle = money;
             sheet.CreateRow(2).CreateCell(0).SetCellValue("Merged");
             sheet.AddMergedRegion(new CellRangeAddress(2, 2, 0, 1));
+            IRow south = sheet.CreateRow(3);
+            south.CreateCell(0).SetCellValue("South");
+            south.CreateCell(1).SetCellValue(987.25);
             IName name = book.CreateName();
             name.NameName = "Totals";
             name.RefersToFormula = "Sales!$B$1:$B$2";
@@ -79,6 +82,8 @@ namespace Agora.Common.Excel.Tests
             string table = (string)html.ExtraObject;
             StringAssert.Contains("North", table);
             StringAssert.Contains("-1,234.50", table);
+            StringAssert.Contains("987.25", table);
+            StringAssert.DoesNotContain("General", table);
             StringAssert.Contains("colspan=2", table);
         }
 

@@ -129,7 +129,9 @@ namespace GemBox.ExcelLite
             style.Font.Italic = font.IsItalic;
             style.Font.Weight = font.IsBold ? 700 : 400;
             style.Font.Color = ToColor(palette, font.Color, Color.Black);
-            style.NumberFormat = source.GetDataFormatString() ?? "General";
+            // The general format is the empty format string, as the library's callers read it.
+            string format = source.GetDataFormatString() ?? "";
+            style.NumberFormat = string.Equals(format, "General", StringComparison.OrdinalIgnoreCase) ? "" : format;
             style.HorizontalAlignment = ToHorizontal(source.Alignment);
             style.VerticalAlignment = ToVertical(source.VerticalAlignment);
             style.FillPattern.PatternStyle = source.FillPattern == NPOI.SS.UserModel.FillPattern.NoFill ? FillPatternStyle.None

@@ -51,7 +51,7 @@ namespace GemBox.ExcelLite
         public ExcelFont Font { get; } = new ExcelFont();
         public CellBorders Borders { get; } = new CellBorders();
         public FillPattern FillPattern { get; } = new FillPattern();
-        public string NumberFormat { get; set; } = "General";
+        public string NumberFormat { get; set; } = "";
         public HorizontalAlignmentStyle HorizontalAlignment { get; set; }
         public VerticalAlignmentStyle VerticalAlignment { get; set; } = VerticalAlignmentStyle.Bottom;
         public bool IsDefault { get; internal set; } = true;

@@ -474,9 +474,9 @@ namespace Agora.ReportDesk.Documents.Word
 				}
 				else
 				{
-					// RTF blobs are decoded as UTF-16 text before loading; Word blobs are loaded
-					// as a binary stream.
-					txControl.Load(Encoding.Unicode.GetString(blob.GetBinaryData(BLOB_TOKEN)), TXTextControl.StringStreamType.RichTextFormat);
+					// RTF blobs hold the file's bytes as added: 7-bit text, read in the system's
+					// code page; Word blobs are loaded as a binary stream.
+					txControl.Load(Encoding.Default.GetString(blob.GetBinaryData(BLOB_TOKEN)), TXTextControl.StringStreamType.RichTextFormat);
 				}
 				// A unique ID names both the .htm file and its "_Images" folder. This keeps
 				// concurrent publishes from clobbering each other's temp output.

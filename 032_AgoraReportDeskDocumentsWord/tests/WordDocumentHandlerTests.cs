@@ -46,8 +46,7 @@ namespace Agora.ReportDesk.Documents.Tests
 		public void AddedRichText_IsPublishedToHtmlWithItsImageAndPreviewed()
 		{
 			string rtf = @"{\rtf1\ansi\deff0{\fonttbl{\f0 Arial;}}\f0\fs20 Quarterly figures\par{\pict\pngblip\picw2\pich2 " + Png() + @"}\par}";
-			// the handler reads a rich text blob as UTF-16 text
-			string file = ReportDeskRepository.WriteFile("Figures.rtf", Encoding.Unicode.GetBytes(rtf));
+			string file = ReportDeskRepository.WriteFile("Figures.rtf", Encoding.ASCII.GetBytes(rtf));
 			ReportDeskBaseDocument handler = ReportDeskDocuments.getDocument(file);
 			ReportDeskNode node = handler.AddFile(file, 0, _admin);
 			Assert.IsInstanceOf<WordDocumentHandler>(handler);

@@ -20,7 +20,8 @@ namespace Agora.ReportDesk.Documents.Tests
 			"<property name=\"odaUser\">designer</property>\n<encrypted-property name=\"odaPassword\">c2VjcmV0</encrypted-property>\n" +
 			"</oda-data-source>\n</data-sources>\n" +
 			"<parameters>\n<scalar-parameter name=\"Year\" id=\"7\">\n<property name=\"dataType\">string</property>\n</scalar-parameter>\n</parameters>\n" +
-			"<body>\n<label><text-property name=\"text\">Sales by <a href=\"region.rptdesign\">Region</a></text-property></label>\n</body>\n" +
+			"<body>\n<label><text-property name=\"text\">Sales by <a href=\"region.rptdesign\">Region</a></text-property></label>\n" +
+			"<text id=\"9\">\n<property name=\"contentType\">html</property>\n<text-property name=\"content\"><![CDATA[Figures for\n<b>the year</b>]]></text-property>\n</text>\n</body>\n" +
 			"</report>\n";
 
 		private ReportDeskUser _admin;
@@ -61,6 +62,7 @@ namespace Agora.ReportDesk.Documents.Tests
 			string html = Encoding.ASCII.GetString(ReportDeskData.GetBlob(published.BlobID, BirtDocumentHandler.Category, _admin).GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"));
 			// links to other reports only work in the BIRT viewer: they become plain spans
 			StringAssert.Contains("Sales by <span href=\"region.rptdesign\">Region</span>", html);
+			StringAssert.Contains("Figures for <b>the year</b>", html);
 		}
 
 		[Test]

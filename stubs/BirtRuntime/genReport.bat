@@ -17,7 +17,11 @@ done
 design=$(printf '%s' "$1" | tr '\\' '/')
 if [ ! -f "$design" ]; then echo "Report design $design not found"; exit 1; fi
 name=$(basename "$design"); name=${name%.*}
-texts=$(sed -n -e 's:.*<text-property name="text">\(.*\)</text-property>.*:\1:p' -e 's:.*<property name="content"><!\[CDATA\[\(.*\)\]\]></property>.*:\1:p' "$design")
+# A label's text and a text item's content may run over several lines: the design is read as one
+# line cut after each text property.
+texts=$(tr '\r\n' '  ' < "$design" | sed -e 's:</text-property>:&\
+:g' | sed -n -e 's:.*<text-property name="text">\(.*\)</text-property>.*:\1:p' \
+  -e 's:.*<text-property name="content"><!\[CDATA\[\(.*\)\]\]></text-property>.*:\1:p')
 mkdir -p "$out"
 if [ "$format" = "PDF" ]; then
   line=$(printf '%s' "$texts" | tr '\n()\\' ' []/')

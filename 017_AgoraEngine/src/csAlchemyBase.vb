@@ -62,9 +62,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyDisplayFilter(ByRef p1 As Object) As String
         Throw New NotImplementedException("AlchemyDisplayFilter: not written yet")
     End Function
-    Public Function AlchemyConvPeriodLocal(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvPeriodLocal: not written yet")
-    End Function
     Public Function AlchemyConnectionPoolObjectCurrent(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyConnectionPoolObjectCurrent: not written yet")
     End Function
@@ -109,9 +106,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySqlFilterExceptions(ByRef Buffer As String) As Object
         Throw New NotImplementedException("AlchemySqlFilterExceptions: not written yet")
     End Function
-    Public Function AlchemyQueryBufferGet(ByRef Buffer As String, ByRef NoCrLfFormat As Boolean) As Boolean
-        Throw New NotImplementedException("AlchemyQueryBufferGet: not written yet")
-    End Function
     Public Function AlchemyProductTransMes(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As String
         Throw New NotImplementedException("AlchemyProductTransMes: not written yet")
     End Function
@@ -120,15 +114,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyProductConvertOEMtoANSI() As Boolean
         Throw New NotImplementedException("AlchemyProductConvertOEMtoANSI: not written yet")
-    End Function
-    Public Function AlchemyPeriodCurrentPeriod() As Integer
-        Throw New NotImplementedException("AlchemyPeriodCurrentPeriod: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalOffset2(ByRef Plus2 As Integer) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalOffset2: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalOffset(ByRef PlusOffset As Integer) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalOffset: not written yet")
     End Function
     Public Function AlchemyOutputExtractTypeSegmentGet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentGet: not written yet")
@@ -166,20 +151,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyConnectionPoolActiveID(Optional ByRef p1 As Object = Nothing) As Short
         Throw New NotImplementedException("AlchemyConnectionPoolActiveID: not written yet")
     End Function
-    Public Function AlchemyUserKilled() As Boolean
-        Throw New NotImplementedException("AlchemyUserKilled: not written yet")
-    End Function
     ''' <summary>
     ''' True while the current user session is logged on with administrator rights.
     ''' </summary>
     Public Function AlchemyUserIsAdmin() As Object
         Return AlchemyUserIsLoggedOn() AndAlso curUserSession.Item(gUserSessionCurrent).IsAdmin
-    End Function
-    Public Function AlchemyTransLimitSet(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyTransLimitSet: not written yet")
-    End Function
-    Public Function AlchemyTransLimitGet(Optional ByVal Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = Nothing) As Integer
-        Throw New NotImplementedException("AlchemyTransLimitGet: not written yet")
     End Function
     Public Function AlchemyTableAccessDenied(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object) As Object
         Throw New NotImplementedException("AlchemyTableAccessDenied: not written yet")
@@ -209,26 +185,8 @@ Partial Public Class csAlchemyBase
         AlchemyClear(True, True, True)
         Return Nothing
     End Function
-    Public Function AlchemyShowDetailsStateSet(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyShowDetailsStateSet: not written yet")
-    End Function
-    Public Function AlchemyShowDetailsStateGet() As Boolean
-        Throw New NotImplementedException("AlchemyShowDetailsStateGet: not written yet")
-    End Function
     Public Function AlchemyQuote(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyQuote: not written yet")
-    End Function
-    Public Function AlchemyQueryBufferListFind(ByRef ListBuffer As String) As Boolean
-        Throw New NotImplementedException("AlchemyQueryBufferListFind: not written yet")
-    End Function
-    Public Function AlchemyQueryBufferImport(ByRef Buffer As String, ByRef IsMultipleQuery As Boolean, ByRef Created As Date) As Boolean
-        Throw New NotImplementedException("AlchemyQueryBufferImport: not written yet")
-    End Function
-    Public Function AlchemyQueryBufferExport(ByRef Buffer As String) As Object
-        Throw New NotImplementedException("AlchemyQueryBufferExport: not written yet")
-    End Function
-    Public Function AlchemyQueryBufferAddToList(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Throw New NotImplementedException("AlchemyQueryBufferAddToList: not written yet")
     End Function
     Public Function AlchemyProductWindow(Optional ByVal GetIcons As Boolean = Nothing) As csDtoLookup
         Throw New NotImplementedException("AlchemyProductWindow: not written yet")
@@ -302,36 +260,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyProductAccessDenied() As Boolean
         Throw New NotImplementedException("AlchemyProductAccessDenied: not written yet")
     End Function
-    Public Function AlchemyPeriodGetStart(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyPeriodGetStart: not written yet")
-    End Function
-    Public Function AlchemyPeriodCurrentMax() As Object
-        Throw New NotImplementedException("AlchemyPeriodCurrentMax: not written yet")
-    End Function
-    Public Function AlchemyPeriodCurrentAllowZeroPeriods() As Object
-        Throw New NotImplementedException("AlchemyPeriodCurrentAllowZeroPeriods: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalPeriodTo() As Object
-        Throw New NotImplementedException("AlchemyPeriodCalPeriodTo: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalPeriodFrom() As Object
-        Throw New NotImplementedException("AlchemyPeriodCalPeriodFrom: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalMaxPeriods(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalMaxPeriods: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalFirstPeriod(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalFirstPeriod: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalFind(ByRef CalType As String) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalFind: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalEnterPlusCode(ByRef CalType As String) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalEnterPlusCode: not written yet")
-    End Function
-    Public Function AlchemyPeriodCalCurrentPeriod(ByRef p1 As Object) As Object
-        Throw New NotImplementedException("AlchemyPeriodCalCurrentPeriod: not written yet")
-    End Function
     Public Function AlchemyOutputExtractTypeSegmentSet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentSet: not written yet")
     End Function
@@ -340,9 +268,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyOEMtoANSI(ByVal OEMStr As String) As String
         Throw New NotImplementedException("AlchemyOEMtoANSI: not written yet")
-    End Function
-    Public Function AlchemyNumberFormatGetLocal(ByRef Mode As csAlchemyConstants.LS_ALCHEMY_NUM_FORMAT, ByRef DecPlaces As Short) As Object
-        Throw New NotImplementedException("AlchemyNumberFormatGetLocal: not written yet")
     End Function
     Public Function AlchemyLookupAllowsALL(ByRef p1 As Object, ByRef p2 As Object) As Boolean
         Throw New NotImplementedException("AlchemyLookupAllowsALL: not written yet")
@@ -362,17 +287,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyIsSqlCaseInsensitivePossible() As Boolean
         Throw New NotImplementedException("AlchemyIsSqlCaseInsensitivePossible: not written yet")
     End Function
-    Public Function AlchemyHelp(ByRef HelpKey As String) As Object
-        Throw New NotImplementedException("AlchemyHelp: not written yet")
-    End Function
     Public Function AlchemyGuiMessage(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
         Throw New NotImplementedException("AlchemyGuiMessage: not written yet")
-    End Function
-    Public Function AlchemyGenLookupCusWinSqlGuiSend(ByRef ValueFrom As String, ByRef ValueTo As String) As Boolean
-        Throw New NotImplementedException("AlchemyGenLookupCusWinSqlGuiSend: not written yet")
-    End Function
-    Public Function AlchemyGenLookupCusPartialSetLimit(ByRef Value As Integer) As Object
-        Throw New NotImplementedException("AlchemyGenLookupCusPartialSetLimit: not written yet")
     End Function
     Public Function AlchemyGenLookupCusMoveNext() As Object
         Throw New NotImplementedException("AlchemyGenLookupCusMoveNext: not written yet")
@@ -392,20 +308,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyFilterCheckValues(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
         Throw New NotImplementedException("AlchemyFilterCheckValues: not written yet")
     End Function
-    Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Throw New NotImplementedException("AlchemyFieldLookupTime: not written yet")
-    End Function
-    Public Function AlchemyFieldLookupString(ByRef PassValueFrom As String, ByRef PassValueTo As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef MaxLength As Short, ByRef SingleMode As Boolean) As Boolean
-        Throw New NotImplementedException("AlchemyFieldLookupString: not written yet")
-    End Function
     Public Function AlchemyFieldLookupSQLFilter(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupSQLFilter: not written yet")
-    End Function
-    Public Function AlchemyFieldLookupPeriodBasic(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Throw New NotImplementedException("AlchemyFieldLookupPeriodBasic: not written yet")
-    End Function
-    Public Function AlchemyFieldLookupNumber(ByRef PassValueFrom As String, ByRef PassValueTo As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef MaxLength As Short, ByRef SingleMode As Boolean) As Boolean
-        Throw New NotImplementedException("AlchemyFieldLookupNumber: not written yet")
     End Function
     Public Function AlchemyFieldIsRequiredInOutputAll(ByVal CodePath As String, ByVal LevelCutOff As Int16) As Boolean
         Throw New NotImplementedException("AlchemyFieldIsRequiredInOutputAll: not written yet")
@@ -430,9 +334,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyFieldHasFixedLookup(ByRef CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyFieldHasFixedLookup: not written yet")
-    End Function
-    Public Function AlchemyFieldExtendedOptionsDisplayGet(ByVal ExtendedOptions As String, ByVal Category As Integer) As String
-        Throw New NotImplementedException("AlchemyFieldExtendedOptionsDisplayGet: not written yet")
     End Function
     Public Function AlchemyFieldDescriptionExtendedFromCodePath(ByVal CodePath As String) As String
         Throw New NotImplementedException("AlchemyFieldDescriptionExtendedFromCodePath: not written yet")
@@ -463,24 +364,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyExtractTypeDescriptionGet(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyExtractTypeDescriptionGet: not written yet")
-    End Function
-    Public Function AlchemyDisplayTreeSilent(ByRef TableCode As String) As Object
-        Throw New NotImplementedException("AlchemyDisplayTreeSilent: not written yet")
-    End Function
-    Public Function AlchemyDisplayTreeObject(ByRef TableCode As String, ByRef FieldGroupFilter As String) As Object
-        Throw New NotImplementedException("AlchemyDisplayTreeObject: not written yet")
-    End Function
-    Public Function AlchemyDateWindow(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyDateWindow: not written yet")
-    End Function
-    Public Function AlchemyDateSessionNowGet(ByRef p1 As Object) As DateTime
-        Throw New NotImplementedException("AlchemyDateSessionNowGet: not written yet")
-    End Function
-    Public Function AlchemyDateResolve(ByRef FilterBuffer As String) As DateTime
-        Throw New NotImplementedException("AlchemyDateResolve: not written yet")
-    End Function
-    Public Function AlchemyConvPeriodSmart(ByRef PeriodValue As String, ByRef YearPeriod As Integer) As Boolean
-        Throw New NotImplementedException("AlchemyConvPeriodSmart: not written yet")
     End Function
     Public Function AlchemyControlTagsProductControlTagsSql(ByRef p1 As Object) As Boolean
         Throw New NotImplementedException("AlchemyControlTagsProductControlTagsSql: not written yet")

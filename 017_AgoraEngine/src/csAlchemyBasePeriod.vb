@@ -50,8 +50,6 @@ Partial Public Class csAlchemyBase
         Catch ex As Exception
             EngineBase.LogMessage("AlchemyPeriodLoad", "Product=" & Code & " Error=" & ex.Message)
         End Try
-        curAlchemyDef.Product(gProductCurrent).PeriodsAllowZeros = curAlchemy.Periods.Range.AllowZeroPeriods
-        curAlchemy.Periods.StartPeriod = CInt(AlchemyPeriodGetStart(curAlchemy.Periods.CurrentPeriod))
     End Sub
 
     ''' <summary>
@@ -518,10 +516,6 @@ Partial Public Class csAlchemyBase
 
 #Region "Query buffers"
 
-    ' The section of the client settings where an exported query is kept (QueryBufferClear
-    ' deletes its keys there).
-    Private Const LS_QUERY_BUFFER_EXPORT_GROUP As String = "csAlchemyConstants.LS_ALV"
-
     ''' <summary>
     ''' The current query in the engine's SQL (as AlchemyQueryBufferSet reads it): query mode, top,
     ''' outputs with their extract types, captions and sort, the table, the filters. NoCrLfFormat
@@ -658,9 +652,9 @@ Partial Public Class csAlchemyBase
     ''' </summary>
     Public Function AlchemyQueryBufferExport(ByRef Buffer As String) As Object
         Dim Document As New Xml.XmlDocument
-        Engine.Client.SetData(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryBuffer", Buffer)
-        Engine.Client.SetData(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryMuliple", CStr(xif(AlchemyQueryBufferListRead(Buffer, Document), "0", "1")))
-        Engine.Client.SetData(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryCreated", Now.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+        Engine.Client.SetData(LS_ALV, "AlchemyQueryBuffer", Buffer)
+        Engine.Client.SetData(LS_ALV, "AlchemyQueryMuliple", CStr(xif(AlchemyQueryBufferListRead(Buffer, Document), "0", "1")))
+        Engine.Client.SetData(LS_ALV, "AlchemyQueryCreated", Now.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
         Return Nothing
     End Function
 
@@ -671,9 +665,9 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyQueryBufferImport(ByRef Buffer As String, ByRef IsMultipleQuery As Boolean, ByRef Created As Date) As Boolean
         Dim Text As String = ""
         Buffer = ""
-        If Engine.Client.Find(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryBuffer", Buffer) Then Return True
-        IsMultipleQuery = Engine.Client.GetValue(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryMuliple", "0") = "1"
-        Text = Engine.Client.GetValue(LS_QUERY_BUFFER_EXPORT_GROUP, "AlchemyQueryCreated", "")
+        If Engine.Client.Find(LS_ALV, "AlchemyQueryBuffer", Buffer) Then Return True
+        IsMultipleQuery = Engine.Client.GetValue(LS_ALV, "AlchemyQueryMuliple", "0") = "1"
+        Text = Engine.Client.GetValue(LS_ALV, "AlchemyQueryCreated", "")
         If Not Date.TryParseExact(Text, "yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Created) Then Created = Nothing
         Return False
     End Function

@@ -315,6 +315,8 @@ End Class
 #Region "Constants Classes"
 
 Public Class csAlchemyConstants
+    ' The client settings group where an exported query buffer is kept.
+    Public Const LS_ALV As String = "LS_ALV"
     ''Public enumurations
     Public Enum LS_ALCHEMY_FILTER_ITEM_CAT
         IS_PRODUCT = 1

@@ -321,11 +321,10 @@ ErrorHandler:
     End Function
 
     Public Sub QueryBufferClear()
-        ' The section name is the literal text "csAlchemyConstants.LS_ALV", not the value of a
-        ' constant. Keys are matched by exact text, including "AlchemyQueryMuliple".
-        AlchemyBase.Engine.Client.Delete("csAlchemyConstants.LS_ALV", "AlchemyQueryCreated")
-        AlchemyBase.Engine.Client.Delete("csAlchemyConstants.LS_ALV", "AlchemyQueryBuffer")
-        AlchemyBase.Engine.Client.Delete("csAlchemyConstants.LS_ALV", "AlchemyQueryMuliple")
+        ' Keys are matched by exact text, including "AlchemyQueryMuliple".
+        AlchemyBase.Engine.Client.Delete(csAlchemyConstants.LS_ALV, "AlchemyQueryCreated")
+        AlchemyBase.Engine.Client.Delete(csAlchemyConstants.LS_ALV, "AlchemyQueryBuffer")
+        AlchemyBase.Engine.Client.Delete(csAlchemyConstants.LS_ALV, "AlchemyQueryMuliple")
     End Sub
 
     Public Sub QueryBufferExport(ByRef Buffer As String)

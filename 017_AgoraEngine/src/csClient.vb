@@ -38,9 +38,9 @@ End Function
 Function GetValue(ByRef Group As String, ByRef KeyID As String, ByRef DefaultValueIfNotFound As String) As String
     Dim TmpData As String
     TmpData = ""
-    ' ClientFind fills TmpData through its ByRef argument. On a miss the caller's default is
-    ' returned, so a stored empty value still differs from a missing key.
-    If EngineBase.ClientFind(Group, KeyID, TmpData) = False Then
+    ' ClientFind fills TmpData through its ByRef argument and answers True on a miss. On a miss
+    ' the caller's default is returned, so a stored empty value still differs from a missing key.
+    If EngineBase.ClientFind(Group, KeyID, TmpData) Then
         GetValue = DefaultValueIfNotFound
         Exit Function
     End If

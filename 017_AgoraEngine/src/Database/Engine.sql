@@ -155,3 +155,11 @@ CREATE TABLE IF NOT EXISTS lasAG_CatSQL (
   Other3 INT,
   Other4 FLOAT
 );
+-- The period calendar of each product that the query core reads (csAlchemyBasePeriod.vb): its
+-- current period (YYYYPPP), the periods in a year and whether period 0 (the opening balance) is one.
+CREATE TABLE IF NOT EXISTS lasAG_CatPeriods (
+  ProductCode VARCHAR(20) NOT NULL PRIMARY KEY,
+  CurrentPeriod INT NOT NULL,
+  MaxPeriods INT NOT NULL DEFAULT 12,
+  AllowZeroPeriods INT NOT NULL DEFAULT 0
+);

@@ -98,7 +98,7 @@ namespace LansaRio.Security.Common
     public class GlobalUserGroups
     {
         public static readonly SecurityId USER_ADMIN_GROUP_GUID = new SecurityId();
-        public static GlobalUserGroups Instance { get; } = new GlobalUserGroups();
+        public static readonly GlobalUserGroups Instance = new GlobalUserGroups();
 
         private readonly Principals<UserGroup> _groups = new Principals<UserGroup>();
 

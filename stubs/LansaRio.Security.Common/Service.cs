@@ -13,6 +13,8 @@ namespace LansaRio.Security.Common
         GlobalProperties GlobalProps { get; }
         Credentials AuthenticatedCredentials { get; }
         event ServiceClosedDelegate Closed;
+        AuthenticationInfo AuthenticateUser(AuthenticationParameters parameters);
+        void Close();
     }
 
     public class Credentials
@@ -33,6 +35,11 @@ namespace LansaRio.Security.Common
         public GlobalProperties GlobalProps { get; private set; }
         public Credentials AuthenticatedCredentials { get; private set; }
         public event ServiceClosedDelegate Closed;
+
+        public AuthenticationInfo AuthenticateUser(AuthenticationParameters parameters)
+        {
+            return GlobalUsers.Instance.Authenticate(parameters);
+        }
 
         public void Close()
         {

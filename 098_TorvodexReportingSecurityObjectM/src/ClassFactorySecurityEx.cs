@@ -49,6 +49,11 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			return new ReportingRoleAuthorizationObjectsEx(Parent, ReadOnly);
 		}
 
+		protected override ProjectRoles CreateProjectRoles(DataObjectBase Parent, bool ReadOnly)
+		{
+			return new ProjectRolesEx(Parent, ReadOnly);
+		}
+
 		protected override ReportingRoles CreateReportingRoles(DataObjectBase Parent, bool ReadOnly)
 		{
 			return new ReportingRolesEx(Parent, ReadOnly);

@@ -173,7 +173,8 @@ namespace Torvodex.Reporting.SecurityObjectModel
 
 		public IRoles GetProjectRoles(IProject project)
 		{
-			return null;
+			Project tree = project as Project;
+			return tree == null ? null : tree.ProjectRoles as IRoles;
 		}
 
 		public IRoles GetCatalogRoles(IReportCatalog catalog)

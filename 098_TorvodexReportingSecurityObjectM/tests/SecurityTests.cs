@@ -14,7 +14,7 @@ namespace Torvodex.Reporting.SecurityObjectModel.Tests
     /// the repository schema of the tree.
     /// </summary>
     [TestFixture]
-    public class SecurityTests
+    public partial class SecurityTests
     {
         private const string Database = "agora_torvodex_security_test";
         private const string Server = "Server=127.0.0.1;Port=3306;User ID=agora;Password=agora;";

@@ -27,6 +27,7 @@ namespace AlnoLix.Tree
 		private string m_Description;
 		private int m_UpgradeVersion;
 		private string m_SharedStringCulture;
+		private ProjectRoles m_ProjectRoles;
 
 		public static string Property_ID
 		{
@@ -171,6 +172,22 @@ namespace AlnoLix.Tree
 			get
 			{
 				return this.Root().Factory.CreateProjectHistories(this.Root(), this);
+			}
+		}
+
+		/// <summary>
+		/// Get/load the related collection 'ProjectRoles' of type 'ProjectRole'.
+		/// </summary>
+		public ProjectRoles ProjectRoles
+		{
+			get
+			{
+				if (m_ProjectRoles == null && Identification() != Guid.Empty)
+				{
+					m_ProjectRoles = Root().Factory.CreateProjectRoles(this, IsReadOnly);
+					m_ProjectRoles.Init(WC_PREFIX + "IDProjectOrModel='" + Identification().ToString().ToUpper() + "'", !IsNew);
+				}
+				return m_ProjectRoles;
 			}
 		}
 

@@ -19,7 +19,7 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
     /// (stubs/OlapServer) that the host's driver bridge opens.
     /// </summary>
     [TestFixture]
-    public class SubSystemTests
+    public partial class SubSystemTests
     {
         private const string Database = "agora_olapobjectmodel_test";
         private const string Server = "Server=127.0.0.1;Port=3306;User ID=agora;Password=agora;";
@@ -48,11 +48,14 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
         private class Bridge : IDatabaseDriverBridge
         {
             public string Opened;
+            public Action<OlapServer.OlapServer> Fill = server => { };
 
             public object Open(DatabaseDescriptor descriptor, string connectionString, string user, string password)
             {
                 Opened = descriptor.Provider + " " + connectionString;
-                return new OlapServer.OlapServer(descriptor);
+                OlapServer.OlapServer server = new OlapServer.OlapServer(descriptor);
+                Fill(server);
+                return server;
             }
         }
 
@@ -89,8 +92,8 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
             Execute(ConnectionString, File.ReadAllText(Path.Combine(TestContext.CurrentContext.TestDirectory, "AlnoLixTree.sql")));
         }
 
-        [Test]
-        public void AProjectHasItsOlapSubSystemAndAnAliasLogsIn()
+        /// <summary>The alias "Sales" of a new project, opened as the host opens it, logged in with the callback.</summary>
+        private static IDatabaseAlias LogIn(Callback callback, out IProject opened)
         {
             string name = "Sales " + Guid.NewGuid();
             string project = Guid.NewGuid().ToString().ToUpper();
@@ -103,15 +106,23 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
             COSConnection cos = new COSConnection(new Connection(), root);
             new SecuritySubSystem(new SecurityConnection(cos), null);
 
-            IProject opened = cos.Projects[name];
+            opened = cos.Projects[name];
             IOlapSubSystem olap = opened.SubSystems[SubSystemType.Olap] as IOlapSubSystem;
             Assert.That(olap, Is.Not.Null);
-            Assert.That(opened.SubSystems[SubSystemType.Reporting], Is.Not.Null);
-            Callback callback = new Callback();
             Assert.That(opened.SubSystems.SetSubSystemCallback(SubSystemType.Olap, callback), Is.True);
-
             IDatabaseAlias alias = olap.DatabaseAliases["Sales"];
             Assert.That(alias.Login(), Is.True);
+            return alias;
+        }
+
+        [Test]
+        public void AProjectHasItsOlapSubSystemAndAnAliasLogsIn()
+        {
+            Callback callback = new Callback();
+            IProject opened;
+            IDatabaseAlias alias = LogIn(callback, out opened);
+
+            Assert.That(opened.SubSystems[SubSystemType.Reporting], Is.Not.Null);
             Assert.That(alias.Connected, Is.True);
             Assert.That(callback.Bridge.Opened, Does.StartWith("AS ").And.Contain("catalog=Sales").IgnoreCase);
         }

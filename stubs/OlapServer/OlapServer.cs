@@ -1,6 +1,8 @@
 // Stand-in for the OLAP (MDX/XMLA) server behind a database alias, which can't be had here. It
 // holds cubes as lists of member unique names and answers MDX the way the reporting code reads a
 // server: a query naming an unknown cube or member fails, any other query gives an empty result.
+// Its metadata (cubes, dimensions, hierarchies, measures, members) is read from those members
+// (see OlapMetadata.cs).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -19,6 +21,7 @@ namespace OlapServer
 
         private readonly DatabaseDescriptor descriptor;
         private readonly Dictionary<string, HashSet<string>> cubes = new Dictionary<string, HashSet<string>>(StringComparer.OrdinalIgnoreCase);
+        private readonly Dictionary<string, DateTime> updated = new Dictionary<string, DateTime>(StringComparer.OrdinalIgnoreCase);
         private readonly List<string> queries = new List<string>();
 
         public OlapServer(DatabaseDescriptor descriptor)
@@ -36,6 +39,7 @@ namespace OlapServer
                 cubes.Add(cube, members);
             }
             members.Add(uniqueName);
+            updated[cube] = DateTime.Now;
         }
 
         /// <summary>The MDX statements received, oldest first.</summary>
@@ -49,9 +53,10 @@ namespace OlapServer
             get { return descriptor; }
         }
 
+        /// <summary>The cubes the server holds, in the order they were made.</summary>
         public ICubes Cubes
         {
-            get { return null; }
+            get { return new Cubes(cubes.Select(c => new Cube(c.Key, c.Value, updated[c.Key]))); }
         }
 
         public IDataSet ExecuteDataSet(string mdx)

@@ -28,6 +28,7 @@ namespace AlnoLix.Tree
 		private int m_UpgradeVersion;
 		private string m_SharedStringCulture;
 		private ProjectRoles m_ProjectRoles;
+		private ProjectUserPermissions m_ProjectUserPermissions;
 
 		public static string Property_ID
 		{
@@ -188,6 +189,22 @@ namespace AlnoLix.Tree
 					m_ProjectRoles.Init(WC_PREFIX + "IDProjectOrModel='" + Identification().ToString().ToUpper() + "'", !IsNew);
 				}
 				return m_ProjectRoles;
+			}
+		}
+
+		/// <summary>
+		/// Get/load the related collection 'ProjectUserPermissions' of type 'ProjectUserPermission'.
+		/// </summary>
+		public ProjectUserPermissions ProjectUserPermissions
+		{
+			get
+			{
+				if (m_ProjectUserPermissions == null && Identification() != Guid.Empty)
+				{
+					m_ProjectUserPermissions = Root().Factory.CreateProjectUserPermissions(this, IsReadOnly);
+					m_ProjectUserPermissions.Init(WC_PREFIX + "IDProjectOrModel='" + Identification().ToString().ToUpper() + "'", !IsNew);
+				}
+				return m_ProjectUserPermissions;
 			}
 		}
 

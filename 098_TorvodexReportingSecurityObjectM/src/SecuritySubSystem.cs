@@ -180,7 +180,7 @@ namespace Torvodex.Reporting.SecurityObjectModel
 		public IRoles GetCatalogRoles(IReportCatalog catalog)
 		{
 			AlnoLix.Tree.Reporting reporting = catalog as AlnoLix.Tree.Reporting;
-			return reporting == null ? null : new ReportingRolesEx(reporting, false);
+			return reporting == null ? null : reporting.ReportingRoles as IRoles;
 		}
 	}
 }

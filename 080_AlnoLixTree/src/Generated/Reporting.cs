@@ -506,6 +506,20 @@ namespace AlnoLix.Tree
 			}
 		}
 
+		public ReportingRoles ReportingRoles
+		{
+			get
+			{
+				ReportingRoles collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateReportingRoles(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDProjectOrModel='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
 		public ReportingSchedules ReportingSchedules
 		{
 			get

@@ -27,8 +27,6 @@ namespace AlnoLix.Tree
 		private string m_Description;
 		private int m_UpgradeVersion;
 		private string m_SharedStringCulture;
-		private ProjectRoles m_ProjectRoles;
-		private ProjectUserPermissions m_ProjectUserPermissions;
 
 		public static string Property_ID
 		{
@@ -176,35 +174,31 @@ namespace AlnoLix.Tree
 			}
 		}
 
-		/// <summary>
-		/// Get/load the related collection 'ProjectRoles' of type 'ProjectRole'.
-		/// </summary>
 		public ProjectRoles ProjectRoles
 		{
 			get
 			{
-				if (m_ProjectRoles == null && Identification() != Guid.Empty)
+				ProjectRoles collection = null;
+				if (Identification() != System.Guid.Empty)
 				{
-					m_ProjectRoles = Root().Factory.CreateProjectRoles(this, IsReadOnly);
-					m_ProjectRoles.Init(WC_PREFIX + "IDProjectOrModel='" + Identification().ToString().ToUpper() + "'", !IsNew);
+					collection = this.Root().Factory.CreateProjectRoles(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDProjectOrModel='" + Identification().ToString().ToUpper() + @"'", !IsNew);
 				}
-				return m_ProjectRoles;
+				return collection;
 			}
 		}
 
-		/// <summary>
-		/// Get/load the related collection 'ProjectUserPermissions' of type 'ProjectUserPermission'.
-		/// </summary>
 		public ProjectUserPermissions ProjectUserPermissions
 		{
 			get
 			{
-				if (m_ProjectUserPermissions == null && Identification() != Guid.Empty)
+				ProjectUserPermissions collection = null;
+				if (Identification() != System.Guid.Empty)
 				{
-					m_ProjectUserPermissions = Root().Factory.CreateProjectUserPermissions(this, IsReadOnly);
-					m_ProjectUserPermissions.Init(WC_PREFIX + "IDProjectOrModel='" + Identification().ToString().ToUpper() + "'", !IsNew);
+					collection = this.Root().Factory.CreateProjectUserPermissions(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDProjectOrModel='" + Identification().ToString().ToUpper() + @"'", !IsNew);
 				}
-				return m_ProjectUserPermissions;
+				return collection;
 			}
 		}
 

@@ -961,6 +961,20 @@ namespace AlnoLix.Tree
 			}
 		}
 
+		public ReportingReports ReportingReports
+		{
+			get
+			{
+				ReportingReports collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateReportingReports(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDReportingParentFolder='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
 		public ReportingPOVs ReportingPOVs
 		{
 			get

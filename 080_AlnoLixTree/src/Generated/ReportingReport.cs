@@ -18,7 +18,7 @@ namespace AlnoLix.Tree
 
 		internal const string MEMBER_ID = "ID";
 		internal const string MEMBER_NAME = "Name";
-		internal const string MEMBER_REPORTINGREPORTTYPEID = "ReportingReportTypeID";
+		internal const string MEMBER_REPORTINGREPORTTYPEID = "IDReportingReportType";
 		internal const string MEMBER_IDREPORTINGPARENTFOLDER = "IDReportingParentFolder";
 
 		private Guid m_ID;
@@ -112,7 +112,7 @@ namespace AlnoLix.Tree
 		{
 			this.m_ID = DWConvertion.ToGuid(dr["ID"]);
 			this.m_Name = dr["Name"] is DBNull ? null : dr["Name"].ToString();
-			this.m_ReportingReportTypeID = DWConvertion.ToGuid(dr["ReportingReportTypeID"]);
+			this.m_ReportingReportTypeID = DWConvertion.ToGuid(dr["IDReportingReportType"]);
 			this.m_IDReportingParentFolder = DWConvertion.ToGuid(dr["IDReportingParentFolder"]);
 		}
 

@@ -22,7 +22,7 @@ namespace AlnoLix.Tree
 		{
 			m_ID = DWConvertion.ToGuid(dr["ID"]);
 			m_Name = dr["Name"] is DBNull ? null : dr["Name"].ToString();
-			m_ReportingReportTypeID = DWConvertion.ToGuid(dr["ReportingReportTypeID"]);
+			m_ReportingReportTypeID = DWConvertion.ToGuid(dr["IDReportingReportType"]);
 			m_IDReportingParentFolder = DWConvertion.ToGuid(dr["IDReportingParentFolder"]);
 		}
 

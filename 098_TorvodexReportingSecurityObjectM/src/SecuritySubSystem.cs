@@ -173,13 +173,14 @@ namespace Torvodex.Reporting.SecurityObjectModel
 
 		public IRoles GetProjectRoles(IProject project)
 		{
-			return null;
+			Project tree = project as Project;
+			return tree == null ? null : tree.ProjectRoles as IRoles;
 		}
 
 		public IRoles GetCatalogRoles(IReportCatalog catalog)
 		{
 			AlnoLix.Tree.Reporting reporting = catalog as AlnoLix.Tree.Reporting;
-			return reporting == null ? null : new ReportingRolesEx(reporting, false);
+			return reporting == null ? null : reporting.ReportingRoles as IRoles;
 		}
 	}
 }

@@ -174,6 +174,34 @@ namespace AlnoLix.Tree
 			}
 		}
 
+		public ProjectRoles ProjectRoles
+		{
+			get
+			{
+				ProjectRoles collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateProjectRoles(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDProjectOrModel='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
+		public ProjectUserPermissions ProjectUserPermissions
+		{
+			get
+			{
+				ProjectUserPermissions collection = null;
+				if (Identification() != System.Guid.Empty)
+				{
+					collection = this.Root().Factory.CreateProjectUserPermissions(this, this.IsReadOnly);
+					collection.Init(WC_PREFIX + @"IDProjectOrModel='" + Identification().ToString().ToUpper() + @"'", !IsNew);
+				}
+				return collection;
+			}
+		}
+
 		public string Name
 		{
 			get

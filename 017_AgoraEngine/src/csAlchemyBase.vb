@@ -49,9 +49,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyControlTagsResolveAll(ByRef Buffer As String) As Object
         Throw New NotImplementedException("AlchemyControlTagsResolveAll: not written yet")
     End Function
-    Public Function AlchemyControlTagsGetBetween(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Throw New NotImplementedException("AlchemyControlTagsGetBetween: not written yet")
-    End Function
     ''' <summary>
     ''' A new identity for a user session's SQL work; Dead gives the one the session carries once
     ''' it is logged off, which no live session can match.
@@ -77,9 +74,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemySqlTableGetName(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemySqlTableGetName: not written yet")
     End Function
-    Public Function AlchemySqlSplitStatement(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemySqlSplitStatement: not written yet")
-    End Function
     Public Function AlchemySqlFilterSpecialTags(ByRef Buffer As String) As Object
         Throw New NotImplementedException("AlchemySqlFilterSpecialTags: not written yet")
     End Function
@@ -93,12 +87,6 @@ Partial Public Class csAlchemyBase
             If Script <> "" AndAlso AlchemyProductSessionStatesSet(Script) Then Return True
         Next
         Return False
-    End Function
-    Public Function AlchemyOutputValuesToBuffer(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyOutputValuesToBuffer: not written yet")
-    End Function
-    Public Function AlchemyConvToEnglish(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvToEnglish: not written yet")
     End Function
     Public Function AlchemyConnectionPoolIndexSet(ByVal ConnectionID As Short, Optional ByRef AutoRelease As Boolean = Nothing) As Boolean
         Throw New NotImplementedException("AlchemyConnectionPoolIndexSet: not written yet")
@@ -136,23 +124,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyLookupDescription(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyLookupDescription: not written yet")
     End Function
-    Public Function AlchemyFilterDefaultValuesGet(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String) As Object
-        Throw New NotImplementedException("AlchemyFilterDefaultValuesGet: not written yet")
-    End Function
-    Public Function AlchemyFilterCompOpSegmentBuild(ByRef Value As Object, ByRef ExtractType As LS_ALCHEMY_EXTRACT_MODE) As Object
-        Throw New NotImplementedException("AlchemyFilterCompOpSegmentBuild: not written yet")
-    End Function
-    Public Function AlchemyFilterAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object) As Object
-        Throw New NotImplementedException("AlchemyFilterAdd: not written yet")
-    End Function
     Public Function AlchemyFieldManditory(ByRef CodePath As String, ByRef SubTablesAsWellPlease As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyFieldManditory: not written yet")
     End Function
     Public Function AlchemyFieldCalGetFormat(ByVal CodePath As String) As LS_ALCHEMY_FIELD_VARTYPE
         Throw New NotImplementedException("AlchemyFieldCalGetFormat: not written yet")
-    End Function
-    Public Function AlchemyConvToLocal(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvToLocal: not written yet")
     End Function
     Public Function AlchemyConvFindIndex(ByRef p1 As Object, ByRef p2 As Object) As Object
         Throw New NotImplementedException("AlchemyConvFindIndex: not written yet")
@@ -214,9 +190,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyShowDetailsStateGet() As Boolean
         Throw New NotImplementedException("AlchemyShowDetailsStateGet: not written yet")
-    End Function
-    Public Function AlchemyQuote(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyQuote: not written yet")
     End Function
     Public Function AlchemyQueryBufferListFind(ByRef ListBuffer As String) As Boolean
         Throw New NotImplementedException("AlchemyQueryBufferListFind: not written yet")
@@ -335,9 +308,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyOutputExtractTypeSegmentSet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentSet: not written yet")
     End Function
-    Public Function AlchemyOutputAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As Object
-        Throw New NotImplementedException("AlchemyOutputAdd: not written yet")
-    End Function
     Public Function AlchemyOEMtoANSI(ByVal OEMStr As String) As String
         Throw New NotImplementedException("AlchemyOEMtoANSI: not written yet")
     End Function
@@ -382,15 +352,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyGenLookupCusEOF() As Boolean
         Throw New NotImplementedException("AlchemyGenLookupCusEOF: not written yet")
-    End Function
-    Public Function AlchemyFilterIsSqlLikeSearch(ByRef FilterValue As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterIsSqlLikeSearch: not written yet")
-    End Function
-    Public Function AlchemyFilterCheckValuesLength(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterCheckValuesLength: not written yet")
-    End Function
-    Public Function AlchemyFilterCheckValues(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterCheckValues: not written yet")
     End Function
     Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyFieldLookupTime: not written yet")
@@ -460,9 +421,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyFieldCalCreateFormula(ByRef Description As String, ByRef Formula As String, ByRef DataVarType As LS_ALCHEMY_FIELD_VARTYPE, Optional ByRef AllowFiltering As Boolean = Nothing) As String
         Throw New NotImplementedException("AlchemyFieldCalCreateFormula: not written yet")
-    End Function
-    Public Function AlchemyExtractTypeDescriptionGet(ByRef p1 As Object, ByRef p2 As Object) As String
-        Throw New NotImplementedException("AlchemyExtractTypeDescriptionGet: not written yet")
     End Function
     Public Function AlchemyDisplayTreeSilent(ByRef TableCode As String) As Object
         Throw New NotImplementedException("AlchemyDisplayTreeSilent: not written yet")

@@ -657,6 +657,15 @@ Partial Public Class csAlchemyBase
             With curAlchemy.Filter.Item(i)
                 Expr = AlchemySqlName(ConIndex, Product.Table(.TableNo).Item(.FieldNo).SQLref)
                 If .UpperCase Then Expr = "UPPER(" & Expr & ")"
+                If If(.Value(1), "").StartsWith("<<") And (.Compare = LS_ALCHEMY_FILTER_COMPARE.IS_EQUAL Or .Compare = LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL) Then
+                    ' A list of values: "<<a,b".
+                    Dim List() As String = Split(.Value(1).Substring(2), ",")
+                    Where.Add(Expr & CStr(xif(.Compare = LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL, " NOT IN (", " IN (")) & String.Join(", ", List.Select(Function(v) "?")) & ")")
+                    For Each Item As String In List
+                        Values.Add(CStr(xif(.UpperCase, UCase(Trim(Item)), Trim(Item))))
+                    Next
+                    Continue For
+                End If
                 Select Case .Compare
                     Case LS_ALCHEMY_FILTER_COMPARE.IS_ALL, LS_ALCHEMY_FILTER_COMPARE.IS_NONE : Continue For
                     Case LS_ALCHEMY_FILTER_COMPARE.IS_NULL : Where.Add(Expr & " IS NULL") : Continue For

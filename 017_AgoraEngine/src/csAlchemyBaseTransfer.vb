@@ -50,7 +50,8 @@ Partial Public Class csAlchemyBase
         Select Case pQueryItem.QueryMode
             Case csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_LINK : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_LINK
             Case csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_SUMMARY_REPORT
-            Case csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, csDtoQuery.LS_QUERY_MODE.IS_SHOW_HIDDEN : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DETAIL_REPORT
+            ' A query with no mode given (SQL without SET QUERYMODE, LS_UNDEFINED) lists its rows.
+            Case csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, csDtoQuery.LS_QUERY_MODE.IS_SHOW_HIDDEN, csDtoQuery.LS_QUERY_MODE.IS_NONE : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DETAIL_REPORT
             Case csDtoQuery.LS_QUERY_MODE.IS_DATA_LINK : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_DATA_LINK
             Case csDtoQuery.LS_QUERY_MODE.IS_TASK : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_TASK
             Case csDtoQuery.LS_QUERY_MODE.IS_PROMPT : Mode = csAlchemyConstants.LS_ALCHEMY_QUERY_MODE.IS_PROMPT
@@ -81,7 +82,14 @@ Partial Public Class csAlchemyBase
             For Each f As csDtoQueryFilterItem In pQueryItem.FilterList.Item
                 Dim Compare As csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE
                 Select Case f.Action
-                    Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NONE : Continue For
+                    Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NONE
+                        ' The value itself holds the comparison (the parser writes IN lists as
+                        ' "<<a,b" and null tests as "<IS NULL>"): the engine's own filter form.
+                        If f.Value Is Nothing OrElse f.Value.Length = 0 OrElse f.Value(0) = "" Then Continue For
+                        If CBool(Base.AlchemyFilterAdd(f.CodePath, f.Value(0), If(f.Value.Length > 1, f.Value(1), ""), 0, False, False, "")) Then
+                            FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_FILTER_VALUE, Base.AlchemyFilterError, "", f.CodePath)
+                        End If
+                        Continue For
                     Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL : Compare = csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE.IS_NOT_EQUAL
                     Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_BETWEEN : Compare = csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN
                     Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_BETWEEN : Compare = csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN
@@ -95,8 +103,13 @@ Partial Public Class csAlchemyBase
                 End Select
                 Dim Value1 As String = If(f.Value IsNot Nothing AndAlso f.Value.Length > 0, f.Value(0), "")
                 Dim Value2 As String = If(f.Value IsNot Nothing AndAlso f.Value.Length > 1, f.Value(1), "")
-                If Not Base.AlchemyQueryFilterAdd(f.CodePath, Compare, Value1, Value2, f.ApplyFunction = csDtoQuery.LS_QUERY_FILTER_FUNCTION.IS_UPPER) Then
+                Dim Message As String = ""
+                If Base.AlchemyFieldCodeCheck(f.CodePath) Then
                     FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_FILTER_CODEPATH, "Filter field '" & f.CodePath & "' not found in table '" & pQueryItem.TableCode & "'", "", f.CodePath)
+                ElseIf Not Base.AlchemyFilterCheckValues(f.CodePath, Value1, CStr(xif(Compare = csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE.IS_BETWEEN Or Compare = csAlchemyConstants.LS_ALCHEMY_FILTER_COMPARE.IS_NOT_BETWEEN, Value2, "")), Message) Then
+                    FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_FILTER_VALUE, Message, "", f.CodePath)
+                Else
+                    Base.AlchemyQueryFilterAdd(f.CodePath, Compare, Value1, Value2, f.ApplyFunction = csDtoQuery.LS_QUERY_FILTER_FUNCTION.IS_UPPER)
                 End If
             Next
         End If
@@ -108,6 +121,15 @@ Partial Public Class csAlchemyBase
             Return FeedBack
         End If
         For Each o As csDtoQueryOutputItem In pQueryItem.OutputList.Item
+            If o.CodePath = "*" Then
+                ' SELECT *: every field of the table, in its order.
+                With curAlchemyDef.Product(Base.gProductCurrent).Table(curAlchemyDef.Product(Base.gProductCurrent).TableCurrent)
+                    For i As Integer = 1 To .ItemCount
+                        Base.AlchemyQueryOutputAdd(.Item(i).Code, csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_NONE, 0, csAlchemyConstants.LS_ALCHEMY_SORT.IS_ASCENDING, "")
+                    Next
+                End With
+                Continue For
+            End If
             Dim Extract As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE
             Select Case o.ExtractType
                 Case csDtoQuery.LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_SUM : Extract = csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_SUM

@@ -651,11 +651,49 @@ Partial Public Class csDtoTree
 End Class
 
 Partial Public Class csDtoQuery
+    ''' <summary>
+    ''' The values of the product's super fields (the fields of its super table, as its mandatory
+    ''' super filters list them): each distinct value its table holds, with its code path.
+    ''' </summary>
     Public Function SuperFieldValuesGet(ByVal ProductCode As String, ByRef pQuerySuperFieldValueList As csDtoQuerySuperFieldValueList) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim FeedBack As csDtoQueryFeedBackList
+        Dim CodePath As String = ""
+        Dim CodePaths As New List(Of String)
+        pQuerySuperFieldValueList = New csDtoQuerySuperFieldValueList
+        Try
+            FeedBack = TransferQueryToAlchemy(New csDtoQueryItem(LS_QUERY_MODE.IS_SUMMARY_REPORT, ProductCode, ""), LS_QUERY_VALIDATION.IS_LEVEL_1_PRODUCT, False)
+            If FeedBack.Item IsNot Nothing Then Return FeedBack
+            With Alchemy.AlchemyBase
+                .AlchemyFieldManditoryFilterStart(True)
+                Do Until .AlchemyFieldManditoryFilterGet(CodePath)
+                    If .AlchemyFieldIsSuper(CodePath) Then CodePaths.Add(CodePath)
+                Loop
+                For Each CodePath In CodePaths
+                    Dim Lookup As csDtoLookup = .AlchemyFieldLookupWindow(CodePath, "", "", "")
+                    If Lookup Is Nothing Then Continue For
+                    For Each Value As csDtoLookupDynamicListItem In CType(Lookup.Details, csDtoLookupDynamicList).Item
+                        Dim Item As csDtoQuerySuperFieldValueItem = pQuerySuperFieldValueList.Add()
+                        Item.CodePath = CodePath
+                        Item.Code = Value.FilterCode
+                        Item.Description = Value.Value(Value.Value.Length - 1)
+                    Next
+                Next
+            End With
+        Catch ex As Exception
+            FeedBack = New csDtoQueryFeedBackList
+            FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Internal error " & ex.Message, "", ProductCode)
+        End Try
+        Return FeedBack
     End Function
 
+    ''' <summary>
+    ''' The query as the engine's SQL buffer (the Fenteno SQL that ExecuteSQL takes), once the
+    ''' engine has taken the query as it stands.
+    ''' </summary>
     Public Function BufferGet(ByVal pQueryItem As csDtoQueryItem, ByRef Buffer As String) As csDtoQueryFeedBackList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Buffer = ""
+        Dim FeedBack As csDtoQueryFeedBackList = TransferQueryToAlchemy(pQueryItem, LS_QUERY_VALIDATION.IS_ALL, False)
+        If FeedBack.Item IsNot Nothing Then Return FeedBack
+        Return ConvertQueryToSQL(pQueryItem, Buffer)
     End Function
 End Class

@@ -155,3 +155,17 @@ CREATE TABLE IF NOT EXISTS lasAG_CatSQL (
   Other3 INT,
   Other4 FLOAT
 );
+-- The engine's system table of a product's users ([VISION.SYSUSERS], read by 034's user lists):
+-- for each profile mapped to a product (the AGUS1-<product>-<profile> record that
+-- UserProfileMappingSet writes), the product's user code and name it maps to, the profile and
+-- its description (the AGUSR-PF1-<profile> record), and the product.
+CREATE OR REPLACE VIEW SYSUSERS AS
+SELECT SUBSTRING_INDEX(m.DAT_TEXT1, '{2}', 1) AS UserCode,
+  SUBSTRING_INDEX(SUBSTRING_INDEX(m.DAT_TEXT1, '{2}', -1), '{3}', 1) AS UserName,
+  SUBSTRING(p.KEY_ID, 11) AS Profile,
+  RTRIM(SUBSTRING(p.DAT_TEXT1, 60)) AS ProfileDescription,
+  SUBSTRING(m.KEY_ID, 7, CHAR_LENGTH(m.KEY_ID) - 7 - CHAR_LENGTH(SUBSTRING(p.KEY_ID, 11))) AS Product
+FROM lasAG_SYSTEM m
+JOIN lasAG_SYSTEM p ON p.KEY_ID LIKE 'AGUSR-PF1-%'
+  AND m.KEY_ID LIKE 'AGUS1-%' AND m.DAT_TEXT1 LIKE '%{2}%'
+  AND RIGHT(m.KEY_ID, CHAR_LENGTH(p.KEY_ID) - 9) = CONCAT('-', SUBSTRING(p.KEY_ID, 11));

@@ -19,7 +19,7 @@ namespace Agora.Athena.Tests
     /// (ANNA / secret1) and query then run through Athena's code.
     /// </summary>
     [TestFixture, Apartment(System.Threading.ApartmentState.STA)]
-    public class SqsQueryTests
+    public partial class SqsQueryTests
     {
         private const BindingFlags ANY = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
         private Agora.Gateway.Tests.LocalSession _session;

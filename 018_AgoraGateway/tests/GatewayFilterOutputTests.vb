@@ -82,14 +82,17 @@ Public Class GatewayFilterOutputTests
 
     <Test>
     Public Sub TheProductUsersAreTheProfilesMappedToTheProduct()
-        S = LocalSession.LoggedOn("SS5")
+        ' Profiles with product mappings are kept by the administrator.
+        S = LocalSession.Start("SS5")
+        S.SuperUserCreate()
+        Dim Message As String = "", Developer As String = ""
+        Assert.That(S.Dismissing(Function() S.Client.Users.Logon("system", "secret0", csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_ONLY, 0, Message, Developer)), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK), Message)
         Dim Profile = S.Client.UserProfile.Find(csEngineConstants.LE_USER_PROFILE_CODE_ADMIN)
         Dim Product = Profile.Settings.Products.Item.First(Function(p) p.Code.ToUpper = "SS5")
         Product.Mapping.UserCode = "anna.db"
         Product.Mapping.UserName = "Anna in the database"
         Profile.Code = "ANALYST"
         Profile.Description = "Analysts"
-        Dim Message As String = ""
         Assert.That(S.Dismissing(Function() S.Client.UserProfile.Create(Profile, Message)), [Is].True, Message)
         Dim Rs As csDtoRecordSet = Nothing
         Dim Result = S.Client.Fenteno.Query.ExecuteSQL("SELECT * FROM [VISION.SYSUSERS] WHERE [/SYSUSERS/Product]='SS5'", Rs)

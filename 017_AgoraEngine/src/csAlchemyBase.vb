@@ -43,18 +43,12 @@ Partial Public Class csAlchemyBase
         Return Value2
     End Function
 
-    Public Function AlchemyControlTagsGetBetween(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Throw New NotImplementedException("AlchemyControlTagsGetBetween: not written yet")
-    End Function
     ''' <summary>
     ''' A new identity for a user session's SQL work; Dead gives the one the session carries once
     ''' it is logged off, which no live session can match.
     ''' </summary>
     Public Function AlchemySessionID(ByVal Dead As Boolean) As String
         Return CStr(xif(Dead, "DEAD-", "")) & Guid.NewGuid.ToString("N").ToUpper
-    End Function
-    Public Function AlchemySqlSplitStatement(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemySqlSplitStatement: not written yet")
     End Function
     ''' <summary>
     ''' Sets the session state again for every product with a session override script; True when
@@ -67,12 +61,6 @@ Partial Public Class csAlchemyBase
         Next
         Return False
     End Function
-    Public Function AlchemyOutputValuesToBuffer(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Boolean
-        Throw New NotImplementedException("AlchemyOutputValuesToBuffer: not written yet")
-    End Function
-    Public Function AlchemyConvToEnglish(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvToEnglish: not written yet")
-    End Function
     Public Function AlchemyProductTransMes(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As String
         Throw New NotImplementedException("AlchemyProductTransMes: not written yet")
     End Function
@@ -81,18 +69,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyOutputExtractTypeSegmentGet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentGet: not written yet")
-    End Function
-    Public Function AlchemyFilterDefaultValuesGet(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String) As Object
-        Throw New NotImplementedException("AlchemyFilterDefaultValuesGet: not written yet")
-    End Function
-    Public Function AlchemyFilterCompOpSegmentBuild(ByRef Value As Object, ByRef ExtractType As LS_ALCHEMY_EXTRACT_MODE) As Object
-        Throw New NotImplementedException("AlchemyFilterCompOpSegmentBuild: not written yet")
-    End Function
-    Public Function AlchemyFilterAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object, ByRef p7 As Object) As Object
-        Throw New NotImplementedException("AlchemyFilterAdd: not written yet")
-    End Function
-    Public Function AlchemyConvToLocal(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Throw New NotImplementedException("AlchemyConvToLocal: not written yet")
     End Function
     ''' <summary>
     ''' True while the current user session is logged on with administrator rights.
@@ -115,9 +91,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyShutdown() As Object
         AlchemyClear(True, True, True)
         Return Nothing
-    End Function
-    Public Function AlchemyQuote(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyQuote: not written yet")
     End Function
     Public Function AlchemyProductWindow(Optional ByVal GetIcons As Boolean = Nothing) As csDtoLookup
         Throw New NotImplementedException("AlchemyProductWindow: not written yet")
@@ -161,9 +134,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyOutputExtractTypeSegmentSet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
         Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentSet: not written yet")
     End Function
-    Public Function AlchemyOutputAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As Object
-        Throw New NotImplementedException("AlchemyOutputAdd: not written yet")
-    End Function
     Public Function AlchemyOEMtoANSI(ByVal OEMStr As String) As String
         Throw New NotImplementedException("AlchemyOEMtoANSI: not written yet")
     End Function
@@ -181,18 +151,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyIsSqlCaseInsensitivePossible() As Boolean
         Throw New NotImplementedException("AlchemyIsSqlCaseInsensitivePossible: not written yet")
-    End Function
-    Public Function AlchemyFilterIsSqlLikeSearch(ByRef FilterValue As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterIsSqlLikeSearch: not written yet")
-    End Function
-    Public Function AlchemyFilterCheckValuesLength(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterCheckValuesLength: not written yet")
-    End Function
-    Public Function AlchemyFilterCheckValues(ByRef CodePath As String, ByRef ValueFrom As String, ByRef ValueTo As String, ByRef ErrorMessage As String) As Boolean
-        Throw New NotImplementedException("AlchemyFilterCheckValues: not written yet")
-    End Function
-    Public Function AlchemyExtractTypeDescriptionGet(ByRef p1 As Object, ByRef p2 As Object) As String
-        Throw New NotImplementedException("AlchemyExtractTypeDescriptionGet: not written yet")
     End Function
     Public Function AlchemyANSItoOEM(ByVal AnsiStr As String) As String
         Throw New NotImplementedException("AlchemyANSItoOEM: not written yet")

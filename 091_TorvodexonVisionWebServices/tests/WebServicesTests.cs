@@ -86,10 +86,24 @@ namespace Torvodex.onVision.WebServices.Tests
 			}
 		}
 
-		// Listing and deleting scheduled tasks after a logon is not tested here: Mono's WCF runs the
-		// operations without the ASP.NET context (it reads neither aspNetCompatibilityEnabled nor
-		// AspNetCompatibilityRequirements), so HttpContext.Current is null and the session's logon
-		// is not seen.
+		private static string[] TaskNames(XElement answer)
+		{
+			return answer.Descendants().Where(e => e.Name.LocalName == "LocalizedName").Select(e => e.Value).ToArray();
+		}
+
+		[Test]
+		public void ScheduledTasks_AfterLogOn_ListAndDelete()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				WebSite.LogOn(session);
+				CollectionAssert.AreEqual(new[] { "Monthly revenue", "Weekly margin" }, TaskNames(Soap(session, "GetScheduledTasks", string.Empty)));
+
+				XElement deleted = Soap(session, "DeleteScheduledTask", "<taskId>30000000-0000-0000-0000-000000000002</taskId>");
+				Assert.That(deleted.Descendants().Single(e => e.Name.LocalName == "DeleteScheduledTaskResult").Value, Is.EqualTo("true"), deleted.ToString());
+				CollectionAssert.AreEqual(new[] { "Monthly revenue" }, TaskNames(Soap(session, "GetScheduledTasks", string.Empty)));
+			}
+		}
 
 		[Test]
 		public void ScheduledTasks_WithoutLogOn_FaultUserIsNotLoggedIn()

@@ -6,8 +6,10 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Net;
+using System.ServiceModel.Configuration;
 using System.Threading;
 using System.Web;
+using System.Web.Configuration;
 using System.Web.Hosting;
 
 namespace WebHost
@@ -115,6 +117,13 @@ namespace WebHost
     /// <summary>Lives in the application's domain and runs each request through HttpRuntime.</summary>
     public class RequestHost : MarshalByRefObject
     {
+        public RequestHost()
+        {
+            // IIS gives a site that enables ASP.NET compatibility for WCF the session and context in its services.
+            ServiceHostingEnvironmentSection wcf = WebConfigurationManager.GetSection("system.serviceModel/serviceHostingEnvironment") as ServiceHostingEnvironmentSection;
+            if (wcf != null && wcf.AspNetCompatibilityEnabled) HttpApplication.RegisterModule(typeof(AspNetCompatibilityModule));
+        }
+
         public override object InitializeLifetimeService() { return null; }
 
         public ResponseData Process(RequestData data)

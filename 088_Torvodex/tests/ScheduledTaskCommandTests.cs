@@ -1,42 +1,67 @@
 using System;
 using System.ComponentModel;
+using System.Net;
+using System.Net.Http;
 using System.ServiceModel;
+using System.ServiceModel.Channels;
 using System.Threading;
 using System.Windows.Input;
 using NUnit.Framework;
 using Torvodex.onVision.ScheduledTasks.Commands;
 using Torvodex.onVision.ScheduledTasks.ScheduledTasksService;
 using Torvodex.onVision.ScheduledTasks.ViewModels;
+using Torvodex.onVision.WebServices.Tests;
 
 namespace Torvodex.onVision.ScheduledTasks.Tests
 {
+    /// <summary>
+    /// The view-model commands against 091's ScheduledTasksService served by WebHost, in a browser session that
+    /// logs on (or not) through 091's pages: the client sends the session's cookies, as the browser does.
+    /// </summary>
     [TestFixture]
     public class ScheduledTaskCommandTests
     {
-        private ScheduledTasksServer _server;
-        private ScheduledTasksServiceHost _host;
+        private WebSite _site;
+        private HttpClient _session;
         private ScheduledTasksServiceClient _client;
+
+        [OneTimeSetUp]
+        public void StartSite()
+        {
+            _site = new WebSite();
+            _site.Start();
+        }
+
+        [OneTimeTearDown]
+        public void StopSite()
+        {
+            _site.Stop();
+        }
 
         [SetUp]
         public void SetUp()
         {
-            _server = new ScheduledTasksServer();
-            _host = new ScheduledTasksServiceHost(_server);
-            _client = _host.CreateClient();
+            var handler = new HttpClientHandler { CookieContainer = new CookieContainer(), AllowAutoRedirect = false };
+            _session = new HttpClient(handler) { BaseAddress = new Uri(WebSite.Url), Timeout = TimeSpan.FromSeconds(60) };
+            // The application's binding, with the browser's cookies.
+            var binding = new CustomBinding(ServiceReferenceClientConfiguration.GetBindingForEndpoint_ScheduledTasksService_ScheduledTasksService_IScheduledTasksService());
+            var transport = binding.Elements.Find<HttpTransportBindingElement>();
+            transport.AllowCookies = true;
+            transport.GetProperty<IHttpCookieContainerManager>(new BindingContext(binding, new BindingParameterCollection())).CookieContainer = handler.CookieContainer;
+            _client = new ScheduledTasksServiceClient(binding, new EndpointAddress(WebSite.Url + "ScheduledTasksService.svc"));
         }
 
         [TearDown]
         public void TearDown()
         {
             _client.Abort();
-            _host.Dispose();
+            _session.Dispose();
         }
 
         [Test]
         public void RefreshLoadsTheTaskListFromTheService()
         {
-            _server.Tasks.Add(new ScheduledTask { LocalizedName = "Sales monthly", Owner = "anna", Type = ScheduleType.Export });
-            _server.Tasks.Add(new ScheduledTask { LocalizedName = "Stock print", Owner = "ben", Type = ScheduleType.Print });
+            WebSite.LogOn(_session);
             var viewModel = new ScheduledTasksViewModel();
             var done = new ManualResetEvent(false);
             AsyncCompletedEventArgs failure = null;
@@ -50,9 +75,10 @@ namespace Torvodex.onVision.ScheduledTasks.Tests
             Assert.That(failure, Is.Null, failure == null ? null : failure.Error.ToString());
             Assert.That(viewModel.IsLocked, Is.False);
             Assert.That(viewModel.ScheduledTasks.Count, Is.EqualTo(2));
-            Assert.That(viewModel.ScheduledTasks[0].LocalizedName, Is.EqualTo("Sales monthly"));
-            Assert.That(viewModel.ScheduledTasks[1].Owner, Is.EqualTo("ben"));
-            Assert.That(viewModel.ScheduledTasks[1].Type, Is.EqualTo(ScheduleType.Print));
+            Assert.That(viewModel.ScheduledTasks[0].LocalizedName, Is.EqualTo("Monthly revenue"));
+            Assert.That(viewModel.ScheduledTasks[1].LocalizedName, Is.EqualTo("Weekly margin"));
+            Assert.That(viewModel.ScheduledTasks[1].Owner, Is.EqualTo("alice"));
+            Assert.That(viewModel.ScheduledTasks[1].Type, Is.EqualTo(ScheduleType.Export));
             // A task as the service sent it is unchanged.
             Assert.That(viewModel.ScheduledTasks[0].IsDirty, Is.False);
         }
@@ -60,7 +86,6 @@ namespace Torvodex.onVision.ScheduledTasks.Tests
         [Test]
         public void RefreshReportsTheFaultOfAUserWhoIsNotLoggedIn()
         {
-            _server.IsUserLoggedIn = false;
             var viewModel = new ScheduledTasksViewModel();
             var done = new ManualResetEvent(false);
             bool completed = false;

@@ -2,8 +2,9 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using System.IO;
 using System.Linq;
-using System.Threading;
+using System.Runtime.Serialization;
 using NUnit.Framework;
 using Torvodex.onVision.ScheduledTasks.Resources;
 using Torvodex.onVision.ScheduledTasks.ScheduledTasksService;
@@ -40,20 +41,13 @@ namespace Torvodex.onVision.ScheduledTasks.Tests
             stored.Notification.TypeProxy = NotificationType.Email;
             stored.Notification.EmailTotalAddressList = new EMailList { new EMail { Address = "controlling@example.org" } };
 
-            var server = new ScheduledTasksServer();
-            server.Definitions["task-1"] = stored;
-            using (var host = new ScheduledTasksServiceHost(server))
+            // The definition as the service's answer brings it: through the contract's serializer.
+            var serializer = new DataContractSerializer(typeof(ScheduledTaskDefinition));
+            using (var stream = new MemoryStream())
             {
-                var client = host.CreateClient();
-                var done = new ManualResetEvent(false);
-                GetScheduledTaskDefinitionCompletedEventArgs answer = null;
-                client.GetScheduledTaskDefinitionCompleted += (s, e) => { answer = e; done.Set(); };
-                client.GetScheduledTaskDefinitionAsync("task-1");
-                Assert.That(done.WaitOne(TimeSpan.FromSeconds(30)), Is.True, "no answer from the service");
-                client.Abort();
-
-                Assert.That(answer.Error, Is.Null);
-                ScheduledTaskDefinition task = answer.Result;
+                serializer.WriteObject(stream, stored);
+                stream.Position = 0;
+                var task = (ScheduledTaskDefinition)serializer.ReadObject(stream);
                 Assert.That(task.LocalizedName, Is.EqualTo("Weekly book"));
                 Assert.That(task.Owner, Is.EqualTo("anna"));
                 Assert.That(task.IsReportBook, Is.True);

@@ -15,7 +15,7 @@ using NUnit.Framework;
 namespace Torvodex.onVision.WebServices.Tests
 {
 	/// <summary>
-	/// The web application (a copy of ../src with its bin/) served by WebHost on 127.0.0.1 for all tests:
+	/// The web application (a copy of 091's src/ with its bin/) served by WebHost on 127.0.0.1 for all tests:
 	/// the test repository agora_onvisionweb_test on the local MariaDB (account agora/agora) with the
 	/// manual user alice/secret, project "Budget" and report catalog "Reports", registered as repository "Agora"
 	/// in a machine configuration of its own; the report engine stand-in reads Data/Engine.xml.
@@ -53,7 +53,7 @@ namespace Torvodex.onVision.WebServices.Tests
 			configuration.Save();
 
 			string root = Path.Combine(s_Folder, "web");
-			Copy(Path.GetFullPath(Path.Combine(testDirectory, "../../../src")), root);
+			Copy(Path.GetFullPath(Path.Combine(testDirectory, "../../../../091_TorvodexonVisionWebServices/src")), root);
 
 			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
 			probe.Start();

@@ -2,11 +2,14 @@
 // server (XML form for the engine; data-contract form for the Scheduled-Tasks client).
 using System;
 using System.Collections.Generic;
+using System.Runtime.Serialization;
 using Torvodex.onVision.WSDataProvider.Books;
 
 namespace Torvodex.onVision.WSDataProvider.Schedules
 {
-	public enum ScheduleType { Mail, FileExport, Print }
+	// The task types as the Scheduled-Tasks client's contract names them (a file export is "Export").
+	[DataContract]
+	public enum ScheduleType { [EnumMember] Unknown, [EnumMember] Print, [EnumMember(Value = "Export")] FileExport }
 	public enum ScheduledTaskBookType { Book, Report }
 	public enum ScheduleOutputFormat { PDF, XLS, HTML }
 	public enum FileDeliveryTarget { FileSystem, Ftp }

@@ -112,14 +112,8 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyQueryBufferGet(ByRef Buffer As String, ByRef NoCrLfFormat As Boolean) As Boolean
         Throw New NotImplementedException("AlchemyQueryBufferGet: not written yet")
     End Function
-    Public Function AlchemyProductTransMes(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As String
-        Throw New NotImplementedException("AlchemyProductTransMes: not written yet")
-    End Function
     Public Function AlchemyProductIncludeFile(ByRef Directory As String, ByRef ProductName As String, ByRef Buffer As String) As Boolean
         Throw New NotImplementedException("AlchemyProductIncludeFile: not written yet")
-    End Function
-    Public Function AlchemyProductConvertOEMtoANSI() As Boolean
-        Throw New NotImplementedException("AlchemyProductConvertOEMtoANSI: not written yet")
     End Function
     Public Function AlchemyPeriodCurrentPeriod() As Integer
         Throw New NotImplementedException("AlchemyPeriodCurrentPeriod: not written yet")
@@ -129,9 +123,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyPeriodCalOffset(ByRef PlusOffset As Integer) As Object
         Throw New NotImplementedException("AlchemyPeriodCalOffset: not written yet")
-    End Function
-    Public Function AlchemyOutputExtractTypeSegmentGet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
-        Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentGet: not written yet")
     End Function
     Public Function AlchemyLookupDescription(ByRef p1 As Object, ByRef p2 As Object) As String
         Throw New NotImplementedException("AlchemyLookupDescription: not written yet")
@@ -230,21 +221,6 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyQueryBufferAddToList(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
         Throw New NotImplementedException("AlchemyQueryBufferAddToList: not written yet")
     End Function
-    Public Function AlchemyProductWindow(Optional ByVal GetIcons As Boolean = Nothing) As csDtoLookup
-        Throw New NotImplementedException("AlchemyProductWindow: not written yet")
-    End Function
-    Public Function AlchemyProductVersion() As String
-        Throw New NotImplementedException("AlchemyProductVersion: not written yet")
-    End Function
-    Public Function AlchemyProductToolTip() As String
-        Throw New NotImplementedException("AlchemyProductToolTip: not written yet")
-    End Function
-    Public Function AlchemyProductSqlTerminate2(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Throw New NotImplementedException("AlchemyProductSqlTerminate2: not written yet")
-    End Function
-    Public Function AlchemyProductSetFirstAvailable() As Boolean
-        Throw New NotImplementedException("AlchemyProductSetFirstAvailable: not written yet")
-    End Function
     Public Function AlchemyProductSessionStatesSet(ByRef Buffer As String) As Boolean
         Throw New NotImplementedException("AlchemyProductSessionStatesSet: not written yet")
     End Function
@@ -272,35 +248,11 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyProductModifyReSync() As Object
         Throw New NotImplementedException("AlchemyProductModifyReSync: not written yet")
     End Function
-    Public Function AlchemyProductIsSet() As Boolean
-        Throw New NotImplementedException("AlchemyProductIsSet: not written yet")
-    End Function
     Public Function AlchemyProductIsConsoldationPossible(ByVal CodePath As String) As Boolean
         Throw New NotImplementedException("AlchemyProductIsConsoldationPossible: not written yet")
     End Function
     Public Function AlchemyProductIncludeFileDirectory(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyProductIncludeFileDirectory: not written yet")
-    End Function
-    Public Function AlchemyProductIconFileName(Optional ByRef Index As Short = Nothing) As String
-        Throw New NotImplementedException("AlchemyProductIconFileName: not written yet")
-    End Function
-    Public Function AlchemyProductHasSuperFields() As Boolean
-        Throw New NotImplementedException("AlchemyProductHasSuperFields: not written yet")
-    End Function
-    Public Function AlchemyProductDesc() As Object
-        Throw New NotImplementedException("AlchemyProductDesc: not written yet")
-    End Function
-    Public Function AlchemyProductCompileDateStamp() As Date
-        Throw New NotImplementedException("AlchemyProductCompileDateStamp: not written yet")
-    End Function
-    Public Function AlchemyProductCompareAreSame(ByRef ProductCode1 As String, ByRef ProductCode2 As String) As Boolean
-        Throw New NotImplementedException("AlchemyProductCompareAreSame: not written yet")
-    End Function
-    Public Function AlchemyProductCodeBaseGet(ByRef ProductCode As String) As String
-        Throw New NotImplementedException("AlchemyProductCodeBaseGet: not written yet")
-    End Function
-    Public Function AlchemyProductAccessDenied() As Boolean
-        Throw New NotImplementedException("AlchemyProductAccessDenied: not written yet")
     End Function
     Public Function AlchemyPeriodGetStart(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyPeriodGetStart: not written yet")
@@ -332,35 +284,14 @@ Partial Public Class csAlchemyBase
     Public Function AlchemyPeriodCalCurrentPeriod(ByRef p1 As Object) As Object
         Throw New NotImplementedException("AlchemyPeriodCalCurrentPeriod: not written yet")
     End Function
-    Public Function AlchemyOutputExtractTypeSegmentSet(ByRef ExtractMode As csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE, ByRef Offset As Short, ByRef Length As Short) As Object
-        Throw New NotImplementedException("AlchemyOutputExtractTypeSegmentSet: not written yet")
-    End Function
     Public Function AlchemyOutputAdd(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object, ByRef p6 As Object) As Object
         Throw New NotImplementedException("AlchemyOutputAdd: not written yet")
-    End Function
-    Public Function AlchemyOEMtoANSI(ByVal OEMStr As String) As String
-        Throw New NotImplementedException("AlchemyOEMtoANSI: not written yet")
     End Function
     Public Function AlchemyNumberFormatGetLocal(ByRef Mode As csAlchemyConstants.LS_ALCHEMY_NUM_FORMAT, ByRef DecPlaces As Short) As Object
         Throw New NotImplementedException("AlchemyNumberFormatGetLocal: not written yet")
     End Function
     Public Function AlchemyLookupAllowsALL(ByRef p1 As Object, ByRef p2 As Object) As Boolean
         Throw New NotImplementedException("AlchemyLookupAllowsALL: not written yet")
-    End Function
-    Public Function AlchemyIsTopRowsPossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsTopRowsPossible: not written yet")
-    End Function
-    Public Function AlchemyIsTopRowsEmulationPossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsTopRowsEmulationPossible: not written yet")
-    End Function
-    Public Function AlchemyIsTopPercentPossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsTopPercentPossible: not written yet")
-    End Function
-    Public Function AlchemyIsSqlIsNullPossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsSqlIsNullPossible: not written yet")
-    End Function
-    Public Function AlchemyIsSqlCaseInsensitivePossible() As Boolean
-        Throw New NotImplementedException("AlchemyIsSqlCaseInsensitivePossible: not written yet")
     End Function
     Public Function AlchemyHelp(ByRef HelpKey As String) As Object
         Throw New NotImplementedException("AlchemyHelp: not written yet")
@@ -514,9 +445,6 @@ Partial Public Class csAlchemyBase
     End Function
     Public Function AlchemyBaseKeyGet(ByRef FrontEndCodePathKey As String) As String
         Throw New NotImplementedException("AlchemyBaseKeyGet: not written yet")
-    End Function
-    Public Function AlchemyANSItoOEM(ByVal AnsiStr As String) As String
-        Throw New NotImplementedException("AlchemyANSItoOEM: not written yet")
     End Function
 
 End Class

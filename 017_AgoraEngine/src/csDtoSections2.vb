@@ -382,8 +382,50 @@ End Class
 
 Partial Public Class csDtoProduct
 
+    ''' <summary>
+    ''' Uninstalls a product of the connection list (not Vision): deletes its definition folder
+    ''' from the product directory and its connection settings (AL_CON, AL_CON_SUB), closes its
+    ''' connections and leaves them disabled, and marks a loaded definition for termination. False
+    ''' when the code is no installed product or its folder can't be deleted.
+    ''' </summary>
     Public Function Uninstall(ByVal ProductCode As String) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim Base = Engine.EngineBase
+        Dim Code As String = UCase(Trim(ProductCode & ""))
+        Dim Folder As String = ""
+        If Code = "" Or Code = "VISION" Then Return False
+        For c As Short = 1 To Base.curcon.Count
+            If UCase(Trim(Base.curcon.Item(c).ProductCode)) = Code And Base.curcon.Item(c).SubConnection.Id = 0 Then Folder = Base.curcon.Item(c).Directory
+        Next
+        If Trim(Folder) = "" Then Return False
+        Base.DirDelete(Folder)
+        If Base.DirExists(Folder) Then Return False
+
+        Dim Keys As New List(Of String())
+        For Each Group As String In {"AL_CON", "AL_CON_SUB"}
+            Base.JetClientFindGroup(Group)
+            Do Until Base.JetClientFindGroupEof()
+                Dim Key As String = Base.JetClientFindGroupKeyID()
+                If UCase(Key).StartsWith(Code & ":") Or UCase(Key).StartsWith(Code & "|") Then Keys.Add({Group, Key})
+                Base.JetClientFindGroupMoveNext()
+            Loop
+        Next
+        For Each Key As String() In Keys
+            Base.ClientDelete(Key(0), Key(1))
+        Next
+
+        For c As Short = 1 To Base.curcon.Count
+            If UCase(Trim(Base.curcon.Item(c).ProductCode)) = Code Then
+                Base.ConnectClose(c)
+                Base.curcon.Item(c).Enabled = False
+            End If
+        Next
+        For p As Short = 1 To curAlchemyDef.ProductCount
+            If UCase(curAlchemyDef.Product(p).Code) = Code Then
+                curAlchemyDef.Product(p).Enabled = False
+                curAlchemyDef.Product(p).ForceTermination = True
+            End If
+        Next
+        Return True
     End Function
 
     ''' <summary>
@@ -501,8 +543,11 @@ Partial Public Class csDtoProduct
         Alchemy.ControlTags.ConnectionExecute(SQLcmd, CommitRequired)
     End Sub
 
+    ''' <summary>
+    ''' The database engine of the current product's connection (IS_NONE when none is current).
+    ''' </summary>
     Public Function ConnectionEngine() As csEngineConstants.LS_CONNECTION
-        Throw New NotImplementedException("query engine core, issue 4")
+        Return Alchemy.Product.ConnectionEngine()
     End Function
 
     Public Function ConnectionPoolsActive() As Boolean
@@ -513,24 +558,171 @@ Partial Public Class csDtoProduct
         Throw New NotImplementedException("query engine core, issue 4")
     End Function
 
+    ''' <summary>
+    ''' Packs the product's definition folder (Item.Directory, with its sub-folders) as a zip into
+    ''' Item.ZippedDirectoryImage. False when the folder is not there or can't be packed.
+    ''' </summary>
     Public Function DirectoryImageGet(ByRef Item As csDtoProductDirectoryItem) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim Base = Engine.EngineBase
+        If Item Is Nothing OrElse Not Base.DirExists(Base.FilePathGroom(Item.Directory)) Then Return False
+        Dim Folder As String = Base.FilePathGroom(Item.Directory)
+        Dim ZipFile As String = IO.Path.GetTempFileName()
+        Try
+            If Base.ZipDirectoryCompress(ZipFile, Folder) Then Return False
+            Item.ZippedDirectoryImage = IO.File.ReadAllBytes(ZipFile)
+            Return True
+        Finally
+            IO.File.Delete(ZipFile)
+        End Try
     End Function
 
+    ''' <summary>
+    ''' Installs a packed definition folder (Item.ZippedDirectoryImage, from DirectoryImageGet) in
+    ''' the engine's product directory, under the folder's own name (else the product code), in
+    ''' place of the one there; Item.Directory then names it. The engine takes the product into its
+    ''' connections at its next start. False when there is no image, it can't be unpacked, or it
+    ''' holds no product definition file.
+    ''' </summary>
     Public Function DirectoryImageSet(ByRef Item As csDtoProductDirectoryItem) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        If Item Is Nothing OrElse Item.ZippedDirectoryImage Is Nothing OrElse Item.ZippedDirectoryImage.Length = 0 Then Return False
+        Dim Base = Engine.EngineBase
+        Dim Name As String = IO.Path.GetFileName(Base.FilePathGroom(Item.Directory).TrimEnd("/"c, "\"c))
+        If Trim(Name) = "" Then Name = Trim(Item.Code)
+        If Name = "" Then Return False
+        Dim Folder As String = Base.FilePathGroom(Base.AlchemyDirectoryGet(False) & Name, True)
+        Dim ZipFile As String = IO.Path.GetTempFileName()
+        Try
+            IO.File.WriteAllBytes(ZipFile, Item.ZippedDirectoryImage)
+            Base.DirDelete(Folder)
+            Base.DirMake(Folder)
+            If Base.ZipDirectoryUnCompress(ZipFile, Folder, Folder) Then Return False
+        Finally
+            IO.File.Delete(ZipFile)
+        End Try
+        If IO.Directory.GetFiles(Folder, "*.PRO").Length = 0 Then
+            Base.DirDelete(Folder)
+            Return False
+        End If
+        Item.Directory = Folder
+        Return True
     End Function
 
+    ''' <summary>
+    ''' Compares the products of an update folder with those installed and sets each update item's
+    ''' Compare (and Action IS_UPDATE for a new or newer one): not installed; a newer version (a
+    ''' higher version number, or the same version built later); the same; an older one; or
+    ''' incompatible, when it needs a newer application than the installed list's. False when a
+    ''' list is missing.
+    ''' </summary>
     Public Function DirectoryComparison(ByRef InstalledList As csDtoProductDirectoryList, ByRef UpdateList As csDtoProductDirectoryList) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        If InstalledList Is Nothing Or UpdateList Is Nothing Then Return False
+        If UpdateList.Item Is Nothing Then Return True
+        Dim Base = Engine.EngineBase
+        For Each Update As csDtoProductDirectoryItem In UpdateList.Item
+            Dim Code As String = UCase(Trim(Update.Code))
+            Dim Installed As csDtoProductDirectoryItem = Nothing
+            If InstalledList.Item IsNot Nothing Then Installed = Array.Find(InstalledList.Item, Function(i) UCase(Trim(i.Code)) = Code)
+            Update.Action = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_ACTION.IS_NONE
+            If Trim(Update.BaseApplicationVersion) <> "" And Trim(InstalledList.CurrentApplicationVersion) <> "" AndAlso
+               Base.ValDouble(Update.BaseApplicationVersion) > Base.ValDouble(InstalledList.CurrentApplicationVersion) Then
+                Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_INCOMPATIABLE
+                Continue For
+            End If
+            If Installed Is Nothing Then
+                Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_NOT_INSTALLED
+            Else
+                Dim Newer As Double = Base.ValDouble(Update.Version) - Base.ValDouble(Installed.Version)
+                If Newer = 0 Then Newer = Update.BuildDate.CompareTo(Installed.BuildDate)
+                Select Case Math.Sign(Newer)
+                    Case 1 : Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_NEW_VERSION
+                    Case 0 : Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_SAME_VERSION
+                    Case Else : Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_OLD_VERSION
+                End Select
+            End If
+            If Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_NOT_INSTALLED Or
+               Update.Compare = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_COMPARE.IS_NEW_VERSION Then
+                Update.Action = csDtoProductDirectoryItem.LS_ALCHEMY_PRODUCT_DIR_ACTION.IS_UPDATE
+            End If
+        Next
+        Return True
     End Function
 
+    ''' <summary>
+    ''' The details of a product definition file (FentenoProductFile in FentenoDirectory), in the
+    ''' layout the engine's ConnectSettingsLoad reads, and the icons of the folder's Graphics
+    ''' (Icon.ico, Icon2.ico). False when the file is not there or is no product definition.
+    ''' </summary>
     Public Function DirectoryDetailsGet(ByVal FentenoDirectory As String, ByVal FentenoProductFile As String, ByRef Item As csDtoProductDirectoryItem) As Boolean
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim Base = Engine.EngineBase
+        Dim Folder As String = Base.FilePathGroom(FentenoDirectory, True)
+        Dim FileName As String = Folder & IO.Path.GetFileName(Base.FilePathGroom(FentenoProductFile))
+        Dim BinFile As New csAlchemyDataLinkBinaryFile
+        Dim Header As New csAlchemyDataLinkBinaryFile_PRODUCT_HEADER_STRUCT(BinFile)
+        Dim Product As New csAlchemyDataLinkBinaryFile_PRODUCT_STRUCT(BinFile)
+        Dim Reader As IO.BinaryReader = Nothing
+        Try
+            Reader = New IO.BinaryReader(IO.File.OpenRead(FileName))
+            Header.GetFromFile(Reader)
+            If Header.HeaderTag <> "RENVEREX ALCHEMY PRODUCT DEF" Then Return False
+            Product.GetFromFile(Reader)
+        Catch ex As Exception
+            Base.LogMessage("DirectoryDetailsGet", "FileName=" & FileName & " Error=" & ex.Message)
+            Return False
+        Finally
+            If Reader IsNot Nothing Then Reader.Close()
+        End Try
+        If Item Is Nothing Then Item = New csDtoProductDirectoryItem
+        Item.Code = Trim(Product.Code)
+        Item.Description = Base.TranslateMesPlus(Trim(Product.Description))
+        Item.Version = Trim(Product.Version)
+        Item.BuildDate = Product.Compiled
+        Item.Comments = Product.Comments & ""
+        Item.Author = Base.TranslateMesPlus(Trim(Product.Author & ""))
+        Item.BaseApplicationVersion = Trim(Product.BaseVersion & "")
+        Item.Platforms = UCase(Trim(Product.Platforms))
+        Item.SerialIndex = Product.SerialIndex
+        Item.Flags = Trim(CStr(Product.Reserve6(1)) & "")
+        Item.Directory = Folder
+        Item.ProductFilename = IO.Path.GetFileName(FileName)
+        Dim Icons As String() = {Base.FilePathGroom(Folder & "Graphics\Icon.ico"), Base.FilePathGroom(Folder & "Graphics\Icon2.ico")}
+        For i As Integer = 0 To 1
+            If Not IO.File.Exists(Icons(i)) Then Icons(i) = ""
+        Next
+        If Icons(0) = "" Then Icons(0) = Icons(1)
+        If Icons(1) = "" Then Icons(1) = Icons(0)
+        If Icons(0) <> "" Then
+            Item.Branding.IconSmall = IO.File.ReadAllBytes(Icons(0))
+            Item.Branding.IconLarge = IO.File.ReadAllBytes(Icons(1))
+        End If
+        Return True
     End Function
 
+    ''' <summary>
+    ''' The product definition files (*.PRO) in the product folders of each search directory ("" is
+    ''' the engine's own product directory), found by the engine's walk of a product directory,
+    ''' each with its details; CurrentApplicationVersion is the engine's.
+    ''' </summary>
     Public Function DirectoryListGet(ByVal SearchDirectories As String()) As csDtoProductDirectoryList
-        Throw New NotImplementedException("query engine core, issue 4")
+        Dim Base = Engine.EngineBase
+        Dim List As New csDtoProductDirectoryList
+        Dim Items As New List(Of csDtoProductDirectoryItem)
+        List.CurrentApplicationVersion = Base.ApplicationVersion()
+        If SearchDirectories IsNot Nothing Then
+            For Each Search As String In SearchDirectories
+                Dim Folder As String = Trim(Search & "")
+                If Folder = "" Then Folder = Base.AlchemyDirectoryGet(False)
+                Folder = Base.FilePathGroom(Folder, True)
+                Dim Files() As String = {""}, Folders() As String = {""}
+                Dim Count As Short
+                Base.AlchemyDirectoryProductList(Files, Folders, Count, "PRO", Folder)
+                For f As Integer = 1 To Count
+                    Dim Item As New csDtoProductDirectoryItem
+                    If DirectoryDetailsGet(Folders(f), IO.Path.GetFileName(Files(f)), Item) Then Items.Add(Item)
+                Next
+            Next
+        End If
+        List.Item = Items.ToArray()
+        Return List
     End Function
 End Class
 

@@ -344,6 +344,7 @@ namespace Agora.Setup
             err = "";
             try
             {
+                if (!oAgora.Fenteno.Product.Uninstall(code)) err = oCulture.TransMes("@NOT_FOUND%", "@PRODUCT", code);
                 if (err != "") throw new Exception(err);
             }catch(Exception e)
             {

@@ -89,11 +89,11 @@ namespace Agora.Setup.Tests
             LicenceLink = null;
         }
 
-        public static SetupMain Open(out LocalSession Session)
+        public static SetupMain Open(out LocalSession Session, string Product = null)
         {
             Close();
             string err = "";
-            var App = Started(out Session);
+            var App = Started(out Session, Product);
             var S = Session;
             var Result = S.Dismissing(() => App.logon("system", "", ref err));
             Assert.AreEqual(csDtoUser.LS_USER_VALIDATE.OK, Result, err + " / " + string.Join(" / ", S.Messages));

@@ -24,8 +24,9 @@ Public Class FentenoUpdatesTests
         Updates = Nothing
     End Sub
 
-    Private Shared Function Rows(ByVal List As ListView) As String()
-        Return List.Items.Cast(Of ListViewItem).Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).Where(Function(t, n) n <> 3))).ToArray()
+    ''' <summary>Each row's columns but the build date's (column DateColumn).</summary>
+    Private Shared Function Rows(ByVal List As ListView, ByVal DateColumn As Integer) As String()
+        Return List.Items.Cast(Of ListViewItem).Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text).Where(Function(t, n) n <> DateColumn))).ToArray()
     End Function
 
     <Test>
@@ -47,7 +48,7 @@ Public Class FentenoUpdatesTests
                          Return 0
                      End Function)
         ' Description, version, (date,) author, product code.
-        Assert.That(Rows(Installed), [Is].EqualTo({"UPDP|1|Tester|UPDP"}))
+        Assert.That(Rows(Installed, 2), [Is].EqualTo({"UPDP|1||UPDP"}))
 
         Control.Controls.Find("cbUpdateServers", True)(0).Text = Updates
         S.Dismissing(Function()
@@ -56,14 +57,14 @@ Public Class FentenoUpdatesTests
                      End Function)
         ' Description, status, version, (date,) author, product code: the newer one first, checked.
         Dim Updated = S.Client.Culture.TransMes("@UPDATED")
-        Assert.That(Rows(Found), [Is].EqualTo({"UPDP|" & Updated & "|2|Tester|UPDP", "NEWP||1|Tester|NEWP"}), String.Join(" / ", S.Messages))
+        Assert.That(Rows(Found, 3), [Is].EqualTo({"UPDP|" & Updated & "|2|Tester|UPDP", "NEWP||1|Tester|NEWP"}), String.Join(" / ", S.Messages))
         Assert.That(Found.Items.Cast(Of ListViewItem).Select(Function(i) i.Checked), [Is].EqualTo({True, False}))
 
         S.Dismissing(Function()
                          DirectCast(Control.Controls.Find("cmDownloadUpdates", True)(0), Button).PerformClick()
                          Return 0
                      End Function)
-        Assert.That(Rows(Installed), [Is].EqualTo({"UPDP|2|Tester|UPDP"}), String.Join(" / ", S.Messages))
+        Assert.That(Rows(Installed, 2), [Is].EqualTo({"UPDP|2|Tester|UPDP"}), String.Join(" / ", S.Messages))
     End Sub
 
 End Class

@@ -386,7 +386,8 @@ Partial Public Class csDtoProduct
     ''' Uninstalls a product of the connection list (not Vision): deletes its definition folder
     ''' from the product directory and its connection settings (AL_CON, AL_CON_SUB), closes its
     ''' connections and leaves them disabled, and marks a loaded definition for termination. False
-    ''' when the code is no installed product or its folder can't be deleted.
+    ''' when the code is no product installed in the product directory or its folder can't be
+    ''' deleted.
     ''' </summary>
     Public Function Uninstall(ByVal ProductCode As String) As Boolean
         Dim Base = Engine.EngineBase
@@ -396,7 +397,7 @@ Partial Public Class csDtoProduct
         For c As Short = 1 To Base.curcon.Count
             If UCase(Trim(Base.curcon.Item(c).ProductCode)) = Code And Base.curcon.Item(c).SubConnection.Id = 0 Then Folder = Base.curcon.Item(c).Directory
         Next
-        If Trim(Folder) = "" Then Return False
+        If Trim(Folder) = "" OrElse Not Base.DirExists(Folder) Then Return False
         Base.DirDelete(Folder)
         If Base.DirExists(Folder) Then Return False
 

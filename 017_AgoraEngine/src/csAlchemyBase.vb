@@ -1,8 +1,9 @@
-' The members of the query-engine core that the csAlchemy* wrappers and the DTO sections call
-' and that are not written yet: each refuses with NotImplementedException. The written core
-' (products, tables and fields, the current query, its execution, the query buffer) is in
-' csAlchemyBaseQuery.vb and csAlchemyBaseTransfer.vb. Parameter and return types here are taken
-' from the wrappers that pass them on; where no wrapper shows them they are Object.
+' The query-engine core that the csAlchemy* wrappers and the DTO sections call: its GUI state and
+' session members here; products, tables and fields, the current query, its execution and the
+' query buffer in csAlchemyBaseQuery.vb and csAlchemyBaseTransfer.vb; fields and lookups in
+' csAlchemyBaseField.vb, filters and output in csAlchemyBaseFilter.vb, periods and dates in
+' csAlchemyBasePeriod.vb, control tags and the connection pool in csAlchemyBaseControlTags.vb,
+' product members in csAlchemyBaseProduct.vb.
 Partial Public Class csAlchemyBase
     Inherits csAlchemyGlobal
 

@@ -120,6 +120,20 @@ Partial Public Class csAlchemyBase
                         If TableName <> "" Then AlchemyProductLoadTableAdd(Tables, Table, Fields)
                     End Using
                 End Using
+                ' The product's super table: the table whose catalogue comment is "SuperTable"
+                ' followed by the codes of the products it is the super table of.
+                Using Cmd As IDbCommand = .db.IdbConnection.CreateCommand()
+                    Cmd.CommandText = "SELECT TABLE_NAME, TABLE_COMMENT FROM information_schema.TABLES WHERE TABLE_SCHEMA = ? AND TABLE_COMMENT LIKE 'SuperTable %'"
+                    Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+                    Parm.Value = .Database
+                    Cmd.Parameters.Add(Parm)
+                    Using Reader As IDataReader = Cmd.ExecuteReader()
+                        While Reader.Read()
+                            If Array.IndexOf(Split(UCase(CStr(Reader(1)))), UCase(Item.Code)) > 0 Then Item.SuperTable.TableNo = CShort(Tables.FindIndex(Function(x) x.SqlTableName = CStr(Reader(0))) + 1)
+                        End While
+                    End Using
+                End Using
+                Item.SuperTable.Present = Item.SuperTable.TableNo > 0
             End With
 
             Item.TableCount = CShort(Tables.Count)

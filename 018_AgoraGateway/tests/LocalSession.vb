@@ -124,14 +124,11 @@ Public Class LocalSession
     ''' A second product beside Vision as a DataLink install leaves it, for the engine to find at its
     ''' start: its product definition file (Code.PRO, in the layout the engine's ConnectSettingsLoad
     ''' reads; description Code in capitals) in a DataLink folder under the engine's settings folder
-    ''' (HKLM JetWorkFileDir, in the install folder), and its own database, with one table, on the
-    ''' MariaDB server. It has no module file, so the engine gives it its one default module, 1. Stop
-    ''' puts the registry value back and drops the database.
+    ''' (HKLM JetWorkFileDir, in the install folder), its connection on the sample database, which
+    ''' holds the tables of the sample products SS4 and SS5 (SampleProduct.sql). It has no module
+    ''' file, so the engine gives it its one default module, 1. Stop puts the registry value back.
     ''' </summary>
     Public Sub ProductPrepare(ByVal Code As String)
-        mProductDatabase = "AGORA_GATEWAY_TEST_" & Code.ToUpper & "_" & Guid.NewGuid.ToString("N").Substring(0, 12).ToUpper
-        SqlRun(SERVER, "CREATE DATABASE " & mProductDatabase)
-        SqlRun(SERVER & ";Database=" & mProductDatabase, "CREATE TABLE CA (CODE VARCHAR(10) NOT NULL PRIMARY KEY, NAME VARCHAR(60) NOT NULL DEFAULT '')")
         Dim Settings = Path.Combine(mDir, "Settings")
         Dim DataLink = Path.Combine(Settings, "LsAlchemy", Code.ToUpper)
         Directory.CreateDirectory(DataLink)
@@ -142,7 +139,7 @@ Public Class LocalSession
                        End Sub
             Text("RENVEREX ALCHEMY PRODUCT DEF") : Text("1") : W.Write(CShort(0))
             Text(Code) : Text(Code.ToUpper) : Text("1") : Text("MYSQL") : W.Write(4) : Text("") : W.Write(3)
-            Text(SERVER & ";Database=" & mProductDatabase) : Text(mProductDatabase) : Text("agora") : Text("")
+            Text(SERVER & ";Database=" & DATABASE) : Text(DATABASE) : Text("agora") : Text("")
             W.Write(0) : Text("") : W.Write(DateTime.Now.ToOADate())
             For i = 1 To 8 : Text("") : Next
             W.Write(DateTime.Now.ToOADate()) : W.Write(0)

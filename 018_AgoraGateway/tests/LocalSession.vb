@@ -121,12 +121,13 @@ Public Class LocalSession
     End Sub
 
     ''' <summary>
-    ''' A second product beside Vision as a DataLink install leaves it, for the engine to find at its
+    ''' A further product beside Vision as a DataLink install leaves it, for the engine to find at its
     ''' start: its product definition file (Code.PRO, in the layout the engine's ConnectSettingsLoad
-    ''' reads; description Code in capitals) in a DataLink folder under the engine's settings folder
-    ''' (HKLM JetWorkFileDir, in the install folder), its connection on the sample database, which
-    ''' holds the tables of the sample products SS4 and SS5 (SampleProduct.sql). It has no module
-    ''' file, so the engine gives it its one default module, 1. Stop puts the registry value back.
+    ''' reads; description Code in capitals; serial index 4, 5, ... in the order made) in a DataLink
+    ''' folder under the engine's settings folder (HKLM JetWorkFileDir, in the install folder), its
+    ''' connection on the sample database, which holds the tables of the sample products SS4 and SS5
+    ''' (SampleProduct.sql). It has no module file, so the engine gives it its one default module, 1.
+    ''' Stop puts the registry value back.
     ''' </summary>
     Public Sub ProductPrepare(ByVal Code As String)
         Dim Settings = Path.Combine(mDir, "Settings")
@@ -138,7 +139,7 @@ Public Class LocalSession
                            W.Write(t.ToCharArray())
                        End Sub
             Text("RENVEREX ALCHEMY PRODUCT DEF") : Text("1") : W.Write(CShort(0))
-            Text(Code) : Text(Code.ToUpper) : Text("1") : Text("MYSQL") : W.Write(4) : Text("") : W.Write(3)
+            Text(Code) : Text(Code.ToUpper) : Text("1") : Text("MYSQL") : W.Write(3 + Directory.GetDirectories(Path.GetDirectoryName(DataLink)).Length) : Text("") : W.Write(3)
             Text(SERVER & ";Database=" & DATABASE) : Text(DATABASE) : Text("agora") : Text("")
             W.Write(0) : Text("") : W.Write(DateTime.Now.ToOADate())
             For i = 1 To 8 : Text("") : Next

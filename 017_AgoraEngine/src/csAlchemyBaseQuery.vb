@@ -61,7 +61,8 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' Reads a product's definition from its database's catalogue (information_schema): each
     ''' table of the connection's database is a table of the product, each column a field, with
-    ''' its type and length, filtered by range. Returns True on failure.
+    ''' its type and length, filtered by range; a table whose comment names the product after
+    ''' "SuperTable" is its super table. Returns True on failure.
     ''' </summary>
     Private Function AlchemyProductLoad(ByVal ConIndex As Short) As Boolean
         Dim Item As New LE_ALCHEMY_DEF_PRODUCT_ITEM_STRUCT

@@ -61,7 +61,8 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' Reads a product's definition from its database's catalogue (information_schema): each
     ''' table of the connection's database is a table of the product, each column a field, with
-    ''' its type and length, filtered by range. Returns True on failure.
+    ''' its type and length, filtered by range; a table whose comment names the product after
+    ''' "SuperTable" is its super table. Returns True on failure.
     ''' </summary>
     Private Function AlchemyProductLoad(ByVal ConIndex As Short) As Boolean
         Dim Item As New LE_ALCHEMY_DEF_PRODUCT_ITEM_STRUCT
@@ -120,6 +121,20 @@ Partial Public Class csAlchemyBase
                         If TableName <> "" Then AlchemyProductLoadTableAdd(Tables, Table, Fields)
                     End Using
                 End Using
+                ' The product's super table: the table whose catalogue comment is "SuperTable"
+                ' followed by the codes of the products it is the super table of.
+                Using Cmd As IDbCommand = .db.IdbConnection.CreateCommand()
+                    Cmd.CommandText = "SELECT TABLE_NAME, TABLE_COMMENT FROM information_schema.TABLES WHERE TABLE_SCHEMA = ? AND TABLE_COMMENT LIKE 'SuperTable %'"
+                    Dim Parm As IDbDataParameter = Cmd.CreateParameter()
+                    Parm.Value = .Database
+                    Cmd.Parameters.Add(Parm)
+                    Using Reader As IDataReader = Cmd.ExecuteReader()
+                        While Reader.Read()
+                            If Array.IndexOf(Split(UCase(CStr(Reader(1)))), UCase(Item.Code)) > 0 Then Item.SuperTable.TableNo = CShort(Tables.FindIndex(Function(x) x.SqlTableName = CStr(Reader(0))) + 1)
+                        End While
+                    End Using
+                End Using
+                Item.SuperTable.Present = Item.SuperTable.TableNo > 0
             End With
 
             Item.TableCount = CShort(Tables.Count)

@@ -2481,7 +2481,7 @@ namespace Torvodex.ListControls
 
 		protected override void OnKeyPress(KeyPressEventArgs e)
 		{
-			if (_quickSearch == null || !_quickSearch.Handle(e))
+			if (!QuickSearch.Handle(e))
 			{
 				base.OnKeyPress(e);
 			}

@@ -30,6 +30,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs.Actions
     {
         private readonly ContextMenuStrip _menu = new ContextMenuStrip();
         private int _selectedIndex = -1;
+        private bool _closedByClick;
 
         public event EventHandler<JumpMenuClosedEventArgs> Closed;
 
@@ -49,22 +50,45 @@ namespace Torvodex.onVision.SpreadsheetDialogs.Actions
         {
             _menu.Items.Clear();
             _selectedIndex = -1;
+            _closedByClick = false;
             foreach (string line in (items ?? String.Empty).Replace("\r", "").Split('\n'))
             {
                 if (line.Length > 0)
-                    _menu.Items.Add(line);
+                    _menu.Items.Add(line).Click += OnItemClick;
             }
             _menu.Show(new Point(x, y));
         }
 
         private void OnItemClicked(object sender, ToolStripItemClickedEventArgs e)
         {
-            _selectedIndex = _menu.Items.IndexOf(e.ClickedItem);
+            Choose(e.ClickedItem);
+        }
+
+        /// <summary>The item's own Click: Mono's menu closes, and raises no ItemClicked, before it.</summary>
+        private void OnItemClick(object sender, EventArgs e)
+        {
+            Choose((ToolStripItem)sender);
+        }
+
+        private void Choose(ToolStripItem item)
+        {
+            _selectedIndex = _menu.Items.IndexOf(item);
+            // Where the menu closed before the click was told, Closed is raised now.
+            if (_closedByClick)
+                RaiseClosed();
         }
 
         private void OnMenuClosed(object sender, ToolStripDropDownClosedEventArgs e)
         {
-            // ItemClicked comes before Closed, so the choice is known here.
+            // Closed by a click that is not told yet: Closed waits for it.
+            _closedByClick = e.CloseReason == ToolStripDropDownCloseReason.ItemClicked && _selectedIndex < 0;
+            if (!_closedByClick)
+                RaiseClosed();
+        }
+
+        private void RaiseClosed()
+        {
+            _closedByClick = false;
             if (Closed != null)
                 Closed(this, new JumpMenuClosedEventArgs(_selectedIndex));
         }

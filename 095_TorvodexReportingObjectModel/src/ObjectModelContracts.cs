@@ -165,8 +165,10 @@ namespace Torvodex.Reporting.ObjectModel.onVision
 namespace Torvodex.Reporting.ObjectModel.Internal
 {
     /// <summary>A report catalog: the repository's Reporting object seen as <see cref="IReportCatalog"/>.</summary>
-    internal sealed class ReportingEx : AlnoLix.Tree.Reporting, IReportCatalog
+    internal sealed class ReportingEx : AlnoLix.Tree.Reporting, IConnectionReportCatalog
     {
+        private IFolderCollection folders;
+
         public ReportingEx(DataCollectionBase parent)
             : base(parent, false)
         {
@@ -187,11 +189,22 @@ namespace Torvodex.Reporting.ObjectModel.Internal
             get { return Name; }
         }
 
-        /// <summary>The catalog's folders, where the repository's folder collection serves them.</summary>
+        /// <summary>The catalog's root folders (read once until ReleaseFolders).</summary>
         public IFolderCollection Folders
         {
-            get { return ReportingFolders as IFolderCollection; }
+            get { return folders ?? (folders = new FolderCollection(ReportingFolders, Guid.Empty)); }
         }
+
+        public void ReleaseFolders()
+        {
+            folders = null;
+        }
+
+        /// <summary>The onVision catalog of the host (its engines); none where no host gave one.</summary>
+        public onVision.IReportCatalog RealReporting { get; set; }
+
+        /// <summary>The server-cache settings of the user, where the host gave them.</summary>
+        public onVision.IReportCatalogUserSettings UserSettings { get; set; }
     }
 }
 

@@ -4,7 +4,14 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using NUnit.Framework;
+using System.IO;
+using AlnoLix.ObjectModel;
+using AlnoLix.Tree;
+using MySqlConnector;
+using Torvodex.Common.ObjectModel;
 using Torvodex.ListControls;
+using Torvodex.Olap.ObjectModel;
+using Torvodex.Reporting.SecurityObjectModel;
 using Torvodex.Reporting.Common;
 using Torvodex.Reporting.ObjectModel;
 using Torvodex.Reporting.Panes.ReportPane;
@@ -14,47 +21,74 @@ namespace Torvodex.Reporting.Panes.Tests
 	[TestFixture]
 	public class ReportPaneTests
 	{
+		private const string Server = "Server=127.0.0.1;Port=3306;User ID=agora;Password=agora;";
+		private const string Database = "agora_torvodex_panes_test";
+		private const string ConnectionString = Server + "Database=" + Database + ";";
+
+		private static readonly Guid Standard = ExtenderEReportingFolderType.Id(EReportingFolderType.StandardFolder);
+		private Guid catalogID, financeID;
 		private IReport sales;
 		private IFolder finance;
 		private IConnectionReportCatalog catalog;
 		private IApplicationConnection connection;
-		private int released;
 
+		/// <summary>The host's connection: the repository connection and the project's report catalog.</summary>
+		private sealed class HostConnection : IApplicationConnection, IApplicationConnectionSubSystems
+		{
+			public ICOSConnection Connection { get; set; }
+			public IProject Project { get; set; }
+			public IConnectionReportCatalog ReportCatalog { get; set; }
+			public IObjectModelRoot Parent { get { return null; } }
+			public IOlapSubSystem OlapSubSystem { get { return null; } }
+			public ICommonSubSystem CommonSubSystem { get { return null; } }
+			public bool LogOut() { return true; }
+		}
+
+		private static void Execute(string connectionString, string sql, params object[] values)
+		{
+			using (MySqlConnection c = new MySqlConnection(connectionString))
+			{
+				c.Open();
+				MySqlCommand cmd = new MySqlCommand(sql, c);
+				for (int i = 0; i < values.Length; i++)
+					cmd.Parameters.AddWithValue("@p" + i, values[i] is Guid ? values[i].ToString().ToUpper() : values[i]);
+				cmd.ExecuteNonQuery();
+			}
+		}
+
+		[OneTimeSetUp]
+		public void CreateDatabase()
+		{
+			Execute(Server, "DROP DATABASE IF EXISTS " + Database + "; CREATE DATABASE " + Database);
+			Execute(ConnectionString, File.ReadAllText(Path.Combine(TestContext.CurrentContext.TestDirectory, "AlnoLixTree.sql")));
+		}
+
+		/// <summary>A project with the catalog "Company reports": Finance (holding Plans and the report Sales) and the report Sales.</summary>
 		[SetUp]
 		public void CreateRepository()
 		{
-			released = 0;
-			sales = RepositoryObject.Create<IReport>(new Dictionary<string, object>
-			{
-				{ "Name", "Sales" }, { "UniqueName", "SALES" }, { "ID", Guid.NewGuid() }
-			});
-			IFolder plans = RepositoryObject.Create<IFolder>(new Dictionary<string, object>
-			{
-				{ "Name", "Plans" },
-				{ "Folders", Items<IFolderCollection>() },
-				{ "Reports", Items<IReportCollection>() }
-			});
-			finance = RepositoryObject.Create<IFolder>(new Dictionary<string, object>
-			{
-				{ "Name", "Finance" },
-				{ "Folders", Items<IFolderCollection>(plans) },
-				{ "Reports", Items<IReportCollection>(sales) }
-			});
-			catalog = RepositoryObject.Create<IConnectionReportCatalog>(new Dictionary<string, object>
-			{
-				{ "Name", "Company reports" },
-				{ "Folders", Items<IFolderCollection>(finance) },
-				{ "ReleaseFolders", (Action)(() => released++) }
-			});
-			connection = RepositoryObject.Create<IApplicationConnection>(new Dictionary<string, object>
-			{
-				{ "ReportCatalog", catalog }
-			}, typeof(IApplicationConnectionSubSystems));
-		}
+			string name = "Panes " + Guid.NewGuid();
+			Guid project = Guid.NewGuid(), plans = Guid.NewGuid();
+			catalogID = Guid.NewGuid();
+			financeID = Guid.NewGuid();
+			Execute(ConnectionString, "INSERT INTO Project (ID, Name, Description, UpgradeVersion, StampStatus, StampVersion) VALUES (@p0, @p1, '', 0, 0, 1)", project, name);
+			Execute(ConnectionString, "INSERT INTO Reporting (ID, IDProject, Name, Type) VALUES (@p0, @p1, 'Company reports', @p2)", catalogID, project, ExtenderEReportingType.Id(EReportingType.OnVision));
+			Execute(ConnectionString, "INSERT INTO ReportingFolder (ID, IDReporting, Name, ChildOrder, IDReportingFolderType) VALUES (@p0, @p1, 'Finance', 1, @p2)", financeID, catalogID, Standard);
+			Execute(ConnectionString, "INSERT INTO ReportingFolder (ID, IDReporting, IDReportingParentFolder, Name, ChildOrder, IDReportingFolderType) VALUES (@p0, @p1, @p2, 'Plans', 1, @p3)", plans, catalogID, financeID, Standard);
+			Execute(ConnectionString, "INSERT INTO ReportingReport (ID, IDReportingParentFolder, Name, IDReportingReportType) VALUES (@p0, @p1, 'Sales', @p2)", Guid.NewGuid(), financeID, Guid.NewGuid());
 
-		private static T Items<T>(params object[] items)
-		{
-			return RepositoryObject.Create<T>(new Dictionary<string, object> { { "Items", items } });
+			Root root = new Root();
+			root.Connect(ConnectionString, "admin");
+			HostConnection host = new HostConnection();
+			COSConnection cos = new COSConnection(host, root);
+			new SecuritySubSystem(new SecurityConnection(cos), null);
+			host.Connection = cos;
+			host.Project = cos.Projects[name];
+			host.ReportCatalog = (IConnectionReportCatalog)((IReportCatalogCollection)((Project)host.Project).Reportings)["Company reports"];
+			connection = host;
+			catalog = host.ReportCatalog;
+			finance = catalog.Folders.Cast<IFolder>().Single();
+			sales = finance.Reports.Cast<IReport>().Single();
 		}
 
 		private static IApplicationContext NewContext()
@@ -129,17 +163,17 @@ namespace Torvodex.Reporting.Panes.Tests
 
 			Assert.IsFalse(LogOut(context, connection, true));
 			Assert.AreEqual(1, root.ChildCount, "a cancelled logout keeps the tree");
-			Assert.AreEqual(0, released);
+			Execute(ConnectionString, "INSERT INTO ReportingFolder (ID, IDReporting, Name, ChildOrder, IDReportingFolderType) VALUES (@p0, @p1, 'Marketing', 2, @p2)", Guid.NewGuid(), catalogID, Standard);
+			Assert.AreEqual(new[] { "Finance" }, Texts(root), "the folders read stay until logout");
 
 			Assert.IsTrue(LogOut(context, connection, false));
 			Assert.AreEqual(0, root.ChildCount);
 			Assert.IsFalse(root.Opened);
-			Assert.AreEqual(1, released, "the catalog's folders are released once");
 			Assert.AreEqual(ReportPaneObjectType.ReportCatalog, pane.SelectedObjectType, "the root is selected");
 			Assert.IsNull(pane.SelectedReportCatalog);
 
 			LogIn(context, connection);
-			Assert.AreEqual(new[] { "Finance" }, Texts(root), "the next login fills the tree again");
+			Assert.AreEqual(new[] { "Finance", "Marketing" }, Texts(root), "the next login reads the catalog's folders again");
 		}
 	}
 }

@@ -47,16 +47,61 @@ namespace Torvodex.Reporting.Controls
         }
 
         private readonly ListDocTree document = new ListDocTree();
+        private ReportingStructureMode? selectionStructureMode;
 
         public ReportBrowserDocumentBase()
         {
             StructureMode = ReportingStructureMode.Reports;
-            SelectionStructureMode = ReportingStructureMode.Reports;
         }
 
+        /// <summary>The kinds of report listed; PersonalFolder/ProjectFolder limit the root folders to those.</summary>
         public ReportingStructureMode StructureMode { get; set; }
 
-        public ReportingStructureMode SelectionStructureMode { get; set; }
+        /// <summary>
+        /// The kinds of report that can be selected (the listed ones where not set); SingleReport lets
+        /// one listed report be selected.
+        /// </summary>
+        public ReportingStructureMode SelectionStructureMode
+        {
+            get { return selectionStructureMode ?? StructureMode; }
+            set { selectionStructureMode = value; }
+        }
+
+        /// <summary>The flag of a report's kind.</summary>
+        public static ReportingStructureMode KindOf(IReportBase report)
+        {
+            switch (report.Type)
+            {
+                case ReportType.Template:
+                    return ReportingStructureMode.ReportTemplates;
+                case ReportType.Link:
+                case ReportType.ReportLibraryLink:
+                    return ReportingStructureMode.Links;
+                case ReportType.Snapshot:
+                    return ReportingStructureMode.Snapshots;
+                default:
+                    return ReportingStructureMode.Reports;
+            }
+        }
+
+        /// <summary>Whether a root folder is listed (PersonalFolder: the user's own, ProjectFolder: the others).</summary>
+        public bool Lists(IFolder rootFolder)
+        {
+            ReportingStructureMode folders = StructureMode & (ReportingStructureMode.PersonalFolder | ReportingStructureMode.ProjectFolder);
+            if (folders == ReportingStructureMode.None)
+            {
+                return true;
+            }
+            return (folders & (rootFolder.FolderType == FolderTypeEnum.MyReports
+                ? ReportingStructureMode.PersonalFolder : ReportingStructureMode.ProjectFolder)) != 0;
+        }
+
+        /// <summary>Whether a listed report can be selected.</summary>
+        public bool IsSelectable(ReportingStructureMode kind)
+        {
+            return (SelectionStructureMode & ReportingStructureMode.SingleReport) != 0
+                ? (StructureMode & kind) != 0 : (SelectionStructureMode & kind) != 0;
+        }
 
         public ListDocTree ListViewDocument
         {
@@ -112,7 +157,8 @@ namespace Torvodex.Reporting.Controls
             }
             foreach (IFolder folder in folders)
             {
-                AddFolder(root, folder);
+                if (document.Lists(folder))
+                    AddFolder(root, folder);
             }
         }
 
@@ -127,13 +173,18 @@ namespace Torvodex.Reporting.Controls
                     AddFolder(node, child);
                 }
             }
-            if (folder.Reports != null && (document.StructureMode & ReportingStructureMode.Reports) != 0)
+            if (folder.Reports != null)
             {
-                foreach (IReport report in folder.Reports)
+                foreach (IReportBase report in folder.Reports)
                 {
+                    ReportingStructureMode kind = ReportBrowserDocumentBase.KindOf(report);
+                    if ((document.StructureMode & kind) == 0)
+                    {
+                        continue;
+                    }
                     ITreeNode reportNode = node.AddChild(report.LocalizedName ?? report.Name, false, 34,
-                        new ReportBrowserDocumentBase.NodeData(folder, report, ReportingStructureMode.Reports));
-                    reportNode.IsSelectable = (document.SelectionStructureMode & ReportingStructureMode.Reports) != 0;
+                        new ReportBrowserDocumentBase.NodeData(folder, report, kind));
+                    reportNode.IsSelectable = document.IsSelectable(kind);
                 }
             }
         }

@@ -27,5 +27,15 @@ namespace Torvodex.Reporting.ObjectModel.Internal
 		{
 			return new ReportingEx(Parent);
 		}
+
+		protected override ReportingFolder CreateReportingFolder(DataCollectionBase Parent, bool ReadOnly)
+		{
+			return new ReportingFolderEx(Parent, ReadOnly);
+		}
+
+		protected override ReportingReport CreateReportingReport(DataCollectionBase Parent, bool ReadOnly)
+		{
+			return new ReportingReportEx(Parent, ReadOnly);
+		}
 	}
 }

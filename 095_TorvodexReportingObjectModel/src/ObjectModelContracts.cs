@@ -200,10 +200,10 @@ namespace Torvodex.Reporting.ObjectModel.Internal
             folders = null;
         }
 
-        /// <summary>The onVision catalog of the host (its engines); none where no host gave one.</summary>
+        /// <summary>The onVision catalog (engines, catalog settings) of the native host; not made here yet, so null.</summary>
         public onVision.IReportCatalog RealReporting { get; set; }
 
-        /// <summary>The server-cache settings of the user, where the host gave them.</summary>
+        /// <summary>The user's server-cache settings; not made here yet, so null.</summary>
         public onVision.IReportCatalogUserSettings UserSettings { get; set; }
     }
 }

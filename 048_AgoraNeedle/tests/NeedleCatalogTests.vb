@@ -1,18 +1,9 @@
 ''' <summary>
 ''' Needle's catalogue check (IsTableExists) through its facade, which asks the gateway for the
-''' current product's database engine, on the engine started behind its licence gate against the
-''' sample database (NeedleSession).
+''' current product's database engine, on the engine session of NeedleTests (the engine starts
+''' once a process).
 ''' </summary>
-<TestFixture(), Apartment(Threading.ApartmentState.STA)>
-Public Class NeedleCatalogTests
-
-    Inherits NeedleSession
-
-    Protected Overrides ReadOnly Property DatabasePrefix As String
-        Get
-            Return "AGORA_NEEDLE_CATALOG_TEST_"
-        End Get
-    End Property
+Partial Public Class NeedleTests
 
     <Test()>
     Public Sub IsTableExistsFindsATableOfTheDatabaseAndNoOther()

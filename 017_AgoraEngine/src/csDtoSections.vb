@@ -268,7 +268,7 @@ Public Class csDtoProduct
             Item.Connection.UserName = .ListUserID
             Item.Connection.ConnectionStringDisplay = .ListConnectionStringDisplay
             ' The serial modules of the connection as the engine holds them (numbered from 1), with
-            ' one application entry per LS_APPLICATION code 0 To MAX_COUNT.
+            ' one application entry per LS_APPLICATION code 0 To its highest.
             Dim Modules As New List(Of csDtoProductModuleItem)
             For no As Short = 1 To .ListModuleCount
                 Dim M As New csDtoProductModuleItem
@@ -293,8 +293,8 @@ Public Class csDtoProduct
                 M.Expired = .ListModuleExpired(no)
                 M.ExpiresSoon = .ListModuleExpiresSoon(no)
                 M.ExpiresSoonDays = .ListModuleExpiresSoonDays(no)
-                ReDim M.Application(csEngineConstants.LS_APPLICATION.MAX_COUNT)
-                For App As Integer = 0 To csEngineConstants.LS_APPLICATION.MAX_COUNT
+                ReDim M.Application(csEngineConstants.LS_APPLICATION_HIGHEST)
+                For App As Integer = 0 To csEngineConstants.LS_APPLICATION_HIGHEST
                     M.Application(App) = New csDtoProductModuleAppItem
                     M.Application(App).UserMax = .ListModuleUserMax(no, CType(App, csEngineConstants.LS_APPLICATION))
                     M.Application(App).UserCurrent = .ListModuleUserCurrent(no, CType(App, csEngineConstants.LS_APPLICATION))

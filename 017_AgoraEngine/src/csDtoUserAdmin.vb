@@ -85,7 +85,8 @@
 
                         Else
                             Try
-                                Password = Me._DataUnProtect(UserAdminItem.Code & "." & .Code, AdminKey, .Details.AdditionalPassword)
+                                ' The key names the user the mapping was read for (ProductMapping.Code, "" for a profile's mapping), as _UserTransferMapping built it.
+                                Password = Me._DataUnProtect(UserAdminItem.ProductMapping.Code & "." & .Code, AdminKey, .Details.AdditionalPassword)
 
                             Catch ex As Exception
                                 ErrorMessage = "Password has not been encrypted correctly for Product " & .Code & vbLf & ex.Message & vbLf & Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name

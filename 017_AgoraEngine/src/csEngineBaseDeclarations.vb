@@ -39,6 +39,13 @@ End Class
 Partial Public Class csEngineConstants
 
     ''' <summary>
+    ''' The highest code of LS_APPLICATION (MAX_COUNT is the highest that the serial keys hold): the
+    ''' bound of a module's per-application users, so that every application of the enum can be
+    ''' allocated.
+    ''' </summary>
+    Public Shared ReadOnly LS_APPLICATION_HIGHEST As Integer = System.Linq.Enumerable.Max(CType([Enum].GetValues(GetType(LS_APPLICATION)), Integer()))
+
+    ''' <summary>
     ''' The query tool's (051) tree nodes: the engine's tree items that open and close a mandatory
     ''' group and that hold a superfield, and the tool's own node categories, which share the values
     ''' of the lookup hierarchy items its tree dispatches on.

@@ -636,13 +636,13 @@ Public Class csEngineBaseGlobals
         Dim ExpiresSoon As Boolean
         Dim ExpiresSoonDays As Integer
         ''' <summary>
-        ''' Bound 20 gives 21 user and expiry slots, and bound 40 gives 41 sub-module flags. All
-        ''' four arrays are Nothing until this runs.
+        ''' The user and expiry slots run to the highest application code (the serial keys fill 1 to
+        ''' 20), and bound 40 gives 41 sub-module flags. All four arrays are Nothing until this runs.
         ''' </summary>
         Public Sub Initialize()
-            ReDim UserMax(20)
-            ReDim UserCurrent(20)
-            ReDim AppExpiryDate(20)
+            ReDim UserMax(LS_APPLICATION_HIGHEST)
+            ReDim UserCurrent(LS_APPLICATION_HIGHEST)
+            ReDim AppExpiryDate(LS_APPLICATION_HIGHEST)
 
             ReDim SubModuleEnabled(40)
         End Sub

@@ -74,7 +74,7 @@ Public Class csEngineConstants
         MAX_COUNT = 20
         ' Names that the setup (034, 013) and BIRT (026) callers use. Where a name means one of the
         ' codes above it is that code; the applications this engine has no code for get values
-        ' above MAX_COUNT, which the engine never reports.
+        ' above MAX_COUNT, for which the serial keys hold no users.
         LS_APP_NOTSET = IS_NONE
         LS_SETUP = IS_SETUP
         LS_APP_EXCEL = IS_XL

@@ -68,10 +68,10 @@ namespace Agora.Setup.Tests
                 var Top = Enumerable.Range(0, Root.ChildCount()).Select(i => Root.ChildGet(i)).ToList();
                 Assert.AreEqual(new[] { "SETUP/USERS", "SETUP/REMOTE", "SETUP/PROFILES", "SETUP/SECURITY", "SETUP/SERIAL", "SETUP/ALLOCATION", "SETUP/GENERAL" }, Top.Select(Tag).ToArray());
                 Assert.AreEqual("SETUP/SERIAL/Vision", Tag(Top[4].ChildGet(0)));
-                // The sample product has one module: its allocation lists the applications the
-                // engine counts users for, by their codes (Excel 2, Executive 3, Word 4).
+                // The sample product has one module: its allocation lists the applications that the
+                // tree names, by their codes (Excel 2, Executive 3, Word 4, Budget Executive 62, SDQ 63).
                 var Product = Top[5].ChildGet(0);
-                Assert.AreEqual(new[] { "SETUP/ALLOCATION/Vision/2", "SETUP/ALLOCATION/Vision/3", "SETUP/ALLOCATION/Vision/4" }, Enumerable.Range(0, Product.ChildCount()).Select(i => Tag(Product.ChildGet(i))).ToArray());
+                Assert.AreEqual(new[] { "SETUP/ALLOCATION/Vision/2", "SETUP/ALLOCATION/Vision/3", "SETUP/ALLOCATION/Vision/4", "SETUP/ALLOCATION/Vision/62", "SETUP/ALLOCATION/Vision/63" }, Enumerable.Range(0, Product.ChildCount()).Select(i => Tag(Product.ChildGet(i))).ToArray());
             }
             finally
             {

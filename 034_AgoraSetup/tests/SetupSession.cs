@@ -51,6 +51,22 @@ namespace Agora.Setup.Tests
                 if (Remote.GroupCreate(ref Group, ref e)) Remote.Create(ref User, ref e);
                 return e;
             }), string.Join(" / ", S.Messages));
+            // The engine's guest user (User.GuestUser) under the Guest profile, and that profile mapped to the
+            // second product with a user of it (a row of [VISION.SYSUSERS]), as the super user keeps them.
+            Assert.AreEqual("", S.Dismissing(() =>
+            {
+                string m = "", d = "";
+                var User = S.Client.LocalClient.Engine.User;
+                User.Create(User.GuestUser, "Guest", "", csEngineConstants.LE_USER_PROFILE_CODE_GUEST, false, 0, "", 0, false, false);
+                if (S.Client.Users.Logon("system", "", csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_ONLY, 0, ref m, ref d) != csDtoUser.LS_USER_VALIDATE.OK) return m;
+                var Profile = S.Client.UserProfile.Find(csEngineConstants.LE_USER_PROFILE_CODE_GUEST);
+                var Product = Profile.Settings.Products.Item.First(p => p.Code.ToUpper() == "SS4");
+                Product.Mapping.UserCode = "ss4.guest";
+                Product.Mapping.UserName = "Guest of ss4";
+                if (!S.Client.UserProfile.Update(ref Profile, ref m)) return m;
+                S.Client.Users.Logoff("system", ref m, ref d);
+                return "";
+            }), string.Join(" / ", S.Messages));
             // c:\temp: Mono's MONO_IOMAP writes c:\temp\serial.lic as c:/temp/serial.lic below the working
             // directory, but looks for it (File.Exists, File.Delete) under its name as it stands; a link under
             // that name leads there.

@@ -214,6 +214,8 @@ GeneralFailure:
 		End Select
 	End Function
 	Friend Sub SerialChangesMadeTo(ByVal KeyWord As String, Optional ByVal Data As String = "")
+		' This engine's own change is read at once, not after the ten seconds that its last reading stands.
+		If KeyWord = "SETUP" Then _SerialChangeLastHitWasDateTime = Nothing
 		ServerRegisterCommit("AG_LAST_CHANGE:" & KeyWord, 0, Format(Now, "yyyy-MM-dd HH\:mm\:ss"), Data, "", "", False, LS_SERVER_REG_COMMIT.IS_AUTO, False)
 	End Sub
 	Friend Function SerialLastChangeGet() As Date

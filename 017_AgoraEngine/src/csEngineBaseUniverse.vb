@@ -231,6 +231,8 @@ LocalError:
             Next
         End If
 AllDone:
+        ' Marked as a password change marks it, so that the logon's user cache (DTO User) reads the users again.
+        SerialChangesMadeTo("SETUP", "")
         UserSystemLoggingStateAdd(xif(UpdateMode, "EDT", "ADD"), 0, UserCode, xif(Trim(UserProfile) = "", LE_USER_PROFILE_CODE_GUEST, UserProfile), UserDescription)
         UserCommit = CurrentRetVal
         Exit Function

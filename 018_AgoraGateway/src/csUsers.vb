@@ -118,6 +118,10 @@ Public Class csUsers
         pParam2 = Validate
         _Agora.Library.CloneObject(pParam1, pParam2)
         Validate = pParam2
+      ElseIf APIUserCode <> UserCode Then
+        ' The engine beside the gateway takes the code and password as given (its hash finds no user for a
+        ' wrong password), so that its answer comes back as it gives it: a wrong password, not an unknown name.
+        Return _Agora.LocalClient.DTO.User.Validate(UserCode, UserPassword, Mode, LastAttempt, Message)
       Else
         Return _Agora.LocalClient.DTO.User.Validate(APIUserCode, "", Mode, LastAttempt, Message)
       End If

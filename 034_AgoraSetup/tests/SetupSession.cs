@@ -93,6 +93,9 @@ namespace Agora.Setup.Tests
             return App;
         }
 
+        /// <summary>The session of the last Open.</summary>
+        public static LocalSession Current { get { return Last; } }
+
         public static void Close()
         {
             if (Answering != null) Answering.Dispose();

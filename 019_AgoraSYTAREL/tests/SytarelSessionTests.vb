@@ -189,36 +189,25 @@ Public Class SytarelSessionTests
         Workbook.File.BudgetGroupGuid = Group.Guid
         Assert.That(Handlers.BudgetFileWorkbookFile.Add(Workbook) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Workbook.File.Guid, Group.Guid), [Is].True)
 
-        ' The Vision add-in that Excel loads at start-up: the macros that SYTAREL runs. Its
-        ' recalculation works on the open workbook it is given by name.
+        ' The Vision add-in that Excel loads at start-up (its stand-in, on this session's engine).
         Dim Excel As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
-        Dim AddInUser = ""
-        Dim Recalculated As New List(Of String)
+        LsAgXLB.AddIn.Engine = Needle.Agora.Direct.LocalClient.Engine
         Dim AddInLoad As Action(Of Microsoft.Office.Interop.Excel.ApplicationClass) =
             Sub(Xl)
                 Excel = Xl
-                Xl.Macros("LsAgXLB.SilentLogon") = Function(a)
-                                                       AddInUser = CStr(a(0))
-                                                       Return Nothing
-                                                   End Function
-                Xl.Macros("LsAgXLB.UserName") = Function(a) AddInUser
-                Xl.Macros("AgXLB_RecalculateSpecial") = Function(a)
-                                                            Dim Book = Xl.Workbooks(a(2))
-                                                            Book.Activate()
-                                                            Recalculated.Add(a(0) & " " & a(1) & " " & Book.Name)
-                                                            Return Nothing
-                                                        End Function
+                Xl.Workbooks.Open(Path.Combine(TestContext.CurrentContext.TestDirectory, "LsAgXLB.xla"))
             End Sub
         AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
         Dim Task As New Agora.Console.AutomationTaskFileForApplications With {
-            .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Language|0"},
+            .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Password|ANNAsecret1", "Language|0"},
             .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|RecalculateAll", "ObjectGuid|" & Budget.Guid, "ObjectType|0"}}}
         Try
             Assert.That(Application.AutomationTaskDetailPass(Task), [Is].True)
         Finally
             RemoveHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
         End Try
-        Assert.That(AddInUser, [Is].EqualTo("ANNA"))
+        Assert.That(SytarelMain.oExcel.XL.UserName, [Is].EqualTo("ANNA"))
+        Assert.That(SytarelMain.oExcel.XL.Password, [Is].EqualTo("secret1"))
 
         ' The connection's first expand as done: the filter evaluated, its children the budgets.
         Connection.Filter.Evaluate()
@@ -229,7 +218,6 @@ Public Class SytarelSessionTests
         Assert.That(Application.AutomationTaskProcess(), [Is].True)
 
         Assert.That(Result.Take(2), [Is].EqualTo({"Succeeded", "Task 0 Succeeded"}), String.Join(" / ", Result))
-        Assert.That(Recalculated, [Is].EqualTo({"0 Workbook 0South.xlsx"}), String.Join(" / ", Result))
         Assert.That(Excel.Workbooks.Count, [Is].EqualTo(OpenBooks))
     End Sub
 

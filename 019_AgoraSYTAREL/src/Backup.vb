@@ -24,9 +24,9 @@ Public Class Backup
 
     Private Shared _Instance As Backup
 
-    Private ErrorProvider As System.Windows.Forms.ErrorProvider
+    Private ErrorProvider As New System.Windows.Forms.ErrorProvider
 
-    Private _DefaultValues As ArrayList
+    Private _DefaultValues As New ArrayList
 
     Private StatusBarData As GenericStatusBarData
     Private frmStatus As GenericStatusBar

@@ -290,7 +290,8 @@ Public Class SytarelExtensionModuleFacade
     End Property
 
     ''' <summary>
-    ''' Writes SytarelExtensionModules containing GemGeneric and then GemForFenteno. Restore expects
+    ''' Writes SytarelExtensionModules containing GemGeneric and then, when the product's module is loaded,
+    ''' GemForFenteno. Restore expects
     ''' these names and this nesting.
     ''' </summary>
     Public Function Persist(ByVal Writer As System.Xml.XmlTextWriter, ByVal WorkingFolder As String) As Boolean Implements IBackupAndRestoreable.Persist
@@ -302,9 +303,11 @@ Public Class SytarelExtensionModuleFacade
         Writer.WriteEndElement() 'close GemGeneric node
 
         'backup FentenoGEM
-        Writer.WriteStartElement("GemForFenteno")
-        _SytarelExtensionModuleFenteno.Persist(Writer, WorkingFolder)
-        Writer.WriteEndElement() 'close GemForFenteno node
+        If GemForFentenoExists Then
+            Writer.WriteStartElement("GemForFenteno")
+            _SytarelExtensionModuleFenteno.Persist(Writer, WorkingFolder)
+            Writer.WriteEndElement() 'close GemForFenteno node
+        End If
 
         Writer.WriteEndElement() ' close SytarelExtensionModules node
 
@@ -319,7 +322,7 @@ Public Class SytarelExtensionModuleFacade
     Public Sub InitialiseRestore()
         Try
             _SytarelExtensionModuleGeneric.InitialiseRestore()
-            _SytarelExtensionModuleFenteno.InitialiseRestore()
+            If GemForFentenoExists Then _SytarelExtensionModuleFenteno.InitialiseRestore()
         Catch ex As Exception
             SytarelMain.oAgora.Debug.Warning("Error initialising restore", ex.Message)
         End Try
@@ -360,7 +363,7 @@ Public Class SytarelExtensionModuleFacade
                             ' RestoreProduct must be set before Restore is called. When it is not
                             ' restorable, everything up to the end of SytarelExtensionModules is
                             ' skipped and the result is still True.
-                            If Not _SytarelExtensionModuleFenteno.IsRestorableProductCode(RestoreProduct) Then
+                            If Not GemForFentenoExists OrElse Not _SytarelExtensionModuleFenteno.IsRestorableProductCode(RestoreProduct) Then
                                 'skip the Fenteno GEM data up to the end of the SytarelExtensionModules node
                                 Do While Reader.Read()
                                     If Reader.NodeType = Xml.XmlNodeType.EndElement AndAlso Reader.Name = "SytarelExtensionModules" Then
@@ -407,7 +410,7 @@ Public Class SytarelExtensionModuleFacade
         _SytarelExtensionModuleGeneric.Finish()
         _SytarelExtensionModuleGeneric = Nothing
 
-        _SytarelExtensionModuleFenteno.Finish()
+        If GemForFentenoExists Then _SytarelExtensionModuleFenteno.Finish()
         _SytarelExtensionModuleFenteno = Nothing
     End Sub
 

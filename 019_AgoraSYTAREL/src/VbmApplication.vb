@@ -238,6 +238,8 @@ Public Class VbmApplication
 
         Directory.CreateDirectory(Path.GetTempPath & "Renverex\SYTAREL\")
 
+        MutexSytarelApplication = New Threading.Mutex
+
         InitialiseHashTable()
         InitialiseMenu()
         InitialiseTreeIcons()

@@ -9,7 +9,7 @@ Imports Agora.SYTAREL
 ''' tests do; SYTAREL's Needle and Agora facades are the ones a logon leaves.
 ''' </summary>
 <TestFixture(), Apartment(Threading.ApartmentState.STA)>
-Public Class SytarelSessionTests
+Partial Public Class SytarelSessionTests
 
     Inherits NeedleSession
 

@@ -128,7 +128,12 @@ Public Class SystemIcons
         Dim Result As Integer
 
         ' Search for the executable file associated with the source
-        Result = FindExecutable(IO.Path.GetFileName(FilePath), IO.Path.GetDirectoryName(FilePath), sb)
+        Try
+            Result = FindExecutable(IO.Path.GetFileName(FilePath), IO.Path.GetDirectoryName(FilePath), sb)
+        Catch ex As DllNotFoundException
+            ' No Windows shell on this system: no association is known.
+            Return ("")
+        End Try
 
         If (Result = ERROR_FILE_NOT_FOUND) Or (Result = ERROR_PATH_NOT_FOUND) Then
             Throw (New System.IO.FileNotFoundException)

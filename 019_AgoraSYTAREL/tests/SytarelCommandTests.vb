@@ -1,0 +1,70 @@
+''' <summary>
+''' SYTAREL's tree commands and automation tasks behind the gate, as the console runs them: the
+''' application started (its Initialise), the connection expanded, the console's selected node.
+''' </summary>
+Partial Public Class SytarelSessionTests
+
+    ''' <summary>
+    ''' The application as the console starts it and a connection's first expand (its budgets, the
+    ''' product's configuration with its defaults and its extension modules), with the console's
+    ''' tree holding the connection and its selected node given by Selected.
+    ''' </summary>
+    Private Function Start(ByVal Application As VbmApplication, ByVal Console As Agora.Console.ConsoleDetail, ByVal Selected As Func(Of Agora.Console.ConsoleTreeItem)) As TreeItemConnection
+        Application.ConsolePass(Console)
+        SytarelMain.oNeedle = Needle
+        SytarelMain.oAgora = Needle.Agora
+        AddHandler Console._GenerateDefaultMenuStrip, Sub(ByRef Strip As MenuStrip) Strip = New MenuStrip
+        Application.Initialise()
+        AddHandler Console._GetSelectedNode, Sub(ByRef Node) Node = If(Selected() Is Nothing, Nothing, CType(Selected().Extender, Agora.Console.TreeNodeExtender))
+        Dim Connection = Connect()
+        Dim Configuration = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(FentenoConfiguration)), FentenoConfiguration)
+        Dim DataField = GetType(FentenoConfiguration).GetField("Data", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        DataField.SetValue(Configuration, Activator.CreateInstance(DataField.FieldType, True))
+        GetType(FentenoConfiguration).GetMethod("Initialise", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).Invoke(Configuration, Nothing)
+        GetType(TreeItemConnection).GetField("_FentenoConfiguration", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Connection, Configuration)
+        SytarelMain.GEM(0) = New SytarelExtensionModuleFacade(0)
+        SytarelMain.FormControllers(0) = New FormControllerHelper(0)
+        Return Connection
+    End Function
+
+    Private Sub Expand(ByVal Connection As TreeItemConnection)
+        Connection.Filter.Evaluate()
+        Connection.SynchroniseChildrenFromDatabase()
+        GetType(TreeItemConnection).GetField("_IsInitialised", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Connection, True)
+        Dim Tree As New TreeView
+        Tree.Nodes.Add(New Agora.Console.TreeNodeExtender(Connection))
+    End Sub
+
+    Private Function Budgets(ByVal Connection As TreeItemConnection) As List(Of TreeItemBudget)
+        Return Enumerable.Range(0, Connection.ChildCount).Select(Function(i) CType(Connection.ChildGet(i), TreeItemBudget)).ToList
+    End Function
+
+    ''' <summary>
+    ''' Cut on a budget, then Paste on another budget: the cut budget takes the target's place in
+    ''' the stored order and the tree.
+    ''' </summary>
+    <Test()>
+    Public Sub CutAndPasteMovesABudgetToTheTargetsPlace()
+        Dim Selected As Agora.Console.ConsoleTreeItem = Nothing
+        Dim Connection = Start(New VbmApplication, New Agora.Console.ConsoleDetail, Function() Selected)
+        Dim Handlers = Connection.Database.TableHandlers
+        For Each Name In {"Cut A", "Cut B", "Cut C"}
+            Dim Budget As New VbmBudgetItem With {.Name = Name, .Version = 1, .DateDue = New Date(2029, 6, 30)}
+            ' Numbered after the budgets stored before, 1 to n, as the budget manager keeps them.
+            Budget.DisplayIndex = Handlers.Budget.FindListForManager.Count + 1
+            Assert.That(Handlers.Budget.Add(Budget) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
+        Next
+        Expand(Connection)
+        ' The budgets' stored order.
+        Dim Order = Function() Budgets(Connection).Where(Function(b) b.Text.StartsWith("Cut ")).OrderBy(Function(b) Handlers.Budget.FindByGuid(b.Guid).DisplayIndex).Select(Function(b) b.Text).ToList
+
+        Selected = Budgets(Connection).Single(Function(b) b.Text = "Cut A")
+        Assert.That(New CommandItemCut(0).Execute, [Is].True)
+        Selected = Budgets(Connection).Single(Function(b) b.Text = "Cut C")
+        Assert.That(New CommandItemPaste(0).Execute, [Is].True)
+
+        Assert.That(Order(), [Is].EqualTo({"Cut B", "Cut C", "Cut A"}))
+        Assert.That(SytarelMain.CutObject.Guid, [Is].Null.Or.Empty)
+    End Sub
+
+End Class

@@ -67,4 +67,66 @@ Partial Public Class SytarelSessionTests
         Assert.That(SytarelMain.CutObject.Guid, [Is].Null.Or.Empty)
     End Sub
 
+    ''' <summary>
+    ''' Backup (the command, then the dialog's OK): every table of the connection and the loaded
+    ''' extension module written into the .gbf archive named.
+    ''' </summary>
+    <Test()>
+    Public Sub BackupWritesTheArchive()
+        Dim Connection = Start(New VbmApplication, New Agora.Console.ConsoleDetail, Function() Nothing)
+        ' The logged-on user in SYTAREL's users, given every permission (Manage Users).
+        Dim User = Connection.Database.TableHandlers.User.EnsureUserExists("ANNA", "")
+        User.Permissions = 67108863
+        Assert.That(Connection.Database.TableHandlers.User.Update(User), [Is].True)
+        SytarelMain.User = User
+        Dim Budget As New VbmBudgetItem With {.Name = "Kept", .Version = 1, .DateDue = New Date(2030, 6, 30)}
+        Assert.That(Connection.Database.TableHandlers.Budget.Add(Budget), [Is].True)
+        Expand(Connection)
+        Dim Archive = Path.Combine(Path.GetTempPath, "Renverex", "SYTAREL", "Budgets.gbf")
+
+        Assert.That(New CommandBackup(Agora.Console.CommandScope.MenuSystem, 0).Execute, [Is].True)
+        Dim Form = Connection.FormControllers.Backup.Form
+        Dim Control = Function(Name As String) CType(GetType(Backup).GetProperty(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Form), Control)
+        Control("txtFileName").Text = Archive
+        CType(Control("cmdOk"), Button).PerformClick()
+
+        Assert.That(File.Exists(Archive), [Is].True)
+        Assert.That(New FileInfo(Archive).Length, [Is].GreaterThan(0))
+    End Sub
+
+    ''' <summary>
+    ''' Automation task Validate with the Vision add-in (its stand-in) logged on: the budget is
+    ''' found and Excel is ready, and the generic extension module's rule (no data-send definition
+    ''' allowed) refuses the validation, with no other message.
+    ''' </summary>
+    <Test()>
+    Public Sub AutomationValidateIsRefusedByTheGenericModule()
+        Dim Application As New VbmApplication
+        Dim Console As New Agora.Console.ConsoleDetail
+        Dim Result As List(Of String) = Nothing
+        AddHandler Console._AutomationTaskWriteErrorFile, Sub(Details) Result = Details
+        Dim Connection = Start(Application, Console, Function() Nothing)
+        Dim Budget As New VbmBudgetItem With {.Name = "Validated", .Version = 1, .DateDue = New Date(2031, 6, 30)}
+        Assert.That(Connection.Database.TableHandlers.Budget.Add(Budget) AndAlso Connection.Database.TableHandlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
+
+        LsAgXLB.AddIn.Engine = Needle.Agora.Direct.LocalClient.Engine
+        Dim AddInLoad As Action(Of Microsoft.Office.Interop.Excel.ApplicationClass) =
+            Sub(Xl) Xl.Workbooks.Open(Path.Combine(TestContext.CurrentContext.TestDirectory, "LsAgXLB.xla"))
+        SytarelMain.oExcel.Application = Nothing
+        AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        Dim Task As New Agora.Console.AutomationTaskFileForApplications With {
+            .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Password|ANNAsecret1", "Language|0"},
+            .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|Validate", "ObjectGuid|" & Budget.Guid, "ObjectType|0"}}}
+        Try
+            Assert.That(Application.AutomationTaskDetailPass(Task), [Is].True)
+        Finally
+            RemoveHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        End Try
+        Expand(Connection)
+
+        Assert.That(Application.AutomationTaskProcess(), [Is].True)
+
+        Assert.That(Result, [Is].EqualTo({"Failed", "Task 0 Failed"}))
+    End Sub
+
 End Class

@@ -22,7 +22,9 @@ Public Class FormValidation
             ByVal ErrorProvider As ErrorProvider) _
             As Boolean
 
-        For Each c As Control In Controls
+        ' A copy of the list: Mono's ErrorProvider adds its icon window to the parent on a control's
+        ' first GetError.
+        For Each c As Control In New ArrayList(Controls)
 
             If ErrorProvider.GetError(c) <> "" Then
                 Return True

@@ -79,7 +79,7 @@ Partial Public Class SytarelSessionTests
         User.Permissions = 67108863
         Assert.That(Connection.Database.TableHandlers.User.Update(User), [Is].True)
         SytarelMain.User = User
-        Dim Budget As New VbmBudgetItem With {.Name = "Kept", .Version = 1, .DateDue = New Date(2030, 6, 30)}
+        Dim Budget As New VbmBudgetItem With {.Name = "Kept", .Version = 1, .DateDue = New Date(2030, 6, 30), .DisplayIndex = Connection.Database.TableHandlers.Budget.FindListForManager.Count + 1}
         Assert.That(Connection.Database.TableHandlers.Budget.Add(Budget), [Is].True)
         Expand(Connection)
         Dim Archive = Path.Combine(Path.GetTempPath, "Renverex", "SYTAREL", "Budgets.gbf")
@@ -106,7 +106,7 @@ Partial Public Class SytarelSessionTests
         Dim Result As List(Of String) = Nothing
         AddHandler Console._AutomationTaskWriteErrorFile, Sub(Details) Result = Details
         Dim Connection = Start(Application, Console, Function() Nothing)
-        Dim Budget As New VbmBudgetItem With {.Name = "Validated", .Version = 1, .DateDue = New Date(2031, 6, 30)}
+        Dim Budget As New VbmBudgetItem With {.Name = "Validated", .Version = 1, .DateDue = New Date(2031, 6, 30), .DisplayIndex = Connection.Database.TableHandlers.Budget.FindListForManager.Count + 1}
         Assert.That(Connection.Database.TableHandlers.Budget.Add(Budget) AndAlso Connection.Database.TableHandlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
 
         LsAgXLB.AddIn.Engine = Needle.Agora.Direct.LocalClient.Engine

@@ -129,4 +129,37 @@ Partial Public Class SytarelSessionTests
         Assert.That(Result, [Is].EqualTo({"Failed", "Task 0 Failed"}))
     End Sub
 
+    ''' <summary>
+    ''' Copy structure on a budget (the command's dialog, then its OK): a new budget is added with
+    ''' the source budget's groups.
+    ''' </summary>
+    <Test()>
+    Public Sub CopyStructureAddsABudgetWithTheSourcesGroups()
+        Dim Selected As Agora.Console.ConsoleTreeItem = Nothing
+        Dim Connection = Start(New VbmApplication, New Agora.Console.ConsoleDetail, Function() Selected)
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Budget As New VbmBudgetItem With {.Name = "Source", .Version = 1, .DateDue = New Date(2032, 6, 30), .DisplayIndex = Handlers.Budget.FindListForManager.Count + 1}
+        Assert.That(Handlers.Budget.Add(Budget) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Budget.Guid, Nothing), [Is].True)
+        Dim Group As New VbmBudgetGroupItem With {.Name = "Structure group", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
+        Assert.That(Handlers.BudgetGroup.Add(Group) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Group, Group.Guid, Budget.Guid), [Is].True)
+        Expand(Connection)
+        Selected = Budgets(Connection).Single(Function(b) b.Guid = Budget.Guid)
+        Dim Before = Handlers.Budget.FindListForManager.Select(Function(b) b.Guid).ToList
+
+        ' The user confirms the dialog as it opens.
+        Dim Confirm As EventHandler = Sub(s, e)
+                                          Dim Dialog = System.Windows.Forms.Application.OpenForms.OfType(Of frmDuplicateBudgetStructure).FirstOrDefault
+                                          If Dialog Is Nothing OrElse Not Dialog.Visible Then Return
+                                          RemoveHandler System.Windows.Forms.Application.Idle, Confirm
+                                          CType(GetType(frmDuplicateBudgetStructure).GetProperty("cmdOk", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Dialog), Button).PerformClick()
+                                      End Sub
+        AddHandler System.Windows.Forms.Application.Idle, Confirm
+        Assert.That(New CommandItemCopyStructure(0).Execute, [Is].True)
+
+        Dim Added = Handlers.Budget.FindListForManager.Where(Function(b) Not Before.Contains(b.Guid)).ToList
+        Assert.That(Added.Count, [Is].EqualTo(1))
+        Assert.That(Added(0).Name, Does.EndWith("Source"))
+        Assert.That(Handlers.BudgetGroup.FindListByParentGuid(Added(0).Guid).Select(Function(g) g.Name), [Is].EqualTo({"Structure group"}))
+    End Sub
+
 End Class

@@ -754,8 +754,8 @@ Public Class CommandItemPaste
 
     ''' <summary>
     ''' Puts the cut item in the place of the selected item of the same kind under the same
-    ''' parent (the reorder that Cut prepares), then clears the cut and redraws the tree. Anything
-    ''' else is refused.
+    ''' parent (the reorder that Cut prepares), or a cut group under the selected budget or group
+    ''' of another parent, then clears the cut and redraws the tree. Anything else is refused.
     ''' </summary>
     Public Overrides Function Execute() As Boolean
 
@@ -764,11 +764,14 @@ Public Class CommandItemPaste
 
         Dim Target As New SytarelBudgetObject(oConsole.GetSelectedNode.ConsoleTreeItemGet)
         If Target.Guid = "" OrElse Target.Guid = CutObject.Guid Then Return False
-        If Target.Style <> CutObject.Style OrElse Target.ParentGuid <> CutObject.ParentGuid Then Return False
 
         Dim IsDone As Boolean
         With Connection.Database.TableHandlers
-            Select Case CutObject.Style
+            Select Case If(Target.Style = CutObject.Style AndAlso Target.ParentGuid = CutObject.ParentGuid, CutObject.Style, VbmBudgetObjectStyle.Invalid)
+                Case VbmBudgetObjectStyle.Invalid
+                    ' A group pasted on a budget or a group of another parent moves under it.
+                    If CutObject.Style <> VbmBudgetObjectStyle.Group OrElse Not (Target.Style = VbmBudgetObjectStyle.Budget OrElse Target.Style = VbmBudgetObjectStyle.Group) OrElse Target.Guid = CutObject.ParentGuid Then Return False
+                    IsDone = MoveGroup(Target)
                 Case VbmBudgetObjectStyle.Budget
                     IsDone = .Budget.Reorder(CutObject.Guid, Target.Guid)
                 Case VbmBudgetObjectStyle.Group
@@ -787,6 +790,35 @@ Public Class CommandItemPaste
         Connection.Reset(False)
         Return True
 
+    End Function
+
+    ''' <summary>
+    ''' Puts the cut group last under its new parent, as the group manager does on a change of
+    ''' parent: the old parent's groups renumbered, the user-defined values moved with it when the
+    ''' budget changes, and a synchronisation record written.
+    ''' </summary>
+    Private Function MoveGroup(ByVal Target As SytarelBudgetObject) As Boolean
+        With Connection.Database.TableHandlers
+            Dim Item As VbmBudgetGroupItem = .BudgetGroup.FindByGuid(CutObject.Guid)
+            Dim OldParentGuid As String = Item.ParentGuid
+            Dim OldBudgetGuid As String = Item(Connection).Guid
+            Item.ParentGuid = Target.Guid
+            Item.ParentType = If(Target.Style = VbmBudgetObjectStyle.Budget, VbmBudgetGroupParentType.Budget, VbmBudgetGroupParentType.Group)
+            Item.DisplayIndex = .BudgetGroup.GetMaxDisplayIndexByParentGuid(Item.ParentGuid) + 1
+            oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
+            If Not .BudgetGroup.Update(Item) Then
+                oAgora.Fenteno.ConnectionRollback(Connection.Object)
+                Return False
+            End If
+            .BudgetGroup.OrderFix(OldParentGuid)
+            If OldBudgetGuid <> Item(Connection).Guid AndAlso Not .UserDefinedFieldsBudgetItemValue.MoveToNewBudget(New SytarelBudgetObject(Item), Item(Connection).Guid) Then
+                oAgora.Fenteno.ConnectionRollback(Connection.Object)
+                Return False
+            End If
+            Connection.WriteSynchronisationRecord()
+            oAgora.Fenteno.ConnectionCommit(Connection.Object)
+        End With
+        Return True
     End Function
 
 #End Region

@@ -162,4 +162,36 @@ Partial Public Class SytarelSessionTests
         Assert.That(Handlers.BudgetGroup.FindListByParentGuid(Added(0).Guid).Select(Function(g) g.Name), [Is].EqualTo({"Structure group"}))
     End Sub
 
+    ''' <summary>
+    ''' Cut on a group, then Paste on another budget: the group moves under that budget, after its
+    ''' groups.
+    ''' </summary>
+    <Test()>
+    Public Sub CutAndPasteMovesAGroupUnderAnotherBudget()
+        Dim Selected As Agora.Console.ConsoleTreeItem = Nothing
+        Dim Connection = Start(New VbmApplication, New Agora.Console.ConsoleDetail, Function() Selected)
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim From As New VbmBudgetItem With {.Name = "Move from", .Version = 1, .DateDue = New Date(2033, 6, 30), .DisplayIndex = Handlers.Budget.FindListForManager.Count + 1}
+        Assert.That(Handlers.Budget.Add(From) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, From.Guid, Nothing), [Is].True)
+        Dim Into As New VbmBudgetItem With {.Name = "Move into", .Version = 1, .DateDue = New Date(2033, 6, 30), .DisplayIndex = Handlers.Budget.FindListForManager.Count + 1}
+        Assert.That(Handlers.Budget.Add(Into) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Budget, Into.Guid, Nothing), [Is].True)
+        Dim Moved As New VbmBudgetGroupItem With {.Name = "Moved", .ParentGuid = From.Guid, .ParentType = VbmBudgetGroupParentType.Budget, .DisplayIndex = 1}
+        Assert.That(Handlers.BudgetGroup.Add(Moved) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Group, Moved.Guid, From.Guid), [Is].True)
+        Dim Staying As New VbmBudgetGroupItem With {.Name = "Staying", .ParentGuid = Into.Guid, .ParentType = VbmBudgetGroupParentType.Budget, .DisplayIndex = 1}
+        Assert.That(Handlers.BudgetGroup.Add(Staying) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Group, Staying.Guid, Into.Guid), [Is].True)
+        Expand(Connection)
+        Dim Source = Budgets(Connection).Single(Function(b) b.Guid = From.Guid)
+        Source.SynchroniseChildrenFromDatabase()
+        Dim Tree As New TreeView
+        Tree.Nodes.Add(New Agora.Console.TreeNodeExtender(Connection))
+
+        Selected = Source.ChildGet(0)
+        Assert.That(New CommandItemCut(0).Execute, [Is].True)
+        Selected = Budgets(Connection).Single(Function(b) b.Guid = Into.Guid)
+        Assert.That(New CommandItemPaste(0).Execute, [Is].True)
+
+        Assert.That(Handlers.BudgetGroup.FindListByParentGuid(Into.Guid).OrderBy(Function(g) g.DisplayIndex).Select(Function(g) g.Name), [Is].EqualTo({"Staying", "Moved"}))
+        Assert.That(Handlers.BudgetGroup.FindListByParentGuid(From.Guid), [Is].Empty)
+    End Sub
+
 End Class

@@ -17,8 +17,8 @@ Partial Public Class Restore
 
   Private _ConnectionIndex As Integer
   Private _WindowMetrics As Agora.Needle.WindowMetricDetail
-  Private ErrorProvider As ErrorProvider
-  Private _DefaultValues As ArrayList
+  Private ErrorProvider As New ErrorProvider
+  Private _DefaultValues As New ArrayList
   Private StatusBarData As Agora.Needle.GenericStatusBarData
   Private frmStatus As Agora.Needle.GenericStatusBar
 

@@ -113,7 +113,7 @@ Public Class VisionConsoleSetupFileHandler
             Dim toLoad As String
             ' By convention, the setup class must be named after the assembly's simple name. For
             ' example, an assembly named Sales must contain Sales.VisionConsoleSetupFileDetail.
-            toLoad = Assembly.LoadFile(Path.GetFullPath(filePath)).GetName().Name & ".VisionConsoleSetupFileDetail"
+            toLoad = Assembly.LoadFrom(Path.GetFullPath(filePath)).GetName().Name & ".VisionConsoleSetupFileDetail"
 
             Dim CAH As IVisionConsoleSetupFileDetail
             ' The type needs a parameterless constructor and must implement

@@ -78,6 +78,8 @@ Partial Public Class csAlchemyBase
                     Return True
                 End If
                 Item.Initialize()
+                ' The product's flags (LS_CONNECTION_FLAGS) are those of its connection (ProFlags).
+                If .ProductFlags IsNot Nothing Then Item.Connection.Flags = CType(.ProductFlags.Clone(), Boolean())
                 Item.Code = Trim(.ProductCode)
                 Item.DisplayCode = Item.Code
                 Item.DisplayCodeNoSub = Item.Code

@@ -93,6 +93,9 @@ Public Class csDtoStoreServer
     End Sub
 
     Private Shared Function KeyGet(ByVal Group As String, ByVal Code As String) As String
+        ' A group ending in "-" is one of the engine's tag prefixes (as AGULOG-, whose keys go on
+        ' with the session and ":" the action): the code follows it straight.
+        If Trim(Group).EndsWith("-") Then Return Trim(Group) & Trim(Code)
         Return Trim(Group) & ":" & Trim(Code)
     End Function
 
@@ -102,7 +105,7 @@ Public Class csDtoStoreServer
     Private Function ItemGet(ByVal Group As String) As csDtoStoreServerItem
         Dim Item As New csDtoStoreServerItem
         Item.Group = Trim(Group)
-        Item.Code = Mid(Engine.Server.KeyID, Len(Trim(Group)) + 2)
+        Item.Code = Mid(Engine.Server.KeyID, Len(KeyGet(Group, "")) + 1)
         Item.DataInteger = Engine.Server.Number
         Item.DataText1 = Engine.Server.Data1
         Item.DataText2 = Engine.Server.Data2

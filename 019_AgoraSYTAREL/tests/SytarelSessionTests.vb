@@ -23,26 +23,8 @@ Public Class SytarelSessionTests
     <OneTimeSetUp()>
     Public Sub BudgetTablesCreate()
         SqlRun(SERVER & ";Database=" & DATABASE, Script("Sytarel.sql"))
-        ' The engine decides "supports SYTAREL" from the product definition's connection flags
-        ' (Alchemy.Product.Flags). The sample product's definition is read from its database's
-        ' catalogue and holds no flags, so the definition is given the flag that a product which
-        ' offers SYTAREL carries.
+        ' The sample product offers SYTAREL (its ProFlags), which the engine reads as the product's flag.
         Assert.That(Needle.Agora.Direct.LocalClient.Alchemy.Product.Find("Vision"), [Is].False)
-        Dim Engine = GetType(Agora.Engine.csEngineConstants).Assembly
-        Dim Definition = Engine.GetType("Agora.Engine.mdAlchemyThreadShared").GetField("curAlchemyDef", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
-        Dim Products = CType(Definition.GetType.GetField("Product").GetValue(Definition), Array)
-        For i = 1 To Products.Length - 1
-            Dim Product = Products.GetValue(i)
-            If CStr(Product.GetType.GetField("Code").GetValue(Product)) <> "Vision" Then Continue For
-            Dim ConnectionField = Product.GetType.GetField("Connection")
-            Dim Connection = ConnectionField.GetValue(Product)
-            Dim FlagsField = Connection.GetType.GetField("Flags")
-            Dim Flags = If(CType(FlagsField.GetValue(Connection), Boolean()), New Boolean(10) {})
-            Flags(Agora.Engine.csEngineConstants.LS_CONNECTION_FLAGS.IS_SYTAREL_SUPPORTED) = True
-            FlagsField.SetValue(Connection, Flags)
-            ConnectionField.SetValue(Product, Connection)
-            Products.SetValue(Product, i)
-        Next
         Assert.That(Needle.Agora.Direct.LocalClient.Alchemy.Product.Flags(Agora.Engine.csEngineConstants.LS_CONNECTION_FLAGS.IS_SYTAREL_SUPPORTED, "Vision"), [Is].True)
     End Sub
 

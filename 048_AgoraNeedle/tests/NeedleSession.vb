@@ -96,7 +96,8 @@ Public MustInherit Class NeedleSession
             Dim Command = String.Join(vbLf, Statement.Split(CChar(vbLf)).Where(Function(l) Not l.Trim.StartsWith("--")))
             If Command.Trim <> "" Then Statements.Add(Command)
         Next
-        For Each Row In {"ProductCode=Vision", "ProductDesc=Vision", "Engine=MYSQL", "Enabled=Yes", "Visible=Yes", "Status=0",
+        ' The sample product's flags (ProFlags) as its product definition gives them: it offers SYTAREL.
+        For Each Row In {"ProductCode=Vision", "ProductDesc=Vision", "Engine=MYSQL", "Enabled=Yes", "Visible=Yes", "Status=0", "ProFlags={SYTAREL}",
                          "DSN=" & SERVER & ";Database=" & DATABASE, "Database=" & DATABASE}
             Dim At = Row.IndexOf("="c)
             Statements.Add("INSERT INTO ""Register"" VALUES('AL_CON', 'Vision:" & Row.Substring(0, At) & "', '" & Row.Substring(At + 1) & "')")

@@ -8,4 +8,5 @@ CREATE TABLE "Language" ("Code" VARCHAR(100) NOT NULL, "Category" VARCHAR(20), "
 -- The server register's minimum items (Config INSTALL/DATA/lasAG_SYSTEM), one
 -- KEY_ID,DAT_LONG,"DAT_TEXT1" a line, which the engine writes where they are missing.
 INSERT INTO "Config" VALUES ('INSTALL', 'DATA', 'lasAG_SYSTEM', '"AGSYS-DefSuperUser",0,"system"
-"AGAUTOUPDATEDIR",0,""', 'Server register defaults');
+"AGAUTOUPDATEDIR",0,""
+"AGSYS-Logging",1,""', 'Server register defaults');

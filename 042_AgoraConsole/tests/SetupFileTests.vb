@@ -37,4 +37,46 @@ Public Class SetupFileTests
             Environment.CurrentDirectory = Here
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The generator (043), started with /vcsf as an install runs it, in a process of its own behind the gate (the
+    ''' client settings that the setup leaves), writes a setup file naming the console plug-ins 013, 019 and 033 from
+    ''' their build folders, each found with what it needs beside it.
+    ''' </summary>
+    <Test>
+    Public Sub GeneratorWritesASetupFileNamingThePlugIns()
+        Dim Root = Path.GetFullPath(Path.Combine(BinDir, "../../../.."))
+        Dim Dlls = {"013_AgoraConsoleSetup/src/bin/Debug/Agora.Console.Setup.dll", "019_AgoraSYTAREL/src/bin/Debug/Agora.SYTAREL.dll",
+                    "033_AgoraReportDeskGUIConsole/src/bin/Debug/Agora.ReportDesk.GUI.Console.dll"}.Select(Function(d) Path.Combine(Root, d)).ToArray()
+        Dim Target = Path.Combine(Path.GetTempPath(), "agora_generated_" & Guid.NewGuid.ToString("N") & ".vcsf")
+        Dim Session As New LocalSession
+        Session.InstallPrepare()
+        Try
+            Dim Start As New ProcessStartInfo("mono", """" & Path.Combine(BinDir, "ConsoleSetupFileGenerator.exe") & """ /vcsf """ & Target & """ " & String.Join(" ", Dlls.Select(Function(d) """" & d & """"))) With {.UseShellExecute = False}
+            Start.EnvironmentVariables("MONO_IOMAP") = "all"
+            Using Screen As New OwnDisplay
+                Start.EnvironmentVariables("DISPLAY") = Screen.Name
+                Using Run = Process.Start(Start)
+                    Dim Deadline = Now.AddSeconds(180)
+                    Do Until Run.WaitForExit(300)
+                        If Now > Deadline Then
+                            Run.Kill()
+                            Assert.Fail("The generator did not end: " & String.Join(" / ", Screen.Closed))
+                        End If
+                        Screen.CloseWindows()
+                    Loop
+                    Assert.That(Run.ExitCode, [Is].EqualTo(0), String.Join(" / ", Screen.Closed))
+                End Using
+            End Using
+            Dim Written = New Agora.Console.VisionConsoleSetupFileHandler().Read(Target)
+            Assert.That(Written.Select(Function(d) d.NameInternal), [Is].EqualTo({"VSetup", "SYTAREL", "ReportDesk"}))
+            Assert.That(Written(2).TypeName, [Is].EqualTo("Agora.ReportDesk.GUI.Console.ReportDeskConsole"))
+        Finally
+            If File.Exists(Target) Then
+                File.SetAttributes(Target, FileAttributes.Normal)
+                File.Delete(Target)
+            End If
+            Session.Stop()
+        End Try
+    End Sub
 End Class

@@ -59,7 +59,10 @@ namespace Agora.Setup.Tests
                 // What the console does with a loaded application (LoadConsoleApplication,
                 // InitialiseConsoleApplication and its post-logon part).
                 App.ConsoleApplicationPass(App);
-                App.ConsolePass(new ConsoleDetail());
+                var Console_ = new ConsoleDetail();
+                var Shown = new System.Collections.Generic.List<string>();
+                Console_._DisplayObjectUpdate += (ms, ts, Panel, ss) => Shown.Add(Panel.GetType().Name);
+                App.ConsolePass(Console_);
                 var Root = new RootItem(Detail.ConsoleTreeDisplayName);
                 App.ConsoleTreeItem = Root;
                 App.Initialise();
@@ -72,6 +75,12 @@ namespace Agora.Setup.Tests
                 // engine counts users for, by their codes (Excel 2, Executive 3, Word 4).
                 var Product = Top[5].ChildGet(0);
                 Assert.AreEqual(new[] { "SETUP/ALLOCATION/Vision/2", "SETUP/ALLOCATION/Vision/3", "SETUP/ALLOCATION/Vision/4" }, Enumerable.Range(0, Product.ChildCount()).Select(i => Tag(Product.ChildGet(i))).ToArray());
+
+                // Selecting a node shows its panel: the SERIAL group and the ALLOCATION product group show the
+                // blank panel, the product's serialisation and an application's allocation their own.
+                foreach (var Node in new[] { Top[4], Top[4].ChildGet(0), Top[5].ChildGet(0), Product.ChildGet(0) })
+                    Session.Dismissing(() => { Node.UpdateConsole(); return 0; });
+                Assert.AreEqual(new[] { "UserControl", "ctlSerialisation", "UserControl", "ctlUserAllocation" }, Shown.ToArray());
             }
             finally
             {

@@ -211,8 +211,8 @@ namespace Agora.Console.Setup.Tree
                         if (sErrorDescription != "") { throw new Exception(sErrorDescription); }
 
                         // Four segments are "SETUP/ALLOCATION/user/app"; five add a sub-screen
-                        // before the app: "SETUP/ALLOCATION/user/sub/app". Any other length shows
-                        // nothing new.
+                        // before the app: "SETUP/ALLOCATION/user/sub/app". Any other length (the
+                        // top node, a product) shows the blank panel, as the setup's own window does.
                         if (tags.Length == 4)
                         {
                            // As with serialisation, a node with children is a group; unlike
@@ -252,6 +252,11 @@ namespace Agora.Console.Setup.Tree
                            _setup.oCulture.TransWindowsControls(ref oControlEnum, _setup.oCulture.Language);									
                            _consoleDetail.DisplayObjectUpdate(_menu, _tool, oCtl, null);									
                            _setupApp._control = oCtl;
+                        }
+                        else
+                        {
+                           _consoleDetail.DisplayObjectUpdate(_menu, _tool, _blankControl, null);
+                           _setupApp._control = _blankControl;
                         }
                         break;
                      }

@@ -27,6 +27,11 @@ Public Class SetupFileTests
         Dim Here = Environment.CurrentDirectory
         Environment.CurrentDirectory = Path.GetFullPath(Path.Combine(BinDir, "../../../.."))
         Try
+            ' Report Desk's document handlers stand where it reads Documents.xml, beside it, as an install places them.
+            Dim Folder = Path.GetDirectoryName(Shipped(0).AssemblyFile)
+            Dim Handlers = Xml.Linq.XDocument.Load(Path.Combine(Folder, "Documents.xml")).Descendants("AssemblyName").Select(Function(e) e.Value).ToList()
+            Assert.That(Handlers.Count, [Is].EqualTo(9))
+            Assert.That(Handlers.Where(Function(f) Not File.Exists(Path.Combine(Folder, f))), [Is].Empty)
             For Each d In Shipped
                 Dim Detail = h.ExtractVisionConsoleSetupFileDetailFromDll(d.AssemblyFile)
                 Assert.That(Detail, [Is].Not.Null, d.AssemblyFile)

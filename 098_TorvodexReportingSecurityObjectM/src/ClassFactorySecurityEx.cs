@@ -6,8 +6,8 @@ namespace Torvodex.Reporting.SecurityObjectModel
 {
 	/// <summary>
 	/// Project class factory of the security object model: beside the projects and catalogs of the
-	/// reporting object model, users and groups, permissions, roles and role assignments are
-	/// created as the classes of this library, bound to one security subsystem.
+	/// reporting object model, users and groups, permissions, roles and role assignments, and a
+	/// project's languages and strings are created as the classes of this library, bound to one security subsystem.
 	/// </summary>
 	public class ClassFactorySecurityEx : ClassFactoryObjectModelEx
 	{
@@ -52,6 +52,16 @@ namespace Torvodex.Reporting.SecurityObjectModel
 		protected override ProjectRoles CreateProjectRoles(DataObjectBase Parent, bool ReadOnly)
 		{
 			return new ProjectRolesEx(Parent, ReadOnly);
+		}
+
+		protected override ProjectLanguage CreateProjectLanguage(DataCollectionBase Parent, bool ReadOnly)
+		{
+			return new ProjectLanguageEx(Parent, ReadOnly);
+		}
+
+		protected override ProjectSharedString CreateProjectSharedString(DataCollectionBase Parent, bool ReadOnly)
+		{
+			return new ProjectSharedStringEx(Parent, ReadOnly);
 		}
 
 		protected override ReportingRoles CreateReportingRoles(DataObjectBase Parent, bool ReadOnly)

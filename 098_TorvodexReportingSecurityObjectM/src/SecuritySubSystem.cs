@@ -127,10 +127,34 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			get { throw new NotSupportedException("The security subsystem holds no project strings."); }
 		}
 
-		/// <summary>The language belongs to a project's strings: none is held here.</summary>
+		/// <summary>
+		/// The language of the application's project that its strings are shown in (the one of the
+		/// project's string culture); null where the project has no such language.
+		/// </summary>
 		public ILanguage Language
 		{
-			get { return null; }
+			get
+			{
+				Project project = ApplicationProject;
+				if (project == null)
+					return null;
+				foreach (ProjectLanguage language in project.ProjectLanguages)
+					if (string.Equals(language.Culture, project.SharedStringCulture, StringComparison.OrdinalIgnoreCase))
+						return language as ILanguage;
+				return null;
+			}
+		}
+
+		/// <summary>The project the application connection works in (null where none).</summary>
+		private Project ApplicationProject
+		{
+			get
+			{
+				COSConnection cos = connection.COSConnection;
+				if (cos == null || cos.Parent == null || cos.Parent.Project == null)
+					return null;
+				return cos.Parent.Project.Service<Project>();
+			}
 		}
 
 		/// <summary>Shared media belong to a project: none are held here.</summary>

@@ -19,7 +19,7 @@ namespace Torvodex.onVision.Forms.Tests
     public class StringTableTests
     {
         private const string Server = "Server=127.0.0.1;Port=3306;User ID=agora;Password=agora;";
-        private const string Database = "agora_torvodex_forms_test";
+        private const string Database = "agora_torvodex_strings_test";
         private const string ConnectionString = Server + "Database=" + Database + ";";
 
         /// <summary>The host's connection: the repository connection, the project and its common subsystem.</summary>

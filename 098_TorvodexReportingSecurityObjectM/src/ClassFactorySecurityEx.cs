@@ -54,6 +54,11 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			return new ProjectRolesEx(Parent, ReadOnly);
 		}
 
+		protected override ReportingReport CreateReportingReport(DataCollectionBase Parent, bool ReadOnly)
+		{
+			return new ReportingReportTemplateEx(Parent, ReadOnly);
+		}
+
 		protected override ProjectLanguage CreateProjectLanguage(DataCollectionBase Parent, bool ReadOnly)
 		{
 			return new ProjectLanguageEx(Parent, ReadOnly);

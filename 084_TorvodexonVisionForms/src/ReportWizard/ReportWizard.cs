@@ -29,8 +29,8 @@ namespace Torvodex.onVision.Forms.ReportWizard
 
   /// <summary>
   /// The new-report wizard: its first page chooses the template the report is made from (or,
-  /// for an open report, shows it). Finish keeps the chosen template in Info.Template; Tag holds
-  /// the report the wizard made, where the catalog made one.
+  /// for an open report, shows it). Finish keeps the chosen template in Info.Template and makes a
+  /// report from it in the chosen folder (else the template's); Tag holds that report.
   /// </summary>
   public sealed class ReportWizard : Form
   {
@@ -87,8 +87,29 @@ namespace Torvodex.onVision.Forms.ReportWizard
         if (!templatePage.Deactivate(true, out next))
           return;
         info.Template = pageData.Template;
+        if (info.Template != null)
+          Tag = CreateReport(pageData.Folder ?? info.Template.Parent, info.Template);
       }
       DialogResult = Tag != null || reportMode ? DialogResult.OK : DialogResult.Cancel;
+    }
+
+    /// <summary>
+    /// Makes a report of the template's kind and name in the folder and checks it in; the new
+    /// report as the folder lists it, or null where the folder or template is not of the repository.
+    /// </summary>
+    private static IReportBase CreateReport(IFolder folder, IReportTemplate template)
+    {
+      AlnoLix.Tree.ReportingFolder target = folder as AlnoLix.Tree.ReportingFolder;
+      AlnoLix.Tree.ReportingReport source = template as AlnoLix.Tree.ReportingReport;
+      if (target == null || source == null)
+        return null;
+      AlnoLix.Tree.ReportingReport report = target.ReportingReports.Add(source.ReportingReportTypeID);
+      report.Name = source.Name;
+      report.Checkin(true);
+      foreach (IReportBase listed in folder.Reports)
+        if (listed.ID == report.ID)
+          return listed;
+      return null;
     }
   }
 }

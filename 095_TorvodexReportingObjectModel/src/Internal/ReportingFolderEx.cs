@@ -220,7 +220,7 @@ namespace Torvodex.Reporting.ObjectModel.Internal
     }
 
     /// <summary>A report of a repository folder seen as <see cref="IReport"/>.</summary>
-    internal sealed class ReportingReportEx : ReportingReport, IReport
+    public class ReportingReportEx : ReportingReport, IReport
     {
         public ReportingReportEx(DataCollectionBase parent, bool readOnly)
             : base(parent, readOnly)

@@ -57,8 +57,11 @@ namespace Torvodex.onVision.Forms.Tests
             return null;
         }
 
-        [Test]
-        public void ListsTheProjectsStringsInItsLanguagesAndSelectsOne()
+        private static readonly string[][] texts = { new[] { "Title", "Sales", "Umsatz" }, new[] { "Footer", "Page", "Seite" } };
+
+        /// <summary>The project Strings (culture en-US) with the languages English and Deutsch and the strings of texts.</summary>
+        [SetUp]
+        public void CreateRepository()
         {
             Execute(Server, "DROP DATABASE IF EXISTS " + Database + "; CREATE DATABASE " + Database);
             Execute(ConnectionString, File.ReadAllText(Path.Combine(TestContext.CurrentContext.TestDirectory, "AlnoLixTree.sql")));
@@ -66,7 +69,6 @@ namespace Torvodex.onVision.Forms.Tests
             Execute(ConnectionString, "INSERT INTO Project (ID, Name, Description, UpgradeVersion, SharedStringCulture, StampStatus, StampVersion) VALUES (@p0, 'Strings', '', 0, 'en-US', 0, 1)", project);
             Execute(ConnectionString, "INSERT INTO ProjectLanguage (ID, IDProject, Name, Culture) VALUES (@p0, @p1, 'English', 'en-US')", english, project);
             Execute(ConnectionString, "INSERT INTO ProjectLanguage (ID, IDProject, Name, Culture) VALUES (@p0, @p1, 'Deutsch', 'de-DE')", german, project);
-            string[][] texts = { new[] { "Title", "Sales", "Umsatz" }, new[] { "Footer", "Page", "Seite" } };
             foreach (string[] text in texts)
             {
                 Guid id = Guid.NewGuid();
@@ -74,15 +76,25 @@ namespace Torvodex.onVision.Forms.Tests
                 Execute(ConnectionString, "INSERT INTO ProjectSharedStringValue (ID, IDProjectSharedString, IDProjectLanguage, Content) VALUES (@p0, @p1, @p2, @p3)", Guid.NewGuid(), id, english, text[1]);
                 Execute(ConnectionString, "INSERT INTO ProjectSharedStringValue (ID, IDProjectSharedString, IDProjectLanguage, Content) VALUES (@p0, @p1, @p2, @p3)", Guid.NewGuid(), id, german, text[2]);
             }
+        }
 
+        private static HostConnection Connect(Application application)
+        {
             Root root = new Root();
             root.Connect(ConnectionString, "admin");
-            Application application = new Application();
             HostConnection host = new HostConnection { Parent = application };
             COSConnection cos = new COSConnection(host, root);
             host.CommonSubSystem = new SecuritySubSystem(new SecurityConnection(cos), null);
             host.Connection = cos;
             host.Project = cos.Projects["Strings"];
+            return host;
+        }
+
+        [Test]
+        public void ListsTheProjectsStringsInItsLanguagesAndSelectsOne()
+        {
+            Application application = new Application();
+            HostConnection host = Connect(application);
             Assert.AreEqual("English", host.CommonSubSystem.Language.Service<ProjectLanguage>().Name, "the language of the project's string culture");
 
             using (StringTableForm form = new StringTableForm(host, StringTableMode.SelectString))
@@ -103,6 +115,21 @@ namespace Torvodex.onVision.Forms.Tests
                 form.Close();
                 Assert.IsEmpty(application.Errors, "OK with a selected string closes the picker");
             }
+        }
+
+        [Test]
+        public void TheStringsAreFoundByIdAndANewOneGetsItsTextInTheProjectsLanguage()
+        {
+            HostConnection host = Connect(new Application());
+            IStrings strings = host.CommonSubSystem.Strings;
+            IString title = strings.Cast<IString>().Single(x => x.Name == "Title");
+            Assert.AreSame(title, strings[title.ID]);
+            Assert.AreEqual("Sales", title.LocalizedText);
+
+            Guid id = strings.Add(StringType.FreeString, "Header", "Report").ID;
+            IStrings read = Connect(new Application()).CommonSubSystem.Strings;
+            Assert.AreEqual("Report", read[id].LocalizedText, "checked in with its English text");
+            Assert.AreEqual(3, read.Cast<IString>().Count());
         }
     }
 }

@@ -116,15 +116,20 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			return null;
 		}
 
-		/// <summary>The variables and strings belong to a project, not to the connection: not held here.</summary>
+		/// <summary>The variables belong to a project, not to the connection: not held here.</summary>
 		public IVariables Variables
 		{
 			get { throw new NotSupportedException("The security subsystem holds no project variables."); }
 		}
 
+		/// <summary>The string table of the application's project (null where there is no project).</summary>
 		public IStrings Strings
 		{
-			get { throw new NotSupportedException("The security subsystem holds no project strings."); }
+			get
+			{
+				Project project = ApplicationProject;
+				return project == null ? null : new ProjectStringsEx(project, Language as ProjectLanguage);
+			}
 		}
 
 		/// <summary>

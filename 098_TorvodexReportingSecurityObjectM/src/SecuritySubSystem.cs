@@ -116,21 +116,50 @@ namespace Torvodex.Reporting.SecurityObjectModel
 			return null;
 		}
 
-		/// <summary>The variables and strings belong to a project, not to the connection: not held here.</summary>
+		/// <summary>The variables belong to a project, not to the connection: not held here.</summary>
 		public IVariables Variables
 		{
 			get { throw new NotSupportedException("The security subsystem holds no project variables."); }
 		}
 
+		/// <summary>The string table of the application's project (null where there is no project).</summary>
 		public IStrings Strings
 		{
-			get { throw new NotSupportedException("The security subsystem holds no project strings."); }
+			get
+			{
+				Project project = ApplicationProject;
+				return project == null ? null : new ProjectStringsEx(project, Language as ProjectLanguage);
+			}
 		}
 
-		/// <summary>The language belongs to a project's strings: none is held here.</summary>
+		/// <summary>
+		/// The language of the application's project that its strings are shown in (the one of the
+		/// project's string culture); null where the project has no such language.
+		/// </summary>
 		public ILanguage Language
 		{
-			get { return null; }
+			get
+			{
+				Project project = ApplicationProject;
+				if (project == null)
+					return null;
+				foreach (ProjectLanguage language in project.ProjectLanguages)
+					if (string.Equals(language.Culture, project.SharedStringCulture, StringComparison.OrdinalIgnoreCase))
+						return language as ILanguage;
+				return null;
+			}
+		}
+
+		/// <summary>The project the application connection works in (null where none).</summary>
+		private Project ApplicationProject
+		{
+			get
+			{
+				COSConnection cos = connection.COSConnection;
+				if (cos == null || cos.Parent == null || cos.Parent.Project == null)
+					return null;
+				return cos.Parent.Project.Service<Project>();
+			}
 		}
 
 		/// <summary>Shared media belong to a project: none are held here.</summary>

@@ -26,6 +26,12 @@ Partial Public Class csAlchemyBase
         Return AlchemyConnectionIndexOf(curAlchemyDef.Product(gProductCurrent).Code)
     End Function
 
+    ''' <summary>A product's flag (LS_CONNECTION_FLAGS) as its connection gives it (ProFlags).</summary>
+    Friend Function AlchemyConnectionFlag(ByVal ProductCode As String, ByVal Category As Integer) As Boolean
+        Dim c As Short = AlchemyConnectionIndexOf(ProductCode)
+        Return c <> 0 AndAlso EngineBase.curcon.Item(c).ProductFlags IsNot Nothing AndAlso EngineBase.curcon.Item(c).ProductFlags(Category)
+    End Function
+
     Private Function AlchemyConnectionIndexOf(ByVal ProductCode As String) As Short
         Dim c As Short
         With EngineBase.curcon

@@ -109,9 +109,10 @@ Public Partial Class AgoraFentenoFacade
 			intConnectionTimeOut = NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListQueryTimeOut
 			strDSN = NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListDSN
 
-			' A DSN starting with "*" means the stored connection string is used directly, with
-			' the extra settings added only where missing.
-			If strDSN.Substring(0, 1) = "*" Then
+			' A DSN starting with "*", or an ODBC DSN-less string (Driver=...), means the stored
+			' connection string is used directly, with the extra settings added only where missing.
+			Dim IsOdbcString As Boolean = strDSN.Contains("=")
+			If strDSN.Substring(0, 1) = "*" OrElse IsOdbcString Then
 				strConnectionString = ""
 				If ApplicationName = "" Then
 					strConnectionString = NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListConnectionString
@@ -132,9 +133,9 @@ Public Partial Class AgoraFentenoFacade
 					End If
 					strConnectionString = strConnectionString + "Connection Timeout=" + intConnectionTimeOut.ToString + ";"
 				End If
-				' A provider is appended only when none is present. For an unhandled engine a
-				' warning is logged and the string is still returned without one.
-				If strConnectionString.ToUpper.IndexOf("PROVIDER=") = -1 Then
+				' A provider is appended only when none is present (an ODBC string needs none). For an
+				' unhandled engine a warning is logged and the string is still returned without one.
+				If strConnectionString.ToUpper.IndexOf("PROVIDER=") = -1 AndAlso Not IsOdbcString Then
 					Select Case NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListEngine
 						Case LS_CONNECTION.IS_MSSQL
 							strConnectionString = strConnectionString + ";Provider=SQLOLEDB"

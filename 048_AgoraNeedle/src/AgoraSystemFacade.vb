@@ -12,6 +12,8 @@ Public Class AgoraSystemFacade
 
     Public Function ClientStart() As Boolean
         Dim SystemMessage As String = ""
+        ' The one client of the process: a program and the applications it hosts each start it.
+        If NeedleMain.oAgora.Direct.LocalClient IsNot Nothing Then Return True
         Try
             If Not NeedleMain.oAgora.Direct.System.ClientStart(SystemMessage) Then
                 NeedleMain.oAgora.Debug.Warning("Error Starting client", SystemMessage)

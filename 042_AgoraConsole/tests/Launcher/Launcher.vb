@@ -1,0 +1,80 @@
+''' <summary>
+''' Test-side launcher of the Vision Console for 042's automation tests (no part of the program).
+''' The console started plainly stops at the engine's development-key check, which stays closed:
+''' this program runs the console's own Main in a process of its own with this process's command
+''' line (setup file, task file), as `Agora.Console.exe setup.vcsf task.vcas` runs it, and plays
+''' what a passed check and the install leave. Once the console has started its client and loads its
+''' first console application, it sets the engine's start steps after the key check (its Main, the
+''' application recorded, its SystemStart) and the session that the gateway and Needle record after
+''' it, as 018's LocalSession and 048's NeedleSession do; Excel loads the Vision add-in at its
+''' start-up (the add-in's stand-in LsAgXLB.xla beside this program, on that engine).
+''' </summary>
+Public Module Launcher
+
+    Private ReadOnly Folder As String = Path.GetDirectoryName(GetType(Launcher).Assembly.Location)
+    Private _GatePassed As Boolean
+
+    Private Function Member(ByVal Target As Object, ByVal Name As String) As Object
+        Dim Type = Target.GetType()
+        Do
+            Dim Field = Type.GetField(Name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+            If Field IsNot Nothing Then Return Field.GetValue(Target)
+            Type = Type.BaseType
+        Loop
+    End Function
+
+    Private Sub MemberSet(ByVal Target As Object, ByVal Name As String, ByVal Value As Object)
+        Target.GetType().GetField(Name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Target, Value)
+    End Sub
+
+    Private Sub Initialise(ByVal Target As Object, ByVal Direct As Agora.Gateway.csAgora)
+        Target.GetType().GetMethod("Initialize", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Target, New Object() {Direct})
+    End Sub
+
+    ''' <summary>The state that the engine's key check, passed, and the session start after it leave.</summary>
+    Private Sub GatePass(ByVal Needle As Agora.Needle.Main)
+        Dim Direct = Needle.Agora.Direct
+        Dim Engine = Direct.LocalClient.Engine
+        Dim Base = Member(Engine, "EngineBase")
+        Base.GetType().GetMethod("Main").Invoke(Base, Nothing)
+        Dim Control = Member(Base, "ec")
+        Control.GetType().GetField("Application").SetValue(Control, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
+        Dim Result = CType(Base.GetType().GetMethod("SystemStart").Invoke(Base, New Object() {False}), Agora.Engine.csEngineConstants.LS_START)
+        If Result <> Agora.Engine.csEngineConstants.LS_START.IS_OK Then Throw New InvalidOperationException("The engine's start after its key check: " & Result.ToString())
+        Dim Session = Guid.NewGuid().ToString()
+        MemberSet(Direct.System, "_SessionID", Session)
+        MemberSet(Direct.System, "_ApplicationID", Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
+        Engine.System.SessionId = Session
+        With Direct.Fenteno
+            .System = New Agora.Gateway.csAlriVikystem : Initialise(.System, Direct)
+            .Product = New Agora.Gateway.csFentenoProduct : Initialise(.Product, Direct)
+            .Table = New Agora.Gateway.csFentenoTable : Initialise(.Table, Direct)
+            .Query = New Agora.Gateway.csFentenoQuery : Initialise(.Query, Direct)
+            .Tree = New Agora.Gateway.csFentenoTree : Initialise(.Tree, Direct)
+            .Category = New Agora.Gateway.csFentenoCategory : Initialise(.Category, Direct)
+        End With
+        With Direct.Store
+            .Server = New Agora.Gateway.csStoreServer : Initialise(.Server, Direct)
+            .Server.Blob = New Agora.Gateway.csStoreServerBlob : Initialise(.Server.Blob, Direct)
+        End With
+        ' Needle's record of the session it has started.
+        MemberSet(Needle.Agora.System, "_IsSessionStarted", True)
+        LsAgXLB.AddIn.Engine = Engine
+    End Sub
+
+    Public Sub Main()
+        Dim Needle As New Agora.Needle.Main
+        ' The first assembly loaded from the setup file's paths (below the working folder) after the
+        ' console's client start is its first console application.
+        AddHandler AppDomain.CurrentDomain.AssemblyLoad,
+            Sub(Sender, E)
+                If _GatePassed OrElse E.LoadedAssembly.IsDynamic OrElse Needle.Agora.Direct.LocalClient Is Nothing Then Return
+                If Path.GetDirectoryName(E.LoadedAssembly.Location) = Folder OrElse Not E.LoadedAssembly.Location.StartsWith(Environment.CurrentDirectory) Then Return
+                _GatePassed = True
+                GatePass(Needle)
+            End Sub
+        AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, Sub(Excel) Excel.Workbooks.Open(Path.Combine(Folder, "LsAgXLB.xla"))
+        GetType(Agora.Console.frmExplorer).Assembly.GetType("Agora.Console.LsSystem").GetMethod("Main").Invoke(Nothing, Nothing)
+    End Sub
+
+End Module

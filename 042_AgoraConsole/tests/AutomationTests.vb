@@ -47,22 +47,29 @@ Public Class AutomationTests
         Dim Start As New ProcessStartInfo("mono", """" & Launcher & """ """ & SetupFile & """ """ & Task & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Root}
         Start.EnvironmentVariables("MONO_IOMAP") = "all"
         Try
-            Using Screen As New OwnDisplay
-                Start.EnvironmentVariables("DISPLAY") = Screen.Name
-                Using Run = Process.Start(Start)
-                    ' Its output is read (and dropped), so that it never waits on a full pipe.
-                    Run.BeginOutputReadLine()
-                    Run.BeginErrorReadLine()
-                    Dim Deadline = Now.AddSeconds(240)
-                    Do Until Run.WaitForExit(300)
-                        If Now > Deadline Then
-                            Run.Kill()
-                            Assert.Fail("The console did not end its automation run: " & String.Join(" / ", Screen.Closed))
-                        End If
-                        Screen.CloseWindows()
-                    Loop
+            ' A run whose X display could not be opened (now and then, as the display comes up) runs once more.
+            For Attempt = 1 To 2
+                Dim Errors As New Text.StringBuilder
+                Using Screen As New OwnDisplay
+                    Start.EnvironmentVariables("DISPLAY") = Screen.Name
+                    Using Run = Process.Start(Start)
+                        ' Its output is read, so that it never waits on a full pipe.
+                        AddHandler Run.ErrorDataReceived, Sub(Sender, E) Errors.AppendLine(E.Data)
+                        Run.BeginOutputReadLine()
+                        Run.BeginErrorReadLine()
+                        Dim Deadline = Now.AddSeconds(240)
+                        Do Until Run.WaitForExit(300)
+                            If Now > Deadline Then
+                                Run.Kill()
+                                Assert.Fail("The console did not end its automation run: " & String.Join(" / ", Screen.Closed))
+                            End If
+                            Screen.CloseWindows()
+                        Loop
+                        Run.WaitForExit()
+                    End Using
                 End Using
-            End Using
+                If Not Errors.ToString().Contains("Could not open display") Then Exit For
+            Next
             Assert.That(File.Exists(Task), [Is].False, "the task file is used up")
             Return If(File.Exists(Result), File.ReadAllLines(Result), Nothing)
         Finally

@@ -21,7 +21,7 @@ Imports Agora.Console
 '''   menu) around that session as its SetupMain.SessionStart leaves it once past the check.
 ''' The engine's super user (system, no password) is made as the install makes it. Report Desk's
 ''' repository is the database of this process's appSettings ReportDeskConnectionString (023's
-''' schema, ANNA its administrator). Modal windows are handed to the answers queued with Answer;
+''' schema, its licence row as the Report Desk parts' tests hold it, ANNA its administrator). Modal windows are handed to the answers queued with Answer;
 ''' any other is closed and its text kept in Messages.
 ''' </summary>
 Public NotInheritable Class ConsoleHost
@@ -283,7 +283,7 @@ Public NotInheritable Class ConsoleHost
     ''' </summary>
     Public Shared Sub Reload()
         OnUi(Sub()
-                 Assert.That(CBool(Run("FinishConsoleApplications")), [Is].True)
+                 Assert.That(CBool(Run("FinishConsoleApplications")), [Is].True, String.Join(" / ", Messages))
                  If Not Agora.Direct.System.SessionActive Then
                      SessionPass(Agora.Direct, Global.Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
                      GetType(Global.Agora.Needle.AgoraSystemFacade).GetField("_IsSessionStarted", ANY).SetValue(Agora.System, True)
@@ -312,6 +312,12 @@ Public NotInheritable Class ConsoleHost
         Dim Password = CStr(Assembly.LoadFrom(Path.Combine(Folder, "Agora.ReportDesk.Common.dll")).GetType("Agora.ReportDesk.Common.ReportDeskCommon").GetMethod("EncryptPWD").Invoke(Nothing, New Object() {"secret1", Seed}))
         Using Con As New Data.Odbc.OdbcConnection(LocalSession.SERVER & ";Database=" & Database)
             Con.Open()
+            ' The repository's licence row as the Report Desk parts' tests hold it (029's ReportDeskRepository), then ANNA.
+            Using Cmd = Con.CreateCommand()
+                Cmd.CommandText = "INSERT INTO lasAG_SYSTEM (KEY_ID, DAT_TEXT1, DAT_TEXT2, DAT_TEXT3) VALUES ('AGSXM-9999-011-001', 'Test Licensee', ?, 'TEST-SERIAL')"
+                Cmd.Parameters.AddWithValue("expiry", Date.Today.AddYears(1).ToString("yyyy-MM-dd"))
+                Cmd.ExecuteNonQuery()
+            End Using
             For Each Statement In {"INSERT INTO lasAG_SYSTEM (KEY_ID, DAT_TEXT2, DAT_TEXT3, DAT_TEXT4) VALUES ('AGUSR-DEF-ANNA', ?, '', '')",
                                    "INSERT INTO lasAG_SYSTEM (KEY_ID, DAT_LONG, DAT_TEXT1) VALUES ('AGSECV-1-0001', 1, 'Administrators')",
                                    "INSERT INTO lasAG_SYSTEM (KEY_ID, DAT_LONG, DAT_TEXT1) VALUES ('AGSECV-1-0001-01', 0, 'U]ANNA~~')",
@@ -332,6 +338,10 @@ Public NotInheritable Class ConsoleHost
             Return
         End If
         Environment.CurrentDirectory = Root
+        ' The folders that the plug-ins' setup details name their DLL and icon by, as their installs set them.
+        Environment.SetEnvironmentVariable("LsAgSytarelDLLFolder", Path.Combine(Root, "019_AgoraSYTAREL", "src", "bin", "Debug"))
+        Environment.SetEnvironmentVariable("LsAgSytarelIconFolder", Path.Combine(Root, "019_AgoraSYTAREL", "src", "bin", "Debug", "Icons"))
+        Environment.SetEnvironmentVariable("LsAgSetupDLLFolder", Path.Combine(Root, "013_AgoraConsoleSetup", "src", "bin", "Debug"))
         Session = New LocalSession
         Session.InstallPrepare()
         ReportDeskPrepare()

@@ -174,4 +174,50 @@ Public Class ConsoleTests
         Assert.That(Shown, [Is].EqualTo({"UserControl", "ctlSerialisation", "UserControl", "ctlUserAllocation"}), String.Join(" / ", ConsoleHost.Messages))
     End Sub
 
+    Private Shared Function MenuItem(ByVal Items As ToolStripItemCollection, ByVal CommandID As String) As ToolStripMenuItem
+        For Each Item In Items.OfType(Of ToolStripMenuItem)
+            If TypeOf Item.Tag Is Command AndAlso CType(Item.Tag, Command).ID = CommandID Then Return Item
+            Dim Found = MenuItem(Item.DropDownItems, CommandID)
+            If Found IsNot Nothing Then Return Found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Report Desk's Insert Folder (its menu in the console, its repository selected) adds the
+    ''' folder and its file through the document handler of the file's kind, which Report Desk loads
+    ''' from beside its Documents.xml.
+    ''' </summary>
+    <Test()>
+    Public Sub ReportDeskInsertsAFolderThroughItsDocumentHandler()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "agora_console_" & Guid.NewGuid().ToString("N"), "Minutes")
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "notes.txt"), "agenda")
+        Try
+            Dim Repository = ConsoleHost.OnUi(Function() ConsoleHost.ApplicationItem("ReportDesk").ChildGet(0))
+            ConsoleHost.Select(Repository)
+            ConsoleHost.Answer("frmImportFolder", Sub(F)
+                                                      F.Controls.Find("txtFolder", True)(0).Text = Folder
+                                                      CType(F.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                  End Sub)
+            ConsoleHost.OnUi(Sub()
+                                 Dim Item = ConsoleHost.Explorer.Controls.OfType(Of MenuStrip).Select(Function(m) MenuItem(m.Items, "FileInsertFolder")).First(Function(i) i IsNot Nothing)
+                                 Assert.That(Item.Enabled, [Is].True)
+                                 Item.PerformClick()
+                             End Sub)
+            Assert.That(ConsoleHost.Unanswered(), [Is].Empty)
+            Dim Minutes As Object = ConsoleHost.OnUi(Function() Enumerable.Range(0, Repository.ChildCount()).Select(Function(i) Repository.ChildGet(i)).Single(Function(c) c.Text = "Minutes"))
+            Dim Notes As Object = ConsoleHost.OnUi(Function()
+                                                       Minutes.Expand(False, New String() {})
+                                                       Return Enumerable.Range(0, CInt(Minutes.ChildCount())).Select(Function(i) Minutes.ChildGet(i)).Single(Function(c) c.Text = "notes.txt")
+                                                   End Function)
+            Dim Documents = Assembly.LoadFrom(Path.Combine(ConsoleHost.Root, "033_AgoraReportDeskGUIConsole", "src", "bin", "Debug", "Agora.ReportDesk.Documents.dll")).GetType("Agora.ReportDesk.Documents.ReportDeskDocuments")
+            Dim Handler = Function(Key As Object) Documents.GetMethod("getDocument", {Key.GetType()}).Invoke(Nothing, {Key}).GetType()
+            Assert.That(Handler(CInt(Notes.Category)), [Is].EqualTo(Handler(".txt")), String.Join(" / ", ConsoleHost.Messages))
+            Assert.That(Handler(".txt").Name, [Does].Contain("Text"))
+        Finally
+            Directory.Delete(Path.GetDirectoryName(Folder), True)
+        End Try
+    End Sub
+
 End Class

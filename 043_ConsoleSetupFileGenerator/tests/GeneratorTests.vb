@@ -3,13 +3,13 @@ Imports Agora.Console
 ''' <summary>
 ''' The generator's command line, run as the program in a process of its own on a display of its
 ''' own, with the client settings store and install folder as the setup leaves them (018's
-''' LocalSession); the plug-in is this assembly, which holds the console tests' application.
+''' LocalSession); the plug-in is SYTAREL's (019) from its build folder.
 ''' </summary>
 <TestFixture()>
 Public Class GeneratorTests
 
     Private Shared ReadOnly BinDir As String = TestContext.CurrentContext.TestDirectory
-    Private Shared ReadOnly Plugin As String = GetType(TestApplication).Assembly.Location
+    Private Shared ReadOnly Plugin As String = Path.GetFullPath(Path.Combine(BinDir, "../../../../019_AgoraSYTAREL/src/bin/Debug/Agora.SYTAREL.dll"))
     Private Session As LocalSession
     Private Target As String
 
@@ -61,7 +61,7 @@ Public Class GeneratorTests
         End Using
     End Function
 
-    ''' <summary>/vcsf writes a read-only setup file (its extension added) that lists the plug-in as the console reads it.</summary>
+    ''' <summary>/vcsf writes a read-only setup file (its extension added) that lists the plug-in as its setup detail names it (the install's folder variable).</summary>
     <Test()>
     Public Sub SetupFileFromPluginDll()
         Dim Output As String = ""
@@ -69,7 +69,7 @@ Public Class GeneratorTests
         Assert.That(File.GetAttributes(Target & ".vcsf") And FileAttributes.ReadOnly, [Is].EqualTo(FileAttributes.ReadOnly))
         Dim Back = New VisionConsoleSetupFileHandler().Read(Target & ".vcsf")
         Assert.That(Back.Select(Function(d) d.NameInternal & "|" & d.TypeName & "|" & d.AssemblyFile),
-                    [Is].EqualTo({"TestApplication|" & GetType(TestApplication).FullName & "|" & Plugin}))
+                    [Is].EqualTo({"SYTAREL|Agora.SYTAREL.VbmApplication|%LsAgSytarelDLLFolder%\Agora.SYTAREL.dll"}))
     End Sub
 
     <Test()>

@@ -13,7 +13,9 @@ Public Class AgoraSystemFacade
     Public Function ClientStart() As Boolean
         Dim SystemMessage As String = ""
         Try
-            If Not NeedleMain.oAgora.Direct.System.ClientStart(SystemMessage) Then
+            ' The gateway answers False with no message where its client has started already
+            ' (the console starts it before its applications log on): that client stands.
+            If Not NeedleMain.oAgora.Direct.System.ClientStart(SystemMessage) AndAlso SystemMessage <> "" Then
                 NeedleMain.oAgora.Debug.Warning("Error Starting client", SystemMessage)
                 Return False
             End If

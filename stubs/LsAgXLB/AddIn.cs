@@ -5,11 +5,14 @@
 // recalculation checks the logon, the open workbook and the worksheets it is named and marks the workbook
 // changed, but fetches no values, as no engine stands behind the workbook's Vision formulas here.
 // Its Vision logon (SilentLogon, UserName, Password, Language, Logoff), which the programs on the Vision
-// engine call, checks the user against that engine's users (see Engine).
+// engine call, checks the user against that engine's users (see Engine); its Logon asks for the user in a
+// plain logon window of its own.
 using System;
 using System.Collections.Generic;
 using System.Reflection;
+using System.Drawing;
 using System.Runtime.InteropServices;
+using System.Windows.Forms;
 using Agora.Engine;
 using LsAgEx10p1;
 using Microsoft.Office.Interop.Excel;
@@ -47,6 +50,7 @@ namespace LsAgXLB
                 { "AgXLB_RecalculateWorksheet", a => Recalculate(Arg(a, 0), Arg(a, 1)) },
                 { "AgXLB_RecalculateSpecial", a => RecalculateSpecial(Arg(a, 2)) },
                 { "SilentLogon", a => SilentLogon(Arg(a, 0), Arg(a, 1), Arg(a, 2)) },
+                { "Logon", a => Logon() },
                 { "Logoff", a => { _user = _password = null; _language = 0; return null; } },
                 { "UserName", a => _user ?? "" },
                 { "Password", a => _user == null ? "" : CodedPassword() },
@@ -82,6 +86,47 @@ namespace LsAgXLB
             _password = password ?? "";
             _language = string.IsNullOrEmpty(language) ? 0 : Convert.ToInt32(language);
             return true;
+        }
+
+        /// <summary>
+        /// Logs a user on to Vision through the add-in's logon window: OK logs the name and password on as
+        /// SilentLogon does (a refused logon fails the macro), Cancel leaves the add-in as it was.
+        /// </summary>
+        private object Logon()
+        {
+            using (LogonWindow window = new LogonWindow(_user ?? ""))
+            {
+                if (window.ShowDialog() != DialogResult.OK)
+                    return false;
+                return SilentLogon(window.User, window.Password, Convert.ToString(_language));
+            }
+        }
+
+        /// <summary>The add-in's logon window, in its plainest form: user name and password.</summary>
+        private sealed class LogonWindow : Form
+        {
+            private readonly TextBox _user = new TextBox { Name = "UserName", Location = new Point(100, 12), Width = 180 };
+            private readonly TextBox _password = new TextBox { Name = "Password", Location = new Point(100, 42), Width = 180, UseSystemPasswordChar = true };
+
+            public LogonWindow(string user)
+            {
+                Text = "Vision Logon";
+                FormBorderStyle = FormBorderStyle.FixedDialog;
+                StartPosition = FormStartPosition.CenterScreen;
+                MinimizeBox = MaximizeBox = false;
+                ClientSize = new Size(300, 110);
+                _user.Text = user;
+                Button ok = new Button { Name = "OK", Text = "OK", DialogResult = DialogResult.OK, Location = new Point(124, 76) };
+                Button cancel = new Button { Name = "Cancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(205, 76) };
+                AcceptButton = ok;
+                CancelButton = cancel;
+                Controls.AddRange(new Control[] {
+                    new Label { Text = "User name", Location = new Point(12, 15), AutoSize = true }, _user,
+                    new Label { Text = "Password", Location = new Point(12, 45), AutoSize = true }, _password, ok, cancel });
+            }
+
+            public string User { get { return _user.Text; } }
+            public string Password { get { return _password.Text; } }
         }
 
         /// <summary>

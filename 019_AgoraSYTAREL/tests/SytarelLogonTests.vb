@@ -51,8 +51,12 @@ Partial Public Class SytarelSessionTests
         ' The tree icons that the console has the application make once logged on (its Initialise).
         SytarelMain.ConsoleTreeItemIconIndex = New VbmTreeIconIndex
         Dim Root As New TreeItemConnection("SYTAREL", "", 9)
+        SytarelMain.ConnectionObject(0) = Nothing
         Application.TreeNodePopulate(Root)
-        Assert.That(Enumerable.Range(0, Root.ChildCount).Select(Function(i) CType(Root.ChildGet(i), TreeItemConnection).FentenoProductCode), Has.Member("Vision"))
+        Dim Product = Enumerable.Range(0, Root.ChildCount).Select(Function(i) CType(Root.ChildGet(i), TreeItemConnection)).Single(Function(c) c.FentenoProductCode = "Vision")
+        ' Its connection opened (a connection that fails loses its commands).
+        Assert.That(Product.Commands, [Is].Not.Empty, Product.Text)
+        Assert.That(SytarelMain.ConnectionObject(0).State, [Is].EqualTo(CInt(ADODB.ObjectStateEnum.adStateOpen)))
     End Sub
 
 End Class

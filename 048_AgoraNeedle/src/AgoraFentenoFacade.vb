@@ -110,8 +110,9 @@ Public Partial Class AgoraFentenoFacade
 			strDSN = NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListDSN
 
 			' A DSN starting with "*" means the stored connection string is used directly, with
-			' the extra settings added only where missing.
-			If strDSN.Substring(0, 1) = "*" Then
+			' the extra settings added only where missing; so does a DSN that is itself a DSN-less
+			' connection string ("Driver=...;"), which the engine opens as it stands.
+			If strDSN.Substring(0, 1) = "*" OrElse strDSN.Contains("=") Then
 				strConnectionString = ""
 				If ApplicationName = "" Then
 					strConnectionString = NeedleMain.oAgora.Direct.LocalClient.Engine.Connection.ListConnectionString

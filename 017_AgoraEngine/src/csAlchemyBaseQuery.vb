@@ -37,6 +37,16 @@ Partial Public Class csAlchemyBase
     End Function
 
     ''' <summary>
+    ''' A product's flag (LS_CONNECTION_FLAGS) as its connection gives it (ProFlags), which its
+    ''' definition takes when it is read; False for a code that is no connection's product.
+    ''' </summary>
+    Friend Function AlchemyConnectionFlag(ByVal ProductCode As String, ByVal Category As csEngineConstants.LS_CONNECTION_FLAGS) As Boolean
+        Dim c As Short = AlchemyConnectionIndexOf(ProductCode)
+        If c = 0 OrElse EngineBase.curcon.Item(c).ProductFlags Is Nothing Then Return False
+        Return EngineBase.curcon.Item(c).ProductFlags(Category)
+    End Function
+
+    ''' <summary>
     ''' Makes the product current, loading its definition on first use. Returns True when the
     ''' code is no connection's product or its definition can't be read.
     ''' </summary>

@@ -288,7 +288,8 @@ Public Class csAlchemyProduct
 
     ''' <summary>
     ''' With a ProductCode, the first product whose code matches ignoring case and outer spaces
-    ''' is used. An unknown code returns False rather than raising an error.
+    ''' is used, else the connection of that product. An unknown code returns False rather than
+    ''' raising an error.
     ''' </summary>
     Function Flags(ByVal Category As csEngineConstants.LS_CONNECTION_FLAGS, Optional ByVal ProductCode As String = "") As Boolean
         Dim i As Integer
@@ -300,6 +301,9 @@ Public Class csAlchemyProduct
                     Exit Function
                 End If
             Next
+            ' A product whose definition is not read yet (it is read on first use) has its
+            ' connection's flags.
+            Flags = AlchemyBase.AlchemyConnectionFlag(ProductCode, Category)
         Else                                                            'Find current
             ' The index check returns True when the current product index is not usable. The
             ' flag is then reported as False.

@@ -26,12 +26,6 @@ Partial Public Class csAlchemyBase
         Return AlchemyConnectionIndexOf(curAlchemyDef.Product(gProductCurrent).Code)
     End Function
 
-    ''' <summary>A product's flag (LS_CONNECTION_FLAGS) as its connection gives it (ProFlags).</summary>
-    Friend Function AlchemyConnectionFlag(ByVal ProductCode As String, ByVal Category As Integer) As Boolean
-        Dim c As Short = AlchemyConnectionIndexOf(ProductCode)
-        Return c <> 0 AndAlso EngineBase.curcon.Item(c).ProductFlags IsNot Nothing AndAlso EngineBase.curcon.Item(c).ProductFlags(Category)
-    End Function
-
     Private Function AlchemyConnectionIndexOf(ByVal ProductCode As String) As Short
         Dim c As Short
         With EngineBase.curcon
@@ -40,6 +34,16 @@ Partial Public Class csAlchemyBase
             Next
         End With
         Return 0
+    End Function
+
+    ''' <summary>
+    ''' A product's flag (LS_CONNECTION_FLAGS) as its connection gives it (ProFlags), which its
+    ''' definition takes when it is read; False for a code that is no connection's product.
+    ''' </summary>
+    Friend Function AlchemyConnectionFlag(ByVal ProductCode As String, ByVal Category As csEngineConstants.LS_CONNECTION_FLAGS) As Boolean
+        Dim c As Short = AlchemyConnectionIndexOf(ProductCode)
+        If c = 0 OrElse EngineBase.curcon.Item(c).ProductFlags Is Nothing Then Return False
+        Return EngineBase.curcon.Item(c).ProductFlags(Category)
     End Function
 
     ''' <summary>

@@ -15,6 +15,8 @@ Public Class AutomationTests
     Private Shared ReadOnly Root As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "..", "..", ".."))
     Private Session As LocalSession
     Private SetupFile As String
+    ''' <summary>The message boxes of the last run ("title: text", lines joined by " / ").</summary>
+    Private Windows As New List(Of String)
 
     <OneTimeSetUp()>
     Public Sub InstallPrepare()
@@ -50,11 +52,15 @@ Public Class AutomationTests
             ' A run whose X display could not be opened (now and then, as the display comes up) runs once more.
             For Attempt = 1 To 2
                 Dim Errors As New Text.StringBuilder
+                Windows.Clear()
                 Using Screen As New OwnDisplay
                     Start.EnvironmentVariables("DISPLAY") = Screen.Name
                     Using Run = Process.Start(Start)
                         ' Its output is read, so that it never waits on a full pipe.
                         AddHandler Run.ErrorDataReceived, Sub(Sender, E) Errors.AppendLine(E.Data)
+                        AddHandler Run.OutputDataReceived, Sub(Sender, E)
+                                                               If E.Data IsNot Nothing AndAlso E.Data.StartsWith("window: ") Then SyncLock Windows : Windows.Add(E.Data.Substring(8)) : End SyncLock
+                                                           End Sub
                         Run.BeginOutputReadLine()
                         Run.BeginErrorReadLine()
                         Dim Deadline = Now.AddSeconds(240)
@@ -88,15 +94,16 @@ Public Class AutomationTests
 
     ''' <summary>
     ''' SYTAREL's RecalculateAll: SYTAREL starts Excel (its stand-in) and logs on silently through the
-    ''' Vision add-in, logs on to the engine, lists the product that offers SYTAREL and opens its
-    ''' connection, then runs the task and writes its result. The connection's first expand refuses
-    ''' the sample product's MariaDB database (SYTAREL takes MS-SQL and Oracle only), so the task finds
-    ''' no connection to run on.
+    ''' Vision add-in, logs on to the engine, lists the product that offers SYTAREL, opens its
+    ''' connection and expands it for the task, then runs the task and writes its result. The
+    ''' expand refuses the sample product's MariaDB database (SYTAREL's connection takes MS-SQL and
+    ''' Oracle only, with a warning), so the task finds no connection to run on.
     ''' </summary>
     <Test()>
     Public Sub SytarelRecalculateAllRunsAfterItsSilentLogon()
         Dim Lines = Automate("SYTAREL", SytarelDetail("secret1"), SytarelTask("RecalculateAll"))
         Assert.That(Lines, [Is].EqualTo({"1", "Failed", "Task 0 Failed", "Can't find connection Vision"}))
+        Assert.That(Windows, Has.Some.Contains("TreeItemConnection.InitialiseConnection / Unhandled database type"), String.Join(" | ", Windows))
     End Sub
 
     ''' <summary>A wrong password: the Vision add-in refuses the silent logon and the task is not run.</summary>

@@ -7,7 +7,8 @@
 ''' first console application, it sets the engine's start steps after the key check (its Main, the
 ''' application recorded, its SystemStart) and the session that the gateway and Needle record after
 ''' it, as 018's LocalSession and 048's NeedleSession do; Excel loads the Vision add-in at its
-''' start-up (the add-in's stand-in LsAgXLB.xla beside this program, on that engine).
+''' start-up (the add-in's stand-in LsAgXLB.xla beside this program, on that engine). The message
+''' boxes that come up are written to its output.
 ''' </summary>
 Public Module Launcher
 
@@ -73,6 +74,18 @@ Public Module Launcher
                 _GatePassed = True
                 GatePass(Needle)
             End Sub
+        ' Each message box that comes up (the test's display closes it) is written to the output as
+        ' "window: title: text", for the test to read.
+        Dim Seen As New HashSet(Of System.Windows.Forms.Form)
+        Dim Ticker As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler Ticker.Tick, Sub()
+                                    For Each F As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
+                                        Dim Text = F.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                        If Text Is Nothing OrElse Not Seen.Add(F) Then Continue For
+                                        Console.WriteLine("window: " & F.Text & ": " & CStr(Text.GetValue(F)).Replace(vbCr, "").Replace(vbLf, " / "))
+                                    Next
+                                End Sub
+        Ticker.Start()
         AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, Sub(Excel) Excel.Workbooks.Open(Path.Combine(Folder, "LsAgXLB.xla"))
         GetType(Agora.Console.frmExplorer).Assembly.GetType("Agora.Console.LsSystem").GetMethod("Main").Invoke(Nothing, Nothing)
     End Sub

@@ -553,9 +553,9 @@ error_handler:
       LogKey = LE_USER_REG_LOG_FILE_TAG & UserSessionIDInStringFormat(SessionID) & ":" & Action
       If ServerRegisterCommit(LogKey, CInt(ec.Application), UniCodeStringLimitLength(Description1, 100), UniCodeStringLimitLength(UserCode & xif(ProfileCode <> "", " / " & ProfileCode, ""), 40), Format(Now, "yyyy-MM-dd HH\:mm\:ss"), UniCodeStringLimitLength(GetComputerName, 40), True, LS_SERVER_REG_COMMIT.IS_INSERT, True) Then
 
-        ' With a session ID, a second copy is written under a fresh unique ID, but only after the
-        ' first commit returns True.
-        If SessionID <> 0 Then ServerRegisterCommit(LE_USER_REG_LOG_FILE_TAG & UserSessionIDInStringFormat(UniqueIDCurrency(True)) & ":" & Action, CInt(ec.Application), UniCodeStringLimitLength(Description1, 100), UniCodeStringLimitLength(UserCode & xif(ProfileCode <> "", " / " & ProfileCode, ""), 40), Format(Now, "yyyy-MM-dd HH\:mm\:ss"), UniCodeStringLimitLength(GetComputerName, 40), True, LS_SERVER_REG_COMMIT.IS_INSERT, True)
+        ' The key is taken (an entry of this action and session, or of this action without a
+        ' session, stands): the entry goes under a fresh unique ID.
+        ServerRegisterCommit(LE_USER_REG_LOG_FILE_TAG & UserSessionIDInStringFormat(UniqueIDCurrency(True)) & ":" & Action, CInt(ec.Application), UniCodeStringLimitLength(Description1, 100), UniCodeStringLimitLength(UserCode & xif(ProfileCode <> "", " / " & ProfileCode, ""), 40), Format(Now, "yyyy-MM-dd HH\:mm\:ss"), UniCodeStringLimitLength(GetComputerName, 40), True, LS_SERVER_REG_COMMIT.IS_INSERT, True)
 
       End If
 

@@ -68,7 +68,7 @@ namespace Agora.Setup.Tests
         }
 
         [Test]
-        public void AWrongPasswordIsListedFromTheAttemptLimitOn()
+        public void FailedLogonsAreListedFromTheAttemptLimitOn()
         {
             LocalSession Session;
             var App = SetupSession.Open(out Session);
@@ -79,8 +79,10 @@ namespace Agora.Setup.Tests
                 Assert.AreEqual(csEngineConstants.LS_USER_LOGON.IS_PASSWORD_INVALID, Session.Dismissing(() => User.LogonSilient("ANNA", "wrong", 3, false, false, false, ref m)), m);
                 Assert.That(Entries(App, Session), Has.None.StartsWith("PWD "));
                 Assert.AreEqual(csEngineConstants.LS_USER_LOGON.IS_TOO_MANY_ATTEMPTS, Session.Dismissing(() => User.LogonSilient("ANNA", "wrong", 4, false, false, false, ref m)), m);
+                // a user name that no user has, at the limit too: each failed logon is an entry of its own
+                Assert.AreEqual(csEngineConstants.LS_USER_LOGON.IS_TOO_MANY_ATTEMPTS, Session.Dismissing(() => User.LogonSilient("NOBODY", "", 4, false, false, false, ref m)), m);
                 var List = Entries(App, Session);
-                Assert.That(List, Has.Exactly(1).EqualTo("PWD ANNA"));
+                Assert.That(List.Where(e => e.StartsWith("PWD ")), Is.EquivalentTo(new[] { "PWD ANNA", "PWD NOBODY" }));
                 Assert.That(List, Has.None.StartsWith("IN "));
             }
             finally

@@ -63,14 +63,7 @@ Public Class AutomationTests
                                                            End Sub
                         Run.BeginOutputReadLine()
                         Run.BeginErrorReadLine()
-                        Dim Deadline = Now.AddSeconds(240)
-                        Do Until Run.WaitForExit(300)
-                            If Now > Deadline Then
-                                Run.Kill()
-                                Assert.Fail("The console did not end its automation run: " & String.Join(" / ", Screen.Closed))
-                            End If
-                            Screen.CloseWindows()
-                        Loop
+                        Screen.WaitForExit(Run, 240, "The console did not end its automation run")
                         Run.WaitForExit()
                     End Using
                 End Using

@@ -165,50 +165,15 @@ Public NotInheritable Class ConsoleHost
         Next
     End Sub
 
-    Private Shared Function Member(ByVal Target As Object, ByVal Name As String) As Object
-        Dim Type = Target.GetType()
-        Do
-            Dim Found = Type.GetField(Name, ANY)
-            If Found IsNot Nothing Then Return Found.GetValue(Target)
-            Type = Type.BaseType
-        Loop
-    End Function
-
     ''' <summary>
-    ''' A gateway client's local session start (csSystem._SessionStart) as it stands once the
-    ''' engine's Start has passed its development-key check: the engine's own start steps (its Main,
-    ''' the application recorded, its SystemStart), then the session id and the Fenteno and store
-    ''' objects that the gateway makes.
+    ''' A gateway client's local session start as it stands once the engine's Start has passed its
+    ''' development-key check (GateState.SessionPass), its start asserted.
     ''' </summary>
     Private Shared Sub SessionPass(ByVal Direct As Global.Agora.Gateway.csAgora, ByVal App As Global.Agora.Engine.csEngineConstants.LS_APPLICATION)
-        Dim System_ = GetType(Global.Agora.Gateway.csSystem)
-        System_.GetField("_ApplicationID", ANY).SetValue(Direct.System, App)
         If Direct.LocalClient Is Nothing Then Direct.LocalClient = New Global.Agora.Engine.csAgora
         Direct.LocalClient.Engine.System.SilentRunning = Direct.System.SilentRunning
-        Dim Base = Member(Direct.LocalClient.Engine, "EngineBase")
-        Base.GetType().GetMethod("Main").Invoke(Base, Nothing)
-        Dim Control = Member(Base, "ec")
-        Control.GetType().GetField("Application").SetValue(Control, App)
-        Dim Result = CType(Base.GetType().GetMethod("SystemStart").Invoke(Base, New Object() {False}), Global.Agora.Engine.csEngineConstants.LS_START)
+        Dim Result = GateState.SessionPass(Direct, App)
         Assert.That(Result, [Is].EqualTo(Global.Agora.Engine.csEngineConstants.LS_START.IS_OK), Direct.LocalClient.Engine.System.SilentRunningErrorMessage & " / " & String.Join(" / ", Messages))
-        Dim Id = Guid.NewGuid().ToString()
-        System_.GetField("_SessionID", ANY).SetValue(Direct.System, Id)
-        Direct.LocalClient.Engine.System.SessionId = Id
-        Dim Initialise = Sub(Target As Object) Target.GetType().GetMethod("Initialize", ANY).Invoke(Target, New Object() {Direct})
-        With Direct.Fenteno
-            .System = New Global.Agora.Gateway.csAlriVikystem : Initialise(.System)
-            .Product = New Global.Agora.Gateway.csFentenoProduct : Initialise(.Product)
-            .Table = New Global.Agora.Gateway.csFentenoTable : Initialise(.Table)
-            .Query = New Global.Agora.Gateway.csFentenoQuery : Initialise(.Query)
-            .Tree = New Global.Agora.Gateway.csFentenoTree : Initialise(.Tree)
-            .Category = New Global.Agora.Gateway.csFentenoCategory : Initialise(.Category)
-        End With
-        With Direct.Store
-            If .Client Is Nothing Then .Client = New Global.Agora.Gateway.csStoreClient : Initialise(.Client)
-            If .Config Is Nothing Then .Config = New Global.Agora.Gateway.csStoreConfig : Initialise(.Config)
-            .Server = New Global.Agora.Gateway.csStoreServer : Initialise(.Server)
-            .Server.Blob = New Global.Agora.Gateway.csStoreServerBlob : Initialise(.Server.Blob)
-        End With
     End Sub
 
     ''' <summary>
@@ -252,8 +217,7 @@ Public NotInheritable Class ConsoleHost
         Field("IconHashTable").SetValue(Nothing, CType(Needle, Global.Agora.Needle.Main).ResourceManager.IconHashTableGet(LsSystem.Assembly))
         Agora.System.ClientStart()
         Session.Client = Agora.Direct
-        SessionPass(Agora.Direct, Global.Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
-        GetType(Global.Agora.Needle.AgoraSystemFacade).GetField("_IsSessionStarted", ANY).SetValue(Agora.System, True)
+        ConsoleSessionPass()
         Dim Engine = Agora.Direct.LocalClient.Engine
         Engine.User.Create(Global.Agora.Engine.csEngineConstants.LE_USER_NAME_SUPERUSER, "System", "", Global.Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, False, 0, "", 0, False, False)
         Engine.User.Create("ANNA", "Anna Analyst", "secret1", Global.Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False)
@@ -263,7 +227,22 @@ Public NotInheritable Class ConsoleHost
         Field("DefaultConsolePanel").SetValue(Nothing, New Global.Agora.Needle.ucPanelLabel(Agora.Translate("@TREE_SELCTNODE")))
         Field("_Language").SetValue(Nothing, Engine.Language.Translation)
         Field("frm").SetValue(Nothing, New frmExplorer)
-        ' What the command line's .vcsf argument gives InitialiseFromSetupFile.
+        SetupFileLoad()
+        Tree().Focus()
+        Explorer.ShowDialog()
+    End Sub
+
+    ''' <summary>The console's session as SYTAREL's logon starts it, recorded by Needle as started.</summary>
+    Private Shared Sub ConsoleSessionPass()
+        SessionPass(Agora.Direct, Global.Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
+        GetType(Global.Agora.Needle.AgoraSystemFacade).GetField("_IsSessionStarted", ANY).SetValue(Agora.System, True)
+    End Sub
+
+    ''' <summary>
+    ''' The shipped setup file's applications loaded and shown as InitialiseFromSetupFile does with
+    ''' the command line's .vcsf argument.
+    ''' </summary>
+    Private Shared Sub SetupFileLoad()
         Field("SetupFilePath").SetValue(Nothing, SetupFile)
         Dim Details = CType(Run("SetupFileParse", SetupFile), List(Of ConsoleApplicationDetail))
         Field("_ConsoleApplicationDetailsInitial").SetValue(Nothing, Details)
@@ -272,8 +251,6 @@ Public NotInheritable Class ConsoleHost
         Run("Initialise")
         Explorer.Synchronise()
         Tree().SelectedNode = Tree().Nodes(0)
-        Tree().Focus()
-        Explorer.ShowDialog()
     End Sub
 
     ''' <summary>
@@ -285,19 +262,11 @@ Public NotInheritable Class ConsoleHost
         OnUi(Sub()
                  Assert.That(CBool(Run("FinishConsoleApplications")), [Is].True, String.Join(" / ", Messages))
                  If Not Agora.Direct.System.SessionActive Then
-                     SessionPass(Agora.Direct, Global.Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
-                     GetType(Global.Agora.Needle.AgoraSystemFacade).GetField("_IsSessionStarted", ANY).SetValue(Agora.System, True)
+                     ConsoleSessionPass()
                  End If
                  If Not Agora.Direct.Users.LogonDone Then Assert.That(Agora.User.LogOn("ANNA", "secret1"), [Is].True, String.Join(" / ", Messages))
                  Console.Clear()
-                 Dim Details = CType(Run("SetupFileParse", SetupFile), List(Of ConsoleApplicationDetail))
-                 Field("_ConsoleApplicationDetailsInitial").SetValue(Nothing, Details)
-                 Field("ConsoleApplicationDetailsCurrent").SetValue(Nothing, Details)
-                 Field("SetupFilePath").SetValue(Nothing, SetupFile)
-                 ApplicationsLoad(Details)
-                 Run("Initialise")
-                 Explorer.Synchronise()
-                 Tree().SelectedNode = Tree().Nodes(0)
+                 SetupFileLoad()
              End Sub)
     End Sub
 

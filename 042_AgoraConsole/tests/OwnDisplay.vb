@@ -68,6 +68,21 @@ Public Class OwnDisplay
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Waits for Run to end, closing the windows that come up on this display meanwhile; past
+    ''' Seconds it is killed and the test fails with What and the windows closed.
+    ''' </summary>
+    Public Sub WaitForExit(ByVal Run As Process, ByVal Seconds As Integer, ByVal What As String)
+        Dim Deadline = Now.AddSeconds(Seconds)
+        Do Until Run.WaitForExit(300)
+            If Now > Deadline Then
+                Run.Kill()
+                Assert.Fail(What & ": " & String.Join(" / ", Closed))
+            End If
+            CloseWindows()
+        Loop
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not _Server.HasExited Then _Server.Kill()
         _Server.WaitForExit(5000)

@@ -62,14 +62,7 @@ Public Class SetupFileTests
             Using Screen As New OwnDisplay
                 Start.EnvironmentVariables("DISPLAY") = Screen.Name
                 Using Run = Process.Start(Start)
-                    Dim Deadline = Now.AddSeconds(180)
-                    Do Until Run.WaitForExit(300)
-                        If Now > Deadline Then
-                            Run.Kill()
-                            Assert.Fail("The generator did not end: " & String.Join(" / ", Screen.Closed))
-                        End If
-                        Screen.CloseWindows()
-                    Loop
+                    Screen.WaitForExit(Run, 180, "The generator did not end")
                     Assert.That(Run.ExitCode, [Is].EqualTo(0), String.Join(" / ", Screen.Closed))
                 End Using
             End Using

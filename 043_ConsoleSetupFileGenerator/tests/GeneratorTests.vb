@@ -46,14 +46,7 @@ Public Class GeneratorTests
             Start.EnvironmentVariables("DISPLAY") = Screen.Name
             Using Run = Process.Start(Start)
                 Dim Text = Run.StandardOutput.ReadToEndAsync()
-                Dim Deadline = Now.AddSeconds(120)
-                Do Until Run.WaitForExit(300)
-                    If Now > Deadline Then
-                        Run.Kill()
-                        Assert.Fail("The generator did not end: " & String.Join(" / ", Screen.Closed))
-                    End If
-                    Screen.CloseWindows()
-                Loop
+                Screen.WaitForExit(Run, 120, "The generator did not end")
                 Run.WaitForExit()
                 Output = Text.Result
                 Return Run.ExitCode

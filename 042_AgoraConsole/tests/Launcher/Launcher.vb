@@ -15,52 +15,17 @@ Public Module Launcher
     Private ReadOnly Folder As String = Path.GetDirectoryName(GetType(Launcher).Assembly.Location)
     Private _GatePassed As Boolean
 
-    Private Function Member(ByVal Target As Object, ByVal Name As String) As Object
-        Dim Type = Target.GetType()
-        Do
-            Dim Field = Type.GetField(Name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
-            If Field IsNot Nothing Then Return Field.GetValue(Target)
-            Type = Type.BaseType
-        Loop
-    End Function
-
     Private Sub MemberSet(ByVal Target As Object, ByVal Name As String, ByVal Value As Object)
         Target.GetType().GetField(Name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Target, Value)
     End Sub
 
-    Private Sub Initialise(ByVal Target As Object, ByVal Direct As Agora.Gateway.csAgora)
-        Target.GetType().GetMethod("Initialize", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Target, New Object() {Direct})
-    End Sub
-
     ''' <summary>The state that the engine's key check, passed, and the session start after it leave.</summary>
     Private Sub GatePass(ByVal Needle As Agora.Needle.Main)
-        Dim Direct = Needle.Agora.Direct
-        Dim Engine = Direct.LocalClient.Engine
-        Dim Base = Member(Engine, "EngineBase")
-        Base.GetType().GetMethod("Main").Invoke(Base, Nothing)
-        Dim Control = Member(Base, "ec")
-        Control.GetType().GetField("Application").SetValue(Control, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
-        Dim Result = CType(Base.GetType().GetMethod("SystemStart").Invoke(Base, New Object() {False}), Agora.Engine.csEngineConstants.LS_START)
+        Dim Result = GateState.SessionPass(Needle.Agora.Direct, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
         If Result <> Agora.Engine.csEngineConstants.LS_START.IS_OK Then Throw New InvalidOperationException("The engine's start after its key check: " & Result.ToString())
-        Dim Session = Guid.NewGuid().ToString()
-        MemberSet(Direct.System, "_SessionID", Session)
-        MemberSet(Direct.System, "_ApplicationID", Agora.Engine.csEngineConstants.LS_APPLICATION.IS_GENERIC_VBM)
-        Engine.System.SessionId = Session
-        With Direct.Fenteno
-            .System = New Agora.Gateway.csAlriVikystem : Initialise(.System, Direct)
-            .Product = New Agora.Gateway.csFentenoProduct : Initialise(.Product, Direct)
-            .Table = New Agora.Gateway.csFentenoTable : Initialise(.Table, Direct)
-            .Query = New Agora.Gateway.csFentenoQuery : Initialise(.Query, Direct)
-            .Tree = New Agora.Gateway.csFentenoTree : Initialise(.Tree, Direct)
-            .Category = New Agora.Gateway.csFentenoCategory : Initialise(.Category, Direct)
-        End With
-        With Direct.Store
-            .Server = New Agora.Gateway.csStoreServer : Initialise(.Server, Direct)
-            .Server.Blob = New Agora.Gateway.csStoreServerBlob : Initialise(.Server.Blob, Direct)
-        End With
         ' Needle's record of the session it has started.
         MemberSet(Needle.Agora.System, "_IsSessionStarted", True)
-        LsAgXLB.AddIn.Engine = Engine
+        LsAgXLB.AddIn.Engine = Needle.Agora.Direct.LocalClient.Engine
     End Sub
 
     Public Sub Main()

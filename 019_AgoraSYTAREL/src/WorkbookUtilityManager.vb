@@ -505,8 +505,8 @@ Public Class WorkbookUtilityManager
     ''' </summary>
     Public Function Automate() As Boolean
         Try
-            If _IsAutomationError Then Return False
             Me.Show()
+            If _IsAutomationError Then Return False
             Return DataProcess()
         Finally
             Me.Close()

@@ -143,7 +143,8 @@ Partial Public Class SytarelSessionTests
     ''' Automation task RecalculateAll as the console hands it on (VbmApplication's task detail,
     ''' then its task run): SYTAREL starts Excel and logs on silently to its Vision add-in, opens
     ''' each workbook under the task's budget from its stored image, has the add-in recalculate
-    ''' it, saves and closes it, and reports success in the task's result.
+    ''' it, saves and closes it, and reports success in the task's result; the same task on a
+    ''' budget that doesn't exist fails.
     ''' </summary>
     <Test()>
     Public Sub AutomationRecalculateAllRecalculatesTheBudgetsWorkbooks()
@@ -180,9 +181,11 @@ Partial Public Class SytarelSessionTests
                 Xl.Workbooks.Open(Path.Combine(TestContext.CurrentContext.TestDirectory, "LsAgXLB.xla"))
             End Sub
         AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        Dim Unknown = System.Guid.NewGuid.ToString
         Dim Task As New Agora.Console.AutomationTaskFileForApplications With {
             .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Password|ANNAsecret1", "Language|0"},
-            .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|RecalculateAll", "ObjectGuid|" & Budget.Guid, "ObjectType|0"}}}
+            .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|RecalculateAll", "ObjectGuid|" & Budget.Guid, "ObjectType|0"},
+                New List(Of String) From {"ConnectionCode|Vision", "TaskName|RecalculateAll", "ObjectGuid|" & Unknown, "ObjectType|0"}}}
         Try
             Assert.That(Application.AutomationTaskDetailPass(Task), [Is].True)
         Finally
@@ -199,7 +202,7 @@ Partial Public Class SytarelSessionTests
 
         Assert.That(Application.AutomationTaskProcess(), [Is].True)
 
-        Assert.That(Result.Take(2), [Is].EqualTo({"Succeeded", "Task 0 Succeeded"}), String.Join(" / ", Result))
+        Assert.That(Result, [Is].EqualTo({"Failed", "Task 0 Succeeded", "South.xlsx (Vision\Budget 2027\Costs\South.xlsx)", "Task 1 Failed", "Can't find object " & Unknown}), String.Join(" / ", Result))
         Assert.That(Excel.Workbooks.Count, [Is].EqualTo(OpenBooks))
     End Sub
 

@@ -257,17 +257,17 @@ namespace Agora.Athena.Functions.SQS {
                         for (int j = 0; j < recordSetList.Item[i].ColumnCount; j++) {
                             // Column 1 keeps the bare key and later columns get _2, _3 and so on;
                             // for example, three columns on K_1 give K_1, K_1_2 and K_1_3. Only
-                            // the first row is read.
-                            _sqsResults.Add(en.Key + ((recordSetList.Item[i].ColumnCount > 1 && j != 0) ? "_" + (j + 1) : ""), new AthenaFormulaSQSLinkQueryResult(((object[])recordSetList.Item[i].Item[0].Value)[j], recordSetList.Item[i].Columns.Item[j].DataType));
+                            // the first row is read; a record set without rows gives null.
+                            _sqsResults.Add(en.Key + ((recordSetList.Item[i].ColumnCount > 1 && j != 0) ? "_" + (j + 1) : ""), new AthenaFormulaSQSLinkQueryResult(recordSetList.Item[i].Item == null ? null : ((object[])recordSetList.Item[i].Item[0].Value)[j], recordSetList.Item[i].Columns.Item[j].DataType));
                         }
                     }
                     i++;
                 }
             } catch (Exception e) {
-                // On failure every pending key receives the same error; Add throws if a key
-                // already holds a result.
+                // On failure every pending key receives the same error, also a key that already
+                // holds a result.
                 foreach (KeyValuePair<string, string> en in _sqsQuerys) {
-                    _sqsResults.Add(en.Key, new AthenaFormulaSQSLinkQueryResult(e.Message));
+                    _sqsResults[en.Key] = new AthenaFormulaSQSLinkQueryResult(e.Message);
                 }
                 AthenaPerformance.Increment(AthenaPerformance.PMonCategoryName, AthenaPerformance.PMonName_SQSFailedQueries);
             } finally {

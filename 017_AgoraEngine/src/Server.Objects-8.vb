@@ -839,7 +839,7 @@ One:
                                 Exit Sub
                             End If
                         Else
-                            If mLastSerialChange = _UserCacheList.LastDatabaseChange Then
+                            If mLastSerialChange = _UserCacheList.LastDatabaseChange AndAlso DateDiff(DateInterval.Second, mLastSerialChange, _UserCacheList.LastUpdated) >= 1 Then
 
                                 If _UserCacheList.UserNotFoundDetected Then
                                     If DateDiff(DateInterval.Second, _UserCacheList.LastUpdated, Now) < 30 Then

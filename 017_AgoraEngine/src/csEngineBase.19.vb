@@ -379,7 +379,7 @@ Partial Friend Class csEngineBase
                 Case LS_CONNECTION.IS_MYSQL
                     SQLSelect = "SELECT TABLE_NAME,'',TABLE_SCHEMA  FROM information_schema.tables WHERE TABLE_NAME  " _
                         & eq & " '" & SafeMask.ToUpper & "'"
-                    SQLSelect = SQLSelect + " AND TABLE_SCHEMA  = '{UpperUserName}'" & vbLf & "UNION ALL" & vbLf & SQLSelect & " AND TABLE_SCHEMA  <> '{UpperUserName}'"
+                    SQLSelect = SQLSelect + " AND TABLE_SCHEMA  = '{UserName}'" & vbLf & "UNION ALL" & vbLf & SQLSelect & " AND TABLE_SCHEMA  <> '{UserName}'"
 
                 ' Other engines run no query; the mask itself is added with a blank owner and
                 ' database.

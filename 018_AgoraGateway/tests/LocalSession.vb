@@ -78,9 +78,9 @@ Public Class LocalSession
         Target.GetType().GetMethod("Initialize", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Target, New Object() {Client})
     End Sub
 
-    ''' <summary>The install folder and client settings store as the setup leaves them.</summary>
-    Public Sub InstallPrepare()
-        DATABASE = "AGORA_GATEWAY_TEST_" & Guid.NewGuid.ToString("N").Substring(0, 12).ToUpper
+    ''' <summary>The install folder and client settings store as the setup leaves them (on the database DatabaseName where one is named).</summary>
+    Public Sub InstallPrepare(Optional ByVal DatabaseName As String = Nothing)
+        DATABASE = If(DatabaseName, "AGORA_GATEWAY_TEST_" & Guid.NewGuid.ToString("N").Substring(0, 12).ToUpper)
         SqlRun(SERVER, "CREATE DATABASE " & DATABASE)
         SqlRun(SERVER & ";Database=" & DATABASE, Script("Engine.sql") & ";" & Script("SampleProduct.sql"))
 
@@ -171,9 +171,9 @@ Public Class LocalSession
     ''' Prepared (with a second product, Product, where one is named), then a gateway session in local
     ''' mode as a passed key check leaves it, with ANNA made.
     ''' </summary>
-    Public Shared Function Start(Optional ByVal Product As String = Nothing) As LocalSession
+    Public Shared Function Start(Optional ByVal Product As String = Nothing, Optional ByVal DatabaseName As String = Nothing) As LocalSession
         Dim S As New LocalSession
-        S.InstallPrepare()
+        S.InstallPrepare(DatabaseName)
         If Product IsNot Nothing Then S.ProductPrepare(Product)
         S.Client = New Global.Agora.Gateway.csAgora
         Dim Direct = S.Client
@@ -211,8 +211,8 @@ Public Class LocalSession
     End Function
 
     ''' <summary>Started (with a second product, Product, where one is named), and ANNA logged on through the gateway.</summary>
-    Public Shared Function LoggedOn(Optional ByVal Product As String = Nothing) As LocalSession
-        Dim S = Start(Product)
+    Public Shared Function LoggedOn(Optional ByVal Product As String = Nothing, Optional ByVal DatabaseName As String = Nothing) As LocalSession
+        Dim S = Start(Product, DatabaseName)
         Dim Message As String = "", Developer As String = ""
         Dim Result = S.Dismissing(Function() S.Client.Users.Logon("ANNA", "secret1", Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, Message, Developer))
         NUnit.Framework.Assert.That(Result, NUnit.Framework.Is.EqualTo(Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer & " / " & String.Join(" / ", S.Messages))

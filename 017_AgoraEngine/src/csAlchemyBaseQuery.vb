@@ -62,8 +62,18 @@ Partial Public Class csAlchemyBase
             Next
             AlchemyProductLoadError = ""
             If AlchemyConnectionIndexOf(ProductCode) = 0 Then Return True
-            If AlchemyProductLoad(AlchemyConnectionIndexOf(ProductCode)) Then Return True
-            gProductCurrent = curAlchemyDef.ProductCount
+            ' The first product asked for reads with it every product of the user sessions' lists (the
+            ' enabled ones that are no extension), in connection order as the logon builds those lists,
+            ' so that gProductCurrent indexes both alike.
+            Dim First As Boolean = curAlchemyDef.ProductCount = 0
+            For c As Short = 1 To EngineBase.curcon.Count
+                If c = AlchemyConnectionIndexOf(ProductCode) Then
+                    If AlchemyProductLoad(c) Then Return True
+                    gProductCurrent = curAlchemyDef.ProductCount
+                ElseIf First And EngineBase.curcon.Item(c).Enabled And Not EngineBase.curcon.Item(c).Extension.Active And EngineBase.curcon.Item(c).SubConnection.Id = 0 Then
+                    AlchemyProductLoad(c)
+                End If
+            Next
         End SyncLock
         Return False
     End Function

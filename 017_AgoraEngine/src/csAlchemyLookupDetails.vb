@@ -106,7 +106,7 @@ Public Class csAlchemyLookupDetails
                 tmpName = AlchemyBase.AlchemySqlTableGetName(Sql)
                 ' If the queried table is missing, a message is shown and Eof is forced. A
                 ' caller's loop then yields no rows instead of running the query.
-                If AlchemyBase.AlchemySqlTableExists(tmpName, 1S) = False Then
+                If AlchemyBase.AlchemySqlTableExists(tmpName, AlchemyBase.AlchemyConnectionIndex()) = False Then
                     AlchemyBase.AlchemyGuiMessage(AlchemyBase.Engine.Language.TransMes("@DOES_NOT_EXIST", curAlchemyDef.Product(LookupIndex).Lookup.Table(RowIndex).Description.ToString) & vbLf & AlchemyBase.Engine.Language.TransMes("@TABLE") & " " & AlchemyBase.AlchemySqlTableGetName(Sql), MsgBoxStyle.Exclamation, AlchemyBase.Engine.Language.TransMes("@LOOKUP"), False)
                     If AlchemyBase.Engine.Debug.Logging Then AlchemyBase.Engine.Debug.Log("oAlchemyLookupDetails.Find", "Table does not exist " & AlchemyBase.AlchemySqlTableGetName(Sql) & vbLf & "SQL=" & Sql)
                     mLookupForceEof = True

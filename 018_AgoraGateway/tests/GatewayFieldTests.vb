@@ -38,9 +38,13 @@ Public Class GatewayFieldTests
         Return Field
     End Function
 
-    ''' <summary>The rows of a field's lookup (Find, Eof, RowValue, MoveNext), columns joined by "|".</summary>
     Private Function LookupRows(ByVal CodePath As String) As String()
-        Dim Lookup = Alchemy().LookupDetails
+        Return LookupRows(S, CodePath)
+    End Function
+
+    ''' <summary>The rows of a field's lookup (Find, Eof, RowValue, MoveNext), columns joined by "|".</summary>
+    Friend Shared Function LookupRows(ByVal S As LocalSession, ByVal CodePath As String) As String()
+        Dim Lookup = S.Client.LocalClient.Alchemy.LookupDetails
         Dim Rows As New List(Of String)
         Assert.That(Lookup.Find(CodePath), [Is].False, S.Client.LocalClient.Engine.System.SilentRunningErrorMessage)
         Do Until Lookup.Eof()

@@ -127,10 +127,10 @@ Public Class LocalSession
     ''' reads; description Code in capitals; serial index 4, 5, ... in the order made) in a DataLink
     ''' folder under the engine's settings folder (HKLM JetWorkFileDir, in the install folder), its
     ''' connection on the sample database, which holds the tables of the sample products SS4 and SS5
-    ''' (SampleProduct.sql). It has no module file, so the engine gives it its one default module, 1.
-    ''' Stop puts the registry value back.
+    ''' (SampleProduct.sql), or on the database ProductDatabase where one is named. It has no module file,
+    ''' so the engine gives it its one default module, 1. Stop puts the registry value back.
     ''' </summary>
-    Public Sub ProductPrepare(ByVal Code As String)
+    Public Sub ProductPrepare(ByVal Code As String, Optional ByVal ProductDatabase As String = Nothing)
         Dim Settings = Path.Combine(mDir, "Settings")
         Dim DataLink = Path.Combine(Settings, "LsAlchemy", Code.ToUpper)
         Directory.CreateDirectory(DataLink)
@@ -141,7 +141,7 @@ Public Class LocalSession
                        End Sub
             Text("RENVEREX ALCHEMY PRODUCT DEF") : Text("1") : W.Write(CShort(0))
             Text(Code) : Text(Code.ToUpper) : Text("1") : Text("MYSQL") : W.Write(3 + Directory.GetDirectories(Path.GetDirectoryName(DataLink)).Length) : Text("") : W.Write(3)
-            Text(SERVER & ";Database=" & DATABASE) : Text(DATABASE) : Text("agora") : Text("")
+            Text(SERVER & ";Database=" & If(ProductDatabase, DATABASE)) : Text(If(ProductDatabase, DATABASE)) : Text("agora") : Text("")
             W.Write(0) : Text("") : W.Write(DateTime.Now.ToOADate())
             For i = 1 To 8 : Text("") : Next
             W.Write(DateTime.Now.ToOADate()) : W.Write(0)
@@ -168,13 +168,14 @@ Public Class LocalSession
     End Sub
 
     ''' <summary>
-    ''' Prepared (with a second product, Product, where one is named), then a gateway session in local
-    ''' mode as a passed key check leaves it, with ANNA made.
+    ''' Prepared (with a second product, Product, where one is named, on its own database ProductDatabase
+    ''' where one is named), then a gateway session in local mode as a passed key check leaves it, with
+    ''' ANNA made.
     ''' </summary>
-    Public Shared Function Start(Optional ByVal Product As String = Nothing) As LocalSession
+    Public Shared Function Start(Optional ByVal Product As String = Nothing, Optional ByVal ProductDatabase As String = Nothing) As LocalSession
         Dim S As New LocalSession
         S.InstallPrepare()
-        If Product IsNot Nothing Then S.ProductPrepare(Product)
+        If Product IsNot Nothing Then S.ProductPrepare(Product, ProductDatabase)
         S.Client = New Global.Agora.Gateway.csAgora
         Dim Direct = S.Client
         Direct.System.SilentRunning = True
@@ -210,9 +211,9 @@ Public Class LocalSession
         Return S
     End Function
 
-    ''' <summary>Started (with a second product, Product, where one is named), and ANNA logged on through the gateway.</summary>
-    Public Shared Function LoggedOn(Optional ByVal Product As String = Nothing) As LocalSession
-        Dim S = Start(Product)
+    ''' <summary>Started (with a second product, Product, where one is named, on ProductDatabase where one is named), and ANNA logged on through the gateway.</summary>
+    Public Shared Function LoggedOn(Optional ByVal Product As String = Nothing, Optional ByVal ProductDatabase As String = Nothing) As LocalSession
+        Dim S = Start(Product, ProductDatabase)
         Dim Message As String = "", Developer As String = ""
         Dim Result = S.Dismissing(Function() S.Client.Users.Logon("ANNA", "secret1", Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, Message, Developer))
         NUnit.Framework.Assert.That(Result, NUnit.Framework.Is.EqualTo(Global.Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer & " / " & String.Join(" / ", S.Messages))

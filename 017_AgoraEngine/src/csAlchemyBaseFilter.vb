@@ -148,7 +148,7 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' Adds a filter in the engine's own value form: the comparison written before ValueFrom
     ''' ("&lt;&gt;", "&gt;=", "&lt;=", "&gt;", "&lt;", "^" for upper case), a range when ValueTo is
-    ''' given, a list "&lt;&lt;a,b" (with "&lt;&gt;" not in it), "&lt;IS NULL&gt;" or
+    ''' given and not ValueFrom again, a list "&lt;&lt;a,b" (with "&lt;&gt;" not in it), "&lt;IS NULL&gt;" or
     ''' "&lt;IS NOT NULL&gt;", a wildcard search ("*" any text, "#" one character) as a LIKE. The
     ''' values are checked first unless NoCheckingFilterValues. ReplaceExistingDetailsIfPossible
     ''' puts it in place of the filter on the same field (and CodePathNo, when given). True when
@@ -158,6 +158,7 @@ Partial Public Class csAlchemyBase
         Dim Path As String = CStr(If(CodePath, ""))
         Dim Value1 As String = CStr(If(ValueFrom, ""))
         Dim Value2 As String = CStr(If(ValueTo, ""))
+        If Value2 = Value1 Then Value2 = "" ' equal from and to values are one value
         Dim Upper As Boolean
         Dim Compare As LS_ALCHEMY_FILTER_COMPARE
         Dim No As Short = CShort(Val(CStr(If(CodePathNo, 0))))

@@ -891,13 +891,74 @@ Partial Public Class csDtoQuery
     End Function
 
     ''' <summary>
-    ''' The query as the engine's SQL buffer (the Fenteno SQL that ExecuteSQL takes), once the
-    ''' engine has taken the query as it stands.
+    ''' The query as the tagged buffer that BufferSet reads, once the engine has taken the query as
+    ''' it stands: mode, product, table, formatting flag, each filter (code path, index, its values
+    ''' in the engine's value form, an action and the upper-case function written into the first)
+    ''' and each output (code path, index, function, sort, format, reverse sign, tag).
     ''' </summary>
     Public Function BufferGet(ByVal pQueryItem As csDtoQueryItem, ByRef Buffer As String) As csDtoQueryFeedBackList
         Buffer = ""
         Dim FeedBack As csDtoQueryFeedBackList = TransferQueryToAlchemy(pQueryItem, LS_QUERY_VALIDATION.IS_ALL, False)
         If FeedBack.Item IsNot Nothing Then Return FeedBack
-        Return ConvertQueryToSQL(pQueryItem, Buffer)
+        Dim Qt As String = Chr(34)
+        Dim Name As String = ""
+        Select Case pQueryItem.QueryMode
+            Case LS_QUERY_MODE.IS_SUMMARY_LINK : Name = "SUMMARY LINK"
+            Case LS_QUERY_MODE.IS_SUMMARY_REPORT : Name = "SUMMARY REPORT"
+            Case LS_QUERY_MODE.IS_DETAIL_REPORT : Name = "DETAIL REPORT"
+            Case LS_QUERY_MODE.IS_DATA_LINK : Name = "DATA LINK"
+            Case LS_QUERY_MODE.IS_TASK : Name = "TASK"
+        End Select
+        Dim Text As New System.Text.StringBuilder("<FentenoQuery>")
+        Text.Append("<Mode>" & Name & "</Mode><Product>" & pQueryItem.ProductCode & "</Product><Table>" & pQueryItem.TableCode & "</Table>")
+        Text.Append("<Formatting>" & If(pQueryItem.OutputList.UseFormats, "1", "0") & "</Formatting>" & vbCrLf & "<FilterList>" & vbCrLf)
+        If pQueryItem.FilterList.Item IsNot Nothing Then
+            For Each f As csDtoQueryFilterItem In pQueryItem.FilterList.Item
+                Dim Value1 As String = f.Value(0)
+                Dim Value2 As String = If(f.Value.Length > 1, f.Value(1), "")
+                Select Case f.Action
+                    Case LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL, LS_QUERY_FILTER_ACTION.IS_NOT_BETWEEN, LS_QUERY_FILTER_ACTION.IS_NOT_LIKE : Value1 = "<>" & Value1
+                    Case LS_QUERY_FILTER_ACTION.IS_LESS_THAN : Value1 = "<" & Value1
+                    Case LS_QUERY_FILTER_ACTION.IS_LESS_THAN_OR_EQUAL_TO : Value1 = "<=" & Value1
+                    Case LS_QUERY_FILTER_ACTION.IS_GREATER_THAN : Value1 = ">" & Value1
+                    Case LS_QUERY_FILTER_ACTION.IS_GREATER_THAN_EQUAL_TO : Value1 = ">=" & Value1
+                End Select
+                If f.Action <> LS_QUERY_FILTER_ACTION.IS_NONE Then
+                    If f.Action <> LS_QUERY_FILTER_ACTION.IS_BETWEEN And f.Action <> LS_QUERY_FILTER_ACTION.IS_NOT_BETWEEN Then Value2 = ""
+                    If f.ApplyFunction = LS_QUERY_FILTER_FUNCTION.IS_UPPER Then Value1 = "^" & Value1
+                End If
+                Text.Append("<Item><CodePath>" & f.CodePath & "</CodePath><Index>" & f.Index & "</Index><Value1>" & Value1 & "</Value1><Value2>" & Value2 & "</Value2></Item>" & vbCrLf)
+            Next
+        End If
+        Text.Append("</FilterList>" & vbCrLf & "<OutputList>" & vbCrLf)
+        If pQueryItem.OutputList.Item IsNot Nothing Then
+            For Each o As csDtoQueryOutputItem In pQueryItem.OutputList.Item
+                Select Case o.ExtractType
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_NONE : Name = "NONE"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_SUM : Name = "SUM"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_COUNT : Name = "COUNT"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_AVERAGE : Name = "AVERAGE"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_MIN : Name = "MIN"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_MAX : Name = "MAX"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_AVERAGE : Name = "DISTINCT AVERAGE"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_COUNT : Name = "DISTINCT COUNT"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_SUM : Name = "DISTINCT SUM"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_LOOKUP_CODE : Name = "LOOKUP CODE"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_LOOKUP_DESC : Name = "LOOKUP DESCRIPTION"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_LOOKUP_SHORT_DESC : Name = "LOOKUP SHORT DESCRIPTION"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_HIERARCHY_LEVEL_1 To LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_HIERARCHY_LEVEL_9 : Name = "HIERARCHY LEVEL " & (o.ExtractType - 200)
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_HIERARCHY_LEVEL_N : Name = "HIERARCHY LEVEL N"
+                    Case LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_HIERARCHY_LEVEL_X : Name = "HIERARCHY LEVEL X"
+                    Case Else : Name = CStr(CInt(o.ExtractType))
+                End Select
+                Text.Append("<Item><CodePath>" & o.CodePath & "</CodePath><Index>" & o.Index & "</Index><Function>" & Name & "</Function>")
+                ' BufferSet reads the sort's priority as what stands between "<Sort" and "</Sort>" once
+                ' its direction is taken out.
+                Text.Append("<Sort <Direction=" & Qt & If(o.SortMode = LS_QUERY_OUTPUT_SORT.IS_DESCENDING, "DESCENDING", "ASCENDING") & Qt & " " & o.SortIndex & "</Sort>")
+                Text.Append("<Format>" & o.Format & "</Format><ReverseSign>" & If(o.ReverseSign, "1", "0") & "</ReverseSign><OutputTag>" & o.Tag & "</OutputTag></Item>" & vbCrLf)
+            Next
+        End If
+        Buffer = Text.Append("</OutputList>" & vbCrLf & "</FentenoQuery>").ToString
+        Return FeedBack
     End Function
 End Class

@@ -15,12 +15,12 @@ Public Class GatewayFilterOutputTests
         S = Nothing
     End Sub
 
-    Private Shared Function Feedback(ByVal List As csDtoQueryFeedBackList) As String
+    Friend Shared Function Feedback(ByVal List As csDtoQueryFeedBackList) As String
         If List Is Nothing OrElse List.Item Is Nothing Then Return ""
         Return String.Join(" / ", List.Item.Select(Function(i) i.Category.ToString & ": " & i.UserMessage & " " & i.DeveloperMessage))
     End Function
 
-    Private Shared Function Rows(ByVal Rs As csDtoRecordSet) As String()
+    Friend Shared Function Rows(ByVal Rs As csDtoRecordSet) As String()
         If Rs.Item Is Nothing Then Return {}
         Return Rs.Item.Select(Function(r) String.Join("|", CType(r.Value, Object()).Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))).ToArray()
     End Function
@@ -52,21 +52,6 @@ Public Class GatewayFilterOutputTests
         Assert.That(Buffer, [Is].EqualTo("REGION" & vbTab & "BALANCE" & vbTab & "CUST_CODE" & vbCrLf & "NORTH" & vbTab & "1250.50" & vbTab & "2" & vbCrLf))
         Assert.That(Count, [Is].EqualTo(1))
         Assert.That(A.Output.ExtractModeDescGet(csAlchemyConstants.LS_ALCHEMY_EXTRACT_MODE.IS_SUM), [Is].EqualTo("Sum"))
-    End Sub
-
-    <Test>
-    Public Sub TheQueryBufferRunsAsTheQueryDoes()
-        S = LocalSession.LoggedOn()
-        Dim Query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
-        Query.OutputList.Add("Vision.SA_CUSTOMER.CUST_CODE")
-        Query.FilterList.Add("Vision.SA_CUSTOMER.REGION", "NORTH", csDtoQuery.LS_QUERY_FILTER_ACTION.IS_EQUAL)
-        Dim Buffer As String = Nothing
-        Dim Result = S.Client.Fenteno.Query.BufferGet(Query, Buffer)
-        Assert.That(Result.Item, [Is].Null, Feedback(Result))
-        Dim Rs As csDtoRecordSet = Nothing
-        Result = S.Client.Fenteno.Query.ExecuteSQL(Buffer, Rs)
-        Assert.That(Result.Item, [Is].Null, Feedback(Result) & " / " & Buffer)
-        Assert.That(Rows(Rs), [Is].EqualTo({"C001", "C003"}))
     End Sub
 
     <Test>

@@ -197,7 +197,7 @@ namespace Agora.Athena
 				ToDisk(entry);
 				return;
 			}
-			else if (entry.IsSerialized && _allowCompression == true && entry.IdleTime >= _iterationsUntilCompress)
+			else if (entry.IsSerialized && entry.IsCompressed == false && _allowCompression == true && entry.IdleTime >= _iterationsUntilCompress)
 			{
 				ToCompression(entry);
 				return;
@@ -212,7 +212,7 @@ namespace Agora.Athena
 				ToSerial(entry);
 				return;
 			}
-			else if (entry.IsSerialized == false && _allowCompression == true && entry.IdleTime >= _iterationsUntilCompress)
+			else if (entry.IsSerialized == false && entry.IsCompressed == false && _allowCompression == true && entry.IdleTime >= _iterationsUntilCompress)
 			{
 				ToCompression(entry);
 				return;
@@ -296,15 +296,16 @@ namespace Agora.Athena
 			finally
 			{
 				file.Close();
-				File.Delete(_workingDirectory + entry.UID + ".tmp");
-
-				// This runs even if reading fails, so the file is deleted and the flags are
-				// cleared either way.
-				entry.IsOnDisk = false;
-				entry.IsCompressed = false;
-				entry.IsSerialized = false;
-				entry.IdleTime = 0;
 			}
+
+			File.Delete(_workingDirectory + entry.UID + ".tmp");
+
+			// This runs only when reading succeeds, so the file is deleted and the flags are
+			// cleared only then.
+			entry.IsOnDisk = false;
+			entry.IsCompressed = false;
+			entry.IsSerialized = false;
+			entry.IdleTime = 0;
 		}
 
 		private void ToCompression(AthenaManagerEntry entry)

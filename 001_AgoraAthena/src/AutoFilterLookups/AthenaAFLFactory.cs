@@ -550,9 +550,9 @@ namespace Agora.Athena.AutoFilterLookups
 
                             if (reference.GetType() == typeof(AthenaReferencePrompt))
                             {
-                                // Matches only on the prompt's own name; the driver prompt object
-                                // passed in is not compared.
-                                if ((reference as AthenaReferencePrompt).Name == code)
+                                // Matches when the prompt's name is the code of the driver prompt
+                                // passed in, without regard to case, as prompts are looked up.
+                                if ((reference as AthenaReferencePrompt).Name.ToLower() == _driverSourcePrompt.Code.ToLower())
                                 {
                                     _foundDriverSource = true;
                                     _sqsQueryReference = reference;

@@ -74,8 +74,8 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
         {
             if (_expanded) return;
 
-            // The flag is set before the query, so a failed load is never retried and leaves the
-            // item with no children or only some.
+            // The flag is set before the query and cleared again if the load fails, so a later
+            // call retries it.
             _expanded = true;
 
             try
@@ -136,6 +136,8 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
 
             catch(Exception)
             {
+                _children.Clear();
+                _expanded = false;
             }
         }
 

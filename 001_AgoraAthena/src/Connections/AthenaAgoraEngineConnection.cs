@@ -33,7 +33,7 @@ namespace Agora.Athena.Connections
         /// </summary>
         public void CheckConnection()
         {
-            if (!_Engine.System.SessionIsValid())
+            if (_Engine != null && !_Engine.System.SessionIsValid())
             {
                 this.Dispose();
             }            
@@ -226,10 +226,23 @@ namespace Agora.Athena.Connections
             Console.WriteLine("Logging Off User '" + _loggedOnUser + "'");
             _logonDevError = "";
             _logonError = "";
-            if (_Engine.Users.Logoff(_loggedOnUser, ref _logonError, ref _logonDevError))
+            if (_Engine != null && _Engine.Users.Logoff(_loggedOnUser, ref _logonError, ref _logonDevError))
             {
-                // A successful engine logoff also marks the session as disconnected, so the next
-                // Logon reconnects.
+                // A successful engine logoff also shuts down the session and marks it as
+                // disconnected, so the next Logon reconnects.
+                try
+                {
+                    if (_Engine.Fenteno.System.StartDone)
+                    {
+                        _fentenoError = "";
+                        _Engine.Fenteno.System.Shutdown(ref _fentenoError);
+                    }
+                    _connectionError = "";
+                    _Engine.System.SessionShutdown(ref _connectionError);
+                }
+                catch (Exception)
+                {
+                }
                 _connected = false;
             }
             _loggedOnUser = "";

@@ -127,6 +127,7 @@ namespace Agora.Athena.Connections {
             AthenaAgoraEngineConnection newCon = new AthenaAgoraEngineConnection();
             newCon.ConnectionString = _engineConnectionString;
             newCon.IsDynamic = true;
+            newCon.InUse = true;
             _dynamicConnectionCount++;
             return newCon;
         }

@@ -1652,6 +1652,7 @@ namespace Agora.Athena.Datasources
                     // Marks the value as cached for success and every caught error alike, so a
                     // failing formula is not re-evaluated on each read.
                     _isStoredObject = true;
+                    _gettingValue = false;
 
                 }
                 finally

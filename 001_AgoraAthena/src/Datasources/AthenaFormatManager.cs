@@ -198,6 +198,16 @@ namespace Agora.Athena.Datasources
             int index = this._formats.Find(format);
             if (column < 0)
             {
+                // When row is negative as well, no row default is written. Instead it visits each
+                // row from row + 1 onward, which starts at row 0 for row = -1.
+                if (row < 0)
+                {
+                    for (int j = row + 1; j < worksheet.RowCount; j++)
+                    {
+                        this.SetFormat(j, column, format, worksheet);
+                    }
+                    return;
+                }
                 worksheet.SetRowFormatAt(row, index);
                 // Cells that already carry their own format (Format > 0) would hide the new row
                 // default, so they are changed too. Cells on format 0 pick up the row setting
@@ -208,17 +218,6 @@ namespace Agora.Athena.Datasources
                     {
                         this.SetFormat(row, i, format, worksheet);
                     }
-                }
-                // For a real row the work is finished after the row default. Only when row is
-                // negative as well does it go on and visit each row from row + 1 onward, which
-                // starts at row 0 for row = -1.
-                if (row >= 0)
-                {
-                    return;
-                }
-                for (int j = row + 1; j < worksheet.RowCount; j++)
-                {
-                    this.SetFormat(j, column, format, worksheet);
                 }
             }
             else if (row < 0)
@@ -1711,12 +1710,12 @@ namespace Agora.Athena.Datasources
         }
 
         /// <summary>
-        /// rows + columns &gt; 2 is true for any span larger than one cell, for example 2 x 1 gives
-        /// 3. Zero, 1 x 1 and 2 x 0 do not count as merged.
+        /// A span above 1 in either direction counts as merged, for example 2 x 0 or 0 x 2.
+        /// Zero and 1 x 1 do not count as merged.
         /// </summary>
         private Int32 SetMerged(Int32 baseStyle, Int32 rows, Int32 columns)
         {
-            return this.SetMerged(baseStyle, rows, columns, ((rows + columns) > 2));
+            return this.SetMerged(baseStyle, rows, columns, (rows > 1 || columns > 1));
         }
 
         /// <summary>
@@ -1795,8 +1794,8 @@ namespace Agora.Athena.Datasources
                 }
             }
 
-            // A span of 1 is stored as 0 for each direction. The four-argument SetMerged marks the
-            // cell as merged only when rows + columns > 2, so a 1 x 1 request leaves it unmerged.
+            // A span of 1 is stored as 0 for each direction. The three-argument SetMerged marks the
+            // cell as merged only when a span is above 1, so a 1 x 1 request leaves it unmerged.
             worksheet.SetStyleAt(row, column, this.SetMerged(worksheet.GetCellAt(row, column).Style, rows > 1 ? rows : 0, columns > 1 ? columns : 0));
         }
     }

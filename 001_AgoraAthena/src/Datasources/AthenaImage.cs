@@ -44,7 +44,7 @@ namespace Agora.Athena.Datasources {
         private int _transparency = 100;
         private string _title = "";
         /// <summary>
-        /// Only SetBorder sets this, so a border read in Init does not by itself make HasBorder
+        /// SetBorder sets this, and so does Init when it reads a border, so HasBorder reports
         /// true.
         /// </summary>
         private bool _hasBorder;
@@ -112,6 +112,7 @@ namespace Agora.Athena.Datasources {
 
             if ((flags & AthenaImageFlags.HasBorder) > 0) {
                 _border = new AthenaBorder(br);
+                _hasBorder = true;
             }
 
             if ((flags & AthenaImageFlags.HasTitle) > 0) {

@@ -158,8 +158,8 @@ namespace Agora.Athena.Datasources
             bw.Write(_currentValueFrom);
             bw.Write(_currentValueTo);
             bw.Write(_lookupSQL);
-            // Written from the resolved cells, so a prompt saved before InitPrecedents has run
-            // writes a count of zero and loses its stored positions.
+            // Written from the resolved cells, which are resolved first if still pending.
+            InitPrecedents();
             bw.Write((Int32) _precedents.Count);
 
             for (int n = 0; n < _precedents.Count; n++)
@@ -268,14 +268,12 @@ namespace Agora.Athena.Datasources
 
                     if (hasFrom)
                     {
-                        // Set whenever the formula refers to the prompt, even if none of its
-                        // dependents hold queries, so a later direct match may still be paired
-                        // with this cell.
-                        drivingCell = _precedents[n];
+                        // Set only when one of its dependents holds queries.
                         for (int i = 0; i < _precedents[n].PresedentCount; i++)
                         {
                             if (_precedents[n].GetPresedentAt(i).ContainsSQSQueries)
                             {
+                                drivingCell = _precedents[n];
                                 cell = _precedents[n].GetPresedentAt(i);
                                 break;
                             }
@@ -321,17 +319,18 @@ namespace Agora.Athena.Datasources
        }
 
        /// <summary>
-       /// Both methods change the list without calling InitPrecedents first, so a later first
-       /// initialisation clears them.
+       /// Both methods call InitPrecedents before changing the list.
        /// </summary>
        public void RemovePresedent(AthenaCell cell) 
        {
+           InitPrecedents();
            _precedents.Remove(cell);
            _presedentManager.FireAthenaPromptPresedentChanged(this);
        }
 
        public void AddPresedent(AthenaCell cell)
        {
+           InitPrecedents();
            _precedents.Add(cell);
            _presedentManager.FireAthenaPromptPresedentChanged(this);
        }

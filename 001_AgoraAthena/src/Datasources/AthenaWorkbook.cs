@@ -422,7 +422,10 @@ namespace Agora.Athena.Datasources
                 
         public static AthenaWorkbook FromFile(string filename, string SQSUserName, string SQSPassword)
         {
-            return FromBinaryReader(new BinaryReader(File.OpenRead(filename)), SQSUserName, SQSPassword);
+            using (BinaryReader br = new BinaryReader(File.OpenRead(filename)))
+            {
+                return FromBinaryReader(br, SQSUserName, SQSPassword);
+            }
         }
 
         public static AthenaWorkbook FromBytes(byte[] data, string SQSUserName, string SQSPassword)

@@ -426,7 +426,7 @@ namespace Agora.Athena.Datasources
         public bool IsCellDefined(int row, int column) 
         {
             if (!_isInited) Init();
-            if (row >= RowCount || column >= ColumnCount) return false;
+            if (row < 0 || column < 0 || row >= RowCount || column >= ColumnCount) return false;
             if (_workingOffCellData) {
                 if (_cells[row, column] != null) return true;
                 _headerReader.BaseStream.Position = (row * ColumnCount + column) * CellHeaderEntrySize;
@@ -519,8 +519,10 @@ namespace Agora.Athena.Datasources
             MemoryStream vaStream = new MemoryStream();
             BinaryWriter vaWriter = new BinaryWriter(vaStream);
 
-            // Unparsed area data in _viewAreaData or _promptAreaData is not included here; only
-            // the parsed lists are written.
+            // Any area data in _viewAreaData or _promptAreaData is parsed first, so the lists
+            // written here are complete.
+            InitViewAreas();
+            InitPromptAreas();
             vaWriter.Write(_viewAreas.Count);
             for (int n = 0; n < _viewAreas.Count; n++) {
                 _viewAreas[n].ToBinaryWriter(vaWriter);
@@ -568,7 +570,9 @@ namespace Agora.Athena.Datasources
                         } else if (_cells[r, c].IsDefault()) {
                             System.Console.WriteLine("Saved Cell " + r + "," + c);
                             writer.Write(false);
-                            _cells[r, c] = null;
+                            if (!_workingOffCellData) {
+                                _cells[r, c] = null;
+                            }
                         } else {
                             writer.Write(true);
                             _cells[r, c].ToBinaryWriter(writer);
@@ -595,21 +599,24 @@ namespace Agora.Athena.Datasources
 
         public int ImageCount
         {
-            get { return _images.Count; }
+            get { if (!_isInited) Init(); return _images.Count; }
         }
         
         public void RemoveImageAt(int index) 
         {
+            if (!_isInited) Init();
             _images.RemoveAt(index);
         }
         
         public void AddImage(AthenaImage image)
         {
+            if (!_isInited) Init();
             _images.Add(image);
         }
         
         public AthenaImage GetImageAt(int index)
         {
+            if (!_isInited) Init();
             return _images[index]; 
         }
         
@@ -619,6 +626,7 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public void MoveImage(int oldIndex, int newIndex)
         {
+            if (!_isInited) Init();
             AthenaImage img = _images[oldIndex];
             _images.RemoveAt(oldIndex);
             try {
@@ -714,6 +722,7 @@ namespace Agora.Athena.Datasources
         /// </summary>
         private void InitPromptAreas() 
         {
+            if (!_isInited) Init();
             if (_promptAreaData == null || _promptAreaData.Length == 0) return;
             BinaryReader r = new BinaryReader(new MemoryStream(_promptAreaData));
 
@@ -814,6 +823,7 @@ namespace Agora.Athena.Datasources
         /// </summary>
         private void InitViewAreas() 
         {
+            if (!_isInited) Init();
             if (_viewAreaData == null || _viewAreaData.Length == 0) return;
             BinaryReader r = new BinaryReader(new MemoryStream(_viewAreaData));
 
@@ -973,6 +983,7 @@ namespace Agora.Athena.Datasources
         /// </summary>
         public AthenaPrompt GetPrompt(string code) 
         {
+            if (!_isInited) Init();
             for (int n = 0; n < _prompts.Count; n++) {
                 if (_prompts[n].Code.ToLower() == code.ToLower()) {
                     return _prompts[n];
@@ -984,11 +995,13 @@ namespace Agora.Athena.Datasources
 
         public AthenaPrompt GetPromptAt(int index) 
         {
+            if (!_isInited) Init();
             return _prompts[index];
         }
 
         public int FindPrompt(string code) 
         {
+            if (!_isInited) Init();
             for (int n = 0; n < _prompts.Count; n++) {
                 if (_prompts[n].Code.ToLower() == code.ToLower()) {
                     return n;
@@ -1006,23 +1019,27 @@ namespace Agora.Athena.Datasources
         {
             get
             { 
+                if (!_isInited) Init();
                 return _prompts.Count; 
             }
         }
 
         public void AddPrompt(AthenaPrompt prompt) 
         {
+            if (!_isInited) Init();
             _prompts.Add(prompt);
         }
 
         public void RemovePrompt(AthenaPrompt prompt) 
         {
+            if (!_isInited) Init();
             _prompts.Remove(prompt);
             FirePromptRemoved(prompt);
         }
 
         public void RemovePromptAt(int index) 
         {
+            if (!_isInited) Init();
             AthenaPrompt prompt = _prompts[index];
             _prompts.RemoveAt(index);
             FirePromptRemoved(prompt);
@@ -1045,7 +1062,7 @@ namespace Agora.Athena.Datasources
                 if (dest.Row1 >= source.Row1) {
                     middle = new AthenaRange(dest.SheetID, source.Row1, source.Col1, dest.Row2, source.Col2);
                 } else  {
-                    middle = new AthenaRange(dest.SheetID, dest.Row1, source.Col1, source.Row2, source.Col1);
+                    middle = new AthenaRange(dest.SheetID, dest.Row1, source.Col1, source.Row2, source.Col2);
                 }
                 AutoComplete(source, middle);
                 if (dest.Col1 >= source.Col1) {
@@ -1990,13 +2007,19 @@ namespace Agora.Athena.Datasources
         
         public void Trim() 
         {
+            int lastRow = -1;
+            int lastCol = -1;
             for (int r = RowCount - 1; r >= 0; r--) {
-                for (int c = ColumnCount - 1; c >= 0; c--) {
+                for (int c = ColumnCount - 1; c > lastCol; c--) {
                     if (IsCellDefined(r, c)) {
-                        Resize(r + 1, c + 1);
-                        return;
+                        if (lastRow < 0) lastRow = r;
+                        lastCol = c;
+                        break;
                     }
                 }
+            }
+            if (lastRow >= 0) {
+                Resize(lastRow + 1, lastCol + 1);
             }
         }
 
@@ -2255,6 +2278,7 @@ namespace Agora.Athena.Datasources
             bool jump = false;
             for (int m = 0; m < destinations.Length; m++) {
                 dest = destinations[m];
+                jump = false;
                 if (destinations[m].RowCount % source.RowCount != 0) {
                     jump = true;
                 } else if (destinations[m].ColumnCount % source.ColumnCount != 0) {
@@ -2368,8 +2392,7 @@ namespace Agora.Athena.Datasources
         }
         
         /// <summary>
-        /// The row counterpart of RemoveColumns. Here affected named ranges are only looked up, not
-        /// removed.
+        /// The row counterpart of RemoveColumns.
         /// </summary>
         public void RemoveRows(int row, int count) 
         {
@@ -2398,7 +2421,9 @@ namespace Agora.Athena.Datasources
             }
             
             for (int n = 0; n < namedRangesAfected.Count; n++) {
-                _namedRangeProvider.ContainsNamedRange(namedRangesAfected[n]);
+                if (_namedRangeProvider.ContainsNamedRange(namedRangesAfected[n])) {
+                    _namedRangeProvider.RemoveNamedRange(namedRangesAfected[n]);
+                }
             }
             namedRangesAfected.Clear();
             

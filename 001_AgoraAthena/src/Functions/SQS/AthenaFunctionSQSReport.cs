@@ -476,7 +476,7 @@ namespace Agora.Athena.Functions.SQS
 				{
 					for (int row = settings.RowCount - (settings.RowCount - hrow + _cell.Row); row < settings.RowCount - 1; row++)
 					{
-						for (int col = 0; col < rs.ColumnCount; col++)
+						for (int col = 0; col < settings.ColumnCount; col++)
 							_cell.Sheet.ClearCell(row + _cell.Row,col + _cell.Column,AthenaClearOptions.All);
 					}
 
@@ -539,7 +539,7 @@ namespace Agora.Athena.Functions.SQS
 					}
 				}
 
-				if (outputTotals)
+				if (outputTotals && trow >= 0)
 				{
 					for (int col = 0; col < settings.ColumnCount; col++)
 					{

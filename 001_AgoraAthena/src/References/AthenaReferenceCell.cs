@@ -43,8 +43,8 @@ namespace Agora.Athena.References
 
             // Only column and row removal are hooked here; cell deletion and worksheet removal are
             // hooked in AddReferences.
-            _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
-            _sourceCell.Sheet.AthenaSheetRowRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowRemoved);
+            _cell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            _cell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
         }
 
         /// <summary>
@@ -277,38 +277,40 @@ namespace Agora.Athena.References
         public void RemoveReferences(AthenaCell cell)
         {
             _cell.RemoveAsPresedent(cell);
-            _cell = null;
             if (_sourceCell != null)
             {
                 _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved -= new AthenaWorksheetRemovedHandler(WorksheetProvider_AthenaWorksheetRemoved);
-                _sourceCell.Sheet.AthenaSheetRowRemoved -= new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowRemoved);
-                _sourceCell.Sheet.AthenaCellDeleted -= new AthenaCellDeletedHandler(Sheet_AthenaCellDeleted);
-                _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved -= new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+                _cell.Sheet.AthenaSheetRowWillBeRemoved -= new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+                _cell.Sheet.AthenaCellDeleted -= new AthenaCellDeletedHandler(Sheet_AthenaCellDeleted);
+                _cell.Sheet.AthenaSheetColumnWillBeRemoved -= new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
                 _sourceCell = null;
             }
+            _cell = null;
         }
 
         /// <summary>
-        /// Must be called once per owning cell; a second call would subscribe the handlers again
-        /// and fire them twice.
+        /// Must be called once per owning cell; a second call would subscribe the cell and worksheet
+        /// handlers again and fire them twice.
         /// </summary>
         public void AddReferences(AthenaCell cell)
         {
             _sourceCell = cell;
-            _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
-            _sourceCell.Sheet.AthenaSheetRowRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowRemoved);
+            _cell.Sheet.AthenaSheetColumnWillBeRemoved -= new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            _cell.Sheet.AthenaSheetRowWillBeRemoved -= new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+            _cell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            _cell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
             _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(WorksheetProvider_AthenaWorksheetRemoved);
-            _sourceCell.Sheet.AthenaCellDeleted += new AthenaCellDeletedHandler(Sheet_AthenaCellDeleted);
+            _cell.Sheet.AthenaCellDeleted += new AthenaCellDeletedHandler(Sheet_AthenaCellDeleted);
 
             _cell.AddAsPresedent(cell);
         }
 
         /// <summary>
-        /// Only the first removed column is compared against the target; count is not used.
+        /// Every removed column, from column to column + count - 1, is compared against the target.
         /// </summary>
         void Sheet_AthenaSheetColumnWillBeRemoved(AthenaWorksheet sheet, int column, int count)
         {
-            if (_cell.Column == column)
+            if (_cell.Column >= column && _cell.Column < column + count)
             {
                 _isReferenceError = true;
                 _sourceCell.SetHasReferenceError();
@@ -337,11 +339,11 @@ namespace Agora.Athena.References
         }
 
         /// <summary>
-        /// As with columns, only the first removed row is checked.
+        /// As with columns, every removed row is checked.
         /// </summary>
-        void Sheet_AthenaSheetRowRemoved(AthenaWorksheet sheet, int row, int count)
+        void Sheet_AthenaSheetRowWillBeRemoved(AthenaWorksheet sheet, int row, int count)
         {
-            if (_cell.Row == row)
+            if (_cell.Row >= row && _cell.Row < row + count)
             {
                 _isReferenceError = true;
                 _sourceCell.SetHasReferenceError();

@@ -79,8 +79,8 @@ namespace Agora.Athena.References
             this._isFullRow = br.ReadBoolean();
             this._isFullColumn = br.ReadBoolean();
 
-            // Subscribes only to row and column events here; the worksheet-removed handler is
-            // attached only by AddReferences, yet RemoveReferences detaches all five.
+            // Subscribes to the same five events that RemoveReferences detaches.
+            this._sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(this.WorksheetProvider_AthenaWorksheetRemoved);
             this._sourceCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
             this._sourceCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
             this._sourceCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
@@ -267,12 +267,12 @@ namespace Agora.Athena.References
                 _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved -= Sheet_AthenaSheetColumnWillBeRemoved;
                 _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved -= this.WorksheetProvider_AthenaWorksheetRemoved;
 
-                // Cells come from the source cell's sheet, not the range's own sheet.
+                // Cells come from the range's own sheet.
                 for (int r = _startCell.Row; r <= _endCell.Row; r++)
                 {
                     for (int c = _startCell.Column; c <= _endCell.Column; c++)
                     {
-                        _sourceCell.Sheet.GetCellAt(r, c).RemoveAsPresedent(_sourceCell);
+                        _startCell.Sheet.GetCellAt(r, c).RemoveAsPresedent(_sourceCell);
                     }
                 }
             }
@@ -333,7 +333,7 @@ namespace Agora.Athena.References
         /// </summary>
         void Sheet_AthenaSheetRowWillBeRemoved(AthenaWorksheet sheet, int row, int count)
         {
-            if (_startCell.Row == row && _endCell.Row == row)
+            if (_startCell.Row >= row && _endCell.Row < row + count)
             {
                 this._isReferenceError = true;
                 this._sourceCell.SetHasReferenceError();
@@ -348,20 +348,19 @@ namespace Agora.Athena.References
             {
                 for (int c = StartColumn; c <= EndColumn; c++)
                 {
-                    _sourceCell.Sheet.GetCellAt(r, c).AddAsPresedent(_sourceCell);
+                    _startCell.Sheet.GetCellAt(r, c).AddAsPresedent(_sourceCell);
                 }
             }
         }
 
         /// <summary>
-        /// Reacts only to an insert strictly inside the range. Only the one column at the insert
-        /// index is registered even when count is greater than 1.
+        /// Reacts only to an insert strictly inside the range. Every inserted column is registered.
         /// </summary>
         void Sheet_AthenaSheetColumnInserted(AthenaWorksheet sheet, int column, int count)
         {
             if (_startCell.Column < column && _endCell.Column > column)
             {
-                AddReferencesBetween(_startCell.Row, _endCell.Row, column, column);
+                AddReferencesBetween(_startCell.Row, _endCell.Row, column, column + count - 1);
                 _sourceCell.FlagAsDirty();
             }
         }
@@ -370,7 +369,7 @@ namespace Agora.Athena.References
         {
             if (_startCell.Row < row && _endCell.Row > row)
             {
-                AddReferencesBetween(row, row, _startCell.Column, _endCell.Column);
+                AddReferencesBetween(row, row + count - 1, _startCell.Column, _endCell.Column);
                 _sourceCell.FlagAsDirty();
             }
         }

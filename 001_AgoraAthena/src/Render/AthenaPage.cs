@@ -1028,7 +1028,7 @@ namespace Agora.Athena.Render
 
 			int curr = (int)_PageColBreakPixel[pg_s]-VisibleAreaX;
 			for (int pg=pg_s; pg<_PageColBreakPixel.Count; pg++) {
-				if (curr+(int)_PageColBreakPixel[pg] > VisibleAreaWidth) {
+				if (curr+((int)_PageColBreakPixel[pg]-(int)_PageColBreakPixel[pg_s]) > VisibleAreaWidth) {
 					if (pg <= c) {
 						return false;
 					} else {

@@ -87,12 +87,12 @@ namespace Agora.Athena.Render.Web
 
             // The scan starts at index 0, not at _StartAt. Outline levels that open before the
             // page must be known to build the right nesting.
-            for (int RowColIndex = 0; RowColIndex < (Type == AthenaGroupingTypes.Row ? Sheet.RowCount : Sheet.ColumnCount); RowColIndex++)
+            for (int RowColIndex = 0; RowColIndex <= (Type == AthenaGroupingTypes.Row ? Sheet.RowCount : Sheet.ColumnCount); RowColIndex++)
             {
                 //First check if rowcol is defined
                 rowcol = (Type == AthenaGroupingTypes.Row ?
-                            (Sheet.IsRowDefined(RowColIndex) ? Sheet.GetRowAt(RowColIndex) : null) :
-                            (Sheet.IsColumnDefined(RowColIndex) ? Sheet.GetColumnAt(RowColIndex) : null));
+                            (RowColIndex < Sheet.RowCount && Sheet.IsRowDefined(RowColIndex) ? Sheet.GetRowAt(RowColIndex) : null) :
+                            (RowColIndex < Sheet.ColumnCount && Sheet.IsColumnDefined(RowColIndex) ? Sheet.GetColumnAt(RowColIndex) : null));
 
                 //Break after last grouping to avoid unnecessary loops or process new groupings before start of page
                 if (LastOutline == 0 && RowColIndex > _StopAt)
@@ -152,8 +152,8 @@ namespace Agora.Athena.Render.Web
                     {
                         if (RowColIndex == (Type == AthenaGroupingTypes.Row ? Sheet.RowCount : Sheet.ColumnCount))
                         {
-                            if (RowColIndex >= CurrentGrouping[i].Start)
-                                CurrentGrouping[i].End = ((RowColIndex > _StopAt) ? _StopAt : RowColIndex);
+                            if (RowColIndex - 1 >= CurrentGrouping[i].Start)
+                                CurrentGrouping[i].End = ((RowColIndex - 1 > _StopAt) ? _StopAt : RowColIndex - 1);
                         }
                         else if (RowColIndex - 1 >= CurrentGrouping[i].Start)
                         {

@@ -32,8 +32,10 @@ namespace Agora.Athena.Render.Web
         {
             switch (widthHTML)
             {
+                case "2px":
                 case "3px":
                     return Agora.Athena.Formatting.AthenaBorderWidths.Medium;
+                case "4px":
                 case "6px":
                     return Agora.Athena.Formatting.AthenaBorderWidths.Thick;
                 case "1px":

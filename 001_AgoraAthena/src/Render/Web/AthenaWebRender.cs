@@ -380,7 +380,7 @@ namespace Agora.Athena.Render.Web
 						",class=dataTable" + (_CurrentWS.Options.ShowGridlines ? "" : " GridLinesHide") +
 						(_CurrentWB.AthenaOptions.IsSinglePageMode ? 
 							"" : 
-							",style=margin:" + (Page.PageRowBreakPixel(Page.CurrentPageRow) - RenderHelper.Page.PageRowBreakPixel(_IsPrintStartAtPageRow)).ToString() + " 0 0 " + Page.PageColumnBreakPixel(Page.CurrentPageCol).ToString() + ";")
+							",style=margin:" + (Page.PageRowBreakPixel(Page.CurrentPageRow) - RenderHelper.Page.PageRowBreakPixel(_IsPrintStartAtPageRow)).ToString() + "px 0 0 " + Page.PageColumnBreakPixel(Page.CurrentPageCol).ToString() + "px;")
 					), HeadersOffset));
 
 				// Declare grouping Vars
@@ -1045,7 +1045,7 @@ namespace Agora.Athena.Render.Web
 				}
 			}
 
-			if (_CurrentBlankCellHTML == null && Cell == null)
+			if (_CurrentBlankCellHTML == null && Cell == null && CellStyleLookup == 0)
 			{
 				_CurrentBlankCellHTML = CellHTML2.ToString();
 			}

@@ -110,11 +110,11 @@ namespace Agora.Athena.Render.Web
                 Append(-1, -1, RenderHelper.HTMLer.textboxWrapper(TextboxTypes.Image, "Image" + i, RenderHelper.HTMLer.ImgTag("Image" + i + "Src", "Images/SessionBased/Blah.jpg", _Image.Title, null, _Image.Width, _Image.Height), int.Parse(_Image.X.ToString()), int.Parse(_Image.Y.ToString()), _Image.Width, _Image.Height, 1, null), TextboxTypes.Image);
                 // Image X and Y are parsed as ints and raise the maximum row and column, which the
                 // tooltip JSON later uses as its bounds.
-                if (int.Parse(_Image.Y.ToString()) > _MaxRow)
+                if (int.Parse(_Image.Y.ToString()) > _MaxRow && int.Parse(_Image.Y.ToString()) < _HiddenToolTipIDs.GetLength(0))
                 {
                     _MaxRow = int.Parse(_Image.Y.ToString());
                 }
-                if (int.Parse(_Image.X.ToString()) > _MaxCol)
+                if (int.Parse(_Image.X.ToString()) > _MaxCol && int.Parse(_Image.X.ToString()) < _HiddenToolTipIDs.GetLength(1))
                 {
                     _MaxCol = int.Parse(_Image.X.ToString());
                 }

@@ -762,7 +762,7 @@ namespace Agora.Athena.Render.Web
 		    if(keyName=="0"){numKeyName=1;}
 		    
 		    bool isNotJSValue=false;
-		    if(keyValue!=null && keyValue.IndexOf("{")==0 && keyValue.IndexOf("}")==keyValue.Length-1){
+		    if(keyValue!=null && keyValue.IndexOf("{")==0 && keyValue.LastIndexOf("}")==keyValue.Length-1){
 		        isNotJSValue=true;
 		        // A nested object value is moved to its own line, indented one level less than the
 		        // key.
@@ -784,8 +784,7 @@ namespace Agora.Athena.Render.Web
                         double isDbl=0.00;
                         //Exclude arrays from being integers or doubles
                         if(keyValue!=null && keyValue.IndexOf(",")==-1){
-                            double.TryParse(keyValue, out isDbl);
-                            if(isDbl>0){isNum=1;}
+                            if(double.TryParse(keyValue, out isDbl) && !double.IsNaN(isDbl)){isNum=1;}
                         }
                         
                         if(isBool){

@@ -136,7 +136,7 @@ namespace Agora.Common.Base
 
         /// <summary>
         /// Appends an error message to the beginning of any exist error message and
-        /// returns the current object. If there is no existing error message the error message
+        /// returns the current object, or a copy of a shared static result. If there is no existing error message the error message
         /// will just be the specified message.
         /// </summary>
         /// <param name="message">The error message to prefix</param>
@@ -145,12 +145,24 @@ namespace Agora.Common.Base
         {
             // The separator is always added, so prefixing a result with no message leaves a
             // trailing line break.
-            _errorMessage = message + "\r\n" + _errorMessage;
-            return this;
+            AgoraResult target = Writable();
+            target._errorMessage = message + "\r\n" + target._errorMessage;
+            return target;
+        }
+
+        private AgoraResult Writable()
+        {
+            if (!ReferenceEquals(this, Successful) && !ReferenceEquals(this, Failure))
+                return this;
+            AgoraResult copy = new AgoraResult(_success, true);
+            copy._extraObject = _extraObject;
+            copy._errorMessage = _errorMessage;
+            copy._stackTrace = _stackTrace;
+            return copy;
         }
         /// <summary>
         /// Appends an error message to the end of any exist error message and
-        /// returns the current object. If there is no existing error message the error message
+        /// returns the current object, or a copy of a shared static result. If there is no existing error message the error message
         /// will just be the specified message.
         /// </summary>
         /// <param name="message">The error message to suffix</param>
@@ -158,8 +170,9 @@ namespace Agora.Common.Base
         public AgoraResult SuffixError(string message)
         {
             // As with PrefixError, an empty existing message leaves a leading line break here.
-            _errorMessage = _errorMessage + "\r\n" + message;
-            return this;
+            AgoraResult target = Writable();
+            target._errorMessage = target._errorMessage + "\r\n" + message;
+            return target;
         }
     }
 

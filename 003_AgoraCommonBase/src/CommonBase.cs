@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Text;
 using System.Reflection;
 using System.Drawing;
+using System.Runtime.InteropServices;
 
 namespace Agora.Common.Base
 {
@@ -46,10 +47,25 @@ namespace Agora.Common.Base
         /// <param name="source">The bitmap to convert</param>
         public static Icon ConvertBitmapToIcon(Bitmap source)
         {
-            // The icon wraps a handle created by GetHicon; Icon.FromHandle does not take
-            // ownership, so the handle stays allocated after the icon is disposed.
-            return Icon.FromHandle(((Bitmap)source).GetHicon());
+            // Icon.FromHandle does not take ownership of the handle from GetHicon, so the
+            // returned icon is a clone that owns its own copy and the original handle is destroyed
+            // (on Windows: Mono has no user32 DestroyIcon).
+            IntPtr hIcon = ((Bitmap)source).GetHicon();
+            try
+            {
+                using (Icon temp = Icon.FromHandle(hIcon))
+                {
+                    return (Icon)temp.Clone();
+                }
+            }
+            finally
+            {
+                if (Environment.OSVersion.Platform == PlatformID.Win32NT) DestroyIcon(hIcon);
+            }
         }
+
+        [DllImport("user32.dll", SetLastError = true)]
+        private static extern bool DestroyIcon(IntPtr hIcon);
 
         /// <summary>
         /// Changes the brightness of a specified colour and returns the new colour (from http://www.stackoverflow.com/questions/258714/c-change-the-brightness-of-a-colour )

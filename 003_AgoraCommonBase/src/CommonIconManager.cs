@@ -238,8 +238,8 @@ namespace Agora.Common.Base
             Icon ret = FindIcon(style);
 
             if (ret != null) { return ret; }
-            // Dictionary.Add throws if two entries in the file share a style, such as two 32-bpp
-            // 16-pixel images.
+            // Where two entries in the file share a style, such as two 32-bpp 16-pixel images,
+            // the later one is kept.
             Dictionary<string, Icon> TrueColours = new Dictionary<string, Icon>(4);
             Dictionary<string, Icon> XpIcons = new Dictionary<string, Icon>(4);
 
@@ -250,28 +250,28 @@ namespace Agora.Common.Base
                 switch (_managedIcons[index].Style)
                 {
                     case CommonIconStyle.TrueColour16:
-                        TrueColours.Add("16", _managedIcons[index].Icon);
+                        TrueColours["16"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.TrueColour24:
-                        TrueColours.Add("24", _managedIcons[index].Icon);
+                        TrueColours["24"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.TrueColour32:
-                        TrueColours.Add("32", _managedIcons[index].Icon);
+                        TrueColours["32"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.TrueColour48:
-                        TrueColours.Add("48", _managedIcons[index].Icon);
+                        TrueColours["48"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.Xp16:
-                        XpIcons.Add("16", _managedIcons[index].Icon);
+                        XpIcons["16"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.Xp24:
-                        XpIcons.Add("24", _managedIcons[index].Icon);
+                        XpIcons["24"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.Xp32:
-                        XpIcons.Add("32", _managedIcons[index].Icon);
+                        XpIcons["32"] = _managedIcons[index].Icon;
                         break;
                     case CommonIconStyle.Xp48:
-                        XpIcons.Add("48", _managedIcons[index].Icon);
+                        XpIcons["48"] = _managedIcons[index].Icon;
                         break;
                 }
             }
@@ -328,9 +328,9 @@ namespace Agora.Common.Base
                             return TrueColours[sizes[index]];
                         }
                     }
-                    // Each one-directional search returns the error icon instead of null when
-                    // nothing matches. Callers that test for null therefore never fall through.
-                    return CommonBase.Resources.GetIcon(CommonBase.IconLocalResources,"error", CommonIconStyle.Xp16);
+                    // Each one-directional search returns null when nothing matches, so callers
+                    // that test for null fall through to their next option.
+                    return null;
                 case CommonIconManagerPreferredStyle.LargerTrueColour:
                     for (int index = index2 + 1; index < sizes.Count; index++)
                     {
@@ -339,7 +339,7 @@ namespace Agora.Common.Base
                             return TrueColours[sizes[index]];
                         }
                     }
-                    return CommonBase.Resources.GetIcon(CommonBase.IconLocalResources,"error", CommonIconStyle.Xp16);
+                    return null;
                 case CommonIconManagerPreferredStyle.SmallerXp:
                     for (int index = index2 - 1; index > -1; index--)
                     {
@@ -348,7 +348,7 @@ namespace Agora.Common.Base
                             return XpIcons[sizes[index]];
                         }
                     }
-                    return CommonBase.Resources.GetIcon(CommonBase.IconLocalResources,"error", CommonIconStyle.Xp16);
+                    return null;
                 case CommonIconManagerPreferredStyle.LargerXp:
                     for (int index = index2 + 1; index < sizes.Count; index++)
                     {
@@ -357,7 +357,7 @@ namespace Agora.Common.Base
                             return XpIcons[sizes[index]];
                         }
                     }
-                    return CommonBase.Resources.GetIcon(CommonBase.IconLocalResources,"error", CommonIconStyle.Xp16);
+                    return null;
                 case CommonIconManagerPreferredStyle.Smaller:
                     switch (sizeCallFor)
                     {
@@ -436,9 +436,9 @@ namespace Agora.Common.Base
                         switch (sizeCallFor)
                         {
                             case "16":
-                                // The first call's preferred search never yields null (it returns
-                                // a match or the error icon), so the later fallbacks in each case
-                                // are not reached. The Xp style passed in only sets the size.
+                                // Each call's preferred search yields null when nothing matches,
+                                // so the later fallbacks in each case are tried in turn. The Xp
+                                // style passed in only sets the size.
                                 ret = FindIcon(CommonIconStyle.Xp16, CommonIconManagerPreferredStyle.LargerXp); if (ret != null) { return ret; }
                                 ret = FindIcon(CommonIconStyle.Xp16, CommonIconManagerPreferredStyle.SmallerXp); if (ret != null) { return ret; }
                                 ret = FindIcon(CommonIconStyle.Xp16, CommonIconManagerPreferredStyle.LargerTrueColour); if (ret != null) { return ret; }

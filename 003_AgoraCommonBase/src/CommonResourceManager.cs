@@ -102,9 +102,9 @@ namespace Agora.Common.Base
                 //Try and find the Icon
                 for (int r = 0; r < resourceList.Length; r++)
                 {
-                    // This is a suffix match, so the first resource in manifest order wins.
-                    // "SAVE.ICO" also matches "AUTOSAVE.ICO" if that comes first.
-                    if (resourceList[r].ToUpper().EndsWith(resourceName))
+                    // This is a suffix match on a dot boundary, so the first resource in manifest order wins.
+                    // "SAVE.ICO" does not match "AUTOSAVE.ICO".
+                    if (resourceList[r].ToUpper() == resourceName || resourceList[r].ToUpper().EndsWith("." + resourceName))
                     {
                         // The stream is handed to the manager and not disposed here.
                         return new CommonIconManager(assembly.GetManifestResourceStream(resourceList[r]));

@@ -5,15 +5,15 @@ namespace Agora.Common.Base
     public class Fractions
     {
         /// <summary>
-        /// The loop searches denominators n from 0 to maxDenominator-1 and rounds value*n to get
+        /// The loop searches denominators n from 0 to maxDenominator and rounds value*n to get
         /// the numerator. bestD holds that numerator and bestN holds n, which is why they are
         /// passed to Fraction in that order.
         /// </summary>
         public static Fraction ToBestFraction(double value, long maxDenominator)
         {
-            // The starting error equals the value, so a candidate must beat the distance to zero.
-            // For a value of zero or less, no candidate wins and the result is 0/0.
-            double error = value;
+            // The starting error is the largest double, so the first valid candidate always wins.
+            // A value of zero or less is therefore matched like any other value.
+            double error = double.MaxValue;
             double estimate;
 
             long bestN = 0;
@@ -27,7 +27,7 @@ namespace Agora.Common.Base
 
 					long maxNumerator = maxDenominator;
 
-            for (n = 0; n < maxNumerator; n++)
+            for (n = 0; n <= maxNumerator; n++)
             {
                 numerator = n;
                 valueFactor = System.Math.Round( (value * numerator),0);

@@ -16,7 +16,7 @@ namespace Agora.Common.Base.Tests
         {
             Assert.AreEqual("3/4", Fractions.ToBestFraction(0.75, 16).ToString());
             Assert.AreEqual("4/8", Fractions.ToFraction(0.5, 8).ToString());
-            Assert.IsTrue(Fractions.ToBestFraction(0, 8).IsDivByZero);
+            Assert.AreEqual("0/1", Fractions.ToBestFraction(0, 8).ToString());
         }
 
         [Test]

@@ -191,9 +191,9 @@ namespace Agora.Common.Base
         {
             _buffer = _buffer.Substring(0, _index) + _buffer.Substring(_index + 1);
             // The character that slid into this position must be checked, otherwise a quote moved
-            // here would not toggle the flags. It throws if the removed character was the last
+            // here would not toggle the flags. It is skipped if the removed character was the last
             // one.
-            CheckCurrent(); //Important
+            if (_index < _buffer.Length) CheckCurrent(); //Important
         }
 
         /// <summary> directly change position to end of buffer </summary>
@@ -448,9 +448,11 @@ namespace Agora.Common.Base
         {
             get
             {
-                // Only the single preceding character is checked, so in "\\\"" the quote still
-                // counts as escaped.
-                return _index > 0 && _buffer[_index - 1] == '\\';
+                // The run of backslashes just before this position is counted, and the character
+                // is escaped only when that run is odd.
+                Int32 count = 0;
+                while (_index - count > 0 && _buffer[_index - count - 1] == '\\') count++;
+                return count % 2 == 1;
             }
         }
 

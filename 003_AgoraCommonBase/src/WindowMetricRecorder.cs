@@ -51,10 +51,10 @@ namespace Agora.Common.Base
             try
             {
                 // An off-screen coordinate is clamped to 0 per axis on its own; the working area
-                // is measured on the screen that currently holds the form.
-                if (!(_data.Location.Y >= Screen.FromControl(_parent).WorkingArea.Top& _data.Location.Y <= Screen.FromControl(_parent).WorkingArea.Bottom))
+                // is measured on the screen that holds the saved location.
+                if (!(_data.Location.Y >= Screen.GetWorkingArea(_data.Location).Top& _data.Location.Y <= Screen.GetWorkingArea(_data.Location).Bottom))
                     _data.Location = new Point(_data.Location.X, 0); //Don't restore if out of bounds
-                if (!(_data.Location.X >= Screen.FromControl(_parent).WorkingArea.Left & _data.Location.X <= Screen.FromControl(_parent).WorkingArea.Right)) _data.Location = new Point(0, _data.Location.Y); //Don't restore if out of bounds
+                if (!(_data.Location.X >= Screen.GetWorkingArea(_data.Location).Left & _data.Location.X <= Screen.GetWorkingArea(_data.Location).Right)) _data.Location = new Point(0, _data.Location.Y); //Don't restore if out of bounds
                 _ignoreEvents = true;
                 _parent.Location = _data.Location;
                 _parent.Size = _data.Size;

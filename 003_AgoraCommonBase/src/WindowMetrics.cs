@@ -81,21 +81,21 @@ namespace Agora.Common.Base
                             case "Item":
                                 break;
                             case "lx":
-                                // ReadElementString moves past the element's end tag, so the
-                                // EndElement cases below mostly see only the Item end tag.
-                                _location.X = Int32.Parse(r.ReadElementString());
+                                // ReadString leaves the reader on the element's end tag, which
+                                // the EndElement cases below skip.
+                                _location.X = Int32.Parse(r.ReadString());
                                 break;
                             case "ly":
-                                _location.Y = Int32.Parse(r.ReadElementString());
+                                _location.Y = Int32.Parse(r.ReadString());
                                 break;
                             case "sw":
-                                _size.Width = Int32.Parse(r.ReadElementString());
+                                _size.Width = Int32.Parse(r.ReadString());
                                 break;
                             case "sh":
-                                _size.Height = Int32.Parse(r.ReadElementString());
+                                _size.Height = Int32.Parse(r.ReadString());
                                 break;
                             case "ws":
-                                _windowState = (FormWindowState)Int32.Parse(r.ReadElementString());
+                                _windowState = (FormWindowState)Int32.Parse(r.ReadString());
                                 break;
                             default :
                                 // Stops at the first unknown element and leaves the reader on it
@@ -117,9 +117,9 @@ namespace Agora.Common.Base
                              case "ws":
                                 continue;
                              case "Item":
-                                // This break leaves only the inner switch; reading carries on past
-                                // the closing Item until an unknown element or the end of input.
-                                break ;
+                                // Stops at the closing Item and leaves the following entries
+                                // for their own objects.
+                                return;
                             default:
                                 return; //Not an element we expect...
                          }

@@ -35,6 +35,7 @@ namespace Agora.Common.Calculon.Calculations
 		/// <param name="value">The value.</param>
 		public CalculationIdentity(object value)
 		{
+			_strValue = value.ToString();
 			// Determine if the value we are trying to
 			// represent is a decimal - we don't need to
 			// parse it - we know what it is
@@ -151,6 +152,7 @@ namespace Agora.Common.Calculon.Calculations
 			// The setters switch the stored type but do not clear _isReference. On a reference
 			// instance the new value is hidden by the forwarding accessors.
 			_decValue = value;
+			_strValue = value.ToString();
 			_type = Identities.Number;
 		}
 		/// <summary>
@@ -169,6 +171,7 @@ namespace Agora.Common.Calculon.Calculations
 		public void SetBoolean(bool value)
 		{
 			_boolValue = value;
+			_strValue = value.ToString();
 			_type = Identities.Boolean;
 		}
 		/// <summary>
@@ -178,6 +181,7 @@ namespace Agora.Common.Calculon.Calculations
 		public void SetDateTime(DateTime value)
 		{
 			_dtValue = value;
+			_strValue = value.ToString();
 			_type = Identities.Date;
 		}
 		#endregion

@@ -361,7 +361,7 @@ namespace Agora.Common.Calculon
 			// Matching is done on a lowercased copy, so match indexes line up with str. Word
 			// operators need spaces around them, which stops "or" inside a name such as "color"
 			// from matching.
-			MatchCollection divs = Regex.Matches(str.ToLower(), @"\+|\-|\*|\/|\^|\%|\&| and |\|| or |\!=|\<>|\<=|\>=|\=|\==|\<|\>| \!");
+			MatchCollection divs = Regex.Matches(str.ToLower(), @"\+|\-|\*|\/|\^|\%|\&| and |\|| or |\!=|\<>|\<=|\>=|\==|\=|\<|\>| \!");
 			bool hasPerformedNegSearch = false;
 
 			// The operator found with the lowest precedence becomes the root, and both sides are
@@ -389,7 +389,7 @@ namespace Agora.Common.Calculon
 
 				if (funcMet == null) {
 					for (int a = divs.Count - 1; a >= 0; a--) {
-						if (divs[a].Value == "=" || divs[a].Value == "<>") {
+						if (divs[a].Value == "=" || divs[a].Value == "==" || divs[a].Value == "<>") {
 							funcMet = divs[a];
 							break;
 						}
@@ -446,7 +446,7 @@ namespace Agora.Common.Calculon
 				}
 
 				// If no precedence group matched, the first operator found is used, for example
-				// '|' or '=='. This is skipped once a unary sign has been seen, so the text falls
+				// '|' or '!='. This is skipped once a unary sign has been seen, so the text falls
 				// through to the prefix handling below.
 				if (funcMet == null) {
 					if (!hasPerformedNegSearch)
@@ -549,7 +549,7 @@ namespace Agora.Common.Calculon
 				} else if (str.StartsWith("!")) {
 					result = new Calculations.Boolean.CalculationNot(providers);
 					result.Parameters.Add(ResolveCalculation(str.Substring(1), subCalculations, providers, sender));
-				} else if (str.ToLower().StartsWith("not")) {
+				} else if (str.ToLower().StartsWith("not ")) {
 					result = new Calculations.Boolean.CalculationNot(providers);
 					// The substring starts at 4 so that "not" and the space after it are skipped.
 					// For "not x" the operand is "x".

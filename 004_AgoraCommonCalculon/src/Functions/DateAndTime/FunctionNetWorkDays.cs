@@ -176,9 +176,6 @@ namespace Agora.Common.Calculon.Functions.DateAndTime
                 thisDate = thisDate.AddDays(1);
             }
 
-            // A range with no working days, such as a single Saturday, reports 1 instead of 0.
-            if (numberOfDays == 0)
-                numberOfDays = 1;
             if (negativeValue)
                 return (decimal)(numberOfDays * -1);
             else

@@ -115,11 +115,10 @@ namespace Agora.Common.Calculon.Functions.DateAndTime
                     break;
             }
 
-            // FirstFullWeek means that days before the first full week belong to the last week of
-            // the year before. For example, with Sunday as the first day, a year starting on a
-            // Wednesday gives its first Sunday week 1, and the three days before it are counted as
-            // week 52 or 53.
-            return (decimal)(new GregorianCalendar()).GetWeekOfYear(date, CalendarWeekRule.FirstFullWeek, firstDayOfWeek);
+            // FirstDay means that the week containing January 1 is week 1. For example, with Sunday
+            // as the first day, a year starting on a Wednesday counts its first three days as
+            // week 1, and its first Sunday starts week 2.
+            return (decimal)(new GregorianCalendar()).GetWeekOfYear(date, CalendarWeekRule.FirstDay, firstDayOfWeek);
         }
 
         public override Identities ReturnType

@@ -166,6 +166,14 @@ namespace Agora.Common.Calculon.Functions.Information
                     {
                         Parameters[0].ToValue();
                     }
+                    catch (FunctionHasNullResultException)
+                    {
+                        return 1.0m;
+                    }
+                    catch (DivideByZeroException)
+                    {
+                        return 2.0m;
+                    }
                     catch (FunctionHasNotApplicableException)
                     {
                         return 7.0m;

@@ -93,10 +93,9 @@ namespace Agora.Common.Calculon.Functions.Information
                     {
                         return (false);
                     }
-                    // Truncate drops the fraction before the low bit is tested, so 4.7 counts as 4
-                    // and is even. The int cast throws OverflowException for values outside the
-                    // int range.
-                    if ((((int)(decimal.Truncate(enumerator.Current.ToNumberValue()))) & 1) != 0)
+                    // Truncate drops the fraction before the remainder is tested, so 4.7 counts as 4
+                    // and is even. The test stays in decimal, so values of any size are handled.
+                    if ((decimal.Truncate(enumerator.Current.ToNumberValue()) % 2) != 0)
                     {
                         return (false);
                     }
@@ -131,9 +130,9 @@ namespace Agora.Common.Calculon.Functions.Information
                     return (true);
                 }
 
-                // Because of the bitwise test, -3 truncates to -3, and -3 & 1 is 1, so negative
+                // Because of the remainder test, -3 truncates to -3, and -3 % 2 is -1, so negative
                 // odd numbers are handled correctly.
-                return ((((int)(decimal.Truncate(Parameters[0].ToNumberValue()))) & 1) == 0);
+                return ((decimal.Truncate(Parameters[0].ToNumberValue()) % 2) == 0);
             }
         }
 

@@ -90,9 +90,9 @@ namespace Agora.Common.Calculon.Functions.Information
                     {
                         return (false);
                     }
-                    // The low bit is 1 for odd ints, including negative ones, so -3 counts as odd;
+                    // The remainder by 2 is non-zero for odd values, including negative ones, so -3 counts as odd;
                     // 3.9 truncates to 3 and is odd.
-                    if ((((int)(decimal.Truncate(enumerator.Current.ToNumberValue()))) & 1) != 1)
+                    if ((decimal.Truncate(enumerator.Current.ToNumberValue()) % 2) == 0)
                     {
                         return (false);
                     }
@@ -120,9 +120,8 @@ namespace Agora.Common.Calculon.Functions.Information
                     return (false);
                 }
 
-                // The int cast throws OverflowException for values outside the int range, and only
-                // the truncated whole part is tested.
-                return (((int)(decimal.Truncate(Parameters[0].ToNumberValue()))) & 1) == 1;
+                // Only the truncated whole part is tested.
+                return (decimal.Truncate(Parameters[0].ToNumberValue()) % 2) != 0;
             }
         }
 

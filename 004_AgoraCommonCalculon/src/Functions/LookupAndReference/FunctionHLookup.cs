@@ -111,6 +111,7 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
 
             IEnumeratorCalculon<Calculatable> reference = Parameters[1].GetEnumerator();
             int currentRowIndex = -1;
+            int lastMatchColumn = -1;
 
             // currentRowIndex counts columns moved across, so it is the zero-based column of the
             // current first-row cell.
@@ -144,35 +145,38 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
                     else if (!isExactMatch)
                     {
                         // Approximate match: the first cell larger than the value, right after a
-                        // smaller one, means the previous column holds the closest lower value.
+                        // smaller one, means the last compared column holds the closest lower value.
                         // Example: row 10, 20, 30 and value 25 gives the column of 20.
                         if(comparisonResult == 1 && lastMatch == -1)
                         {
                             if (!reference.MoveDown((int)resultRow - 1))
                                 throw new InvalidFunctionParameterException(_functionName, "Value is outside allowed bounds (Parameter 3)");
 
-                            // The previous column is used because the current cell already exceeds
+                            // The last compared column is used because the current cell already exceeds
                             // the value.
-                            reference.MoveAcross(currentRowIndex - 1);
+                            reference.MoveAcross(lastMatchColumn);
 
                             d = reference.Current.ToValue();
                             _returnType = Factory.ConvertDataTypeToIdentities(d);
                             return d;
                         }
                         else
+                        {
                             lastMatch = comparisonResult;
+                            lastMatchColumn = currentRowIndex;
+                        }
                     }
                 }
             }
 
-            // Every compared cell was smaller, so the last column of the range is the closest
+            // Every compared cell was smaller, so the last compared column is the closest
             // lower match.
             if (!isExactMatch && lastMatch == -1)
             {
                 if (!reference.MoveDown((int)resultRow - 1))
                     throw new InvalidFunctionParameterException(_functionName, "Value is outside allowed bounds (Parameter 3)");
 
-                reference.MoveAcross(currentRowIndex);
+                reference.MoveAcross(lastMatchColumn);
 
                 d = reference.Current.ToValue();
                 _returnType = Factory.ConvertDataTypeToIdentities(d);

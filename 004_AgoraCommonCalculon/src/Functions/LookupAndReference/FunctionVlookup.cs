@@ -64,6 +64,8 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
             // picked before the first comparison.
             int comparisonResultPrev = -9;
             int comparisonResult;
+            // rows moved down since the row that set comparisonResultPrev
+            int stepsBack = 0;
 
             // get find value
             lookupValue = Parameters[0].ToValue();
@@ -121,6 +123,7 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
             // out of rows.
             while (enumerator.MoveDown(1))
             {
+                stepsBack++;
                 if (((CalculationReference)enumerator.Current).IsEmpty)
                     continue;
 
@@ -149,7 +152,7 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
                         {
                             // Steps back to the smaller row before moving across to the result
                             // column.
-                            if (!enumerator.MoveDown(-1))
+                            if (!enumerator.MoveDown(-stepsBack))
                                 throw new InvalidFunctionParameterException(_functionName, "Internal error");
 
                             if (!enumerator.MoveAcross((int)returnIndex - 1))
@@ -162,6 +165,7 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
                         }
 
                         comparisonResultPrev = comparisonResult;
+                        stepsBack = 0;
                     }
                 }
 
@@ -169,10 +173,10 @@ namespace Agora.Common.Calculon.Functions.LookupAndReference
 
 
             // Every comparable row was smaller than the lookup value, so the last one is taken.
-            // The enumerator is past the end at this point, so it steps back one row first.
+            // The enumerator is past the end at this point, so it steps back to that row first.
             if (!useApproximateMatch && comparisonResultPrev == -1)
             {
-                if (!enumerator.MoveDown(-1))
+                if (!enumerator.MoveDown(-(stepsBack + 1)))
                     throw new InvalidFunctionParameterException(_functionName, "Internal error");
 
                 if (!enumerator.MoveAcross((int)returnIndex - 1))

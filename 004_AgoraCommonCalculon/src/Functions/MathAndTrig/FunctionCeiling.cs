@@ -90,7 +90,7 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
 
             // The truncated quotient plus one steps away from zero: CEILING(7, 2) gives 4 * 2 = 8
             // and CEILING(-7, -2) gives -8.
-            int times = (int)(value / significance);
+            decimal times = decimal.Truncate(value / significance);
 
             // An exact multiple is returned unchanged: CEILING(6, 2) gives 6.
             if (times == value / significance)

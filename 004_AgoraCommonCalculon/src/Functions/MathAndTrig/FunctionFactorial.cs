@@ -73,9 +73,9 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
                 return 1;
 
             UInt64 result = 1;
-            // ulong arithmetic is unchecked by default, so results past 20! wrap around silently.
+            // Multiplication is checked, so results past 20! throw an OverflowException.
             for (UInt64 i = 1; i < value + 1; i++)
-                result *= i;
+                result = checked(result * i);
 
             return result;
         }

@@ -87,7 +87,7 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
             }
 
             //Cache RemoveAt to save time
-            List<Calculatable> cache = Parameters;
+            List<Calculatable> cache = new List<Calculatable>(Parameters);
             cache.RemoveAt(0);
 
             object returnObjectValue;

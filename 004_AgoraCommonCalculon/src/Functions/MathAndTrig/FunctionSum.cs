@@ -85,8 +85,8 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
 		public override decimal ToNumberValue()
 		{
 			decimal decResult = 0;
-			// Once a non-empty collection has been seen, a later empty collection cannot turn the
-			// null-result flag back on.
+			// Once a non-empty collection or a summed scalar argument has been seen, a later empty
+			// collection cannot turn the null-result flag back on.
 			bool atLeastOneCollectionDetected = false;
 
 			// Walk through the parameter list
@@ -146,6 +146,10 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
 						// elements are always summed.
 						continue;
 					}
+
+					// A scalar argument means the result is not made only from empty collections
+					atLeastOneCollectionDetected = true;
+					_isNoNonEmptyCollectionsDetected = false;
 
 					// Process the value
 					switch(Parameters[index].ReturnType)

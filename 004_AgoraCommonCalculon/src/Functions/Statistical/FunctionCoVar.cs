@@ -61,6 +61,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			object oValue;
 			int countX = this.Parameters[0].GetEnumeratorSize;
 			int countY = this.Parameters[1].GetEnumeratorSize;
+			this._isEmptyCollectionDetected = false;
 			// When either collection is empty, ToValue returns null. Unequal sizes throw, because
 			// values are paired by position.
 			if ((countX == 0) || (countY == 0))
@@ -72,13 +73,16 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			{
 				throw new InvalidFunctionParameterException(_functionName, "Both references must contain the same number of values.");
 			}
-			// Parameter 0 fills the X list and parameter 1 fills the Y list. Non-numeric items are
-			// dropped without an error, which can leave the lists with different lengths.
+			// Parameter 0 fills the X list and parameter 1 fills the Y list. Positions where either
+			// item is non-numeric are dropped as a pair, without an error.
+			var numericX = new List<bool>(countX);
+			var numericY = new List<bool>(countY);
 			for (int i = 0; i < this.Parameters.Count; i++)
 			{
 				enumerator = this.Parameters[i].GetEnumerator();
 				while (enumerator.MoveNext())
 				{
+					int added = (i == 0) ? valuesX.Count : valuesY.Count;
 					switch (enumerator.Current.ReturnType)
 					{
 						case Identities.Number:
@@ -110,9 +114,25 @@ namespace Agora.Common.Calculon.Functions.Statistical
 							}
 							break;
 					}
+					(i == 0 ? numericX : numericY).Add(((i == 0) ? valuesX.Count : valuesY.Count) > added);
 				}
 			}
-			return GetCovariance(valuesX, valX, valuesY, valY);
+			var pairedX = new List<decimal>(valuesX.Count);
+			var pairedY = new List<decimal>(valuesY.Count);
+			decimal sumX = 0, sumY = 0;
+			for (int p = 0, ix = 0, iy = 0; p < numericX.Count && p < numericY.Count; p++)
+			{
+				if (numericX[p] && numericY[p])
+				{
+					pairedX.Add(valuesX[ix]);
+					pairedY.Add(valuesY[iy]);
+					sumX += valuesX[ix];
+					sumY += valuesY[iy];
+				}
+				if (numericX[p]) ix++;
+				if (numericY[p]) iy++;
+			}
+			return GetCovariance(pairedX, sumX, pairedY, sumY);
 		}
 
         #endregion

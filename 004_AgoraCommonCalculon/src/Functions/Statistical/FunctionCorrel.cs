@@ -59,10 +59,12 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			decimal valX = 0, valY = 0, valueX, valueY;
 			IEnumerator<Calculatable> enumerator;
 			object oValue;
+			var skipped = new HashSet<int>();
 			int countX = this.Parameters[0].GetEnumeratorSize;
 			int countY = this.Parameters[1].GetEnumeratorSize;
 			// When either collection is empty, ToValue returns null. Unequal sizes throw, because
 			// values are paired by position.
+			this._isEmptyCollectionDetected = false;
 			if ((countX == 0) || (countY == 0))
 			{
 				this._isEmptyCollectionDetected = true;
@@ -72,11 +74,13 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			{
 				throw new InvalidFunctionParameterException(_functionName, "Both references must contain the same number of values.");
 			}
-			// Parameter 0 fills the X list and parameter 1 fills the Y list. Non-numeric items are
-			// dropped without an error.
+			// Parameter 0 fills the X list and parameter 1 fills the Y list. A position where either
+			// item is non-numeric is dropped from both lists without an error.
 			for (int i = 0; i < this.Parameters.Count; i++)
 			{
 				enumerator = this.Parameters[i].GetEnumerator();
+				List<decimal> current = (i == 0) ? valuesX : valuesY;
+				int position = 0;
 				while (enumerator.MoveNext())
 				{
 					switch (enumerator.Current.ReturnType)
@@ -110,6 +114,22 @@ namespace Agora.Common.Calculon.Functions.Statistical
 							}
 							break;
 					}
+					if (current.Count == position)
+					{
+						current.Add(0m);
+						skipped.Add(position);
+					}
+					position++;
+				}
+			}
+			for (int k = valuesX.Count - 1; k >= 0; k--)
+			{
+				if (skipped.Contains(k))
+				{
+					valX -= valuesX[k];
+					valY -= valuesY[k];
+					valuesX.RemoveAt(k);
+					valuesY.RemoveAt(k);
 				}
 			}
 			return GetCorrellationCoefficient(valuesX, valX, valuesY, valY);

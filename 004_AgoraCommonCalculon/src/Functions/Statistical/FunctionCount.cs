@@ -144,6 +144,9 @@ namespace Agora.Common.Calculon.Functions.Statistical
                 }
                 else
                 {
+                    isReferencePresent = true;
+                    _isNoNonEmptyCollectionsDetected = false;
+
                     if (!(_isSubtotalMode && Parameters[i].IgnoreHiddenValues))
                     {
                         if (!Parameters[i].IsReference || 

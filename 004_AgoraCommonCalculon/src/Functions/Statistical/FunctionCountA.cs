@@ -98,6 +98,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
             // One counter and one "detected" flag per data type. The flag tells "none of this
             // type" (null) apart from a count of zero.
             Identities dataTypeToMatch = Identities.Unknown;
+            _isMixedDataTypeMode = false;
             bool isReferencePresent = false;
             bool isNumberMatchDetected = false;
             int numberMatchCount = 0;
@@ -112,9 +113,9 @@ namespace Agora.Common.Calculon.Functions.Statistical
             {
                 if (Parameters[i].IsCollection)
                 {
-                    // Each collection resets the match type to its own return type. A later
-                    // collection can therefore change the type used for the final result.
-                    dataTypeToMatch = Parameters[i].ReturnType;
+                    // The first collection sets the match type; a later collection of another
+                    // type then switches to mixed mode below.
+                    dataTypeToMatch = (dataTypeToMatch == Identities.Unknown) ? Parameters[i].ReturnType : dataTypeToMatch;
                         
                     IEnumerator<Calculatable> enumerator = Parameters[i].GetEnumerator();
                     
@@ -321,7 +322,8 @@ namespace Agora.Common.Calculon.Functions.Statistical
                 _resultDataType = Identities.Number;
                 
                 //If nothing but empty collections, return empty (null). 
-                if (_isNoNonEmptyCollectionsDetected)
+                if (_isNoNonEmptyCollectionsDetected && !isNumberMatchDetected && !isStringMatchDetected &&
+                    !isDateMatchDetected && !isBoolMatchDetected)
                 {
                     return null;
                 }

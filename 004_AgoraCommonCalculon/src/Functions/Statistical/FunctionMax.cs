@@ -127,6 +127,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			decimal decResult = new decimal(-1, -1, -1, true, 0);
 			bool atLeastOneValueDetected = false;
 			bool atLeastOneCollectionDetected = false;		
+			bool atLeastOneNumberDetected = false;
 					
 			// Walk through the parameter list
 			for(int index = 0; index < Parameters.Count; index++)
@@ -138,7 +139,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 					IEnumeratorCalculon<Calculatable> enumerator = Parameters[index].GetEnumerator();
 
 					// Check for an empty array
-					if(!atLeastOneCollectionDetected && Parameters[index].GetEnumeratorSize == 0)
+					if(!atLeastOneCollectionDetected && !atLeastOneNumberDetected && Parameters[index].GetEnumeratorSize == 0)
 					{
 						// Empty array only
 						_isNoNonEmptyCollectionsDetected = true;
@@ -206,6 +207,8 @@ namespace Agora.Common.Calculon.Functions.Statistical
 					{
 						// Number
 						case Identities.Number:
+							atLeastOneNumberDetected = true;
+							_isNoNonEmptyCollectionsDetected = false;
 							if(Parameters[index].ToNumberValue() > decResult)
 							{
 								decResult = Parameters[index].ToNumberValue();
@@ -217,6 +220,8 @@ namespace Agora.Common.Calculon.Functions.Statistical
 							object value = Parameters[index].ToValue();
 							if(Parameters[index].ReturnType == Identities.Number && (decimal)value > decResult)
 							{
+								atLeastOneNumberDetected = true;
+								_isNoNonEmptyCollectionsDetected = false;
 								decResult = (decimal)value;
 								atLeastOneValueDetected = true;
 							}

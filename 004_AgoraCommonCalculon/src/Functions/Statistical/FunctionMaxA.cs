@@ -19,7 +19,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 		/// </summary>
 		private bool _isNoNonEmptyCollectionsDetected;
 		/// <summary>
-		/// Once set, it stays set on this instance across evaluations and forces a numeric result.
+		/// Reset at the start of each evaluation. Once set during it, it forces a numeric result.
 		/// </summary>
 		private bool _isMixedDataTypeMode = false;
 		/// <summary>
@@ -99,6 +99,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 		public override object ToValue()
 		{
 			// Variable Declarations
+			_isMixedDataTypeMode = false;
 
 			// A basic variable
 			object value;
@@ -135,7 +136,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 				if(Parameters[index].IsCollection)
 				{
 					// Grab the number type
-					type = Parameters[index].ReturnType;
+					type = (type == Identities.Unknown) ? Parameters[index].ReturnType : type;
 
 					// Get the Enumerator for it
 					IEnumeratorCalculon<Calculatable> enumerator = Parameters[index].GetEnumerator();

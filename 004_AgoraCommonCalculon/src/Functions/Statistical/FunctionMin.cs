@@ -160,6 +160,9 @@ namespace Agora.Common.Calculon.Functions.Statistical
                     if (Parameters[i].IsReference && ((CalculationIdentity)Parameters[i]).Reference.IsEmpty)
                         continue;
 
+                    isCollectionItemProcessed = true;
+                    _isNoNonEmptyCollectionsDetected = false;
+
                     switch (Parameters[i].ReturnType)
                     {
                         case Identities.Number:

@@ -89,6 +89,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
         public override object ToValue()
         {
             object result;
+            _isMixedDataTypeMode = false;
             
             // Each type keeps its own running minimum and an "initialized" flag. The first value
             // seeds the minimum, so the starting values never take part in a comparison.
@@ -110,9 +111,8 @@ namespace Agora.Common.Calculon.Functions.Statistical
             {
                 if (Parameters[i].IsCollection)
                 {
-                    // Each collection overrides the match type with its own return type, just as
-                    // in COUNTA.
-                    dataTypeToMatch = Parameters[i].ReturnType;
+                    // Only the first collection sets the match type, just as in COUNTA.
+                    dataTypeToMatch = (dataTypeToMatch == Identities.Unknown) ? Parameters[i].ReturnType : dataTypeToMatch;
                         
                     IEnumerator<Calculatable> enumerator = Parameters[i].GetEnumerator();
 

@@ -67,7 +67,7 @@ namespace Agora.Common.Calculon.Functions.Statistical
 			object oValue;
 			bool containCollectionOffset = false;
 			// The empty flag is set when the first collection met is empty. Any later collection
-			// item clears it. If it stays set, ToValue returns null.
+			// item or any numeric value clears it. If it stays set, ToValue returns null.
 			for (int i = 0; i < this.Parameters.Count; i++)
 			{
 				if (this.Parameters[i].IsCollection)
@@ -123,6 +123,10 @@ namespace Agora.Common.Calculon.Functions.Statistical
 						break;
 					}
 				}
+			}
+			if (values.Count > 0)
+			{
+				this._isNoNonEmptyCollectionsDetected = false;
 			}
 			// With no numeric values this returns 0 rather than dividing by zero.
 			if (values.Count == 0)

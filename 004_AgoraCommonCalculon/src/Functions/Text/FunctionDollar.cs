@@ -94,17 +94,20 @@ namespace Agora.Common.Calculon.Functions.Text
 				}
 			}
 
-			// The culture's currency symbol and separators are written straight into a custom .NET
-			// format string.
+			// The culture's currency symbol is written into a custom .NET format string as literal
+			// text, followed by the invariant group and decimal placeholders.
 			StringBuilder format = new StringBuilder();
-			format.Append(Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencySymbol);
+			foreach (char c in Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencySymbol)
+			{
+				format.Append('\\').Append(c);
+			}
 			format.Append("#");
 			// The number format reads the group and decimal marks of the current culture, so this
 			// only matches when those equal the currency separators, as in en-US where the result
-			// is "$#,##0.00".
-			format.Append(Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyGroupSeparator);
+			// is "$1,234.50" for two places.
+			format.Append(",");
 			format.Append("##0");
-			format.Append(Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyDecimalSeparator);
+			format.Append(".");
 			// Places are truncated to Int32: 2.7 gives two zeros, and a negative count makes the
 			// String constructor throw.
 			format.Append(new String('0', (Int32)precisionZero));

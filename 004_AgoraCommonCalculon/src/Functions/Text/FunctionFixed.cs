@@ -115,13 +115,13 @@ namespace Agora.Common.Calculon.Functions.Text
 
             // crate format
             StringBuilder format = new StringBuilder();
-            // The group and decimal separators come from the current culture's currency format.
+            // The group and decimal separators come from the current culture when the value is formatted.
             // Example: FIXED(1234.5, 1, TRUE) in a culture using "," and "." builds "#,##0.0" and
             // gives "1,234.5".
             if (useComma)
             {
                 format.Append("#");
-                format.Append(System.Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyGroupSeparator);
+                format.Append(",");
                 format.Append("##0");
             }
             else
@@ -133,7 +133,7 @@ namespace Agora.Common.Calculon.Functions.Text
             // fractional place count is truncated by the int cast.
             if (decimalPlaces > 0)
             {
-                format.Append(System.Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyDecimalSeparator);
+                format.Append(".");
                 format.Append(new string('0', (int) decimalPlaces));
             }
 

@@ -110,7 +110,7 @@ namespace Agora.Common.Calculon.Functions.Text
 
 			decimal zero = 0;
 
-			if (startIndex < zero)
+			if (startIndex < 1)
 				throw new InvalidFunctionParameterException(_functionName, "Only positive values are allowed (Parameter 2)");
 
 			if (countChars < zero)

@@ -114,7 +114,7 @@ namespace Agora.Common.Calculon.Functions.Text
 
 			decimal zero = 0;
 
-			if (startIndex < zero)
+			if (startIndex <= zero)
 				throw new InvalidFunctionParameterException(_functionName, "Only positive values are allowed (Parameter 2)");
 
 			if (countBytes < zero)
@@ -127,7 +127,7 @@ namespace Agora.Common.Calculon.Functions.Text
 
 			// The byte count is halved to get characters: start 2 with 4 bytes covers characters 2
 			// to 3.
-			if ((int)(startIndex + (countBytes / 2)) - 1 > origValue.Length)
+			if (startIndex + (countBytes / 2) - 1 > origValue.Length)
 				return origValue.Substring(0, (int)startIndex - 1) + valueToInsert;
 
 			// The tail from the start character is encoded, and countBytes bytes are dropped from

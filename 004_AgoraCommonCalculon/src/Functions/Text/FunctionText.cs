@@ -67,10 +67,10 @@ namespace Agora.Common.Calculon.Functions.Text
 					formatMask = Parameters[1].ToStringValue();
 					break;
 				case Identities.Unknown:
-					o = Parameters[1].ToValue();
+					Object f = Parameters[1].ToValue();
 					if (Parameters[1].ReturnType == Identities.String)
 					{
-						formatMask = (String)o;
+						formatMask = (String)f;
 					}
 					else
 					{
@@ -81,8 +81,8 @@ namespace Agora.Common.Calculon.Functions.Text
 					throw new InvalidFunctionParameterException(_functionName, "Only the following data types are supported: string (Parameter 2)" );
 			}
 
-			// o is set whenever parameter 1 or parameter 2 was evaluated, so if only parameter 2
-			// was Unknown, value stays "" and parameter 1 is never formatted.
+			// o is set only when parameter 1 was evaluated above; otherwise parameter 1 is
+			// evaluated here and formatted.
 			if (o == null)
 			{
 				return String.Format( formatMask, Parameters[0].ToValue());

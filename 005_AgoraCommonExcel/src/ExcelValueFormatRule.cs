@@ -97,9 +97,10 @@ namespace Agora.Common.Excel
                             if (inRule)
                             {
                                 finishedRule = true;
-                                // The rule text is lowercased and passed with the index of its
-                                // '[', which InsertSpecialRule later uses as the insertion point.
-                                DecodeRule(format.Substring(start + 1, sc.Index - start - 1).ToLower(), start);
+                                // The rule text is lowercased and passed with the length of the
+                                // base format built so far, which InsertSpecialRule later uses as
+                                // the insertion point.
+                                DecodeRule(format.Substring(start + 1, sc.Index - start - 1).ToLower(), baseFormat.Length);
                             }
                         }
  
@@ -121,7 +122,7 @@ namespace Agora.Common.Excel
                                 slashCount++;
                                 if (slashLocation == -1)
                                 {
-                                    slashLocation = sc.Index;
+                                    slashLocation = baseFormat.Length;
                                 }
                             }
                         }
@@ -133,12 +134,14 @@ namespace Agora.Common.Excel
                             _type = ExcelFormatType.Number;
                         }
  
-                        if (sc.CurrentChar == 'm' || sc.CurrentChar == 'y' || sc.CurrentChar == 'd' || sc.CurrentChar == 'h' || sc.CurrentChar == 's')
+                        // Letters inside brackets, such as the d of [Red], are rule text and do
+                        // not count.
+                        if (!inRule && (sc.CurrentChar == 'm' || sc.CurrentChar == 'y' || sc.CurrentChar == 'd' || sc.CurrentChar == 'h' || sc.CurrentChar == 's'))
                         {
                             _type = ExcelFormatType.Date;
                         }
  
-                        if (sc.CurrentChar == 'M' || sc.CurrentChar == 'Y' || sc.CurrentChar == 'D' || sc.CurrentChar == 'H' || sc.CurrentChar == 'S')
+                        if (!inRule && (sc.CurrentChar == 'M' || sc.CurrentChar == 'Y' || sc.CurrentChar == 'D' || sc.CurrentChar == 'H' || sc.CurrentChar == 'S'))
                         {
                             _type = ExcelFormatType.Date;
                         }
@@ -163,9 +166,8 @@ namespace Agora.Common.Excel
                 if (slashCount == 1 && _type != ExcelFormatType.Date)
                 {
                     _isFraction = true;
-                    // slashLocation is an index into the full format, while the substring is taken
-                    // from baseFormat; the two line up only when no bracketed rule came before the
-                    // slash.
+                    // slashLocation is an index into baseFormat, so bracketed rules before the
+                    // slash do not shift it.
                     _numeratorFormat = baseFormat.Substring(0, slashLocation);
                     _denominatorFormat = baseFormat.Substring(slashLocation + 1);
 
@@ -710,12 +712,12 @@ namespace Agora.Common.Excel
         {
             try
             {
-                if (format.ToLower().IndexOf("mm") == -1)
+                if (format.ToLower().IndexOf("m") == -1)
                 {
                     return format;
                 }
 
-                bool isMinutes = false;
+                bool isMinutes = _isSpecialRule && _specialRule.StartsWith("h");
                 int mStart = -1;
                 int count = 0;
 
@@ -891,12 +893,12 @@ namespace Agora.Common.Excel
 
                 while (sc.MoveNext())
                 {
-                    if (sc.CurrentChar == 'e')
+                    if (sc.CurrentChar == 'e' && !sc.InString && !sc.IsEscaped)
                     {
                         sc.ReplaceCurrent("yyyy");
                     }
 
-                    if (sc.CurrentChar == 'a')
+                    if (sc.CurrentChar == 'a' && !sc.InString && !sc.IsEscaped)
                     {
                         aggregate++;
                     }
@@ -916,7 +918,7 @@ namespace Agora.Common.Excel
                         aggregate = 0;
                     }
 
-                    if (sc.CurrentChar == 'b' || sc.CurrentChar == 'B')
+                    if ((sc.CurrentChar == 'b' || sc.CurrentChar == 'B') && !sc.InString && !sc.IsEscaped)
                     {
                         if (sc.CanPeekNext)
                         {
@@ -937,7 +939,12 @@ namespace Agora.Common.Excel
                     }
                 }
 
-                return sc.ToString();
+                string result = sc.ToString();
+                if (aggregate >= 3)
+                {
+                    result = result.Substring(0, result.Length - aggregate) + new string('d', aggregate);
+                }
+                return result;
             }
             catch (Exception)
             {
@@ -946,8 +953,8 @@ namespace Agora.Common.Excel
         }
         
         /// <summary>
-        /// Only the first "AM/PM" becomes .NET's "tt". If there is none, the stored _format is
-        /// returned, not the argument.
+        /// Only the first "AM/PM" becomes .NET's "tt". If there is none, the hour codes become
+        /// 'H', since the hours then run on the 24-hour clock.
         /// </summary>
         private string FixExcelAMPM(string value)
         {
@@ -957,7 +964,7 @@ namespace Agora.Common.Excel
 
                 if (amPMLocation == -1)
                 {
-                    return _format;
+                    return ReplaceValidChars(value, 'h', "H");
                 }
 
                 return value.Substring(0, amPMLocation) + "tt" + value.Substring(amPMLocation + 5);
@@ -1037,11 +1044,14 @@ namespace Agora.Common.Excel
                 _format = this.ToString(value);
             }
 
-            _format = InsertPadding(_format, cellWidth, font);
-            // Leftover '?' placeholders become "_0", a hidden zero-width digit, so alignment is
-            // kept.
-            _format = ReplaceValidChars(_format, '?', "_0");
-            _format = HideCharacters(_format);
+            if (value.GetType() != typeof(string))
+            {
+                _format = InsertPadding(_format, cellWidth, font);
+                // Leftover '?' placeholders become "_0", a hidden zero-width digit, so alignment is
+                // kept.
+                _format = ReplaceValidChars(_format, '?', "_0");
+                _format = HideCharacters(_format);
+            }
             string val2 = _format;
 
             if (_checkColor != Color.Empty)

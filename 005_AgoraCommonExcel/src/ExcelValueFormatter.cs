@@ -85,9 +85,9 @@ namespace Agora.Common.Excel
                     }
                 }
 
-                // A trailing ';' adds no empty section, but because the check compares with
-                // Length-1, a final section of one character is also dropped.
-                if (start != _numberFormat.Length - 1)
+                // A trailing ';' adds no empty section, and a final section of one character
+                // is kept.
+                if (start < _numberFormat.Length)
                 {
                     _rules.Add(new ExcelValueFormatRule(_numberFormat.Substring(start)));
                 }

@@ -31,6 +31,23 @@ namespace Agora.Common.ExcelNumberFormat
 			}
 
 
+			// Bracketed codes such as colours are stripped too, except elapsed-time codes like [h].
+			int bracketPos = workFormat.IndexOf('[');
+			while (bracketPos != -1)
+			{
+				int bracketEnd = workFormat.IndexOf(']', bracketPos + 1);
+				if (bracketEnd == -1)
+					break;
+				string bracketText = workFormat.Substring(bracketPos + 1, bracketEnd - bracketPos - 1);
+				if (bracketText.Length > 0 && bracketText.Trim('h', 'm', 's').Length == 0)
+					bracketPos = workFormat.IndexOf('[', bracketEnd + 1);
+				else
+				{
+					workFormat = workFormat.Remove(bracketPos, bracketEnd - bracketPos + 1);
+					bracketPos = workFormat.IndexOf('[', bracketPos);
+				}
+			}
+
 			// Any remaining m, y, d, h or s marks the format as a date; "0.00" gives false,
 			// "dd/mm/yy" gives true.
 			return workFormat.IndexOfAny(DateFormatChars) != -1;
@@ -375,6 +392,7 @@ namespace Agora.Common.ExcelNumberFormat
 			bool foundDP = false;
 			bool endHashes = false;
 			bool doneInsert = false;
+			string pendingCommas = "";
 
 			StringBuilder formatStr = new StringBuilder();
 
@@ -414,6 +432,13 @@ namespace Agora.Common.ExcelNumberFormat
 								else
 									foundDP = true;
 								break;
+							case ',':
+								if (!foundDP)
+								{
+									pendingCommas += c;
+									continue;
+								}
+								goto default;
 							case '/':
 							default:
 								if (!foundDP)
@@ -431,6 +456,8 @@ namespace Agora.Common.ExcelNumberFormat
 
 						}
 
+						formatStr.Append(pendingCommas);
+						pendingCommas = "";
 						formatStr.Append(c);
 						continue;
 					}
@@ -458,6 +485,7 @@ namespace Agora.Common.ExcelNumberFormat
 					else
 						formatStr.Append("0");
 
+					formatStr.Append(pendingCommas);
 					doneInsert = true;
 				}
 
@@ -529,6 +557,13 @@ namespace Agora.Common.ExcelNumberFormat
 								}
 
 								break;
+							case ',':
+								if (!foundDP)
+								{
+									formatStr.Append(c);
+									break;
+								}
+								goto default;
 							case '/':
 							default:
 								formatStr.Append(c);

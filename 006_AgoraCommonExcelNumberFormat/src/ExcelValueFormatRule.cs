@@ -119,11 +119,10 @@ namespace Agora.Common.ExcelNumberFormat
                             if (inRule)
                             {
                                 finishedRule = true;
-                                // The location is the index of '[' in the raw format. Text before
-                                // a special rule never contains an earlier bracket, so this index
-                                // also holds in the stripped base format where the rule is later
-                                // reinserted.
-                                DecodeRule(format.Substring(lastStart + 1, scFormat.Index - lastStart - 1).ToLower(), lastStart);
+                                // The location is the length of the stripped text built so far,
+                                // which is the position in the base format where the rule is
+                                // later reinserted.
+                                DecodeRule(format.Substring(lastStart + 1, scFormat.Index - lastStart - 1).ToLower(), value.Length);
                             }
                         }
                         if ((scFormat.CurrentChar == '/') && (!inRule))
@@ -143,7 +142,7 @@ namespace Agora.Common.ExcelNumberFormat
                                 numOfFractionFormatters++;
                                 if (fractionFormatterPos == -1)
                                 {
-                                    fractionFormatterPos = scFormat.Index;
+                                    fractionFormatterPos = value.Length;
                                 }
                             }
                         }
@@ -152,14 +151,15 @@ namespace Agora.Common.ExcelNumberFormat
                             _type = ExcelFormatType.Number;
                         }
                         // These letters mark a date even after '#' or '?' has set Number, so the
-                        // last matching letter in the scan decides the type.
-                        if ((scFormat.CurrentChar == 'm') || (scFormat.CurrentChar == 'y') || (scFormat.CurrentChar == 'd') ||
-                            (scFormat.CurrentChar == 'h') || (scFormat.CurrentChar == 's'))
+                        // last matching letter in the scan decides the type. Letters inside
+                        // brackets, such as the d of [Red], are rule text and do not count.
+                        if (!inRule && ((scFormat.CurrentChar == 'm') || (scFormat.CurrentChar == 'y') || (scFormat.CurrentChar == 'd') ||
+                            (scFormat.CurrentChar == 'h') || (scFormat.CurrentChar == 's')))
                         {
                             _type = ExcelFormatType.Date;
                         }
-                        if ((scFormat.CurrentChar == 'M') || (scFormat.CurrentChar == 'Y') || (scFormat.CurrentChar == 'D') ||
-                            (scFormat.CurrentChar == 'H') || (scFormat.CurrentChar == 'S'))
+                        if (!inRule && ((scFormat.CurrentChar == 'M') || (scFormat.CurrentChar == 'Y') || (scFormat.CurrentChar == 'D') ||
+                            (scFormat.CurrentChar == 'H') || (scFormat.CurrentChar == 'S')))
                         {
                             _type = ExcelFormatType.Date;
                         }
@@ -840,9 +840,9 @@ namespace Agora.Common.ExcelNumberFormat
             try
             {
 
-                if (format.ToLower().IndexOf("mm") == -1) return format;
+                if (format.ToLower().IndexOf("m") == -1) return format;
 
-                bool dateFlag = false;
+                bool dateFlag = _isSpecialRule && _specialRule.StartsWith("h");
                 int start = -1;
                 int length = 0;
 
@@ -965,7 +965,7 @@ namespace Agora.Common.ExcelNumberFormat
         /// <summary>
         /// Maps Excel-only date codes onto .NET ones: 'e' becomes "yyyy", a run of three or more
         /// 'a' becomes the same number of 'd', and "b1" or "b2" are removed. Any other 'b' becomes
-        /// 'm'. The scan does not skip text inside quotes. Any exception returns the previous
+        /// 'm'. The scan skips quoted and escaped text. Any exception returns the previous
         /// _format.
         /// </summary>
         private string FixExcelSpecialDateFormatValues(string value)
@@ -976,11 +976,11 @@ namespace Agora.Common.ExcelNumberFormat
                 int numberOfAs = 0;
                 while (scValue.MoveNext())
                 {
-                    if (scValue.CurrentChar == 'e')
+                    if ((scValue.CurrentChar == 'e') && !scValue.InString && !scValue.IsEscaped)
                     {
                         scValue.ReplaceCurrent("yyyy");
                     }
-                    if (scValue.CurrentChar == 'a')
+                    if ((scValue.CurrentChar == 'a') && !scValue.InString && !scValue.IsEscaped)
                     {
                         numberOfAs++;
                     }
@@ -997,7 +997,7 @@ namespace Agora.Common.ExcelNumberFormat
                         }
                         numberOfAs = 0;
                     }
-                    if ((scValue.CurrentChar == 'b') || (scValue.CurrentChar == 'B'))
+                    if (((scValue.CurrentChar == 'b') || (scValue.CurrentChar == 'B')) && !scValue.InString && !scValue.IsEscaped)
                     {
                         if (scValue.CanPeekNext)
                         {
@@ -1011,6 +1011,15 @@ namespace Agora.Common.ExcelNumberFormat
                         scValue.ReplaceCurrent('m');
                     }
                 }
+                if (numberOfAs >= 3)
+                {
+                    scValue.MoveTo(scValue.ToString().Length - numberOfAs);
+                    for (int c = 0; c < numberOfAs; c++)
+                    {
+                        scValue.ReplaceCurrent('d');
+                        scValue.MoveNext();
+                    }
+                }
                 return scValue.ToString();
             }
             catch (Exception)
@@ -1020,15 +1029,15 @@ namespace Agora.Common.ExcelNumberFormat
         }
 		
         /// <summary>
-        /// "AM/PM" in any case becomes the .NET "tt" designator. A format with no am/pm returns
-        /// _format, which ToValue has already set to this same input.
+        /// "AM/PM" in any case becomes the .NET "tt" designator. A format with no am/pm has its
+        /// hour codes turned to 'H', since its hours then run on the 24-hour clock.
         /// </summary>
         private string FixExcelAMPM(string value)
         {
             try
             {
                 int start = value.ToLower().IndexOf("am/pm");
-                if (start == -1) return _format;
+                if (start == -1) return ReplaceValidChars(value, 'h', "H");
                 return value.Substring(0, start) + "tt" + value.Substring(start + 5);
             }
             catch (Exception)
@@ -1041,8 +1050,8 @@ namespace Agora.Common.ExcelNumberFormat
         /// Builds the display value. Fractions are assembled from the numerator and denominator
         /// texts. Other values go through special-rule insertion, '?' adjustment and the date fixes
         /// before .NET formats them. Padding, the remaining '?' spacing and the alignment markers
-        /// are then applied in that order, because padding measures the text while the underscores
-        /// are still present.
+        /// are then applied to non-text values in that order, because padding measures the text
+        /// while the underscores are still present.
         /// </summary>
         public ExcelValue ToValue(Object value, int cellWidth, Font font)
         {
@@ -1123,12 +1132,16 @@ namespace Agora.Common.ExcelNumberFormat
             }
 				
 				
-            _format = InsertPadding(_format, cellWidth, font);
-            // Each '?' still left becomes "_0", an alignment pair that hides a digit-wide gap,
-            // which HideCharacters then handles.
-            _format = ReplaceValidChars(_format, '?', "_0");
+            // A text value is shown as it is: its own '_' and '?' are not format codes.
+            if (value.GetType() != typeof(string))
+            {
+                _format = InsertPadding(_format, cellWidth, font);
+                // Each '?' still left becomes "_0", an alignment pair that hides a digit-wide gap,
+                // which HideCharacters then handles.
+                _format = ReplaceValidChars(_format, '?', "_0");
 			
-            _format = HideCharacters(_format);
+                _format = HideCharacters(_format);
+            }
 
 			
             string calculatedFormat = _format;

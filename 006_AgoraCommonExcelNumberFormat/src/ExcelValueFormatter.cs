@@ -18,13 +18,13 @@ namespace Agora.Common.ExcelNumberFormat {
         
         /// <summary>
         /// Gives a format with no section rules, alignment pairs, fill markers or text
-        /// placeholders. Each '_' and the character after it are dropped. The bracket-free base
-        /// format computed first is not used.
+        /// placeholders. Each '_' and the character after it are dropped from the bracket-free base
+        /// format computed first.
         /// </summary>
         public static string ToSafeFormat(string format) {
             ExcelValueFormatRule format1 = new ExcelValueFormatRule(format, ExcelFormatDisplayModes.Default);
             string str = format1.BaseFormat;
-            StringChanger changer = new StringChanger(format);
+            StringChanger changer = new StringChanger(str);
             System.Text.StringBuilder builder = new System.Text.StringBuilder();
             while (changer.MoveNext()) {
                 if (changer.CurrentChar == '_') {

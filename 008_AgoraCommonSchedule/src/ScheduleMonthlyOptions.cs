@@ -200,7 +200,7 @@ namespace Agora.Common.Schedule
         /// <summary>
         /// Builds runs for each selected month, starting from January of the current year, even
         /// when those months have already passed. With ForNextXYears set, it covers NextXYears
-        /// years; otherwise it runs until a date passes EndDate.
+        /// years; otherwise it runs until a date passes EndDate or the year passes EndDate's year.
         /// </summary>
         public List<DateTime> GetScheduleList()
         {
@@ -324,7 +324,7 @@ namespace Agora.Common.Schedule
 
                 year++;
                 years++;
-            } while (!_forNextXYears || _nextXYears > years);
+            } while (_forNextXYears ? _nextXYears > years : year <= _endDate.Year);
             return list;
         }
 	}

@@ -203,12 +203,12 @@ namespace Agora.Common.Spread.HTML
           throw new Exception("Spread 7.0 Object Has Not Been Initalized");
         }
 
-        if (_selectedSheet >= _spread.Sheets.Count)
+        if (value >= _spread.Sheets.Count)
         {
           throw new IndexOutOfRangeException("Selected Sheet Index Must Be Less Than Number Of Sheets");
         }
 
-        if (_selectedSheet < 0)
+        if (value < 0)
         {
           throw new IndexOutOfRangeException("Selected Sheet Index Must Greater Than Zero");
         }
@@ -333,9 +333,9 @@ namespace Agora.Common.Spread.HTML
           }
 
           // With no page breaks in range, the whole range is paged by row count only.
-          if (pageBreakFound == false)
+          if ((pageBreakFound == false) || (lastPageBreak < options.EndRow))
           {
-            BuildPageRowBreak(options.StartRow, options.EndRow, options.RowBreak);
+            BuildPageRowBreak(lastPageBreak, options.EndRow, options.RowBreak);
           }
 
           lastPageBreak = options.StartColumn;
@@ -352,9 +352,9 @@ namespace Agora.Common.Spread.HTML
             }
           }
 
-          if (pageBreakFound == false)
+          if ((pageBreakFound == false) || (lastPageBreak < options.EndColumn))
           {
-            BuildPageColumnBreak(options.StartColumn, options.EndColumn, options.ColumnBreak);
+            BuildPageColumnBreak(lastPageBreak, options.EndColumn, options.ColumnBreak);
           }
         }
         else
@@ -395,7 +395,7 @@ namespace Agora.Common.Spread.HTML
         bool resetArea = false;
         int x = startRow;
 
-        for (int j = startRow; j < endRow; j++)
+        for (int j = startRow; j <= endRow; j++)
         {
           // Hidden rows do not count toward maxRows, so a page holds maxRows visible rows plus any
           // hidden rows between them.
@@ -420,7 +420,7 @@ namespace Agora.Common.Spread.HTML
           }
         }
 
-        if (currentRow > 0)
+        if ((currentRow > 0) && (resetArea == false))
         {
           _pagedRows.Add(new SpreadPagedRegion(x, endRow));
         }
@@ -449,7 +449,7 @@ namespace Agora.Common.Spread.HTML
         bool resetArea = false;
         int x = startCol;
 
-        for (int j = startCol; j < endCol; j++)
+        for (int j = startCol; j <= endCol; j++)
         {
           // Hidden columns do not count toward maxCols, so a page holds maxCols visible columns
           // plus any hidden columns between them.
@@ -472,7 +472,7 @@ namespace Agora.Common.Spread.HTML
           }
         }
 
-        if (currentCol > 0)
+        if ((currentCol > 0) && (resetArea == false))
         {
           _pagedColumns.Add(new SpreadPagedRegion(x, endCol));
         }
@@ -682,13 +682,10 @@ namespace Agora.Common.Spread.HTML
               {
                 for (int k = 0; k < sheet.RowHeaderColumnCount; k++)
                 {
-                  if (sheet.GetColumnVisible(k))
-                  {
-                    // When both headers are shown, the corner cells come from ColumnHeader.Cells
-                    // at the row-header column index. They are rendered without first-row or
-                    // first-column borders.
-                    RenderHeader(sheet, i1, k, options, true, true, HTMLBuilder, styles, graphics, (i1 == 0) ? true : false, (k == 0) ? true : false, endRow, endColumn);
-                  }
+                  // When both headers are shown, the corner cells come from ColumnHeader.Cells
+                  // at the row-header column index. They are rendered without first-row or
+                  // first-column borders.
+                  RenderHeader(sheet, i1, k, options, true, true, HTMLBuilder, styles, graphics, (i1 == 0) ? true : false, (k == 0) ? true : false, endRow, endColumn);
                 }
               }
 
@@ -1080,9 +1077,11 @@ namespace Agora.Common.Spread.HTML
                   {
                     // Only a neighbour with empty text may be absorbed, so no visible cell content
                     // is hidden by the new span.
-                    if ((range.Column + offset <= sheet.ColumnCount) && (range.Column + offset >= 0) && (sheet.Cells[range.Row, range.Column + offset].Text.Length == 0))
+                    int nextColumn = (offset == -1) ? range.Column - 1 : range.Column + range.ColumnCount;
+
+                    if ((nextColumn < sheet.ColumnCount) && (nextColumn >= 0) && (sheet.Cells[range.Row, nextColumn].Text.Length == 0))
                     {
-                      range1 = sheet.GetSpanCell(range.Row, range.Column + offset);
+                      range1 = sheet.GetSpanCell(range.Row, nextColumn);
                       if (range1 == null)
                       {
                         if (offset == -1)

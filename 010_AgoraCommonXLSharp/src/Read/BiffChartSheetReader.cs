@@ -220,9 +220,9 @@ namespace Agora.Common.XLSharp.Read
                         if (modeAreas[modeAreas.Count - 1] == XLChartSettingModes.Axis)
                         {
                             axisFormat.AxisOptions = new XLChartAxisOptions();
-                            axisFormat.AxisOptions.CategoryMin = ((ChartAXCEXTRecord)baseRecord).CategoryMaximum;
+                            axisFormat.AxisOptions.CategoryMin = ((ChartAXCEXTRecord)baseRecord).CategoryMinimum;
                             axisFormat.AxisOptions.BaseUnit = ((ChartAXCEXTRecord)baseRecord).BaseUnit;
-                            axisFormat.AxisOptions.CategoryMax = ((ChartAXCEXTRecord)baseRecord).CategoryMinimum;
+                            axisFormat.AxisOptions.CategoryMax = ((ChartAXCEXTRecord)baseRecord).CategoryMaximum;
                             axisFormat.AxisOptions.CrossDate = ((ChartAXCEXTRecord)baseRecord).CrossDate;
                             axisFormat.AxisOptions.IsAutoBase = ((ChartAXCEXTRecord)baseRecord).IsAutoBase;
                             axisFormat.AxisOptions.IsAutoCross = ((ChartAXCEXTRecord)baseRecord).IsAutoCross;
@@ -594,7 +594,7 @@ namespace Agora.Common.XLSharp.Read
                     case BiffRecordCodes.Chart_ObjectLink:
                         baseRecord = new ChartObjectLinkRecord(record);
 
-                        if (modeAreas[modeAreas.Count - 1] == XLChartSettingModes.Text)
+                        if (text != null && modeAreas[modeAreas.Count - 1] == XLChartSettingModes.Text)
                         {
                             text.LinkType = ((ChartObjectLinkRecord)baseRecord).LinkType;
                         }
@@ -782,7 +782,7 @@ namespace Agora.Common.XLSharp.Read
                         {
                             series.Title = ((ChartSeriesTextRecord)baseRecord).Value;
                         }
-                        else if (modeAreas[modeAreas.Count - 1] == XLChartSettingModes.Text)
+                        else if (text != null && modeAreas[modeAreas.Count - 1] == XLChartSettingModes.Text)
                         {
                             text.Text = ((ChartSeriesTextRecord)baseRecord).Value;
                         }

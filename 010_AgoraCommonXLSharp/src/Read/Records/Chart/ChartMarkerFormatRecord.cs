@@ -30,9 +30,8 @@ namespace Agora.Common.XLSharp.Read.Records.Chart
             _backgroundColour = Color.FromArgb(IntegerHelper.getInt4(Record.Data, 4));
             _backgroundColour = Color.FromArgb(_backgroundColour.B, _backgroundColour.G, _backgroundColour.R);
             _type = (XLChartMarkerFormatTypes)IntegerHelper.getInt2(Record.Data, 8);
-            // The flags are read as four bytes at offset 10, so they overlap the two-byte
-            // foreground index at 12. Only bits 0, 4 and 5 are kept.
-            int flags = IntegerHelper.getInt4(Record.Data, 10);
+            // The flags are read as two bytes at offset 10. Only bits 0, 4 and 5 are kept.
+            int flags = IntegerHelper.getInt2(Record.Data, 10);
             _isAuto = (flags & 1) != 0;
             _isBackgroundNone = (flags & 0x10) != 0;
             _isForegroundNone = (flags & 0x20) != 0;

@@ -61,7 +61,7 @@ namespace Agora.Common.XLSharp.Read.Records.Escher
 					break;
 				}
 
-				if(child == null)
+				if(child == null || child.Length < 0)
 				{
 					break;
 				}

@@ -18,8 +18,8 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
 
         internal override void BuildFormulaSymbol(XLWorkbook workbook, System.Collections.Generic.Stack<string> stack, int relRow, int relColumn)
         {
-            // Uses current-culture formatting, so the decimal separator can vary between machines.
-            stack.Push(_value.ToString());
+            // Uses invariant-culture formatting, so the decimal separator is the same on every machine.
+            stack.Push(_value.ToString(System.Globalization.CultureInfo.InvariantCulture));
         }
     }
 }

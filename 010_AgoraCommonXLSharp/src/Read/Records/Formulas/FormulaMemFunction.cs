@@ -16,7 +16,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
             int c = 0;
             FormulaBase b=null;
 
-            while (c < Length - 1)
+            while (c < Length - 2)
             {
                 b = FormulaFactory.ReadFormula(data, c + offset + 2);
                 _formulas.Add(b);

@@ -10,7 +10,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
 
         public FormulaRefV(byte[] data, int offset, XLFormulas type):base(data,type,offset,4)
         {
-            _row = IntegerHelper.getShort(data, offset);
+            _row = IntegerHelper.getInt2(data, offset);
              int c = IntegerHelper.getInt2(data, offset + 2);
             _column = (byte)(c & 0xFF);
             _isColumnRelative = ((c & 0x4000) != 0);

@@ -51,7 +51,7 @@ namespace Agora.Common.XLSharp.Read.Records.Workbook
                 _sheetCount = IntegerHelper.getInt2(Record.Data);
                 int offset = 2;
                 int size = 0;
-                for (int i = 0; i < _sheetCount; i++)
+                for (int i = 0; i <= _sheetCount; i++)
                 {
                     size = IntegerHelper.getInt2(Record.Data, offset);
                     offset += 2;

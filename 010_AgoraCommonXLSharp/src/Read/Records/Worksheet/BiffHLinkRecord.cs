@@ -96,8 +96,8 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
                     offset += 2;
                     length = IntegerHelper.getInt4(Record.Data, offset);
                     offset += 4;
-                    _file = StringHelper.getUnicodeString(Record.Data, offset, length-1);
-                    offset += (length * 2);
+                    _file = Encoding.GetEncoding(28591).GetString(Record.Data, offset, length - 1);
+                    offset += length;
                     if (upLevels > 0)
                     {
                         StringBuilder sb = new StringBuilder();
@@ -108,8 +108,8 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
                     }
                     break;
                 case XLHLinkTypes.WorkbookLink:
-                    length=IntegerHelper.getInt4(record.Data,32);
-                    _location = StringHelper.getUnicodeString(Record.Data, 36, length-1);
+                    length=IntegerHelper.getInt4(record.Data,offset);
+                    _location = StringHelper.getUnicodeString(Record.Data, offset + 4, length-1);
                     break;
             }
         }

@@ -23,7 +23,7 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
             if (isBiff8)
             {
                 int iTemp = IntegerHelper.getInt2(record.Data, 4);
-                _isVisible = ((iTemp >> 1) & 7) == 1 ? false : true;
+                _isVisible = ((iTemp >> 1) & 1) == 1;
 
                 _objectID = IntegerHelper.getInt2(record.Data, 6);
 

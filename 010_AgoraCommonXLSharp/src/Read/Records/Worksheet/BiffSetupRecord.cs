@@ -53,8 +53,8 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
             // A value of 1 in bit 0 gives over-then-down page order. The field initialiser is
             // always overwritten here.
             _printOverThenDown = (grbit & 0x1) == 1;
-            // Bit 1 clear means portrait and set means landscape.
-            _orientation = (grbit & 0x02) == 0 ? XLPrintOrienation.Portrait : XLPrintOrienation.Landscape;
+            // Bit 1 set means portrait and clear means landscape.
+            _orientation = (grbit & 0x02) != 0 ? XLPrintOrienation.Portrait : XLPrintOrienation.Landscape;
             _printBlackAndWhite = (grbit & 0x08) != 0;
             _printDraft = (grbit & 0x10) != 0;
             _printNotes = (grbit & 0x20) != 0;

@@ -58,8 +58,8 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
                 _scaleNormal = IntegerHelper.getInt2(Record.Data, 12);
             }
 
-            // This bit is inverted: a clear bit 0 sets ShowFormulas to true.
-            _showFormulas = ((grbit & 0x1) == 0);
+            // A set bit 0 sets ShowFormulas to true.
+            _showFormulas = ((grbit & 0x1) != 0);
             _showGridLines = ((grbit & 0x2) != 0);
             _showSheetHeaders = ((grbit & 0x4) != 0);
             _frozenPanes = ((grbit & 0x8) != 0);

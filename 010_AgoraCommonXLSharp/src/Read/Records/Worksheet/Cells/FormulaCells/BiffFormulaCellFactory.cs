@@ -19,8 +19,7 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet.Cells.FormulaCells
         {
             BiffFormulaCellRecord frmla = null;
 
-            // The option flags are at offset 14. Flag 0x8 leads to the branch that does not test
-            // for kind 0x03.
+            // The option flags are at offset 14. Flag 0x8 leads to the first branch below.
             int value = IntegerHelper.getInt2(record.Data, 14);
             if ((value & 0x8) != 0)
             {
@@ -32,6 +31,10 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet.Cells.FormulaCells
                 else if (record.Data[6] == 0x02 && record.Data[12] == 0xFF && record.Data[13] == 0xFF)
                 {
                     frmla = new BiffFormulaErrorCellRecord(record, workbook);
+                }
+                else if (record.Data[6] == 0x03 && record.Data[12] == 0xFF && record.Data[13] == 0xFF)
+                {
+                    frmla = new BiffFormulaStringCellRecord(record, "", workbook);
                 }
                 else
                 {

@@ -1649,13 +1649,13 @@ namespace Agora.Common.XLSharp.XLCharting
                         if (_series[i].Categories[j].Value == null)
                         {
                             XLCell cell = Worksheet.Workbook.WorkSheets[_series[i].Categories[j].Sheet].GetCell(_series[i].Categories[j].Row, _series[i].Categories[j].Column);
-                            series.SetValue(SeriesComponent.Y, j, cell.Value);
+                            series.SetValue(SeriesComponent.Y, j + 1, cell.Value);
                         }
                         else
                         {
                             // The cached category is read from series 0 whatever i is, but only i
                             // == 0 reaches here.
-                            series.SetValue(SeriesComponent.Y, j, _series[0].Categories[j].Value);
+                            series.SetValue(SeriesComponent.Y, j + 1, _series[0].Categories[j].Value);
                         }
                     }
                     _primarySeries = series;
@@ -1891,7 +1891,7 @@ namespace Agora.Common.XLSharp.XLCharting
                 // The biggest bubble may reach 24% of the shorter side of the plot area, as a
                 // diameter, so half of that is the radius.
                 double maxSize = (Math.Min(_axisParents[0].Position.Width, _axisParents[0].Position.Height) * 0.24) / 2;
-                for (int j = 1; j <= _series[i].Values.Count; j++)
+                for (int j = 0; j < _series[i].Values.Count; j++)
                 {
                     xValue = series.GetValue(SeriesComponent.A, j);
                     // int.MaxValue is taken as the renderer's marker for a missing A value.

@@ -325,7 +325,7 @@ namespace Agora.Common.XLSharp.XLDrawings
                         properties.Line.Opacity = ((int)option.Value) / FixedToDoubleNumerator;
                         break;
                     case XLShapeOptions.LineBackgroundColour:
-                        properties.Line.Colour = System.Drawing.Color.FromArgb((int)option.Value);
+                        properties.Line.BackgroundColour = System.Drawing.Color.FromArgb((int)option.Value);
                         break;
                     case XLShapeOptions.LineBWViewMods:
                         properties.Line.BWViewMods = System.Drawing.Color.FromArgb((int)option.Value);

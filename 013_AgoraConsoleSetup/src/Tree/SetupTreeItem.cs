@@ -182,8 +182,8 @@ namespace Agora.Console.Setup.Tree
                            else if (tags.Length == 4)
                            {
                               // Throws FormatException or OverflowException unless the last
-                              // segment fits a short, which the outer catch swallows, leaving the
-                              // previous panel on show.
+                              // segment fits a short, which the outer catch reports before showing
+                              // the blank panel.
                               iSubScreenIndex = Convert.ToInt16(tags[3]);
                               Agora.Setup.ctlSerialisation oCtl = new Agora.Setup.ctlSerialisation(oSD, _setup, ref sErrorDescription);
                               if (sErrorDescription != "") { throw new Exception(sErrorDescription); }
@@ -329,8 +329,11 @@ namespace Agora.Console.Setup.Tree
                }
             }
          }
-         catch (Exception)
+         catch (Exception ex)
          {
+            MessageBox.Show(ex.Message);
+            _consoleDetail.DisplayObjectUpdate(_menu, _tool, _blankControl, null);
+            _setupApp._control = _blankControl;
          }
       }
 

@@ -115,10 +115,10 @@ namespace Agora.DataProvider.V20
                 }
             }
 
-            // Removes everything from the first "AS" in the FROM part onward, matched
+            // Removes everything from the first standalone "AS" in the FROM part onward, matched
             // case-insensitively, out of the subquery. This drops the table alias text from the
             // query.
-            Regex regex = new Regex(AS + ".*", RegexOptions.Singleline);
+            Regex regex = new Regex(@"(?<=[\s\]])" + AS + @"(?=[\s\[]).*", RegexOptions.Singleline);
             Match match = regex.Match(_fromPart);
             if (match.Success)
             {
@@ -130,7 +130,15 @@ namespace Agora.DataProvider.V20
             // getSuperfieldValue()).
             if (_wherePart == "" && superfieldCode != "")
             {
-                _subSelectQuery = _subSelectQuery + "WHERE [" + superfieldCode + "]='" + superfieldValue + "'";
+                match = new Regex(@"\s(" + GROUP + "|" + ORDER + ")", RegexOptions.Singleline).Match(_subSelectQuery);
+                if (match.Success)
+                {
+                    _subSelectQuery = _subSelectQuery.Insert(match.Index, " WHERE [" + superfieldCode + "]='" + superfieldValue + "'");
+                }
+                else
+                {
+                    _subSelectQuery = _subSelectQuery + "WHERE [" + superfieldCode + "]='" + superfieldValue + "'";
+                }
             }
 
             // A parent select part containing "[]" still holds a column that did not resolve, so
@@ -249,7 +257,12 @@ namespace Agora.DataProvider.V20
                 // parenthesised part becomes the query.
                 if (sql.IndexOf(',') >= 0 && sql.IndexOf(',') < sql.IndexOf("FROM"))
                 {
-                    string firstColumn = sql.Substring(sql.IndexOf(',') + 1, sql.IndexOf(',', sql.IndexOf(',') + 1) - sql.IndexOf(',') - 1);
+                    int secondComma = sql.IndexOf(',', sql.IndexOf(',') + 1);
+                    if (secondComma < 0)
+                    {
+                        secondComma = sql.IndexOf("FROM");
+                    }
+                    string firstColumn = sql.Substring(sql.IndexOf(',') + 1, secondComma - sql.IndexOf(',') - 1);
                     if (firstColumn.IndexOf('\n') > 0)
                     {
                         firstColumn = firstColumn.Substring(0, firstColumn.IndexOf('\n'));
@@ -290,7 +303,7 @@ namespace Agora.DataProvider.V20
                 {
                     subSelectEnd = sql.LastIndexOf(')');
                     _subSelectQuery = sql.Substring(subSelectStart, sql.Length - subSelectStart - (sql.Length - match.Index));
-                    _selectParent = sql.Substring(0, sql.IndexOf('('));
+                    _selectParent = sql.Substring(0, sql.LastIndexOf('(', subSelectStart));
 
                     // The subquery alias is the first bracketed word after the last ')'.
                     regex = new Regex(@"\[\w*\]",RegexOptions.Singleline);
@@ -614,13 +627,13 @@ namespace Agora.DataProvider.V20
         }
 
         /// <summary>
-        /// Returns everything after the first AS-plus-whitespace, trimmed, e.g. "[Desc] AS [Nice]"
-        /// gives "[Nice]".
+        /// Returns everything after the first AS-plus-whitespace outside brackets, trimmed, e.g.
+        /// "[Desc] AS [Nice]" gives "[Nice]".
         /// </summary>
         private string getColumnAlias(string column)
         {
             string alias = "";
-            Regex regex = new Regex(AS + @"\s+.*$", RegexOptions.Singleline);
+            Regex regex = new Regex(AS + @"\s+(?![^\[]*\]).*$", RegexOptions.Singleline);
             Match match = regex.Match(column);
             if (match.Success)
             {
@@ -764,7 +777,7 @@ namespace Agora.DataProvider.V20
             {
                 superfieldValue = "";
                 Regex regex = new Regex(@".*\.", RegexOptions.Singleline);
-                Match match = regex.Match(schemaAlias);
+                Match match = regex.Match(schemaCode);
 
                 if (match.Success)
                 {

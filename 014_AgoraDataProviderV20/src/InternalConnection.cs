@@ -149,6 +149,7 @@ namespace Agora.DataProvider.V20
                         catch (Exception)
                         {
                         }
+                        mState = ConnectionState.Broken;
                     }
 
                     // Only a Closed connection goes back to the pool; a Broken one waits for
@@ -287,9 +288,8 @@ namespace Agora.DataProvider.V20
                     if (arr[i].IndexOf("=") != 0)           // illegal connection string keyword/value pairs have '=' as 0th pos - ignore
                     {    // example left is 'user', right is the username itself
                         l = arr[i].Split("=".ToCharArray())[0];
-                        // Only the text up to a second '=' is kept, so a value that contains '='
-                        // is cut short.
-                        k = arr[i].Split("=".ToCharArray())[1];
+                        // Everything after the first '=' is kept, so a value may contain '='.
+                        k = arr[i].Split("=".ToCharArray(), 2)[1];
                         switch (l.ToUpper())
                         {
                             case "USERNAME":
@@ -463,7 +463,7 @@ namespace Agora.DataProvider.V20
                         {
                             returnVal = LS_LANGUAGE.ENGLISH;
                         }
-                        else if (k.StartsWith("JP"))
+                        else if (k.StartsWith("JA") || k.StartsWith("JP"))
                         {
                             returnVal = LS_LANGUAGE.JAPANESE;
                         }

@@ -31,7 +31,10 @@ namespace Agora.DataProvider.V20
         {
             lock (locker)
             {
-                _Instance = null;
+                if (ReferenceEquals(_Instance, this))
+                {
+                    _Instance = null;
+                }
             }
         }
 

@@ -19,10 +19,10 @@ namespace Agora.DataProvider.V20
             // Existing tables are discarded, so a DataSet can only hold the result of this one
             // command.
             dataSet.Tables.Clear();
-            dataSet.Tables.Add(((LsAgDataReader20)SelectCommand.ExecuteReader()).Reader2Table());
-            // The base Fill then runs the select command a second time on top of the table already
-            // added.
-            return base.Fill(dataSet);
+            DataTable table = ((LsAgDataReader20)SelectCommand.ExecuteReader()).Reader2Table();
+            dataSet.Tables.Add(table);
+            // The number of rows in the added table is returned.
+            return table.Rows.Count;
         }
 
         protected override int Fill(DataTable dataTable, IDataReader dataReader)

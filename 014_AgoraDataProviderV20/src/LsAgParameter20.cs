@@ -1,6 +1,7 @@
 using System;
 using System.Data;
 using System.Data.Common;
+using System.Globalization;
 
 namespace Agora.DataProvider.V20
 {
@@ -110,7 +111,7 @@ namespace Agora.DataProvider.V20
                         if ((Value == null) || (Value == DBNull.Value))
                             s = "'<IS NULL>'";
                         else
-                            s = Value.ToString();
+                            s = Convert.ToString(Value, CultureInfo.InvariantCulture);
                         break;
                 }
             }

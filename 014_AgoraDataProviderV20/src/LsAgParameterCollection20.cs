@@ -22,8 +22,8 @@ namespace Agora.DataProvider.V20
                 throw (new Exception("Invalid Parameter Type"));
             }
             list.Add((LsAgParameter20)value);
-            // Returns the new count, which is one more than the index of the added item.
-            return list.Count;
+            // Returns the index of the added item.
+            return list.Count - 1;
         }
 
         public override void AddRange(Array values)

@@ -188,7 +188,7 @@ namespace Agora.DataProvider.V20.RSExtensions
 		{
 			get
 			{
-				System.Windows.Forms.MessageBox.Show("Get Localised Name");
+				System.Diagnostics.Debug.WriteLine("Get Localised Name");
 				return "Agora Data Provider"; 
 			}
 		}

@@ -69,6 +69,11 @@ namespace Agora.DataProvider.V20.RSExtensions
                     else
                     {
                         int index = connectionString.IndexOf(';');
+                        if ((index >= 0) && (index < connectionString.IndexOf('=')))
+                        {
+                            connectionString = connectionString.Substring(index + 1);
+                            continue;
+                        }
                         if (index < 0)
                         {
                             flag = true;

@@ -182,7 +182,7 @@ namespace Agora.ReportDesk.Common
 			switch (_attributeType)
 			{
 				case AttributeTypes.Number:
-					sb.Append(",NumberValue = "+(decimal)_value);
+					sb.Append(",NumberValue = "+((decimal)_value).ToString(System.Globalization.CultureInfo.InvariantCulture));
 					break;
 				case AttributeTypes.String:
 					sb.Append(",StringValue = N'"+ReportDeskCommon.MakeDatabaseSafe(hint,(string)_value)+"'");
@@ -203,7 +203,7 @@ namespace Agora.ReportDesk.Common
 			sb.Append(","+_attrID);
 			if(_attributeType == AttributeTypes.Number)
 			{
-				sb.Append(","+(decimal)_value);
+				sb.Append(","+((decimal)_value).ToString(System.Globalization.CultureInfo.InvariantCulture));
 			}
 			else
 			{

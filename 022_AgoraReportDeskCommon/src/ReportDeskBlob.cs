@@ -104,7 +104,12 @@ namespace Agora.ReportDesk.Common
 
 		public ReportDeskBlob CreateCopy()
 		{
-			return new ReportDeskBlob(_category,_media,_binaryData.Clone() as byte[],_other);
+			ReportDeskBlob copy = new ReportDeskBlob();
+			copy._category = _category;
+			copy._media = _media;
+			copy._binaryData = _binaryData.Clone() as byte[];
+			copy._other = _other;
+			return copy;
 		}
 
 		public void PopulateFrom(IDataReader reader)

@@ -1394,7 +1394,7 @@ namespace Agora.ReportDesk.Data
 			r = new System.Text.RegularExpressions.Regex(@"\W") ;
 			if(r.Matches(pwd).Count > 0) { score++ ; }
 
-			r = new System.Text.RegularExpressions.Regex(@"\P{M}\p{M}*") ;
+			r = new System.Text.RegularExpressions.Regex(@"[\p{L}-[\p{Lu}\p{Ll}]]") ;
 			if(r.Matches(pwd).Count > 0) { score++ ; }
 
 			return score >=3 ;
@@ -1450,9 +1450,9 @@ namespace Agora.ReportDesk.Data
 				{
 					retVal[seg_id-1] = retVal[seg_id-1] | 0x1 ;
 				}
-				else if((seg_bit_id < SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
+				else if((seg_bit_id <= SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
 				{
-					retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (int)Math.Pow(2,seg_bit_id-1);
+					retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (1 << (seg_bit_id-1));
 				}
 				cmdSys.Dispose() ;
 				return retVal ;
@@ -1571,9 +1571,9 @@ namespace Agora.ReportDesk.Data
 								// the first bit of a segment is set directly
 							retVal[seg_id-1] = retVal[seg_id-1] | 0x1 ;
 							}
-							else if((seg_bit_id < SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
+							else if((seg_bit_id <= SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
 							{
-							retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (int)Math.Pow(2,seg_bit_id-1);
+							retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (1 << (seg_bit_id-1));
 							}
 									
 							// if we havent picked admin up yet

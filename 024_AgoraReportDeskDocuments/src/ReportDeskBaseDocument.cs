@@ -710,6 +710,8 @@ namespace Agora.ReportDesk.Documents
 			// node they are hearing about.
 			this._publishingNodeID = node.NodeID;
 			this._publishPriority = publishPriority;
+			this._abortPublish = false;
+			this._aborted = false;
 
             // On the current thread, PublishingComplete fires before this method returns.
             // Otherwise it fires on the worker thread, so UI listeners must marshal back to their
@@ -735,6 +737,8 @@ namespace Agora.ReportDesk.Documents
         public void PublishNodeOnThisThread(ReportDeskNode node, ReportDeskPublishingOptions options, ReportDeskUser user, bool isFromAutomation)
         {
             this.ClearWarnings();
+            this._abortPublish = false;
+            this._aborted = false;
             InternalPublishNode(node, options, user, isFromAutomation);
         }
 
@@ -880,7 +884,8 @@ namespace Agora.ReportDesk.Documents
 
 		/// <summary>
 		/// Deletion is depth-first: children are removed before their parent. The parent is removed
-		/// only if no children remain, and the method returns false when any are left.
+		/// only if no children remain, and the method returns false when any are left or the
+		/// node's handler cancels the delete.
 		/// </summary>
 		public static bool DeleteNode(ReportDeskNode node, ReportDeskUser user)
 		{
@@ -892,12 +897,9 @@ namespace Agora.ReportDesk.Documents
 			}
 			if (ReportDeskData.NodeHasChildren(node.NodeID) == false)
 			{
-                // The stored publish buffer is removed before the node so its blob does not remain
-                // without an owner.
-                RemoveLastPublishedBuffer(node, user);
+				bool cancel = false;
 				try
 				{
-					bool cancel = false;
 					// The handler for the node's own category is asked to clean up, not this
 					// instance. Failures from it, and from the removal itself, are swallowed.
 					ReportDeskDocuments.getDocument(node.Category).CleanUpExtraObjects(node, user, ref cancel);
@@ -909,6 +911,13 @@ namespace Agora.ReportDesk.Documents
 				catch (Exception ex)
 				{
 				}
+				if (cancel)
+				{
+					return false;
+				}
+                // The stored publish buffer is removed before the node so its blob does not remain
+                // without an owner.
+                RemoveLastPublishedBuffer(node, user);
 				try
 				{
 					ReportDeskData.RemoveNode(node, user);

@@ -22,13 +22,13 @@ namespace Agora.ReportDesk.Documents.Birt
         List<BirtQueryStorageItem> _querys = new List<BirtQueryStorageItem>();
         
         /// <summary>
-        /// The buffer is turned into ASCII bytes, so any character outside ASCII becomes '?' before
-        /// parsing. Only top-level parameter elements are read, and each sub-parser consumes its
+        /// The buffer is read directly as text, so characters outside ASCII are kept as they are.
+        /// Only top-level parameter elements are read, and each sub-parser consumes its
         /// own element.
         /// </summary>
         public BirtParameterStorage(string parameterBuffer)
         {
-            XmlTextReader r = new XmlTextReader(new MemoryStream(System.Text.Encoding.ASCII.GetBytes(parameterBuffer)));
+            XmlTextReader r = new XmlTextReader(new StringReader(parameterBuffer));
             r.XmlResolver = null;
 
             while(r.Read())
@@ -1166,8 +1166,8 @@ namespace Agora.ReportDesk.Documents.Birt
 
             for(int z = 0; z < _listValues.Count; z++)
             {
-                bw.Write(_listValues[z].Label);
-                bw.Write(_listValues[z].Value);
+                bw.Write(_listValues[z].Label ?? "");
+                bw.Write(_listValues[z].Value ?? "");
             }
         }
         /// <summary>

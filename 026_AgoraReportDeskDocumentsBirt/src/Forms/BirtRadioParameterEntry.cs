@@ -12,7 +12,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 		private FlowLayoutPanel flowLayoutPanel1;
 
 		/// <summary>
-		/// This stays "" until some button's checked state changes.
+		/// This stays "" until a button is added as selected or some button's checked state changes.
 		/// </summary>
 		private string _value = "";
 
@@ -38,9 +38,10 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 		public void AddValue(BirtScalarParameter.ListValue value, bool isSelected)
 		{
 			RadioButton butt = new RadioButton();
-			// Checked is set before the handler is attached, so a preselected button neither
-			// updates _value nor raises CheckedChanged.
+			// Checked is set before the handler is attached, so a preselected button does not
+			// raise CheckedChanged; _value is set here instead.
 			butt.Checked = isSelected;
+			if (isSelected) { this._value = value.Value; }
 			// An empty label falls back to the raw value as the button text.
 			if (value.Label.Length > 0)
 			{
@@ -114,6 +115,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 			this.flowLayoutPanel1.Name = "flowLayoutPanel1";
 			this.flowLayoutPanel1.Size = new Size(307, 53);
 			this.flowLayoutPanel1.TabIndex = 0;
+			this.Controls.Add(this.gbParameter);
 			this.Name = "BirtRadioParameterEntry";
 			this.EnabledChanged += new EventHandler(this.BirtRadioParameterEntry_EnabledChanged);
 			this.gbParameter.ResumeLayout(false);

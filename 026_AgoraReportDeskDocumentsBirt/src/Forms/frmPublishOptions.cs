@@ -102,13 +102,18 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
                         break;
                 }
 
-                _parameterValues.Clear();
                 foreach (KeyValuePair<string, string> item in options.Parameters)
                 {
                     // Stored options are keyed by parameter name, but this form keys values by ID.
-                    // A name that Find cannot resolve throws, which skips the rest of the restored
-                    // values and leaves the defaults in place.
-                    _parameterValues.Add(_parameters.Find(item.Key).ID, item.Value);
+                    // A name that Find cannot resolve is skipped, and the default for any parameter
+                    // not restored stays in place.
+                    try
+                    {
+                        _parameterValues[_parameters.Find(item.Key).ID] = item.Value;
+                    }
+                    catch (Exception)
+                    {
+                    }
                 }
 
             }

@@ -355,7 +355,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
                         {
                             Image image = Image.FromStream(new System.IO.MemoryStream(imageData));
 
-                            AthenaImage ai = new AthenaImage(image, AthenaWorksheet.FindCellXCoordinateByPixel(_workbook.GetSheetAt(w), _XLReader.WorkSheets[w].Images[i].X), AthenaWorksheet.FindCellYCoordinateByPixel(_workbook.GetSheetAt(w), _XLReader.WorkSheets[w].Images[i].Y), _XLReader.WorkSheets[w].Images[i].Width, _XLReader.WorkSheets[w].Images[i].Height);
+                            AthenaImage ai = new AthenaImage(image, AthenaWorksheet.FindCellXCoordinateByPixel(_workbook.GetSheet(_XLReader.WorkSheets[w].Name), _XLReader.WorkSheets[w].Images[i].X), AthenaWorksheet.FindCellYCoordinateByPixel(_workbook.GetSheet(_XLReader.WorkSheets[w].Name), _XLReader.WorkSheets[w].Images[i].Y), _XLReader.WorkSheets[w].Images[i].Width, _XLReader.WorkSheets[w].Images[i].Height);
                             ai.BackgroundColor = _XLReader.WorkSheets[w].Images[i].Properties.Fill.BackgroundColour;
 
                             _workbook.GetSheet(_XLReader.WorkSheets[w].Name).AddImage(ai);
@@ -413,7 +413,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             // global NamedFranges
             for (int i = 0; i < _XLReader.NameRanges.Count; i++)
             {
-                if ((_XLReader.NameRanges[i].Count > 0) && (_XLReader.NameRanges[i][0].SheetIndex >= 0) && _workbook.ContainsSheet(_XLReader.WorkSheets[_XLReader.NameRanges[i][0].SheetIndex].Name) && (_XLReader.NameRanges[i][0].SheetIndex < _workbook.SheetsCount) && (_XLReader.NameRanges[i][0].SheetIndex >= 0))
+                if ((_XLReader.NameRanges[i].Count > 0) && (_XLReader.NameRanges[i][0].SheetIndex >= 0) && (_XLReader.NameRanges[i][0].SheetIndex < _XLReader.WorkSheets.Count) && _workbook.ContainsSheet(_XLReader.WorkSheets[_XLReader.NameRanges[i][0].SheetIndex].Name) && (_XLReader.NameRanges[i][0].SheetIndex >= 0))
                     _workbook.AddNamedRange(_XLReader.NameRanges[i].Name, ToRanges(_workbook, _XLReader.NameRanges[i], _XLReader.WorkSheets[_XLReader.NameRanges[i][0].SheetIndex].Name));
             }
 
@@ -564,7 +564,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
         {
             for (int i = 0; i < _XLReader.WorkSheets.Count; i++ )
             {
-                if (_XLReader.WorkSheets[i].Settings.Visibility != XLVisibilityFlags.Visible || importOptions.SelectedSheets.Contains(_XLReader.WorkSheets[i].Name))
+                if (_XLReader.WorkSheets[i].Settings.Visibility != XLVisibilityFlags.Visible || importOptions.SelectedSheets.Count == 0 || importOptions.SelectedSheets.Contains(_XLReader.WorkSheets[i].Name))
                 {
 
                     AthenaWorksheet sheet = _workbook.AddSheet(_XLReader.WorkSheets[i].Name, _XLReader.WorkSheets[i].LastRow + 1, _XLReader.WorkSheets[i].LastColumn + 1);

@@ -201,6 +201,9 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
 				udRowsTillBreak.Value = lastPublishedOptions.RowsUntilPageBreak;
 				
 
+				for(int j = 0; j < tvSheets.Nodes.Count; j++)
+					tvSheets.Nodes[j].Checked = false;
+
 				for(int i = 0; i < lastPublishedOptions.SelectedSheetCount; i++)
 				{
 					for(int j = 0; j < tvSheets.Nodes.Count; j++)

@@ -44,8 +44,8 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
             // The designer limits columns to 5–256 and rows to 10–10000.
             _ignoreEvents = true;
 
-            this.udColumnsTillBreak.Value = _options.ColumnsUntilPageBreak;
-            this.udRowsTillBreak.Value = _options.RowsUntilPageBreak;
+            this.udColumnsTillBreak.Value = Math.Min(udColumnsTillBreak.Maximum, Math.Max(udColumnsTillBreak.Minimum, _options.ColumnsUntilPageBreak));
+            this.udRowsTillBreak.Value = Math.Min(udRowsTillBreak.Maximum, Math.Max(udRowsTillBreak.Minimum, _options.RowsUntilPageBreak));
 
 			_ignoreEvents = false;
 
@@ -59,7 +59,9 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
 			tvSelection.Nodes.Add(_root);
 			// Loaded before BeforeCheck is attached, so the Checked values set while loading are
 			// neither vetoed nor made to change the global checkboxes.
+			_ignoreEvents = true;
 			LoadSelectionTree();
+			_ignoreEvents = false;
 			_root.Expand();
 
 			//intercept the BeforeCheck so that we can decide whether
@@ -67,9 +69,13 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
 			tvSelection.BeforeCheck += new TreeViewCancelEventHandler(tvSelection_BeforeCheck);
 
 			//show expand/collapse etc... options
+			_ignoreEvents = true;
 			chkAllowExpandCollapse.Checked = _options.AllowExpandCollapse;
-			chkPublishEveryNamedRange.Checked = _options.PublishEveryNamedRange;
-			chkPublishEveryThing.Checked = _options.PublishEverySheet;
+			if (chkPublishEveryNamedRange.CheckState != CheckState.Indeterminate)
+				chkPublishEveryNamedRange.Checked = _options.PublishEveryNamedRange;
+			if (chkPublishEveryThing.CheckState != CheckState.Indeterminate)
+				chkPublishEveryThing.Checked = _options.PublishEverySheet;
+			_ignoreEvents = false;
 			chkPublishFooters.Checked = _options.PublishFooters;
 			chkPublishHeaders.Checked = _options.PublishHeaders;
 			chkShowColumnHeaders.Checked = _options.ShowColumnHeaders;
@@ -79,7 +85,7 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
 			//show output options
             if (_options.ColumnsUntilPageBreak < udColumnsTillBreak.Minimum || _options.ColumnsUntilPageBreak > udColumnsTillBreak.Maximum)
             {
-                this.udColumnsTillBreak.Value = _options.ColumnsUntilPageBreak;
+                this.udColumnsTillBreak.Value = Math.Min(udColumnsTillBreak.Maximum, Math.Max(udColumnsTillBreak.Minimum, _options.ColumnsUntilPageBreak));
             }
             else
             {
@@ -88,7 +94,7 @@ namespace Agora.ReportDesk.Documents.Executive.Forms
 
             if (_options.RowsUntilPageBreak < udRowsTillBreak.Minimum || _options.RowsUntilPageBreak > udRowsTillBreak.Maximum)
             {
-                this.udRowsTillBreak.Value = _options.RowsUntilPageBreak;
+                this.udRowsTillBreak.Value = Math.Min(udRowsTillBreak.Maximum, Math.Max(udRowsTillBreak.Minimum, _options.RowsUntilPageBreak));
             }
             else
             {

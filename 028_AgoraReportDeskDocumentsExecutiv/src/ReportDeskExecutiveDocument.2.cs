@@ -389,8 +389,8 @@ namespace Agora.ReportDesk.Documents.Executive
             }
             catch (Exception)
             {
-                // Rows read before a failure are kept, so the result may be a partial list.
-                return Storage;
+                // A failure is passed on to the caller, so no partial list is returned.
+                throw;
             }
             finally
             {

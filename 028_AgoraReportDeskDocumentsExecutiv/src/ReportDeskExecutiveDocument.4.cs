@@ -372,8 +372,8 @@ namespace Agora.ReportDesk.Documents.Executive
 				}
 
 				// Only after every archive succeeds are the new children moved from the holder
-				// onto the published node; a failed UpdateNode leaves that child under the holder,
-				// where the finally block deletes it with the holder.
+				// onto the published node; a failed UpdateNode stops the publish before the old
+				// children are deleted, and the children left under the holder go with it in finally.
 				List<ReportDeskNode> pn = ReportDeskData.GetChildNodes(holderNode.NodeID, user, ReportDeskSecurity.SecurityModes.Read);
 
 				for (int jj = 0; jj < pn.Count; jj++)
@@ -383,7 +383,7 @@ namespace Agora.ReportDesk.Documents.Executive
 					{
 						ReportDeskData.UpdateNode(pn[jj], user);
 					}
-					catch (Exception) { }
+					catch (Exception) { throw; }
 				}
 
 				// The old children are detached to parent -2 before deletion, so they leave the

@@ -170,13 +170,13 @@ namespace Agora.ReportDesk.Documents.Executive
 
       /// <summary>
       /// Matching is by exact, case-sensitive SID. It returns the first match, or -1 when none is
-      /// found. Any slot whose SID is null throws on Equals.
+      /// found. Any slot whose SID is null is skipped.
       /// </summary>
       public int findArchive(string ArchiveID)
       {
         for (int i = 0; i < this.item.Length; i++)
         {
-          if (this.item[i].SID.Equals(ArchiveID)) return i;
+          if (this.item[i].SID != null && this.item[i].SID.Equals(ArchiveID)) return i;
         }
        
         return -1;

@@ -192,7 +192,8 @@ namespace Agora.ReportDesk.Documents.Text
 			HtmlHelper helper = new HtmlHelper();
 			helper.startPage();
 			helper.startBody(0, 0, 0, 0);
-			helper.add(System.Text.Encoding.UTF8.GetString(blob.GetBinaryData(BLOB_KEY)));
+			string previewText = System.Text.Encoding.UTF8.GetString(blob.GetBinaryData(BLOB_KEY));
+			helper.add(node.Link2ID > 0 ? previewText : System.Net.WebUtility.HtmlEncode(previewText));
 			helper.endBody();
 			helper.endPage();
 			fPreview.setPreviewHTML(helper.ToString());

@@ -279,9 +279,17 @@ namespace Agora.ReportDesk.Documents.URL
 			ReportDeskNode node = ReportDeskData.GetNode(nodeId, CATEGORY, user, ReportDeskSecurity.SecurityModes.Read);
 			URLItem item = GetItem(node, user);
 
+			string url = "about:blank";
+			Uri uri;
+			if (Uri.TryCreate(item.URL, UriKind.Absolute, out uri) &&
+				(uri.Scheme == Uri.UriSchemeHttp || uri.Scheme == Uri.UriSchemeHttps || uri.Scheme == Uri.UriSchemeFtp))
+			{
+				url = uri.AbsoluteUri;
+			}
+
 			StringBuilder sb = new StringBuilder();
 			sb.Append("<iframe frameborder=0 src=\"");
-			sb.Append(WebUtility.HtmlEncode(item.URL));
+			sb.Append(WebUtility.HtmlEncode(url));
 			sb.Append("\" width=100% height=100%></iframe>");
 
 			return sb.ToString();

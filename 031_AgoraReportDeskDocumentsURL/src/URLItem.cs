@@ -71,9 +71,11 @@ namespace Agora.ReportDesk.Documents.URL
 						webHTTPRequest.Timeout = 1000;
 						webHTTPRequest.ReadWriteTimeout = 3000;	// 3 seconds
 
-						HttpWebResponse responseWeb = webRequest.GetResponse() as HttpWebResponse;
-						Bitmap bitmap = (Bitmap)Image.FromStream(responseWeb.GetResponseStream());
-						return Icon.FromHandle(bitmap.GetHicon());
+						using (HttpWebResponse responseWeb = webRequest.GetResponse() as HttpWebResponse)
+						{
+							Bitmap bitmap = (Bitmap)Image.FromStream(responseWeb.GetResponseStream());
+							return Icon.FromHandle(bitmap.GetHicon());
+						}
 					}
 					else
 					{

@@ -15,8 +15,8 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		public event AlertTaskEventListHandler AlertTaskEventListUpdated;	
 		
 		/// <summary>
-		/// Shared by the polling thread and callers without a lock; Attach, Add and the loop all
-		/// touch it.
+		/// Shared by the polling thread and callers; Attach, Add and the loop all touch it, and
+		/// each access locks on the list itself.
 		/// </summary>
 		private System.Collections.Generic.List<AlertTaskEvent> _events = new System.Collections.Generic.List<AlertTaskEvent>();
 		/// <summary>
@@ -24,14 +24,16 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		/// </summary>
 		public static AlertTaskManager Instance = new AlertTaskManager();
 		private bool _alive = true;
+		private System.Threading.Thread _thread;
 		private AlertTaskManager() {}
 
 		public void Start()
 		{
 			_alive = true;
-			// Each call starts another polling thread; calling Start twice runs two loops over the
-			// same list.
+			// Each call starts another polling thread; an earlier loop ends once it sees it is no
+			// longer the current one.
 			System.Threading.Thread t = new System.Threading.Thread(new ThreadStart(MainLoop));
+			_thread = t;
 			t.Start();
 		}
 
@@ -43,35 +45,39 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		private void MainLoop()
 		{
 			int j;
-			while(_alive)
+			while(_alive && _thread == Thread.CurrentThread)
 			{
-				// Walks backwards so RemoveAt does not shift entries still to be visited.
-				for(j=_events.Count - 1;j >= 0;j--)
+				AlertTaskEvent[] events;
+				lock(_events)
+					events = _events.ToArray();
+				// Walks backwards over a snapshot of the list.
+				for(j=events.Length - 1;j >= 0;j--)
 				{
 					// Check to see if we have been flagged for deletion, if so do it and dont bother checking it for status...
-					if(_events[j].FlaggedForRemoveal)
+					if(events[j].FlaggedForRemoveal)
 					{
-						_events.RemoveAt(j);
+						lock(_events)
+							_events.Remove(events[j]);
 						FireAlertTaskEventListUpdated();
 						continue;
 					}
 
-					switch(_events[j].Status)
+					switch(events[j].Status)
 					{							
 						// Its running so lets check it out...
 						case AlertTaskStates.Running:
 							// CheckEvent may change Status, so it is read again just below.
-							CheckEvent(_events[j]);
+							CheckEvent(events[j]);
 
 							// Handle finished tasks....
-							switch(_events[j].Status)
+							switch(events[j].Status)
 							{
 								case AlertTaskStates.Finished:
 								case AlertTaskStates.Failed:
-									if(!_events[j].InformedOfFinish)
+									if(!events[j].InformedOfFinish)
 									{
-										_events[j].InformedOfFinish = true;
-										FireAlertTaskFinished(_events[j]);
+										events[j].InformedOfFinish = true;
+										FireAlertTaskFinished(events[j]);
 									}
 									break;
 						
@@ -81,15 +87,15 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 						// It timed out so keep trying...
 						// We cant be removinging tasks just because we cant get a connection to a client thats statically assigned IP having updated it....
 						case AlertTaskStates.Unreachable:
-							if(!Agora.Common.Alert.Common.TestConnection(_events[j].Server,_events[j].Port))
+							if(!Agora.Common.Alert.Common.TestConnection(events[j].Server,events[j].Port))
 							{
 								// Raise the counter...
-								_events[j].Retries++;
+								events[j].Retries++;
 
 								// Polls every 500 ms, so 60 failed retries is about 30 seconds;
 								// timed out fires every 60th retry and the entry is kept.
-								if((_events[j].Retries % 60) == 0)
-									FireAlertTaskTimedout(_events[j]);
+								if((events[j].Retries % 60) == 0)
+									FireAlertTaskTimedout(events[j]);
 								else
 									FireAlertTaskEventListUpdated();
 							}
@@ -97,8 +103,8 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 							{
 								// Host is back: reset the counter so the next outage starts
 								// counting from zero.
-								_events[j].Retries = 0;
-								_events[j].Status = AlertTaskStates.Running;
+								events[j].Retries = 0;
+								events[j].Status = AlertTaskStates.Running;
 								FireAlertTaskEventListUpdated();
 							}
 							break;
@@ -224,11 +230,14 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		public void Attach(int taskID,string description,string server,int port)
 		{
 			// Make sure we dont already have this event... No need to start another monitoring thread when it wont get thread executed because its already being monitored...
-			if(this.Contains(taskID))
-				return;
+			lock(_events)
+			{
+				if(this.Contains(taskID))
+					return;
 
-			AlertTaskEvent ev = new AlertTaskEvent(description,server,port,taskID);
-			_events.Add(ev);
+				AlertTaskEvent ev = new AlertTaskEvent(description,server,port,taskID);
+				_events.Add(ev);
+			}
 			FireAlertTaskEventListUpdated();
 		}
 
@@ -285,18 +294,22 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 				throw new Exception("Failed To Execute Alert Task");
 
 			// Only added locally after the manager has confirmed execution with OK.
-			_events.Add(new AlertTaskEvent(task.Description,server,port,TaskID));
+			lock(_events)
+				_events.Add(new AlertTaskEvent(task.Description,server,port,TaskID));
 			FireAlertTaskEventListUpdated();
 		}
 
 		public bool Contains(int taskID)
 		{
 			int j;
-			for(j=0;j < _events.Count;j++)
+			lock(_events)
 			{
-				if(_events[j].TaskID == taskID)
+				for(j=0;j < _events.Count;j++)
 				{
-					return true;
+					if(_events[j].TaskID == taskID)
+					{
+						return true;
+					}
 				}
 			}
 			return false;
@@ -305,11 +318,14 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		public AlertTaskEvent Find(int taskID)
 		{
 			int j;
-			for(j=0;j < _events.Count;j++)
+			lock(_events)
 			{
-				if(_events[j].TaskID == taskID)
+				for(j=0;j < _events.Count;j++)
 				{
-					return (AlertTaskEvent)_events[j];
+					if(_events[j].TaskID == taskID)
+					{
+						return (AlertTaskEvent)_events[j];
+					}
 				}
 			}
 			return null;
@@ -321,12 +337,15 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		public void Remove(int taskID)
 		{			
 			int j;
-			for(j=0;j < _events.Count;j++)
+			lock(_events)
 			{
-				if(_events[j].TaskID == taskID)
+				for(j=0;j < _events.Count;j++)
 				{
-					Remove(_events[j]);
-					return;
+					if(_events[j].TaskID == taskID)
+					{
+						Remove(_events[j]);
+						return;
+					}
 				}
 			}
 		}

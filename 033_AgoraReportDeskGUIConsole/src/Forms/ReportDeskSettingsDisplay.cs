@@ -259,10 +259,11 @@ namespace Agora.ReportDesk.GUI.Console.Forms
 				// earlier. This stops a later SettingsChanged from reaching this disposed form.
 				this.tvItems.AfterSelect -= new TreeViewEventHandler(tvItems_AfterSelect);
 
-				for(int i = 0; i < _root.Nodes.Count; i++)
-				{
-					(_root.Nodes[i].Tag as ReportDeskSettingsHandler).SettingsChanged -= new SettingsChangedHandler(handler_SettingsChanged);
-				}// end for
+				if(_root != null)
+					for(int i = 0; i < _root.Nodes.Count; i++)
+					{
+						(_root.Nodes[i].Tag as ReportDeskSettingsHandler).SettingsChanged -= new SettingsChangedHandler(handler_SettingsChanged);
+					}// end for
 
 				// Clear detaches the handler panel without disposing it, so base.Dispose below
 				// does not dispose it with this form.

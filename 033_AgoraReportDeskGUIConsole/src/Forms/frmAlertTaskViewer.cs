@@ -174,7 +174,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
                             // The value must be a boxed DateTime, or the unboxing cast throws.
                             eventitem.Time = (DateTime)script.Value;
                             listitem.Tag = eventitem;
-                            listitem.Text = eventitem.Time.ToShortDateString() + " " + eventitem.Time.ToString("hh:mm");
+                            listitem.Text = eventitem.Time.ToShortDateString() + " " + eventitem.Time.ToString("HH:mm");
                             listitem.SubItems.Add(GetDateDay(eventitem.Time));
                             listitem.SubItems.Add(GetDateMonth(eventitem.Time));
                             break;

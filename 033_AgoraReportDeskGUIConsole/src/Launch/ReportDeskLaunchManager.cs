@@ -160,6 +160,14 @@ namespace Agora.ReportDesk.GUI.Console.Launch
 		/// <param name="sender"></param>
 		private void f_ProcessFinished(ReportDeskLaunchedFile sender)
 		{
+			// run on the console's UI thread so the list and dialogs are only touched there
+			Control ui = _console.ConsoleDisplayPanel;
+			if(ui != null && ui.InvokeRequired)
+			{
+				ui.Invoke(new ReportDeskLaunchedFile.ProcessFinishedHandler(f_ProcessFinished), new object[]{sender});
+				return;
+			}// end if
+
 			// if the process is finished we no longer wan't to watch it.
 			sender.ProcessFinished -= new ReportDeskLaunchedFile.ProcessFinishedHandler(f_ProcessFinished);
 			sender.FileUpdated -= new ReportDeskLaunchedFile.FileUpdatedHandler(f_FileUpdated);

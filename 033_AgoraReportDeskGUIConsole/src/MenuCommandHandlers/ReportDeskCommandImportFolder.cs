@@ -23,7 +23,7 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
 
         private ReportDeskConsole _console;
         /// <summary>
-        /// Written by this thread and by the progress thread; setting it false ends the progress
+        /// Set by this thread before the progress thread starts; setting it false ends the progress
         /// loop.
         /// </summary>
         private bool showing;
@@ -61,7 +61,7 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                 // A progress window on a separate thread is shown only when more than five files
                 // are imported.
                 if (importFolderForm.SelectedFiles.Length > 5)
-                { new Thread(new ThreadStart(ShowForm)).Start(); }
+                { showing = true; new Thread(new ThreadStart(ShowForm)).Start(); }
 
                 for (int i = 0; i < importFolderForm.SelectedFiles.Length; i++)
                 {
@@ -87,7 +87,6 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
         /// </summary>
         private void ShowForm()
         {
-            showing = true;
             frmProgress prg = new frmProgress(ReportDeskCommon.ReportDeskTitle, "Importing Folder");
             prg.Show();
             while (showing)

@@ -63,7 +63,16 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
 
                     try
                     {
-                        lPath = ReportDeskCommon.WriteDataToTempFile(lData, _console.SelectedTreeNode.Text + lExt);
+                        string lDynName = _console.SelectedTreeNode.Text;
+                        if (lDynName.IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
+                        {
+                            lDynName = _console.oAgora.Culture.TransMes("@FILE_NAME");
+                        }
+                        if (lExt.IndexOfAny(Path.GetInvalidFileNameChars()) != -1)
+                        {
+                            lExt = "";
+                        }
+                        lPath = ReportDeskCommon.WriteDataToTempFile(lData, lDynName + lExt);
                     }
                     catch (Exception ex)
                     {

@@ -109,9 +109,13 @@ namespace Agora.ReportDesk.GUI.Console.Publishing
             {
                 if (_entries[i].PublishingState == ReportDeskPublishingStates.Publishing || _entries[i].PublishingState == ReportDeskPublishingStates.GettingOptions)
                 {
-                    break;
+                    return;
                 }
-                else if (_entries[i].PublishingState == ReportDeskPublishingStates.Waiting)
+            }
+
+            for (int i = 0; i < _entries.Count; i++)
+            {
+                if (_entries[i].PublishingState == ReportDeskPublishingStates.Waiting)
                 {
                     _entries[i].Publish();
                     break;
@@ -155,9 +159,13 @@ namespace Agora.ReportDesk.GUI.Console.Publishing
             {
                 if (_entries[i].PublishingState == ReportDeskPublishingStates.Publishing || _entries[i].PublishingState == ReportDeskPublishingStates.GettingOptions)
                 {
-                    break;
+                    return;
                 }
-                else if (_entries[i].PublishingState == ReportDeskPublishingStates.Waiting)
+            }
+
+            for (int i = 0; i < _entries.Count; i++)
+            {
+                if (_entries[i].PublishingState == ReportDeskPublishingStates.Waiting)
                 {
                     _entries[i].Publish();
                     break;

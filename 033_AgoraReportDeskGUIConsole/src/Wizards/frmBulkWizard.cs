@@ -412,7 +412,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
                             if (buffer.Length > 0)
                             {
                                 DialogResult result = MessageBox.Show(_console.oAgora.Culture.TransMes("@PUBLISH_REDLS%",  node.Title), ReportDeskCommon.ReportDeskTitle, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
-                                if (result == DialogResult.Cancel) throw new Exception(_console.oAgora.Culture.TransMes("@ABORTED"));
+                                if (result == DialogResult.Cancel) throw new OperationCanceledException(_console.oAgora.Culture.TransMes("@ABORTED"));
 
 
                                 replace = result == DialogResult.Yes;
@@ -438,6 +438,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
                     }
                     catch (Exception ex)
                     {
+                        if (ex is OperationCanceledException) throw;
                         _progress.AppendLog(_console.oAgora.Culture.TransMes("@OPTIONS_GET_ER") + " - " + ex.Message);
                     }
                 }
@@ -571,7 +572,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
             // the "All Child Items" commands recurse through SelectNodes.
             for (int i2 = 0; i2 < tvSelection.SelectedNode.Nodes.Count; i2++)
             {
-                tvSelection.SelectedNode.Nodes[i2].Checked = true;
+                if (!tvSelection.SelectedNode.Nodes[i2].Checked) tvSelection.SelectedNode.Nodes[i2].Checked = true;
             }            
         }
 
@@ -585,7 +586,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
         {
             for (int i2 = 0; i2 < node.Nodes.Count; i2++)
             {
-                node.Nodes[i2].Checked = flag;
+                if (node.Nodes[i2].Checked != flag) node.Nodes[i2].Checked = flag;
                 SelectNodes(node.Nodes[i2], flag);
             }
         }
@@ -595,7 +596,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards
             if (tvSelection.SelectedNode == null) return;
             for (int i2 = 0; i2 < tvSelection.SelectedNode.Nodes.Count; i2++)
             {
-                tvSelection.SelectedNode.Nodes[i2].Checked = false;
+                if (tvSelection.SelectedNode.Nodes[i2].Checked) tvSelection.SelectedNode.Nodes[i2].Checked = false;
             }
         }
 

@@ -30,7 +30,7 @@ namespace Agora.Setup
             VbDataReader.getArrayBounds(br, ref lbound, ref ubound);
             // The upper bound is used as the length, so a one-based array with bounds 1..3 yields
             // three items at indexes 0 to 2.
-            ret.item = new LsSerialModulesItem[ubound];
+            ret.item = new LsSerialModulesItem[Math.Max(ubound, 0)];
             for (int i = 0; i < ubound; i++)
             {
                 ret.item[i] = LsSerialModulesItem.readObject(br);

@@ -185,8 +185,15 @@ namespace Agora.Setup
                     // If any icon's bytes cannot be read as an image, the exception ends the loop.
                     // Later products are not listed, and the message goes to err.
                     byte[] imgBuff = productList[i].Branding.IconSmall;
-                    System.IO.Stream stream = new System.IO.MemoryStream(imgBuff);
-                    imageList.Images.Add(Image.FromStream(stream));
+                    if (imgBuff != null)
+                    {
+                        System.IO.Stream stream = new System.IO.MemoryStream(imgBuff);
+                        imageList.Images.Add(Image.FromStream(stream));
+                    }
+                    else
+                    {
+                        imageList.Images.Add(new Bitmap(imageList.ImageSize.Width, imageList.ImageSize.Height));
+                    }
                     ListViewItem item = new ListViewItem(productList[i].Code);    
                     // The image index matches the loop index only because the image list is
                     // cleared first and one small icon is added per product, in the same order as

@@ -27,9 +27,12 @@ namespace  Agora.Setup.UserRemoteWrapper
         {
             string error = "";
 
-            // Assumes the editor's selection is an array of UserRemoteItemWrapper and reads the
-            // groups through the first one; the error text from the call is not checked.
-            csDtoUserRemoteSecGroupItem[] items = ((UserRemoteItemWrapper[])context.Instance)[0]._remote.getRemoteGroupList(ref error);
+            // The editor's selection is a single UserRemoteItemWrapper or an array of them; the
+            // groups are read through the first one; the error text from the call is not checked.
+            UserRemoteItemWrapper wrapper = context.Instance as UserRemoteItemWrapper;
+            if (wrapper == null)
+                wrapper = (UserRemoteItemWrapper)((object[])context.Instance)[0];
+            csDtoUserRemoteSecGroupItem[] items = wrapper._remote.getRemoteGroupList(ref error);
             List<String> collection = new List<string>();
 
             for (int i = 0; i < items.Length; i++)

@@ -232,9 +232,9 @@ namespace Agora.Setup
                 case "String": bw.Write((short)8); //VAR_STRING;
                     writeString((string)val, bw); return;
                 case "Boolean": bw.Write((short)11);//VAR_BOOLEAN;
-                    // bw.Write(bool) emits one byte, while readVariant's type 11 reads two bytes
-                    // through readBool.
-                    bw.Write((bool)val); return;
+                    // write(bool) emits two bytes, matching readVariant's type 11 read through
+                    // readBool.
+                    write((bool)val, bw); return;
                 case "Byte": bw.Write((short)17);//VAR_BYTE;
                     bw.Write((byte)val); return;
             }

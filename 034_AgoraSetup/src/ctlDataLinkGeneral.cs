@@ -15,6 +15,7 @@ namespace Agora.Setup
             // matches because the target and method are the same.
             this.Load += new System.EventHandler(frmDataLinkGeneral_Load);
             this.Dock = DockStyle.Fill;
+            cbDataLinkLocation.Leave += new System.EventHandler(cbDataLinkLocation_Leave);
             oDataLink = dataLink;
             this.IsRunningWithMONO = IsRunningWithMONO;
         }
@@ -61,6 +62,17 @@ namespace Agora.Setup
         }
 
         private void cbDataLinkLocation_TextChanged(object sender, EventArgs e)
+        {
+            // Text typed into the box is saved when the box loses focus, not on each keystroke.
+            if (cbDataLinkLocation.Focused)
+                return;
+            string err = "";
+            oDataLink.DataLinkUpdateSettingsSet(cbDataLinkLocation.Text.Trim(), chkForceUpdate.Checked, ref err);
+            if (err != "")
+                MessageBox.Show(err, "Setup");
+        }
+
+        private void cbDataLinkLocation_Leave(object sender, EventArgs e)
         {
             string err = "";
             oDataLink.DataLinkUpdateSettingsSet(cbDataLinkLocation.Text.Trim(), chkForceUpdate.Checked, ref err);

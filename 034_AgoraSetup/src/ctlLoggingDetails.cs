@@ -450,7 +450,14 @@ namespace Agora.Setup
                 pd.DefaultPageSettings.Landscape = false;
                 // Print sends straight to the default printer with no dialog, paging through
                 // pd_PrintPage.
-                pd.Print();
+                try
+                {
+                    pd.Print();
+                }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(ex.Message, oLogging.oCulture.TransMesPlus("@ERROR"));
+                }
 
                 #endregion
            
@@ -553,6 +560,7 @@ namespace Agora.Setup
             string verb = "";
             string appName = "";
             int verbPos = 0;
+            bool inUpdate = false;
             // Rows whose verb has no own colour keep the Other legend colour, so the legend labels
             // double as the colour table.
             System.Drawing.Color lvColour = lblOther.BackColor;
@@ -649,6 +657,7 @@ namespace Agora.Setup
                 if (array != null)
                 {
                     lv.BeginUpdate();
+                    inUpdate = true;
                     for (int counter = 0; counter < array.Length; counter++)
                     {
                         lvColour = lblOther.BackColor;
@@ -796,6 +805,7 @@ namespace Agora.Setup
                     lv.GridLines = false;
                     lv.Sorting = SortOrder.Descending;
                     lv.EndUpdate();
+                    inUpdate = false;
                     lv.Visible = true;
 
                     #region 55291 
@@ -815,7 +825,10 @@ namespace Agora.Setup
 
                 // err is a local copy when called through BeginInvoke, so this message does not
                 // reach the caller there.
+                if (inUpdate)
+                    lv.EndUpdate();
                 err = e.Message;
+                MessageBox.Show(e.Message, oLogging.oCulture.TransMesPlus("@ERROR"));
             }
         }
 

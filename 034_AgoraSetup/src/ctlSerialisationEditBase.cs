@@ -58,7 +58,9 @@ namespace Agora.Setup
 		/// </summary>
 		protected void raiseSavedEvent() 
 		{
-			this.serialisationDetailsSave( this);
+			SerialisationDetailsHandler handler = this.serialisationDetailsSave;
+			if (handler != null)
+				handler( this);
 		}
 		#endregion
 

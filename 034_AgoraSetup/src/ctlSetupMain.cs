@@ -526,6 +526,8 @@ namespace Agora.Setup
 							if(err.Length > 0)
 								throw new Exception(err);
 							ctlSecurityView ctlSV = new ctlSecurityView(oSV,this.oLibrary.IsMONO,ref err);
+							if(err.Length > 0)
+								throw new Exception(err);
 							this.mainPanel.Controls.Add(ctlSV);
 							break;
 						case "SERIAL":

@@ -760,6 +760,13 @@ namespace Agora.Setup {
 			}
 		}
 		
+		private void populateDomainListAndReport(ref string err) {
+			populateDomainList(ref err);
+			if (err != "") {
+				MessageBox.Show(err, oCulture.TransMesPlus("@ERROR"));
+			}
+		}
+		
 		private void lblLoadingInvisible_TreadSafe(bool visible) {
 			lblLoading.Visible = visible;
 		}
@@ -775,13 +782,13 @@ namespace Agora.Setup {
 			// with BeginInvoke. They run in queue order, so the label is hidden after the domain
 			// list is filled.
 			if ((InvokeRequired)) {
-				ctlUserConfigurationSecurity.DomainListDelegate domainListDelegate = new DomainListDelegate(populateDomainList);
+				ctlUserConfigurationSecurity.DomainListDelegate domainListDelegate = new DomainListDelegate(populateDomainListAndReport);
 				lvDomainList.BeginInvoke(domainListDelegate, new Object[] { Err});
 				
 				LableLoadingInvisibleDelegate tmpLabelDelegate = lblLoadingInvisible_TreadSafe;
 				lblLoading.BeginInvoke(tmpLabelDelegate, new Object[] { false});
 			} else {
-				populateDomainList(ref Err);
+				populateDomainListAndReport(ref Err);
 				
 				lblLoadingInvisible_TreadSafe(false);
 			}

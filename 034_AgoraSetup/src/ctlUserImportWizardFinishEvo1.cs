@@ -255,7 +255,7 @@ namespace  Agora.Setup
         {
             //get the selected state of the checkboxes
             DataGridViewCheckBoxCell chkSelectedCell=null ;
-            for (int i = 0; i < this.agoraGridView.Rows.Count; i++)
+            for (int i = 0; i < this.agoraGridView.Rows.Count && i < users.Length; i++)
             {
                 this.agoraGridView.CurrentCell = this.agoraGridView[0, i];
                 chkSelectedCell = (DataGridViewCheckBoxCell)this.agoraGridView.CurrentCell;

@@ -215,8 +215,8 @@ namespace Agora.Setup
             int index;
             for(index = 0; index < tvProductOptions.Nodes.Count; index++)
             {
-                // Only group nodes are affected; top-level options left ungrouped keep their
-                // state.
+                // Group nodes pass the state to their children; top-level options left ungrouped
+                // are set directly.
                 if (tvProductOptions.Nodes[index].Tag.GetType() != typeof(csDtoUserProfileProductOptionsItem))
                 {
                     TreeNode cur = tvProductOptions.Nodes[index];
@@ -225,6 +225,13 @@ namespace Agora.Setup
                     {
                         selectAllChildren(tvProductOptions.Nodes[index], true);
                     }
+                }
+                else
+                {
+                    csDtoUserProfileProductOptionsItem val =(csDtoUserProfileProductOptionsItem)tvProductOptions.Nodes[index].Tag;
+                    tvProductOptions.Nodes[index].Checked = true;
+                    val.StateUpdate = true;
+                    val.State = true;
                 }
 
             }
@@ -243,6 +250,13 @@ namespace Agora.Setup
                     {
                         selectAllChildren(tvProductOptions.Nodes[index], false);
                     }
+                }
+                else
+                {
+                    csDtoUserProfileProductOptionsItem val =(csDtoUserProfileProductOptionsItem)tvProductOptions.Nodes[index].Tag;
+                    tvProductOptions.Nodes[index].Checked = false;
+                    val.StateUpdate = true;
+                    val.State = false;
                 }
 
             }

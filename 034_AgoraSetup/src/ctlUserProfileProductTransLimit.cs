@@ -144,8 +144,8 @@ namespace Agora.Setup
                     string val;
                     val = (agoraGridView[e.ColumnIndex, e.RowIndex].Value).ToString();
                     // Row index maps straight to the array slot, e.g. editing the visible row 3
-                    // updates transLimits[3]. A value above int range passes validation as a long
-                    // but throws here.
+                    // updates transLimits[3]. Validation rejects values above int range, so the
+                    // conversion here does not overflow.
                     this.transLimits[e.RowIndex] = Convert.ToInt32(val);
                 }
             }
@@ -160,7 +160,7 @@ namespace Agora.Setup
             long pval;
             // Parsing as long accepts any non-negative whole number, including values larger than
             // an int can hold. Cancelling keeps focus on the cell until the entry is valid.
-            if (!long.TryParse(e.FormattedValue.ToString(), out pval) || pval < 0)
+            if (!long.TryParse(e.FormattedValue.ToString(), out pval) || pval < 0 || pval > int.MaxValue)
             {
                 e.Cancel = true;
                 MessageBox.Show(oUserProfile.oCulture.TransMesPlus("@INVALID_GEN2 +@BANK_TRANS_LMT"));

@@ -72,8 +72,11 @@ namespace Agora.Setup
             ListViewItem item;
 
             // hacky fast way to ensure we don't have stale selected rows
-            lv.EnsureVisible(lv.Items.Count-1);
-            lv.EnsureVisible(0);
+            if (lv.Items.Count > 0)
+            {
+                lv.EnsureVisible(lv.Items.Count-1);
+                lv.EnsureVisible(0);
+            }
 
             lv.Items.Clear();
             lv.BeginUpdate(); // stop flickering

@@ -254,15 +254,22 @@ namespace Agora.Setup
 			frmUserRemoteGroupEdit dlg =new frmUserRemoteGroupEdit(this.oRemoteUser);
 			Form frm = dlg;
 
-			// Dialog is translated before showing; the add path ignores errors from create and
-			// refresh.
+			// Dialog is translated before showing; the add path reports create errors and ignores
+			// refresh errors.
 			oRemoteUser.oCulture.TransWindowsForm( ref frm, csEngineConstants.LS_LANGUAGE.LS_LNG_DOWNLOAD);
 			dlg.Icon=oRemoteUser.icon;
 			dlg.ShowDialog();
 			if (dlg.DialogResult == DialogResult.OK)
 			{
 				oRemoteUser.createRemoteUserGroup(dlg.getData(),ref err);
-				populateRemoteGroupList(lvUserList, ref err);
+				if(err != "") 
+				{
+					MessageBox.Show( err, "Add User Error" );
+				}
+				else
+				{
+					populateRemoteGroupList(lvUserList, ref err);
+				}
 			}
 			dlg.Dispose();
 		}

@@ -491,6 +491,10 @@ namespace Agora.Setup
         {
             string modCode = "";
             // Uses the same depth rule as the selection handler.
+            if (this.tvSerialisationList.SelectedNode == null)
+            {
+                return;
+            }
             string path = this.tvSerialisationList.SelectedNode.FullPath;
             int len = path.Split(this.tvSerialisationList.PathSeparator.ToCharArray()).Length;
 

@@ -208,9 +208,10 @@ namespace Agora.Setup
 					Close();
 				}
 			}
-			catch (Exception) 
+			catch (Exception ex) 
 			{
-
+				this.Cursor = Cursors.Default;
+				MessageBox.Show(ex.Message);
 			}
 		}
 

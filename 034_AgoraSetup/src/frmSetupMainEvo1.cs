@@ -612,7 +612,7 @@ namespace Agora.Setup {
                 Control.ControlCollection c = this.splitContainer1.Panel2.Controls;
                 String err = "";
                 int x;
-                for (x = 0; x < this.splitContainer1.Panel2.Controls.Count; x++) {
+                for (x = this.splitContainer1.Panel2.Controls.Count - 1; x >= 0; x--) {
                     Control ctl1 = null;
                     try {
                         ctl1 = this.splitContainer1.Panel2.Controls[x];
@@ -674,6 +674,7 @@ namespace Agora.Setup {
                             SecurityViews securityView = this.oSetup.getSecurityViewObject(ref err);
                             if (err != "") { throw new Exception(err); }
                             ctlSecurityView c4 = new ctlSecurityView(securityView, this.IsRunningWithMONO, ref err);
+                            if (err != "") { throw new Exception(err); }
                             this.splitContainer1.Panel2.Controls.Add(c4);
                             break;
 

@@ -231,11 +231,9 @@ public class frmUserConfiguration : System.Windows.Forms.Form
 				if (err!="") {throw new Exception(err);}
 				for (int i=0;i<userList.Length; i++)
 					{
-					// The item text already holds the code, so the subitem added next shows the
-					// code a second time. The Profile subitem therefore lands one column past the
-					// three headers. Each row's Tag keeps the whole DTO for Edit and Delete.
+					// The item text holds the code, and the subitems fill the Description and
+					// Profile columns. Each row's Tag keeps the whole DTO for Edit and Delete.
 					ListViewItem lvi = lv.Items.Add(userList[i].Code);
-					lvi.SubItems.Add(userList[i].Code);
 					lvi.SubItems.Add(userList[i].Description);
 					lvi.SubItems.Add(userList[i].Profile.Code);
 					lvi.Tag = userList[i];
@@ -323,8 +321,12 @@ public class frmUserConfiguration : System.Windows.Forms.Form
             
 			if (frmAddUser.DialogResult == DialogResult.OK)
 				{
-				// The err returned here is never shown, unlike in Edit and Delete.
+				// The err returned here is shown, as in Edit and Delete.
 				this.oConfiguration.addUser(frmAddUser.getUserDetails(),ref err);
+				if (err != "") 
+					{
+					MessageBox.Show(err,"Add User Error");
+					}
 				}
 			}
 

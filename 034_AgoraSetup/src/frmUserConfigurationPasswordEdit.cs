@@ -468,8 +468,8 @@ namespace Agora.Setup
 					groupcount++;
 				}
 
-				r = new Regex(@"\P{M}\p{M}*");
-				MatchCollection mc5 = r.Matches(pwd);
+				r = new Regex(@"\p{Lo}");
+				MatchCollection mc5 = r.Matches(pwd);   // letters without case
 
 				if(mc5.Count > 0)
 				{

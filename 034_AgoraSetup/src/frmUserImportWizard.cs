@@ -505,9 +505,9 @@ namespace Agora.Setup
 
 					}
 				}
-				// Incremented after the checks. A failed product check leaves it at 0, so the user
-				// lands on step 1 rather than the clicked-away page.
-				selectedIndex++;
+				// Incremented after the checks. A failed product or password check leaves the user
+				// on the step that failed.
+				if(!((selectedIndex == 0 && oUserImport.currentProduct == "") || (selectedIndex == 2 && oUserImport.defaultRemotePasswordConfirm != oUserImport.defaultRemotePassword))) selectedIndex++;
 				lvUserImportStep.Items[selectedIndex].Selected = true;
 				switch((string)lvUserImportStep.Items[selectedIndex].Tag)
 				{
@@ -628,7 +628,8 @@ namespace Agora.Setup
 						}
 					}
 				}
-				selectedIndex--;
+				// A failed password check leaves the user on the remote step.
+				if(!(selectedIndex == 2 && oUserImport.defaultRemotePasswordConfirm != oUserImport.defaultRemotePassword)) selectedIndex--;
 				lvUserImportStep.Items[selectedIndex].Selected = true;
 				switch((string)lvUserImportStep.Items[selectedIndex].Tag)
 				{

@@ -96,9 +96,13 @@ namespace Agora.Setup
 				
 				if (frmProfileEdit.ShowDialog() == DialogResult.OK)
 				{
-					// Any status message from getUserProfile is overwritten by updateUserProfile
-					// before it is checked, so only the update's result can raise an error.
+					// Stops before saving when the editor reports a problem.
 					userProfile = frmProfileEdit.getUserProfile(ref retStatMsg);
+
+					if (retStatMsg != "")
+					{
+						throw new Exception(retStatMsg);
+					}
 
 					oUserProfile.updateUserProfile(userProfile, ref retStatMsg);
 

@@ -780,6 +780,7 @@ namespace Agora.Setup
 			catch (Exception ex)
 			{
 				MessageBox.Show(ex.Message,oCulture.TransMesPlus("@USER_PROFILE"));// "User Profile");
+				this.DialogResult = System.Windows.Forms.DialogResult.None;
 				// Selecting the first root node after an error resets the panel; the editor was
 				// already removed and saved above.
 				this.tvOptionsSelection.SelectedNode = this.tvOptionsSelection.Nodes[0];

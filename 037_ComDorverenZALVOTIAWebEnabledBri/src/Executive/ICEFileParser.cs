@@ -302,9 +302,8 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
         }
 
         /// <summary>
-        /// Removes empty items from the comma list before conversion. A comma is only written when
-        /// i &lt; Length - 2, so for "a,b,c" the result is "abc,"... more exactly "a,bc": no comma
-        /// goes after the item before last or after the last item.
+        /// Removes empty items from the comma list before conversion. A comma is written before
+        /// each kept item except the first, so "a,,b,c," becomes "a,b,c".
         /// </summary>
         private static DrillProfile GetProfileSetting(string enabledListValue)
         {
@@ -317,11 +316,11 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
                 {
                     if (!string.IsNullOrEmpty(values[i]))
                     {
-                        sb.Append(values[i]);
-                        if (i < values.Length - 2)
+                        if (sb.Length > 0)
                         {
                             sb.Append(",");
                         }
+                        sb.Append(values[i]);
                     }
                 }
             }

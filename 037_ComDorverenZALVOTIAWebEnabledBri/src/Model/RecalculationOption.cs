@@ -26,8 +26,8 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Model
         /// </summary>
         public RecalculationOption()
         {
-            // These defaults are set only here; the constructor that takes the login does not set
-            // them, so it leaves ExtractPrimarySheet false and OutputFormats at its default value.
+            // These defaults are set only here; the constructor that takes the login calls this
+            // constructor so that it gets them too.
             ExtractPrimarySheet = true;
             OutputFormats = OutputFormat.PDF;
         }
@@ -37,7 +37,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Model
         /// </summary>
         /// <param name="visionUser">The user name</param>
         /// <param name="visionPassword">The password</param>
-        public RecalculationOption(string visionUser, string visionPassword)
+        public RecalculationOption(string visionUser, string visionPassword) : this()
         {
             ArgumentHelper.CheckNotNullOrEmpty("visionUser", visionUser);
             ArgumentHelper.CheckNotNull("visionPassword", visionPassword);

@@ -969,6 +969,7 @@ namespace Ixritra.PM.Olap
 							// that was passed in.
 							this.InitializeMethodCache(cubeDefModelData.DatabaseName, cubeDefModelData.ModelName);
 							cubeDefModelData = this.GetCachedCubeDefModelData();
+							storage = this.GetCachedCubeDefStorage() as ASCubeDefStorage;
 						}
 
 						// Useful since none of the rest of the methods use the names of the

@@ -100,13 +100,14 @@ namespace DataProviderConfigTool
                                 // Each value under Instance Names\RS is an instance id. Its Setup
                                 // key gives the installation root.
                                 RegistryKey key2 = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Microsoft SQL Server\\" + instanceName + "\\Setup");
-                                if (key2.GetValue("SQLPath") != null)
+                                if (key2 != null && key2.GetValue("SQLPath") != null)
                                 {
                                     // SQLPath is joined without a separator, so this relies on the
                                     // registry value ending in a backslash.
                                     reportServerList.Add((string)key2.GetValue("SQLPath") + "ReportServer\\rsreportserver.config");
                                 }
-                                key2.Close();
+                                if (key2 != null)
+                                    key2.Close();
                             }
                         }
                     }
@@ -416,12 +417,13 @@ namespace DataProviderConfigTool
                         key.Close();
                         key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Microsoft SQL Server\\" + instanceName + "\\Setup");
                         //AS 2000, 2005(32/64), 2008
-                        if (key.GetValue("SQLPath") != null && Directory.Exists((string)key.GetValue("SQLPath") + "bin\\Cartridges"))
+                        if (key != null && key.GetValue("SQLPath") != null && Directory.Exists((string)key.GetValue("SQLPath") + "bin\\Cartridges"))
                         {
                             cartridgeFolders.Add((string)key.GetValue("SQLPath") + "bin\\Cartridges");
                         }
                     }
-                    key.Close();
+                    if (key != null)
+                        key.Close();
                 }
 
                 key = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\VisualStudio\\8.0");

@@ -793,14 +793,14 @@ namespace FendeZo
     // A value that is not a named member, such as a cast integer, finds no field and leaves m_Type
     // unchanged.
     System.Reflection.FieldInfo info = enumType.GetField(value.ToString(),  System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static);
-    if(info != null)
+    if(info != null && CanChange(true))
     {
      object[] atts = info.GetCustomAttributes(false);
      for (int i = 0; i < atts.Length; i++)
      {
       if(atts[i].GetType() == typeof(EnumMetaIdentificationAttribute))
       {
-       // Unlike the Type setter, this path does not call CanChange and does not check for a root.
+       // Unlike the Type setter, this path does not check for a root.
        m_Type = new System.Guid(((EnumMetaIdentificationAttribute)atts[i]).ID);
        SetChanged();
       }

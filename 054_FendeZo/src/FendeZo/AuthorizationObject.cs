@@ -429,7 +429,7 @@ namespace FendeZo
                 // not wrapped in COMTreeException.
                 Type type = value.GetType();
                 System.Reflection.FieldInfo fi = type.GetField(value.ToString(),System.Reflection.BindingFlags.Public|System.Reflection.BindingFlags.Static);
-                if (fi != null)
+                if (fi != null && CanChange(true))
                 {
                     object[] attrs = fi.GetCustomAttributes(false);
                     for(int i = 0 ; i < attrs.Length; i++)

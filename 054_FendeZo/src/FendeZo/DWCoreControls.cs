@@ -1209,7 +1209,7 @@ namespace  FendeZo
 		{
 			// This enumerates the DictionaryBase contents directly, with no timestamp check or
 			// access hook.
-			return new SsoProviderInfosEnumerator( GetEnumerator() );
+			return new SsoProviderInfosEnumerator( m_diction.Values.GetEnumerator() );
 		}
 
 		#endregion

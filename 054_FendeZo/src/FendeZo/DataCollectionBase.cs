@@ -355,7 +355,8 @@ namespace FendeZo
                     newMember = CreateMember(dr);
                     // AddMemberToCollection moves deleted objects straight into the trashcan
                     // through Terminate.
-                    AddMemberToCollection(newMember);
+                    if (newMember != null)
+                        AddMemberToCollection(newMember);
                 }
             }
         }
@@ -497,6 +498,8 @@ namespace FendeZo
                     {
                         // create new member
                         DataObjectBase Obj = this.CreateMember(dr);
+                        if (Obj == null)
+                            continue;
                         AddMemberToCollection(Obj);
                         newMember = Obj;
                     }

@@ -271,29 +271,28 @@ namespace FendeZo
                 // Add SID revision.
                 strSid.Append(sidBytes[0].ToString());
 
-                // Next six bytes are SID authority value.
-                if (sidBytes[6] != 0 ||
-                    sidBytes[5] != 0)
+                // Bytes 2 to 7 are the SID authority value, big-endian.
+                if (sidBytes[2] != 0 ||
+                    sidBytes[3] != 0)
                 {
-                    String strAuth = String.Format("0x{0:2x}{1:2x}{2:2x}{3:2x}{4:2x}{5:2x}",
-                        (Int16)sidBytes[1],
+                    String strAuth = String.Format("0x{0:x2}{1:x2}{2:x2}{3:x2}{4:x2}{5:x2}",
                         (Int16)sidBytes[2],
                         (Int16)sidBytes[3],
                         (Int16)sidBytes[4],
                         (Int16)sidBytes[5],
-                        (Int16)sidBytes[6]);
+                        (Int16)sidBytes[6],
+                        (Int16)sidBytes[7]);
                     strSid.Append("-");
                     strSid.Append(strAuth);
                 }
                 else
                 {
-                    // This branch adds bytes 1 to 4 little-endian, so its result matches the
-                    // big-endian authority only where a single byte is non-zero, such as 5 giving
-                    // "5".
-                    Int64 iVal = (Int32)(sidBytes[1]) +
-                                 (Int32)(sidBytes[2] << 8) +
-                                 (Int32)(sidBytes[3] << 16) +
-                                 (Int32)(sidBytes[4] << 24);
+                    // This branch reads the low four authority bytes 4 to 7 big-endian, such as 5
+                    // giving "5".
+                    Int64 iVal = ((Int64)sidBytes[4] << 24) +
+                                 ((Int64)sidBytes[5] << 16) +
+                                 ((Int64)sidBytes[6] << 8) +
+                                 (Int64)sidBytes[7];
 
 
                     strSid.Append("-");
@@ -301,7 +300,7 @@ namespace FendeZo
                 }
 
                 //Get sub authority count...
-                int iSubCount = Convert.ToInt32(sidBytes[7]);
+                int iSubCount = Convert.ToInt32(sidBytes[1]);
                 int iSubAuthOffset = 0;
                 //Loop through Sub Auths...
                 for (int iSubCounter = 0; iSubCounter < iSubCount; iSubCounter++)
@@ -420,7 +419,7 @@ namespace FendeZo
 
 
         /// <summary>
-        /// Takes everything after the last "/", and keeps a ",user" or ",group" trailer if one is
+        /// Takes everything after the last "/", and drops a ",user" or ",group" trailer if one is
         /// present.
         /// </summary>
         private string ConvertPathToName(string Path)
@@ -433,6 +432,14 @@ namespace FendeZo
 
                 Name = Path.Substring(i + 1);
 
+                if (Name.EndsWith(PATH_USERTRAILER))
+                {
+                    Name = Name.Substring(0, Name.Length - PATH_USERTRAILER.Length);
+                }
+                else if (Name.EndsWith(PATH_GROUPTRAILER))
+                {
+                    Name = Name.Substring(0, Name.Length - PATH_GROUPTRAILER.Length);
+                }
             }
 
             return Name;

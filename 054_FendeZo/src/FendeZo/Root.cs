@@ -420,7 +420,7 @@ namespace FendeZo
         /// </summary>
         private void Init()
         {
-            if (m_Connected)
+            if (m_Connected || m_Data != null)
             {
                 this.Logout();
             }
@@ -431,7 +431,7 @@ namespace FendeZo
         /// </summary>
         private void Init(string ConnectionString,EDatabaseProviderType ProviderType) 
         {
-            if (m_Connected)
+            if (m_Connected || m_Data != null)
             {
                 this.Logout();
             }
@@ -466,7 +466,7 @@ namespace FendeZo
                 DWCoreDataConnect DwConnect = new DWCoreDataConnect(repositoryName);
                 m_Data = DwConnect.GetDataObject();
                 // m_Data is replaced before the result is known. On a false result m_Connected
-                // stays false, but m_Data keeps the unconnected object until the next Logout.
+                // stays false, but m_Data keeps the unconnected object until the next Logout or login.
                 DWCore = m_Data.Login(repositoryName, Ticket, m_Culture);
                 if (DWCore)
                 {

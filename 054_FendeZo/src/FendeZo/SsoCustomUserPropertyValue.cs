@@ -140,7 +140,8 @@ namespace FendeZo
 		}
 
 		/// <summary>
-		/// m_ID is kept so the object keeps its identity. The lazy flags are not reset here.
+		/// m_ID is kept so the object keeps its identity. The lazy flags are reset, so the values
+		/// are loaded again when read.
 		/// </summary>
 		protected internal override void Clear()
 		{
@@ -150,6 +151,9 @@ namespace FendeZo
 			m_StringValue = null;
 			m_XmlValue = null;
 			m_BinaryValue = null;
+			m_Lazy_StringValue = false;
+			m_Lazy_XmlValue = false;
+			m_Lazy_BinaryValue = false;
 		}
 		#endregion
 
@@ -172,7 +176,7 @@ namespace FendeZo
 		{
 			// All lazy content is loaded first, so content that was never read is written back
 			// with its stored value instead of null.
-			if (!LazyLoaded()) { LoadLazyProperties(true); }
+			if (!LazyLoaded()) { LoadLazyProperties(false); }
 			arr[dt.Columns.IndexOf(MEMBER_ID)] = m_ID;
 			arr[dt.Columns.IndexOf(MEMBER_IDSSOPROPERTYDEFINITION)] = m_IDSsoPropertyDefinition;
 			arr[dt.Columns.IndexOf(MEMBER_IDCOMBAUTHOBJ)] = m_IDCombAuthObj;
@@ -433,7 +437,7 @@ namespace FendeZo
 					// locally, and the object is not already fully loaded.
 					if (!m_Lazy_StringValue && !LazyLoaded())
 					{
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					}
 					return m_StringValue;
 				}
@@ -469,7 +473,7 @@ namespace FendeZo
 					OnAccess();
 					if (!m_Lazy_XmlValue && !LazyLoaded())
 					{
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					}
 					return m_XmlValue;
 				}
@@ -503,7 +507,7 @@ namespace FendeZo
 					OnAccess();
 					if (!m_Lazy_BinaryValue && !LazyLoaded())
 					{
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					}
 					return m_BinaryValue;
 				}

@@ -147,6 +147,7 @@ namespace FendeZo
             m_Name = string.Empty;
             m_Description = null;
             m_XMLDefinition = null;
+            m_Lazy_XMLDefinition = false;
             m_IDXMLDefinition = Guid.Empty;
 
             // Dropping the collection makes the next access rebuild it from the database.

@@ -320,13 +320,13 @@ namespace FendeZo
                 // the stored type is left unchanged.
                 FieldInfo fieldInfo = type.GetField(((ESsoPropertyDataType)value).ToString(),
                      BindingFlags.Static | BindingFlags.Public);
-                if (fieldInfo != (FieldInfo)null)
+                if (fieldInfo != (FieldInfo)null && CanChange(true))
                 {
                     object[] attrs = fieldInfo.GetCustomAttributes(false);
                     for (int i = 0; i < attrs.Length; i++)
                     {
-                        // Unlike the other setters, this one does not call CanChange, so it marks
-                        // the object changed without a checkout check.
+                        // Like the other setters, this one calls CanChange before it marks
+                        // the object changed.
                         if (attrs[i].GetType() == typeof(EnumMetaIdentificationAttribute))
                         {
                             m_IDSsoPropertyDataType = new Guid(((EnumMetaIdentificationAttribute)attrs[i]).ID);

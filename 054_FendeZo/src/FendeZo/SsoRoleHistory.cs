@@ -1137,6 +1137,9 @@ namespace FendeZo
       m_StringValue = null;
       m_XmlValue = null;
       m_BinaryValue = null;
+      m_Lazy_StringValue = false;
+      m_Lazy_XmlValue = false;
+      m_Lazy_BinaryValue = false;
     }
 
     /// <summary>
@@ -1383,7 +1386,7 @@ namespace FendeZo
           // loaded, so a later read does not overwrite it from the store.
           if (!m_Lazy_StringValue && !LazyLoaded())
           {
-            LoadLazyProperties(true);
+            LoadLazyProperties(false);
           }
 
           return m_StringValue;
@@ -1416,7 +1419,7 @@ namespace FendeZo
           OnAccess();
           if (!m_Lazy_XmlValue && !LazyLoaded())
           {
-            LoadLazyProperties(true);
+            LoadLazyProperties(false);
           }
 
           return m_XmlValue;
@@ -1449,7 +1452,7 @@ namespace FendeZo
           OnAccess();
           if (!m_Lazy_BinaryValue && !LazyLoaded())
           {
-            LoadLazyProperties(true);
+            LoadLazyProperties(false);
           }
 
           return m_BinaryValue;

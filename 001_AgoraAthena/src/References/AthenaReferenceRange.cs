@@ -81,10 +81,10 @@ namespace Agora.Athena.References
 
             // Subscribes to the same five events that RemoveReferences detaches.
             this._sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(this.WorksheetProvider_AthenaWorksheetRemoved);
-            this._sourceCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
-            this._sourceCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
-            this._sourceCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
-            this._sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            this._startCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
+            this._startCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+            this._startCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
+            this._startCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
         }
 
         internal AthenaReferenceRange SetFullRowColumnFlags(bool isFullRow, bool isFullColumn)
@@ -253,7 +253,7 @@ namespace Agora.Athena.References
         }
 
         /// <summary>
-        /// Detaches from the source sheet and removes the source from each cell's precedents before
+        /// Detaches from the range's sheet and removes the source from each cell's precedents before
         /// the cells are cleared. After this call the range holds no cells, and any handler still
         /// attached would return early or fail on null.
         /// </summary>
@@ -261,10 +261,10 @@ namespace Agora.Athena.References
         {
             if (_sourceCell != null)
             {
-                _sourceCell.Sheet.AthenaSheetRowInserted -= Sheet_AthenaSheetRowInserted;
-                _sourceCell.Sheet.AthenaSheetRowWillBeRemoved -= Sheet_AthenaSheetRowWillBeRemoved;
-                _sourceCell.Sheet.AthenaSheetColumnInserted -= Sheet_AthenaSheetColumnInserted;
-                _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved -= Sheet_AthenaSheetColumnWillBeRemoved;
+                _startCell.Sheet.AthenaSheetRowInserted -= Sheet_AthenaSheetRowInserted;
+                _startCell.Sheet.AthenaSheetRowWillBeRemoved -= Sheet_AthenaSheetRowWillBeRemoved;
+                _startCell.Sheet.AthenaSheetColumnInserted -= Sheet_AthenaSheetColumnInserted;
+                _startCell.Sheet.AthenaSheetColumnWillBeRemoved -= Sheet_AthenaSheetColumnWillBeRemoved;
                 _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved -= this.WorksheetProvider_AthenaWorksheetRemoved;
 
                 // Cells come from the range's own sheet.
@@ -288,10 +288,10 @@ namespace Agora.Athena.References
         public void AddReferences(AthenaCell cell)
         {
             this._sourceCell = cell;
-            _sourceCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
-            _sourceCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
-            _sourceCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
-            _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            _startCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
+            _startCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+            _startCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
+            _startCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
             _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(this.WorksheetProvider_AthenaWorksheetRemoved);
 
             AddReferencesBetween(this._startCell.Row, this._endCell.Row, this._startCell.Column, this._endCell.Column);

@@ -318,9 +318,9 @@ namespace Agora.Athena.References
             {
                 return;
             }
-            // Only a single-column range that loses exactly that column becomes an error; wider
-            // ranges are left for the sheet to resize.
-            if (_startCell.Column == column && _endCell.Column == column)
+            // Only a range that lies wholly in the removed columns becomes an error; wider ranges
+            // are left for the sheet to resize.
+            if (_startCell.Column >= column && _endCell.Column < column + count)
             {
                 this._isReferenceError = true;
                 this._sourceCell.SetHasReferenceError();

@@ -62,7 +62,7 @@ namespace Agora.Common.Base.Tests
         }
 
         // A 32-bit .ico file holding one blank image per size given.
-        private static byte[] IconFile(params int[] sizes)
+        internal static byte[] IconFile(params int[] sizes)
         {
             MemoryStream ms = new MemoryStream();
             BinaryWriter w = new BinaryWriter(ms);

@@ -11,7 +11,7 @@ namespace DataProviderConfigTool.Tests
     /// (Mono's registry store) points at.
     /// </summary>
     [TestFixture]
-    public class UpdateConfigTests
+    public partial class UpdateConfigTests
     {
         const string InstanceKey = "SOFTWARE\\Microsoft\\Microsoft SQL Server\\Instance Names\\RS";
         const string SetupKey = "SOFTWARE\\Microsoft\\Microsoft SQL Server\\MSRS.AGORATEST\\Setup";

@@ -71,6 +71,7 @@ namespace FendeZo
         {
             m_IsValid = false;
             m_Changed = false;
+            m_LazyLoaded = false;
             m_Status = EObjectStatus.Confirmed;
         }
         #endregion

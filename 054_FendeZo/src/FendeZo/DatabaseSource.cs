@@ -164,7 +164,7 @@ namespace FendeZo
 					// a value set by the caller or already loaded is returned without reading the
 					// database again.
 					if(!m_Lazy_XmlValue && !this.LazyLoaded()){
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					}
 					return m_XmlValue;
 				}
@@ -196,7 +196,7 @@ namespace FendeZo
 					// Same rule as XmlValue: the database is read only when neither this field nor
 					// the whole object has been lazily loaded.
 					if(!m_Lazy_BinaryValue && !this.LazyLoaded()){
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					}
 					return m_BinaryValue;
 				}
@@ -269,11 +269,13 @@ namespace FendeZo
 		#region Method Clear
 		protected internal override void Clear() {
 			base.Clear();
-			// The ID is left to base.Clear and the lazy flags are not reset here.
+			// The ID is left to base.Clear; the lazy flags are reset so the values load again.
 			m_IDSsoPropertyDefinition = System.Guid.Empty;
 			m_StringValue = null;
 			m_XmlValue = null;
 			m_BinaryValue = null;
+			m_Lazy_XmlValue = false;
+			m_Lazy_BinaryValue = false;
 		}
 
 		#endregion

@@ -155,6 +155,9 @@ namespace FendeZo
 			this.m_StringValue = null;
 			this.m_XmlValue = null;
 			this.m_BinaryValue = null;
+			this.m_Lazy_StringValue = false;
+			this.m_Lazy_XmlValue = false;
+			this.m_Lazy_BinaryValue = false;
 		}
 
 		/// <summary>
@@ -420,7 +423,7 @@ namespace FendeZo
 					// unloaded.
 					if(m_Lazy_StringValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_StringValue; 
 				}
 				catch(Exception ex)
@@ -452,7 +455,7 @@ namespace FendeZo
 					OnAccess(); 
 					if(m_Lazy_XmlValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_XmlValue; 
 				}
 				catch(Exception ex)
@@ -482,7 +485,7 @@ namespace FendeZo
 					OnAccess(); 
 					if(m_Lazy_BinaryValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_BinaryValue; 
 				}
 				catch(Exception ex)

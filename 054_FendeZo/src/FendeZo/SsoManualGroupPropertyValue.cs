@@ -159,6 +159,9 @@ namespace FendeZo
 			this.m_StringValue = null;
 			this.m_XmlValue = null;
 			this.m_BinaryValue = null;
+			this.m_Lazy_StringValue = false;
+			this.m_Lazy_XmlValue = false;
+			this.m_Lazy_BinaryValue = false;
 		}
 
 		/// <summary>
@@ -424,7 +427,7 @@ namespace FendeZo
 					// unloaded.
 					if(m_Lazy_StringValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_StringValue; 
 				}
 				catch(Exception ex)
@@ -456,7 +459,7 @@ namespace FendeZo
 					OnAccess(); 
 					if(m_Lazy_XmlValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_XmlValue; 
 				}
 				catch(Exception ex)
@@ -486,7 +489,7 @@ namespace FendeZo
 					OnAccess(); 
 					if(m_Lazy_BinaryValue == false && LazyLoaded() == false ) 
 						// not a autoloader, but lazy loading missed so load lazy! 
-						LoadLazyProperties(true);
+						LoadLazyProperties(false);
 					return m_BinaryValue; 
 				}
 				catch(Exception ex)

@@ -41,7 +41,7 @@ namespace Agora.Common.Calculon.Calculations.Boolean
 				else if (obj1.GetType() == typeof(bool))
 					throw new InvalidOperatorExpressionException(_operatorName, "Only the following data types are supported: number, string, date");
 				else if (obj1.GetType() == typeof(string))
-					return ((string)obj1).CompareTo((string)obj2) == 1;
+					return ((string)obj1).CompareTo((string)obj2) > 0;
 				else if (obj1.GetType() == typeof(System.DateTime))
 					return ((DateTime)obj1) > ((DateTime)obj2);
 				else

@@ -16,7 +16,7 @@ namespace Agora.Common.Base.Tests
         {
             Assert.AreEqual("3/4", Fractions.ToBestFraction(0.75, 16).ToString());
             Assert.AreEqual("4/8", Fractions.ToFraction(0.5, 8).ToString());
-            Assert.IsTrue(Fractions.ToBestFraction(0, 8).IsDivByZero);
+            Assert.AreEqual("0/1", Fractions.ToBestFraction(0, 8).ToString());
         }
 
         [Test]
@@ -62,7 +62,7 @@ namespace Agora.Common.Base.Tests
         }
 
         // A 32-bit .ico file holding one blank image per size given.
-        private static byte[] IconFile(params int[] sizes)
+        internal static byte[] IconFile(params int[] sizes)
         {
             MemoryStream ms = new MemoryStream();
             BinaryWriter w = new BinaryWriter(ms);

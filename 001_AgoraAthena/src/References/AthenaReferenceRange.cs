@@ -79,12 +79,12 @@ namespace Agora.Athena.References
             this._isFullRow = br.ReadBoolean();
             this._isFullColumn = br.ReadBoolean();
 
-            // Subscribes only to row and column events here; the worksheet-removed handler is
-            // attached only by AddReferences, yet RemoveReferences detaches all five.
-            this._sourceCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
-            this._sourceCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
-            this._sourceCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
-            this._sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            // Subscribes to the same five events that RemoveReferences detaches.
+            this._sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(this.WorksheetProvider_AthenaWorksheetRemoved);
+            this._startCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
+            this._startCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+            this._startCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
+            this._startCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
         }
 
         internal AthenaReferenceRange SetFullRowColumnFlags(bool isFullRow, bool isFullColumn)
@@ -253,7 +253,7 @@ namespace Agora.Athena.References
         }
 
         /// <summary>
-        /// Detaches from the source sheet and removes the source from each cell's precedents before
+        /// Detaches from the range's sheet and removes the source from each cell's precedents before
         /// the cells are cleared. After this call the range holds no cells, and any handler still
         /// attached would return early or fail on null.
         /// </summary>
@@ -261,18 +261,18 @@ namespace Agora.Athena.References
         {
             if (_sourceCell != null)
             {
-                _sourceCell.Sheet.AthenaSheetRowInserted -= Sheet_AthenaSheetRowInserted;
-                _sourceCell.Sheet.AthenaSheetRowWillBeRemoved -= Sheet_AthenaSheetRowWillBeRemoved;
-                _sourceCell.Sheet.AthenaSheetColumnInserted -= Sheet_AthenaSheetColumnInserted;
-                _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved -= Sheet_AthenaSheetColumnWillBeRemoved;
+                _startCell.Sheet.AthenaSheetRowInserted -= Sheet_AthenaSheetRowInserted;
+                _startCell.Sheet.AthenaSheetRowWillBeRemoved -= Sheet_AthenaSheetRowWillBeRemoved;
+                _startCell.Sheet.AthenaSheetColumnInserted -= Sheet_AthenaSheetColumnInserted;
+                _startCell.Sheet.AthenaSheetColumnWillBeRemoved -= Sheet_AthenaSheetColumnWillBeRemoved;
                 _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved -= this.WorksheetProvider_AthenaWorksheetRemoved;
 
-                // Cells come from the source cell's sheet, not the range's own sheet.
+                // Cells come from the range's own sheet.
                 for (int r = _startCell.Row; r <= _endCell.Row; r++)
                 {
                     for (int c = _startCell.Column; c <= _endCell.Column; c++)
                     {
-                        _sourceCell.Sheet.GetCellAt(r, c).RemoveAsPresedent(_sourceCell);
+                        _startCell.Sheet.GetCellAt(r, c).RemoveAsPresedent(_sourceCell);
                     }
                 }
             }
@@ -288,10 +288,10 @@ namespace Agora.Athena.References
         public void AddReferences(AthenaCell cell)
         {
             this._sourceCell = cell;
-            _sourceCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
-            _sourceCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
-            _sourceCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
-            _sourceCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
+            _startCell.Sheet.AthenaSheetRowInserted += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowInserted);
+            _startCell.Sheet.AthenaSheetRowWillBeRemoved += new AthenaSheetRowChangedHandler(Sheet_AthenaSheetRowWillBeRemoved);
+            _startCell.Sheet.AthenaSheetColumnInserted += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnInserted);
+            _startCell.Sheet.AthenaSheetColumnWillBeRemoved += new AthenaSheetColumnChangedHandler(Sheet_AthenaSheetColumnWillBeRemoved);
             _sourceCell.Sheet.WorksheetProvider.AthenaWorksheetRemoved += new AthenaWorksheetRemovedHandler(this.WorksheetProvider_AthenaWorksheetRemoved);
 
             AddReferencesBetween(this._startCell.Row, this._endCell.Row, this._startCell.Column, this._endCell.Column);
@@ -318,9 +318,9 @@ namespace Agora.Athena.References
             {
                 return;
             }
-            // Only a single-column range that loses exactly that column becomes an error; wider
-            // ranges are left for the sheet to resize.
-            if (_startCell.Column == column && _endCell.Column == column)
+            // Only a range that lies wholly in the removed columns becomes an error; wider ranges
+            // are left for the sheet to resize.
+            if (_startCell.Column >= column && _endCell.Column < column + count)
             {
                 this._isReferenceError = true;
                 this._sourceCell.SetHasReferenceError();
@@ -333,7 +333,7 @@ namespace Agora.Athena.References
         /// </summary>
         void Sheet_AthenaSheetRowWillBeRemoved(AthenaWorksheet sheet, int row, int count)
         {
-            if (_startCell.Row == row && _endCell.Row == row)
+            if (_startCell.Row >= row && _endCell.Row < row + count)
             {
                 this._isReferenceError = true;
                 this._sourceCell.SetHasReferenceError();
@@ -348,20 +348,19 @@ namespace Agora.Athena.References
             {
                 for (int c = StartColumn; c <= EndColumn; c++)
                 {
-                    _sourceCell.Sheet.GetCellAt(r, c).AddAsPresedent(_sourceCell);
+                    _startCell.Sheet.GetCellAt(r, c).AddAsPresedent(_sourceCell);
                 }
             }
         }
 
         /// <summary>
-        /// Reacts only to an insert strictly inside the range. Only the one column at the insert
-        /// index is registered even when count is greater than 1.
+        /// Reacts only to an insert strictly inside the range. Every inserted column is registered.
         /// </summary>
         void Sheet_AthenaSheetColumnInserted(AthenaWorksheet sheet, int column, int count)
         {
             if (_startCell.Column < column && _endCell.Column > column)
             {
-                AddReferencesBetween(_startCell.Row, _endCell.Row, column, column);
+                AddReferencesBetween(_startCell.Row, _endCell.Row, column, column + count - 1);
                 _sourceCell.FlagAsDirty();
             }
         }
@@ -370,7 +369,7 @@ namespace Agora.Athena.References
         {
             if (_startCell.Row < row && _endCell.Row > row)
             {
-                AddReferencesBetween(row, row, _startCell.Column, _endCell.Column);
+                AddReferencesBetween(row, row + count - 1, _startCell.Column, _endCell.Column);
                 _sourceCell.FlagAsDirty();
             }
         }

@@ -230,20 +230,7 @@ namespace Agora.Athena.Connections
             {
                 // A successful engine logoff also shuts down the session and marks it as
                 // disconnected, so the next Logon reconnects.
-                try
-                {
-                    if (_Engine.Fenteno.System.StartDone)
-                    {
-                        _fentenoError = "";
-                        _Engine.Fenteno.System.Shutdown(ref _fentenoError);
-                    }
-                    _connectionError = "";
-                    _Engine.System.SessionShutdown(ref _connectionError);
-                }
-                catch (Exception)
-                {
-                }
-                _connected = false;
+                Shutdown();
             }
             _loggedOnUser = "";
             _inUse = false;        
@@ -263,13 +250,17 @@ namespace Agora.Athena.Connections
             }
         }
 
-        /// <summary>
-        /// Shutdown errors are swallowed so that _connected is always cleared at the end.
-        /// </summary>
         public void Dispose()
         {
             this.InternalLogoff();
+            Shutdown();
+        }
 
+        /// <summary>
+        /// Shutdown errors are swallowed so that _connected is always cleared at the end.
+        /// </summary>
+        private void Shutdown()
+        {
 			try
 			{
 				if (_Engine.Fenteno.System.StartDone)

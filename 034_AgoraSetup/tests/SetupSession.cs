@@ -69,7 +69,8 @@ namespace Agora.Setup.Tests
             }), string.Join(" / ", S.Messages));
             // c:\temp: Mono's MONO_IOMAP writes c:\temp\serial.lic as c:/temp/serial.lic below the working
             // directory, but looks for it (File.Exists, File.Delete) under its name as it stands; a link under
-            // that name leads there.
+            // that name leads there. (File.Exists finds that file through the folder too, so whether a link
+            // stands is not asked: one that an aborted run left goes first.)
             string Temp = Path.Combine(Environment.CurrentDirectory, "c:", "temp");
             if (!Directory.Exists(Temp))
             {
@@ -77,7 +78,8 @@ namespace Agora.Setup.Tests
                 TempMade = Path.Combine(Environment.CurrentDirectory, "c:");
             }
             LicenceLink = Path.Combine(Environment.CurrentDirectory, @"c:\temp\serial.lic");
-            if (!File.Exists(LicenceLink)) symlink(Path.Combine(Temp, "serial.lic"), LicenceLink);
+            unlink(LicenceLink);
+            symlink(Path.Combine(Temp, "serial.lic"), LicenceLink);
             Answering = new Timer { Interval = 200 };
             Answering.Tick += delegate
             {

@@ -32,8 +32,14 @@ namespace Agora.Setup.Tests
             // The logon's user cache was read at the administrator's logon; a user's change is stamped to the
             // second, and the cache reads the users again when the stamp differs from the one it read.
             System.Threading.Thread.Sleep(1100);
+            var Reloaded = new System.Threading.ManualResetEvent(false);
+            Config.userListChanged += delegate { Reloaded.Set(); };
             S.Dismissing(() => { Config.addUser(Item, ref err); return 0; });
             Assert.AreEqual("", err, string.Join(" / ", S.Messages));
+            // addUser then reloads the setup's user list on a thread of its own, through this same engine
+            // (userListChanged when it is done): the session goes on once it is done, as the engine serves one
+            // caller at a time (the logons below would otherwise share its current user and readers).
+            Assert.IsTrue(S.Dismissing(() => { for (int i = 0; i < 600 && !Reloaded.WaitOne(100); i++) System.Windows.Forms.Application.DoEvents(); return Reloaded.WaitOne(0); }), "The setup's user list was not reloaded");
             // The administrator logs off (the setup's logoff would end the session too).
             string Message = "", Developer = "";
             Assert.IsTrue(S.Client.Users.Logoff("system", ref Message, ref Developer), Message);

@@ -195,6 +195,42 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		/// an instance of the type the file names, its detail, the console passed, the logon,
 		/// Initialise and the tree.
 		/// </summary>
+		/// <summary>Runs work with the Report Desk settings file of the user's application data holding xml, then puts
+		/// back what the file held.</summary>
+		protected static void WithSettings(string xml, Action work)
+		{
+			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
+			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
+			try
+			{
+				Directory.CreateDirectory(Path.GetDirectoryName(settings));
+				File.WriteAllText(settings, xml);
+				work();
+			}
+			finally
+			{
+				if (saved == null)
+					File.Delete(settings);
+				else
+					File.WriteAllText(settings, saved);
+			}
+		}
+
+		/// <summary>Runs work with the alert server started on a port of its own and named in the settings file
+		/// (WithSettings), then stops it.</summary>
+		protected static void WithAlertServer(Agora.AlertServer.AlertServer server, Action work)
+		{
+			server.Start("127.0.0.1", 0);
+			try
+			{
+				WithSettings("<Settings><RegSettings Name=\"Alert\"><Enabled>True</Enabled><Server>127.0.0.1</Server><Port>" + server.Port + "</Port></RegSettings></Settings>", work);
+			}
+			finally
+			{
+				server.Stop();
+			}
+		}
+
 		protected ReportDeskConsole LoadConsole()
 		{
 			if (Console != null)

@@ -239,13 +239,8 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		public void WeeklyAndMonthlyAlerts_AreFollowedAndListedInViewTasksAndMaintenance()
 		{
 			Agora.AlertServer.AlertServer server = new Agora.AlertServer.AlertServer(new Agora.AlertServer.TaskStore(null));
-			server.Start("127.0.0.1", 0);
-			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
-			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
-			try
+			WithAlertServer(server, () =>
 			{
-				Directory.CreateDirectory(Path.GetDirectoryName(settings));
-				File.WriteAllText(settings, "<Settings><RegSettings Name=\"Alert\"><Enabled>True</Enabled><Server>127.0.0.1</Server><Port>" + server.Port + "</Port></RegSettings></Settings>");
 				string title = "Quarterly Pack " + Guid.NewGuid().ToString("N").Substring(0, 6);
 				ReportDeskNode pack = new ReportDeskNode(Agora.ReportDesk.Documents.Word.WordDocumentHandler.CATEGORY, 0, 0, 0);
 				pack.Title = title;
@@ -285,26 +280,14 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 				Agora.ReportDesk.GUI.Console.Forms.frmAlertMaintenance.Instance.Hide();
 				Assert.AreEqual(2, listed.FindAll(t => t.StartsWith(title + " (")).Count, string.Join(" / ", listed));
 				AssertAllAnswered();
-			}
-			finally
-			{
-				if (saved == null)
-					File.Delete(settings);
-				else
-					File.WriteAllText(settings, saved);
-				server.Stop();
-			}
+			});
 		}
 
 		[Test]
 		public void PortalHelper_GivesThePortalLinkOfAFolderWithItems()
 		{
-			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
-			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
-			try
+			WithSettings("<Settings><RegSettings Name=\"@PORTAL\"><PortalEnabled>True</PortalEnabled><PortalLocation>http://127.0.0.1/portal/</PortalLocation></RegSettings></Settings>", () =>
 			{
-				Directory.CreateDirectory(Path.GetDirectoryName(settings));
-				File.WriteAllText(settings, "<Settings><RegSettings Name=\"@PORTAL\"><PortalEnabled>True</PortalEnabled><PortalLocation>http://127.0.0.1/portal/</PortalLocation></RegSettings></Settings>");
 				ReportDeskNode folder = AddFolder(0, "Portal " + Guid.NewGuid().ToString("N").Substring(0, 6));
 				AddFolder(folder.NodeID, "Week 1");
 				LoadConsole();
@@ -320,14 +303,7 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 
 				Assert.AreEqual("http://127.0.0.1/portal/?DisplayID=" + folder.NodeID, link, string.Join(" / ", Shown));
 				AssertAllAnswered();
-			}
-			finally
-			{
-				if (saved == null)
-					File.Delete(settings);
-				else
-					File.WriteAllText(settings, saved);
-			}
+			});
 		}
 
 		[Test]
@@ -398,13 +374,8 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		public void DailyAlertSchedule_HandsTheDocumentsTaskToTheAlertManager()
 		{
 			Agora.AlertServer.AlertServer server = new Agora.AlertServer.AlertServer(new Agora.AlertServer.TaskStore(null));
-			server.Start("127.0.0.1", 0);
-			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
-			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
-			try
+			WithAlertServer(server, () =>
 			{
-				Directory.CreateDirectory(Path.GetDirectoryName(settings));
-				File.WriteAllText(settings, "<Settings><RegSettings Name=\"Alert\"><Enabled>True</Enabled><Server>127.0.0.1</Server><Port>" + server.Port + "</Port></RegSettings></Settings>");
 				ReportDeskNode board = new ReportDeskNode(Agora.ReportDesk.Documents.Word.WordDocumentHandler.CATEGORY, 0, 0, 0);
 				board.Title = "Board Pack";
 				ReportDeskData.AddNode(board, Anna);
@@ -436,15 +407,7 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 				request.Add("Request Task Details", "" + task.TaskID);
 				Assert.AreEqual("ERROR", Agora.Common.Alert.Common.SendRequest(request), "task " + task.TaskID + " is " + task.Status);
 				AssertAllAnswered();
-			}
-			finally
-			{
-				if (saved == null)
-					File.Delete(settings);
-				else
-					File.WriteAllText(settings, saved);
-				server.Stop();
-			}
+			});
 		}
 	}
 }

@@ -1,6 +1,5 @@
 using System;
 using System.Data;
-using System.IO;
 using System.Windows.Forms;
 using Agora.ReportDesk.Common;
 using Agora.ReportDesk.Data;
@@ -17,13 +16,8 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 		{
 			Agora.AlertServer.TaskStore store = new Agora.AlertServer.TaskStore(null);
 			Agora.AlertServer.AlertServer server = new Agora.AlertServer.AlertServer(store);
-			server.Start("127.0.0.1", 0);
-			string settings = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "ReportDesk", "ReportDeskSettings.xml");
-			string saved = File.Exists(settings) ? File.ReadAllText(settings) : null;
-			try
+			WithAlertServer(server, () =>
 			{
-				Directory.CreateDirectory(Path.GetDirectoryName(settings));
-				File.WriteAllText(settings, "<Settings><RegSettings Name=\"Alert\"><Enabled>True</Enabled><Server>127.0.0.1</Server><Port>" + server.Port + "</Port></RegSettings></Settings>");
 				string title = "Board Minutes " + Guid.NewGuid().ToString("N").Substring(0, 6);
 				ReportDeskNode pack = new ReportDeskNode(Agora.ReportDesk.Documents.Word.WordDocumentHandler.CATEGORY, 0, 0, 0);
 				pack.Title = title;
@@ -60,15 +54,7 @@ namespace Agora.ReportDesk.GUI.Console.Tests
 
 				StringAssert.EndsWith(" 14:30", listed);
 				AssertAllAnswered();
-			}
-			finally
-			{
-				if (saved == null)
-					File.Delete(settings);
-				else
-					File.WriteAllText(settings, saved);
-				server.Stop();
-			}
+			});
 		}
 	}
 }

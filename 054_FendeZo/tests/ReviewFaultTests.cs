@@ -5,7 +5,7 @@ using NUnit.Framework;
 
 namespace FendeZo.Tests
 {
-	/// <summary>Cases for the faults of issue 59 in the COM tree.</summary>
+	/// <summary>Cases for the faults of issues 59 and 61 in the COM tree.</summary>
 	[TestFixture]
 	public class ReviewFaultTests
 	{
@@ -76,6 +76,32 @@ namespace FendeZo.Tests
 			Assert.That(root.Logout(), Is.True);
 
 			Assert.That(Sessions(connection, before), Is.EqualTo(before));
+		}
+
+		[Test]
+		public void HistoriesOfARolePermissionAndAManualUserAreFoundByIndexTimeAndVersion()
+		{
+			DateTime time = new DateTime(2024, 5, 6, 7, 8, 9);
+			string permission = "Permission " + Guid.NewGuid();
+			string permissionID = Guid.NewGuid().ToString().ToUpper();
+			string rolePermissionID = Guid.NewGuid().ToString().ToUpper();
+			RepositoryDatabase.Execute("INSERT INTO SsoPermission (ID, Name) VALUES (@p0, @p1)", permissionID, permission);
+			RepositoryDatabase.Execute("INSERT INTO SsoRolePermission (ID, IDPerm, IDRole) VALUES (@p0, @p1, @p2)",
+				rolePermissionID, permissionID, Guid.NewGuid().ToString().ToUpper());
+			RepositoryDatabase.Execute("INSERT INTO SsoRolePermissionHistory (HistoryID, ID, StampVersion, StampTime, StampActor) VALUES (@p0, @p0, 1, @p1, 'alice')",
+				rolePermissionID, time);
+			RepositoryDatabase.Execute("INSERT INTO SsoManualUserHistory (HistoryID, ID, StampVersion, StampTime, StampActor) VALUES (@p0, @p0, 1, @p1, 'alice')",
+				RepositoryDatabase.UserID, time);
+
+			Root root = RepositoryDatabase.SignOn();
+			SsoRolePermissionHistories history = root.SsoManagement.Permissions.ItemByName(permission).SsoRolePermissions.ItemByGuid(rolePermissionID).History;
+			Assert.That(history.Item(0).StampVersion, Is.EqualTo(1));
+			Assert.That(history.ItemByTime(time).StampVersion, Is.EqualTo(1));
+			Assert.That(history.GetHistoryByVersion(1).StampTime, Is.EqualTo(time));
+			SsoManualUserHistories userHistory = root.SsoManagement.ManualUsers.ItemByName(RepositoryDatabase.User).History;
+			Assert.That(userHistory.Item(0).StampVersion, Is.EqualTo(1));
+			Assert.That(userHistory.ItemByTime(time).StampVersion, Is.EqualTo(1));
+			Assert.That(userHistory.GetHistoryByVersion(1).StampTime, Is.EqualTo(time));
 		}
 
 		/// <summary>

@@ -111,7 +111,7 @@ namespace FendeZo
 			int curr = -1;
 			SsoManualUserHistory obj = null;
 			
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				curr++;
 				obj = current;
 				if (curr == index) return obj;
@@ -139,7 +139,7 @@ namespace FendeZo
 		SsoManualUserHistory TimeStamp(DateTime TimeStamp) {
 			SsoManualUserHistory obj = null;
 			// StampTime must equal the argument exactly, including fractional seconds, to match.
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				obj = current;
 				if (obj != null) {
 					if (obj.StampTime.Equals(TimeStamp)) return obj;
@@ -154,7 +154,7 @@ namespace FendeZo
 		[DispId(50012), Description("Returns a SsoManualUserHistory by version. Returns null if no SsoManualUserHistory with the given version was found.")]
 		public SsoManualUserHistory GetHistoryByVersion(int Version) {
 			SsoManualUserHistory obj = null;
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				obj = current;
 				if (obj.StampVersion == Version) return obj;
 			}

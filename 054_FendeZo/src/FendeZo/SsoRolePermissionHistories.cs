@@ -101,7 +101,7 @@ namespace FendeZo
             // is not sorted by version. Out-of-range or negative indexes return null.
             Int32 count = -1;
             SsoRolePermissionHistory ActObj = null;
-            foreach (SsoRolePermissionHistory Member in this)
+            foreach (SsoRolePermissionHistory Member in m_diction.Values)
             {
                 count++;
                 ActObj = Member;
@@ -114,8 +114,8 @@ namespace FendeZo
             
         }
         /// <summary>
-        /// This is a private, non-interface GetEnumerator, and foreach inside this class binds to
-        /// it. It unwraps DictionaryEntry values so the loops receive members directly.
+        /// This is a private, non-interface GetEnumerator; foreach binds only to a public one, so
+        /// the loops of this class walk m_diction.Values. It unwraps DictionaryEntry values.
         /// </summary>
         private SsoRolePermissionHistoriesEnumerator GetEnumerator()
         {
@@ -129,7 +129,7 @@ namespace FendeZo
         private SsoRolePermissionHistory TimeStamp(DateTime TimeStamp)
         {
             SsoRolePermissionHistory Child = null;
-            foreach (SsoRolePermissionHistory Member in this)
+            foreach (SsoRolePermissionHistory Member in m_diction.Values)
             {
                 Child = Member;
                 if (Child != null)
@@ -148,7 +148,7 @@ namespace FendeZo
         public SsoRolePermissionHistory GetHistoryByVersion(Int32 Version)
         {
             SsoRolePermissionHistory Child = null;
-            foreach (SsoRolePermissionHistory Member in this)
+            foreach (SsoRolePermissionHistory Member in m_diction.Values)
             {
                 Child = Member;
                 if (Child.StampVersion == Version)

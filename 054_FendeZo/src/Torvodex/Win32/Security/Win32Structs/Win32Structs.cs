@@ -20,7 +20,7 @@ namespace Torvodex.Win32.Security.Win32Structs
         #region IDisposable Members
 
         /// <summary>
-        /// Calls Release on the SID pointer, which treats it as a COM interface pointer; the struct
+        /// Frees the SID memory the pointer refers to with FreeHGlobal; the struct
         /// copies by value, so every copy holds the same pointer and only one copy may be disposed.
         /// </summary>
         public void Dispose()
@@ -39,7 +39,7 @@ namespace Torvodex.Win32.Security.Win32Structs
         {
             if (disposing)
             {
-                Marshal.Release(this.Sid);
+                Marshal.FreeHGlobal(this.Sid);
             }
         }
 
@@ -72,7 +72,7 @@ namespace Torvodex.Win32.Security.Win32Structs
         {
             if (disposing)
             {
-                Marshal.Release(Owner);
+                Marshal.FreeHGlobal(Owner);
             }
         }
 
@@ -104,7 +104,7 @@ namespace Torvodex.Win32.Security.Win32Structs
         {
             if (disposing)
             {
-                Marshal.Release(PrimaryGroup);
+                Marshal.FreeHGlobal(PrimaryGroup);
             }
         }
 

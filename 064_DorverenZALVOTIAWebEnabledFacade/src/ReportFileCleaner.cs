@@ -227,8 +227,8 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
            
 
             s_log.Warn("Can't find directory \"{0}\"", ReportFileCleanJobConfig.ContainingDir);
-            // This is thrown on a timer thread with no caller to catch it.
-            throw new ReportFileContaningDirNotFoundException(ReportFileCleanJobConfig.ContainingDir);
+            // This is only logged, since a timer thread has no caller to catch it.
+            s_log.Warn(new ReportFileContaningDirNotFoundException(ReportFileCleanJobConfig.ContainingDir));
         }
     }
 }

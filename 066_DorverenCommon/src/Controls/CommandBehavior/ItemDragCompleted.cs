@@ -32,7 +32,7 @@ namespace Dorveren.Common.Controls.CommandBehavior
         public static readonly DependencyProperty CommandProperty =
             DependencyProperty.RegisterAttached("Command",
                 typeof(ICommand),
-                typeof(ItemDragCompletedBehavior),
+                typeof(ItemDragCompleted),
                 new PropertyMetadata(OnSetCommandCallback));
 
         // OnSetCommandCallback is invoked when the value of the Command property changes

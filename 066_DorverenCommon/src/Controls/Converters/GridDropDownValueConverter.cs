@@ -34,7 +34,7 @@ namespace Dorveren.Common.Controls.Converters
                 {
                     PropertyInfo propColumns = item.GetType().GetProperty(key);
 
-                    if (propColumns != null && propColumns.GetValue(item, null).Equals(cellValue))
+                    if (propColumns != null && object.Equals(propColumns.GetValue(item, null), cellValue))
                     {
                         PropertyInfo propDropDownValues = item.GetType().GetProperty(memberPath);
                         value = propDropDownValues.GetValue(item, null);

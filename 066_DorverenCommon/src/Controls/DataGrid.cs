@@ -96,6 +96,9 @@ namespace Dorveren.Common.Controls {
             if (filterControl.ColumnType == DataGridColumnTypes.CheckBoxColumn && !string.IsNullOrWhiteSpace(filterControl.FilterColumn)) {
                 // Get the property for the column in the current row
                 PropertyInfo propertyInfo = row.GetType().GetProperty(filterControl.FilterColumn);
+                if (propertyInfo == null) {
+                    return true;
+                }
                 object obj = propertyInfo.GetValue(row, null);
                 if (obj == null) {
                     // A null cell counts as unchecked, matching the "= null" branch of the

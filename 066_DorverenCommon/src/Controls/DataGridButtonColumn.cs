@@ -16,6 +16,7 @@ namespace Dorveren.Common.Controls
 
         public Binding Command { get; set; }
         private StandardButton Button { get; set; }
+        private bool? buttonsReadOnly;
         public Binding CommandParameter { get; set; }
 
         public static readonly DependencyProperty HorizontalContentAlignmentProperty =
@@ -96,7 +97,11 @@ namespace Dorveren.Common.Controls
             }
 
             // Cell will handle read-only.
-            button.IsEnabled = !ActualIsReadOnly;
+            if (buttonsReadOnly == null)
+            {
+                buttonsReadOnly = ActualIsReadOnly;
+            }
+            button.IsEnabled = !buttonsReadOnly.Value;
 
             button.ClickMode = ClickMode.Press;
 

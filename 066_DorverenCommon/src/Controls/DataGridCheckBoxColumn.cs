@@ -143,6 +143,7 @@ namespace Dorveren.Common.Controls
         protected override object PrepareCellForEdit(FrameworkElement editingElement, RoutedEventArgs editingEventArgs)
         {
             CheckBox checkBox = editingElement as CheckBox;
+            bool? uneditedValue = checkBox.IsChecked;
 
             // An argument of another type makes the cast throw, and that is caught and treated as
             // "not this kind of event". Null arguments pass through both checks and reach the
@@ -178,7 +179,7 @@ namespace Dorveren.Common.Controls
                 //Any click or key press on the checkbox should toggle the value.
                 checkBox.IsChecked = checkBox.IsChecked == null ? null : !checkBox.IsChecked;
                 CancelCellEdit(checkBox, checkBox.IsChecked);
-                return checkBox.IsChecked;
+                return uneditedValue;
             }
 
             //Any key except Tab, Up and Down toggles the checkbox value.
@@ -191,7 +192,7 @@ namespace Dorveren.Common.Controls
 
             // This return value becomes the uneditedValue that the grid later passes to
             // CancelCellEdit.
-            return checkBox.IsChecked;
+            return uneditedValue;
         }
         #endregion
         #region Dependency Properties

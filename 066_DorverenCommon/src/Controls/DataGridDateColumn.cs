@@ -35,9 +35,9 @@ namespace Dorveren.Common.Controls
             DatePicker datePicker = editingElement as DatePicker;
             if(datePicker != null)
             {
-                // The unedited value goes through its string form and DateTime.Parse, so a null or
-                // unparsable value throws here.
-                datePicker.SelectedDate = DateTime.Parse(uneditedValue.ToString()) as DateTime?;
+                // The unedited value goes through its string form and DateTime.Parse; a null value
+                // clears the date and an unparsable value throws here.
+                datePicker.SelectedDate = uneditedValue == null ? null : DateTime.Parse(uneditedValue.ToString()) as DateTime?;
             }
         }
 
@@ -90,8 +90,8 @@ namespace Dorveren.Common.Controls
             if(datePicker != null)
             {
                 // This value becomes uneditedValue for CancelCellEdit; when no date is selected
-                // today's date is used, so cancelling an empty cell restores today.
-                if (datePicker.SelectedDate != null) return datePicker.SelectedDate.Value;
+                // null is used, so cancelling an empty cell leaves it empty.
+                return datePicker.SelectedDate;
             }
             return DateTime.Today;
 		}

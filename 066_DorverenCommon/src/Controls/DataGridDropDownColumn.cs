@@ -123,7 +123,7 @@ namespace Dorveren.Common.Controls
         /// <param name="uneditedValue">The value of the cell before edit.</param>
         protected override void CancelCellEdit(FrameworkElement editingElement, object uneditedValue)
         {
-            // uneditedValue is the Text returned by PrepareCellForEdit, written back here as
+            // uneditedValue is the SelectedValue returned by PrepareCellForEdit, written back here as
             // SelectedValue.
             var dropDown = editingElement as DropDownList;
             if (dropDown != null)
@@ -224,11 +224,11 @@ namespace Dorveren.Common.Controls
                     tempBinding = this.Binding;
                 }
                 
-                Binding bindingWithoutValidating = ValidationUtil.CloneBinding(Binding);
+                Binding bindingWithoutValidating = ValidationUtil.CloneBinding(tempBinding);
                 bindingWithoutValidating.ValidatesOnDataErrors = false;
                 bindingWithoutValidating.ValidatesOnExceptions = false;
                 bindingWithoutValidating.ValidatesOnNotifyDataErrors = false;
-                dropDown.SetBinding(DropDownList.SelectedValueProperty, tempBinding);
+                dropDown.SetBinding(DropDownList.SelectedValueProperty, bindingWithoutValidating);
             }
             else
             {
@@ -349,10 +349,10 @@ namespace Dorveren.Common.Controls
         /// <returns>A string representing the edited text.</returns>
         protected override object PrepareCellForEdit(FrameworkElement editingElement, RoutedEventArgs editingEventArgs)
         {
-            // editingElement is the DropDownList built by GenerateEditingElement. Its Text becomes
+            // editingElement is the DropDownList built by GenerateEditingElement. Its SelectedValue becomes
             // the uneditedValue given to CancelCellEdit.
             var dropDown = editingElement as DropDownList;
-            return dropDown.Text;
+            return dropDown.SelectedValue;
         }
         #endregion
     }

@@ -108,8 +108,6 @@ namespace Dorveren.Common.Controls
             // Click and the bound command fire when the mouse is pressed, not when it is released.
             hyperLink.ClickMode = ClickMode.Press;
 
-            IsReadOnly = true;
-
             if (this.ToolTip != null)
             {
                 ToolTipService.SetToolTip(hyperLink, this.ToolTip);

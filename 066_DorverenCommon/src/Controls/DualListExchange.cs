@@ -68,27 +68,27 @@ namespace Dorveren.Common.Controls
         /// <summary>
         /// Indicates whether the Filter will show on the Selected grid.
         /// </summary>
-        public readonly DependencyProperty SelectedShowFilterProperty = DependencyProperty.Register("SelectedShowFilter", typeof(bool), typeof(DualListExchange), new PropertyMetadata(null));
+        public static readonly DependencyProperty SelectedShowFilterProperty = DependencyProperty.Register("SelectedShowFilter", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
 
         /// <summary>
         /// Indicates whether the Filter will show on the Available grid.
         /// </summary>
-        public readonly DependencyProperty AvailableShowFilterProperty = DependencyProperty.Register("AvailableShowFilter", typeof(bool), typeof(DualListExchange), new PropertyMetadata(null));
+        public static readonly DependencyProperty AvailableShowFilterProperty = DependencyProperty.Register("AvailableShowFilter", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
         
         /// <summary>
         /// Indicates whether the grid LiveScrolling will be enabled on the Available grid.
         /// </summary>
-        public DependencyProperty AvailableLiveScrollingProperty = DependencyProperty.Register("LiveScrolling", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
+        public static DependencyProperty AvailableLiveScrollingProperty = DependencyProperty.Register("LiveScrolling", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
 
         /// <summary>
         /// Indicates whether the grid will have IsReadOnly=False on the Available grid.
         /// </summary>
-        public DependencyProperty AvailableIsEditableProperty = DependencyProperty.Register("AvailableIsEditable", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
+        public static DependencyProperty AvailableIsEditableProperty = DependencyProperty.Register("AvailableIsEditable", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
 
         /// <summary>
         /// Indicates whether the grid will have IsReadOnly=False on the Selected Grid.
         /// </summary>
-        public DependencyProperty SelectedIsEditableProperty = DependencyProperty.Register("SelectedIsEditable", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
+        public static DependencyProperty SelectedIsEditableProperty = DependencyProperty.Register("SelectedIsEditable", typeof(bool), typeof(DualListExchange), new PropertyMetadata(false));
 
         #endregion
 
@@ -755,8 +755,8 @@ namespace Dorveren.Common.Controls
                     }
 
                     // The move goes ahead only when it stays inside the list. A Down move needs
-                    // the last recorded index below Count - 1; an Up move needs the first recorded
-                    // index above 0.
+                    // the largest recorded index below Count - 1; an Up move needs the smallest
+                    // recorded index above 0.
                     if (CheckBoundaries(sender, indexArray))
                     {
 
@@ -910,7 +910,7 @@ namespace Dorveren.Common.Controls
 
             if (((ImageButton)sender).Name == "MoveDownButton")
             {
-                if (selectedIndexes[selectedIndexes.Length - 1] < SelectedItems.Count - 1)
+                if (selectedIndexes.Max() < SelectedItems.Count - 1)
                 {
                     rtnResult = true;
                 }
@@ -918,7 +918,7 @@ namespace Dorveren.Common.Controls
             }
             else if (((ImageButton)sender).Name == "MoveUpButton")
             {
-                if (selectedIndexes[0] > 0)
+                if (selectedIndexes.Min() > 0)
                 {
                     rtnResult = true;
                 }

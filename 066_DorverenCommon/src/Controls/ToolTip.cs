@@ -14,7 +14,7 @@ namespace Dorveren.Common.Controls
         /// <summary>Width of the tooltip</summary>
         private const int ToolTipWidth = 172;
 
-        public static readonly DependencyProperty IsErrorToolTipProperty = DependencyProperty.Register("IsErrorToolTip", typeof(bool), typeof(ToolTip), new PropertyMetadata(null));
+        public static readonly DependencyProperty IsErrorToolTipProperty = DependencyProperty.Register("IsErrorToolTip", typeof(bool), typeof(ToolTip), new PropertyMetadata(false));
         public static readonly DependencyProperty BorderColorProperty = DependencyProperty.Register("BorderColor", typeof(Brush), typeof(ToolTip), new PropertyMetadata(new SolidColorBrush(Colors.White)));
         /// <summary>
         /// The default comes from the lazy getter. Because standardBackgroundColor has no

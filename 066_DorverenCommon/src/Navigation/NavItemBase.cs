@@ -23,7 +23,7 @@ namespace Dorveren.Common.Navigation
         /// HasSubMenu is set whenever the item list is replaced or the template is applied, so the
         /// template can show or hide the submenu indicator.
         /// </summary>
-        public static readonly DependencyProperty HasSubMenuProperty = DependencyProperty.Register("HasSubMenu", typeof(bool), typeof(NavItemBase), new PropertyMetadata(null));
+        public static readonly DependencyProperty HasSubMenuProperty = DependencyProperty.Register("HasSubMenu", typeof(bool), typeof(NavItemBase), new PropertyMetadata(false));
 
         public static readonly DependencyProperty NavMenuItemsProperty = DependencyProperty.Register(
             "NavMenuItems",

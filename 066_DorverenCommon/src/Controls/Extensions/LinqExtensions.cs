@@ -49,6 +49,7 @@ namespace Dorveren.Common.Controls.Extensions
             else
             {
                 // sort according to all SortDescription objects
+                bool firstSort = true;
                 foreach (var sortDescription in sortDescriptors)
                 {
                     // PropertyName must be a public property of TEntity; otherwise sortProperty is
@@ -63,52 +64,52 @@ namespace Dorveren.Common.Controls.Extensions
                         Expression<Func<TEntity, bool?>> whereObject = DynamicExpression.ParseLambda<TEntity, bool?>(sortDescription.PropertyName);
                         if (sortDescription.Direction == ListSortDirection.Ascending)
                         {
-                            query = query.OrderBy<TEntity, bool?>(whereObject);
+                            query = firstSort ? query.OrderBy<TEntity, bool?>(whereObject) : query.ThenBy<TEntity, bool?>(whereObject);
                         }
                         if (sortDescription.Direction == ListSortDirection.Descending)
                         {
-                            query = query.OrderByDescending<TEntity, bool?>(whereObject);
+                            query = firstSort ? query.OrderByDescending<TEntity, bool?>(whereObject) : query.ThenByDescending<TEntity, bool?>(whereObject);
                         }
-                        return query;
+                        firstSort = false;
                     }
-                    else if (sortPropertyType.ToString().ToLower().Contains("int"))
+                    else if (sortPropertyType.ToString().ToLower().Contains("int") && !sortPropertyType.ToString().ToLower().Contains("int64") && !sortPropertyType.ToString().ToLower().Contains("uint32"))
                     {
                         Expression<Func<TEntity, int?>> whereObject = DynamicExpression.ParseLambda<TEntity, int?>(sortDescription.PropertyName);
                         if (sortDescription.Direction == ListSortDirection.Ascending)
                         {
-                            query = query.OrderBy<TEntity, int?>(whereObject);
+                            query = firstSort ? query.OrderBy<TEntity, int?>(whereObject) : query.ThenBy<TEntity, int?>(whereObject);
                         }
                         if (sortDescription.Direction == ListSortDirection.Descending)
                         {
-                            query = query.OrderByDescending<TEntity, int?>(whereObject);
+                            query = firstSort ? query.OrderByDescending<TEntity, int?>(whereObject) : query.ThenByDescending<TEntity, int?>(whereObject);
                         }
-                        return query;
+                        firstSort = false;
                     }
                     else if (sortPropertyType.ToString().ToLower().Contains("datetime"))
                     {
                         Expression<Func<TEntity, DateTime?>> whereObject = DynamicExpression.ParseLambda<TEntity, DateTime?>(sortDescription.PropertyName);
                         if (sortDescription.Direction == ListSortDirection.Ascending)
                         {
-                            query = query.OrderBy<TEntity, DateTime?>(whereObject);
+                            query = firstSort ? query.OrderBy<TEntity, DateTime?>(whereObject) : query.ThenBy<TEntity, DateTime?>(whereObject);
                         }
                         if (sortDescription.Direction == ListSortDirection.Descending)
                         {
-                            query = query.OrderByDescending<TEntity, DateTime?>(whereObject);
+                            query = firstSort ? query.OrderByDescending<TEntity, DateTime?>(whereObject) : query.ThenByDescending<TEntity, DateTime?>(whereObject);
                         }
-                        return query;
+                        firstSort = false;
                     }
                     else
                     {
                         Expression<Func<TEntity, object>> whereObject = DynamicExpression.ParseLambda<TEntity, object>(sortDescription.PropertyName);
                         if (sortDescription.Direction == ListSortDirection.Ascending)
                         {
-                            query = query.OrderBy<TEntity, object>(whereObject);
+                            query = firstSort ? query.OrderBy<TEntity, object>(whereObject) : query.ThenBy<TEntity, object>(whereObject);
                         }
                         if (sortDescription.Direction == ListSortDirection.Descending)
                         {
-                            query = query.OrderByDescending<TEntity, object>(whereObject);
+                            query = firstSort ? query.OrderByDescending<TEntity, object>(whereObject) : query.ThenByDescending<TEntity, object>(whereObject);
                         }
-                        return query;
+                        firstSort = false;
 
                     }
 

@@ -17,7 +17,7 @@ namespace Dorveren.Common.Controls
     {
         #region Fields
 
-        public readonly DependencyProperty ToolbarButtonsProperty = DependencyProperty.Register("ToolbarButtons", typeof(ObservableCollection<Control>), typeof(ModuleContainer), new PropertyMetadata(new ObservableCollection<Control>()));
+        public static readonly DependencyProperty ToolbarButtonsProperty = DependencyProperty.Register("ToolbarButtons", typeof(ObservableCollection<Control>), typeof(ModuleContainer), new PropertyMetadata(new ObservableCollection<Control>()));
         public static readonly DependencyProperty TitleProperty = DependencyProperty.Register("Title", typeof(string), typeof(ModuleContainer), new PropertyMetadata(string.Empty));
         public static readonly DependencyProperty RecordIDProperty = DependencyProperty.Register("RecordID", typeof(object), typeof(ModuleContainer), new PropertyMetadata(string.Empty));
         public static readonly DependencyProperty ModuleToolBarVisibilityProperty = DependencyProperty.Register("ModuleToolBarVisibility", typeof(Visibility), typeof(ModuleContainer), new PropertyMetadata(Visibility.Visible));
@@ -28,8 +28,8 @@ namespace Dorveren.Common.Controls
         public static readonly DependencyProperty CloseCommandProperty = DependencyProperty.Register("CloseCommand", typeof(Commanding.ActionCommand), typeof(ModuleContainer), null);
         public static readonly DependencyProperty CanCloseProperty = DependencyProperty.Register("CanClose", typeof(bool), typeof(ModuleContainer), new PropertyMetadata(true));
         /// <summary>
-        /// The default list is created once in the metadata, so every container that does not set
-        /// its own list shares it.
+        /// Each container is given its own list in the constructor, so containers do not share
+        /// messages.
         /// </summary>
         public static readonly DependencyProperty PageLevelMessageCollectionsProperty = DependencyProperty.Register("PageLevelMessageCollection", typeof(List<PageLevelMessage>), typeof(ModuleContainer), new PropertyMetadata(new List<PageLevelMessage>()));
         /// <summary>
@@ -48,6 +48,8 @@ namespace Dorveren.Common.Controls
         public ModuleContainer()
         {
             this.DefaultStyleKey = typeof(ModuleContainer);
+            this.ToolbarButtons = new ObservableCollection<Control>();
+            this.PageLevelMessageCollection = new List<PageLevelMessage>();
             // Subscribes to the collection present at construction. If ToolbarButtons is replaced
             // with another collection, that collection is not observed.
             ToolbarButtons.CollectionChanged += new System.Collections.Specialized.NotifyCollectionChangedEventHandler(ToolbarButtons_CollectionChanged);

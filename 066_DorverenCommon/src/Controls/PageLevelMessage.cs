@@ -40,11 +40,10 @@ namespace Dorveren.Common.Controls
         }
 
         /// <summary>
-        /// Registered as an instance field, not static, so Register runs once per control. The
-        /// default collection in the metadata is one shared instance, so every control that never
-        /// assigns its own list adds to and clears the same collection.
+        /// Registered as a static field, so Register runs once for the type. Each control is
+        /// given its own collection in the constructor, so controls do not share messages.
         /// </summary>
-        public readonly DependencyProperty PageLevelMessageItemsProperty =
+        public static readonly DependencyProperty PageLevelMessageItemsProperty =
             DependencyProperty.Register("PageLevelMessageItems", typeof(PageLevelMessageCollection), typeof(PageLevelMessage), new PropertyMetadata(new PageLevelMessageCollection()));
 
         /// <summary>
@@ -54,6 +53,7 @@ namespace Dorveren.Common.Controls
         public PageLevelMessage(MessageType msgType)
         {
             this.msgType = msgType;
+            this.PageLevelMessageItems = new PageLevelMessageCollection();
             // Starts fully transparent so nothing shows until StartSlideAnimation raises Opacity
             // to 1.
             this.Opacity = 0;
@@ -193,8 +193,7 @@ namespace Dorveren.Common.Controls
             // clicked and the timer also fires, the removal logic runs more than once.
             fadeAway.Completed += (sender, args) =>
             {
-                // Clearing the items also empties the shared default collection, if that is the
-                // one in use.
+                // Clearing the items empties this control's collection.
                 this.PageLevelMessageItems.Clear();
                 // This is an important step.  In order to use the PageLevelMessage control internally, we need to remove the visual element when the animation has complete.
                 this.parentStackPanel.Children.Remove(this);

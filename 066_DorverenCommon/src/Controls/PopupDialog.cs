@@ -56,10 +56,10 @@ namespace Dorveren.Common.Controls
         private Grid contentRoot;
 
         /// <summary>
-        /// The null default metadata does not fit the DialogButtons value type, so callers should
-        /// set DialogButtons explicitly.
+        /// Defaults to DialogButtons.OK, the enum's first value, so an OK button is shown until a
+        /// caller sets DialogButtons.
         /// </summary>
-        public static readonly DependencyProperty DialogButtonsProperty = DependencyProperty.Register("DialogButtons", typeof(DialogButtons), typeof(PopupDialog), new PropertyMetadata(null));
+        public static readonly DependencyProperty DialogButtonsProperty = DependencyProperty.Register("DialogButtons", typeof(DialogButtons), typeof(PopupDialog), new PropertyMetadata(DialogButtons.OK));
         /// <summary>
         /// Defaults to true, so every standard button closes the dialog unless a caller turns this
         /// off to keep it open after a click.

@@ -16,9 +16,9 @@ namespace Dorveren.Common.Controls
 
         private Border toolbarBorder;
         
-        public readonly DependencyProperty ToolbarButtonsProperty = DependencyProperty.Register("ToolbarButtons", typeof(ObservableCollection<Control>), typeof(StandardToolbar), new PropertyMetadata(new ObservableCollection<Control>(), new PropertyChangedCallback(OnToolbarButtonsChanged)));
+        public static readonly DependencyProperty ToolbarButtonsProperty = DependencyProperty.Register("ToolbarButtons", typeof(ObservableCollection<Control>), typeof(StandardToolbar), new PropertyMetadata(new ObservableCollection<Control>(), new PropertyChangedCallback(OnToolbarButtonsChanged)));
 
-        public readonly DependencyProperty ToolbarColorProperty = DependencyProperty.Register("ToolbarColor", typeof(ColorThemes), typeof(StandardToolbar), new PropertyMetadata(ColorThemes.Blue, new PropertyChangedCallback(OnToolBarColorChanged)));
+        public static readonly DependencyProperty ToolbarColorProperty = DependencyProperty.Register("ToolbarColor", typeof(ColorThemes), typeof(StandardToolbar), new PropertyMetadata(ColorThemes.Blue, new PropertyChangedCallback(OnToolBarColorChanged)));
         
         public StandardToolbar()
         {
@@ -29,6 +29,7 @@ namespace Dorveren.Common.Controls
 
             // Hooks only the collection present now. A replaced collection is relaid out by
             // OnToolbarButtonsChanged, but its later changes aren't observed.
+            this.ToolbarButtons = new ObservableCollection<Control>();
             this.ToolbarButtons.CollectionChanged += new System.Collections.Specialized.NotifyCollectionChangedEventHandler(ToolbarButtons_CollectionChanged);
         }
 
@@ -54,8 +55,8 @@ namespace Dorveren.Common.Controls
         /// <value>The toolbar buttons.</value>
         public ObservableCollection<Control> ToolbarButtons
         {
-            get { return this.GetValue(this.ToolbarButtonsProperty) as ObservableCollection<Control>; }
-            set { this.SetValue(this.ToolbarButtonsProperty, value); }
+            get { return this.GetValue(ToolbarButtonsProperty) as ObservableCollection<Control>; }
+            set { this.SetValue(ToolbarButtonsProperty, value); }
         }
 
         private static void OnToolbarButtonsChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
@@ -70,8 +71,8 @@ namespace Dorveren.Common.Controls
         /// <value>The toolbar color theme.</value>
         public ColorThemes ToolbarColor
         {
-            get { return (ColorThemes)GetValue(this.ToolbarColorProperty); }
-            set { this.SetValue(this.ToolbarColorProperty, value); }
+            get { return (ColorThemes)GetValue(ToolbarColorProperty); }
+            set { this.SetValue(ToolbarColorProperty, value); }
         }
 
         /// <summary>

@@ -193,6 +193,12 @@ namespace Dorveren.Common.Controls
         {
             StatusIndicatorDialog busy = (StatusIndicatorDialog)sender;
 
+            // Before the template is applied there are no parts to update; OnApplyTemplate copies Value later.
+            if (busy.loadingMessageTextBox == null || busy.progressBar == null)
+            {
+                return;
+            }
+
             if (busy.LoadingMessage != null)
             {
                 if (busy.IsIndeterminate == true)
@@ -213,7 +219,7 @@ namespace Dorveren.Common.Controls
                 }
                 else
                 {
-                    busy.loadingMessageTextBox.Text = string.Format(busy.LoadingMessage, e.NewValue.ToString());
+                    busy.loadingMessageTextBox.Text = string.Empty;
                     busy.progressBar.Value = (double)e.NewValue;
                 }      
             }

@@ -89,7 +89,7 @@ namespace Dorveren.Common.Controls
         /// <summary>
         /// Icon property
         /// </summary>
-        public readonly DependencyProperty IconProperty = DependencyProperty.Register(
+        public static readonly DependencyProperty IconProperty = DependencyProperty.Register(
             "Icon", typeof(TreeViewItemIconEnum), typeof(TreeViewItem), new PropertyMetadata(OnIconPropertyChanged));
 
         /// <summary>
@@ -259,15 +259,14 @@ namespace Dorveren.Common.Controls
         {
             get
             {
-                // IconProperty is an instance field, so each item registers its own property.
-                // Registering the name "Icon" a second time for the same owner type may fail once
-                // more than one item is created.
-                return (TreeViewItemIconEnum)this.GetValue(this.IconProperty);
+                // IconProperty is a static field, so the name "Icon" is registered once for this
+                // owner type and shared by every item.
+                return (TreeViewItemIconEnum)this.GetValue(IconProperty);
             }
 
             set
             {                
-                this.SetValue(this.IconProperty, value);
+                this.SetValue(IconProperty, value);
             }
         }
 

@@ -77,14 +77,13 @@ namespace Dorveren.Common.Interactivity
         }
 
         /// <summary>
-        /// DialogResult is read with .Value, so a dialog that closes with a null result throws
-        /// here.
+        /// A dialog that closes with a null DialogResult passes false as the result.
         /// </summary>
         private void DialogHandler(object sender, EventArgs e)
         {
             DialogBox dialog = (DialogBox)sender;
 
-            this.CallMethod(dialog.DialogResult.Value, dialog.WasCanceled);
+            this.CallMethod(dialog.DialogResult.GetValueOrDefault(), dialog.WasCanceled);
         }
 
         private void CallMethod(bool result, bool wasCanceled)

@@ -39,7 +39,7 @@ namespace Dorveren.Common.Navigation
             // in turn closes that item's own submenu.
             set
             {
-                if (this.selectedNavItem != null)
+                if (this.selectedNavItem != null && this.selectedNavItem != value)
                 {
                     this.selectedNavItem.IsChecked = false;
                 }

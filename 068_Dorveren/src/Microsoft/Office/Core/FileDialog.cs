@@ -13,6 +13,8 @@ namespace Microsoft.Office.Core {
     [TypeIdentifier()]
     public interface FileDialog : Microsoft.Office.Core._IMsoDispObj {
         
+        void _VtblGap1_6();
+        
         string Title {
             [DispId(1610809348)]
             [return: MarshalAs(UnmanagedType.BStr)]
@@ -23,6 +25,8 @@ namespace Microsoft.Office.Core {
             [param: MarshalAs(UnmanagedType.BStr)]
             set;
         }
+        
+        void _VtblGap2_6();
         
         string InitialFileName {
             [DispId(1610809356)]
@@ -35,8 +39,11 @@ namespace Microsoft.Office.Core {
             set;
         }
         
+        void _VtblGap3_3();
+        
         /// <summary>
-        /// Dispatch ids, not member order, pick the call; changing one calls a different member.
+        /// Calls bind by vtable slot: the gap methods stand for the members not declared here,
+        /// the base interface's Application and Creator first.
         /// </summary>
         [DispId(1610809361)]
         int Show();

@@ -98,9 +98,12 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Recalculate {
 			String remoteUrl = remote + "." + suffix;
 			try {
 				System.Security.Principal.WindowsImpersonationContext context = ((System.Security.Principal.WindowsIdentity) User.Identity).Impersonate();
-				PublishHelper publisher = new PublishHelper();
-				publisher.Publish(remoteUrl, localUrl, option);
-				context.Undo();
+				try {
+					PublishHelper publisher = new PublishHelper();
+					publisher.Publish(remoteUrl, localUrl, option);
+				} finally {
+					context.Undo();
+				}
 			} catch (Exception ex) {
 				s_log.Error("Failed to publish file: [localFile=" + localUrl + ",remoteUrl=" + remoteUrl + ",publishOption=" + option.ToString() + "]", ex);
 			}

@@ -7,7 +7,6 @@ namespace Dorveren.ZALVOTIA.Web {
 	public class PageBase : Page {
 
 		private static readonly string DEFAULT_CULTURE = "en-US";
-		private static readonly string CULTURE_FORMAT = "{0}-{1}";
 
 		protected override void InitializeCulture() {
 			base.InitializeCulture();
@@ -22,7 +21,7 @@ namespace Dorveren.ZALVOTIA.Web {
 			}
 
 			if (culture.Length < 3) {
-				culture = string.Format(CULTURE_FORMAT, culture, culture.ToUpper());
+				culture = CultureInfo.CreateSpecificCulture(culture).Name;
 			}
 
 			Thread.CurrentThread.CurrentCulture = CultureInfo.CreateSpecificCulture(culture);

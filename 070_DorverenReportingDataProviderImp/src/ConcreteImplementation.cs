@@ -247,12 +247,12 @@ namespace Dorveren.Reporting.DataProvider.Implementation
             }
             else
             {
-                // Only the direct sub collections of this level are searched, through their
-                // indexer. The search goes one level down, not deeper. The first match in
-                // parameter order is returned.
+                // The sub collections of this level are searched recursively, so deeper levels
+                // are reached too. The first match in parameter order is returned.
                 foreach (var param in this)
                 {
-                    parameter = param.Parameters[uniqueName];
+                    var subParameters = param.Parameters as ExportServiceParameters;
+                    parameter = subParameters != null ? subParameters.FindParameter(uniqueName) : param.Parameters[uniqueName];
                     if (parameter != null)
                     {
                         return parameter;

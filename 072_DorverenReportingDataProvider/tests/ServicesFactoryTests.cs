@@ -49,6 +49,8 @@ namespace Dorveren.Reporting.DataProvider.Tests
       <parameter name='Market' type='TEXT' condition='EQUAL' column='Country' source='SHORTCUT_RESOLVER'>
         <shortcut name='Home' description='Home market' value='DE'/>
       </parameter>
+      <parameter name='Region' type='TEXT' condition='EQUAL' column='Country' cascadingParent='Country'/>
+      <parameter name='City' type='TEXT' condition='EQUAL' column='Country' cascadingParent='Region'/>
       <row Customer='Adler' Country='DE'/>
       <row Customer='Dupont' Country='FR'/>
       <row Customer='Ernst' Country='AT'/>
@@ -295,6 +297,15 @@ namespace Dorveren.Reporting.DataProvider.Tests
                 while (reader.Read()) customers.Add(reader.GetString(0));
             }
             Assert.That(customers, Is.EqualTo(new[] { "Adler" }));
+        }
+
+        [Test]
+        public void CascadingParameterTwoLevelsDownIsFound()
+        {
+            // City cascades from Region, which cascades from Country
+            IExportServiceParameter city = Connect().FindService("Customers").FindParameter("City");
+            Assert.That(city, Is.Not.Null);
+            Assert.That(city.UniqueName, Is.EqualTo("City"));
         }
     }
 }

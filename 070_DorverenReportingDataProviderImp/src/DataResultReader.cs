@@ -338,8 +338,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		public override Type GetFieldType(int ordinal)
 		{
 			if (ordinal < 0 || ordinal >= colums.Count) throw new InvalidOperationException("Reader: Invalid column.");
-			// The types list is shorter than the columns list if some columns were unknown to the
-			// service, so a later ordinal can be out of range.
+			// The types list holds one type per column, object for a column unknown to the service.
 			return types[ordinal];
 		}
 
@@ -351,7 +350,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		public override string GetDataTypeName(int ordinal)
 		{
 			if (ordinal < 0 || ordinal >= colums.Count) throw new InvalidOperationException("Reader: Invalid column.");
-			return types[ordinal].ToString();
+			return GetFieldType(ordinal).ToString();
 		}
 		
 		/// <summary>

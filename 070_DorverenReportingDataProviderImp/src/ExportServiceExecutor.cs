@@ -665,11 +665,12 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			IOutputColumn column;
 			foreach (string columnName in options.outputColumns)
 			{
-				// Names that the service does not know are skipped, so the types list can be
-				// shorter than the output column list.
+				// A name that the service does not know is typed as object, so the list keeps one
+				// type per output column.
 				column = service.Columns[columnName];
 				if (column == null)
 				{
+					types.Add(typeof(object));
 					continue;
 				}
 				switch (column.Type)

@@ -146,6 +146,19 @@ namespace Dorveren.Reporting.DataProvider.Tests
         }
 
         [Test]
+        public void ColumnTypesStayWithTheirColumnsWhenAnOutputColumnIsNamedInAnotherCase()
+        {
+            IExportServiceExecutor executor = Connect().FindService("Orders").GetExecutor();
+            executor.AddOutputColumn("customer");
+            executor.AddOutputColumn("Amount");
+            executor.SetParameterValue("Country", "DE");
+            using (DbDataReader reader = executor.Execute())
+            {
+                Assert.That(reader.GetFieldType(1), Is.EqualTo(typeof(decimal)));
+            }
+        }
+
+        [Test]
         public void InitializeChecksJavaRuntimeProviderFoldersAndHeapSizes()
         {
             FactoryParameters noJre = new FactoryParameters(ProviderVersion.V120, Path.Combine(root, "nojre"), providerRoot);

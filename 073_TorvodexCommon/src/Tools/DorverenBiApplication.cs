@@ -63,7 +63,7 @@ namespace Torvodex.Common.Tools
 
         public override int GetHashCode()
         {
-            return this.ToString().GetHashCode();
+            return Id.GetHashCode();
         }
 
         public static bool operator ==(DorverenBiApplication a, DorverenBiApplication b)

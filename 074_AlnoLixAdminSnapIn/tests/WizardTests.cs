@@ -80,6 +80,23 @@ namespace AlnoLix.Admin.SnapIn.Tests
 		}
 
 		[Test]
+		public void ANewDatabaseOnAnotherHostTakesTheScript()
+		{
+			using (Form host = new Form())
+			{
+				host.Show();
+				WizardResult result = new WizardResult
+				{
+					ISQLAdmin = new SqlServer { Host = "other-" + Dns.GetHostName() },
+					DatabaseNew = true,
+					SQLFileType = SQLFileType.MDF
+				};
+				IWizardPage page = Show(new SqlSelectDatabaseFilePage(), host, result);
+				Assert.That(page.Result.SQLFileType, Is.EqualTo(SQLFileType.Script));
+			}
+		}
+
+		[Test]
 		public void TheOracleOptionsPageStaysWhenTheServerCannotBeReached()
 		{
 			using (Form host = new Form())

@@ -126,14 +126,17 @@ namespace AlnoLix.Admin.SnapIn.CosCreationWizard
       }
       else
       {
-        // Any stored type other than Script restores the full-database option.
+        // Any stored type other than Script restores the full-database option when it is enabled.
         switch (m_Result.SQLFileType)
         {
           case SQLFileType.Script:
             rdoCreateEmptyDatabase.Checked = true;
             break;
           default:
-            rdoCreateFullDatabase.Checked = true;
+            if (rdoCreateFullDatabase.Enabled)
+            {
+              rdoCreateFullDatabase.Checked = true;
+            }
             break;
         }
       }

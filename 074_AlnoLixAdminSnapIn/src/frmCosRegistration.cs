@@ -33,7 +33,9 @@ namespace AlnoLix.Admin.SnapIn
             // InitializeControls and Localize read m_repoConnection.CommonObjectStore.
             Initialize(formModeEnum, null);
 
-            if (configuration != null)
+            // In simple mode there is no access level combo: SaveForm takes the machine
+            // configuration.
+            if (configuration != null && m_AccessLevelComboBox != null)
             {
                 // Locks the access level, so SaveForm adds the new registration to this
                 // configuration.
@@ -320,7 +322,7 @@ namespace AlnoLix.Admin.SnapIn
                         IRepositoryRegistration registration = m_repoConnection.CommonObjectStore;
 
                         // we need a separate security database for the login control
-                        COSLoginControlProviders initProviders = Tree.Root.GetCOSLoginControlProviders(ctlPrimaryDataLink.ConnectionStringWithoutProvider, registration.Database.Type);
+                        COSLoginControlProviders initProviders = Tree.Root.GetCOSLoginControlProviders(ctlPrimaryDataLink.ConnectionStringWithoutProvider, GetPrimaryDatabaseType());
 
                         // init the login control
                         this.m_ctlLogin.InitializeProviders(
@@ -658,7 +660,9 @@ namespace AlnoLix.Admin.SnapIn
                     {
                         // SelectedConfiguration comes from the access level combo. In Create mode
                         // that is the machine configuration, unless the constructor passed one in.
-                        var configuration = m_AccessLevelComboBox.SelectedConfiguration;
+                        var configuration = m_AccessLevelComboBox != null
+                                                ? m_AccessLevelComboBox.SelectedConfiguration
+                                                : DWCoreConfiguration.Singleton.MachineConfiguration;
                         // The object from GetTestCos is itself added to the configuration, so it
                         // is more than a throwaway test copy.
                         configuration.Registrations.Add(testCos);
@@ -691,9 +695,14 @@ namespace AlnoLix.Admin.SnapIn
                                         m_repoConnection.SsoProviderID = m_ctlLogin.SelectedSsoProvider.ProviderType;
                                         m_repoConnection.UserName = m_ctlLogin.UserName;
                                         m_repoConnection.Password = m_ctlLogin.Password;
+                                        blnCredentialsChanged = true;
                                     }
                                 }
                             }
+                        }
+                        else
+                        {
+                            blnCredentialsChanged = true;
                         }
                     }
                     // disconnected

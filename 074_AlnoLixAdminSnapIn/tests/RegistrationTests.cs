@@ -58,6 +58,45 @@ namespace AlnoLix.Admin.SnapIn.Tests
 		}
 
 		[Test]
+		public void ARegistrationIsSavedInSimpleModeAndModifiedWhileConnected()
+		{
+			IRepositoryConfiguration machine = DWCoreConfiguration.Singleton.MachineConfiguration;
+			string name = "Repo" + Guid.NewGuid().ToString("N").Substring(0, 8);
+			RepositoryConnection connection;
+			SnapinEnvironment.Singleton.SimpleMode = true;
+			try
+			{
+				using (frmCosRegistration form = OpenForm(machine, name, SnapInSetup.ConnectionString, SnapInSetup.Password))
+				using (Timer dismiss = SnapInSetup.DismissDialogs(form))
+				{
+					SnapInSetup.Find<Button>(form, "btnOK").PerformClick();
+					dismiss.Stop();
+					Assert.That(form.DialogResult, Is.EqualTo(DialogResult.OK));
+					connection = form.RepositoryConnection;
+				}
+			}
+			finally
+			{
+				SnapinEnvironment.Singleton.SimpleMode = false;
+			}
+
+			using (frmCosRegistration form = new frmCosRegistration(FormMode.Modify, connection))
+			using (Timer dismiss = SnapInSetup.DismissDialogs(form))
+			{
+				form.Show();
+				Application.DoEvents();
+				// the password is not saved: the user types it again, unchanged
+				SnapInSetup.Find<COSLoginControl>(form).Password = SnapInSetup.Password;
+				SnapInSetup.Find<TextBox>(form, "txtDescription").Text = "modified";
+				SnapInSetup.Find<Button>(form, "btnOK").PerformClick();
+				dismiss.Stop();
+				Assert.That(form.DialogResult, Is.EqualTo(DialogResult.OK));
+			}
+			DWCoreConfiguration.Singleton.Refresh();
+			Assert.That(DWCoreConfiguration.Singleton.MachineConfiguration.Registrations[name].Description, Is.EqualTo("modified"));
+		}
+
+		[Test]
 		public void AnEmptyOrTakenNameIsNotSaved()
 		{
 			IRepositoryConfiguration machine = DWCoreConfiguration.Singleton.MachineConfiguration;

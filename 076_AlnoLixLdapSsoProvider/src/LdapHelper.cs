@@ -155,11 +155,20 @@ namespace AlnoLix.LdapSsoProvider
          }
          else
          {
-            filter = "(&(" + queryName + "(" + attributes.Name + "=" + escapedName + ")))";
+            filter = "(&(" + queryName + ")(" + attributes.Name + "=" + escapedName + "))";
          }
 		 
          Log.Singleton.WriteDebug(LogId.InformationalFunction, "{0}.GetNameFilter: <filter:{1}>", typeof(LdapHelper).FullName, filter);
          return filter;
+      }
+
+      /// <summary>
+      /// The all-members query as a part of a filter: a query that is not wrapped in parentheses
+      /// gets them, as in GetNameFilter.
+      /// </summary>
+      static string WrapQuery(string query)
+      {
+         return query.StartsWith("(") && query.EndsWith(")") ? query : "(" + query + ")";
       }
 
       /// <summary>
@@ -397,7 +406,7 @@ namespace AlnoLix.LdapSsoProvider
          }
          else
          {
-            filter = "(&(" + queryName + "(" + attributes.Id + "=" + escapedIdentifier + ")))";
+            filter = "(&(" + queryName + ")(" + attributes.Id + "=" + escapedIdentifier + "))";
          }
 
          Log.Singleton.WriteDebug(LogId.InformationalFunction, "{0}.GetGroupIdFilter: <filter:{1}>", typeof(LdapHelper).FullName, filter);
@@ -430,7 +439,8 @@ namespace AlnoLix.LdapSsoProvider
             }
 
             var filter = GetUserIdFilter(user.Identifier);
-            var result = GetSearchResultCollection(filter, UserAttributes);
+            using (var result = GetSearchResultCollection(filter, UserAttributes))
+            {
 
             if (result.Count > 1)
             {
@@ -465,10 +475,10 @@ namespace AlnoLix.LdapSsoProvider
                   var userFqn = GetUserFqn(user.Identifier);
                   // The user path has the protocol and server stripped, so it has the same form as
                   // the values kept in the group members attribute.
-                  filter = string.Format("(&{0}({1}={2}))", GroupAttributes.AllMembers, GroupAttributes.Membership, userFqn);
+                  filter = string.Format("(&{0}({1}={2}))", WrapQuery(GroupAttributes.AllMembers), GroupAttributes.Membership, EscapeFilterValue(userFqn));
                   Log.Singleton.WriteDebug(LogId.UserGroups, "{0}.GetUserGroups: Filter: <{1}>", ClassName, filter);
-                  var results = GetSearchResultCollection(filter, GroupAttributes);
                   var names = new List<string>();
+                  using (var results = GetSearchResultCollection(filter, GroupAttributes))
                   foreach (SearchResult r in results)
                   {
                      names.AddRange(r.Properties[GroupAttributes.Name].Cast<string>());
@@ -486,6 +496,7 @@ namespace AlnoLix.LdapSsoProvider
                Log.Singleton.WriteDebug(LogId.UserGroups, "{0}.GetUserGroups: handled exception <ex:{1}>", ClassName, ex);
             }
             return null;
+            }
          }
          catch (Exception ex)
          {
@@ -532,7 +543,8 @@ namespace AlnoLix.LdapSsoProvider
             }
 
             var filter = GetGroupIdFilter(group.Identifier);
-            var result = GetSearchResultCollection(filter, GroupAttributes);
+            using (var result = GetSearchResultCollection(filter, GroupAttributes))
+            {
             if (result.Count > 1)
             {
                Log.Singleton.WriteError(LogId.FilterredUsers,
@@ -562,7 +574,7 @@ namespace AlnoLix.LdapSsoProvider
                   foreach (var groupUser in groupUsers)
                   {
                      String userFQN = GetUserFqn(groupUser.Identifier);
-                     if (userFQN.Equals(member))
+                     if (member.Equals(userFQN))
                      {
                         users.Add(member, groupUser);
                         Log.Singleton.WriteDebug(LogId.FilterredUsers, "{0}.GetGroupUsers <result:{1},{2},{3},{4}>", ClassName, groupUser.Name, groupUser.Identifier, groupUser.MemberType, groupUser.ProviderType);
@@ -578,6 +590,7 @@ namespace AlnoLix.LdapSsoProvider
             }
 
             return users.Select(user => user.Value).ToList();
+            }
          }
          catch (Exception ex)
          {
@@ -861,6 +874,7 @@ namespace AlnoLix.LdapSsoProvider
       {
          string filter;
          var escapedPattern = EscapeEncodedFilterValue(searchPattern, true);
+         allMembers = WrapQuery(allMembers);
          if (string.Compare(attributes.Name, attributes.Id, true) != 0)
          {
             filter = string.Format("(&(|({0}={2})({1}={2})){3})", attributes.Name, attributes.Id, escapedPattern, allMembers);

@@ -136,6 +136,23 @@ namespace AlnoLix.LdapSsoProvider.Tests
 		}
 
 		[Test]
+		public void Memberships_AreReadWithQueriesWithoutParentheses()
+		{
+			var configuration = Configuration();
+			configuration.AllUsersQuery = "objectClass=inetOrgPerson";
+			configuration.AllGroupsQuery = "objectClass=groupOfNames";
+			var provider = new LdapSsoProvider(configuration);
+			var alice = (SsoUser)provider.GetMember(SsoMemberType.User, "alice", null);
+			var controllers = (SsoGroup)provider.GetMember(SsoMemberType.Group, null, "controllers");
+
+			Assert.IsNotNull(alice);
+			Assert.IsNotNull(controllers);
+			CollectionAssert.AreEqual(new[] { "controllers" }, provider.GetUserGroups(alice).ToArray());
+			CollectionAssert.AreEquivalent(new[] { "alice", "bob" }, provider.GetGroupUsers(controllers).Select(u => u.Name).ToArray());
+			Assert.AreEqual(2, provider.SearchUsers("al*").Count());
+		}
+
+		[Test]
 		public void SearchPattern_SpecialCharactersAreEscaped()
 		{
 			var provider = new LdapSsoProvider(Configuration());

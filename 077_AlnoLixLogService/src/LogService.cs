@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Configuration.Install;
 using System.ServiceProcess;
+using System.Diagnostics;
 
 
 using AlnoLix.Tools;
@@ -81,8 +82,8 @@ namespace AlnoLix.Log.Service
 		}
 
  		/// <summary>
- 		/// Errors from Director.Start are swallowed, so the service reports running even when the
- 		/// logging engine failed to start.
+ 		/// Errors from Director.Start are logged and rethrown, so the service fails to start
+ 		/// when the logging engine failed to start.
  		/// </summary>
  		protected override void OnStart(string[] args)
 		{
@@ -90,13 +91,15 @@ namespace AlnoLix.Log.Service
 			{
 				m_refDirector.Start();
 			}
-			catch(System.Exception)
+			catch(System.Exception ex)
 			{
+				this.EventLog.WriteEntry(Cap_LogServerStartFailed + ": " + ex.Message, EventLogEntryType.Error);
+				throw;
 			}
 		}
 
 		/// <summary>
-		/// Stop errors are swallowed too, so the service always reaches the stopped state.
+		/// Stop errors are swallowed, so the service always reaches the stopped state.
 		/// </summary>
 		protected override void OnStop()
 		{

@@ -47,18 +47,24 @@ namespace AlnoLix.Log.Service.Tests
 			machine.Log.Filters.Add(new Filter("Service", "to the log service", LogLevelType.Info, LogType.Hosting));
 			machine.Save();
 
+			_service = Start("service.lock");
+
+			for (int i = 0; i < 150 && !Listening(); i++)
+				Thread.Sleep(200);
+		}
+
+		/// <summary>Starts the service with mono-service on the machine configuration of this fixture.</summary>
+		private Process Start(string lockFile)
+		{
 			string exe = Path.Combine(TestContext.CurrentContext.TestDirectory, "AlnoLix.LogService.exe");
 			var start = new ProcessStartInfo("mono-service", string.Format("--no-daemon -l:\"{0}\" -d:\"{1}\" \"{2}\"",
-				Path.Combine(_folder, "service.lock"), TestContext.CurrentContext.TestDirectory, exe))
+				Path.Combine(_folder, lockFile), TestContext.CurrentContext.TestDirectory, exe))
 			{
 				UseShellExecute = false
 			};
 			start.EnvironmentVariables[ConfigFileManager.MachineDataPathVariable] = _folder;
 			start.EnvironmentVariables["XDG_CONFIG_HOME"] = Path.Combine(_folder, "user");
-			_service = Process.Start(start);
-
-			for (int i = 0; i < 150 && !Listening(); i++)
-				Thread.Sleep(200);
+			return Process.Start(start);
 		}
 
 		private bool Listening()
@@ -121,6 +127,21 @@ namespace AlnoLix.Log.Service.Tests
 			}
 			StringAssert.Contains("\tInfo\t4711\t", text);
 			StringAssert.Contains("client entry " + marker, text);
+		}
+
+		[Test]
+		public void AServiceWhoseEngineCannotStart_DoesNotKeepRunning()
+		{
+			Assert.IsTrue(Listening(), "the log service does not listen on 127.0.0.1:" + _port);
+
+			// A second service on the same machine configuration finds its port taken.
+			using (Process second = Start("second.lock"))
+			{
+				bool stopped = second.WaitForExit(30000);
+				if (!stopped)
+					second.Kill();
+				Assert.IsTrue(stopped, "the service runs on without its logging engine");
+			}
 		}
 	}
 }

@@ -68,6 +68,7 @@ namespace AlnoLix.Tools.Configuration
                 int tFrom = 0;
                 int tTo = 0;
                 TryParse(value.Trim(), out tFrom, out tTo);
+                _to = 0;
                 this.From = tFrom;
                 this.To = tTo;
             }

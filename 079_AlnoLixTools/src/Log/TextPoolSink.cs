@@ -299,8 +299,18 @@ namespace AlnoLix.Tools.Log
                                 if (!force)
                                 {
                                     // Add to Cache and write it later
-                                    m_TextCache[m_TextCacheSize] = text;
-                                    m_TextCacheSize++;
+                                    lock (m_TextLock)
+                                    {
+                                        if (m_TextCacheSize < Const_MaxTextCacheSize)
+                                        {
+                                            m_TextCache[m_TextCacheSize] = text;
+                                            m_TextCacheSize++;
+                                        }
+                                        else
+                                        {
+                                            m_TextCache[m_TextCacheSize - 1] += text;
+                                        }
+                                    }
                                     blnLoop = true;
                                 }
                                 else

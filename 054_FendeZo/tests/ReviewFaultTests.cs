@@ -98,10 +98,12 @@ namespace FendeZo.Tests
 			Assert.That(history.Item(0).StampVersion, Is.EqualTo(1));
 			Assert.That(history.ItemByTime(time).StampVersion, Is.EqualTo(1));
 			Assert.That(history.GetHistoryByVersion(1).StampTime, Is.EqualTo(time));
+			Assert.That(history.Contains(1), Is.True);
 			SsoManualUserHistories userHistory = root.SsoManagement.ManualUsers.ItemByName(RepositoryDatabase.User).History;
 			Assert.That(userHistory.Item(0).StampVersion, Is.EqualTo(1));
 			Assert.That(userHistory.ItemByTime(time).StampVersion, Is.EqualTo(1));
 			Assert.That(userHistory.GetHistoryByVersion(1).StampTime, Is.EqualTo(time));
+			Assert.That(userHistory.Contains(1), Is.True);
 		}
 
 		/// <summary>

@@ -12,8 +12,8 @@ using AlnoLix.ServerAPI.Tree;
 namespace AlnoLix.Tree
 {
     /// <summary>
-    /// Past versions of a record, keyed by StampVersion. The key is added as a long-type lookup in
-    /// Contains, so a key boxed with a different numeric type will not match.
+    /// Past versions of a record, keyed by StampVersion; Contains looks a long key up as the
+    /// matching int version.
     /// </summary>
     public class AleaRoleAuthorizationObjectHistories : DictionaryBase
     {
@@ -31,7 +31,7 @@ namespace AlnoLix.Tree
 
         public bool Contains(long key)
         {
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
 
         /// <summary>

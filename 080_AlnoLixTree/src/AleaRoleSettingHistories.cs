@@ -73,7 +73,7 @@ namespace AlnoLix.Tree {
 		/// an id.
 		/// </summary>
 		public bool Contains(long key){
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -21,11 +21,11 @@ namespace AlnoLix.Tree {
 		}
 
 		/// <summary>
-		/// Keys are int stamp versions, so a boxed long key never matches and this always returns
-		/// false.
+		/// Keys are int stamp versions, so the key is looked up as an int; a key outside the int
+		/// range is never present.
 		/// </summary>
 		public bool Contains(long key) {
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -26,7 +26,7 @@ namespace AlnoLix.Tree
         #endregion
         public bool Contains(long key)
         {
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Hides DictionaryBase.Clear and does nothing, so entries can never be removed.

@@ -251,11 +251,11 @@ namespace AlnoLix.Tree
 
 
         /// <summary>
-        /// The boxed long only equals stored keys of type long.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return (m_diction.Contains(key));
+            return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
         }
         /// <summary>
         /// Intentionally does nothing here. Entries are cleared only if Clear is called through the

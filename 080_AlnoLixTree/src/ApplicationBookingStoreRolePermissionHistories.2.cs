@@ -244,11 +244,11 @@ namespace AlnoLix.Tree
 
 
         /// <summary>
-        /// A long key matches only keys stored as long. An Int32 StampVersion key would not match.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return (m_diction.Contains(key));
+            return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
         }
         /// <summary>
         /// Does nothing on purpose through this type. The base Clear is reached only through a base

@@ -36,12 +36,11 @@ namespace AlnoLix.Tree
 		
 		#region Collections support methods
 		/// <summary>
-		/// Keys are StampVersion values; when the boxed type of the key differs from the stored key
-		/// type, Contains returns false.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		

@@ -247,12 +247,11 @@ namespace AlnoLix.Tree
 
 
         /// <summary>
-        /// A boxed long does not equal a boxed Int32 key in a Hashtable, so lookups work only if
-        /// the stored keys are longs.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return (m_diction.Contains(key));
+            return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
         }
         /// <summary>
         /// Hides the base Clear with a method that does nothing. A call through a DictionaryBase

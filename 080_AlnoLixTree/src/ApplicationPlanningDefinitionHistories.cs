@@ -32,9 +32,8 @@ namespace AlnoLix.Tree
 		/// <returns></returns>
 		public bool Contains(long key)
 		{
-			// The key is a long version, so it must match the type of StampVersion used in
-			// AddMemberToCollection for a lookup to succeed.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

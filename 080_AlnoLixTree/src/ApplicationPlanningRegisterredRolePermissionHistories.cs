@@ -258,12 +258,11 @@ namespace AlnoLix.Tree
 
 
         /// <summary>
-        /// The key is boxed as a long, but the keys added come from StampVersion. If that is an
-        /// Int32, the boxed types differ and this returns false even for a version that exists.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return (m_diction.Contains(key));
+            return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
         }
         /// <summary>
         /// Hides DictionaryBase.Clear and does nothing, so a call through this type leaves the

@@ -19,13 +19,12 @@ namespace AlnoLix.Tree
         }
 
 		/// <summary>
-		/// A long key finds an entry only if StampVersion is boxed as long, because Hashtable
-		/// compares boxed types.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
 
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

@@ -18,13 +18,12 @@ namespace AlnoLix.Tree
         }
 
 		/// <summary>
-		/// The boxed key type must equal StampVersion's type for a match, so a long does not match
-		/// an int.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
 
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

@@ -18,13 +18,12 @@ namespace AlnoLix.Tree
         }
 
 		/// <summary>
-		/// Matches only when the boxed key type equals StampVersion's type. For example, a long key
-		/// never equals a boxed int.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
 
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

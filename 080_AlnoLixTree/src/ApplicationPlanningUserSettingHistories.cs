@@ -31,12 +31,11 @@ namespace AlnoLix.Tree
 	
 		#region Public Methods
 		/// <summary>
-		/// The key must be of the same type as the stored StampVersion keys, because boxed numbers
-		/// of different types do not compare equal in a Hashtable.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		/// <summary>
 		/// This Clear does nothing, so the loaded history stays in place.

@@ -369,7 +369,7 @@ namespace AlnoLix.Tree
         {
             m_diction = this;
         }
-        public bool Contains(long key) { return m_diction.Contains(key); }
+        public bool Contains(long key) { return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key); }
         public new void Clear() { }
 
         public void Init(Root root, DataObjectBase Parent)

@@ -159,7 +159,7 @@ namespace AlnoLix.Tree
 		/// <returns>True or false</returns> 
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>This method has no effect.</summary>			

@@ -36,7 +36,7 @@ namespace AlnoLix.Tree
 		public bool Contains(long key)
 		{
 			// Keys are the StampVersion values that AddMemberToCollection uses.
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 
 		}
 		public void Clear()

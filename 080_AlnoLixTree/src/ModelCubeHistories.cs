@@ -18,12 +18,12 @@ namespace AlnoLix.Tree
 		}
 
 		/// <summary>
-		/// Key type must match the boxed StampVersion type, or the lookup misses.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
 
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

@@ -22,13 +22,12 @@ namespace AlnoLix.Tree
         }
 
 		/// <summary>
-		/// The long key only matches entries whose boxed StampVersion has the same type. Hashtable
-		/// compares boxed long and int as different keys.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
 
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

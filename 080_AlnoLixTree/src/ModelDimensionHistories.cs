@@ -46,9 +46,8 @@ namespace AlnoLix.Tree
 		/// <returns>true, if key exists</returns>
 		public bool Contains(long key)
 		{
-			// Hashtable keys compare by type, so a long key never matches an int-boxed
-			// StampVersion.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

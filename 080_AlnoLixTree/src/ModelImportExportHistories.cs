@@ -34,7 +34,7 @@ namespace AlnoLix.Tree
 		/// <returns><see langword="true"/> if such an object is already contained, <see langword="false"/> otherwise.</returns>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

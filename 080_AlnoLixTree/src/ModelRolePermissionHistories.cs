@@ -19,7 +19,7 @@ namespace AlnoLix.Tree
 		}
 		public bool Contains(long key)
 		{
-			return this.m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -24,7 +24,7 @@ namespace AlnoLix.Tree{
 
 		#endregion		
 		#region members
-		public bool Contains(long key){return m_diction.Contains(key);}
+		public bool Contains(long key){return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);}
 		/// <summary>
 		/// Intentionally does nothing, hiding the base Clear, so loaded history stays in place.
 		/// </summary>

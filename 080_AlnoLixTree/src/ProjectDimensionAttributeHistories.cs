@@ -39,12 +39,11 @@ namespace AlnoLix.Tree
         #region Public Methods
 
         /// <summary>
-        /// The key is a long, while entries are stored under the StampVersion value. A lookup
-        /// matches only if the boxed key types agree.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Clears the collection

@@ -20,7 +20,7 @@ namespace AlnoLix.Tree
       m_diction = this;
     }
 
-    public bool Contains(long key) { return m_diction.Contains(key); }
+    public bool Contains(long key) { return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key); }
     /// <summary>
     /// Hides the base Clear on purpose of this type: calling it leaves every loaded version in
     /// place.

@@ -155,7 +155,7 @@ namespace AlnoLix.Tree
 		/// <returns>true - if key exisits</returns>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

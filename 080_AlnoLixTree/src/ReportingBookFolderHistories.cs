@@ -29,12 +29,11 @@ namespace AlnoLix.Tree
 		#region public method
 
 		/// <summary>
-		/// Keys are added as whatever type StampVersion has, so a long lookup matches only if
-		/// StampVersion boxes to a long too.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

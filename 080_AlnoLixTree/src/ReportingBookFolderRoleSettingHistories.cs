@@ -32,7 +32,7 @@ namespace AlnoLix.Tree
         {
             // Keys are the StampVersion values added by AddMemberToCollection, so the key passed
             // here is a version number.
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Hides DictionaryBase.Clear with an empty body, so calling it through this type leaves

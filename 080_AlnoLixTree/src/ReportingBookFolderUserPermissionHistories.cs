@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
 	    {
 		    // Looks up by key, and keys are the StampVersion values added in
 		    // AddMemberToCollection.
-		    return m_diction.Contains(key);
+		    return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	    }
         #endregion
 

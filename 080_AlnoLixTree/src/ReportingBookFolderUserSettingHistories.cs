@@ -26,11 +26,11 @@ namespace AlnoLix.Tree
 		#region public method
 
 		/// <summary>
-		/// Finds only keys boxed as long; keys of another numeric type are not equal here.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -26,11 +26,11 @@ namespace AlnoLix.Tree
 		#region public method
 
 		/// <summary>
-		/// Matches only when StampVersion was stored boxed as a long.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

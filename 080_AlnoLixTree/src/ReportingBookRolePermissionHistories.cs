@@ -29,8 +29,8 @@ namespace AlnoLix.Tree
         /// <summary/>
         public bool Contains(long key)
         {
-            // The key is boxed as a long; a version stored as an int would not match it.
-            return (m_diction.Contains(key));
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
         }
 
         /// <summary/>

@@ -25,7 +25,7 @@ namespace AlnoLix.Tree
 
         public bool Contains(long key)
         {
-            return this.m_diction.Contains((object) key);
+            return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
         }
 
         /// <summary>

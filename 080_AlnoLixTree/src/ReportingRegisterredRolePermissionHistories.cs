@@ -77,9 +77,8 @@ namespace AlnoLix.Tree
 		/// <returns> Return True if exist, else it return False.</returns>
 		public bool Contains(long key)
 		{
-			// Keys are StampVersion values; a long key matches only if the stored key has the same
-			// boxed type.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		/// <summary>
 		/// Remove all elements of collection from memory.

@@ -29,9 +29,8 @@ namespace AlnoLix.Tree
         /// </summary>
         public bool Contains(long key)
         {
-            // Keys are StampVersion values; a key of a different numeric type will not match a
-            // stored key.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Empty function so DictionaryBase Clear cannot be called.

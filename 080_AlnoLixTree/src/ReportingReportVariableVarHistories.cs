@@ -18,9 +18,8 @@ public class ReportingReportVariableVarHistories:System.Collections.DictionaryBa
 
 	/// <remarks/>
 	public bool Contains(long key) {
-		// Keys are StampVersion values; a key boxed as a different numeric type than StampVersion
-		// does not match.
-		return m_diction.Contains(key);
+		// Keys are int stamp versions, so a long key is looked up as the matching int key.
+		return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	}
 
 	/// <remarks/>

@@ -79,9 +79,8 @@ namespace AlnoLix.Tree
 		/// <returns> Return True if exist, else it return False.</returns>
 		public bool Contains(long key)
 		{
-			// Keys are stored as StampVersion values, so a long key matches only if its boxed type
-			// equals the stored key type.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		/// <summary>
 		/// Remove all elements of collection from memory.

@@ -17,12 +17,11 @@ namespace AlnoLix.Tree
 		}
 
 		/// <summary>
-		/// Keys are each history's StampVersion; Contains only matches a key of the same boxed
-		/// type.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -19,12 +19,11 @@ namespace AlnoLix.Tree
 		}
 
 		/// <summary>
-		/// Keys are stored as the history's StampVersion, so lookups must use the same boxed type
-		/// to match.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

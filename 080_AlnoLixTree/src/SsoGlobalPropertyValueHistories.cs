@@ -43,7 +43,7 @@ namespace AlnoLix.Tree
 		/// <returns></returns>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 			
 		public void Clear()

@@ -29,7 +29,7 @@ namespace AlnoLix.Tree
 		#region Element Methods
 		public bool Contains(long key)
 		{
-			 return m_diction.Contains(key);
+			 return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

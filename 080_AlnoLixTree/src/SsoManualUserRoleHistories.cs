@@ -24,9 +24,8 @@ namespace AlnoLix.Tree
         /// <param name="key">Stamp version</param>
         public bool Contains(long key)
         {
-            // The key is boxed as long, while entries are added under StampVersion; a key only
-            // matches an entry whose boxed type is the same.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
 
         /// <summary>

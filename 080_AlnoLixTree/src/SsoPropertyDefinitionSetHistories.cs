@@ -55,7 +55,7 @@ namespace AlnoLix.Tree
 		}
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		/// <summary>
 		/// This hides the base Clear and does nothing, so loaded history stays cached.

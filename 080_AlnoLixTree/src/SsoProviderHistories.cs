@@ -29,12 +29,11 @@ namespace AlnoLix.Tree
         }
 
         /// <summary>
-        /// Lookup uses a long key, while members are stored under StampVersion, so matches depend
-        /// on identical boxed key types.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Intentionally empty override of Clear, so the loaded versions remain.

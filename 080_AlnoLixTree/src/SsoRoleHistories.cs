@@ -38,7 +38,7 @@ namespace AlnoLix.Tree
 		/// <summary>判断Collection中是否含指定key的host</summary>
 		public bool Contains(long key)
 		{
-			return  m_diction.Contains(key);
+			return  key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>clear this collection content</summary>

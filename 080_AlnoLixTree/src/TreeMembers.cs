@@ -18,7 +18,7 @@ public class ReportingPOVLayoutHistories:System.Collections.DictionaryBase {
 
 	/// <remarks/>
 	public bool Contains(long key) {
-		return m_diction.Contains(key);
+		return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	}
 
 	/// <remarks/>
@@ -190,7 +190,7 @@ public class ReportingHistories:System.Collections.DictionaryBase {
 
 	/// <remarks/>
 	public bool Contains(long key) {
-		return m_diction.Contains(key);
+		return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	}
 
 	/// <remarks/>

@@ -884,7 +884,7 @@ namespace AlnoLix.Tree
 
 			public bool Contains(long key)
 			{
-				return this.m_diction.Contains(key);
+				return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
 			}
 
 			public void Clear()

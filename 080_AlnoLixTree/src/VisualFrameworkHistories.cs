@@ -32,7 +32,7 @@ namespace AlnoLix.Tree
 		/// <summary>Checks if a VisualFrameworkHistory exists with the key for this collection.</summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

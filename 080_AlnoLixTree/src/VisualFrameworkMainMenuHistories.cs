@@ -32,7 +32,7 @@ namespace AlnoLix.Tree
 		/// <returns>bool</returns>
 		public bool Contains(long key)
 		{
-			return this.m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
 		}
 		/// <summary>
 		/// This method clears the collection of objects.

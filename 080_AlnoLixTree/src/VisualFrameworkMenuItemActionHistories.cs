@@ -34,9 +34,8 @@ namespace AlnoLix.Tree
 
 		/// <summary>Determines whether the collection contains a member with a certain version key.</summary>
 	    public bool Contains(long key) {
-	        // Keys are boxed StampVersion values, so a long key matches only if StampVersion is
-	        // stored as a long too.
-	        return m_diction.Contains(key);
+	        // Keys are int stamp versions, so a long key is looked up as the matching int key.
+	        return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	    }
 
 		/// <summary>Clears the collection -&gt; remove all members.</summary>

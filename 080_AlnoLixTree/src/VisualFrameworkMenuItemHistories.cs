@@ -43,12 +43,11 @@ namespace AlnoLix.Tree
 		#endregion
 
 		/// <summary>
-		/// The keys are StampVersion values, so Contains(long) only matches when the argument and
-		/// the stored key box to the same type.
+		/// Keys are int stamp versions, so a long key is looked up as the matching int key.
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		// Hide base class method

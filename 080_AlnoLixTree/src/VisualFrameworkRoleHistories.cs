@@ -35,7 +35,7 @@ namespace AlnoLix.Tree
 
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key); 
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key); 
 		}
 
 

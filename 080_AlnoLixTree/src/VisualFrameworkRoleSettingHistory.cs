@@ -90,9 +90,8 @@ namespace AlnoLix.Tree
 		// Methods
 		public bool Contains(long key)
 		{
-			// Uses the key's boxed value. A member is found only when its StampVersion key boxes
-			// to the same type as long.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		// ****************************************************************************

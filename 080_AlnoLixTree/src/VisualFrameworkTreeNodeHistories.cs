@@ -29,12 +29,11 @@ namespace AlnoLix.Tree
         }
 
         /// <summary>
-        /// The key is a long, but members are stored under StampVersion, so a lookup only matches
-        /// when the boxed key types agree.
+        /// Keys are int stamp versions, so a long key is looked up as the matching int key.
         /// </summary>
         public bool Contains(long key)
         {
-            return m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         /// <summary>
         /// Hides DictionaryBase.Clear and does nothing, so loaded versions stay in the collection.

@@ -38,9 +38,8 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public bool Contains(long key)
 		{
-			// The key must be boxed as long to match; members are stored under StampVersion, so an
-			// int of equal value may not be found.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -38,7 +38,7 @@ namespace AlnoLix.Tree
 	    public bool Contains(long key)
 	    {
 		    // Keys are the StampVersion values added in AddMemberToCollection.
-		    return m_diction.Contains(key);
+		    return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 	    }
         #endregion
 

@@ -54,9 +54,8 @@ namespace AlnoLix_ComTree60
 		[Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key)
 		{
-			// The keys are StampVersion values, so a match needs a boxed long equal to a stored
-			// key of the same type; a key of another numeric type is not found.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>
@@ -566,7 +565,7 @@ this.baseEnumerator.Reset();
 		[Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -44,9 +44,8 @@ namespace FendeZo
         [Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
         {
-            // Keys are stored as the StampVersion type; a long key only matches if that type's
-            // boxed value equals it, so a lookup with a different numeric type returns false.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
 
         [DispId(50001)]

@@ -38,9 +38,8 @@ namespace FendeZo
         [DispId(50000), Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
         {
-            // Keys are stored as StampVersion values; a lookup only matches when the boxed key
-            // type equals the stored key type.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
 
         ///<summary>

@@ -44,7 +44,7 @@ namespace FendeZo
 		[System.ComponentModel.Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public new bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 

@@ -391,9 +391,8 @@ namespace FendeZo
 		[Description("Tests if the member with the long/Key key is contained in this collection.")]
 		[DispId(50000)]
 		public bool Contains(long key){
-			// The key must be a long because members are stored under StampVersion; a key of
-			// another numeric type is not found.
-			return (m_diction.Contains(key));
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return (key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key));
 		}
 
 		#region Method Clear

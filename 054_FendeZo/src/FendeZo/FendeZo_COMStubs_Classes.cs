@@ -303,9 +303,8 @@ namespace FendeZo
 		[DispId(50000)]
 		public bool Contains(long key)
 		{
-			// Keys are StampVersion values; the key type must match the stored key type for
-			// Contains to find it.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		[System.ComponentModel.DescriptionAttribute("This method is empty and does nothing. It prevents from being executed.")]

@@ -29,7 +29,7 @@ namespace FendeZo
         [Description("Tests if the member with the long/Key key is contained in this collection."), DispId(0xc350)]
         public bool Contains(long key)
         {
-            return this.m_diction.Contains(key);
+            return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
         }
 
         /// <summary>

@@ -29,7 +29,7 @@ namespace FendeZo
 		[ DispId(50000),Description("Tests if the member with the long/Key key is contained in this collection.") ]
 		public bool Contains(long key)
 		{
-			return  m_diction.Contains(key) ;
+			return  key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key) ;
 		}
 
 		[ DispId(50001),Description("This method is empty and does nothing. It prevents from being executed.") ]

@@ -39,9 +39,8 @@ namespace FendeZo
         [System.ComponentModel.Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
         {
-            // Keys are stored as the StampVersion value, so a long key matches only if
-            // StampVersion has the same boxed type.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         #endregion
 

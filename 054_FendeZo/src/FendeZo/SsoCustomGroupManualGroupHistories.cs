@@ -48,7 +48,7 @@ namespace FendeZo
 		[Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		/// <summary>

@@ -42,9 +42,8 @@ namespace FendeZo
 		[Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key)
 		{
-			// Keys are StampVersion values added as int, so a boxed long never equals them and
-			// this always returns false.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>This method is empty and does nothing. 

@@ -37,9 +37,8 @@ namespace FendeZo
 		/// </summary>
 		[DispId(50000), Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key) {
-			// Keys are StampVersion values as added, so a long argument only matches if the boxed
-			// key type matches.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
         /// <summary>

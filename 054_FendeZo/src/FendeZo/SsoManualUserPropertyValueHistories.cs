@@ -79,7 +79,7 @@ namespace FendeZo
         [DispId(50000), Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
 		{
-			return this.m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
 		}
 
         /// <summary>

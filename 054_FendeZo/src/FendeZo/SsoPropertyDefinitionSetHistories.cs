@@ -7,7 +7,7 @@ namespace FendeZo
 {
 	/// <summary>
 	/// Read-only version history for one parent object, keyed by StampVersion, which Contains looks
-	/// up as a long.
+	/// up as the matching int.
 	/// </summary>
 	[System.Runtime.InteropServices.Guid("4282c117-d5c9-427e-b511-8243d76f3f88")]
 	[System.ComponentModel.Description("The history collection object for data type SsoPropertyDefinition")]
@@ -31,7 +31,7 @@ namespace FendeZo
 		[System.ComponentModel.Description("Tests if the member with the long/Key key is contained in this collection.")	]
 		public bool Contains(long key)
 		{
-			return	m_diction.Contains(key);
+			return	key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		public class SsoPropertyDefinitionSetHistoriesEnumerator

@@ -25,9 +25,8 @@ namespace FendeZo
         [DispId(50000), Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
         {
-            // Keys are stored as the StampVersion value. A long key matches only if that value's
-            // boxed type is also long, because Hashtable compares boxed types.
-            return m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
         }
         
 

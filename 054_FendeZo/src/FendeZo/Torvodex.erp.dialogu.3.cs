@@ -6,7 +6,7 @@ namespace FendeZo
 {
 	/// <summary>
 	/// Read-only version history for one parent object, keyed by StampVersion, which Contains looks
-	/// up as a long.
+	/// up as the matching int.
 	/// </summary>
 	[System.Runtime.InteropServices.Guid("40debb09-fe30-4a4b-81d6-a86ace84f308")]
 	[System.ComponentModel.Description("The history collection object for data type SsoPropertyDefinition")]
@@ -30,7 +30,7 @@ namespace FendeZo
 		[System.ComponentModel.Description("Tests if the member with the long/Key key is contained in this collection.")	]
 		public bool Contains(long key)
 		{
-			return	m_diction.Contains(key);
+			return	key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 		
 		public class SsoPropertyDefinitionHistoriesEnumerator

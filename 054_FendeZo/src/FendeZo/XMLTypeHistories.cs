@@ -32,9 +32,8 @@ namespace FendeZo
         [Description("Tests if the member with the long/Key key is contained in this collection.")]
         public bool Contains(long key)
         {
-            // Keys are stored as they come from StampVersion. A long argument is boxed as Int64,
-            // so it matches only if the stored key has that same type.
-            return this.m_diction.Contains(key);
+            // Keys are int stamp versions, so a long key is looked up as the matching int key.
+            return key >= int.MinValue && key <= int.MaxValue && this.m_diction.Contains((int)key);
         }
 
         [ComVisibleAttribute(true)]

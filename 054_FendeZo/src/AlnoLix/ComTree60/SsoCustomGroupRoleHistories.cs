@@ -49,8 +49,8 @@ public class SsoCustomGroupRoleHistories : DictionaryBase
   [Description("Tests if the member with the long/Key key is contained in this collection.")]
   public bool Contains(long key)
   {
-    // Matches only when the key equals the stored boxed version in both type and value.
-    return m_diction.Contains((long)key);
+    // Keys are int stamp versions, so a long key is looked up as the matching int key.
+    return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
   }
 
   //---------------------------------------------------------------------------

@@ -83,11 +83,11 @@ namespace AlnoLix.Tree {
 		}
 
 		/// <summary>
-		/// Keys are stamp versions stored as ints, so a long key is boxed as a long and never
-		/// equals an int key; this returns false for every key.
+		/// Keys are stamp versions stored as ints, so a long key is looked up as the matching
+		/// int key; a key outside the int range is never present.
 		/// </summary>
 		public bool Contains(long key) {
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>

@@ -213,6 +213,7 @@ namespace AlnoLix.Tree
             // rules of the collection.
             get
             {
+                OnAccess();
                 if (m_IDRole != System.Guid.Empty)
                 {
                     ITreeBase obj = this.Root().Cache.GetObject(m_IDRole);

@@ -48,9 +48,8 @@ namespace AlnoLix.Tree
 		{
 			this.m_ID  = DWConvertion.ToGuid(dr["ID"]);
 			this.m_IDBookingStore  = DWConvertion.ToGuid(dr["IDBookingStore"]);
-			// Company is cast without a DBNull check, so a null Company column throws during the
-			// load.
-			this.m_Company  = (string) dr["Company"];
+			// A null Company column is read as a null string.
+			this.m_Company  = dr["Company"] == DBNull.Value ? null : (string) dr["Company"];
 																	
 		}
 

@@ -401,7 +401,8 @@ namespace AlnoLix.Tree
         {
             get
             {
-                // This getter reads m_IDRole without OnAccess, and an empty role ID gives null
+                OnAccess();
+                // This getter loads members through OnAccess, and an empty role ID gives null
                 // rather than an exception.
                 if (m_IDRole != Guid.Empty)
                 {

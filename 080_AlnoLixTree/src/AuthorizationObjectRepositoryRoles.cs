@@ -307,7 +307,7 @@ namespace AlnoLix.Tree
 				AuthorizationObjectRepositoryRole obj = Root().Factory.CreateAuthorizationObjectRepositoryRole(id, this, this.IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.IsNew, true);
+					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The new member is linked to the parent role only when this collection
 					// belongs to a RepositoryRole.
 					if(this.m_Parent is RepositoryRole)

@@ -184,6 +184,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 // Looks in the cache first, then loads by ID. An empty ID returns null here, while
                 // DatabaseProvider throws instead.
                 if (m_IDProject != System.Guid.Empty)

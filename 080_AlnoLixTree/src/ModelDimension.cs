@@ -496,11 +496,11 @@ namespace AlnoLix.Tree
 				// finds nothing and leaves the stored ID unchanged.
 				Type t = value.GetType();
 				System.Reflection.FieldInfo field = t.GetField(value.ToString(), System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public);
-				if( field != null )
+				if( field != null && CanChange(true) )
 				{
 					object[] o = field.GetCustomAttributes(false);
-					// This setter does not call CanChange, so it changes the ID even on an object
-					// the other setters would refuse.
+					// Like the other setters, this one changes the ID only when CanChange allows
+					// it.
 					for( int i = 0; i < o.Length; i++ )
 					{	
 						// Match

@@ -298,6 +298,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
+				this.OnAccess(); 
 				// Tries the root cache first, then queries the Models collection filtered by the
 				// upper-case ID; Guid.Empty gives null.
 				if(m_IDModel != System.Guid.Empty)

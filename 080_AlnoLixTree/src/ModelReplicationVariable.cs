@@ -144,6 +144,8 @@ namespace AlnoLix.Tree
 				this.m_Name = string.Empty;
 				this.m_Description = null;
 				this.m_Value = null;
+				this.m_Lazy_Value = false;
+				this.m_Changed_Value = false;
 			}
 
 			internal override bool SupportLazyLoading() 
@@ -170,7 +172,7 @@ namespace AlnoLix.Tree
 			{
 				// Value must be read before saving, or a column that was never loaded would be
 				// written as null.
-				if (!LazyLoaded()) LoadLazyProperties(true);
+				if (!this.m_Lazy_Value && !LazyLoaded()) LoadLazyProperties(true);
 				
 				arr[dt.Columns.IndexOf(MEMBER_ID)] = this.m_ID;
 				arr[dt.Columns.IndexOf(MEMBER_IDREPLICATIONVARIABLESET)] = this.m_IDReplicationVariableSet;

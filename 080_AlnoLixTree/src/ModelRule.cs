@@ -298,6 +298,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 // An empty IDModel means no model is linked, and null is returned without
                 // querying.
                 if (m_IDModel != Guid.Empty)
@@ -684,8 +685,8 @@ namespace AlnoLix.Tree
 		/// </summary>
 		protected internal override void Clear()
 		{
-			// m_Lazy_Formula and m_Changed_Formula are not reset here, so the formula's lazy state
-			// stays as it was before Clear.
+			// m_Lazy_Formula and m_Changed_Formula are reset here too, so the formula is loaded
+			// again on next access.
 			base.Clear();
 
 			m_IDModel = Guid.Empty;
@@ -694,6 +695,8 @@ namespace AlnoLix.Tree
 			m_IsAccelerator = false;
 			m_Target = null;
 			m_Formula = null; 
+			m_Lazy_Formula = false;
+			m_Changed_Formula = false;
 			// AleaStyle is reset in place with SetNull rather than replaced, so the BoolValue
 			// instance stays the same.
 			m_AleaStyle.SetNull();
@@ -783,7 +786,7 @@ namespace AlnoLix.Tree
 		{
             // The formula is loaded first, so a formula that was never read is not saved as null
             // over the stored value.
-            if (!LazyLoaded()) { LoadLazyProperties(true); }
+            if (!LazyLoaded()) { LoadLazyProperties(false); }
             
 			arr[dt.Columns.IndexOf(MEMBER_ID)] = m_ID;
 			arr[dt.Columns.IndexOf(MEMBER_IDMODEL)] = m_IDModel;

@@ -44,6 +44,33 @@ namespace AlnoLix.Tree.Tests
 			Assert.That(history.GetHistoryByVersion(2).Name, Is.EqualTo(name));
 		}
 
+		private static Model NewModel(Project project)
+		{
+			Model model = project.Models.Add();
+			model.Name = "Model " + Guid.NewGuid();
+			model.Checkin(true);
+			return model;
+		}
+
+		[Test]
+		public void ARelationReadAfterARefreshFollowsTheStoredRow()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Moved " + Guid.NewGuid());
+			Model first = NewModel(project);
+			Model second = NewModel(project);
+			ModelRule rule = first.ModelRules.Add();
+			rule.Name = "Margin";
+			rule.Checkin(true);
+
+			ModelRule moved = TreeDatabase.Open().Projects[project.Identification()].Models[first.Identification()].ModelRules[rule.Identification()];
+			moved.Checkout(true);
+			moved.IDModel = second.Identification();
+			Assert.That(moved.Checkin(true), Is.True);
+
+			rule.ForceRefresh();
+			Assert.That(rule.Model.Identification(), Is.EqualTo(second.Identification()));
+		}
+
 		[Test]
 		public void AConfirmedObjectCanOnlyBeChangedWhenCheckedOut()
 		{

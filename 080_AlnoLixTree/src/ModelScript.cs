@@ -329,7 +329,7 @@ namespace AlnoLix.Tree
 		{
 			// force lazy loading to have the element loaded for updates
 			//
-			if(!LazyLoaded())
+			if(!m_Lazy_Script && !LazyLoaded())
 			{
 				// Script must be loaded before the row array is filled, otherwise an unloaded null
 				// would be written over the stored text.

@@ -356,6 +356,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 if(m_IDModel != System.Guid.Empty)
                 {                
                     // The cache is checked first; only on a miss is a one-row collection loaded

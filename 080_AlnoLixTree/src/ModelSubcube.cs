@@ -41,7 +41,7 @@ namespace AlnoLix.Tree
 		private bool m_UseZeroOut = false;
 		private bool m_FactFill = false;
 		private string m_Definition = null;
-		private bool m_Lazy_Definition = true;
+		private bool m_Lazy_Definition = false;
 		private bool m_Changed_Definition = false;
 		private bool m_FillCheck = false;
 		//Child Collections
@@ -255,9 +255,9 @@ namespace AlnoLix.Tree
             if( IsValid )
             {
                 // Here m_Lazy_Definition true means the value is held in memory; a held value is
-                // only overwritten when refresh is requested.
+                // only overwritten when refresh is requested and it holds no unsaved change.
                 if( ! m_Lazy_Definition ||
-            	    m_Lazy_Definition && refresh == true )
+            	    m_Lazy_Definition && refresh == true && !m_Changed_Definition )
 			    {
                     if( dr[MEMBER_DEFINITION] is DBNull ) { m_Definition = null; } else { m_Definition = (string)dr[MEMBER_DEFINITION]; } 
                 	// Marks the value as held and unchanged so it can later be freed and reloaded

@@ -72,6 +72,30 @@ namespace AlnoLix.Tree.Tests
 		}
 
 		[Test]
+		public void ALazyColumnIsKeptBySavesThatNeverReadItAndIsReadBack()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Lazy " + Guid.NewGuid());
+			Model model = NewModel(project);
+			ModelCube cube = model.ModelCubes.Add();
+			cube.Name = "Sales";
+			cube.Checkin(true);
+			ModelSubcube subcube = cube.ModelSubcubes.Add();
+			subcube.Name = "Actuals";
+			subcube.Definition = "<subcube/>";
+			subcube.Checkin(true);
+
+			// Another session renames the subcube without reading its definition.
+			ModelSubcube renamed = TreeDatabase.Open().Projects[project.Identification()].Models[model.Identification()].ModelCubes[cube.Identification()].ModelSubcubes[subcube.Identification()];
+			renamed.Checkout(true);
+			renamed.Name = "Actuals 2";
+			Assert.That(renamed.Checkin(true), Is.True);
+
+			ModelSubcube read = TreeDatabase.Open().Projects[project.Identification()].Models[model.Identification()].ModelCubes[cube.Identification()].ModelSubcubes[subcube.Identification()];
+			Assert.That(read.Name, Is.EqualTo("Actuals 2"));
+			Assert.That(read.Definition, Is.EqualTo("<subcube/>"));
+		}
+
+		[Test]
 		public void AConfirmedObjectCanOnlyBeChangedWhenCheckedOut()
 		{
 			Root root = TreeDatabase.Open();

@@ -233,7 +233,9 @@ namespace AlnoLix.Tree
 			if (SupportLazyLoading())
 			{
 				LoadLazy(dr, true);
-				m_LazyLoaded = true;
+				// LoadLazy reads only into a valid object, so on the first load the lazy columns
+				// stay unloaded until their first access or the next Update loads them.
+				m_LazyLoaded = m_IsValid;
 			}
 			m_IsValid = true;
 			m_OutOfDate = false;

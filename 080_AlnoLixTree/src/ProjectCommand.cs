@@ -161,6 +161,8 @@ namespace AlnoLix.Tree
 			m_Name = string.Empty;
 			m_Description = null;
 			m_CommandStatement = null;
+			m_Lazy_CommandStatement = false;
+			m_Changed_CommandStatement = false;
 			m_HasResult = false;
 			m_IDSourceDatabaseProvider = System.Guid.Empty;
 			m_IDTargetDatabaseProvider = System.Guid.Empty;
@@ -207,7 +209,7 @@ namespace AlnoLix.Tree
 		{
 			// The lazy statement must be loaded before writing, or a null would be saved over the
 			// stored value.
-			if (!LazyLoaded())
+			if (!LazyLoaded() && !m_Changed_CommandStatement)
 			{
 				LoadLazyProperties(true);
 			}
@@ -331,6 +333,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
+				OnAccess();
 				if (m_IDProject != System.Guid.Empty)
 				{
 					// Tries the root cache first, then loads the single project by ID.

@@ -88,6 +88,7 @@ namespace AlnoLix.Tree
                 loader.ReadElement("ExecutionLocation", (ExecutionLocationType value) => { this.ExecutionLocation = value; });
 
                 loader.ReadElement("LanguageIdentifier", (int value) => { this.LanguageIdentifier = value; });
+                loader.ReadElement("CommandTimeOutSec", (int value) => { this.CommandTimeOut = value; });
 
                 loader.ReadElement("AcceptSelfSignedCertificate", (bool value) => { this.AcceptSelfSignedCertificate = value; });
                 loader.ReadElement("CertificateFingerprint", (string value) => { this.CertificateFingerprint = value; });
@@ -122,8 +123,7 @@ namespace AlnoLix.Tree
             builder.AddElement("ExposePlaceHolderMembers", ExposePlaceHolderMembers);
             builder.AddElement("ExecutionLocation", ExecutionLocation);
             builder.AddElement("LanguageIdentifier", LanguageIdentifier);
-            // Written here but not read back in the "AS" branch, so a CommandTimeOut read from an
-            // "AS" element is not restored.
+            // Read back by both the "AS" and the "Yukon" branches.
             builder.AddElement("CommandTimeOutSec", CommandTimeOut);
 
             builder.AddElement("AcceptSelfSignedCertificate", AcceptSelfSignedCertificate);

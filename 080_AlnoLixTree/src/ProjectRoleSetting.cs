@@ -302,6 +302,7 @@ namespace AlnoLix.Tree
 			get
 			{ 
 				// An empty role ID gives null, while Setting throws in the same case.
+				this.OnAccess();
 				if (m_IDRole != Guid.Empty)
 				{
                     ITreeBase tb = this.Root().Cache.GetObject(m_IDRole);

@@ -416,9 +416,8 @@ namespace AlnoLix.Tree
 			}
 			set
 			{
-				// The setter skips the CanChange check that the other setters use. It marks the
-				// object changed for every matching attribute, and it does nothing for an enum
-				// value without a field or attribute.
+				// The setter marks the object changed for every matching attribute, and it does
+				// nothing for an enum value without a field or attribute.
 				if (this.Root().AllowSetterToRefreshMember) OnAccess(); 
 
 				// look up attribute
@@ -426,7 +425,7 @@ namespace AlnoLix.Tree
 				System.Reflection.FieldInfo fieldinfo = AuthorizationObjectTypeType.GetField(value.ToString(),
 					System.Reflection.BindingFlags.Static |
 					System.Reflection.BindingFlags.Public);
-				if (fieldinfo != null) 
+				if (CanChange(true) && fieldinfo != null) 
 				{
 					object[] attributes = fieldinfo.GetCustomAttributes(false);
 					for (int j = 0; j < attributes.Length; j++) 

@@ -440,7 +440,7 @@ namespace AlnoLix.Tree
 				// without a change.
 				FieldInfo fi_EnumField = t_Enum.GetField(value.ToString(), BindingFlags.Static | BindingFlags.Public);
 			
-				if (fi_EnumField != null)
+				if (CanChange(true) && fi_EnumField != null)
 				{
 					object[] obj_CustomAttributes = fi_EnumField.GetCustomAttributes(false);
 				
@@ -448,8 +448,7 @@ namespace AlnoLix.Tree
 					{
 						if (obj_CustomAttributes[i_AttributeIndex].GetType() == typeof(EnumMetaIdentificationAttribute))
 						{
-							// A field without the attribute leaves the ID unchanged; unlike the
-							// object setter, this path does not check CanChange.
+							// A field without the attribute leaves the ID unchanged.
 							m_IDDatabaseAuthenticationType = new System.Guid(((EnumMetaIdentificationAttribute)obj_CustomAttributes[i_AttributeIndex]).ID);
 							SetChanged();
 						}

@@ -643,7 +643,7 @@ namespace AlnoLix.Tree
 				// no named member finds no field and leaves the ID unchanged.
 				Type idtype = value.GetType();
 				System.Reflection.FieldInfo idfieldinfo = idtype.GetField(value.ToString(), System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static);
-				if (idfieldinfo != null) 
+				if (CanChange(true) && idfieldinfo != null) 
 				{
 					Object[] obattrs = idfieldinfo.GetCustomAttributes(false);
 					for(int idattrs=0; idattrs < obattrs.Length; idattrs++)

@@ -399,8 +399,7 @@ namespace AlnoLix.Tree
         }
         return ESsoPropertyDataType.Unknown;
       }
-			// Unlike the other setters, this one does not call CanChange. A member without the
-			// attribute leaves the ID as it was.
+			// A member without the attribute leaves the ID as it was.
 			set
       {
         if (Root().AllowSetterToRefreshMember)
@@ -409,7 +408,7 @@ namespace AlnoLix.Tree
         }
         System.Type enumType = value.GetType();
         System.Reflection.FieldInfo fInfo = enumType.GetField(value.ToString(), System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public);
-        if ((fInfo != null))
+        if (CanChange(true) && (fInfo != null))
         {
           object[] atts = fInfo.GetCustomAttributes(false);
           for (int i = 0; (i < atts.Length); i++)

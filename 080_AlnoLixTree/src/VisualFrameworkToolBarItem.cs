@@ -423,8 +423,8 @@ namespace AlnoLix.Tree
                 }
 				return EVisualFrameworkToolBarItemType.Unknown;
 			}
-			// This setter does not call CanChange. An enum member without the attribute leaves the
-			// type unchanged and does not mark the object as changed.
+			// An enum member without the attribute leaves the type unchanged and does not mark the
+			// object as changed.
 			set 
 			{
                 if (Root().AllowSetterToRefreshMember == true)
@@ -432,7 +432,7 @@ namespace AlnoLix.Tree
 
                 Type tp = value.GetType();
 				System.Reflection.FieldInfo fi = tp.GetField(value.ToString(), System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public);
-				if(fi != null) 
+				if(CanChange(true) && fi != null) 
 				{
 					object[] attbs = fi.GetCustomAttributes(false);
 					for(int j = 0; j < attbs.Length; j++) 

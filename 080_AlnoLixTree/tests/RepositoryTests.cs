@@ -106,6 +106,20 @@ namespace AlnoLix.Tree.Tests
 		}
 
 		[Test]
+		public void TheTypeOfASharedStringIsOnlyChangedWhenCheckedOut()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Types " + Guid.NewGuid());
+			ProjectSharedString text = project.ProjectSharedStrings.Add(Guid.Empty);
+			text.Name = "Title";
+			text.ProjectSharedStringTypeEnum = EProjectSharedStringType.Reportname;
+			text.Checkin(true);
+
+			Assert.Throws<MemberIsNotCheckedOutException>(() => text.ProjectSharedStringTypeEnum = EProjectSharedStringType.Foldername);
+			Assert.That(text.ProjectSharedStringTypeEnum, Is.EqualTo(EProjectSharedStringType.Reportname));
+			Assert.That(text.IsChanged, Is.False);
+		}
+
+		[Test]
 		public void MissingMembersGiveNullOrThrowAsTheRootSays()
 		{
 			Root root = TreeDatabase.Open();

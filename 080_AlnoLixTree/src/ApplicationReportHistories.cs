@@ -145,7 +145,7 @@ namespace AlnoLix.Tree
                 // Position follows Hashtable enumeration order, not version order; an out-of-range
                 // index returns null.
                 int i = -1;
-                foreach(ApplicationReportHistory obj in this)
+                foreach(ApplicationReportHistory obj in m_diction.Values)
                 {
                     i++;
                     if(i == index)
@@ -186,7 +186,7 @@ namespace AlnoLix.Tree
 	    {
 		    ApplicationReportHistory TempObject=null;
 		    
-			foreach( ApplicationReportHistory obj in this )
+			foreach( ApplicationReportHistory obj in m_diction.Values )
 		    {
 				TempObject= obj;
 			    if (TempObject !=null)
@@ -214,7 +214,7 @@ namespace AlnoLix.Tree
 
 
             
-            foreach( ApplicationReportHistory obj in this )
+            foreach( ApplicationReportHistory obj in m_diction.Values )
             {
                 TempObject = obj;
 

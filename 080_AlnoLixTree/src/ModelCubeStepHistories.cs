@@ -133,7 +133,7 @@ namespace AlnoLix.Tree
 				ModelCubeStepHistory obj = null;
 				// The scan starts from the beginning on every call, and the order is that of the
 				// hashtable, not of versions or time.
-				foreach(ModelCubeStepHistory obs in this)
+				foreach(ModelCubeStepHistory obs in m_diction.Values)
 				{ 
 					i++;
 					obj = obs;

@@ -109,7 +109,7 @@ namespace AlnoLix.Tree
 				// returns null out of range.
 				int driver=-1;
 
-				foreach(ModelDocumentationWordHistory obj in this)
+				foreach(ModelDocumentationWordHistory obj in m_diction.Values)
 				{
 					driver++;
 					if(driver == index) return obj;
@@ -141,7 +141,7 @@ namespace AlnoLix.Tree
 		{
 			ModelDocumentationWordHistory obj = null;
 
-			foreach(ModelDocumentationWordHistory i in this)
+			foreach(ModelDocumentationWordHistory i in m_diction.Values)
 			{
 				if( (obj = i) != null)
 				{
@@ -157,7 +157,7 @@ namespace AlnoLix.Tree
 		public ModelDocumentationWordHistory GetHistoryByVersion(int Version)
 		{
 			// Linear scan; the key-based Contains(long) is the quicker check.
-			foreach(ModelDocumentationWordHistory obj in this)
+			foreach(ModelDocumentationWordHistory obj in m_diction.Values)
 			{
 				if(obj.StampVersion == Version) return obj;
 			}

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
                 ModelRegisterredRolePermissionHistory retObj = null;
 				// The position comes from the hashtable's enumeration order, which is not sorted
 				// by version.
-				foreach(ModelRegisterredRolePermissionHistory retObject in this)
+				foreach(ModelRegisterredRolePermissionHistory retObject in m_diction.Values)
 				{
 					ctr++;
 					if (ctr == index) return retObject;

@@ -91,7 +91,7 @@ namespace AlnoLix.Tree
 				// past the end gives null.
 				int counter = -1;
 				ModelRolePermissionHistory returnValue = null;
-				foreach ( ModelRolePermissionHistory t in this )
+				foreach ( ModelRolePermissionHistory t in m_diction.Values )
 				{
 					counter++;
 					returnValue=t ;
@@ -120,7 +120,7 @@ namespace AlnoLix.Tree
 		private ModelRolePermissionHistory TimeStamp(System.DateTime TimeStamp)
 		{
 			ModelRolePermissionHistory returnValue = null;
-			foreach ( ModelRolePermissionHistory t in this )
+			foreach ( ModelRolePermissionHistory t in m_diction.Values )
 			{
 				returnValue=t ;
 				if (returnValue != null) 
@@ -140,7 +140,7 @@ namespace AlnoLix.Tree
 		public ModelRolePermissionHistory GetHistoryByVersion(int Version)
 		{
 			ModelRolePermissionHistory returnValue = null;
-			foreach ( ModelRolePermissionHistory t in this )
+			foreach ( ModelRolePermissionHistory t in m_diction.Values )
 			{
 				returnValue=t ;
 				if ( (returnValue).StampVersion ==Version ) 

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
                 ModelRoleSettingHistory retObj = null;
 				// Position follows the hashtable's order, not the version order; an index out of
 				// range returns null.
-				foreach(ModelRoleSettingHistory retObject in this)
+				foreach(ModelRoleSettingHistory retObject in m_diction.Values)
 				{
 					ctr++;
 					if (ctr == index) return retObject;

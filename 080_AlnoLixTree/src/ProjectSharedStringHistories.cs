@@ -96,7 +96,7 @@ namespace AlnoLix.Tree
 		    {
 				int i = -1; ProjectSharedStringHistory item = null;
 				 
-				foreach(ProjectSharedStringHistory item_foreach in this) { 
+				foreach(ProjectSharedStringHistory item_foreach in m_diction.Values) { 
 					i++;
 					item = item_foreach; if (i == index) return item; }
 				
@@ -124,7 +124,7 @@ namespace AlnoLix.Tree
         {
 			ProjectSharedStringHistory Obj = null;
 
-			foreach( ProjectSharedStringHistory item_foreach in this)
+			foreach( ProjectSharedStringHistory item_foreach in m_diction.Values)
 			{
 				Obj = item_foreach;
 				if (Obj!=null)
@@ -140,7 +140,7 @@ namespace AlnoLix.Tree
         {
 			ProjectSharedStringHistory Obj = null;
 
-			foreach( ProjectSharedStringHistory item_foreach in this)
+			foreach( ProjectSharedStringHistory item_foreach in m_diction.Values)
 			{
 				Obj = item_foreach;
 				if (Obj.StampVersion==Version) {return Obj;}

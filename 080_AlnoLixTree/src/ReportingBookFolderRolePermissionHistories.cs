@@ -150,7 +150,7 @@ namespace AlnoLix.Tree
                 // Counts through the Hashtable enumeration order, which does not have to match
                 // version order; a negative or too-large index returns null.
                 int i = -1;
-                foreach(ReportingBookFolderRolePermissionHistory obj in this)
+                foreach(ReportingBookFolderRolePermissionHistory obj in m_diction.Values)
                 {
                     i++;
                     if(i == index)
@@ -192,7 +192,7 @@ namespace AlnoLix.Tree
 	    {
 		    ReportingBookFolderRolePermissionHistory TempObject=null;
 		    
-			foreach( ReportingBookFolderRolePermissionHistory obj in this )
+			foreach( ReportingBookFolderRolePermissionHistory obj in m_diction.Values )
 		    {
 				TempObject= obj;
 			    if (TempObject !=null)
@@ -221,7 +221,7 @@ namespace AlnoLix.Tree
 
 
             
-            foreach( ReportingBookFolderRolePermissionHistory obj in this )
+            foreach( ReportingBookFolderRolePermissionHistory obj in m_diction.Values )
             {
                 TempObject = obj;
 

@@ -153,7 +153,7 @@ namespace AlnoLix.Tree
                 // Counts through the Hashtable enumeration order, which does not have to match
                 // version or insertion order; a negative or too-large index returns null.
                 int i = -1;
-                foreach(ReportingBookFolderUserPermissionHistory obj in this)
+                foreach(ReportingBookFolderUserPermissionHistory obj in m_diction.Values)
                 {
                     i++;
                     if(i == index)
@@ -198,7 +198,7 @@ namespace AlnoLix.Tree
 	    {
 		    ReportingBookFolderUserPermissionHistory TempObject=null;
 		    
-			foreach( ReportingBookFolderUserPermissionHistory obj in this )
+			foreach( ReportingBookFolderUserPermissionHistory obj in m_diction.Values )
 		    {
 				TempObject= obj;
 			    if (TempObject !=null)
@@ -227,7 +227,7 @@ namespace AlnoLix.Tree
 
 
             
-            foreach( ReportingBookFolderUserPermissionHistory obj in this )
+            foreach( ReportingBookFolderUserPermissionHistory obj in m_diction.Values )
             {
                 TempObject = obj;
 

@@ -128,9 +128,9 @@ namespace AlnoLix.Tree
 			get 
 			{
 				int i = -1; VisualFrameworkMenuActionHistory ret = null;
-				// Enumeration goes through the private typed enumerator, so index is the position
+				// Enumeration goes through the stored values, so index is the position
 				// in dictionary order, not by version.
-				foreach (VisualFrameworkMenuActionHistory Obj in this) 
+				foreach (VisualFrameworkMenuActionHistory Obj in m_diction.Values) 
 				{
 					i++;
 					ret = Obj;

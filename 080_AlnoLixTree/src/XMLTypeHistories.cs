@@ -144,7 +144,7 @@ namespace AlnoLix.Tree
                 // Position follows Hashtable enumeration order; an out-of-range index returns
                 // null.
                 int i = -1;
-                foreach(XMLTypeHistory obj in this)
+                foreach(XMLTypeHistory obj in m_diction.Values)
                 {
                     i++;
                     if(i == index)
@@ -185,7 +185,7 @@ namespace AlnoLix.Tree
 	    {
 		    XMLTypeHistory TempObject=null;
 		    
-			foreach( XMLTypeHistory obj in this )
+			foreach( XMLTypeHistory obj in m_diction.Values )
 		    {
 				TempObject= obj;
 			    if (TempObject !=null)
@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 
 
             
-            foreach( XMLTypeHistory obj in this )
+            foreach( XMLTypeHistory obj in m_diction.Values )
             {
                 TempObject = obj;
 

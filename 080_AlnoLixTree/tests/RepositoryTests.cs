@@ -187,5 +187,21 @@ namespace AlnoLix.Tree.Tests
 			Assert.That(languages.RummageTrashcan(), Is.Null);
 			Assert.That(language.History.Count, Is.EqualTo(2));
 		}
+
+		[Test]
+		public void SharedStringHistoryIsFoundByVersionAndPosition()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Strings " + Guid.NewGuid());
+			ProjectSharedString text = project.ProjectSharedStrings.Add(Guid.Empty);
+			text.Name = "Title";
+			text.Checkin(true);
+			text.Checkout(true);
+			text.Description = "second version";
+			text.Checkin(true);
+
+			ProjectSharedStringHistories history = TreeDatabase.Open().Projects[project.Identification()].ProjectSharedStrings["Title"].History;
+			Assert.That(history.GetHistoryByVersion(2).Description, Is.EqualTo("second version"));
+			Assert.That(history[1], Is.Not.Null);
+		}
 	}
 }

@@ -466,6 +466,7 @@ namespace AlnoLix.Tree
 			{
 				// An unset project yields null here, while CreatorLanguage and
 				// ProjectSharedStringType throw instead.
+				OnAccess();
 				if (m_IDProject != System.Guid.Empty)
 				{
 					// The cache is tried first. The database query runs only when the cached

@@ -367,6 +367,7 @@ namespace AlnoLix.Tree
             {
                 // Looks in the Root cache first, then falls back to a single-ID query. A Project
                 // that does not exist gives null or throws, depending on IndexerThrowsException.
+                OnAccess();
                 if (m_IDProject != Guid.Empty)
                 {
                     ITreeBase o = (ITreeBase)Root().Cache.GetObject(m_IDProject);

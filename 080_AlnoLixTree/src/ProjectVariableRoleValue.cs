@@ -164,6 +164,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 if (m_IDProjectVariable != Guid.Empty)
                 {
 
@@ -245,6 +246,7 @@ namespace AlnoLix.Tree
             get
             {
 
+                OnAccess();
                 if (m_IDRole != Guid.Empty)
                 {
 
@@ -353,6 +355,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 if (m_IDRole != Guid.Empty)
                 {
                     ITreeBase obj = Root().Cache.GetObject(m_IDRole);

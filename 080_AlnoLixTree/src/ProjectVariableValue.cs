@@ -273,6 +273,7 @@ namespace AlnoLix.Tree
             get
             {
                 // An empty ID throws instead of returning null.
+                this.OnAccess();
                 if (this.m_IDProjectVariable != Guid.Empty)
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for
@@ -342,6 +343,7 @@ namespace AlnoLix.Tree
             get
             {
                 // An empty ID throws instead of returning null.
+                this.OnAccess();
                 if (this.m_IDUser != Guid.Empty)
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for

@@ -464,6 +464,7 @@ public partial class ReportingBookReport : DataObjectBase
 		{				
 			// The book is taken from the root cache first; otherwise it is loaded by id, and the
 			// indexer may return null or throw if the book is missing.
+			OnAccess();
 			if (m_IDReportingBook != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingBook);
@@ -532,6 +533,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDReportingReport != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingReport);
@@ -674,6 +676,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDReportingBookReportType != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingBookReportType);
@@ -775,6 +778,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDXMLSelection != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDXMLSelection);

@@ -250,6 +250,7 @@ namespace AlnoLix.Tree {
         public ReportingSchedule ReportingSchedule
         {
             get {
+                this.OnAccess();
                 if (this.m_IDReportingSchedule != Guid.Empty) {
                     ITreeBase it = this.Root().Cache.GetObject(this.m_IDReportingSchedule);
                     if (it is ReportingSchedule) {

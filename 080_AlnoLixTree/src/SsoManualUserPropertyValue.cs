@@ -398,6 +398,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
+				this.OnAccess();
 				if( this.m_IDCombAuthObj != Guid.Empty)
 				{
 					ITreeBase objElement = this.Root().Cache.GetObject(this.m_IDCombAuthObj);

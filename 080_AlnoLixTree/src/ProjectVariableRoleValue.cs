@@ -372,8 +372,7 @@ namespace AlnoLix.Tree
             {
 
 
-                // Unlike the other setters, this one neither calls SetChanged nor refreshes first.
-                // The change is saved only if another change marks the object.
+                // Unlike the other setters, this one does not refresh first.
                 if (CanChange(true))
                 {
                     if (value != null)
@@ -391,6 +390,8 @@ namespace AlnoLix.Tree
                     {
                         m_IDRole = Guid.Empty;
                     }
+
+                    SetChanged();
 
                 }
             }

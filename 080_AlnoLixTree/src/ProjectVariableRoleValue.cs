@@ -451,8 +451,9 @@ namespace AlnoLix.Tree
             base.Clear();
             m_IDProjectVariable = Guid.Empty;
             m_IDRole = Guid.Empty;
-            // The lazy flags are not reset here.
             m_Content = null;
+            m_Lazy_Content = false;
+            m_Changed_Content = false;
         }
         internal override bool SupportLazyLoading()
         {

@@ -144,6 +144,7 @@ namespace AlnoLix.Tree
             this.m_IDProjectVariable = Guid.Empty;
             this.m_IDUser = Guid.Empty;
             this.m_Content = null;
+            this.m_Lazy_Content = false;
         }
 
         internal override bool SupportLazyLoading()

@@ -255,8 +255,9 @@ public partial class ReportingBookReport : DataObjectBase
 		m_IDReportingReport = Guid.Empty;
 		m_Position = 0;
 		m_IDReportingBookReportType = Guid.Empty;
-		// Clearing the XML value does not reset the lazy flags.
 		m_XMLSelection = null;
+		m_Lazy_XMLSelection = false;
+		m_Changed_XMLSelection = false;
 		m_IDXMLSelection = Guid.Empty;
 		m_IsChild = false; 
 	}

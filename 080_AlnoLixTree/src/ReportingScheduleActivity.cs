@@ -115,6 +115,8 @@ namespace AlnoLix.Tree {
             m_IDScheduleResultType = Guid.Empty;
             m_Message = null;
             m_XMLResult = null;
+            m_Lazy_XMLResult = false;
+            m_Changed_XMLResult = false;
             m_IDXMLResultDefinition = Guid.Empty;
         }
 

@@ -100,7 +100,7 @@ namespace AlnoLix.Tree
 		    {
 				int i = -1; ProjectVariableValueHistory item = null;
 				 
-				foreach(ProjectVariableValueHistory item_foreach in this) { 
+				foreach(ProjectVariableValueHistory item_foreach in m_diction.Values) { 
 					i++;
 					item = item_foreach; if (i == index) return item; }
 				
@@ -128,7 +128,7 @@ namespace AlnoLix.Tree
         {
 			ProjectVariableValueHistory Obj = null;
 
-			foreach( ProjectVariableValueHistory item_foreach in this)
+			foreach( ProjectVariableValueHistory item_foreach in m_diction.Values)
 			{
 				Obj = item_foreach;
 				if (Obj!=null)
@@ -144,7 +144,7 @@ namespace AlnoLix.Tree
         {
 			ProjectVariableValueHistory Obj = null;
 
-			foreach( ProjectVariableValueHistory item_foreach in this)
+			foreach( ProjectVariableValueHistory item_foreach in m_diction.Values)
 			{
 				Obj = item_foreach;
 				if (Obj.StampVersion==Version) {return Obj;}

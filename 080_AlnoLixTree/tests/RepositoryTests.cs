@@ -203,5 +203,24 @@ namespace AlnoLix.Tree.Tests
 			Assert.That(history.GetHistoryByVersion(2).Description, Is.EqualTo("second version"));
 			Assert.That(history[1], Is.Not.Null);
 		}
+
+		[Test]
+		public void VariableValueHistoryIsFoundByVersionAndPosition()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Variables " + Guid.NewGuid());
+			ProjectVariable variable = project.ProjectVariables.Add();
+			variable.Name = "Year";
+			variable.Checkin(true);
+			ProjectVariableValue value = variable.ProjectVariableValues.Add();
+			value.Content = "2024";
+			value.Checkin(true);
+			value.Checkout(true);
+			value.Content = "2025";
+			value.Checkin(true);
+
+			ProjectVariableValueHistories history = value.History;
+			Assert.That(history.GetHistoryByVersion(2).Content, Is.EqualTo("2025"));
+			Assert.That(history[1], Is.Not.Null);
+		}
 	}
 }

@@ -639,7 +639,7 @@ public partial class ReportingBookReport : DataObjectBase
 			// A value with no named field, such as a cast number, leaves the type id unchanged and
 			// marks nothing as changed.
 			System.Reflection.FieldInfo finfo = tEnum.GetField( value.ToString(), System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static );
-			if ( finfo != null )
+			if ( CanChange(true) && finfo != null )
 			{
 				Object [] attrs = finfo.GetCustomAttributes( false );
 				for ( int i = 0; i < attrs.Length; i++ )

@@ -144,7 +144,7 @@ namespace AlnoLix.Tree {
             // Lazy properties are forced in before the row is filled, because XMLResult is written
             // into the row array below. Skipping this would write null into the XMLResult column
             // for any object whose XML was never read.
-            if(!LazyLoaded()) LoadLazyProperties(true);
+            if(!m_Lazy_XMLResult && !LazyLoaded()) LoadLazyProperties(true);
             arr[dt.Columns.IndexOf(MEMBER_ID)] = this.m_ID;
             arr[dt.Columns.IndexOf(MEMBER_IDREPORTINGSCHEDULE)] = this.m_IDReportingSchedule;
             arr[dt.Columns.IndexOf(MEMBER_EXECUTIONTIME)] = this.m_ExecutionTime;

@@ -23,7 +23,7 @@ namespace AlnoLix.Tree
 			{
 				// When an XML definition exists it always wins over Name. A definition that fails
 				// to parse therefore gives null, not the stored name.
-				if(obj.XMLDefinition != null)
+				if(!string.IsNullOrEmpty(obj.XMLDefinition))
 				{
 					name = Name(obj.XMLDefinition, culture);
 				}
@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
 			string name = string.Empty;
 			if(obj != null) 
 			{
-				if(obj.XMLDefinition != null)
+				if(!string.IsNullOrEmpty(obj.XMLDefinition))
 				{
 					name = Description(obj.XMLDefinition, culture);
 				}

@@ -131,7 +131,7 @@ namespace AlnoLix.Tree
 
             if (obj != null)
             {
-                if (obj.XMLDefinition != null)
+                if (!string.IsNullOrEmpty(obj.XMLDefinition))
                 {
                     description = Description(obj.XMLDefinition, culture);
                 }

@@ -144,6 +144,12 @@ namespace AlnoLix.Tree
 			this.m_StringValue = null;
 			this.m_XmlValue = null;
 			this.m_BinaryValue = null;
+			this.m_Lazy_StringValue = false;
+			this.m_Lazy_XmlValue = false;
+			this.m_Lazy_BinaryValue = false;
+			this.m_Changed_StringValue = false;
+			this.m_Changed_XmlValue = false;
+			this.m_Changed_BinaryValue = false;
 		}
 		
 		internal override bool SupportLazyLoading()

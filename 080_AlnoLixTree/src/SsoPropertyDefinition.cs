@@ -351,6 +351,7 @@ namespace AlnoLix.Tree
       {
 				// An empty set ID gives null here, while the data-type getter below throws for an
 				// empty ID instead.
+				OnAccess();
 				if ((m_IDSsoPropertyDefinitionSet != Guid.Empty))
 				{
           // The cache is tried first; the database is queried only when the object is missing or

@@ -481,16 +481,22 @@ namespace AlnoLix.Tree
 			{
 				m_Parameter = null;
 			}
-			// Information is cast without a DBNull check, so a null column throws
-			// InvalidCastException.
-			m_Information = (byte[])(dr[MEMBER_INFORMATION]);
+			// A null Information column is stored as null.
+			if (!(dr[MEMBER_INFORMATION] is System.DBNull))
+			{
+				m_Information = (byte[])(dr[MEMBER_INFORMATION]);
+			}
+			else
+			{
+				m_Information = null;
+			}
 		}
 		
 		protected override void UpdateMember(System.Data.DataTable dt, ref object[] arr)
 		{
 			// The assembly is loaded before writing, so an unloaded blob is not saved back as
 			// null.
-			if (!LazyLoaded()) 
+			if (!LazyLoaded() && !m_Changed_Assembly) 
 			{
 				LoadLazyProperties(true);
 			}

@@ -138,9 +138,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash uses the stored number even for null, so equal nulls such as (5,true) and
-			// (7,true) hash differently, and they should not be used as dictionary keys.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -277,8 +275,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash ignores the null flag, so equal null values can hash differently.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -415,8 +412,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash ignores the null flag, so equal null values can hash differently.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -553,8 +549,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash ignores the null flag, so equal null values can hash differently.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -692,8 +687,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash ignores the null flag, so equal null values can hash differently.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -828,8 +822,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			// The hash ignores the null flag, so equal null values can hash differently.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion
@@ -960,8 +953,8 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				// The null value holds the current time, so the hashes of two NullValue reads
-				// differ, while Equals still treats them as equal.
+				// The null value holds the current time, which the hash and Equals both ignore
+				// for null values.
 				return new DateTimeValue(DateTime.Now,true);
 			}
 		}
@@ -971,7 +964,7 @@ namespace AlnoLix.Tree
 		/// <returns>Hash code to identify this object.</returns>
 		public override int GetHashCode()
 		{
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 
 		#endregion

@@ -1273,10 +1273,7 @@ namespace FendeZo
 		[System.ComponentModel.DescriptionAttribute("The GetHashCode method serves as a hash function for this object type.")]
 		public override int GetHashCode()
 		{
-			// The hash uses the stored integer even when Null is set, so two null instances
-			// holding 5 and 7 are Equals-equal but hash differently; hashing on m_Null alone when
-			// null would keep Equals and GetHashCode consistent.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 	}
 };

@@ -376,6 +376,7 @@ namespace AlnoLix.Tree
 			{
 				// The shared cache is tried first. Otherwise a collection is loaded that is
 				// filtered on this one ID.
+                OnAccess();
 				if(m_IDVisualFrameworkToolBar != Guid.Empty)
 				{
 					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDVisualFrameworkToolBar);

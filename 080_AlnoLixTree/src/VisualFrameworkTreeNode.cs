@@ -224,6 +224,8 @@ namespace AlnoLix.Tree
             m_IDProjectSharedString = Guid.Empty;
             m_IDVisualFrameworkMenu = Guid.Empty;
             m_Query = null;
+            m_Lazy_Query = false;
+            m_Changed_Query = false;
             m_IDSharedMediaIconExpanded = Guid.Empty;
             m_IDSharedMediaIconCollapsed = Guid.Empty;
             m_Identifier = 0;
@@ -309,7 +311,7 @@ namespace AlnoLix.Tree
         {
             // The lazy Query must be loaded before the row is built. Otherwise the null
             // placeholder would be written over the stored query.
-            if (!this.LazyLoaded())
+            if (!m_Lazy_Query && !this.LazyLoaded())
             {
                 LoadLazyProperties(true);
             }
@@ -531,6 +533,7 @@ namespace AlnoLix.Tree
             {
                 // The cache is tried first. Only on a miss is a single-record collection loaded by
                 // ID, with the Guid written in upper case.
+                OnAccess();
                 if (m_IDVisualFramework != Guid.Empty)
                 {
                     ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDVisualFramework);

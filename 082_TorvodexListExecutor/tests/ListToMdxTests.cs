@@ -65,6 +65,18 @@ namespace Torvodex.List.Executor.Tests
         }
 
         [Test]
+        public void AnyLeavesOutADimensionWhoseMemberIsEmpty()
+        {
+            var ds = new Dataspace { AggregationFunction = AggregationFunction.Any };
+            ds.Dimensions.Add(Dim("[Time]", DimensionEntryType.Element, "[Time].[2023]", "[Time].[2024]"));
+            ds.Dimensions.Add(Dim("[Region]", DimensionEntryType.Element, ""));
+            ds.Dimensions.Add(Dim("[Measures]", DimensionEntryType.Element, "[Measures].[Amount]"));
+            List<string> multiple;
+            Transform(ProviderType.AS, ds, false, false, out multiple);
+            CollectionAssert.AreEqual(new[] { "([Time].[2023],[Measures].[Amount])", "([Time].[2024],[Measures].[Amount])" }, multiple);
+        }
+
+        [Test]
         public void EmptyMembersFallBackToCurrentMemberExceptOnSap()
         {
             var ds = new Dataspace();

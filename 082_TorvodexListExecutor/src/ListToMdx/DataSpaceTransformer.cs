@@ -250,6 +250,11 @@ namespace Torvodex.List.Executor.ListToMdx
                             ++setCount;
                         }
                     }
+                    else if (combineMembers)
+                    {
+                        // An empty member leaves the dimension out, as it does in a tuple.
+                        sumMembers.RemoveAt(setCount);
+                    }
                 }
                 if (combineMembers)
                 {

@@ -305,6 +305,16 @@ namespace Torvodex.ListControls
 			// at the same index to keep both lists aligned.
 			_viewRegistered.Remove(listView);
 
+			if (_dataCurrentView == index)
+				_dataCurrentView = -1;
+			else if (_dataCurrentView > index)
+				--_dataCurrentView;
+
+			if (_drawCurrentView == index)
+				_drawCurrentView = -1;
+			else if (_drawCurrentView > index)
+				--_drawCurrentView;
+
 			foreach (TreeNodeExt node in Nodes)
 				node.RemoveNodeFlags(index);
 		}
@@ -425,10 +435,10 @@ namespace Torvodex.ListControls
 				else if (items[pos].Level > (parent.Level + 1))
 				{
 					// When the first item under this parent is already too deep, child is still
-					// null, so the recursion runs under the parent itself with the same expected
-					// level. If no item ever matches that level, pos never advances and this loop
-					// does not end.
-					AddChilds(items, child ?? parent, ref pos);
+					// null, so the structure is invalid and the build fails.
+					if (child == null)
+						throw new InvalidOperationException();
+					AddChilds(items, child, ref pos);
 				}
 				else if (items[pos].Level <= parent.Level)
 				{

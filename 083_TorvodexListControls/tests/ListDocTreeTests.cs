@@ -156,6 +156,23 @@ namespace Torvodex.ListControls.Tests
 		}
 
 		[Test]
+		public void UnregisteringAnEarlierViewKeepsTheCurrentView()
+		{
+			ListDocTree doc = NewDocument();
+			using (ListViewBox first = new ListViewBox())
+			using (ListViewBox second = new ListViewBox())
+			{
+				doc.RegisterView(first, null);
+				doc.RegisterView(second, null);
+				doc.CurrentView = second;
+				doc.UnregisterView(first);
+				Assert.AreSame(second, doc.CurrentView);
+				doc.UnregisterView(second);
+				Assert.IsNull(doc.CurrentView);
+			}
+		}
+
+		[Test]
 		public void SortColumnMustBeAColumnOfTheDocument()
 		{
 			ListDocTree doc = NewDocument();

@@ -463,8 +463,10 @@ namespace Torvodex.ListControls
 				}
 				else if ( items[ pos ].Level > parent.Level + 1 )
 				{
-					// If no sibling has been added yet, deeper items attach to parent itself.
-					AddChilds( items , lastAdded ?? parent , ref pos );
+					// If no sibling has been added yet, the item skips a level and is rejected.
+					if ( lastAdded == null )
+						throw new ArgumentException();
+					AddChilds( items , lastAdded , ref pos );
 				}
 				else if ( items[ pos ].Level <= parent.Level )
 				{
@@ -759,7 +761,7 @@ namespace Torvodex.ListControls
 					}
 					// Guards the trailing tab only; a node with no selected columns just adds an
 					// empty line.
-					if ( sb[ sb.Length - 1 ] == '\t' ) sb.Remove( sb.Length - 1 , 1 );
+					if ( sb.Length > 0 && sb[ sb.Length - 1 ] == '\t' ) sb.Remove( sb.Length - 1 , 1 );
 					sb.Append( "\n" );
 				}
 				sb.Remove( sb.Length - 1 , 1 );

@@ -199,5 +199,17 @@ namespace Torvodex.ListControls.Tests
 			items[1].SubControlIDs = new[] { 99 };
 			Assert.Throws<ArgumentOutOfRangeException>(() => doc.AddNodesStructure(items));
 		}
+
+		[Test]
+		public void NodesStructureRejectsAnItemThatSkipsALevel()
+		{
+			ListDocTree doc = new ListDocTree(DocDataMode.Internal, 1) { AllowSubControls = true, ShareSubControls = true };
+			TreeItemDataExt2[] items =
+			{
+				new TreeItemDataExt2 { Text = "top", Level = 0, ColumnTexts = new[] { "a" }, SubControlIDs = new[] { -1 } },
+				new TreeItemDataExt2 { Text = "deep", Level = 2, ColumnTexts = new[] { "b" }, SubControlIDs = new[] { -1 } },
+			};
+			Assert.Throws<ArgumentException>(() => doc.AddNodesStructure(items));
+		}
 	}
 }

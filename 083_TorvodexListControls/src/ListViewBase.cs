@@ -4132,9 +4132,9 @@ namespace Torvodex.ListControls
 				Torvodex.ListControls.Common.Segment nodeArea = new Torvodex.ListControls.Common.Segment(nodeRect.Top, nodeRect.Height);
 				if (!_node.Disabled && nodeArea.Contains(pt.Y))
 				{
-					// The expand segment has zero width when root tree lines are off, so no click
-					// is ever classified as Expand in that mode, even on nested parents.
-					Torvodex.ListControls.Common.Segment expandSymbol = new Torvodex.ListControls.Common.Segment(nodeRect.Left, _view.TreeLinesForRootItem ? _visibleNodes.PlusMinusImageSize.Width : 0);
+					// The expand segment has zero width for root nodes when root tree lines are off,
+					// matching where the glyph is drawn.
+					Torvodex.ListControls.Common.Segment expandSymbol = new Torvodex.ListControls.Common.Segment(nodeRect.Left, (_view.TreeLinesForRootItem || _node.Level != 0) ? _visibleNodes.PlusMinusImageSize.Width : 0);
 					// The check box segment uses the left edge set by Create or by the last paint.
 					// It is zero-width when check boxes are off or the node has none.
 					Torvodex.ListControls.Common.Segment checkBox = new Torvodex.ListControls.Common.Segment(this._checkBox.Rect.Left, _view._checkBoxes && _node.HasCheckBox ? _visibleNodes.CheckBoxImageSize.Width : 0);

@@ -82,6 +82,12 @@ namespace Torvodex.ListControls.Tests
 			}
 
 			public TextBox Editor { get { return CellEditor; } }
+
+			public void PressRow(ITreeNode node, int x)
+			{
+				Rectangle row = GetVisibleNode(node).Rect;
+				OnMouseDown(new MouseEventArgs(MouseButtons.Left, 1, row.Left + x, row.Top + row.Height / 2, 0));
+			}
 		}
 
 		[Test]
@@ -121,6 +127,26 @@ namespace Torvodex.ListControls.Tests
 				doc.AllowColumnEdit = false;
 				view.ClickRow(node, 150);
 				Assert.IsNull(view.Editor, "no editing where the document does not allow it");
+				form.Close();
+			}
+		}
+
+		[Test]
+		public void ClickOnTheGlyphOfANestedParentExpandsItWithoutRootTreeLines()
+		{
+			ListDocTree doc = new ListDocTree();
+			ITreeNodeExt2 top = doc.RootNode.AddChild("top", null, null, true, 0, null);
+			ITreeNodeExt2 nested = top.AddChild("nested", null, null, true, 0, null);
+			nested.AddChild("leaf", false, 0, null);
+			top.Opened = true;
+			using (Form form = new Form { Size = new Size(300, 200) })
+			{
+				KeyTree view = new KeyTree(doc) { Dock = DockStyle.Fill, TreeLinesForRootItem = false };
+				form.Controls.Add(view);
+				form.Show();
+				form.Refresh();
+				view.PressRow(nested, 3);
+				Assert.IsTrue(nested.Opened);
 				form.Close();
 			}
 		}

@@ -134,10 +134,14 @@ namespace Torvodex.ListControls
 				// Enter commits a selectable node; if that fails it toggles the node open or
 				// closed via the Left and Right keys.
 				case Keys.Enter :
+					ITreeNode highlighted = null;
+					if ( Document != null && Document.GetSelection().Count > 0 )
+						highlighted = Document.GetSelection()[ 0 ];
 					if ( PerformSelection( true ) )
 						ContainerForm.ClosePopup( false );
 					else
 					{
+						if ( highlighted != null ) SelectNode( highlighted , 0 , true );
 						ITreeNodeCollection collection = Document.GetSelection();
 						if ( collection.Count > 0 )
 							if ( collection[0].Opened )

@@ -151,6 +151,32 @@ namespace Torvodex.ListControls.Tests
 			}
 		}
 
+		[Test]
+		public void EnterOnAHighlightedNodeThatCannotBeChosenOpensThatNodeInThePopup()
+		{
+			ListDocTree doc = new ListDocTree();
+			ITreeNode chosen = doc.RootNode.AddChild("chosen", true, 0, null);
+			chosen.AddChild("c", false, 0, null);
+			ITreeNode locked = doc.RootNode.AddChild("locked", true, 0, null);
+			locked.AddChild("l", false, 0, null);
+			locked.Disabled = true;
+			chosen.Selected = true;
+			using (Form form = new Form { Size = new Size(300, 200) })
+			{
+				ListViewCombo combo = new ListViewCombo(doc);
+				form.Controls.Add(combo);
+				form.Show();
+				combo.ShowPopup();
+				Control popup = System.Windows.Forms.Application.OpenForms.OfType<ContainerForm>().Single().Controls[0];
+				System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+				popup.GetType().GetMethod("SelectNode", flags, null, new[] { typeof(ITreeNode), typeof(int), typeof(bool) }, null).Invoke(popup, new object[] { locked, 0, true });
+				typeof(Control).GetMethod("OnKeyDown", flags).Invoke(popup, new object[] { new KeyEventArgs(Keys.Enter) });
+				Assert.IsTrue(locked.Opened, "the highlighted node opens");
+				Assert.IsFalse(chosen.Opened);
+				form.Close();
+			}
+		}
+
 		private static void SendKeysTo(TextBox box, Keys key)
 		{
 			typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)

@@ -1,8 +1,12 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Drawing2D;
 using System.Linq;
 using System.Windows.Forms;
 using NUnit.Framework;
+using Torvodex.onVision.Forms.Chart.Interiors.Cutting;
+using Torvodex.onVision.Forms.Chart.Interiors.Cutting.CuttingPoints;
 using Torvodex.onVision.Forms.Reporting;
 using Torvodex.onVision.Forms.Resources;
 using Torvodex.Reporting.ObjectModel.onVision;
@@ -72,6 +76,16 @@ namespace Torvodex.onVision.Forms.Tests
                 System.Windows.Forms.Application.DoEvents();
                 Assert.IsFalse(form.Visible, "Cancel closes it");
             }
+        }
+
+        [Test, Timeout(20000)]
+        public void ACutFromACornerKeepsTheTriangleBeforeIt()
+        {
+            LinearCut cut = new LinearCut { FirstCuttingPoint = new CuttingPointRelative(0, 1), SecondCuttingPoint = new CuttingPointRelative(1, 0) };
+            GraphicsPath shape = new GraphicsPath();
+            shape.AddRectangle(new RectangleF(0, 0, 100, 100));
+            CollectionAssert.AreEqual(new[] { new PointF(0, 0), new PointF(0, 100), new PointF(100, 0), new PointF(0, 0) },
+                cut.GetCuttingPath(shape).PathPoints);
         }
     }
 }

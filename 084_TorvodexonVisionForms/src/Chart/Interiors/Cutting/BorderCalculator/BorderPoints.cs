@@ -12,8 +12,8 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting.BorderCalculator
     public class BorderPoints
     {
         /// <summary>
-        /// These shared instances are matched by reference in GetFitTo, so the corners must stay
-        /// these exact objects.
+        /// GetFitTo matches the corners by location, so a cut point that replaces one of them
+        /// still turns the walk to the next side.
         /// </summary>
         internal static readonly BorderPoint LeftTop = new BorderPoint(new CuttingPointRelative(0, 0));
         internal static readonly BorderPoint RightTop = new BorderPoint(new CuttingPointRelative(1, 0));
@@ -110,8 +110,8 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting.BorderCalculator
 
         /// <summary>
         /// After the default sort, the points are collected by walking the border side by side. The
-        /// side switches each time one of the shared corners is taken, and fixed points are taken
-        /// as they come.
+        /// side switches each time a point at a corner is taken, and fixed points are taken as they
+        /// come.
         /// </summary>
         private void SortBorderPoints()
         {
@@ -135,6 +135,7 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting.BorderCalculator
                     BorderPoint.DefaultScreenHeight,
                     0,
                     0);
+                int countBefore = partialySortedPoints.Count;
                 if (point.Point is CuttingPointFixed)
                 {
                     // A CuttingPointFixed that is not a CuttingPointFixedVertically throws an
@@ -175,9 +176,10 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting.BorderCalculator
                                 point);
                             break;
                     }
-
-                    fitTo = GetFitTo(fitTo,point);
                 }
+
+                if (partialySortedPoints.Count < countBefore)
+                    fitTo = GetFitTo(fitTo,point);
             }
         }
 
@@ -200,13 +202,13 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting.BorderCalculator
 
         private FitTo GetFitTo(FitTo fitTo, BorderPoint point)
         {
-            if(point == LeftBottom)
+            if(point.Equals(LeftBottom))
                 fitTo = FitTo.BottomBorder;
-            else if (point == RightBottom)
+            else if (point.Equals(RightBottom))
                 fitTo = FitTo.RightBorder;
-            else if (point == RightTop)
+            else if (point.Equals(RightTop))
                 fitTo = FitTo.TopBorder;
-            else if (point == LeftTop)
+            else if (point.Equals(LeftTop))
                 fitTo = FitTo.LeftBorder;
 
             return fitTo;

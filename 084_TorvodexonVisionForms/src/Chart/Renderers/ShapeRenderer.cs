@@ -283,11 +283,11 @@ namespace Torvodex.onVision.Forms.Chart.Renderers
             RectangleF bounds = shapePath.GetBounds();
 
             float gradientWidth = bounds.Width + borderWidth;
-            // Bounds with zero width or height give an infinite or NaN scale here.
-            float xScale = gradientWidth/bounds.Width;
+            // Bounds with zero width or height keep a scale of 1 on that axis.
+            float xScale = bounds.Width > 0 ? gradientWidth/bounds.Width : 1f;
 
             float gradientHeight = bounds.Height + borderWidth;
-            float yScale = gradientHeight/bounds.Height;
+            float yScale = bounds.Height > 0 ? gradientHeight/bounds.Height : 1f;
             float translatedX = (float)(bounds.X + bounds.Width / 2);
             float translatedY = (float)(bounds.Y + bounds.Height / 2);
 

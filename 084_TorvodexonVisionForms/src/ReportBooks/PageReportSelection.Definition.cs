@@ -188,12 +188,12 @@ namespace Torvodex.onVision.Forms.ReportBooks
             /// <summary>
             /// The book report is only queued here; it is deleted in SaveContent. Its children are
             /// copied with ToList before being promoted, because moving them changes the child
-            /// collection.
+            /// collection; the last is promoted first, so they keep their order.
             /// </summary>
             public override bool NodeDeleting(ITreeNodeExt2 node, ref bool recursive)
             {
                 Parent._reportToDelete.Add(((ITreeNodeExt2)node).Data<IBookReport>());
-                foreach (var child in node.GetChilds(false).ToList())
+                foreach (var child in node.GetChilds(false).Reverse().ToList())
                 {
                     child.MoveNode(Parent.ldReportList.RootNode, child.Parent.Index + 1);
                     child.Level = 0;
@@ -264,7 +264,7 @@ namespace Torvodex.onVision.Forms.ReportBooks
                     break;
 
                 case CommandIDs.Left:
-                    foreach (var node in selection)
+                    foreach (var node in selection.Reverse())
                     {
                         // Each node is placed right after its former parent and reset to top
                         // level.

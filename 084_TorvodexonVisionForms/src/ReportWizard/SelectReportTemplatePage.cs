@@ -142,9 +142,10 @@ namespace Torvodex.onVision.Forms.ReportWizard
 
     private void reportBrowser_ActiveItemChanged(object s, System.EventArgs e)
     {
-      if (this.reportBrowser.ActiveReport != null)
+      IReportTemplate activeTemplate = this.reportBrowser.ActiveReport as IReportTemplate;
+      if (activeTemplate != null)
       {
-        IString userDescription = (this.reportBrowser.ActiveReport as IReportTemplate).ReportParameters.UserDescription;
+        IString userDescription = activeTemplate.ReportParameters.UserDescription;
         // A template without a user description shows an empty box.
         this.tbLngDescription.Text = userDescription != null ? userDescription.LocalizedText : "";
       }

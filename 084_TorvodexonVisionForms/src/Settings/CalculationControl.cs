@@ -81,7 +81,7 @@ namespace Torvodex.onVision.Forms.Settings
         rbCalcManually.Checked = true;
       }
 
-      cbClientCacheEnabled.Checked = ApplicationConnection.OlapSubSystem.ClientCache.Active;
+      cbClientCacheEnabled.Checked = ApplicationConnection.ReportCatalog.RealReporting.Settings.UseClientListCache;
       cbServerCacheEnabled.Checked = ApplicationConnection.ReportCatalog.UserSettings.UseCache;
       // The size is only loaded when the server cache is on; otherwise the up-down keeps its
       // designer default of 1.
@@ -99,7 +99,7 @@ namespace Torvodex.onVision.Forms.Settings
     {
       Settings.CalculationMode = rbAutoCalculate.Checked ? CalculationMode.Automatic : CalculationMode.OnRequest;
 
-      // Loading reads the client cache flag from ClientCache.Active, but saving writes
+      // Loading and saving both use the client cache flag
       // UseClientListCache on the report catalog settings.
       ApplicationConnection.ReportCatalog.RealReporting.Settings.UseClientListCache = cbClientCacheEnabled.Checked;
 

@@ -77,8 +77,8 @@ namespace System.Windows.Controls
         {
             // Tries the root generator first and falls back to searching each nested level for the
             // container.
-            var treeViewContainer = (TreeViewItem)treeView.ItemContainerGenerator.ItemFromContainer(container);
-            if (treeViewContainer != null)
+            var treeViewContainer = treeView.ItemContainerGenerator.ItemFromContainer(container);
+            if (treeViewContainer != null && treeViewContainer != DependencyProperty.UnsetValue)
                 return treeViewContainer;
 
             return ItemFromContainer(treeView.ItemContainerGenerator, treeView.Items, container);
@@ -96,11 +96,11 @@ namespace System.Windows.Controls
                 if (parentContainer == null)
                     return null;
 
-                var itemForContainer = (TreeViewItem)parentContainer.ItemContainerGenerator.ItemFromContainer(container);
-                if (itemForContainer != null)
+                var itemForContainer = parentContainer.ItemContainerGenerator.ItemFromContainer(container);
+                if (itemForContainer != null && itemForContainer != DependencyProperty.UnsetValue)
                     return itemForContainer;
 
-                var recursionResult = ItemFromContainer(parentContainer.ItemContainerGenerator, parentContainer.Items, container) as TreeViewItem;
+                var recursionResult = ItemFromContainer(parentContainer.ItemContainerGenerator, parentContainer.Items, container);
                 if (recursionResult != null)
                     return recursionResult;
             }

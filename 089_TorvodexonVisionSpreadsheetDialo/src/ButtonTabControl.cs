@@ -501,7 +501,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs
             this.drawButtonObject.Data.Caption = textBoxCaption.Text;
 
             // A definition error here overwrites ErrorTab, so a name error already found is
-            // reported as 0 or reset to -1 in the else branch.
+            // reported as 0; the else branch keeps a name error.
             if (drawButtonObject.Data.ButtonMode == ButtonMode.PickList && drawButtonObject.Data.PickListDefinition.Length == 0)
             {
                 // Clearing before setting makes the icon blink again even if the same message was
@@ -529,7 +529,8 @@ namespace Torvodex.onVision.SpreadsheetDialogs
                 if (drawButtonObject.Data.ButtonMode != ButtonMode.PickList) // Löschen, wenn Mode gewechselt wird!
                     drawButtonObject.Data.PickListDefinition = "";
 
-                e.ErrorTab = -1;
+                if (e.ErrorTab != 1)
+                    e.ErrorTab = -1;
             }
             // A disabled writeback checkbox always stores false, whatever it shows.
             if (this.cbExecuteWriteback.Enabled)

@@ -20,8 +20,8 @@ namespace Torvodex.onVision.WebServices.Commands
 		{
 			m_sCommandId = "ChangePassword";
 
-			m_strProjectID			= projectName;
-			m_strReportCatalogID	= reportCatalogName;
+			m_strProjectID			= xmlEncode(projectName);
+			m_strReportCatalogID	= xmlEncode(reportCatalogName);
 			
 			m_strNewPassword			= xmlEncode(newPassword);
 			m_strOldPassword			= xmlEncode(oldPassword);

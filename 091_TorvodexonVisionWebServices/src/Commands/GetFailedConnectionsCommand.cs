@@ -1,3 +1,4 @@
+using System.Security;
 using System.Text;
 
 namespace Torvodex.onVision.WebServices.Commands
@@ -46,7 +47,7 @@ namespace Torvodex.onVision.WebServices.Commands
 			buffer.Append("</AuthSysGuid>");
 			// User
 			buffer.Append("<UserName>");
-			buffer.Append(m_strUser);
+			buffer.Append(SecurityElement.Escape(m_strUser));
 			buffer.Append("</UserName>");
 		}
 
@@ -60,11 +61,11 @@ namespace Torvodex.onVision.WebServices.Commands
 			this.OnWriteRepositoryNode(ref buffer);
 
 			buffer.Append("<project_name>");
-			buffer.Append(m_strProjectID);
+			buffer.Append(SecurityElement.Escape(m_strProjectID));
 			buffer.Append("</project_name>");
 
 			buffer.Append("<report_catalog_name>");
-			buffer.Append(m_strReportCatalogID);
+			buffer.Append(SecurityElement.Escape(m_strReportCatalogID));
 			buffer.Append("</report_catalog_name>");
 
 			this.OnWriteUserNode(ref buffer);

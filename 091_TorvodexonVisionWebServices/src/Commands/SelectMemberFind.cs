@@ -39,7 +39,7 @@ namespace Torvodex.onVision.WebServices.Commands
             base.OnWriteParametersNodeChildren(ref buffer);
 
             buffer.Append("<searchstring>");
-            buffer.Append(this.m_sSearchString);
+            buffer.Append(System.Security.SecurityElement.Escape(this.m_sSearchString));
             buffer.Append("</searchstring>");
 
             buffer.Append("<forwarddirection>");

@@ -184,6 +184,7 @@ this.parent.document.getElementById(""rightFrameset"").cols = '9,*';
             }
             catch (Exception ex)
             {
+                Log.WriteDebug(ex);
             }
         }
         catch (Exception ex)
@@ -265,6 +266,7 @@ this.parent.document.getElementById(""rightFrameset"").cols = '9,*';
             }
             catch (Exception ex)
             {
+                Log.WriteDebug(ex);
             }
         }
         catch (Exception ex)

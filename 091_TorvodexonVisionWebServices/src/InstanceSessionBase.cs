@@ -11,7 +11,7 @@ public abstract class InstanceSessionBase : Page
 
     // Create a new sequenceID
     private string NewSequenceID()
-    { return DateTime.Now.ToString(); }
+    { return Guid.NewGuid().ToString(); }
 
     // Get the form data linked with a sequenceID
     private object GetFormData(string sid)

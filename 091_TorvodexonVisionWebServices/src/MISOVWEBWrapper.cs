@@ -223,7 +223,7 @@ namespace Torvodex.onVision.WebServices
 			//Process Command 
 			//Execute first parameter provides commands(xml)
 			//Execute 2nd parameter return the command's result(xml)
-            using (Log.WriteTimed(LogIDs.OVCommandExecutionTime, "Executing web command {0}.", command))
+            using (Log.WriteTimed(LogIDs.OVCommandExecutionTime, "Executing web command."))
             {
 
                 try
@@ -236,7 +236,7 @@ namespace Torvodex.onVision.WebServices
                     {
                         maskedCommandToLog = Regex.Replace(command, "<password>.*<\\/password>", "<password>********</password>");
                     }
-                    else if (Regex.IsMatch(command, "ov_command name=\"ChangePassword\""))
+                    else if (Regex.IsMatch(command, "ov_command (id|name)=\"ChangePassword\""))
                     {
                         maskedCommandToLog = Regex.Replace(command, "<old_password>.*<\\/old_password>", "<old_password>********</old_password>");
                         maskedCommandToLog = Regex.Replace(maskedCommandToLog, "<new_password>.*<\\/new_password>", "<new_password>********</new_password>");

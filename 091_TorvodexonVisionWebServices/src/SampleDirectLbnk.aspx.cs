@@ -236,8 +236,8 @@ namespace Torvodex.onVision.WebServices
             while (Request.Form["povn" + i] != null)
             {
                 init += "addrow('povView', 'povn','povs',null,'" +
-                    Util.EscapeStringParameter('\'', Request.Form["povn" + i]) +
-                    "','" + Util.EscapeStringParameter('\'', Request.Form["povs" + i]) +
+                    HttpUtility.JavaScriptStringEncode(Request.Form["povn" + i]) +
+                    "','" + HttpUtility.JavaScriptStringEncode(Request.Form["povs" + i]) +
                     "',null,'" + i + "');\n";
                 i++;
             }
@@ -247,8 +247,8 @@ namespace Torvodex.onVision.WebServices
             while (Request.Form["lvn" + i] != null)
             {
                 init += "addrow('lstView', 'lvn','lvs',null,'" +
-                    Util.EscapeStringParameter('\'', Request.Form["lvn" + i]) +
-                    "','" + Util.EscapeStringParameter('\'', Request.Form["lvs" + i]) +
+                    HttpUtility.JavaScriptStringEncode(Request.Form["lvn" + i]) +
+                    "','" + HttpUtility.JavaScriptStringEncode(Request.Form["lvs" + i]) +
                     "',null,'" + i + "');\n";
                 i++;
             }
@@ -260,10 +260,10 @@ namespace Torvodex.onVision.WebServices
             while (name != null)
             {
                 //hide the escape characters in the url params.
-                string value = Util.EscapeStringParameter('\'', Request.Form["vars" + i]);
+                string value = HttpUtility.JavaScriptStringEncode(Request.Form["vars" + i]);
                 string index = Util.EscapeStringParameter('\'', Request.Form["varni" + i]);
 
-                init += "addrow('varView', 'varn','vars','varni','" + Util.EscapeStringParameter('\'', name) + "','" + value + "','" +
+                init += "addrow('varView', 'varn','vars','varni','" + HttpUtility.JavaScriptStringEncode(name) + "','" + value + "','" +
                     (!string.IsNullOrEmpty(index) ? "1" : "") + "','" + i + "');\n";
                 i++;
                 formKey = "varn" + i;
@@ -277,10 +277,10 @@ namespace Torvodex.onVision.WebServices
             while (name != null)
             {
                 //hide the escape characters in the url params.
-                string value = Util.EscapeStringParameter('\'', Request.Form["varv" + i]);
+                string value = HttpUtility.JavaScriptStringEncode(Request.Form["varv" + i]);
                 string index = Util.EscapeStringParameter('\'', Request.Form["varri" + i]);
 
-                init += "addrow('varRep', 'varr','varv','varri','" + Util.EscapeStringParameter('\'', name) + "','" + value + "','" +
+                init += "addrow('varRep', 'varr','varv','varri','" + HttpUtility.JavaScriptStringEncode(name) + "','" + value + "','" +
                     (!string.IsNullOrEmpty(index) ? "1" : "") + "','" + i + "');\n";
                 i++;
                 formKey = "varr" + i;
@@ -292,8 +292,8 @@ namespace Torvodex.onVision.WebServices
             while (Request.Form["celn" + i] != null)
             {
                 init += "addrow('celView', 'celn','cels',null,'" +
-                    Util.EscapeStringParameter('\'', Request.Form["celn" + i]) +
-                    "','" + Util.EscapeStringParameter('\'', Request.Form["cels" + i]) +
+                    HttpUtility.JavaScriptStringEncode(Request.Form["celn" + i]) +
+                    "','" + HttpUtility.JavaScriptStringEncode(Request.Form["cels" + i]) +
                     "',null,'" + i + "');\n";
                 i++;
             }
@@ -583,7 +583,7 @@ namespace Torvodex.onVision.WebServices
             else
             {
                 TORVODEXSessionVariables.Instance.CurrentProviders = providers;
-                if (loginAuthSysGuid.SelectedItem != null)
+                if (loginAuthSysGuid.Items.Count == 0)
                 {
                     loginAuthSysGuid.SelectedIndex = -1;
                     loginAuthSysGuid.Attributes["title"] = string.Empty;

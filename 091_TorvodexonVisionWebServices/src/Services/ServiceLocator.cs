@@ -8,7 +8,7 @@ namespace Torvodex.onVision.WebServices.Services
     internal class ServiceLocator : ServiceContainer
     {
         private static readonly object padlock = new object();
-        private static ServiceLocator _locator;
+        private static volatile ServiceLocator _locator;
 
         public ServiceLocator()
             : base()
@@ -25,20 +25,21 @@ namespace Torvodex.onVision.WebServices.Services
                     {
                         if (_locator == null)
                         {
-                            _locator = new ServiceLocator();
-                            _locator.AddService(typeof(IHttpSession), new HttpSession());
-                            _locator.AddService(typeof(IHttpContextHelper), new HttpContextHelper());
-                            _locator.AddService(typeof(IUrlBuilder), new UrlBuilder(_locator.GetService<IHttpContextHelper>()));                    
-                            _locator.AddService(typeof(ICosContextHandler), new CosContextHandler());
-                            _locator.AddService(typeof(ILoginFromService) , new LoginFromService());
-                            _locator.AddService(typeof(ILogoutFromService) , new LogoutFromService());
-                            _locator.AddService(typeof(IRequestHelper), new RequestHelper());
-                            _locator.AddService(typeof(ISimpleCosObjectBuilder), new SimpleCosObjectBuilder());
-                            _locator.AddService(typeof(ILanguageHandler), new LanguageHandler());
-                            _locator.AddService(typeof(IReportMetaDataConverter), new ReportMetaDataConverter());
-                            _locator.AddService(typeof(IFSProvider), new IFSProvider());
-                            _locator.AddService(typeof(ICredentialsFactory), new CredentialsFactory());
-                            _locator.AddService(typeof(IEnvironment), new Environment());
+                            var locator = new ServiceLocator();
+                            locator.AddService(typeof(IHttpSession), new HttpSession());
+                            locator.AddService(typeof(IHttpContextHelper), new HttpContextHelper());
+                            locator.AddService(typeof(IUrlBuilder), new UrlBuilder(locator.GetService<IHttpContextHelper>()));
+                            locator.AddService(typeof(ICosContextHandler), new CosContextHandler());
+                            locator.AddService(typeof(ILoginFromService) , new LoginFromService());
+                            locator.AddService(typeof(ILogoutFromService) , new LogoutFromService());
+                            locator.AddService(typeof(IRequestHelper), new RequestHelper());
+                            locator.AddService(typeof(ISimpleCosObjectBuilder), new SimpleCosObjectBuilder());
+                            locator.AddService(typeof(ILanguageHandler), new LanguageHandler());
+                            locator.AddService(typeof(IReportMetaDataConverter), new ReportMetaDataConverter());
+                            locator.AddService(typeof(IFSProvider), new IFSProvider());
+                            locator.AddService(typeof(ICredentialsFactory), new CredentialsFactory());
+                            locator.AddService(typeof(IEnvironment), new Environment());
+                            _locator = locator;
 
                         }
                     }

@@ -504,18 +504,18 @@ namespace Torvodex.onVision.WebServices
             Log.WriteInfo(LogIDs.EmptyPreparePortalIntegration);
 			if (Request.QueryString.Get("token") != null)
 			{
-				if (this.Application["SUtoken"] != null) 
-					this.Application.Set("SUtoken", Request.QueryString.Get("token"));
+				if (this.Session["SUtoken"] != null) 
+					this.Session["SUtoken"] = Request.QueryString.Get("token");
 				else
-					this.Application.Add("SUtoken", Request.QueryString.Get("token"));
+					this.Session.Add("SUtoken", Request.QueryString.Get("token"));
 			}
 
 			if (Request.QueryString.Get("failURL") != null)
 			{
-				if (this.Application["SUfailURL"] != null)
-					this.Application.Set("SUfailURL", Request.QueryString.Get("failURL"));
+				if (this.Session["SUfailURL"] != null)
+					this.Session["SUfailURL"] = Request.QueryString.Get("failURL");
 				else
-					this.Application.Add("SUfailURL", Request.QueryString.Get("failURL"));                
+					this.Session.Add("SUfailURL", Request.QueryString.Get("failURL"));                
 			}			
 		}
 
@@ -523,10 +523,10 @@ namespace Torvodex.onVision.WebServices
 		{
             Log.WriteInfo(LogIDs.EmptySaveValuePortalIntegration);
 
-            if ( this.Application["SUtoken"] != null && this.Application["SUfailURL"] != null )
+            if ( this.Session["SUtoken"] != null && this.Session["SUfailURL"] != null )
             {
-                string failURL = this.Application["SUfailURL"].ToString();
-                string token = this.Application["SUtoken"].ToString();
+                string failURL = this.Session["SUfailURL"].ToString();
+                string token = this.Session["SUtoken"].ToString();
 
                 Response.Redirect(failURL + "?msg=Error Incorrect Username or Password&token=" + token);
                 return true;
@@ -1414,7 +1414,7 @@ namespace Torvodex.onVision.WebServices
 
                 if (!string.IsNullOrEmpty(queryStringValue))
                 {
-                    continueParameter = "&ContinueWB=" + queryStringValue;
+                    continueParameter = "&ContinueWB=" + HttpUtility.JavaScriptStringEncode(queryStringValue);
                 }
 
                 newReport = newReport + "?sessionId=" + Session.SessionID +

@@ -25,8 +25,8 @@ using System;
             {
                 // Get from Request object
                 int i = 0, j = 0;
-                // The index i counts every key in Params, not only wj keys, so a target is found
-                // only if wjN sits at position N in the key list.
+                // The index i counts only matched wj keys, so wjN is found when it follows
+                // wj0 to wjN-1 in the key list.
                 string[] Keys = Request.Params.AllKeys;
                 foreach(string key in Keys)
                 {
@@ -52,9 +52,8 @@ using System;
                          vJump = vJump + "\t" + vTemp;
                          j++;
                      }
+                     i++;
                   }
-
-                  i++;
 
                   // j counts only matched keys, so the loop stops after nWebJumpCount matches or
                   // when the keys run out.
@@ -94,7 +93,11 @@ using System;
                Response.Write( "        // for hyperlinks with dropdown menu that would be the anchor from which to get\n" );
                Response.Write( "        // positioning information for the menu\n" );
                Response.Write( "        if ( anchor.tagName == 'TD' )\n" );
+               Response.Write( "        {\n" );
+               Response.Write( "            if ( insert == null )\n" );
+               Response.Write( "                insert = btn;\n" );
                Response.Write( "            break;\n" );
+               Response.Write( "        }\n" );
                Response.Write( "        // here we search for a parent object that is not embedded in the text normal flow \n" );
                Response.Write( "        // (style position:[absolute|relative|fixed] but NOT static or default (which would be static))\n" );
                Response.Write( "        // for button objects with dropdown menu that would be the anchor from which to get\n" );
@@ -135,8 +138,8 @@ using System;
                Response.Write( "            btnMenu.removeNode(true);\n" );
                Response.Write( "        }\n" );
                Response.Write( "    }catch(ex){} \n" );
-               // If the walk stopped at once on the button's own TD or positioned parent, insert
-               // is that parent.
+               // If the walk stopped at once on the button's own TD, insert is the button; on its
+               // own positioned parent, insert is that parent.
                Response.Write( "    insert.insertAdjacentHTML( 'afterEnd', document.getElementById('wj').innerHTML );\n" );
                Response.Write( "    var btnMenu = reportFrameDoc.getElementById('ie5menu" + jsBtnName + "');\n" );
                Response.Write( "    if ( btnMenu )\n" );

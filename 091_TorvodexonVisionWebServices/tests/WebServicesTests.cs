@@ -72,6 +72,17 @@ namespace Torvodex.onVision.WebServices.Tests
 		}
 
 		[Test]
+		public void WebJump_AfterCountAndButtonName_ListsEveryJump()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				string page = session.GetStringAsync("webJump.aspx?wjc=2&btnName=jump1&wj0=Sales&wj1=Costs").Result;
+				StringAssert.Contains("DoWebJumpClick('jump1',0)\">Sales</a>", page, page);
+				StringAssert.Contains("DoWebJumpClick('jump1',1)\">Costs</a>", page, page);
+			}
+		}
+
+		[Test]
 		public void PortalTokenAndFailUrl_StayWithTheirSession()
 		{
 			using (HttpClient portalUser = WebSite.NewSession())

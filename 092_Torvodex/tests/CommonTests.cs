@@ -43,6 +43,13 @@ namespace Torvodex.Reporting.Common.Tests
         }
 
         [Test]
+        public void ReportListIdsKeepTheirTypeThroughText()
+        {
+            var id = new ContextObjectID(ContextObjectType.ReportList, Guid.NewGuid());
+            Assert.AreEqual(ContextObjectType.ReportList, new ContextObjectID(id.ToString()).Type);
+        }
+
+        [Test]
         public void OlderFormatsAreReadAndMalformedIdsRefused()
         {
             Guid g = Guid.NewGuid();

@@ -49,6 +49,8 @@ namespace Torvodex.Reporting.Common
         
         private static string typeReportVariable = "RVAR";
         
+        private static string typeReportList = "RLST";
+        
         private static string typeListView = "RLVW";
         
         private static string typeHyperBlock = "RHPB";
@@ -279,6 +281,8 @@ namespace Torvodex.Reporting.Common
                 return ContextObjectType.PointOfView;
             if (string.Compare(s, typeReportVariable, true) == 0)
                 return ContextObjectType.ReportVariable;
+            if (string.Compare(s, typeReportList, true) == 0)
+                return ContextObjectType.ReportList;
             if (string.Compare(s, typeListView, true) == 0)
                 return ContextObjectType.ListView;
             if (string.Compare(s, typeHyperBlock, true) == 0)
@@ -310,6 +314,8 @@ namespace Torvodex.Reporting.Common
                     return typePointOfView;
                 case ContextObjectType.ReportVariable:
                     return typeReportVariable;
+                case ContextObjectType.ReportList:
+                    return typeReportList;
                 case ContextObjectType.ListView:
                     return typeListView;
                 case ContextObjectType.HyperBlock:

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing.Printing;
 using NUnit.Framework;
 
@@ -59,6 +60,18 @@ namespace Torvodex.Reporting.Common.Tests
             Assert.Throws<ArgumentException>(() => new ContextObjectID("$Nope#" + g));
             Assert.Throws<ArgumentException>(() => new ContextObjectID("10$PVAR#1234"));
             Assert.Throws<ArgumentException>(() => new ContextObjectID("x"));
+        }
+    }
+
+    [TestFixture]
+    public class StringIDTests
+    {
+        [Test]
+        public void IdsThatDifferOnlyInCaseAreOneKey()
+        {
+            var ids = new HashSet<StringID> { new StringID(StringIDType.Name, "Revenue") };
+            Assert.IsFalse(ids.Add(new StringID(StringIDType.Name, "REVENUE")));
+            Assert.IsTrue(ids.Contains(new StringID(StringIDType.Name, "revenue")));
         }
     }
 }

@@ -24,9 +24,8 @@ namespace Torvodex.Reporting.Common
 
         public override int GetHashCode()
         {
-            // Hashes the name with its case intact while equality ignores case, so equal IDs whose
-            // names differ only in case can hash differently.
-            return _name.GetHashCode();
+            // Hashes the name without regard to case, matching the comparison used for equality.
+            return StringComparer.CurrentCultureIgnoreCase.GetHashCode(_name);
         }
 
         public static bool operator ==(StringID a, StringID b)

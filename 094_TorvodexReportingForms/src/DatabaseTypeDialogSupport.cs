@@ -281,7 +281,7 @@ namespace Torvodex.Reporting.Forms
 				DataBaseType = dataBaseType;
 				UniqueName = string.Empty;
 				Caption = string.Empty;
-				Description = null;
+				Description = dataBaseType.Description;
 				NodeId = nodeId;
 			}
 

@@ -309,19 +309,19 @@ namespace Torvodex.Reporting.Forms.InsertElements
                     else if (outputFormatData.OutputType == InsertElementsForm.OutputType.ObjectName)
                     {
                         // ObjectName outputs the object's own name, not its members, so the reader
-                        // is closed before anything is read.
-                        reader.Close();
-
+                        // is closed when a name is returned.
                         IOlapObject obj = node.UserData as IOlapObject;
                         if (null != obj)
                         {
                             if (outputFormatData.OutputFormat == InsertElementsForm.OutputFormat.Caption)
                             {
+                                reader.Close();
                                 converted = obj.DisplayName;
                                 return true;
                             }
                             else if (outputFormatData.OutputFormat == InsertElementsForm.OutputFormat.UniqueName)
                             {
+                                reader.Close();
                                 converted = obj.UniqueName;
                                 return true;
                             }
@@ -332,6 +332,7 @@ namespace Torvodex.Reporting.Forms.InsertElements
                         IList list2 = node.UserData as IList;
                         if (null != list2)
                         {
+                            reader.Close();
                             converted = list2.UniqueName;
                             return true;
                         }
@@ -377,8 +378,12 @@ namespace Torvodex.Reporting.Forms.InsertElements
                 }
                 else if (format == InsertElementsForm.OutputFormat.Attribute)
                 {
-                    // Current is read without MoveNext, so it is taken before the first column.
-                    converted.Append(reader.Columns.GetEnumerator().Current);
+                    // The first column is taken after moving the enumerator onto it.
+                    var columns = reader.Columns.GetEnumerator();
+                    if (columns.MoveNext())
+                    {
+                        converted.Append(columns.Current);
+                    }
                 }
                 converted.Append(delimiter);
                 hasItems = true;

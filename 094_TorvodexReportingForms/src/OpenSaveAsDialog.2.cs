@@ -641,6 +641,8 @@ namespace Torvodex.Reporting.Forms
                             }
                             else if (SelectedFolder.Parent != null && CompareStrings(foldNode.UniquePath, SelectedFolder.Parent.UniquePath))
                                 nodeSearched = SelectedNode;
+                            else
+                                nodeSearched = FillAndExpandParentFolders(SelectedFolder);
                         }
                         else
                             nodeSearched = FillAndExpandParentFolders(SelectedFolder);

@@ -186,10 +186,9 @@ namespace Torvodex.Reporting.Forms
                     {
                         if (TargetIsLocal)
                         {
-                            // File.GetAttributes throws if the target path no longer exists, so a
-                            // dangling local target raises an exception here instead of returning
-                            // false.
-                            bReturnVal = bReturnVal && (File.GetAttributes(sTargetPath) & FileAttributes.Directory) == FileAttributes.Directory;
+                            // A local target that no longer exists, or that is not a directory,
+                            // makes the shortcut invalid.
+                            bReturnVal = bReturnVal && Directory.Exists(sTargetPath);
                         }
                         else
                         {

@@ -1014,7 +1014,7 @@ namespace Torvodex.Reporting.Forms
                         {
                             if (String.Compare(newSelection.UniqueName.Value, selection.UniqueName.Value, true) == 0)
                             {
-                                return false;
+                                return true;
                             }
                         }
                         break;

@@ -246,12 +246,14 @@ namespace SharedNetwork
             {
                 // A DNS lookup runs synchronously in the constructor, once per enumerated
                 // computer, so this can block on a slow resolver. On failure a placeholder entry
-                // that carries only the name is used.
+                // that carries the name and empty address and alias arrays is used.
                 hostEntry = System.Net.Dns.GetHostEntry(computerName);
             }
             catch
             {
                 hostEntry = new System.Net.IPHostEntry();
+                hostEntry.AddressList = new System.Net.IPAddress[0];
+                hostEntry.Aliases = new string[0];
                 hostEntry.HostName = computerName;
             }
         }

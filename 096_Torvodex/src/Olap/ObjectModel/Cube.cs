@@ -312,23 +312,16 @@ namespace Torvodex.Olap.ObjectModel
                 }
             }
 
-            // Sorting makes every parent come directly before its descendants, which the
-            // parent-walk below depends on.
+            // Sorting makes every parent come before its descendants, so it is made first.
             folders.Sort(StringComparer.InvariantCultureIgnoreCase);
 
-            KpiFolder parent = this.rootKpiFolder;
-            KpiFolder last = null;
             foreach (string folder in folders)
             {
-                // Walks back up until it reaches a folder whose name prefixes this one; the root's
-                // UniqueName must prefix every path for this to stop there.
-                while (parent != null && !folder.StartsWith(parent.UniqueName))
-                {
-                    parent = (parent.Parent as KpiFolder);
-                }
-
-                last = new KpiFolder(parent, folder);
-                parent = last;
+                // The parent is the path less its last element ("\A" for "\A\B", the root for
+                // "\A"); a sibling such as "\A B" may sort between "\A" and "\A\B".
+                int cut = folder.LastIndexOf('\\');
+                KpiFolder parent = cut == 0 ? this.rootKpiFolder : this.rootKpiFolder.Find(folder.Substring(0, cut));
+                new KpiFolder(parent, folder);
             }
         }
     }

@@ -66,11 +66,8 @@ namespace Torvodex.Olap.ObjectModel
       get
       {
         ObjectDatabaseStatus status = this.ObjectStatus;
-        // True only for these four statuses; every other status gives false.
-        return (status == ObjectDatabaseStatus.NewCheckedOut ||
-                status == ObjectDatabaseStatus.NewUnpublished ||
-                status == ObjectDatabaseStatus.ModifiedCheckedOut ||
-                status == ObjectDatabaseStatus.DeletedCheckedOut);
+        // True only for the deleted status; every other status gives false.
+        return (status == ObjectDatabaseStatus.DeletedCheckedOut);
       }
     }
 

@@ -213,7 +213,7 @@ namespace Torvodex.Reporting.Panes
                     return data;
                 }
 
-                if (format == CustomDataFormats.ReportObjectMember)
+                if (format == CustomDataFormats.ReportObject || format == CustomDataFormats.ReportObjectMember)
                 {
                     return this._reportObject.Name;
                 }
@@ -274,8 +274,10 @@ namespace Torvodex.Reporting.Panes
                 }
 
                 // Document updates are suspended while children are added and resumed before
-                // returning. An exception thrown in between leaves them suspended.
+                // returning, even when an exception is thrown in between.
                 this.Document.Update = false;
+                try
+                {
 
                 int childIndex = 0;
                 // Holds the three ATTRIBUTE slots, whose display names are later extended with the
@@ -394,7 +396,11 @@ namespace Torvodex.Reporting.Panes
                 }
                 
 
-                this.Document.Update = true;
+                }
+                finally
+                {
+                    this.Document.Update = true;
+                }
                 return true;
             }
 

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using NUnit.Framework;
 using System.IO;
@@ -150,6 +151,15 @@ namespace Torvodex.Reporting.Panes.Tests
 				Assert.AreEqual(ReportPaneObjectType.Report, pane.SelectedObjectType);
 				Assert.AreSame(sales, pane.SelectedReport);
 				form.Refresh();
+
+				// A double click opens the report: with no subscriber the pane takes it, a subscriber is told.
+				MethodInfo doubleClick = typeof(Control).GetMethod("OnDoubleClick", BindingFlags.Instance | BindingFlags.NonPublic);
+				doubleClick.Invoke(pane.PaneView, new object[] { EventArgs.Empty });
+				ReportPaneCommandEventArgs opened = null;
+				pane.reportCommand += (sender, e) => opened = e;
+				doubleClick.Invoke(pane.PaneView, new object[] { EventArgs.Empty });
+				Assert.AreEqual(ReportPaneCommands.OpenReport, opened.Command);
+				Assert.AreSame(sales, opened.Data);
 			}
 		}
 

@@ -34,8 +34,11 @@ namespace Torvodex.Reporting.Panes.ReportPane
         }
 
         internal void FireEvent(object sender, ReportPaneCommandEventArgs e) {
-            // Throws a NullReferenceException if nothing has subscribed to reportCommand.
-            this.reportCommand(sender, e);
+            // Does nothing if nothing has subscribed to reportCommand.
+            System.EventHandler<ReportPaneCommandEventArgs> handler = this.reportCommand;
+            if(handler != null) {
+                handler(sender, e);
+            }
         }
 
 		/// <summary>

@@ -1275,6 +1275,12 @@ namespace LansaRio.Common.Util.Document
 
 			// clone style
 			_style = new TableStyle(other._style);
+
+			// clone caption
+			if (other._caption != null)
+			{
+				_caption = new Paragraph(other._caption);
+			}
 		}
 
 		/// <summary>

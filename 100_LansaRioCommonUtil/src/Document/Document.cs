@@ -56,12 +56,14 @@ namespace LansaRio.Common.Util.Document
     /// <summary>Copies this document and all its contents.</summary>
     public Document(Document other)
     {
-      // Each section is deep-copied. The copies are not given this document through SetDocument,
-      // so their Document property stays null. DocumentStyles and Title are not copied.
+      // Each section is deep-copied. The copies are given this document through SetDocument.
+      // DocumentStyles and Title are not copied.
       _sections = new ArrayList(other.Sections.Length);
       for (int i = 0; i < other.Sections.Length; i++)
       {
-        _sections.Add(new Section(other.Sections[i]));
+        Section copy = new Section(other.Sections[i]);
+        _sections.Add(copy);
+        copy.SetDocument(this);
       }
       _paperColour = new ColourSpecifier(other.PaperColour);
       _textStyle = new TextStyle(other.TextStyle);

@@ -258,6 +258,7 @@ namespace LansaRio.Common.Util.Document
 		private void ProcessTableCell(Table table, int row, int col)
 		{
 			// Null cells still raise start and end events, with a null cell.
+			TableCell oldParent = this._currentTableCell;
 			this._currentTableCell = table[row, col];
 
 			this._handler.OnTableCellStart(table, row, col, this._currentTableCell);
@@ -277,9 +278,9 @@ namespace LansaRio.Common.Util.Document
 			
 			this._handler.OnTableCellEnd(table, row, col, table[row, col]);
 			
-			// Reset to null rather than restored, so after a nested table finishes,
-			// CurrentTableCell is null inside the outer cell.
-			this._currentTableCell = null;
+			// Restored rather than reset to null, so after a nested table finishes,
+			// CurrentTableCell is the outer cell again.
+			this._currentTableCell = oldParent;
 		}
 
 		/// <summary>

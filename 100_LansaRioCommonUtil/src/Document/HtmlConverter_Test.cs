@@ -18,6 +18,19 @@ namespace LansaRio.Common.Util.Document
 			Assert.AreEqual("<body scroll='auto'><div style='padding:8px'><div><div>Test Text<br></div></div></div></body>",actual);			
 		}
 		[Test]
+		public void Test_NamedSectionStyle()
+		{
+			// A section style named after a document style takes that style's indent.
+			Document doc = new Document();
+			doc.DocumentStyles = new StylesCollection();
+			SectionStyle indented = new SectionStyle("Indented");
+			indented.Indent = 1;
+			doc.DocumentStyles.SectionStyles["Indented"] = indented;
+			doc.CreateNewSection(new SectionStyle("Indented")).CreateNewParagraph("Test Text");
+			string actual =  HtmlConverter.ToHTML(doc);
+			Assert.AreEqual("<body scroll='auto'><div style='padding:8px'><div style='padding-left:40px'><div>Test Text<br></div></div></div></body>",actual);			
+		}
+		[Test]
 		public void Test_SpecialChars()
 		{
 			// Each of the four characters must be escaped as an entity in the output.

@@ -65,9 +65,9 @@ namespace LansaRio.Common.Util.Document
     /// Constructs a new SectionStyle based on the named document style
     /// </summary>
     /// <param name="styleName">styleName non-null (and must NOT be empty string)</param>
-    public SectionStyle(string styleName)
+    public SectionStyle(string styleName) : this()
     {
-      // This does not chain to this(), so the background colour stays null, not Unspecified. No
+      // This chains to this(), so the background colour starts as Unspecified. No
       // check for null or empty is made, whatever the parameter comment says.
       StyleName = styleName;
     }

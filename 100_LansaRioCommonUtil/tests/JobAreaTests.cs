@@ -5,6 +5,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Threading;
+using System.Xml;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
 using LansaRio.Common.Util.Error;
@@ -75,6 +76,19 @@ namespace LansaRio.Common.Util.Tests
 	[TestFixture]
 	public class SoapFault_Test
 	{
+		[Test]
+		public void FaultWithoutStackTraceOrDetailMessageIsRead()
+		{
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml("<detail><e:Evolution xmlns:e='" + SOAPAdapter.NAMESPACE_EVOLUTION_FAULT_DETAILS + "'><e:Exception><e:UserMessage>Disk full</e:UserMessage></e:Exception></e:Evolution></detail>");
+
+			EvolutionSOAPDetail[] details = SoapExceptionAdapter.AdaptSoapException(new SoapException("fault", SoapException.ServerFaultCode, "", doc.DocumentElement));
+
+			Assert.AreEqual("Disk full", details[0].UserMessage);
+			Assert.IsNull(details[0].DetailMessage);
+			Assert.IsNull(details[0].StackTrace);
+		}
+
 		[Test]
 		public void ExceptionChainTravelsAsFaultDetail()
 		{

@@ -30,12 +30,13 @@ namespace LansaRio.Common.Util.Error
             _errorId = GetSubNodeText(elemRoot, SOAPAdapter.NODE_EXCEPTION_ID);
             // Null when the child element is absent.
             _userMessage = GetSubNodeText(elemRoot, SOAPAdapter.NODE_USER_MESSAGE);
-            // ProcessCRLF reads val.Length, so a missing StackTrace child throws here.
-            _stackTrace = ProcessCRLF(GetSubNodeText(elemRoot, SOAPAdapter.NODE_STACK_TRACE));
-            // This throws if DetailMessage is absent, because Length is read on null.
+            // A missing StackTrace child leaves the stack trace null.
+            _stackTrace = GetSubNodeText(elemRoot, SOAPAdapter.NODE_STACK_TRACE);
+            _stackTrace = _stackTrace == null ? null : ProcessCRLF(_stackTrace);
+            // Null when the DetailMessage child is absent.
             _detailMessage = GetSubNodeText(elemRoot, SOAPAdapter.NODE_DETAIL_MESSAGE);
 
-            if (_detailMessage.Length == 0)
+            if (_detailMessage != null && _detailMessage.Length == 0)
             {
                 // Present but empty is normalised to null.
                 _detailMessage = null;

@@ -133,6 +133,17 @@ namespace LansaRio.Common.Util.Tests
 				form.Close();
 			}
 		}
+
+		[Test]
+		public void ListsAFaultWithoutDetail()
+		{
+			using (InternalUtilErrorDisplayForm form = new InternalUtilErrorDisplayForm(new SoapException("Server unavailable", SoapException.ClientFaultCode)))
+			{
+				ListView list = form.Controls.OfType<ListView>().Single();
+				Assert.AreEqual(1, list.Items.Count);
+				Assert.AreEqual("Server unavailable", list.Items[0].SubItems[1].Text);
+			}
+		}
 	}
 
 	[TestFixture]

@@ -323,8 +323,8 @@ namespace LansaRio.Common.Util.Error
             {
                 // Selects every Exception element in the fault-details namespace, at any depth, in
                 // document order.
-                System.Xml.XmlNodeList exceptions = value.Detail.SelectNodes("//*[namespace-uri(.)='" + SOAPAdapter.NAMESPACE_EVOLUTION_FAULT_DETAILS + "' and local-name(.)='Exception']");
-                if (exceptions.Count > 0)
+                System.Xml.XmlNodeList exceptions = (value.Detail == null) ? null : value.Detail.SelectNodes("//*[namespace-uri(.)='" + SOAPAdapter.NAMESPACE_EVOLUTION_FAULT_DETAILS + "' and local-name(.)='Exception']");
+                if (exceptions != null && exceptions.Count > 0)
                 {
                     // The list is cleared only in this branch, because SetException clears it
                     // itself.

@@ -103,6 +103,18 @@ namespace LansaRio.Common.Util.Tests
 			Assert.AreEqual("The collection argument 'orders' was empty.", details[1].DetailMessage);
 			StringAssert.StartsWith(typeof(EmptyCollectionArgumentException).FullName, details[1].StackTrace);
 		}
+
+		[Test]
+		public void FaultDetailConvertsBackToTheExceptionChain()
+		{
+			SoapException fault = SOAPAdapter.CreateSoapException(new BackgroundException(new EmptyCollectionArgumentException("orders")), null);
+
+			SSException converted = SOAPAdapter.ConvertEvolutionSOAPException(fault) as SSException;
+
+			Assert.IsNotNull(converted, "the fault detail is converted");
+			Assert.AreEqual("The background activity failed.", converted.UserMessage);
+			Assert.AreEqual("The collection argument is empty.", ((SSException)converted.InnerException).UserMessage);
+		}
 	}
 
 	[TestFixture, Apartment(ApartmentState.STA)]

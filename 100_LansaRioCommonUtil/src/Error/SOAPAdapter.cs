@@ -122,12 +122,12 @@ namespace LansaRio.Common.Util.Error
 
                 // get the exception info that housed the exception - should always be there as long as the Web Service implementation
                 // uses this class..
-                string xpath = string.Format("/*[namespace-uri(.)='{0}' and (local-name(.)='{1}' or local-name(.)='{2}')]",
-                    NAMESPACE_EVOLUTION_FAULT_DETAILS, NODE_EXCEPTION, NODE_SOAP_EXCEPTION);
+                string xpath = string.Format("./*[namespace-uri(.)='{0}' and local-name(.)='{3}']/*[namespace-uri(.)='{0}' and (local-name(.)='{1}' or local-name(.)='{2}')]",
+                    NAMESPACE_EVOLUTION_FAULT_DETAILS, NODE_EXCEPTION, NODE_SOAP_EXCEPTION, NODE_EVOLUTION);
 
-                // The XPath is rooted at the document, so it matches the detail node's top-level
-                // element only when that element itself is an Exception or SoapException in the
-                // fault namespace. If Detail is null this throws, which ends up in the catch
+                // The XPath is relative to the detail node, so it matches the Exception or
+                // SoapException elements in the fault namespace that sit under its Evolution
+                // element. If Detail is null this throws, which ends up in the catch
                 // below.
                 XmlNodeList nodes = ex.Detail.SelectNodes(xpath);
 

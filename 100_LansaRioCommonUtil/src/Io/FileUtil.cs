@@ -138,13 +138,14 @@ namespace LansaRio.Common.Util.Io
     /// <returns>true if file is on a virtual drive, false otherwise</returns>
     public static bool IsOnVirtualDrive(string file)
     {
-      // The string is handed to the native call as a writable buffer of 1024 characters, which is
-      // also the ucchMax passed in.
-      string buffer = new string('\0', 1024);
+      // A char array of 1024 characters is handed to the native call as a writable buffer, and its
+      // length is the ucchMax passed in.
+      char[] chars = new char[1024];
       // The first two characters of the full path are taken as the drive, for example "S:"; a UNC
       // path gives "\\" here, which is not a device name.
       string drive = new System.IO.FileInfo(file).FullName.Substring(0,2);
-      int result = QueryDosDevice(drive, buffer, buffer.Length);
+      int result = QueryDosDevice(drive, chars, chars.Length);
+      string buffer = new string(chars);
       if (result == 0)
       {
         return false;
@@ -177,10 +178,11 @@ namespace LansaRio.Common.Util.Io
     {
       string virtualPath = new System.IO.FileInfo(file).FullName;
       char drive = virtualPath[0];
-      string buffer = new string('\0', 1024);
+      char[] chars = new char[1024];
       // The result is only used if the target begins with "\??\", which is the form a drive
       // mapping takes. A plain device name such as "\Device\HarddiskVolume1" is left unchanged.
-      int result = QueryDosDevice(drive + ":", buffer, buffer.Length);
+      int result = QueryDosDevice(drive + ":", chars, chars.Length);
+      string buffer = new string(chars);
       if (result != 0 && buffer.StartsWith("\\??\\"))
       {
         // As above, two characters are trimmed to drop the trailing nulls counted by the native
@@ -450,8 +452,8 @@ namespace LansaRio.Common.Util.Io
       (
       [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPTStr)]
       string lpDeviceName, 
-      [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPTStr)] 
-      string lpTargetPath, 
+      [System.Runtime.InteropServices.Out] 
+      char[] lpTargetPath, 
       int ucchMax);
 
     // Prevent instantiation since there are only static methods

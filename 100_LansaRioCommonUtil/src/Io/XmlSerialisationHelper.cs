@@ -1300,9 +1300,10 @@ namespace LansaRio.Common.Util.Io
             while (reader.Name.Equals(elementName))
             {
                 ReadAttribute(reader, "k", ref keyString);
+                bool isEmptyEntry = reader.IsEmptyElement;
                 ReadPastAttributes(reader);
                 IXmlSerializable value = null;
-                if (reader.Name.Equals("v") && (reader.NodeType != XmlNodeType.EndElement))
+                if (!isEmptyEntry && reader.Name.Equals("v") && (reader.NodeType != XmlNodeType.EndElement))
                 {
                     value = (IXmlSerializable)Activator.CreateInstance(valueType);
                     value.ReadXml(reader);
@@ -1322,7 +1323,10 @@ namespace LansaRio.Common.Util.Io
                     dictionary = new Hashtable();
                 }
                 dictionary[key] = value;
-                reader.ReadEndElement();
+                if (!isEmptyEntry)
+                {
+                    reader.ReadEndElement();
+                }
             }
         }
 

@@ -1406,6 +1406,42 @@ namespace LansaRio.Common.Util.Io
 		}
 
 		[Test]
+		public void WriteReadUntypedDictionary()
+		{
+			// Kept in insertion order, so the entry with no value is followed by another entry.
+			IDictionary dictionary = new LinkedDictionary();
+			dictionary.Add("One", new SerializableIntWrapper(1));
+			dictionary.Add("Three", null);
+			dictionary.Add("Five", new SerializableIntWrapper(5));
+
+			StringWriter stringWriter = new StringWriter();
+			XmlWriter writer = new XmlTextWriter(stringWriter);
+
+			writer.WriteStartElement("root");
+
+			XmlSerialisationHelper.WriteDictionary(writer, "d", dictionary);
+
+			writer.WriteEndElement();
+
+			StringReader stringReader = new StringReader(stringWriter.ToString());
+			XmlReader reader = new XmlTextReader(stringReader);
+
+			// Go from 'root' to the element containing the serialised dictionary.
+			reader.Read();
+			reader.Read();
+
+			IDictionary read = null;
+			XmlSerialisationHelper.ReadDictionary(reader, "d", typeof(SerializableIntWrapper), typeof(string), ref read);
+
+			Assert.AreEqual(dictionary.Count, read.Count, "Incorrect number of elements read");
+			foreach (string key in dictionary.Keys)
+			{
+				Assert.IsTrue(read.Contains(key), "Key " + key + " was not found");
+				Assert.AreEqual(dictionary[key], read[key], "Values for key " + key + " were not equal");
+			}
+		}
+
+		[Test]
 		public void WriteReadGenericDictionaryWithStringKeys()
 		{
 			Dictionary<string, SerializableIntWrapper> dictionary = new Dictionary<string, SerializableIntWrapper>();

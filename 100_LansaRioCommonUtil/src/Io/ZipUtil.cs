@@ -245,7 +245,7 @@ namespace LansaRio.Common.Util.Io
 						newZipOutputStream.PutNextEntry(newEntry);
 						try
 						{
-							System.IO.FileStream fs = new System.IO.FileStream(newFilePath, FileMode.Open);
+							System.IO.FileStream fs = new System.IO.FileStream(newFilePath, FileMode.Open, FileAccess.Read);
 							try
 							{
 								CopyStream(fs, newZipOutputStream);
@@ -312,7 +312,7 @@ namespace LansaRio.Common.Util.Io
 						newZipOutputStream.PutNextEntry(newEntry);
 						try
 						{
-							System.IO.FileStream fs = new System.IO.FileStream(newFilePath, FileMode.Open);
+							System.IO.FileStream fs = new System.IO.FileStream(newFilePath, FileMode.Open, FileAccess.Read);
 							try
 							{
 								CopyStream(fs, newZipOutputStream);
@@ -515,9 +515,10 @@ namespace LansaRio.Common.Util.Io
 		public static Stream GetStream(string zipFilePath, string entryName)
 		{			
 			Stream fromStream = null;
+			ZipInputStream s = null;
 			try
 			{
-				ZipInputStream s = new ICSharpCode.SharpZipLib.Zip.ZipInputStream(
+				s = new ICSharpCode.SharpZipLib.Zip.ZipInputStream(
 						File.OpenRead(zipFilePath));			
 				ZipEntry theEntry;
 				while ((theEntry = s.GetNextEntry()) != null)
@@ -538,7 +539,14 @@ namespace LansaRio.Common.Util.Io
 			{
 				throw new ExtractZipEntryException(entryName, zipFilePath, fnfe.ToString());
 			}
-			// When nothing matches, null is returned and the ZipInputStream is not closed here.
+			finally
+			{
+				if (fromStream == null && s != null)
+				{
+					s.Close();
+				}
+			}
+			// When nothing matches, null is returned and the ZipInputStream is closed here.
 			return fromStream;			
 		}
 		

@@ -75,6 +75,21 @@ namespace LansaRio.Common.Util.Io
 			Assert.IsTrue(extractedFiles.Contains(Path.Combine(testExtDirFullPath, "test.txt")));
 		}
 
+		[Test]
+		public void TestUpdateZipFileWithAFileOpenForReading()
+		{
+			string testFileName = SaveTestFile(_testDirInfo.FullName, "test.txt");
+			string zipFile = Path.Combine(this._testDirInfo.FullName, "testzip.zip");
+
+			// Another reader, such as a viewer, has the file open.
+			using (FileStream reader = new FileStream(testFileName, FileMode.Open, FileAccess.Read, FileShare.Read))
+			{
+				ZipFile archive = ZipUtil.UpdateZipFile(zipFile, new String [] { testFileName }, (this._testDirInfo.FullName + "\\"));
+				archive.Close();
+			}
+			Assert.AreEqual(1, ZipUtil.FindEntries(zipFile, null).Length);
+		}
+
 		public static String SaveTestFile(string testDirPath, string fileName)
 		{
 			string fullPath = Path.Combine(testDirPath, fileName);

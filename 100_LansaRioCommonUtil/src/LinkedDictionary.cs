@@ -354,7 +354,12 @@ namespace LansaRio.Common.Util
 		/// <returns>The HashCode value for this instance.</returns>
 		public override int GetHashCode()
 		{
-			return _hashtable.GetHashCode();
+			int hash = _hashtable.Count;
+			foreach (object key in _hashtable.Keys)
+			{
+				hash ^= key.GetHashCode();
+			}
+			return hash;
 		}
 
 		private void initialiseKeyLinks() 

@@ -71,6 +71,31 @@ namespace LansaRio.Common.Util.Tests
 				log.DisableLogging();
 			}
 		}
+
+		[Test]
+		public void ReloadReplacesTheAppenders()
+		{
+			string first = Path.Combine(_dir, "first.SU.Config");
+			string second = Path.Combine(_dir, "second.SU.Config");
+			File.WriteAllText(first, "<configuration><application name=\"first\" package=\"" + APP + "\" level=\"INFO\" /></configuration>");
+			File.WriteAllText(second, "<configuration><application name=\"second\" package=\"" + APP + "\" level=\"INFO\" /></configuration>");
+
+			SSLog log = new SSLog(typeof(SSLog_Test));
+			try
+			{
+				log.InitialiseLogger(first);
+				log.Info("before the reload");
+				log.InitialiseLogger(second);
+				log.Info("after the reload");
+			}
+			finally
+			{
+				log.DisableLogging();
+			}
+			string logDir = Path.Combine(SSLog.DefaultLogPath, APP);
+			StringAssert.DoesNotContain("after the reload", File.ReadAllText(Path.Combine(logDir, "first.log")));
+			StringAssert.Contains("after the reload", File.ReadAllText(Path.Combine(logDir, "second.log")));
+		}
 	}
 
 	[TestFixture]

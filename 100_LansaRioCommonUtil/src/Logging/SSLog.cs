@@ -279,8 +279,8 @@ namespace LansaRio.Common.Util.Logging
             }
 
             // Accepts any public field name of Level, compared without case, such as "debug" or
-            // "ALL". An unknown name throws out of this method, and that exception is not caught
-            // where it is called from the finally block.
+            // "ALL". An unknown name throws out of this method, and the caller in the finally
+            // block catches it and uses Off.
             s_loggingLevel = (log4net.Core.Level)StringToEnum(typeof(log4net.Core.Level), level);
         }
 
@@ -422,8 +422,8 @@ namespace LansaRio.Common.Util.Logging
 
                     // "ADV" hands configuration to a separate log4net XML file, which may be given
                     // relative to the config directory. In this branch the file watcher and
-                    // InitialiseLog4NET are not set up here. If that file is absent,
-                    // SetAdvancedMode leaves the mode as Basic.
+                    // InitialiseLog4NET are not set up here. If that file is absent, the mode
+                    // stays Basic and the registry fallback below builds the hierarchy.
                     if (sLogLevel == ADVANCED_LOGGING_NAME)
                     {
                         string sAdvancedLogFilename = appNode.Attributes[ADVANCED_FILE_KEY].Value;
@@ -432,6 +432,10 @@ namespace LansaRio.Common.Util.Logging
                             sAdvancedLogFilename = Path.Combine(baseDirectory, sAdvancedLogFilename);
                         }
                         SetAdvancedMode(sAdvancedLogFilename);
+                        if (s_logMode != LoggingMode.Advanced)
+                        {
+                            throw new FileNotFoundException("Advanced logging config file not found", sAdvancedLogFilename);
+                        }
                     }
                     else
                     {
@@ -458,7 +462,16 @@ namespace LansaRio.Common.Util.Logging
                     // the registry level, or Off when the registry has no value.
                     if (!s_isValidConfigFile)
                     {
-                        ReadLoggingLevelFromRegistry();
+                        try
+                        {
+                            ReadLoggingLevelFromRegistry();
+                        }
+                        catch (Exception ex)
+                        {
+                            s_loggingLevel = log4net.Core.Level.Off;
+                            Trace(String.Format("Exception caught reading the logging level from the registry : {0} --> Stack : {1}",
+                                ex.Message, ex.StackTrace));
+                        }
                         InitialiseLog4NET();
                     }
                 }
@@ -490,6 +503,7 @@ namespace LansaRio.Common.Util.Logging
             else
             {
                 s_hierarchy.Root.Repository.Configured = false;
+                s_hierarchy.Root.RemoveAllAppenders();
             }
             s_hierarchy.Root.Level = s_loggingLevel;
 

@@ -208,6 +208,7 @@ namespace LansaRio.Common.Util.Tests
 
 				Assert.IsTrue(node.RemovePreference("count"));
 				Assert.AreEqual(-1, node.GetInt32("count", -1));
+				Assert.Throws<PreferencesStorageException>(delegate { node["table"] = new System.Collections.Hashtable(); }, "a value the store cannot take is reported");
 			}
 			finally
 			{

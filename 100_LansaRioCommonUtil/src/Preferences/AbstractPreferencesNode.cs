@@ -828,9 +828,10 @@ namespace LansaRio.Common.Util.Preferences
 				}
 				catch (Exception exc) 
 				{
-					// Store failures are reported only through Debug.Fail and are not rethrown, so
-					// the caller is not told that the value was not saved.
+					// Store failures are reported through Debug.Fail and then rethrown, so the
+					// caller is told that the value was not saved.
 					Debug.Fail("Error setting value: " + Convert.ToString(value) + " for key: " + key, exc.StackTrace);
+					throw new PreferencesStorageException("Exception raised while setting key: " + key + " in node: " + _name, exc);
 				}
 			}
 		}
@@ -976,7 +977,7 @@ namespace LansaRio.Common.Util.Preferences
 					startingNode._children[name] = childNode;
 
 					ChildNodeEventArgs childNodeArgs = new ChildNodeEventArgs(childNode);
-					OnChildNodeAdded(childNodeArgs);
+					startingNode.OnChildNodeAdded(childNodeArgs);
 				}
 				startingNode = childNode;
 

@@ -41,12 +41,12 @@ namespace LansaRio.Common.Util
 		#region GetSubElementValue
 		public static string GetSubElementValue(XmlElement element, string elementName)
 		{			
-			// Throws InvalidCastException if a child is text, a comment or another non-element
-			// node, since every child is cast to XmlElement.
-			foreach(XmlElement elem in element.ChildNodes)
+			// Children that are text, comments or other non-element nodes are skipped.
+			foreach(XmlNode node in element.ChildNodes)
 			{
+				XmlElement elem = node as XmlElement;
 				// Matches local name only, ignoring namespace; the first match wins.
-				if (elem.LocalName.Equals(elementName))
+				if (elem != null && elem.LocalName.Equals(elementName))
 				{
 					return elem.InnerText;
 				}
@@ -60,9 +60,10 @@ namespace LansaRio.Common.Util
 		public static void SetSubElementValue(XmlElement element, string elementName, string value)
 		{
 			// Only an existing child is updated; when none matches, nothing is added.
-			foreach(XmlElement elem in element.ChildNodes)
+			foreach(XmlNode node in element.ChildNodes)
 			{
-				if (elem.LocalName.Equals(elementName))
+				XmlElement elem = node as XmlElement;
+				if (elem != null && elem.LocalName.Equals(elementName))
 				{
 					elem.InnerText = value;
 					break;

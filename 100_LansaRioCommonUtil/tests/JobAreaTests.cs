@@ -1,6 +1,6 @@
 // Tests for the job areas of LansaRio.Common.Util that the first commit's own tests leave
-// uncovered: logging, SOAP faults, the error display form, preferences, performance timing and the
-// per-namespace message resources.
+// uncovered: logging, SOAP faults, the error display form, preferences, performance timing, the
+// per-namespace message resources and the XML element helpers.
 using System;
 using System.IO;
 using System.Linq;
@@ -269,6 +269,21 @@ namespace LansaRio.Common.Util.Tests
 			Assert.AreEqual("1-3", e.ExceptionId);
 			Assert.AreEqual("<unassigned>", new BackgroundException(e).ExceptionId);
 			Assert.AreEqual("<unassigned>:1-3", new BackgroundException(e).ErrorIdRef);
+		}
+	}
+
+	[TestFixture]
+	public class XmlUtil_Test
+	{
+		[Test]
+		public void SubElementsAreFoundPastTextAndComments()
+		{
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml("<order><!-- placed online -->urgent<id>7</id></order>");
+
+			Assert.AreEqual("7", XmlUtil.GetSubElementValue(doc.DocumentElement, "id"));
+			XmlUtil.SetSubElementValue(doc.DocumentElement, "id", "8");
+			Assert.AreEqual("<id>8</id>", doc.DocumentElement.LastChild.OuterXml);
 		}
 	}
 }

@@ -89,6 +89,7 @@ namespace TxV12ToHTML
                 catch (Exception)
                 {
                     nRetValue = (int)ERRORS.INPUT_FAILED;
+                    return nRetValue;
                 }
 
                 // export in html format
@@ -103,8 +104,7 @@ namespace TxV12ToHTML
                 {
                     oHtmlFile.Delete();
                 }
-                // Runs even after a failed load, so a save may still be attempted on an empty
-                // control.
+                // Runs only after a successful load.
                 try
                 {
                     tx.Save(sHtmlFile, StreamType.HTMLFormat, sav);

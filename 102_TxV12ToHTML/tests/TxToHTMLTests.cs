@@ -63,6 +63,21 @@ namespace TxV12ToHTML.Tests
         }
 
         [Test]
+        public void DoConvert_KeepsTheExistingOutputWhenTheDocumentFailsToLoad()
+        {
+            string txDoc = WriteDoc("a.tx", "plain text");
+            string html = Path.Combine(_dir, "a.html");
+            File.WriteAllText(html, "old content");
+
+            // Another program holds the document open for writing, so it can't be loaded.
+            using (new FileStream(txDoc, FileMode.Open, FileAccess.ReadWrite, FileShare.None))
+            {
+                Assert.AreEqual((int)ERRORS.INPUT_FAILED, new TxToHTML { TxFile = txDoc, HTMLFile = html }.doConvert());
+            }
+            Assert.AreEqual("old content", File.ReadAllText(html));
+        }
+
+        [Test]
         public void DoConvert_ReportsAFailedSaveAsOutputFailed()
         {
             string txDoc = WriteDoc("a.tx", "plain text");

@@ -14,7 +14,7 @@ namespace AlnoLix.Tree
 
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		/// <summary>
@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
                 ModelRegisterredRolePermissionHistory retObj = null;
 				// The position comes from the hashtable's enumeration order, which is not sorted
 				// by version.
-				foreach(ModelRegisterredRolePermissionHistory retObject in this)
+				foreach(ModelRegisterredRolePermissionHistory retObject in m_diction.Values)
 				{
 					ctr++;
 					if (ctr == index) return retObject;

@@ -466,6 +466,7 @@ namespace AlnoLix.Tree
 			{
 				// An unset project yields null here, while CreatorLanguage and
 				// ProjectSharedStringType throw instead.
+				OnAccess();
 				if (m_IDProject != System.Guid.Empty)
 				{
 					// The cache is tried first. The database query runs only when the cached
@@ -643,7 +644,7 @@ namespace AlnoLix.Tree
 				// no named member finds no field and leaves the ID unchanged.
 				Type idtype = value.GetType();
 				System.Reflection.FieldInfo idfieldinfo = idtype.GetField(value.ToString(), System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static);
-				if (idfieldinfo != null) 
+				if (CanChange(true) && idfieldinfo != null) 
 				{
 					Object[] obattrs = idfieldinfo.GetCustomAttributes(false);
 					for(int idattrs=0; idattrs < obattrs.Length; idattrs++)
@@ -937,7 +938,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		#endregion
@@ -1178,7 +1179,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public bool Contains(long key)
 		{
-			return m_diction.Contains(key);
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		#endregion

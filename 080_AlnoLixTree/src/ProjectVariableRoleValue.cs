@@ -164,6 +164,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 if (m_IDProjectVariable != Guid.Empty)
                 {
 
@@ -245,6 +246,7 @@ namespace AlnoLix.Tree
             get
             {
 
+                OnAccess();
                 if (m_IDRole != Guid.Empty)
                 {
 
@@ -353,6 +355,7 @@ namespace AlnoLix.Tree
         {
             get
             {
+                OnAccess();
                 if (m_IDRole != Guid.Empty)
                 {
                     ITreeBase obj = Root().Cache.GetObject(m_IDRole);
@@ -369,8 +372,7 @@ namespace AlnoLix.Tree
             {
 
 
-                // Unlike the other setters, this one neither calls SetChanged nor refreshes first.
-                // The change is saved only if another change marks the object.
+                // Unlike the other setters, this one does not refresh first.
                 if (CanChange(true))
                 {
                     if (value != null)
@@ -388,6 +390,8 @@ namespace AlnoLix.Tree
                     {
                         m_IDRole = Guid.Empty;
                     }
+
+                    SetChanged();
 
                 }
             }
@@ -447,8 +451,9 @@ namespace AlnoLix.Tree
             base.Clear();
             m_IDProjectVariable = Guid.Empty;
             m_IDRole = Guid.Empty;
-            // The lazy flags are not reset here.
             m_Content = null;
+            m_Lazy_Content = false;
+            m_Changed_Content = false;
         }
         internal override bool SupportLazyLoading()
         {

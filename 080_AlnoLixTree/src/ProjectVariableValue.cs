@@ -144,6 +144,7 @@ namespace AlnoLix.Tree
             this.m_IDProjectVariable = Guid.Empty;
             this.m_IDUser = Guid.Empty;
             this.m_Content = null;
+            this.m_Lazy_Content = false;
         }
 
         internal override bool SupportLazyLoading()
@@ -273,6 +274,7 @@ namespace AlnoLix.Tree
             get
             {
                 // An empty ID throws instead of returning null.
+                this.OnAccess();
                 if (this.m_IDProjectVariable != Guid.Empty)
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for
@@ -342,6 +344,7 @@ namespace AlnoLix.Tree
             get
             {
                 // An empty ID throws instead of returning null.
+                this.OnAccess();
                 if (this.m_IDUser != Guid.Empty)
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for

@@ -255,8 +255,9 @@ public partial class ReportingBookReport : DataObjectBase
 		m_IDReportingReport = Guid.Empty;
 		m_Position = 0;
 		m_IDReportingBookReportType = Guid.Empty;
-		// Clearing the XML value does not reset the lazy flags.
 		m_XMLSelection = null;
+		m_Lazy_XMLSelection = false;
+		m_Changed_XMLSelection = false;
 		m_IDXMLSelection = Guid.Empty;
 		m_IsChild = false; 
 	}
@@ -464,6 +465,7 @@ public partial class ReportingBookReport : DataObjectBase
 		{				
 			// The book is taken from the root cache first; otherwise it is loaded by id, and the
 			// indexer may return null or throw if the book is missing.
+			OnAccess();
 			if (m_IDReportingBook != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingBook);
@@ -532,6 +534,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDReportingReport != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingReport);
@@ -636,7 +639,7 @@ public partial class ReportingBookReport : DataObjectBase
 			// A value with no named field, such as a cast number, leaves the type id unchanged and
 			// marks nothing as changed.
 			System.Reflection.FieldInfo finfo = tEnum.GetField( value.ToString(), System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static );
-			if ( finfo != null )
+			if ( CanChange(true) && finfo != null )
 			{
 				Object [] attrs = finfo.GetCustomAttributes( false );
 				for ( int i = 0; i < attrs.Length; i++ )
@@ -674,6 +677,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDReportingBookReportType != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDReportingBookReportType);
@@ -775,6 +779,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{				
+			OnAccess();
 			if (m_IDXMLSelection != Guid.Empty)
 			{
 				ITreeBase obj = Root().Cache.GetObject(m_IDXMLSelection);

@@ -115,6 +115,8 @@ namespace AlnoLix.Tree {
             m_IDScheduleResultType = Guid.Empty;
             m_Message = null;
             m_XMLResult = null;
+            m_Lazy_XMLResult = false;
+            m_Changed_XMLResult = false;
             m_IDXMLResultDefinition = Guid.Empty;
         }
 
@@ -142,7 +144,7 @@ namespace AlnoLix.Tree {
             // Lazy properties are forced in before the row is filled, because XMLResult is written
             // into the row array below. Skipping this would write null into the XMLResult column
             // for any object whose XML was never read.
-            if(!LazyLoaded()) LoadLazyProperties(true);
+            if(!m_Lazy_XMLResult && !LazyLoaded()) LoadLazyProperties(true);
             arr[dt.Columns.IndexOf(MEMBER_ID)] = this.m_ID;
             arr[dt.Columns.IndexOf(MEMBER_IDREPORTINGSCHEDULE)] = this.m_IDReportingSchedule;
             arr[dt.Columns.IndexOf(MEMBER_EXECUTIONTIME)] = this.m_ExecutionTime;
@@ -250,6 +252,7 @@ namespace AlnoLix.Tree {
         public ReportingSchedule ReportingSchedule
         {
             get {
+                this.OnAccess();
                 if (this.m_IDReportingSchedule != Guid.Empty) {
                     ITreeBase it = this.Root().Cache.GetObject(this.m_IDReportingSchedule);
                     if (it is ReportingSchedule) {

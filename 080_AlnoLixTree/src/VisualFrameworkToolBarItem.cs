@@ -376,6 +376,7 @@ namespace AlnoLix.Tree
 			{
 				// The shared cache is tried first. Otherwise a collection is loaded that is
 				// filtered on this one ID.
+                OnAccess();
 				if(m_IDVisualFrameworkToolBar != Guid.Empty)
 				{
 					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDVisualFrameworkToolBar);
@@ -423,8 +424,8 @@ namespace AlnoLix.Tree
                 }
 				return EVisualFrameworkToolBarItemType.Unknown;
 			}
-			// This setter does not call CanChange. An enum member without the attribute leaves the
-			// type unchanged and does not mark the object as changed.
+			// An enum member without the attribute leaves the type unchanged and does not mark the
+			// object as changed.
 			set 
 			{
                 if (Root().AllowSetterToRefreshMember == true)
@@ -432,7 +433,7 @@ namespace AlnoLix.Tree
 
                 Type tp = value.GetType();
 				System.Reflection.FieldInfo fi = tp.GetField(value.ToString(), System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public);
-				if(fi != null) 
+				if(CanChange(true) && fi != null) 
 				{
 					object[] attbs = fi.GetCustomAttributes(false);
 					for(int j = 0; j < attbs.Length; j++) 

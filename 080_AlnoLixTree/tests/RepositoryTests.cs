@@ -44,6 +44,57 @@ namespace AlnoLix.Tree.Tests
 			Assert.That(history.GetHistoryByVersion(2).Name, Is.EqualTo(name));
 		}
 
+		private static Model NewModel(Project project)
+		{
+			Model model = project.Models.Add();
+			model.Name = "Model " + Guid.NewGuid();
+			model.Checkin(true);
+			return model;
+		}
+
+		[Test]
+		public void ARelationReadAfterARefreshFollowsTheStoredRow()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Moved " + Guid.NewGuid());
+			Model first = NewModel(project);
+			Model second = NewModel(project);
+			ModelRule rule = first.ModelRules.Add();
+			rule.Name = "Margin";
+			rule.Checkin(true);
+
+			ModelRule moved = TreeDatabase.Open().Projects[project.Identification()].Models[first.Identification()].ModelRules[rule.Identification()];
+			moved.Checkout(true);
+			moved.IDModel = second.Identification();
+			Assert.That(moved.Checkin(true), Is.True);
+
+			rule.ForceRefresh();
+			Assert.That(rule.Model.Identification(), Is.EqualTo(second.Identification()));
+		}
+
+		[Test]
+		public void ALazyColumnIsKeptBySavesThatNeverReadItAndIsReadBack()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Lazy " + Guid.NewGuid());
+			Model model = NewModel(project);
+			ModelCube cube = model.ModelCubes.Add();
+			cube.Name = "Sales";
+			cube.Checkin(true);
+			ModelSubcube subcube = cube.ModelSubcubes.Add();
+			subcube.Name = "Actuals";
+			subcube.Definition = "<subcube/>";
+			subcube.Checkin(true);
+
+			// Another session renames the subcube without reading its definition.
+			ModelSubcube renamed = TreeDatabase.Open().Projects[project.Identification()].Models[model.Identification()].ModelCubes[cube.Identification()].ModelSubcubes[subcube.Identification()];
+			renamed.Checkout(true);
+			renamed.Name = "Actuals 2";
+			Assert.That(renamed.Checkin(true), Is.True);
+
+			ModelSubcube read = TreeDatabase.Open().Projects[project.Identification()].Models[model.Identification()].ModelCubes[cube.Identification()].ModelSubcubes[subcube.Identification()];
+			Assert.That(read.Name, Is.EqualTo("Actuals 2"));
+			Assert.That(read.Definition, Is.EqualTo("<subcube/>"));
+		}
+
 		[Test]
 		public void AConfirmedObjectCanOnlyBeChangedWhenCheckedOut()
 		{
@@ -52,6 +103,20 @@ namespace AlnoLix.Tree.Tests
 			Assert.Throws<MemberIsNotCheckedOutException>(() => project.Description = "x");
 			Assert.Throws<MemberIsNotCheckedOutException>(() => project.Update(true));
 			Assert.That(project.Update(false), Is.False);
+		}
+
+		[Test]
+		public void TheTypeOfASharedStringIsOnlyChangedWhenCheckedOut()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Types " + Guid.NewGuid());
+			ProjectSharedString text = project.ProjectSharedStrings.Add(Guid.Empty);
+			text.Name = "Title";
+			text.ProjectSharedStringTypeEnum = EProjectSharedStringType.Reportname;
+			text.Checkin(true);
+
+			Assert.Throws<MemberIsNotCheckedOutException>(() => text.ProjectSharedStringTypeEnum = EProjectSharedStringType.Foldername);
+			Assert.That(text.ProjectSharedStringTypeEnum, Is.EqualTo(EProjectSharedStringType.Reportname));
+			Assert.That(text.IsChanged, Is.False);
 		}
 
 		[Test]
@@ -121,6 +186,41 @@ namespace AlnoLix.Tree.Tests
 			Assert.That(languages.Count, Is.EqualTo(0));
 			Assert.That(languages.RummageTrashcan(), Is.Null);
 			Assert.That(language.History.Count, Is.EqualTo(2));
+		}
+
+		[Test]
+		public void SharedStringHistoryIsFoundByVersionAndPosition()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Strings " + Guid.NewGuid());
+			ProjectSharedString text = project.ProjectSharedStrings.Add(Guid.Empty);
+			text.Name = "Title";
+			text.Checkin(true);
+			text.Checkout(true);
+			text.Description = "second version";
+			text.Checkin(true);
+
+			ProjectSharedStringHistories history = TreeDatabase.Open().Projects[project.Identification()].ProjectSharedStrings["Title"].History;
+			Assert.That(history.GetHistoryByVersion(2).Description, Is.EqualTo("second version"));
+			Assert.That(history[1], Is.Not.Null);
+		}
+
+		[Test]
+		public void VariableValueHistoryIsFoundByVersionAndPosition()
+		{
+			Project project = NewProject(TreeDatabase.Open(), "Variables " + Guid.NewGuid());
+			ProjectVariable variable = project.ProjectVariables.Add();
+			variable.Name = "Year";
+			variable.Checkin(true);
+			ProjectVariableValue value = variable.ProjectVariableValues.Add();
+			value.Content = "2024";
+			value.Checkin(true);
+			value.Checkout(true);
+			value.Content = "2025";
+			value.Checkin(true);
+
+			ProjectVariableValueHistories history = value.History;
+			Assert.That(history.GetHistoryByVersion(2).Content, Is.EqualTo("2025"));
+			Assert.That(history[1], Is.Not.Null);
 		}
 	}
 }

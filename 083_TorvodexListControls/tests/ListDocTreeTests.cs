@@ -82,6 +82,12 @@ namespace Torvodex.ListControls.Tests
 			}
 
 			public TextBox Editor { get { return CellEditor; } }
+
+			public void PressRow(ITreeNode node, int x)
+			{
+				Rectangle row = GetVisibleNode(node).Rect;
+				OnMouseDown(new MouseEventArgs(MouseButtons.Left, 1, row.Left + x, row.Top + row.Height / 2, 0));
+			}
 		}
 
 		[Test]
@@ -125,6 +131,52 @@ namespace Torvodex.ListControls.Tests
 			}
 		}
 
+		[Test]
+		public void ClickOnTheGlyphOfANestedParentExpandsItWithoutRootTreeLines()
+		{
+			ListDocTree doc = new ListDocTree();
+			ITreeNodeExt2 top = doc.RootNode.AddChild("top", null, null, true, 0, null);
+			ITreeNodeExt2 nested = top.AddChild("nested", null, null, true, 0, null);
+			nested.AddChild("leaf", false, 0, null);
+			top.Opened = true;
+			using (Form form = new Form { Size = new Size(300, 200) })
+			{
+				KeyTree view = new KeyTree(doc) { Dock = DockStyle.Fill, TreeLinesForRootItem = false };
+				form.Controls.Add(view);
+				form.Show();
+				form.Refresh();
+				view.PressRow(nested, 3);
+				Assert.IsTrue(nested.Opened);
+				form.Close();
+			}
+		}
+
+		[Test]
+		public void EnterOnAHighlightedNodeThatCannotBeChosenOpensThatNodeInThePopup()
+		{
+			ListDocTree doc = new ListDocTree();
+			ITreeNode chosen = doc.RootNode.AddChild("chosen", true, 0, null);
+			chosen.AddChild("c", false, 0, null);
+			ITreeNode locked = doc.RootNode.AddChild("locked", true, 0, null);
+			locked.AddChild("l", false, 0, null);
+			locked.Disabled = true;
+			chosen.Selected = true;
+			using (Form form = new Form { Size = new Size(300, 200) })
+			{
+				ListViewCombo combo = new ListViewCombo(doc);
+				form.Controls.Add(combo);
+				form.Show();
+				combo.ShowPopup();
+				Control popup = System.Windows.Forms.Application.OpenForms.OfType<ContainerForm>().Single().Controls[0];
+				System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+				popup.GetType().GetMethod("SelectNode", flags, null, new[] { typeof(ITreeNode), typeof(int), typeof(bool) }, null).Invoke(popup, new object[] { locked, 0, true });
+				typeof(Control).GetMethod("OnKeyDown", flags).Invoke(popup, new object[] { new KeyEventArgs(Keys.Enter) });
+				Assert.IsTrue(locked.Opened, "the highlighted node opens");
+				Assert.IsFalse(chosen.Opened);
+				form.Close();
+			}
+		}
+
 		private static void SendKeysTo(TextBox box, Keys key)
 		{
 			typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
@@ -156,6 +208,23 @@ namespace Torvodex.ListControls.Tests
 		}
 
 		[Test]
+		public void UnregisteringAnEarlierViewKeepsTheCurrentView()
+		{
+			ListDocTree doc = NewDocument();
+			using (ListViewBox first = new ListViewBox())
+			using (ListViewBox second = new ListViewBox())
+			{
+				doc.RegisterView(first, null);
+				doc.RegisterView(second, null);
+				doc.CurrentView = second;
+				doc.UnregisterView(first);
+				Assert.AreSame(second, doc.CurrentView);
+				doc.UnregisterView(second);
+				Assert.IsNull(doc.CurrentView);
+			}
+		}
+
+		[Test]
 		public void SortColumnMustBeAColumnOfTheDocument()
 		{
 			ListDocTree doc = NewDocument();
@@ -181,6 +250,18 @@ namespace Torvodex.ListControls.Tests
 
 			items[1].SubControlIDs = new[] { 99 };
 			Assert.Throws<ArgumentOutOfRangeException>(() => doc.AddNodesStructure(items));
+		}
+
+		[Test]
+		public void NodesStructureRejectsAnItemThatSkipsALevel()
+		{
+			ListDocTree doc = new ListDocTree(DocDataMode.Internal, 1) { AllowSubControls = true, ShareSubControls = true };
+			TreeItemDataExt2[] items =
+			{
+				new TreeItemDataExt2 { Text = "top", Level = 0, ColumnTexts = new[] { "a" }, SubControlIDs = new[] { -1 } },
+				new TreeItemDataExt2 { Text = "deep", Level = 2, ColumnTexts = new[] { "b" }, SubControlIDs = new[] { -1 } },
+			};
+			Assert.Throws<ArgumentException>(() => doc.AddNodesStructure(items));
 		}
 	}
 }

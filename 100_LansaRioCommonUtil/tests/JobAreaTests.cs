@@ -1,10 +1,11 @@
 // Tests for the job areas of LansaRio.Common.Util that the first commit's own tests leave
-// uncovered: logging, SOAP faults, the error display form, preferences, performance timing and the
-// per-namespace message resources.
+// uncovered: logging, SOAP faults, the error display form, preferences, performance timing, the
+// per-namespace message resources and the XML element helpers.
 using System;
 using System.IO;
 using System.Linq;
 using System.Threading;
+using System.Xml;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
 using LansaRio.Common.Util.Error;
@@ -70,11 +71,49 @@ namespace LansaRio.Common.Util.Tests
 				log.DisableLogging();
 			}
 		}
+
+		[Test]
+		public void ReloadReplacesTheAppenders()
+		{
+			string first = Path.Combine(_dir, "first.SU.Config");
+			string second = Path.Combine(_dir, "second.SU.Config");
+			File.WriteAllText(first, "<configuration><application name=\"first\" package=\"" + APP + "\" level=\"INFO\" /></configuration>");
+			File.WriteAllText(second, "<configuration><application name=\"second\" package=\"" + APP + "\" level=\"INFO\" /></configuration>");
+
+			SSLog log = new SSLog(typeof(SSLog_Test));
+			try
+			{
+				log.InitialiseLogger(first);
+				log.Info("before the reload");
+				log.InitialiseLogger(second);
+				log.Info("after the reload");
+			}
+			finally
+			{
+				log.DisableLogging();
+			}
+			string logDir = Path.Combine(SSLog.DefaultLogPath, APP);
+			StringAssert.DoesNotContain("after the reload", File.ReadAllText(Path.Combine(logDir, "first.log")));
+			StringAssert.Contains("after the reload", File.ReadAllText(Path.Combine(logDir, "second.log")));
+		}
 	}
 
 	[TestFixture]
 	public class SoapFault_Test
 	{
+		[Test]
+		public void FaultWithoutStackTraceOrDetailMessageIsRead()
+		{
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml("<detail><e:Evolution xmlns:e='" + SOAPAdapter.NAMESPACE_EVOLUTION_FAULT_DETAILS + "'><e:Exception><e:UserMessage>Disk full</e:UserMessage></e:Exception></e:Evolution></detail>");
+
+			EvolutionSOAPDetail[] details = SoapExceptionAdapter.AdaptSoapException(new SoapException("fault", SoapException.ServerFaultCode, "", doc.DocumentElement));
+
+			Assert.AreEqual("Disk full", details[0].UserMessage);
+			Assert.IsNull(details[0].DetailMessage);
+			Assert.IsNull(details[0].StackTrace);
+		}
+
 		[Test]
 		public void ExceptionChainTravelsAsFaultDetail()
 		{
@@ -88,6 +127,18 @@ namespace LansaRio.Common.Util.Tests
 			Assert.AreEqual("1-3", details[1].ErrorId);
 			Assert.AreEqual("The collection argument 'orders' was empty.", details[1].DetailMessage);
 			StringAssert.StartsWith(typeof(EmptyCollectionArgumentException).FullName, details[1].StackTrace);
+		}
+
+		[Test]
+		public void FaultDetailConvertsBackToTheExceptionChain()
+		{
+			SoapException fault = SOAPAdapter.CreateSoapException(new BackgroundException(new EmptyCollectionArgumentException("orders")), null);
+
+			SSException converted = SOAPAdapter.ConvertEvolutionSOAPException(fault) as SSException;
+
+			Assert.IsNotNull(converted, "the fault detail is converted");
+			Assert.AreEqual("The background activity failed.", converted.UserMessage);
+			Assert.AreEqual("The collection argument is empty.", ((SSException)converted.InnerException).UserMessage);
 		}
 	}
 
@@ -119,6 +170,17 @@ namespace LansaRio.Common.Util.Tests
 				form.Close();
 			}
 		}
+
+		[Test]
+		public void ListsAFaultWithoutDetail()
+		{
+			using (InternalUtilErrorDisplayForm form = new InternalUtilErrorDisplayForm(new SoapException("Server unavailable", SoapException.ClientFaultCode)))
+			{
+				ListView list = form.Controls.OfType<ListView>().Single();
+				Assert.AreEqual(1, list.Items.Count);
+				Assert.AreEqual("Server unavailable", list.Items[0].SubItems[1].Text);
+			}
+		}
 	}
 
 	[TestFixture]
@@ -146,6 +208,7 @@ namespace LansaRio.Common.Util.Tests
 
 				Assert.IsTrue(node.RemovePreference("count"));
 				Assert.AreEqual(-1, node.GetInt32("count", -1));
+				Assert.Throws<PreferencesStorageException>(delegate { node["table"] = new System.Collections.Hashtable(); }, "a value the store cannot take is reported");
 			}
 			finally
 			{
@@ -206,6 +269,21 @@ namespace LansaRio.Common.Util.Tests
 			Assert.AreEqual("1-3", e.ExceptionId);
 			Assert.AreEqual("<unassigned>", new BackgroundException(e).ExceptionId);
 			Assert.AreEqual("<unassigned>:1-3", new BackgroundException(e).ErrorIdRef);
+		}
+	}
+
+	[TestFixture]
+	public class XmlUtil_Test
+	{
+		[Test]
+		public void SubElementsAreFoundPastTextAndComments()
+		{
+			XmlDocument doc = new XmlDocument();
+			doc.LoadXml("<order><!-- placed online -->urgent<id>7</id></order>");
+
+			Assert.AreEqual("7", XmlUtil.GetSubElementValue(doc.DocumentElement, "id"));
+			XmlUtil.SetSubElementValue(doc.DocumentElement, "id", "8");
+			Assert.AreEqual("<id>8</id>", doc.DocumentElement.LastChild.OuterXml);
 		}
 	}
 }

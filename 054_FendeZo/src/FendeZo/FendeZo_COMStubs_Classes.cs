@@ -303,9 +303,8 @@ namespace FendeZo
 		[DispId(50000)]
 		public bool Contains(long key)
 		{
-			// Keys are StampVersion values; the key type must match the stored key type for
-			// Contains to find it.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
 		[System.ComponentModel.DescriptionAttribute("This method is empty and does nothing. It prevents from being executed.")]
@@ -1274,10 +1273,7 @@ namespace FendeZo
 		[System.ComponentModel.DescriptionAttribute("The GetHashCode method serves as a hash function for this object type.")]
 		public override int GetHashCode()
 		{
-			// The hash uses the stored integer even when Null is set, so two null instances
-			// holding 5 and 7 are Equals-equal but hash differently; hashing on m_Null alone when
-			// null would keep Equals and GetHashCode consistent.
-			return m_Member.GetHashCode();
+			return m_Null ? 0 : m_Member.GetHashCode();
 		}
 	}
 };

@@ -37,9 +37,8 @@ namespace FendeZo
 		/// </summary>
 		[DispId(50000), Description("Tests if the member with the long/Key key is contained in this collection.")]
 		public bool Contains(long key) {
-			// Keys are StampVersion values as added, so a long argument only matches if the boxed
-			// key type matches.
-			return m_diction.Contains(key);
+			// Keys are int stamp versions, so a long key is looked up as the matching int key.
+			return key >= int.MinValue && key <= int.MaxValue && m_diction.Contains((int)key);
 		}
 
         /// <summary>
@@ -111,7 +110,7 @@ namespace FendeZo
 			int curr = -1;
 			SsoManualUserHistory obj = null;
 			
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				curr++;
 				obj = current;
 				if (curr == index) return obj;
@@ -139,7 +138,7 @@ namespace FendeZo
 		SsoManualUserHistory TimeStamp(DateTime TimeStamp) {
 			SsoManualUserHistory obj = null;
 			// StampTime must equal the argument exactly, including fractional seconds, to match.
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				obj = current;
 				if (obj != null) {
 					if (obj.StampTime.Equals(TimeStamp)) return obj;
@@ -154,7 +153,7 @@ namespace FendeZo
 		[DispId(50012), Description("Returns a SsoManualUserHistory by version. Returns null if no SsoManualUserHistory with the given version was found.")]
 		public SsoManualUserHistory GetHistoryByVersion(int Version) {
 			SsoManualUserHistory obj = null;
-			foreach (SsoManualUserHistory current in this) {
+			foreach (SsoManualUserHistory current in m_diction.Values) {
 				obj = current;
 				if (obj.StampVersion == Version) return obj;
 			}

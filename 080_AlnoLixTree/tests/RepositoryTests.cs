@@ -189,9 +189,9 @@ namespace AlnoLix.Tree.Tests
 		}
 
 		[Test]
-		public void SharedStringHistoryIsFoundByVersionAndPosition()
+		public void HistoriesOfASharedStringAndAVariableValueAreFoundByVersionAndPosition()
 		{
-			Project project = NewProject(TreeDatabase.Open(), "Strings " + Guid.NewGuid());
+			Project project = NewProject(TreeDatabase.Open(), "Histories " + Guid.NewGuid());
 			ProjectSharedString text = project.ProjectSharedStrings.Add(Guid.Empty);
 			text.Name = "Title";
 			text.Checkin(true);
@@ -202,12 +202,7 @@ namespace AlnoLix.Tree.Tests
 			ProjectSharedStringHistories history = TreeDatabase.Open().Projects[project.Identification()].ProjectSharedStrings["Title"].History;
 			Assert.That(history.GetHistoryByVersion(2).Description, Is.EqualTo("second version"));
 			Assert.That(history[1], Is.Not.Null);
-		}
 
-		[Test]
-		public void VariableValueHistoryIsFoundByVersionAndPosition()
-		{
-			Project project = NewProject(TreeDatabase.Open(), "Variables " + Guid.NewGuid());
 			ProjectVariable variable = project.ProjectVariables.Add();
 			variable.Name = "Year";
 			variable.Checkin(true);
@@ -218,9 +213,9 @@ namespace AlnoLix.Tree.Tests
 			value.Content = "2025";
 			value.Checkin(true);
 
-			ProjectVariableValueHistories history = value.History;
-			Assert.That(history.GetHistoryByVersion(2).Content, Is.EqualTo("2025"));
-			Assert.That(history[1], Is.Not.Null);
+			ProjectVariableValueHistories valueHistory = value.History;
+			Assert.That(valueHistory.GetHistoryByVersion(2).Content, Is.EqualTo("2025"));
+			Assert.That(valueHistory[1], Is.Not.Null);
 		}
 	}
 }

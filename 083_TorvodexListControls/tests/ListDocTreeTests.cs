@@ -168,19 +168,18 @@ namespace Torvodex.ListControls.Tests
 				form.Show();
 				combo.ShowPopup();
 				Control popup = System.Windows.Forms.Application.OpenForms.OfType<ContainerForm>().Single().Controls[0];
-				System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
-				popup.GetType().GetMethod("SelectNode", flags, null, new[] { typeof(ITreeNode), typeof(int), typeof(bool) }, null).Invoke(popup, new object[] { locked, 0, true });
-				typeof(Control).GetMethod("OnKeyDown", flags).Invoke(popup, new object[] { new KeyEventArgs(Keys.Enter) });
+				popup.GetType().GetMethod("SelectNode", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic, null, new[] { typeof(ITreeNode), typeof(int), typeof(bool) }, null).Invoke(popup, new object[] { locked, 0, true });
+				SendKeysTo(popup, Keys.Enter);
 				Assert.IsTrue(locked.Opened, "the highlighted node opens");
 				Assert.IsFalse(chosen.Opened);
 				form.Close();
 			}
 		}
 
-		private static void SendKeysTo(TextBox box, Keys key)
+		private static void SendKeysTo(Control control, Keys key)
 		{
 			typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
-				.Invoke(box, new object[] { new KeyEventArgs(key) });
+				.Invoke(control, new object[] { new KeyEventArgs(key) });
 		}
 
 		[Test]

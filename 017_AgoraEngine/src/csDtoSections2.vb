@@ -1,8 +1,7 @@
 ' Members of the DTO sections (csDtoSections.vb) that the gateway (018) and the web service (036)
 ' call. Each wraps the engine's own public class (csServer, csConfig, csSystem, csSercurityView,
 ' csUser, csTreeHierarchy, csEMailPopulator) and maps its records to the DTOs. The members that
-' need the query engine core (csAlchemyBase, issue 4) are declared with the body the core is to
-' fill.
+' need the query engine core reach it through Alchemy (csAlchemyPublic and its csAlchemyBase).
 
 Partial Public Class csDtoSystem
 

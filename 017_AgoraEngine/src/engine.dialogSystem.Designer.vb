@@ -6,7 +6,7 @@ Partial Friend Class fmSystemDialog
     Public WithEvents LbMessageTitle As System.Windows.Forms.Label
     Friend WithEvents cmMessageContinue As System.Windows.Forms.Button
     Public WithEvents pcMessageWarning As System.Windows.Forms.PictureBox
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents MessageCloseTimer As System.Windows.Forms.Timer
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -66,7 +66,7 @@ Partial Friend Class fmSystemDialog
         Me.LbMessageTitle = New System.Windows.Forms.Label
         Me.pcMessageInfo = New System.Windows.Forms.PictureBox
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.MessageCloseTimer = New System.Windows.Forms.Timer(Me.components)
         Me.tbDialog.SuspendLayout()
         Me.tbSystemWarning.SuspendLayout()
         CType(Me.PictureBox2, System.ComponentModel.ISupportInitialize).BeginInit()

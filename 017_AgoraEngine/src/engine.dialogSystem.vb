@@ -20,7 +20,7 @@ Partial Friend Class fmSystemDialog
         ' If FormDetails is not the type the category expects, the cast throws here and the dialog
         ' still opens with whatever was already set.
         Try
-            Me.Timer1.Enabled = False
+            Me.MessageCloseTimer.Enabled = False
             Me.ShowIcon = False
             Select Case FormCategory
                 Case LS_ENGINE_WIN_DIALOG_CAT.IS_SYSTEM_WARNING, LS_ENGINE_WIN_DIALOG_CAT.IS_SYSTEM_ERROR
@@ -66,9 +66,9 @@ Partial Friend Class fmSystemDialog
                     ' Zero or negative seconds means the message stays open until OK is pressed.
                     ' For example, 5 seconds gives an interval of 5000 ms.
                     If _details.Seconds > 0 Then
-                        Timer1.Interval = _details.Seconds * 1000
-                        Timer1.Enabled = True
-                        Timer1.Start()
+                        MessageCloseTimer.Interval = _details.Seconds * 1000
+                        MessageCloseTimer.Enabled = True
+                        MessageCloseTimer.Start()
                     End If
             End Select
 
@@ -234,13 +234,13 @@ Partial Friend Class fmSystemDialog
     Private Sub cmMessageContinue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmMessageContinue.Click
         Me.Cancelled = False
         ' Stops a pending auto-close so the timer cannot fire on a closed form.
-        Me.Timer1.Enabled = False
+        Me.MessageCloseTimer.Enabled = False
         Me.Close()
     End Sub
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+    Private Sub MessageCloseTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MessageCloseTimer.Tick
         ' Stopped before closing so the tick runs only once.
-        Me.Timer1.Stop()
-        Me.Timer1.Enabled = False
+        Me.MessageCloseTimer.Stop()
+        Me.MessageCloseTimer.Enabled = False
         Me.Cancelled = False
         Me.Close()
     End Sub

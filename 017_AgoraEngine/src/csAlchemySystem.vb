@@ -63,8 +63,7 @@ Public Class csAlchemySystem
 
     Public Property SumOutputValuesMode() As Boolean
         Get
-            Dim mOK As Boolean = Me.AlchemyBase.curAlchemy.SumOutputValuesMode
-            Return mOK
+            Return Me.AlchemyBase.curAlchemy.SumOutputValuesMode
         End Get
         Set(ByVal Value As Boolean)
             Me.AlchemyBase.curAlchemy.SumOutputValuesMode = Value
@@ -73,8 +72,7 @@ Public Class csAlchemySystem
 
     Public Property GroupByOutputValuesMode() As Boolean
         Get
-            Dim mOK As Boolean = Me.AlchemyBase.curAlchemy.GroupByMode
-            Return mOK
+            Return Me.AlchemyBase.curAlchemy.GroupByMode
         End Get
         Set(ByVal Value As Boolean)
             Me.AlchemyBase.curAlchemy.GroupByMode = Value
@@ -98,8 +96,7 @@ Public Class csAlchemySystem
 
     Public Property TestModeErrorMessage() As String
         Get
-            Dim mOK As String = Me.AlchemyBase.curAlchemy.TestModeErrorMessage
-            Return mOK
+            Return Me.AlchemyBase.curAlchemy.TestModeErrorMessage
         End Get
         Set(ByVal Value As String)
             Me.AlchemyBase.curAlchemy.TestModeErrorMessage = Value
@@ -126,9 +123,7 @@ Public Class csAlchemySystem
 
     Public Property ExecutiveMode() As csAlchemyConstants.LS_ALCHEMY_EXECUTIVE_MODE
         Get
-            Dim mOK As csAlchemyConstants.LS_ALCHEMY_EXECUTIVE_MODE
-            mOK = Me.AlchemyBase.curAlchemy.ExecutiveMode
-            Return mOK
+            Return Me.AlchemyBase.curAlchemy.ExecutiveMode
         End Get
         Set(ByVal Value As csAlchemyConstants.LS_ALCHEMY_EXECUTIVE_MODE)
             Me.AlchemyBase.curAlchemy.ExecutiveMode = Value

@@ -84,8 +84,7 @@ Public Class csAlchemyTable
         Get
             ' Plain substring test: true when the mode's filter text appears anywhere in the
             ' table's filter group. For example, filter "AB" also matches group "XABY".
-            Dim mOK As Boolean = InStr(AlchemyBase.AlchemyTableFilterGroup, AlchemyBase.AlchemyQueryModeFilter(QueryMode)) <> 0
-            Return mOK
+            Return InStr(AlchemyBase.AlchemyTableFilterGroup, AlchemyBase.AlchemyQueryModeFilter(QueryMode)) <> 0
         End Get
     End Property
 

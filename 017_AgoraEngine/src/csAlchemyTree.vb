@@ -107,14 +107,12 @@ Public Class csAlchemyTree
     Public ReadOnly Property TableDescription() As String
         Get
             Dim sTableDescr As String
-            Dim sTemp As String
 
             With AlchemyBase
                 sTableDescr = mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Table(.curAlchemy.Display.Item(mCurrent).TableNo).Description
             End With
 
-            sTemp = sTableDescr
-            Return sTemp
+            Return sTableDescr
 
         End Get
     End Property

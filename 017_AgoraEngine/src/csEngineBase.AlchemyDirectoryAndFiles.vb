@@ -379,7 +379,6 @@ Continue_Renamed:
         'LS-1172
 
         'Locals
-        Dim ReturnValue As String
         Dim NewDirectory As String
         Dim i As Short
 
@@ -395,8 +394,7 @@ Continue_Renamed:
         Next
 
         'Return
-        ReturnValue = NewDirectory
-        Return ReturnValue
+        Return NewDirectory
 
     End Function
 

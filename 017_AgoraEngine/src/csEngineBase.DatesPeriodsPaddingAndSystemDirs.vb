@@ -538,9 +538,7 @@ err_:
                                    ByRef ReplaceString As String, _
                                    ByRef WithString As String) _
                                    As String
-        Dim ReplaceResult As String
-        ReplaceResult = Replace(Orginal, ReplaceString, WithString)
-        Return ReplaceResult
+        Return Replace(Orginal, ReplaceString, WithString)
     End Function
 
     '*************************************************************************

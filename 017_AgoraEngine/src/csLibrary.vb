@@ -142,8 +142,7 @@ Imports Microsoft
         Return EngineBase.WindowsGetDomainGroups(DomainName, List, Count)
     End Function
     Public Function GetDomainGroupsAndUsers(ByRef DomainName As String, ByRef List() As String, ByRef Count As Integer) As Boolean
-        Dim Result As Boolean = EngineBase.WindowsGetDomainGroupsAndUsers(DomainName, List, Count)
-        Return Result
+        Return EngineBase.WindowsGetDomainGroupsAndUsers(DomainName, List, Count)
     End Function
     Public Function GetUserName() As String
         Return EngineBase.WindowsGetUserName()
@@ -391,8 +390,7 @@ Imports Microsoft
         End If
     End Function
     Public Function ConvDateString(ByVal Value As String) As Date
-        Dim result As Date = EngineBase.ConvertDateString(Value)
-        Return result
+        Return EngineBase.ConvertDateString(Value)
     End Function
     Public Function ConvOdbcCurrency(ByVal Number As Object) As Decimal
         Return EngineBase.OdbcCurrency(Number)

@@ -71,8 +71,7 @@ Class csQyertPageControl
       Me.Item(Counter).PageSize = PageSize
       Me.Item(Counter).Handle = Handle
       Me.Item(Counter).ManualClose = ManualClose
-      Add = Me.Item(Counter)
-      Return Add
+      Return Me.Item(Counter)
 
     Catch ex As Exception
       Throw ex

@@ -554,7 +554,7 @@ L0:
                     Try
                         ' Errors on single files are ignored, so the overall result stays False
                         ' even if some files were not copied.
-                        File.Copy(flist(p), Dest & FileNameFromDirectory(CType(flist(p), String)), True)
+                        File.Copy(flist(p), Dest & FileNameFromDirectory(flist(p)), True)
                     Catch
                     End Try
                 Next p

@@ -346,7 +346,7 @@ Partial Public Class csAlchemyBase
         Dim Mode As Integer = CInt(ExtractType)
         Dim Reverse As Boolean = Mode < 0
         Dim Text As String
-        If Mode = LS_ALCHEMY_EXTRACT_MODE.IS_NONE_REVERSE_SIGN Then Mode = 0
+        If Mode = LS_ALCHEMY_EXTRACT_MODE.IS_NONE_REVERSE_SIGN Then Mode = LS_ALCHEMY_EXTRACT_MODE.IS_NONE
         Mode = Math.Abs(Mode)
         Dim Brief As Boolean = CBool(If(ShortName, False))
         Select Case Mode

@@ -187,8 +187,8 @@ Partial Friend Class FrmSetup
                 Call ConnectionDisplayStatus(mCurrentConnection)
                 Exit Sub
             End If
-            Dim inNovation As String = EngineBase.TranslateMes("@ODBC_TEST_OK")
-            MsgBox(inNovation, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, EngineBase.TranslateMes("@TEST_CONNECT") & " " & .ProductDesc)
+            Dim TestOkMessage As String = EngineBase.TranslateMes("@ODBC_TEST_OK")
+            MsgBox(TestOkMessage, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, EngineBase.TranslateMes("@TEST_CONNECT") & " " & .ProductDesc)
             Exit Sub
         End With
 

@@ -376,11 +376,11 @@ ErrorHandler:
         ClearErrors()
         Return True
     End Function
-    Public Sub TranslateFormNETSubMenuSet(ByRef torvodex As System.Windows.Forms.MenuItem)
+    Public Sub TranslateFormNETSubMenuSet(ByRef ParentMenu As System.Windows.Forms.MenuItem)
         Dim mi As System.Windows.Forms.MenuItem
         Dim Txt As String
 
-        For Each mi In torvodex.MenuItems
+        For Each mi In ParentMenu.MenuItems
             ' An item with no Tag is skipped whole. Its Text is not translated, even if it
             ' starts with "@", and its submenus are not visited.
             If mi.Tag Is Nothing Then GoTo LabelNext

@@ -271,9 +271,9 @@ FormulaOneCharSetCheckForErrorsExit:
 			' The culture is read once per instance. Only "ja" sets the override, to 128.
 			If Not _FormulaOneDefaultCharSet_LocalInfoObtained Then
 				_FormulaOneDefaultCharSet_LocalInfoObtained = True
-				Dim webcountryname As String
-				webcountryname = Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName
-				If webcountryname = "ja" Then
+				Dim languageName As String
+				languageName = Globalization.CultureInfo.CurrentCulture.TwoLetterISOLanguageName
+				If languageName = "ja" Then
 					_FormulaOneDefaultCharSet_LocalInfoOverride = 128
 				End If
 			End If

@@ -152,11 +152,11 @@ Partial Class csEngineBase
         Catch
         End Try
     End Sub
-    Public Sub TranslateFormNETSubMenuStripSet(ByRef torvodex As ToolStripItemCollection)
+    Public Sub TranslateFormNETSubMenuStripSet(ByRef MenuItems As ToolStripItemCollection)
         Dim sTranslate As String
         Dim itmx As Object
         Try
-            For Each itmx In torvodex
+            For Each itmx In MenuItems
                 Try
                     If Not (itmx.Tag Is Nothing) Then
                         If itmx.Tag.ToString Like "@*" Then

@@ -586,7 +586,7 @@ Start:
 		Dim TestPath As String
 		Dim upperentriestempcache() As String
 		Dim Upperentries As Short
-		Dim StarBames As Short
+		Dim DirIndex As Short
 		Dim List As String = ""
 		Dim ProductFileListTempcache() As String
 		Dim ProductFileList As Short
@@ -620,15 +620,15 @@ Start:
 			End If
 
 			List += "List[" & Upperentries & "]_"
-			For StarBames = 1 To Upperentries
+			For DirIndex = 1 To Upperentries
 
 				' Folders beginning "LsA" hold no products and are skipped.
-				If upperentriestempcache(StarBames) Like "LsA*" Then Continue For
+				If upperentriestempcache(DirIndex) Like "LsA*" Then Continue For
 
-				TestPath = Directory & upperentriestempcache(StarBames)
+				TestPath = Directory & upperentriestempcache(DirIndex)
 				If FileExtension <> "" Then TestPath += "\*." & FileExtension
 
-				List += StarBames.ToString & "=" & TestPath & vbLf
+				List += DirIndex.ToString & "=" & TestPath & vbLf
 
 				FileDirectoryFiles(TestPath, ProductFileListTempcache, ProductFileList, False)
 				List += "+"
@@ -637,8 +637,8 @@ Start:
 					ProductCount += 1
 					ReDim Preserve ProductList(ProductCount)
 					ReDim Preserve ProductDirectoryList(ProductCount)
-					ProductList(ProductCount) = Directory & upperentriestempcache(StarBames) & "\" & ProductFileListTempcache(x)
-					ProductDirectoryList(ProductCount) = Directory & upperentriestempcache(StarBames) & "\"
+					ProductList(ProductCount) = Directory & upperentriestempcache(DirIndex) & "\" & ProductFileListTempcache(x)
+					ProductDirectoryList(ProductCount) = Directory & upperentriestempcache(DirIndex) & "\"
 				Next
 			Next
 			List += "x"

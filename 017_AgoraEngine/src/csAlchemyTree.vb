@@ -73,8 +73,8 @@ Public Class csAlchemyTree
         Get
             With AlchemyBase
                 ' Looks up the field definition for the product current at call time, using the
-                ' current row's table and field numbers; true when its SQLType is 99.
-                Return mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Table(.curAlchemy.Display.Item(mCurrent).TableNo).Item(.curAlchemy.Display.Item(mCurrent).FieldNo).SQLType = 99
+                ' current row's table and field numbers; true when its SQLType is IS_JOIN (99).
+                Return mdAlchemyThreadShared.curAlchemyDef.Product(AlchemyBase.gProductCurrent).Table(.curAlchemy.Display.Item(mCurrent).TableNo).Item(.curAlchemy.Display.Item(mCurrent).FieldNo).SQLType = LE_ALCHEMY_SQLTYPE.IS_JOIN
             End With
         End Get
     End Property

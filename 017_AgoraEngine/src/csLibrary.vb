@@ -501,7 +501,7 @@ L0:
         EngineBase.DirDelete(Directory)
     End Sub
     Public Function DirectoryExists(ByVal Directory As String) As Boolean
-        Return EngineBase.DirExists(CStr(Directory))
+        Return EngineBase.DirExists(Directory)
     End Function
     ''' <summary>
     ''' With SuperDirectoryKill set, nothing is assigned, so the result is always 0.

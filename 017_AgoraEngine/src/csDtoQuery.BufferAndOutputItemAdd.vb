@@ -300,7 +300,7 @@ Partial Class csDtoQuery
                 End If
 
                 'add the new item
-                pQueryItem.OutputList.Add(tagCodePath, CType(ExtractType, LS_QUERY_OUTPUT_EXTRACT_TYPE), tagFormat, CShort(tagIndex), CShort(TagSortPriority), TagSortDirection, TagReverseSign, 0, 0, tagOutputId, "", "")
+                pQueryItem.OutputList.Add(tagCodePath, ExtractType, tagFormat, CShort(tagIndex), CShort(TagSortPriority), TagSortDirection, TagReverseSign, 0, 0, tagOutputId, "", "")
             Next
 
         Catch Ex As Exception

@@ -4,7 +4,7 @@ using NUnit.Framework;
 namespace Agora.Athena.Tests
 {
     /// <summary>
-    /// Several SQSLINK cells of one recalculation go to the engine in one batch (issue 36).
+    /// Several SQSLINK cells of one recalculation go to the engine in one batch.
     /// </summary>
     public partial class SqsQueryTests
     {

@@ -4,7 +4,7 @@ using NUnit.Framework;
 namespace Agora.Athena.Tests
 {
     /// <summary>
-    /// A recalculated SQSLINK batch in which one query finds no row (issue 55).
+    /// A recalculated SQSLINK batch in which one query finds no row.
     /// </summary>
     public partial class SqsQueryTests
     {

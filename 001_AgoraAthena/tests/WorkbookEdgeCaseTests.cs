@@ -11,12 +11,12 @@ using NUnit.Framework;
 namespace Agora.Athena.Tests
 {
     /// <summary>
-    /// Faults of issue 59 that a plain workbook shows: references and ranges across removed or
+    /// Edge cases that a plain workbook shows: references and ranges across removed or
     /// inserted rows and other sheets, sheet edits, formats, saved prompts and images, the
     /// workbook cache, and the JSON the web render writes.
     /// </summary>
     [TestFixture]
-    public class ReviewFaultTests
+    public class WorkbookEdgeCaseTests
     {
         private static AthenaWorkbook NewBook(out AthenaWorksheet sheet)
         {
@@ -227,7 +227,7 @@ namespace Agora.Athena.Tests
             manager.IterationsUntilToDisk = int.MaxValue;
 
             AthenaWorksheet sheet;
-            manager.Add("review_" + serialize, NewBook(out sheet));
+            manager.Add("cache_" + serialize, NewBook(out sheet));
             try
             {
                 // Sweeps run here one by one, each on an entry idle long enough for any step.
@@ -235,7 +235,7 @@ namespace Agora.Athena.Tests
                 MethodInfo check = typeof(AthenaManager).GetMethod("CheckEntry", BindingFlags.NonPublic | BindingFlags.Instance);
                 lock (store)
                 {
-                    object entry = store["review_" + serialize];
+                    object entry = store["cache_" + serialize];
                     FieldInfo idle = entry.GetType().GetField("IdleTime");
                     for (int n = 0; n < 4; n++)
                     {
@@ -244,11 +244,11 @@ namespace Agora.Athena.Tests
                     }
                 }
 
-                Assert.AreEqual(5.0, manager.Get("review_" + serialize, "user", "pwd").GetSheetAt(0).GetCellAt(4, 0).GetNumber());
+                Assert.AreEqual(5.0, manager.Get("cache_" + serialize, "user", "pwd").GetSheetAt(0).GetCellAt(4, 0).GetNumber());
             }
             finally
             {
-                manager.Remove("review_" + serialize);
+                manager.Remove("cache_" + serialize);
             }
         }
 

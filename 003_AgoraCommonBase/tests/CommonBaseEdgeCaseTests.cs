@@ -6,9 +6,9 @@ using NUnit.Framework;
 
 namespace Agora.Common.Base.Tests
 {
-    // Cases for the faults mended under issue 59.
+    // Edge cases of fractions, the string changer, the shared failure result, window metrics and the icon manager.
     [TestFixture]
-    public class ReviewFaultTests
+    public class CommonBaseEdgeCaseTests
     {
         [Test]
         public void BestFractionTriesTheMaximumDenominator()

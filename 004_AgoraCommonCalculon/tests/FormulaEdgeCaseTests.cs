@@ -46,8 +46,9 @@ namespace Agora.Common.Calculon.Tests
 		public bool MoveAcross(int count) { return Go(Math.Max(_row, 0), _col + count); }
 	}
 
+	/// <summary>Edge cases of operators, names, large numbers, and date, lookup, statistical and text functions.</summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class FormulaEdgeCaseTests
 	{
 		Sheet _sheet;
 		ReferenceProviderList _providers;

@@ -6,9 +6,9 @@ using Agora.Common.ExcelNumberFormat;
 
 namespace Agora.Common.ExcelNumberFormat.Tests
 {
-	// Cases for the faults mended under issue 59.
+	// Edge cases of format codes: colour codes with dates, decimals, currency and fractions, dates and text sections.
 	[TestFixture]
-	public class ReviewFaultTests
+	public class FormatCodeEdgeCaseTests
 	{
 		[SetUp]
 		public void SetUp()

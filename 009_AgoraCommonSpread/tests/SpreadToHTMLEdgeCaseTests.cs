@@ -8,9 +8,9 @@ using Agora.Common.Spread.Results;
 
 namespace Agora.Common.Spread.Tests
 {
-    // Cases for the faults mended under issue 59.
+    // Edge cases of the HTML conversion: sheet selection, paging, the corner header and long text.
     [TestFixture]
-    public class ReviewFaultTests
+    public class SpreadToHTMLEdgeCaseTests
     {
         private static SpreadToHTML Converter(int rows, int columns, out SheetView sheet)
         {

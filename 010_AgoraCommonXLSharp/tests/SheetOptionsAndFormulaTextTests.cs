@@ -10,17 +10,17 @@ using Agora.Common.XLSharp;
 namespace Agora.Common.XLSharp.Tests
 {
     /// <summary>
-    /// Cases for faults of issue 59 that a plain workbook shows.
+    /// A plain workbook's show-formulas option, note visibility and formula text.
     /// </summary>
     [TestFixture]
-    public class ReviewFaultTests
+    public class SheetOptionsAndFormulaTextTests
     {
         private string _file;
 
         [OneTimeSetUp]
         public void WriteWorkbook()
         {
-            _file = Path.Combine(Path.GetTempPath(), "xlsharp-review-" + Guid.NewGuid().ToString("N") + ".xls");
+            _file = Path.Combine(Path.GetTempPath(), "xlsharp-options-" + Guid.NewGuid().ToString("N") + ".xls");
             HSSFWorkbook book = new HSSFWorkbook();
             ISheet plain = book.CreateSheet("Plain");
             ISheet formulas = book.CreateSheet("Formulas");

@@ -7,10 +7,10 @@ using NUnit.Framework;
 namespace Agora.ReportDesk.Common.Tests
 {
 	/// <summary>
-	/// Issue 59: a copied compressed blob and a number attribute's SQL under a comma culture.
+	/// A copied compressed blob and a number attribute's SQL under a comma culture.
 	/// </summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class BlobCopyAndAttributeSqlTests
 	{
 		private const string BlobPassword = "BLOB_SECURITY_PASSWORD_PLACEHOLDER";
 

@@ -6,10 +6,10 @@ using NUnit.Framework;
 namespace Agora.ReportDesk.Data.Tests
 {
 	/// <summary>
-	/// Issue 59: the password complexity rule and a security view on the last bit of a segment.
+	/// The password complexity rule and a security view on the last bit of a segment.
 	/// </summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class PasswordRuleAndSecurityViewTests
 	{
 		[OneTimeSetUp]
 		public void CreateDatabase()

@@ -20,10 +20,10 @@ namespace Agora.ReportDesk.Documents.Tests
 	}
 
 	/// <summary>
-	/// Issue 59: an aborted publish does not abort the next one on the same handler.
+	/// An aborted publish does not abort the next one on the same handler.
 	/// </summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class PublishAbortTests
 	{
 		[Test]
 		public void AfterAnAbortedPublish_TheNextPublishRuns()

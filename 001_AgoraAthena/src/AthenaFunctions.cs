@@ -26,11 +26,11 @@ namespace Agora.Athena
             // An empty sheet name means the reference carried no sheet qualifier.
             if (sheetName.Length > 0)
             {
-                return (AthenaCell) (sheet.WorksheetProvider.GetSheet(sheetName).GetCellAt(c, r));
+                return sheet.WorksheetProvider.GetSheet(sheetName).GetCellAt(c, r);
             }
             else
             {
-                return (AthenaCell) (sheet.GetCellAt(c, r));
+                return sheet.GetCellAt(c, r);
             }
         }
     }

@@ -336,11 +336,11 @@ namespace Agora.Athena.Datasources
                 switch (_references[i].ReferenceType)
                 {
                     case AthenaReferenceTypes.Cell:
-                        return ((_references[i] as AthenaReferenceCell).Cell as AthenaCell).Format;
+                        return (_references[i] as AthenaReferenceCell).Cell.Format;
                     case AthenaReferenceTypes.NamedRange:
-                        return ((_references[i] as AthenaReferenceNamedRange).GetFirstCell() as AthenaCell).Format;
+                        return (_references[i] as AthenaReferenceNamedRange).GetFirstCell().Format;
                     case AthenaReferenceTypes.Range:
-                        return ((_references[i] as AthenaReferenceRange).StartCell as AthenaCell).Format;
+                        return (_references[i] as AthenaReferenceRange).StartCell.Format;
                 }
             }
 
@@ -687,7 +687,7 @@ namespace Agora.Athena.Datasources
 
             // Placeholder for the StoreOptions word; it is overwritten at the end of this method,
             // so nothing may be written before this line.
-            bw.Write((int)0);
+            bw.Write(0);
 
             if (_hasLink)
             {
@@ -831,7 +831,7 @@ namespace Agora.Athena.Datasources
 
                 while (ie.MoveNext())
                 {
-                    temp = (byte[])ie.Current.Value;
+                    temp = ie.Current.Value;
 
                     bw.Write(ie.Current.Key);
                     bw.Write(temp.Length);

@@ -116,7 +116,7 @@ namespace Agora.Athena.Datasources
                             // The number of digits after the current culture's decimal separator.
                             // Example: "3.14" has the separator at index 1 and length 4, so 4 - 1
                             // - 1 = 2. A value with no separator counts as 0.
-                            Int32 decimalCount = separatorIndex < 0 ? 0 : (Int32)(_cell.Formula.Length - separatorIndex - 1);
+                            Int32 decimalCount = separatorIndex < 0 ? 0 : _cell.Formula.Length - separatorIndex - 1;
                             String additionalDecimals = "";
                             // The <= bound writes decimalCount + 1 zeros. "3.14" gives "000", so
                             // the format becomes "##0.000;-##0.000", and a whole number gets one
@@ -168,7 +168,7 @@ namespace Agora.Athena.Datasources
                             // Build a format that has one less decimal than_cell's value contains and copy over
                             // the negative setup.
                             Int32 separatorIndex = _cell.Formula.IndexOf(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator);
-                            Int32 decimalCount = separatorIndex < 0 ? 0 : (Int32)(_cell.Formula.Length - separatorIndex - 1);
+                            Int32 decimalCount = separatorIndex < 0 ? 0 : _cell.Formula.Length - separatorIndex - 1;
                             String additionalDecimals = "";
                             // Writes decimalCount - 1 zeros. "3.14" gives "0" and the format
                             // "##0.0". With zero or one digit after the separator no zeros are

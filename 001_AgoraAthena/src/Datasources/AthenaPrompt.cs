@@ -160,7 +160,7 @@ namespace Agora.Athena.Datasources
             bw.Write(_lookupSQL);
             // Written from the resolved cells, which are resolved first if still pending.
             InitPrecedents();
-            bw.Write((Int32) _precedents.Count);
+            bw.Write(_precedents.Count);
 
             for (int n = 0; n < _precedents.Count; n++)
             {

@@ -920,7 +920,7 @@ namespace Agora.Athena.Render
 		) {
 			if (_LastPageRowReach == 0) {
 
-				_LastPageRowReach = this._SheetRows+(int)Math.Round(((((int)(_MaxPageRow+1))*(this.PageHeightPixels)) - _SheetHeight) / 17.0 - 0.5);
+				_LastPageRowReach = this._SheetRows+(int)Math.Round((((_MaxPageRow+1)*(this.PageHeightPixels)) - _SheetHeight) / 17.0 - 0.5);
 
 				if (SetAsRow2==true) {
 					if (!this.IsViewArea) {
@@ -956,7 +956,7 @@ namespace Agora.Athena.Render
 				// The column version pads with default 64-pixel columns. For example, with 10
 				// columns, _MaxPageCol 0, a page of 640 and a width of 500, the padding is 140/64
 				// = 2.19, which gives 12.
-				_LastPageColReach = this._SheetColumns+(int)Math.Round(((((int)(_MaxPageCol+1))*(this.PageWidthPixels)) - _SheetWidth) / 64.0 - 0.5);
+				_LastPageColReach = this._SheetColumns+(int)Math.Round((((_MaxPageCol+1)*(this.PageWidthPixels)) - _SheetWidth) / 64.0 - 0.5);
 
 				if (SetAsCol2==true) {
 					if (!this.IsViewArea) {

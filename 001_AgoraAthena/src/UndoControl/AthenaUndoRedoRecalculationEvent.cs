@@ -152,7 +152,7 @@ namespace Agora.Athena.UndoControl
                         // A DateTime is stored as its Ticks only, so the Kind is not kept. Load
                         // rebuilds it with new DateTime(ticks).
                         DateTime date = (DateTime)_currentValue;
-                        bw.Write((long)date.Ticks);
+                        bw.Write(date.Ticks);
                         break;
                     }
                 case Identities.Number:
@@ -202,7 +202,7 @@ namespace Agora.Athena.UndoControl
                 case Identities.Date:
                     {
                         DateTime date = (DateTime)_oldValue;
-                        bw.Write((long)date.Ticks);
+                        bw.Write(date.Ticks);
                         return;
                     }
                 case Identities.Number:

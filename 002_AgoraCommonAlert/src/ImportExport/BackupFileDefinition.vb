@@ -394,7 +394,7 @@ Public Class BackupFileDefinition
                 If iB < 0 OrElse iB > LOF(FileNum) - Seek(FileNum) + 1 Then
                     Throw New InvalidDataException("String length exceeds file size")
                 Else
-                    outString = Space(CInt(iB))
+                    outString = Space(iB)
                 End If
             End If
         Else

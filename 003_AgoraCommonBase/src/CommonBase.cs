@@ -50,7 +50,7 @@ namespace Agora.Common.Base
             // Icon.FromHandle does not take ownership of the handle from GetHicon, so the
             // returned icon is a clone that owns its own copy and the original handle is destroyed
             // (on Windows: Mono has no user32 DestroyIcon).
-            IntPtr hIcon = ((Bitmap)source).GetHicon();
+            IntPtr hIcon = source.GetHicon();
             try
             {
                 using (Icon temp = Icon.FromHandle(hIcon))

@@ -81,7 +81,7 @@ namespace Agora.Common.Calculon.Functions.MathAndTrig
 
             // This uses the decimal overload directly, so no double round trip happens and
             // precision is kept. For example, -2.5 gives 2.5.
-            return (decimal)Math.Abs(returnNumber);
+            return Math.Abs(returnNumber);
         }
 
         /// <summary>

@@ -107,7 +107,7 @@ namespace Agora.Common.XLSharp.Read.Records.Escher
                 default:
                     if (type >= 0xF018 && type <= 0xF117)
                     {
-                        esr = new Global.EscherBlipRecord((int)type, length, version, index + 8, record);
+                        esr = new Global.EscherBlipRecord(type, length, version, index + 8, record);
                     }
                     else  // Unsupported
                     {

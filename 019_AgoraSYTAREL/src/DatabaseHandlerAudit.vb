@@ -1610,7 +1610,7 @@ _Failed:
 
         If oList.Count <> 0 Then
             LineQueue.Enqueue(New Agora.SYTAREL.BudgetReportPrintCommand(Agora.SYTAREL.BudgetReportDocumentLineStyle.TextEmptyLine))
-            LineQueue.Enqueue(New Agora.SYTAREL.BudgetReportPrintCommand(SytarelMain.oAgora.Translate("@BGT_HISTORY"), New System.Drawing.Font("Arial", 10.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Underline), System.Drawing.FontStyle))))
+            LineQueue.Enqueue(New Agora.SYTAREL.BudgetReportPrintCommand(SytarelMain.oAgora.Translate("@BGT_HISTORY"), New System.Drawing.Font("Arial", 10.0!, (System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Underline))))
 
             For i = 0 To oList.Count - 1
                 LineQueue.Enqueue(New Agora.SYTAREL.BudgetReportPrintCommand(oList.Item(i).DateLogged.ToString, oList.Item(i).ToString, False))

@@ -358,7 +358,7 @@ ExitSub:
         ListItem = GetResultList("SELECT * FROM " & TableName & _
                 " ORDER BY Guid")
 
-        For Index As Integer = 0 To CInt(ListItem.Count - 1)
+        For Index As Integer = 0 To ListItem.Count - 1
             ' Matches either the stored key, such as "@BGT_COMP", or its translated text. The
             ' first hit in Guid order wins.
             If ListItem.Item(Index).Name = Name Or oAgora.Translate(ListItem.Item(Index).Name) = Name Then Return ListItem.Item(Index)
@@ -382,7 +382,7 @@ ExitSub:
     End Function
 
     Public Function FindIndexByGuid(ByVal Item As List(Of VbmStatusCodeItem), ByVal Guid As String) As Integer
-        For Index As Integer = 0 To CInt((Item.Count) - 1)
+        For Index As Integer = 0 To (Item.Count) - 1
             If Item(Index).Guid = Guid Then Return Index
         Next Index
 
@@ -428,7 +428,7 @@ ExitSub:
         ' Restore reads this as attribute 0, so it must stay the first attribute written.
         ' Built-in codes are written before user-defined ones.
         Writer.WriteAttributeString("Count", arrItem.Count.ToString)
-        For Position = 0 To CInt(arrItem.Count - 1)
+        For Position = 0 To arrItem.Count - 1
             Writer.WriteStartElement("Item")
             arrItem.Item(Position).Persist(Writer, WorkingFolder)
             Writer.WriteEndElement()

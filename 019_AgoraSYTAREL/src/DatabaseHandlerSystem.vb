@@ -549,7 +549,7 @@ PartFail:
         If List.Count = 0 Then Return VbmSystemMessageStyle.None
 
         ' Only the lowest Id is considered, however many messages exist.
-        Item = CType(List.Item(0), VbmSystemMessageItem)
+        Item = List.Item(0)
 
         ' A message left by this same user at this same site does not block them. Both
         ' UserName and SiteId must match.
@@ -572,7 +572,7 @@ PartFail:
 
         If List.Count = 0 Then Return ""
 
-        Item = CType(List.Item(0), VbmSystemMessageItem)
+        Item = List.Item(0)
 
         ' Styles not listed here get no headline, only the user and time lines.
         Select Case Item.Style

@@ -35,7 +35,7 @@ Partial Public Class DatabaseHandlerUserDefinedField
         item.UdfName = CType(rs.Fields("UdfName").Value, String).TrimEnd
         item.UdfType = CType(rs.Fields("UdfType").Value, Integer)
 
-        Return DirectCast(item, VbmUserDefinedField)
+        Return item
     End Function
 
     Private Function GetResultSingle(ByVal SqlCommand As String) As VbmUserDefinedField

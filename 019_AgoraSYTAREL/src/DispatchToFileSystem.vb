@@ -1250,8 +1250,8 @@ Public Class DispatchToFileSystem
                 ' the two values below are added. InitialiseForm sets the text box from
                 ' _DefaultValues afterwards.
                 cboDispatchStyle.SelectedIndex = CInt(lines(0))
-                _DefaultValues.Add(CStr(lines(1)))
-                _DefaultValues.Add(CStr(lines(2)))
+                _DefaultValues.Add(lines(1))
+                _DefaultValues.Add(lines(2))
             Catch
             End Try
         End If

@@ -152,9 +152,7 @@ Public Class FilterBasicManager
         If Value = 0 Then
             Me.EditItem = New VbmFilterBasic
         Else
-            Me.EditItem = CType( _
-                    Me.Connection.Filter.Filters(Me._RecordCurrent - 1), _
-                    VbmFilterBasic).Clone
+            Me.EditItem = Me.Connection.Filter.Filters(Me._RecordCurrent - 1).Clone
         End If
         SytarelMain.oNeedle.FormValidation.ClearErrors( _
                 Me.Controls, Me.ErrorProvider1)
@@ -342,9 +340,7 @@ Public Class FilterBasicManager
 
             Me.Connection.Filter.Add(SaveItem)
             ' Reloaded from the last entry, so the code relies on Add appending the new filter.
-            Me.EditItem = CType( _
-                    Me.Connection.Filter.Filters(Me.Connection.Filter.Filters.Count - 1), _
-                    VbmFilterBasic).Clone
+            Me.EditItem = Me.Connection.Filter.Filters(Me.Connection.Filter.Filters.Count - 1).Clone
 
             Me.rcsRecordIndex.RecordCount = Me.Connection.Filter.Filters.Count
             If Me._RecordCurrent = 0 Then

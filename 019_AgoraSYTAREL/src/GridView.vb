@@ -446,7 +446,7 @@ Partial Public Class GridView
                 End With
 
                 ' The column 1 Tag is the IsEditable flag read through TagDataColumnIndex.
-                .Cells(ii, 1).Tag = CBool((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) <> 0)
+                .Cells(ii, 1).Tag = ((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) <> 0)
 
                 ' A read-only cell type on the whole row blocks cell editing for users without
                 ' update permission.
@@ -457,7 +457,7 @@ Partial Public Class GridView
                 End If
 
                 ' The column 4 Tag is the IsDeletable flag.
-                .Cells(ii, 4).Tag = CBool((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0)
+                .Cells(ii, 4).Tag = ((Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0)
 
                 For jj = 0 To CType(ColumnItem.DateTransferred, Integer)
                     SynchroniseGridText(ii, jj)

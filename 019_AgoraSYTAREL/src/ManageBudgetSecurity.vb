@@ -580,7 +580,7 @@ Public Class ManageBudgetSecurity
             ' A saved-aside row is re-added only if the resync did not already list the same name
             ' and site.
             If Me.FindIndexOfUserInListView(CStr(lsttmp(0)), CStr(lsttmp(3))) = -1 Then
-                uiRecordData = CType(CType(lsttmp, ArrayList)(4), UserDetail)
+                uiRecordData = CType(lsttmp(4), UserDetail)
                 lstItem = Me.lvUsers.Items.Add(CStr(lsttmp(0)))
                 lstItem.SubItems.Add(CStr(lsttmp(1)))
                 lstItem.SubItems.Add(CStr(lsttmp(2)))

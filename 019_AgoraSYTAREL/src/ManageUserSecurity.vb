@@ -502,7 +502,7 @@ Partial Public Class ManageUserSecurity
 
         Me.LastSelectedUsers.Clear()
         For Index = 0 To Me.lvUsers.SelectedItems.Count - 1
-            Me.LastSelectedUsers.Add(DirectCast(Me.lvUsers.SelectedItems.Item(Index), ListViewItem))
+            Me.LastSelectedUsers.Add(Me.lvUsers.SelectedItems.Item(Index))
         Next Index
 
         Dim UserDetail As UserDetail = CType(Me.lvUsers.SelectedItems(0).Tag, UserDetail)

@@ -170,7 +170,7 @@ Friend Module SecuritySettings
         End Try
         NewControl.Left = 0
         NewControl.Width = Panel.Width
-        NewControl.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right, AnchorStyles)
+        NewControl.Anchor = AnchorStyles.Left Or AnchorStyles.Top Or AnchorStyles.Right
         Panel.Controls.Add(NewControl)
 
     End Sub

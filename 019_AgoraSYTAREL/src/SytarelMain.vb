@@ -202,7 +202,7 @@ Module SytarelMain
                 ' the others from being closed.
                 Try
                     Dim myConnData As TreeItemConnection
-                    myConnData = DirectCast(_ConnectionData(i), TreeItemConnection)
+                    myConnData = _ConnectionData(i)
                     If myConnData.IsInitialised Then
                         myConnData.Finish()
                     End If

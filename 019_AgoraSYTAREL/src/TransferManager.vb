@@ -728,7 +728,7 @@ UpdateFinished:
             ' no node, and the exception is swallowed.
             If e.Button = MouseButtons.Right Then
                 'Context menu hack to disable context menu
-                Dim n As NeedleTreeNode = CType(CType(sender, NeedleTreeView).HitTest(CInt(e.X), CInt(e.Y)).Node, NeedleTreeNode)
+                Dim n As NeedleTreeNode = CType(CType(sender, NeedleTreeView).HitTest(e.X, e.Y).Node, NeedleTreeNode)
                 n.ContextMenuStrip = Nothing
             End If
         Catch

@@ -151,7 +151,7 @@ Public Class ucUserDefinedFieldValueListEditor
 		If ValidateValue(fpsSheet1.ActiveCell.Text) = False Then
 
 			'reset value to original value
-			fpsSheet1.ActiveCell.Text = CType(_Items(fpsSheet1.ActiveRowIndex), VbmUserDefinedFieldValue).ItemValue
+			fpsSheet1.ActiveCell.Text = _Items(fpsSheet1.ActiveRowIndex).ItemValue
 
 		Else
 

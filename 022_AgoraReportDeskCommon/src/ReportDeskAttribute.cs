@@ -291,19 +291,19 @@ namespace Agora.ReportDesk.Common
 		public void SetValue(String value)
 		{
 			_attributeType = AttributeTypes.String;
-			_value = (String)value;
+			_value = value;
 		}
 
 		public void SetValue(DateTime value)
 		{
 			_attributeType = AttributeTypes.Date;
-			_value = (DateTime)value;
+			_value = value;
 		}
 
 		public void SetValue(decimal value)
 		{
 			_attributeType = AttributeTypes.Number;
-			_value = (decimal)value;
+			_value = value;
 		}
 #endregion
 	}

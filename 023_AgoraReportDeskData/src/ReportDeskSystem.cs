@@ -1445,14 +1445,14 @@ namespace Agora.ReportDesk.Data
 				// calculate the bit position - note the division must be done as follows (rounded down) to ensure proper results
 				seg_id = (int)Math.Floor((double)((bit_id - 1) / SECVIEW_SEGMENT_BITS + 1)) ;
 				// and
-				seg_bit_id = (int)(bit_id - (int)((seg_id - 1) * SECVIEW_SEGMENT_BITS)) ;
+				seg_bit_id = (bit_id - ((seg_id - 1) * SECVIEW_SEGMENT_BITS)) ;
 				if(seg_bit_id == 1)
 				{
 					retVal[seg_id-1] = retVal[seg_id-1] | 0x1 ;
 				}
 				else if((seg_bit_id <= SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
 				{
-					retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (1 << (seg_bit_id-1));
+					retVal[seg_id-1] = retVal[seg_id-1] | (1 << (seg_bit_id-1));
 				}
 				cmdSys.Dispose() ;
 				return retVal ;
@@ -1565,7 +1565,7 @@ namespace Agora.ReportDesk.Data
 							seg_id = (int)Math.Floor((double)((bitId -1)/ SECVIEW_SEGMENT_BITS + 1)) ;
 							
 							// and
-							seg_bit_id = (int)(bitId - (int)((seg_id - 1) * SECVIEW_SEGMENT_BITS)) ;
+							seg_bit_id = (bitId - ((seg_id - 1) * SECVIEW_SEGMENT_BITS)) ;
 							if(seg_bit_id==1)
 							{
 								// the first bit of a segment is set directly
@@ -1573,7 +1573,7 @@ namespace Agora.ReportDesk.Data
 							}
 							else if((seg_bit_id <= SECVIEW_SEGMENT_BITS) && (seg_bit_id >=1))
 							{
-							retVal[(int)seg_id-1] = retVal[(int)seg_id-1] | (1 << (seg_bit_id-1));
+							retVal[seg_id-1] = retVal[seg_id-1] | (1 << (seg_bit_id-1));
 							}
 									
 							// if we havent picked admin up yet

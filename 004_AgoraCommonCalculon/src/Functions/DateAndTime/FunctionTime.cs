@@ -107,8 +107,7 @@ namespace Agora.Common.Calculon.Functions.DateAndTime
             // Fractions are truncated toward zero, so 9.7 becomes hour 9. Values outside 0-23 or
             // 0-59 make the DateTime constructor throw ArgumentOutOfRangeException, and they do
             // not roll over into the next unit.
-            DateTime date = new DateTime(datTmp.Year, datTmp.Month, datTmp.Day, (int)hour, (int)minute, (int)second);
-            return date;
+            return new DateTime(datTmp.Year, datTmp.Month, datTmp.Day, (int)hour, (int)minute, (int)second);
         }
 
         public override Identities ReturnType

@@ -148,7 +148,6 @@ Public Class DatabaseHandlerBudgetTable
 
     Private Function DatabaseInsert(ByVal Item As VbmBudgetTableItem) As Boolean
         Dim oInsert As New Needle.SqlHandlerInsert(Me.TableName)
-        Dim bSuccess As Boolean
         ' Values are added in the same field order that ReadHelper reads. Keep both lists in step
         ' when a column changes.
         oInsert.AddValue(Item.WorkbookGuid, False)
@@ -186,8 +185,7 @@ Public Class DatabaseHandlerBudgetTable
         oInsert.AddValue(Item.WorkbookStatusGuid, False)
         oInsert.AddValue(Item.LastUpdatedUserName, False)
         oInsert.AddValue(Item.LastUpdatedDateTime, False)
-        bSuccess = oInsert.Execute(Me.Connection.Object, Me.Connection.FentenoProductCode)
-        Return bSuccess
+        Return oInsert.Execute(Me.Connection.Object, Me.Connection.FentenoProductCode)
     End Function
 
 #Region "BackupAndRestore"

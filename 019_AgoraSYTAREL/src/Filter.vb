@@ -288,9 +288,7 @@ Public Class Filter
 
     Public Function Add(ByVal Item As VbmFilterBasic) As Boolean
         _Filters.Add(Item.Clone)
-        Dim Result As Boolean
-        Result = Persist()
-        Return Result
+        Return Persist()
     End Function
 
 	Public Sub Delete(ByVal Index As Integer)

@@ -14,8 +14,7 @@ Public Class SytarelExtensionModuleProfileItem
     ''' </summary>
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim ReturnVal As Object = MemberwiseClone()
-        Return ReturnVal
+        Return MemberwiseClone()
 
     End Function
 

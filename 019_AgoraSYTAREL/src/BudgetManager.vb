@@ -174,7 +174,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
     Private Sub Synchronise()
 
-        Icon = oNeedle.ResourceManager.IconGet(IconHashTable, "Manage Budgets", CType(6, Agora.Needle.IconManager.IconStyle))
+        Icon = oNeedle.ResourceManager.IconGet(IconHashTable, "Manage Budgets", Agora.Needle.IconManager.IconStyle.Form)
         Text = oAgora.Translate("@BUDGET_MANAGE") & " [" & Connection.Text & "]"
 
         rcsRecordIndex.RecordCurrent = _RecordCurrent
@@ -197,7 +197,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
         Dim BudgetPermissions As Integer
         If Not oBudgetUser Is Nothing Then BudgetPermissions = oBudgetUser.Permissions
-        If oAgora.User.ProfileGrantsAccessTo(oUser.UserName, CType(13, Agora.Engine.csEngineConstants.LS_USER_PROFILE)) Then
+        If oAgora.User.ProfileGrantsAccessTo(oUser.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             ' This value has bits 1, 4 and 8 set, so the profile check grants every right tested
             ' below.
             BudgetPermissions = 67108863

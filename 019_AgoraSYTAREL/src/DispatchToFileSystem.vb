@@ -146,10 +146,10 @@ Public Class DispatchToFileSystem
 #Region " Icons "
 
     Private Sub InitaliseIcons()
-        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Connection Open", 0))
-        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Budget", 0))
-        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Budget Group", 0))
-        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Workbook", 0))
+        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Connection Open", IconManager.IconStyle.TrueColour16))
+        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Budget", IconManager.IconStyle.TrueColour16))
+        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Budget Group", IconManager.IconStyle.TrueColour16))
+        tvDispatchItem.IconAdd(SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Workbook", IconManager.IconStyle.TrueColour16))
     End Sub
 
     Private Enum Images As Integer
@@ -166,7 +166,7 @@ Public Class DispatchToFileSystem
 
     Private Sub Synchronise()
 
-        Icon = SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Dispatch to File System", 6)
+        Icon = SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Dispatch to File System", IconManager.IconStyle.Form)
         Text = SytarelMain.oAgora.Translate("@BGT_FSDESPATCH") & " [" & _ConnectionClone.Text & "]"
 
         lblInstruction.Text = SytarelMain.oAgora.Translate("@WB_SELECT%", "@BGT_DISPATCH")

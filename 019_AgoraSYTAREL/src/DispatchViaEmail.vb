@@ -152,7 +152,7 @@ Public Class DispatchViaEmail
         DispatchItems.Reverse()
     End Sub
     Private Sub Synchronise()
-        Me.Icon = oNeedle.ResourceManager.IconGet(IconHashTable, "Dispatch via Email", CType(6, IconManager.IconStyle))
+        Me.Icon = oNeedle.ResourceManager.IconGet(IconHashTable, "Dispatch via Email", IconManager.IconStyle.Form)
 
         Me.Text = oAgora.Translate("@BGT_EMDISPATCH") & " [" & Connection.Text & "]"
         SytarelMain.oConsole.StatusForm.Message = oAgora.Translate("@DISPLAY_UPDATE")

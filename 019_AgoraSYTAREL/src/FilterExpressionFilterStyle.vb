@@ -196,7 +196,7 @@ Public Structure FilterExpressionFilterStyle
                 Case FilterExpressionFilterStyleValue.SecurityUserName
                     ' Filtering on user name depends on the current user's profile granting that
                     ' access right.
-                    Return SytarelMain.oAgora.User.ProfileGrantsAccessTo(SytarelMain.User.UserName, CType(13, Agora.Engine.csEngineConstants.LS_USER_PROFILE))
+                    Return SytarelMain.oAgora.User.ProfileGrantsAccessTo(SytarelMain.User.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
                     'Data send profile
                 Case FilterExpressionFilterStyleValue.DataSendFileName
                     ' DataSendFileName is never allowed, whatever the connection.

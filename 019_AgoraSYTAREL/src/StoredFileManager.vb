@@ -135,7 +135,7 @@ Public Class StoredFileManager
     End Sub
 
     Private Sub Synchronise()
-        Icon = SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Manage Stored Files", CType(6, Agora.Needle.IconManager.IconStyle))
+        Icon = SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Manage Stored Files", Agora.Needle.IconManager.IconStyle.Form)
         Text = SytarelMain.oAgora.Translate("@FILE_STORE_MAN") & " [" & Connection.Text & "]"
 
         rcsRecordIndex.RecordCurrent = _RecordCurrent
@@ -162,7 +162,7 @@ Public Class StoredFileManager
         If Not BudgetUser Is Nothing Then LastPermissions = BudgetUser.Permissions
 
         ' Ensure the end user can use the edit controls by making the current user the owner.
-        If SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, CType(13, Agora.Engine.csEngineConstants.LS_USER_PROFILE)) Then _
+        If SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then _
             LastPermissions = 67108863
 
         If Enabled Then
@@ -649,7 +649,7 @@ ErrorHandler:
         Dim CurrentUser As VbmUser = Connection.Filter.CurrentUser
 
         Dim IsForceAllow As Boolean
-        IsForceAllow = SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, CType(13, Agora.Engine.csEngineConstants.LS_USER_PROFILE))
+        IsForceAllow = SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)
         _IsPermissionErrorAlreadyReported = False
 
         If Not SytarelMain.oNeedle.FormValidation.ValidateMandatory(txtBudgetGroup, lblBudgetGroup.Text, ErrorProvider1) Then Exit Sub

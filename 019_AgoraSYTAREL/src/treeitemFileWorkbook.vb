@@ -83,7 +83,7 @@ Public Class TreeItemFileWorkbook
 
         ' Users whose profile is granted this access open directly. Everyone else has their
         ' per-file permission record checked.
-        If Not SytarelMain.oAgora.User.ProfileGrantsAccessTo(oUser.UserName, CType(13, csEngineConstants.LS_USER_PROFILE)) Then
+        If Not SytarelMain.oAgora.User.ProfileGrantsAccessTo(oUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             oUserPermissions = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(oUser.UserId, Item.File.Guid)
             ' Bit 128 set in the file permissions opens without a question.
             If oUserPermissions.Permissions And 128 Then

@@ -249,7 +249,7 @@ Public Class BudgetGroupManager
 		If SYTAREL.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
 
 			' The admin profile replaces the per-group permissions with a fixed mask.
-			Level = 67108863
+			Level = SecuritySettings.VbmSecuritySettingsStyle.All
 
 		End If
 

@@ -158,9 +158,9 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
         With rcsRecordIndex
             ' User-level bit 1 gates New and Save, and bit 4 gates Delete. Synchronise, called
             ' next from Form_Load, sets these again from bit 2 and the per-budget rights.
-            .IsAllowCommandNew = ((oUser.Permissions And 1) <> 0)
-            .IsAllowCommandSave = ((oUser.Permissions And 1) <> 0)
-            .IsAllowCommandDelete = ((oUser.Permissions And 4) <> 0) And _Item.Count <> 0
+            .IsAllowCommandNew = ((oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetEdit) <> 0)
+            .IsAllowCommandSave = ((oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetEdit) <> 0)
+            .IsAllowCommandDelete = ((oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetDelete) <> 0) And _Item.Count <> 0
             .Refresh()
         End With
         'Bug 169 end
@@ -200,7 +200,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
         If oAgora.User.ProfileGrantsAccessTo(oUser.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             ' This value has bits 1, 4 and 8 set, so the profile check grants every right tested
             ' below.
-            BudgetPermissions = 67108863
+            BudgetPermissions = SecuritySettings.VbmSecuritySettingsStyle.All
         End If
 
         If Enabled Then
@@ -208,9 +208,9 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
             ' the mode is still DataEntry, so _IsSaveInProgressNewRecord forces the per-budget
             ' rights instead.
             If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew And _IsSaveInProgressNewRecord = False Then
-                Enabled = (oUser.Permissions And 2) <> 0
+                Enabled = (oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetAdd) <> 0
             Else
-                Enabled = (BudgetPermissions And 1) <> 0
+                Enabled = (BudgetPermissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetEdit) <> 0
             End If
         End If
 
@@ -220,10 +220,10 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
                 If IsDemoMode And _Item.Count >= 2 Then
                     .IsAllowCommandNew = False
                 Else
-                    .IsAllowCommandNew = (oUser.Permissions And 2) <> 0
+                    .IsAllowCommandNew = (oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetAdd) <> 0
                 End If
 
-                .IsAllowCommandDelete = ((BudgetPermissions And 4) <> 0) And _Item.Count <> 0
+                .IsAllowCommandDelete = ((BudgetPermissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetDelete) <> 0) And _Item.Count <> 0
 
                 .IsAllowCommandSave = Enabled
             End With
@@ -234,7 +234,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
             If Connection.FentenoConfiguration.IsVersionControlAllowed Then
                 Dim bEnabled As Boolean = False
-                If Enabled Then bEnabled = (BudgetPermissions And 8) <> 0
+                If Enabled Then bEnabled = (BudgetPermissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetVersionChange) <> 0
                 lblVersion.Enabled = bEnabled
                 tbnVersion.Enabled = bEnabled
             Else

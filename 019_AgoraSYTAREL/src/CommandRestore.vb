@@ -57,7 +57,7 @@ Public Class CommandRestore
         Dim User As VbmUser = Connection.Filter.CurrentUser
         ' Only users with bit 131072 set in Permissions may restore; others get a message and the
         ' command returns False.
-        If (User.Permissions And 131072) = 0 Then
+        If (User.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralBackupAndRestoreManager) = 0 Then
             SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Hand, Nothing)
             Return False
         End If

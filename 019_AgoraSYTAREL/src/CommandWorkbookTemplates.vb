@@ -50,7 +50,7 @@ Public Class CommandWorkbookTemplates
         If Connection.EnsureDisplayIsUpToDate = False Then Return False
         Dim User As VbmUser = Connection.Filter.CurrentUser
         ' The manager needs bit 1048576 in Permissions, a different flag from the restore command.
-        If (User.Permissions And 1048576) = 0 Then
+        If (User.Permissions And SecuritySettings.VbmSecuritySettingsStyle.GeneralTemplateManager) = 0 Then
             SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@SEC_PERM_NOFNC"), "", MessageBoxButtons.OK, MessageBoxIcon.Hand, Nothing)
             Return False
         End If

@@ -581,7 +581,7 @@ Public Class DispatchToFileSystem
                                     SytarelMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                     IsLeaf = False
                                 Else
-                                    If (bu.Permissions And 4096) = 0 Then
+                                    If (bu.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDispatch) = 0 Then
                                         SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@DISPATCH_IGNOR") & " (" & SytarelMain.oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                                         SytarelMain.MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                                         IsLeaf = False

@@ -657,7 +657,7 @@ Public Class ExcelHandler
                     BuItem = TiFound.Database.TableHandlers.BudgetUser.FindByIdAndGuid(User.UserId, WsItem.File.Guid)
                     ' Saving requires bit value 128 in Permissions. For example, 130 has it and 2
                     ' does not.
-                    IsOk = Not ((BuItem.Permissions And 128) = 0)
+                    IsOk = Not ((BuItem.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0)
                 End If
 
                 If Not IsOk Then

@@ -90,7 +90,7 @@ Public Class Filter
 				End If
                 ' always give superuser rights to the system administrator
                 If oAgora.User.ProfileGrantsAccessTo(VbmUserCurrent.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
-                    VbmUserCurrent.Permissions = 67108863
+                    VbmUserCurrent.Permissions = SecuritySettings.VbmSecuritySettingsStyle.All
                 End If
 			Catch ex As Exception
 				oNeedle.Debug.Diagnostic("Failed to get current user", ex.Message)

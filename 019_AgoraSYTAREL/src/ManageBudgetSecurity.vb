@@ -523,7 +523,7 @@ Public Class ManageBudgetSecurity
             SecuritySettings.PermissionMaskGetFromControl(Me.pnlSettings, MaskNormal, MaskGrey)
 
             'Add User Permisssions (Bgt Mod, File Mod etc) regardless of teh Add User Options (Or Ex Tex)
-            MaskNormal = MaskNormal Or (VbmUser.Permissions And 67092482)
+            MaskNormal = MaskNormal Or (VbmUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.MaskGeneral)
 
             ' True means the user cancelled a dependency question. Users earlier in this loop have
             ' already been written and stay written.
@@ -961,11 +961,11 @@ Recover:
         UserPermissionBitsKnown = 0
         UserPermissionBitsMask = 0
         UserDetailSelected = CType(Me.lvUsers.SelectedItems(0).Tag, UserDetail)
-        UserPermissionBitsKnown = UserDetailSelected.Permissions And 16381  '11.9r - Allow 2^2 = CHANGE VERSION
+        UserPermissionBitsKnown = UserDetailSelected.Permissions And SecuritySettings.VbmSecuritySettingsStyle.MaskGeneralNot  '11.9r - Allow 2^2 = CHANGE VERSION
         UserPermissionBitsMask = UserPermissionBitsKnown
         For ListItemIndex = 1 To Me.lvUsers.SelectedItems.Count - 1
             UserDetailSelected = CType(Me.lvUsers.SelectedItems(ListItemIndex).Tag, UserDetail)
-            UserPermissionBitsTested = UserDetailSelected.Permissions And 16381 '11.9r - Allow 2^2 = CHANGE VERSION
+            UserPermissionBitsTested = UserDetailSelected.Permissions And SecuritySettings.VbmSecuritySettingsStyle.MaskGeneralNot '11.9r - Allow 2^2 = CHANGE VERSION
 
             UserPermissionBitsKnown = UserPermissionBitsKnown And UserPermissionBitsTested
             UserPermissionBitsMask = UserPermissionBitsMask Or UserPermissionBitsTested

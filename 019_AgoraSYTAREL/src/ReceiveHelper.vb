@@ -117,7 +117,7 @@ Friend Module ReceiveHelper
                                                 ' Without the 2048 bit in this budget's user
                                                 ' permissions the file is counted as ignored for
                                                 ' security, not as failed.
-                                                If (BudgetUser.Permissions And 2048) = 0 Then
+                                                If (BudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookImport) = 0 Then
                                                     MessageCollector.AddMessage(FileNameWithPath & " " & oAgora.Translate("@RECEIVE_IGNOR") & _
                                                                             " (" & oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                                                     ImportFailure = MessageCollector.FindCounter("DispatchIgnoredSecurity")

@@ -577,7 +577,7 @@ Public Class Reminder
                       ' Non-administrators need a budget-user row for this workbook's Guid with
                       ' bit 4096 set in Permissions. Otherwise the workbook is skipped and counted
                       ' under DispatchIgnoredSecurity.
-                      If (oBudgetUser.Permissions And 4096) = 0 Then
+                      If (oBudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDispatch) = 0 Then
                         MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                         MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                         IsOKtoProcess = False
@@ -753,7 +753,7 @@ CancelFinished:
                       MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                       IsOKtoProcess = False
                     Else
-                      If (oBudgetUser.Permissions And 4096) = 0 Then
+                      If (oBudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDispatch) = 0 Then
                         MessageCollector.AddMessage(WorkbookNode.FullPath & " " & oAgora.Translate("@DISPATCH_IGNOR") & " (" & oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                         MessageCollector.FindCounter("DispatchIgnoredSecurity").Value += 1
                         IsOKtoProcess = False

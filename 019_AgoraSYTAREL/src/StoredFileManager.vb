@@ -122,9 +122,9 @@ Public Class StoredFileManager
         With rcsRecordIndex
             ' Bits 256, 128 and 512 of the user's permissions allow New, Save and Delete. Delete
             ' also needs a record.
-            .IsAllowCommandNew = ((CurrentUser.Permissions And 256) <> 0)
-            .IsAllowCommandSave = ((CurrentUser.Permissions And 128) <> 0)
-            .IsAllowCommandDelete = ((CurrentUser.Permissions And 512) <> 0) And (_Item.Count <> 0)
+            .IsAllowCommandNew = ((CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookAdd) <> 0)
+            .IsAllowCommandSave = ((CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) <> 0)
+            .IsAllowCommandDelete = ((CurrentUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0) And (_Item.Count <> 0)
             .Refresh()
         End With
 
@@ -163,13 +163,13 @@ Public Class StoredFileManager
 
         ' Ensure the end user can use the edit controls by making the current user the owner.
         If SytarelMain.oAgora.User.ProfileGrantsAccessTo(CurrentUser.UserName, Agora.Engine.csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then _
-            LastPermissions = 67108863
+            LastPermissions = SecuritySettings.VbmSecuritySettingsStyle.All
 
         If Enabled Then
             If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew And Not _IsSaveInProgressNewRecord Then
                 Enabled = True
             Else
-                Enabled = ((LastPermissions And 128) <> 0)
+                Enabled = ((LastPermissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) <> 0)
             End If
         End If
 
@@ -182,7 +182,7 @@ Public Class StoredFileManager
                 Else
                     .IsAllowCommandNew = True
                 End If
-                .IsAllowCommandDelete = ((LastPermissions And 512) <> 0) And (_Item.Count <> 0)
+                .IsAllowCommandDelete = ((LastPermissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) <> 0) And (_Item.Count <> 0)
                 .IsAllowCommandSave = Enabled
 
             End With
@@ -709,7 +709,7 @@ ErrorHandler:
                         ErrorProvider1.SetError(txtBudgetGroup, SytarelMain.oAgora.Translate("@INVALID_GEN", New String() {"@VALUE", txtBudgetGroup.Text}))
                         Exit Sub
 
-                    ElseIf (BudgetUser.Permissions And 256) = 0 Then
+                    ElseIf (BudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookAdd) = 0 Then
                         _IsPermissionErrorAlreadyReported = True
                         ErrorProvider1.SetError(txtBudgetGroup, SytarelMain.oAgora.Translate("@SEC_PERM_NOADD"))
                         Exit Sub

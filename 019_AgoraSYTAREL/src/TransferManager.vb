@@ -370,7 +370,7 @@ Partial Public Class TransferManager
                                     SytarelMain.MessageCollector.FindCounter("TransferIgnoredSecurity").Value += 1
                                     IsIgnoredWorkbook = False
                                 Else
-                                    If (BudgetUser.Permissions And 1024) = 0 Then '1024 is the user security code for transfer ability
+                                    If (BudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookTransfer) = 0 Then '1024 is the user security code for transfer ability
                                         SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_IGNOR") & " (" & SytarelMain.oAgora.Translate("@SEC_PERM_NOPRC") & ")")
                                         SytarelMain.MessageCollector.FindCounter("TransferIgnoredSecurity").Value += 1
                                         IsIgnoredWorkbook = False

@@ -1072,7 +1072,7 @@ Public Class TreeItemConnection
             If oAgora.User.ProfileGrantsAccessTo(myUser.UserName, LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
                 ' A user whose profile grants ManageProfiles gets this fixed mask instead of
                 ' the per-budget row for the checks below.
-                myPermissions = 67108863
+                myPermissions = SecuritySettings.VbmSecuritySettingsStyle.All
             End If
 
             myIsVisible = False

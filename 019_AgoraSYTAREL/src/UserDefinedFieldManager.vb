@@ -131,7 +131,7 @@ Public Class UserDefinedFieldManager
             PermissionsSubject = BudgetUserItem.Permissions
         End If
         If SytarelMain.oAgora.User.ProfileGrantsAccessTo(User.Username, (csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER)) Then
-            PermissionsSubject = 67108863
+            PermissionsSubject = SecuritySettings.VbmSecuritySettingsStyle.All
         End If
 
         Try

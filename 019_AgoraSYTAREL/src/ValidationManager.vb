@@ -438,7 +438,7 @@ Partial Public Class ValidationManager
                                 SytarelMain.oAgora.Translate("@USER_NOACBUD") + ")")
                             SytarelMain.MessageCollector.FindCounter("ValidateIgnoredSecurity").Value += 1
                             SecurityClear = False
-                        ElseIf (CurrentBudgetUser.Permissions And 1024) = 0 Then
+                        ElseIf (CurrentBudgetUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookTransfer) = 0 Then
                             'Read only access
                             SytarelMain.MessageCollector.AddMessage(n.FullPath + " " +
                                 SytarelMain.oAgora.Translate("@VALIDATE_IGNOR") + " (" +

@@ -145,10 +145,10 @@ Partial Public Class WorkbookManager
         With rcsRecordIndex
             ' These permission bits give only the starting state. SynchroniseFormFromEditItem sets
             ' New, Delete and Save again from the budget permissions each time the form is filled.
-            .IsAllowCommandNew = Not ((pUser.Permissions And 256) = 0)
-            .IsAllowCommandSave = Not ((pUser.Permissions And 128) = 0)
+            .IsAllowCommandNew = Not ((pUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookAdd) = 0)
+            .IsAllowCommandSave = Not ((pUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit) = 0)
             ' Delete also needs at least one record.
-            .IsAllowCommandDelete = Not ((pUser.Permissions And 512) = 0) And (_Item.Count <> 0)
+            .IsAllowCommandDelete = Not ((pUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookDelete) = 0) And (_Item.Count <> 0)
             .Refresh()
         End With
 

@@ -86,7 +86,7 @@ Public Class TreeItemFileWorkbook
         If Not SytarelMain.oAgora.User.ProfileGrantsAccessTo(oUser.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
             oUserPermissions = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(oUser.UserId, Item.File.Guid)
             ' Bit 128 set in the file permissions opens without a question.
-            If oUserPermissions.Permissions And 128 Then
+            If oUserPermissions.Permissions And SecuritySettings.VbmSecuritySettingsStyle.WorkbookEdit Then
                 '   permission is allowed, don't query
             Else
                 ' Without that bit, the user must answer Yes to open. No stops here.

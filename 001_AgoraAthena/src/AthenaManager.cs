@@ -380,19 +380,19 @@ namespace Agora.Athena
 
 			// The output can never be longer than orgSize; if the stream yields less, the
 			// remaining bytes stay zero.
-			byte[] tmp2 = new byte[orgSize];
+			byte[] decompressed = new byte[orgSize];
 
 			int read = 0;
 			int count;
 
-			while (read < tmp2.Length && (count = gz.Read(tmp2, read, tmp2.Length - read)) > 0)
+			while (read < decompressed.Length && (count = gz.Read(decompressed, read, decompressed.Length - read)) > 0)
 			{
 				read += count;
 			}
 
 			gz.Close();
 
-			return tmp2;
+			return decompressed;
 		}
 
 		/// <summary>

@@ -100,8 +100,8 @@ Public Class FilterExpressionLogical
     ''' lists are left untouched. Only Resolve writes the combined flags back.
     ''' </summary>
     Public Function Evaluate(ByVal ResultFile As SortedList(Of String, VbmBudgetFileItem), ByVal ResultGroup As SortedList(Of String, VbmBudgetGroupItem), ByVal ResultBudget As SortedList(Of String, VbmBudgetItem), ByRef FilteredGuidsFile As SortedList(Of String, Boolean), ByRef FilteredGuidsGroup As SortedList(Of String, Boolean), ByRef FilteredGuidsBudget As SortedList(Of String, Boolean)) As Boolean
-        Dim res1 As Boolean
-        Dim res2 As Boolean
+        Dim LeftResult As Boolean
+        Dim RightResult As Boolean
         Dim FilteredGuidsFileLeft As New SortedList(Of String, Boolean)(FilteredGuidsFile)
         Dim FilteredGuidsGroupLeft As New SortedList(Of String, Boolean)(FilteredGuidsGroup)
         Dim FilteredGuidsBudgetLeft As New SortedList(Of String, Boolean)(FilteredGuidsBudget)
@@ -109,15 +109,15 @@ Public Class FilterExpressionLogical
         Dim FilteredGuidsGroupRight As SortedList(Of String, Boolean)
         Dim FilteredGuidsBudgetRight As SortedList(Of String, Boolean)
 
-        res1 = ExpressionLeft.Evaluate(ResultFile, ResultGroup, ResultBudget, FilteredGuidsFileLeft, FilteredGuidsGroupLeft, FilteredGuidsBudgetLeft)
-        If Not res1 Then Return False
+        LeftResult = ExpressionLeft.Evaluate(ResultFile, ResultGroup, ResultBudget, FilteredGuidsFileLeft, FilteredGuidsGroupLeft, FilteredGuidsBudgetLeft)
+        If Not LeftResult Then Return False
 
         ' Taken from the original lists, not from the left side's results.
         FilteredGuidsFileRight = New SortedList(Of String, Boolean)(FilteredGuidsFile)
         FilteredGuidsGroupRight = New SortedList(Of String, Boolean)(FilteredGuidsGroup)
         FilteredGuidsBudgetRight = New SortedList(Of String, Boolean)(FilteredGuidsBudget)
-        res2 = ExpressionRight.Evaluate(ResultFile, ResultGroup, ResultBudget, FilteredGuidsFileRight, FilteredGuidsGroupRight, FilteredGuidsBudgetRight)
-        If Not res2 Then Return False
+        RightResult = ExpressionRight.Evaluate(ResultFile, ResultGroup, ResultBudget, FilteredGuidsFileRight, FilteredGuidsGroupRight, FilteredGuidsBudgetRight)
+        If Not RightResult Then Return False
 
         Return Resolve(FilteredGuidsFile, FilteredGuidsGroup, FilteredGuidsBudget, FilteredGuidsFileLeft, FilteredGuidsGroupLeft, FilteredGuidsBudgetLeft, FilteredGuidsFileRight, FilteredGuidsGroupRight, FilteredGuidsBudgetRight)
     End Function

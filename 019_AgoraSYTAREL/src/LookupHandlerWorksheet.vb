@@ -44,80 +44,80 @@ Public Class LookupHandlerWorksheet
 #Region "Form Management"
 
   Private Sub AddHeader()
-    Dim lbl1 As New Label
-    Dim lbl2 As New Label
-    Dim fnt As New Font(lbl1.Font, FontStyle.Bold)
+    Dim lblSheetName As New Label
+    Dim lblTransferName As New Label
+    Dim fnt As New Font(lblSheetName.Font, FontStyle.Bold)
 
-    lbl1.Top = 3
-    lbl1.Left = 20
-    lbl1.Width = _Panel.Panel1.Width - 20
-    lbl1.Height = 17
-    lbl1.Text = SytarelMain.oAgora.Translate("@XLBM_SHT_NAME")
-    lbl1.Font = fnt
-    lbl1.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-    _Panel.Panel1.Controls.Add(lbl1)
+    lblSheetName.Top = 3
+    lblSheetName.Left = 20
+    lblSheetName.Width = _Panel.Panel1.Width - 20
+    lblSheetName.Height = 17
+    lblSheetName.Text = SytarelMain.oAgora.Translate("@XLBM_SHT_NAME")
+    lblSheetName.Font = fnt
+    lblSheetName.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+    _Panel.Panel1.Controls.Add(lblSheetName)
 
-    lbl2.Top = 3
-    lbl2.Left = 0
-    lbl2.Width = _Panel.Panel2.Width
-    lbl2.Height = 17
-    lbl2.Text = SytarelMain.oAgora.Translate("@TRANSFER_NAME")
-    lbl2.Font = fnt
-    lbl2.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-    _Panel.Panel2.Controls.Add(lbl2)
+    lblTransferName.Top = 3
+    lblTransferName.Left = 0
+    lblTransferName.Width = _Panel.Panel2.Width
+    lblTransferName.Height = 17
+    lblTransferName.Text = SytarelMain.oAgora.Translate("@TRANSFER_NAME")
+    lblTransferName.Font = fnt
+    lblTransferName.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+    _Panel.Panel2.Controls.Add(lblTransferName)
 
   End Sub
 
   Private Sub AddColumn1(ByVal Index As Integer)
-    Dim chk1 As New CheckBox
-    Dim txt1 As New TextBox
+    Dim chkTransfer As New CheckBox
+    Dim txtSheetName As New TextBox
     Dim Item As VbmBudgetWorksheet
 
     Item = _WorksheetsAll.Item(Index)
 
     ' The row top is height × index + index + 21. With a height of 20, row 2 sits at 63, just
     ' below the header at 3.
-    chk1.Top = txt1.Height * Index + Index + 21
-    chk1.Left = 2
-    chk1.Width = 20
-    chk1.Height = 20
-    chk1.Anchor = AnchorStyles.Left
-    chk1.CheckAlign = ContentAlignment.MiddleCenter
+    chkTransfer.Top = txtSheetName.Height * Index + Index + 21
+    chkTransfer.Left = 2
+    chkTransfer.Width = 20
+    chkTransfer.Height = 20
+    chkTransfer.Anchor = AnchorStyles.Left
+    chkTransfer.CheckAlign = ContentAlignment.MiddleCenter
 
     ' A sheet is ticked when its SheetName is in the transfer list. With no list, every box starts
     ' unticked.
-    If _WorksheetsForTransfer Is Nothing = False Then chk1.Checked = Not (Item.FindIndexBySheetName(_WorksheetsForTransfer, Item.SheetName) = -1)
-    chk1.Tag = Index
+    If _WorksheetsForTransfer Is Nothing = False Then chkTransfer.Checked = Not (Item.FindIndexBySheetName(_WorksheetsForTransfer, Item.SheetName) = -1)
+    chkTransfer.Tag = Index
     ' Panel1 holds the header label at 0, then a checkbox and textbox for each row, so row i's
     ' checkbox is control i*2+1. GetData and ValidateCombo rely on this add order.
-    _Panel.Panel1.Controls.Add(chk1)
+    _Panel.Panel1.Controls.Add(chkTransfer)
 
-    AddHandler chk1.Validating, AddressOf CheckBoxValidating
-    AddHandler chk1.Click, AddressOf CheckBoxClick
+    AddHandler chkTransfer.Validating, AddressOf CheckBoxValidating
+    AddHandler chkTransfer.Click, AddressOf CheckBoxClick
 
-    txt1.Top = txt1.Height * Index + Index + 21
-    txt1.Left = chk1.Width + 2
-    txt1.Width = _Panel.Panel1.Width - chk1.Width - 2
-    txt1.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-    txt1.Text = Item.SheetName
-    txt1.ReadOnly = True
-    _Panel.Panel1.Controls.Add(txt1)
+    txtSheetName.Top = txtSheetName.Height * Index + Index + 21
+    txtSheetName.Left = chkTransfer.Width + 2
+    txtSheetName.Width = _Panel.Panel1.Width - chkTransfer.Width - 2
+    txtSheetName.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+    txtSheetName.Text = Item.SheetName
+    txtSheetName.ReadOnly = True
+    _Panel.Panel1.Controls.Add(txtSheetName)
 
   End Sub
 
   Private Sub AddColumn2(ByVal Index As Integer, ByVal DefaultTransferName As String)
-    Dim cbo2 As New ComboBox
+    Dim cboTransferFile As New ComboBox
     Dim Item As VbmBudgetWorksheet
     Dim TempItem As VbmBudgetWorksheet
     Dim TransferName As String
 
     Item = _WorksheetsAll.Item(Index)
 
-    cbo2.Top = cbo2.Height * Index + Index + 21
-    cbo2.Left = 0
-    cbo2.Width = _Panel.Panel2.Width
-    cbo2.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-    cbo2.Tag = Index
+    cboTransferFile.Top = cboTransferFile.Height * Index + Index + 21
+    cboTransferFile.Left = 0
+    cboTransferFile.Width = _Panel.Panel2.Width
+    cboTransferFile.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+    cboTransferFile.Tag = Index
 
     ' The transfer file is matched by CodeName, while the tick is matched by SheetName.
     TempItem = _WorksheetsAll.Item(0).FindItemByCodeName(_WorksheetsForTransfer, Item.CodeName)
@@ -125,15 +125,15 @@ Public Class LookupHandlerWorksheet
     If TempItem Is Nothing = False Then TransferName = TempItem.TransferFileName
     If TransferName = "" Then TransferName = DefaultTransferName
 
-    SynchroniseCombo(cbo2, TransferName)
+    SynchroniseCombo(cboTransferFile, TransferName)
     ' Panel2 holds the header at 0 and then one combo per row, so row i's combo is control i+1.
-    _Panel.Panel2.Controls.Add(cbo2)
+    _Panel.Panel2.Controls.Add(cboTransferFile)
 
-    _frm.ErrorProvider1.SetIconAlignment(cbo2, ErrorIconAlignment.MiddleRight)
-    _frm.ErrorProvider1.SetIconPadding(cbo2, -36)
+    _frm.ErrorProvider1.SetIconAlignment(cboTransferFile, ErrorIconAlignment.MiddleRight)
+    _frm.ErrorProvider1.SetIconPadding(cboTransferFile, -36)
 
-    AddHandler cbo2.Validating, AddressOf ComboValidating
-    AddHandler cbo2.SelectedIndexChanged, AddressOf ComboSelectedIndexChanged
+    AddHandler cboTransferFile.Validating, AddressOf ComboValidating
+    AddHandler cboTransferFile.SelectedIndexChanged, AddressOf ComboSelectedIndexChanged
 
   End Sub
 
@@ -211,16 +211,16 @@ Public Class LookupHandlerWorksheet
 #Region "Validation"
 
   Private Sub ValidateCombo(ByVal Index As Integer)
-    Dim cbo1 As ComboBox = CType(_Panel.Panel2.Controls(Index + 1), ComboBox)
-    Dim chk1 As CheckBox = CType(_Panel.Panel1.Controls(Index * 2 + 1), CheckBox)
+    Dim cboTransferFile As ComboBox = CType(_Panel.Panel2.Controls(Index + 1), ComboBox)
+    Dim chkTransfer As CheckBox = CType(_Panel.Panel1.Controls(Index * 2 + 1), CheckBox)
 
     ' An unticked row always clears its error, whatever is selected.
-    If chk1.Checked AndAlso cbo1.SelectedIndex = 0 Then
-      _frm.ErrorProvider1.SetError(cbo1, SytarelMain.oAgora.Translate("@MANDATORY_GEN", "@TRANSFER_FILE", "<" & SytarelMain.oAgora.Translate("@NONE") & ">"))
+    If chkTransfer.Checked AndAlso cboTransferFile.SelectedIndex = 0 Then
+      _frm.ErrorProvider1.SetError(cboTransferFile, SytarelMain.oAgora.Translate("@MANDATORY_GEN", "@TRANSFER_FILE", "<" & SytarelMain.oAgora.Translate("@NONE") & ">"))
       Return
     End If
 
-    _frm.ErrorProvider1.SetError(cbo1, "")
+    _frm.ErrorProvider1.SetError(cboTransferFile, "")
 
   End Sub
 

@@ -547,13 +547,13 @@ Public Class ManageBudgetSecurity
             If lstItem.StateImageIndex = 1 Then 'conflict 
                 uiRecordData = CType(lstItem.Tag, UserDetail)
                 'Record this item details for appending later.. later 
-                Dim lsttmp As New ArrayList
-                lsttmp.Add(lstItem.Text)
-                lsttmp.Add(lstItem.SubItems(1).Text)
-                lsttmp.Add(lstItem.SubItems(2).Text)
-                lsttmp.Add(lstItem.SubItems(3).Text)
-                lsttmp.Add(uiRecordData)
-                ToBeAddedToListView.Add(lsttmp)
+                Dim SavedRow As New ArrayList
+                SavedRow.Add(lstItem.Text)
+                SavedRow.Add(lstItem.SubItems(1).Text)
+                SavedRow.Add(lstItem.SubItems(2).Text)
+                SavedRow.Add(lstItem.SubItems(3).Text)
+                SavedRow.Add(uiRecordData)
+                ToBeAddedToListView.Add(SavedRow)
             End If
         Next
 
@@ -562,13 +562,13 @@ Public Class ManageBudgetSecurity
         For i = 0 To Me.lvUsers.SelectedItems.Count - 1
             lstItem = Me.lvUsers.SelectedItems(i)
             uiRecordData = CType(lstItem.Tag, UserDetail)
-            Dim lsttmp As New ArrayList
-            lsttmp.Add(lstItem.Text)
-            lsttmp.Add(lstItem.SubItems(1).Text)
-            lsttmp.Add(lstItem.SubItems(2).Text)
-            lsttmp.Add(lstItem.SubItems(3).Text)
-            lsttmp.Add(uiRecordData)
-            ToBeRemovedFromListView.Add(lsttmp)
+            Dim SavedRow As New ArrayList
+            SavedRow.Add(lstItem.Text)
+            SavedRow.Add(lstItem.SubItems(1).Text)
+            SavedRow.Add(lstItem.SubItems(2).Text)
+            SavedRow.Add(lstItem.SubItems(3).Text)
+            SavedRow.Add(uiRecordData)
+            ToBeRemovedFromListView.Add(SavedRow)
         Next
 
         'BEGIN Re-Sync and other fancy stuff that appends 
@@ -576,15 +576,15 @@ Public Class ManageBudgetSecurity
 
         'Now ReAdd what needs to be added 
         For j = 0 To ToBeAddedToListView.Count - 1
-            Dim lsttmp As ArrayList = CType(ToBeAddedToListView.Item(j), ArrayList)
+            Dim SavedRow As ArrayList = CType(ToBeAddedToListView.Item(j), ArrayList)
             ' A saved-aside row is re-added only if the resync did not already list the same name
             ' and site.
-            If Me.FindIndexOfUserInListView(CStr(lsttmp(0)), CStr(lsttmp(3))) = -1 Then
-                uiRecordData = CType(lsttmp(4), UserDetail)
-                lstItem = Me.lvUsers.Items.Add(CStr(lsttmp(0)))
-                lstItem.SubItems.Add(CStr(lsttmp(1)))
-                lstItem.SubItems.Add(CStr(lsttmp(2)))
-                lstItem.SubItems.Add(CStr(lsttmp(3)))
+            If Me.FindIndexOfUserInListView(CStr(SavedRow(0)), CStr(SavedRow(3))) = -1 Then
+                uiRecordData = CType(SavedRow(4), UserDetail)
+                lstItem = Me.lvUsers.Items.Add(CStr(SavedRow(0)))
+                lstItem.SubItems.Add(CStr(SavedRow(1)))
+                lstItem.SubItems.Add(CStr(SavedRow(2)))
+                lstItem.SubItems.Add(CStr(SavedRow(3)))
                 uiRecordData = New UserDetail(VbmUser.UserId, uiRecordData.Permissions, Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidHeirarchy), Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidSiblings))
                 ' UserDetail is a Structure, so the rebuilt value has to be stored back into Tag.
                 lstItem.Tag = uiRecordData
@@ -593,10 +593,10 @@ Public Class ManageBudgetSecurity
 
         'ReSelect the User in list which were selected before the operation 
         For k = 0 To ToBeRemovedFromListView.Count - 1
-            Dim lsttmp As ArrayList = CType(ToBeRemovedFromListView.Item(k), ArrayList)
+            Dim SavedRow As ArrayList = CType(ToBeRemovedFromListView.Item(k), ArrayList)
             ' Rows are matched by name and site because the resync replaced the ListViewItem
             ' objects.
-            ListItemIndexForm = Me.FindIndexOfUserInListView(CStr(lsttmp(0)), CStr(lsttmp(3)))
+            ListItemIndexForm = Me.FindIndexOfUserInListView(CStr(SavedRow(0)), CStr(SavedRow(3)))
             If ListItemIndexForm <> -1 Then
                 lvUsers.Items.Item(ListItemIndexForm).Selected = True
             End If

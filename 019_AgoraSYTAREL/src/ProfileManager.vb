@@ -160,29 +160,29 @@ Public Class ProfileManager
 	End Sub
 
 	Private Sub AddHeader()
-		Dim label1 As New System.Windows.Forms.Label
-		Dim label2 As New System.Windows.Forms.Label
-		Dim font As New Font(label1.Font, FontStyle.Bold)
+		Dim lblItem As New System.Windows.Forms.Label
+		Dim lblValue As New System.Windows.Forms.Label
+		Dim font As New Font(lblItem.Font, FontStyle.Bold)
 
 		' Column1
-		label1.Top = 3
-		label1.Left = 2
-		label1.Width = FentenoItemPanel.Panel1.Width
-		label1.Height = 17
-		label1.Text = SytarelMain.oAgora.Translate("@ITEM")
-		label1.Font = font
-		label1.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-		FentenoItemPanel.Panel1.Controls.Add(label1)
+		lblItem.Top = 3
+		lblItem.Left = 2
+		lblItem.Width = FentenoItemPanel.Panel1.Width
+		lblItem.Height = 17
+		lblItem.Text = SytarelMain.oAgora.Translate("@ITEM")
+		lblItem.Font = font
+		lblItem.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+		FentenoItemPanel.Panel1.Controls.Add(lblItem)
 
 		' Column2
-		label2.Top = 3
-		label2.Left = 0
-		label2.Width = FentenoItemPanel.Panel2.Width
-		label2.Height = 17
-		label2.Text = SytarelMain.oAgora.Translate("@VALUE")
-		label2.Font = font
-		label2.Anchor = AnchorStyles.Left Or AnchorStyles.Right
-		FentenoItemPanel.Panel2.Controls.Add(label2)
+		lblValue.Top = 3
+		lblValue.Left = 0
+		lblValue.Width = FentenoItemPanel.Panel2.Width
+		lblValue.Height = 17
+		lblValue.Text = SytarelMain.oAgora.Translate("@VALUE")
+		lblValue.Font = font
+		lblValue.Anchor = AnchorStyles.Left Or AnchorStyles.Right
+		FentenoItemPanel.Panel2.Controls.Add(lblValue)
 	End Sub
 
 	Private Sub AddColumn1(Index As Integer)

@@ -213,34 +213,34 @@ Public Class TreeItemGroup
         oLvi = lv.Items.Add(oAgora.Translate("@BGT_CCNAME"))
         oLvi.SubItems.Add(oneGroup.Name)
 
-        Dim twpwp As VbmProfileItem = Connection.Database.TableHandlers.Profile.FindByGuid(oneGroup.ProfileGuid)
-        If twpwp IsNot Nothing Then
+        Dim GroupProfile As VbmProfileItem = Connection.Database.TableHandlers.Profile.FindByGuid(oneGroup.ProfileGuid)
+        If GroupProfile IsNot Nothing Then
             oLvi = lv.Items.Add(oAgora.Translate("@BGT_PROFNAME1"))
-            oLvi.SubItems.Add(twpwp.Name)
+            oLvi.SubItems.Add(GroupProfile.Name)
         End If
 
         Select Case oneGroup.ParentType
             Case VbmBudgetGroupParentType.Budget
-                Dim twpwpp As VbmBudgetItem = Connection.Database.TableHandlers.Budget.FindByGuid(oneGroup.ParentGuid)
-                If twpwpp IsNot Nothing Then
+                Dim GroupParent As VbmBudgetItem = Connection.Database.TableHandlers.Budget.FindByGuid(oneGroup.ParentGuid)
+                If GroupParent IsNot Nothing Then
                     oLvi = lv.Items.Add(oAgora.Translate("@BGT_NAME"))
-                    oLvi.SubItems.Add(twpwpp.Name)
+                    oLvi.SubItems.Add(GroupParent.Name)
                 End If
             Case VbmBudgetGroupParentType.Group
-                Dim twpwpp As VbmBudgetGroupItem = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(oneGroup.ParentGuid)
-                If twpwpp IsNot Nothing Then
+                Dim GroupParent As VbmBudgetGroupItem = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(oneGroup.ParentGuid)
+                If GroupParent IsNot Nothing Then
                     ' A parent group uses the same caption as the group itself.
                     oLvi = lv.Items.Add(oAgora.Translate("@BGT_CCNAME"))
-                    oLvi.SubItems.Add(twpwpp.Name)
+                    oLvi.SubItems.Add(GroupParent.Name)
                 End If
         End Select
 
-        Dim twpwc As VbmContact = Connection.Database.TableHandlers.Contact.FindByGuid(oneGroup.ContactGuid)
-        If twpwc IsNot Nothing Then
+        Dim GroupContact As VbmContact = Connection.Database.TableHandlers.Contact.FindByGuid(oneGroup.ContactGuid)
+        If GroupContact IsNot Nothing Then
             oLvi = lv.Items.Add(oAgora.Translate("@CONTACT_NAME"))
-            oLvi.SubItems.Add(twpwc.Name)
+            oLvi.SubItems.Add(GroupContact.Name)
             oLvi = lv.Items.Add(oAgora.Translate("@CONTACT_EMAIL"))
-            oLvi.SubItems.Add(twpwc.Email)
+            oLvi.SubItems.Add(GroupContact.Email)
         End If
 
         ' DateTimeDefault means no due date was set, so the row is left out. An empty dispatch
@@ -273,28 +273,28 @@ Public Class TreeItemGroup
             LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_PATH"), Me.Extender.FullPath, True))
         End If
 
-        Dim twpwp As VbmProfileItem = Connection.Database.TableHandlers.Profile.FindByGuid(oneGroup.ProfileGuid)
-        If twpwp IsNot Nothing Then
-            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_PROFNAME1"), twpwp.Name, True))
+        Dim GroupProfile As VbmProfileItem = Connection.Database.TableHandlers.Profile.FindByGuid(oneGroup.ProfileGuid)
+        If GroupProfile IsNot Nothing Then
+            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_PROFNAME1"), GroupProfile.Name, True))
         End If
 
         Select Case oneGroup.ParentType
             Case VbmBudgetGroupParentType.Budget
-                Dim twpwpp As VbmBudgetItem = Connection.Database.TableHandlers.Budget.FindByGuid(oneGroup.ParentGuid)
-                If twpwpp IsNot Nothing Then
-                    LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_NAME"), twpwpp.Name, True))
+                Dim GroupParent As VbmBudgetItem = Connection.Database.TableHandlers.Budget.FindByGuid(oneGroup.ParentGuid)
+                If GroupParent IsNot Nothing Then
+                    LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_NAME"), GroupParent.Name, True))
                 End If
             Case VbmBudgetGroupParentType.Group
-                Dim twpwpp As VbmBudgetGroupItem = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(oneGroup.ParentGuid)
-                If twpwpp IsNot Nothing Then
-                    LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_CCNAME"), twpwpp.Name, True))
+                Dim GroupParent As VbmBudgetGroupItem = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(oneGroup.ParentGuid)
+                If GroupParent IsNot Nothing Then
+                    LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@BGT_CCNAME"), GroupParent.Name, True))
                 End If
         End Select
 
-        Dim twpwc As VbmContact = Connection.Database.TableHandlers.Contact.FindByGuid(oneGroup.ContactGuid)
-        If twpwc IsNot Nothing Then
-            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@CONTACT_NAME"), twpwc.Name, True))
-            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@CONTACT_EMAIL"), twpwc.Email, True))
+        Dim GroupContact As VbmContact = Connection.Database.TableHandlers.Contact.FindByGuid(oneGroup.ContactGuid)
+        If GroupContact IsNot Nothing Then
+            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@CONTACT_NAME"), GroupContact.Name, True))
+            LineQueue.Enqueue(New BudgetReportPrintCommand(oAgora.Translate("@CONTACT_EMAIL"), GroupContact.Email, True))
         End If
 
         If oneGroup.DateDue <> DateTimeDefault Then

@@ -123,13 +123,13 @@ Partial Public Class ValidationManager
                 ' In automation exactly one node is checked, found by the task's GUID. If it is
                 ' not found, _IsAutomationError makes Automate return False before DataProcess
                 ' runs. Exit Try still runs the Finally, so EndUpdate is always called.
-                Dim nnn As NeedleTreeNode = CType(FindNodeByGuid(myRootNode, SytarelMain.AutomationTask.ObjectGuid), NeedleTreeNode)
-                If nnn Is Nothing Then
+                Dim AutomationNode As NeedleTreeNode = CType(FindNodeByGuid(myRootNode, SytarelMain.AutomationTask.ObjectGuid), NeedleTreeNode)
+                If AutomationNode Is Nothing Then
                     SytarelMain.AutomationLog.Add("Can't find object " + SytarelMain.AutomationTask.ObjectGuid)
                     _IsAutomationError = True
                     Exit Try
                 Else
-                    nnn.Checked = True
+                    AutomationNode.Checked = True
                 End If
             Else
                 'Identify highlighted node
@@ -169,11 +169,11 @@ Partial Public Class ValidationManager
                             ' checked is the one at the console node's Index, not the one with
                             ' matching text. A failed search (Nothing.Parent) or a bad index
                             ' throws, and nothing is checked.
-                            Dim sn2 As NeedleTreeNode = CType(SytarelMain.oNeedle.FormsControlFunctions.FindNode(myRootNode, SearchText).Parent.Nodes(SelectedNode.Index), NeedleTreeNode)
+                            Dim NodeToCheck As NeedleTreeNode = CType(SytarelMain.oNeedle.FormsControlFunctions.FindNode(myRootNode, SearchText).Parent.Nodes(SelectedNode.Index), NeedleTreeNode)
 
-                            If sn2 IsNot Nothing Then
-                                sn2.Checked = True
-                                sn2.EnsureVisible()
+                            If NodeToCheck IsNot Nothing Then
+                                NodeToCheck.Checked = True
+                                NodeToCheck.EnsureVisible()
                             End If
 
                         Catch ex As Exception

@@ -254,14 +254,14 @@ Public Class frmBalanceMethodManager
         Try
 
             'Declare variables
-            Dim strX As String = ""
-            Dim lvwX As ListView = CType(sender, ListView)
+            Dim EffectMessage As String = ""
+            Dim MethodList As ListView = CType(sender, ListView)
 
             'Check for selection
-            If lvwX.SelectedItems.Count = 0 Then Exit Sub
+            If MethodList.SelectedItems.Count = 0 Then Exit Sub
 
             'Get new method index number
-            Dim BalanceMethodIndex As Integer = CType(lvwX.SelectedItems(0).Tag, Integer)
+            Dim BalanceMethodIndex As Integer = CType(MethodList.SelectedItems(0).Tag, Integer)
 
             'Is this a different balance method
             If Connection.FentenoConfiguration.PostTransferMethodCurrentIndex <> BalanceMethodIndex Then
@@ -274,7 +274,7 @@ Public Class frmBalanceMethodManager
                 If OldMethod.Style <> NewMethod.Style Then
 
                     'Build message
-                    strX = oAgora.Translate("@DAWA_ALLDATDEL")
+                    EffectMessage = oAgora.Translate("@DAWA_ALLDATDEL")
 
                 Else
 
@@ -283,12 +283,12 @@ Public Class frmBalanceMethodManager
                         Case FentenoConfigurationPostTransferMethodStyle.SytarelControlled
 
                             'Get message
-                            strX = Connection.GEM.Generic.BalanceMethodChangeEffectMessageGet(OldMethod, NewMethod)
+                            EffectMessage = Connection.GEM.Generic.BalanceMethodChangeEffectMessageGet(OldMethod, NewMethod)
 
                         Case FentenoConfigurationPostTransferMethodStyle.FentenoControlled
 
                             'Get message
-                            strX = Connection.GEM.Fenteno.BalanceMethodChangeEffectMessageGet(OldMethod, NewMethod)
+                            EffectMessage = Connection.GEM.Fenteno.BalanceMethodChangeEffectMessageGet(OldMethod, NewMethod)
 
                     End Select
 
@@ -297,7 +297,7 @@ Public Class frmBalanceMethodManager
             End If
 
             'Show effect
-            SynchroniseEffectMessage(strX)
+            SynchroniseEffectMessage(EffectMessage)
 
         Catch ex As Exception
 
@@ -367,15 +367,15 @@ Public Class frmBalanceMethodManager
             '------------------------------------------------------------------
 
             'Build effect details
-            Dim msgX As New System.Text.StringBuilder
-            msgX.Append(oAgora.Translate("@EFFECT_PROCEED") & vbNewLine)
+            Dim Confirmation As New System.Text.StringBuilder
+            Confirmation.Append(oAgora.Translate("@EFFECT_PROCEED") & vbNewLine)
             ' Reuses the preview text set by the selection handler, so the confirmation shows what
             ' the label last showed.
-            msgX.Append(lblEffectMessage.Text & vbNewLine)
-            msgX.Append(oAgora.Translate("@CONTINUE_RUSUR"))
+            Confirmation.Append(lblEffectMessage.Text & vbNewLine)
+            Confirmation.Append(oAgora.Translate("@CONTINUE_RUSUR"))
 
             'Ask to proceed
-            If SafeMessage(msgX.ToString, , MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> Windows.Forms.DialogResult.Yes Then Return Windows.Forms.DialogResult.Cancel
+            If SafeMessage(Confirmation.ToString, , MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> Windows.Forms.DialogResult.Yes Then Return Windows.Forms.DialogResult.Cancel
 
             '------------------------------------------------------------------
             ' Database Processes

@@ -15,7 +15,7 @@ Partial Public Class SytarelSessionTests
         SytarelMain.oAgora = Needle.Agora
         AddHandler Console._GenerateDefaultMenuStrip, Sub(ByRef Strip As MenuStrip) Strip = New MenuStrip
         Application.Initialise()
-        AddHandler Console._GetSelectedNode, Sub(ByRef Node) Node = If(Selected() Is Nothing, Nothing, CType(Selected().Extender, Agora.Console.TreeNodeExtender))
+        AddHandler Console._GetSelectedNode, Sub(ByRef Node) Node = If(Selected() Is Nothing, Nothing, Selected().Extender)
         Dim Connection = Connect()
         Dim Configuration = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(FentenoConfiguration)), FentenoConfiguration)
         Dim DataField = GetType(FentenoConfiguration).GetField("Data", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)

@@ -257,8 +257,8 @@ namespace Agora.Athena.Datasources
 
             // Images are read as two floats and then two ints, while ToByteArray writes X, Y,
             // Width and Height. The types written there must match these reads.
-            int sz, ccount, z, x;
-            float f1, f2;
+            int sz, ccount, imageWidth, imageHeight;
+            float imageX, imageY;
             BinaryReader r = new BinaryReader(new MemoryStream(_initData));
 
             sz = r.ReadInt32();
@@ -278,14 +278,14 @@ namespace Agora.Athena.Datasources
             ccount = r.ReadInt32();
             _images.Clear();
             for (int n = 0; n < ccount; n++) {
-                f1 = r.ReadSingle();
-                f2 = r.ReadSingle();
+                imageX = r.ReadSingle();
+                imageY = r.ReadSingle();
 
-                z = r.ReadInt32();
-                x = r.ReadInt32();
+                imageWidth = r.ReadInt32();
+                imageHeight = r.ReadInt32();
 
                 sz = r.ReadInt32();
-                _images.Add(new AthenaImage(r.ReadBytes(sz), f1, f2, z, x));
+                _images.Add(new AthenaImage(r.ReadBytes(sz), imageX, imageY, imageWidth, imageHeight));
             }
             ccount = r.ReadInt32();
             // View and prompt areas are kept as raw bytes here and parsed only when first used,

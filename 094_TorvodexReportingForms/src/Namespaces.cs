@@ -1,4 +1,4 @@
-// Namespaces that OpenSaveAsDialog.2.cs imports but takes no type from and that no part holds (the
+// Namespaces that OpenSaveAsDialog.Views.cs imports but takes no type from and that no part holds (the
 // dialog's logging, settings, control exceptions, security model and tree-node versions); declared
 // here so that its using directives resolve. (Agora.Gateway comes from 018.)
 namespace Torvodex.Reporting.Common.Logging { }

@@ -3146,8 +3146,7 @@ namespace Torvodex.ListControls
 		/// </summary>
 		protected virtual int[] GetVisibleColumnsRange(int lowerBoundColumnId, int upperBoundColumnId)
 		{
-			int[] colRange = new int[1];
-			return colRange;
+			return new int[1];
 		}
 
 		/// <summary>
@@ -4020,8 +4019,7 @@ namespace Torvodex.ListControls
 					int y = workingRect.Y + _rowIndex * (_view._rowHeight + _view.RowLinesWidth);
 					int width = _view.OutlineWidth;
 					int height = _view._rowHeight;
-					Rectangle result = new Rectangle(x, y, width, height);
-					return result;
+					return new Rectangle(x, y, width, height);
 				}
 			}
 

@@ -49,14 +49,12 @@ internal unsafe partial class ManagedCallbacksContainer : INativeCallback, ISpre
 
   public virtual IntPtr GetNativeSession()
   {
-    IntPtr value = (IntPtr)m_pSession;
-    return value;
+    return (IntPtr)m_pSession;
   }
 
   public virtual IntPtr GetNativeApplication()
   {
-    IntPtr value = (IntPtr)m_pSession->GetApplication();
-    return value;
+    return (IntPtr)m_pSession->GetApplication();
   }
 
   /// <summary>

@@ -466,8 +466,7 @@ namespace Torvodex.onVision.WebServices
             // The session key is the trimmed button name plus "PickListArray". For example,
             // "Region " gives "RegionPickListArray". Several pick lists in one session therefore
             // stay apart.
-            ArrayList elements = (ArrayList)Session[buttonName + "PickListArray"];
-            return elements;
+            return (ArrayList)Session[buttonName + "PickListArray"];
         }
 
         private void setPickListArray(ArrayList elements)

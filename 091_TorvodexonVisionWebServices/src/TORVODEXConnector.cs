@@ -1389,14 +1389,12 @@ namespace Torvodex.onVision.WebServices
 
         private string GetRepositoryForDirectLink(HttpRequest request)
         {
-            string repository = GetKeys(request, "loginRepository");
-            return repository;
+            return GetKeys(request, "loginRepository");
         }
 
         private string GetProviderNameForDirectLink(HttpRequest request)
         {
-            string providerName = GetKeys(request, "loginAuthSys");
-            return providerName;
+            return GetKeys(request, "loginAuthSys");
         }
 
         private string GetProviderGUIDForDirectLink(HttpRequest request, COSWrapper cosWrapper, string repository, string provider)
@@ -2154,8 +2152,7 @@ namespace Torvodex.onVision.WebServices
 
         private string GetReportFileName(Torvodex.onVision.WSDataProvider.Schedules.ScheduledTaskDefinition task)
         {
-            string fileName = task.Book.Reports[0].ReportFileName;
-            return fileName;
+            return task.Book.Reports[0].ReportFileName;
         }
 
         private string GetReportFileName(string ReportID, string InstanceId)
@@ -2178,8 +2175,7 @@ namespace Torvodex.onVision.WebServices
                 bool fileCreated = this.CreateFile(file_with_path, Content);
                 if (fileCreated)
                 {
-                    string file_url_path = "./temp/" + file_name;
-                    return file_url_path;
+                    return "./temp/" + file_name;
                 }
                 throw new TORVODEXException(Resources.Strings.ERROR_CANNOT_CREATE_ASP_FILE, false);
             }
@@ -2215,8 +2211,7 @@ namespace Torvodex.onVision.WebServices
 
                     if (fileCreated)
                     {
-                        string file_url_path = "./temp/" + sFileName + ".xpt";
-                        return file_url_path;
+                        return "./temp/" + sFileName + ".xpt";
                     }
                     throw new TORVODEXException(Resources.Strings.ERROR_CANNOT_CREATE_ASP_FILE, false);
                 }
@@ -2522,8 +2517,7 @@ namespace Torvodex.onVision.WebServices
             try
             {
                 // hh:mm:ss.mmm
-                string strTimeStamp = DateTime.Now.ToString("HHmmssfff");
-                return strTimeStamp;
+                return DateTime.Now.ToString("HHmmssfff");
             }
             catch (Exception ex)
             {
@@ -2925,8 +2919,7 @@ namespace Torvodex.onVision.WebServices
             NameTable nt = new NameTable();
             XmlNamespaceManager nsmgr = new XmlNamespaceManager(nt);
             XmlParserContext context = new XmlParserContext(nt, nsmgr, string.Empty, XmlSpace.None);
-            XmlTextReader reader = new XmlTextReader(xmlFragment, XmlNodeType.Element, context);
-            return reader;
+            return new XmlTextReader(xmlFragment, XmlNodeType.Element, context);
         }
 
         public string PickListMemberChange(string CellId, string Index, string InstanceId)

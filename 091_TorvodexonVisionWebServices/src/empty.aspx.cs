@@ -1457,8 +1457,7 @@ namespace Torvodex.onVision.WebServices
 		{
 			ActionResultFactory actionResultFactory = new ActionResultFactory();
 			ActionResult actionResult = actionResultFactory.createActionResult(ActionExecutionResult);
-			string response = actionResult.GetResponse(m_Connector, this, ButtonName, Range);
-			return response;
+			return actionResult.GetResponse(m_Connector, this, ButtonName, Range);
 		}
 		
 		private string GetSelectElementResultParameter(bool reload)

@@ -110,8 +110,7 @@ namespace Torvodex.Reporting.ViewExecutor
 
             try
             {
-                IDataSet dataSet = database.ExecuteDataSet(Transform( view, database, hasCalculationsOnRows, hasCalculationsOnColumns));
-                return dataSet;
+                return database.ExecuteDataSet(Transform( view, database, hasCalculationsOnRows, hasCalculationsOnColumns));
             }
             finally
             {

@@ -19,8 +19,7 @@ namespace LansaRio.Common.Util.Document {
    DocumentIterator iter = new DocumentIterator();
    DocHandler handler = new DocHandler(doc);
    iter.WalkDocument(doc, handler);
-   string str = handler.Text;
-   return str;
+   return handler.Text;
   }
 
   /// <summary>

@@ -1390,8 +1390,7 @@ namespace LansaRio.Common.Util.Document
 				else
 				{
 					ArrayList rowList = (ArrayList) _rows[row];
-					TableCell cell = (TableCell) rowList[col];
-					return cell;
+					return (TableCell) rowList[col];
 				}
 			}
 			set

@@ -428,8 +428,7 @@ namespace LansaRio.Common.Util.Io
         /// <param name="reader">The reader.</param>
         public static int ReadIdAttribute(XmlReader reader)
         {
-            int result = ReadIntegerAttribute(reader, REPOSITORY_ELEMENT_ID_ATTRIBUTE_NAME);
-            return result;
+            return ReadIntegerAttribute(reader, REPOSITORY_ELEMENT_ID_ATTRIBUTE_NAME);
         }
 
         #endregion

@@ -509,8 +509,7 @@ namespace LansaRio.Common.Util.Preferences
 				string val = GetString(key);
 				if (val != null)
 				{
-					bool valAsBool = Boolean.Parse(val);
-					return valAsBool;
+					return Boolean.Parse(val);
 				}
 				else
 				{
@@ -576,8 +575,7 @@ namespace LansaRio.Common.Util.Preferences
 					// Text is parsed with the current culture, matching the value.ToString() used
 					// by the indexer. A value written under one culture may fail to parse under
 					// another, and then def is returned.
-					double valAsDouble = Double.Parse(val);
-					return valAsDouble;
+					return Double.Parse(val);
 				}
 				else 
 				{
@@ -604,8 +602,7 @@ namespace LansaRio.Common.Util.Preferences
 				string val = GetString(key);
 				if (val != null) 
 				{
-					float valAsFloat = Single.Parse(val);
-					return valAsFloat;
+					return Single.Parse(val);
 				}
 				else 
 				{
@@ -634,8 +631,7 @@ namespace LansaRio.Common.Util.Preferences
 				{
 					// Text that is not a whole number in Int32 range returns def. For example,
 					// "12.5" gives a FormatException and "3000000000" gives an OverflowException.
-					int valAsInt = Int32.Parse(val);
-					return valAsInt;
+					return Int32.Parse(val);
 				} 
 				else 
 				{
@@ -662,8 +658,7 @@ namespace LansaRio.Common.Util.Preferences
 				string val = GetString(key);
 				if (val != null) 
 				{
-					long valAsLong = Int64.Parse(val);
-					return valAsLong;
+					return Int64.Parse(val);
 				}
 				else 
 				{

@@ -67,8 +67,7 @@ namespace Torvodex.Olap.ObjectModel
                 return null;
             }
 
-            IMDMHierarchyNode node = this.GetNode(bisNode);
-            return node;
+            return this.GetNode(bisNode);
         }
 
         #endregion

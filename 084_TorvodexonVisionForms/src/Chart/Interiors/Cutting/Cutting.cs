@@ -78,20 +78,17 @@ namespace Torvodex.onVision.Forms.Chart.Interiors.Cutting
 		/// </summary>
 		public ICutting AsLinear()
 		{
-			Cutting clonedCutting = new LinearCut(this);
-			return clonedCutting;
+			return new LinearCut(this);
 		}
 		
 		public ICutting AsRadial()
 		{
-			Cutting clonedCutting = new RadialCut(this);
-			return clonedCutting;
+			return new RadialCut(this);
 		}
 
 		public ICutting AsNone()
 		{
-			Cutting clonedCutting = new UnCut(this);
-			return clonedCutting;
+			return new UnCut(this);
 		}
 
 		public abstract GraphicsPath GetCuttingPath(GraphicsPath shapePath);

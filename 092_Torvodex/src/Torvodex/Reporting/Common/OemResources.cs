@@ -88,8 +88,7 @@ namespace Torvodex.Reporting.Common
 
 		public JavaVersionDescriptor GetDefaultVersion ()
 		{
-			JavaVersionDescriptor current = Read ( null );
-			return current;
+			return Read ( null );
 		}
 
 		public JavaVersionDescriptor GetDefaultVersion ( JavaVersion.JavaMajorVersion major )

@@ -70,8 +70,7 @@ namespace Torvodex.Reporting.DatabaseInterfaces.MdxGenerator.Builder.Builders
         public ICalculatedMember CreateCalculatedMember(string memebrName, string memberValue)
         {
             IMember m = _membersBuilder.CreateMember(memebrName);
-            ICalculatedMember cm = new CalculatedMember(m, memberValue);
-            return cm;
+            return new CalculatedMember(m, memberValue);
         }
         #endregion
 

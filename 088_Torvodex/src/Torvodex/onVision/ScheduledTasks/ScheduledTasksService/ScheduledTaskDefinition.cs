@@ -565,14 +565,12 @@ namespace Torvodex.onVision.ScheduledTasks.ScheduledTasksService
 
         bool ValidateSingleReport(LodReportTreeNode report)
         {
-            bool result = _validator.Required("SingleReport", ScheduledTasksEditorStrings.VALIDATION_REPORT_MISSING, report);
-            return result;
+            return _validator.Required("SingleReport", ScheduledTasksEditorStrings.VALIDATION_REPORT_MISSING, report);
         }
 
         bool ValidateReportBook(ReportBook book)
         {
-            bool result = _validator.Required("ReportBook", ScheduledTasksEditorStrings.VALIDATION_REPORT_BOOK_MISSING, book);
-            return result;
+            return _validator.Required("ReportBook", ScheduledTasksEditorStrings.VALIDATION_REPORT_BOOK_MISSING, book);
         }
         #endregion
     }

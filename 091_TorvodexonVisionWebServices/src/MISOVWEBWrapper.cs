@@ -306,7 +306,7 @@ namespace Torvodex.onVision.WebServices
                 if (string.IsNullOrEmpty(commandResult))
                     return;
 
-                MatchCollection matches = Regex.Matches(commandResult, @"<ReportLanguage>.*?</ReportLanguage>", (RegexOptions)(RegexOptions.IgnoreCase | RegexOptions.Singleline | RegexOptions.IgnorePatternWhitespace));
+                MatchCollection matches = Regex.Matches(commandResult, @"<ReportLanguage>.*?</ReportLanguage>", RegexOptions.IgnoreCase | RegexOptions.Singleline | RegexOptions.IgnorePatternWhitespace);
                 if (matches.Count > 0)
                 {
                     Match match = matches[0];

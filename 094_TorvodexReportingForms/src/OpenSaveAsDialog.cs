@@ -846,13 +846,13 @@ namespace Torvodex.Reporting.Forms
 					tsItem.Tag = directory;
 					tsItem.Click += ddbtnBack_DropDownItemClick;
 				}
-				else if((string)(ie.Current as string) == MY_COMPUTER)
+				else if((ie.Current as string) == MY_COMPUTER)
 				{
 					tsItem = this.ddbtnBack.DropDownItems.Add(btnMyComp.Text);
 					tsItem.Tag = MY_COMPUTER;
 					tsItem.Click += ddbtnBack_DropDownItemClick;
 				}
-				else if((string)(ie.Current as string) == MY_NETWORK)
+				else if((ie.Current as string) == MY_NETWORK)
 				{
 					tsItem = this.ddbtnBack.DropDownItems.Add(this.btnMyNet.Text);
 					tsItem.Tag = MY_NETWORK;

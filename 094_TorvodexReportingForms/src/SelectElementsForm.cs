@@ -1368,7 +1368,7 @@ namespace Torvodex.Reporting.Forms
         /// </summary>
         private DatabaseObjectModel.MemberData GetMemberData(string uniqueName)
         {
-            memberBrowser.SelectItems(new string[] { (String)uniqueName });
+            memberBrowser.SelectItems(new string[] { uniqueName });
             DatabaseObjectModel.MemberData[] members = memberBrowser.GetAllVisibleMembers();
             foreach (DatabaseObjectModel.MemberData member in members)
             {
@@ -1580,12 +1580,12 @@ namespace Torvodex.Reporting.Forms
                             members.Add(selection.UniqueName);
                             break;
                         case SelectionType.RangeOnLevel:
-                            members.Add(((RangeOnLevel)selection as RangeOnLevel).From.MemberUName);
-                            members.Add(((RangeOnLevel)selection as RangeOnLevel).To.MemberUName);
+                            members.Add(((RangeOnLevel)selection).From.MemberUName);
+                            members.Add(((RangeOnLevel)selection).To.MemberUName);
                             break;
                         case SelectionType.RangeOverLevels:
-                            members.Add(((RangeOverLevels)selection as RangeOverLevels).From.MemberUName);
-                            members.Add((((RangeOverLevels)selection as RangeOverLevels).To.MemberUName));
+                            members.Add(((RangeOverLevels)selection).From.MemberUName);
+                            members.Add((((RangeOverLevels)selection).To.MemberUName));
                             break;
                         case SelectionType.Level:
                             break;

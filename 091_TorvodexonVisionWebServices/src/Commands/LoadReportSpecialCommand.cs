@@ -163,13 +163,13 @@ namespace Torvodex.onVision.WebServices.Commands
                     // way.
                     if (index < pairs.Length && pairs[index].StartsWith("input", StringComparison.InvariantCultureIgnoreCase))
                     {
-                        buffer.Append("<input>"); buffer.Append((int)1); 
+                        buffer.Append("<input>"); buffer.Append(1); 
                         buffer.Append("</input>");
                         index++;
                     }
                     else
                     {
-                        buffer.Append("<input>"); buffer.Append((int)0);
+                        buffer.Append("<input>"); buffer.Append(0);
                         buffer.Append("</input>");
                     }
                 }
@@ -190,13 +190,13 @@ namespace Torvodex.onVision.WebServices.Commands
                     index += 2;
                     if (index < pairs.Length && pairs[index].StartsWith("input", StringComparison.InvariantCultureIgnoreCase))
                     {
-                        buffer.Append("<input>"); buffer.Append((int)1);
+                        buffer.Append("<input>"); buffer.Append(1);
                         buffer.Append("</input>");
                         index++;
                     }
                     else
                     {
-                        buffer.Append("<input>"); buffer.Append((int)0);
+                        buffer.Append("<input>"); buffer.Append(0);
                         buffer.Append("</input>");
                     }
                 }

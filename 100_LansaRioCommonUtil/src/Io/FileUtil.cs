@@ -314,7 +314,7 @@ namespace LansaRio.Common.Util.Io
       {
         // The filter is applied to files only; when recursive is true every subdirectory is still
         // searched, whatever the filter says.
-        if ( fileFilter.Invoke((FileInfo)file) )
+        if ( fileFilter.Invoke(file) )
         {
           files.Add(file);
         }

@@ -31,11 +31,11 @@ namespace Torvodex.onVision.ScheduledTasks.Converters
                 // instead of "indeterminate".
                 if (parameter != null)
                 {
-                    return (string) ScheduledTasksEditorStrings.DATETIME_NEVER;
+                    return ScheduledTasksEditorStrings.DATETIME_NEVER;
                 }
                 else
                 {
-                    return (string)ScheduledTasksEditorStrings.DATETIME_INDETERMINATE;
+                    return ScheduledTasksEditorStrings.DATETIME_INDETERMINATE;
                 }
             }
             try

@@ -1,4 +1,4 @@
-// Tests for the job areas of LansaRio.Common.Util that the first commit's own tests leave
+// Tests for the parts of LansaRio.Common.Util that the tests beside the code (*_Test.cs) leave
 // uncovered: logging, SOAP faults, the error display form, preferences, performance timing, the
 // per-namespace message resources and the XML element helpers.
 using System;

@@ -28,7 +28,7 @@ namespace Torvodex.Reporting.Forms
         private enum ViewType
         {
             IconsLarge = 0,
-            IconsList = 1,
+            Details = 1,
             IconsSmall = 2,
             List = 3,
             Tile = 4

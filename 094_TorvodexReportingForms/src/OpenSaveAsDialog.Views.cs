@@ -31,9 +31,9 @@ namespace Torvodex.Reporting.Forms
         /// </summary>
         private void UpdateColumnsInView()
         {
-            // Column headers exist only in the icon list view. In every other view the method
+            // Column headers exist only in the details view. In every other view the method
             // returns before the headers are touched, and no sort arrow is drawn.
-            if (iViewType != (int)ViewType.IconsList)
+            if (iViewType != (int)ViewType.Details)
                 return;
 
             this.lvReports.Columns[0].Text = Strings.UIOpenSave_Column_Name;
@@ -122,7 +122,7 @@ namespace Torvodex.Reporting.Forms
 
         private void CleanColumnsInView()
         {
-            if (iViewType != (int)ViewType.IconsList)
+            if (iViewType != (int)ViewType.Details)
                 return;
 
             this.lvReports.Columns[0].Text = " ";

@@ -259,10 +259,10 @@ namespace Torvodex.Reporting.Forms
 
             switch (iViewType)
             {
-                case 0: //Lista de iconos grandes
+                case (int)ViewType.IconsLarge: //Lista de iconos grandes
                     lvReports.View = View.LargeIcon;
                     break;
-                case 1://Detalles
+                case (int)ViewType.Details://Detalles
                     // Columns are cleared, their widths restored from columnsRealWidth, and then
                     // repopulated. columnsRealWidth needs at least as many entries as there are
                     // columns.
@@ -278,7 +278,7 @@ namespace Torvodex.Reporting.Forms
                     UpdateColumnsInView();
                     lvReports.HeaderStyle = ColumnHeaderStyle.Clickable;
                     break;
-                case 2: //Lista de Iconos Pequeños
+                case (int)ViewType.IconsSmall: //Lista de Iconos Pequeños
                     // The small icon view sets every column to a fixed width of 123.
                     for (int i = 0; i < lvReports.Columns.Count; i++)
                     {
@@ -286,7 +286,7 @@ namespace Torvodex.Reporting.Forms
                     }
                     lvReports.View = View.SmallIcon;
                     break;
-                case 3://Lista
+                case (int)ViewType.List://Lista
                     // The list view reuses the details view with the header hidden. Column 0 takes
                     // the full control width and every other column is collapsed to zero.
                     if (lvReports.View != View.Details)
@@ -301,7 +301,7 @@ namespace Torvodex.Reporting.Forms
                         lvReports.Columns[i].Width = 0;
                     }
                     break;
-                case 4: //Iconos Grandes
+                case (int)ViewType.Tile: //Iconos Grandes
                     // Views 0 and 4 both map to LargeIcon. Unknown values change the menu state
                     // and the stored view type but leave the ListView as it is.
                     lvReports.View = View.LargeIcon;

@@ -16,11 +16,11 @@ namespace Torvodex.Reporting.Common
 			bf.Serialize(ms, o);
 			// The stream is rewound so that deserialization reads from the first byte written.
 			ms.Seek(0, SeekOrigin.Begin);
-			object iri = bf.Deserialize(ms);
+			object copy = bf.Deserialize(ms);
 
             ms.Dispose();
 
-            return iri;
+            return copy;
 		}
 	}
 }

@@ -41,9 +41,9 @@ namespace Torvodex.Reporting.Common.ContractHelpers
             // External entities and DTDs are not resolved while reading the definition.
             reader.XmlResolver = null;
             DataContractSerializer serializer = GetSerializer();
-            TSerializeType iRI = serializer.ReadObject(reader, false) as TSerializeType;
+            TSerializeType deserialized = serializer.ReadObject(reader, false) as TSerializeType;
             reader.Close();
-            return iRI;
+            return deserialized;
         }
 
         public virtual string Serialize()

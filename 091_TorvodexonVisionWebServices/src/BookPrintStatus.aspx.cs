@@ -97,8 +97,7 @@ public class Forms_BookPrintStatus : System.Web.UI.Page
 
 	/// <summary>
 	/// When there was only one report in book print result, 
-	/// we provide a way to return a pdf instead of a zip-file, 
-	/// See Bug #56712.
+	/// we provide a way to return a pdf instead of a zip-file.
 	/// </summary>
 	private string GetFileToDownload(string originalFileName)
 	{

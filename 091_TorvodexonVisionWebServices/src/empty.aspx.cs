@@ -1289,7 +1289,7 @@ namespace Torvodex.onVision.WebServices
 
 			if ( !HandleExtendedAction( ActionResults, buttonName, null ) )
 			{
-				//TFS#3777: ActionExecutionResult (AER) may be empty (e.g. popups or links do not deliver one).
+				//ActionExecutionResult (AER) may be empty (e.g. popups or links do not deliver one).
 				//          In this case, do nothing (leave current report displayed).
 				//--> Otherwise, an unknown command error will be thrown, because an empty Request.QueryString can not be interpreted.
 				if (!string.IsNullOrEmpty(report))
@@ -1365,7 +1365,7 @@ namespace Torvodex.onVision.WebServices
 			//ExecuteFinishAction can result in NewReportName, ActionResults or both containing values indicating what to do
 			if ( !HandleExtendedAction( ActionResults, mousebutton, range ) )
 			{
-				//TFS#3777: ActionExecutionResult (AER) may be empty (e.g. popups or links do not deliver one).												
+				//ActionExecutionResult (AER) may be empty (e.g. popups or links do not deliver one).												
 				//          In this case, do nothing (leave current report displayed).
 				//--> Otherwise, an unknown command error will be thrown, because an empty Request.QueryString can not be interpreted.
 				if (!string.IsNullOrEmpty(NewReportName))

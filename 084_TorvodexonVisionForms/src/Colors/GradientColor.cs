@@ -28,7 +28,7 @@ namespace Torvodex.onVision.Forms.Colors
 		{
 			get { return _position; }
 			// The setter clamps to 0..1, so 1.3 becomes 1 and -0.2 becomes 0.
-			set { _position = NumericHlepers.EnsureBoundaries(value, 0f, 1f); }
+			set { _position = NumericHelpers.EnsureBoundaries(value, 0f, 1f); }
 		}
 
 		/// <summary>

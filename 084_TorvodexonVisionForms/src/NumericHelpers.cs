@@ -6,7 +6,7 @@ namespace Torvodex.onVision.Forms {
 	/// <summary>
 	/// Helper methods for working with numerics
 	/// </summary>
-	internal class NumericHlepers
+	internal class NumericHelpers
 	{
 		/// <summary>
 		/// Ensures, that value is not out of boundaries

@@ -416,7 +416,7 @@ namespace Torvodex.onVision.WebServices
             string labelText = formatStringHelper(text);
             // The tooltip is a plain attribute, not HTML, so the euro sign is spelled "EUR" there
             // instead of the HTML entity used in the label.
-            string toolTip = formatStringHelper2(text);
+            string toolTip = formatStringHelperForToolTip(text);
             Label attributeLabel = new Label();
             attributeLabel.Text = labelText;
             attributeLabel.ToolTip = toolTip;
@@ -492,7 +492,7 @@ namespace Torvodex.onVision.WebServices
             return result;
         }
 
-        private string formatStringHelper2(string input)
+        private string formatStringHelperForToolTip(string input)
         {
             string result = input;
             if (result.IndexOf("€") > -1)

@@ -41,7 +41,7 @@ namespace LansaRio.Common.Util.Document
 		}
 		
 		[Test]
-		public void Test_CQ3534()
+		public void Test_LessThanBetweenNumbers()
 		{
 			// A bare less-than sign between numbers must still be escaped, or the browser would
 			// read it as a tag.

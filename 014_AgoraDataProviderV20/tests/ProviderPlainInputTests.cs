@@ -8,11 +8,11 @@ using NUnit.Framework;
 namespace Agora.DataProvider.V20.Tests
 {
     /// <summary>
-    /// Issue 59: the SQL rewrite of AlriVikqlSyntax, the connection string, parameters and the
-    /// data adapter on plain input.
+    /// The SQL rewrite of AlriVikqlSyntax, the connection string, parameters and the data
+    /// adapter on plain input.
     /// </summary>
     [TestFixture, Apartment(ApartmentState.STA)]
-    public class ReviewFaultTests
+    public class ProviderPlainInputTests
     {
         private const BindingFlags ANY = BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic;
 

@@ -1,8 +1,8 @@
 Imports Agora.Engine
 
 ''' <summary>
-''' One-value filters in the engine's value forms, and the query buffer got and set back (issue
-''' 54), through csAgora in local mode behind the licence gate (LocalSession).
+''' One-value filters in the engine's value forms, and the query buffer got and set back,
+''' through csAgora in local mode behind the licence gate (LocalSession).
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class GatewayFilterBufferTests

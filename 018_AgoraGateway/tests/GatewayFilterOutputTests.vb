@@ -1,8 +1,8 @@
 Imports Agora.Engine
 
 ''' <summary>
-''' The query core's filters and outputs, and the query calls that clients make (issue 36),
-''' through csAgora in local mode behind the licence gate (LocalSession).
+''' The query core's filters and outputs, and the query calls that clients make, through
+''' csAgora in local mode behind the licence gate (LocalSession).
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA)>
 Public Class GatewayFilterOutputTests

@@ -277,11 +277,11 @@ Public Class csCultureTranslateWinForm
     ''' <summary>
     ''' Recurses through DropDownItems to any depth, and each level catches its own failures.
     ''' </summary>
-    Private Sub TranslateFormNETSubMenuStripSet(ByRef torvodex As ToolStripItemCollection)
+    Private Sub TranslateFormNETSubMenuStripSet(ByRef items As ToolStripItemCollection)
         Dim strDescr As String
         Dim ddm As Object
         Try
-            For Each ddm In torvodex
+            For Each ddm In items
                 If ddm.Tag IsNot Nothing Then
                     If ddm.Tag.ToString Like "@*" Then
                         strDescr = FindKeyDescr(ddm.Tag.ToString)
@@ -305,10 +305,10 @@ Public Class csCultureTranslateWinForm
         Catch
         End Try
     End Sub
-    Private Sub TranslateFormNETSubMenuStripGet(ByRef torvodex As ToolStripItemCollection, ByRef LangKeyList As String)
+    Private Sub TranslateFormNETSubMenuStripGet(ByRef items As ToolStripItemCollection, ByRef LangKeyList As String)
         Dim ddm As Object
         Try
-            For Each ddm In torvodex
+            For Each ddm In items
                 If ddm.Tag IsNot Nothing Then
                     If ddm.Tag.ToString Like "@*" Then
                         AddToList(LangKeyList, ddm.Tag.ToString)
@@ -642,10 +642,10 @@ Public Class csCultureTranslateWinForm
         End Try
     End Function
 
-    Private Function GetMenuItemKeys(ByRef torvodex As MenuItem) As String
+    Private Function GetMenuItemKeys(ByRef parentItem As MenuItem) As String
         Dim strRet As String = ""
         Try
-            For Each mnItem As MenuItem In torvodex.MenuItems
+            For Each mnItem As MenuItem In parentItem.MenuItems
                 Try
                     Dim strTag As String = ""
                     If mnItem.Tag IsNot Nothing Then

@@ -194,17 +194,17 @@ namespace Agora.DataProvider.V20
             }
         }
 
-        private bool torvoDexVisible = true;		//Almost meaningless in web services environment
+        private bool designTimeVisible = true;		//Almost meaningless in web services environment
 
         public override bool DesignTimeVisible
         {
             get
             {
-                return torvoDexVisible;
+                return designTimeVisible;
             }
             set
             {
-                torvoDexVisible = value;
+                designTimeVisible = value;
             }
         }
 

@@ -347,7 +347,7 @@ Public Class FentenoCategoriesControl
         ' Both the label and the value pass through TransMes, so values that look like message
         ' keys are translated too.
         listItem = lvProperties.Items.Add(_Agora.Culture.TransMes(Description))
-        listItem.SubItems.Add(_Agora.Culture.TransMes(CStr(Value)))
+        listItem.SubItems.Add(_Agora.Culture.TransMes(Value))
     End Sub
 
     ' @Propiedades

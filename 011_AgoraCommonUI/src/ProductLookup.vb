@@ -89,7 +89,7 @@ Public Class ProductLookup
             _Win = New ProductLookupForm
             ' Both interfaces must be set before ShowDialog, because the form's Load handler calls
             ' GetDetails straight away.
-            _Win.SetInterface(CType(Me, inProductListInterface), CType(Me, Agora.Common.UI.Base.ITranslateInterface))
+            _Win.SetInterface(Me, Me)
             _Win.ShowDialog()
 
             '4

@@ -169,7 +169,7 @@ Partial Public Class QueryDefinitionControl
                     ' Every category except query mode and product gets a lookup button. The
                     ' "lookup" key must exist in _icons, or the indexer throws.
                     Dim Button3 As CommonDataGridViewImageButtonCell = New CommonDataGridViewImageButtonCell(dgvFilter)
-                    Button3.Image = CType(_icons("lookup").ToBitmap, Image)
+                    Button3.Image = _icons("lookup").ToBitmap
                     dgvFilter.Item(FilterWindowColumnIndex.Lookup, row) = Button3
             End Select
 

@@ -476,7 +476,7 @@ Partial Public Class QueryDefinitionControl
         Public Function GetUniqueCode() As String
             ' Converting the number to text and back yields the same value, so this matches
             ' calling the shared overload with the fields directly.
-            Return GetUniqueCode(_codePath, CInt(_multipleNumber.ToString))
+            Return GetUniqueCode(_codePath, _multipleNumber)
         End Function
         ''' <summary>
         ''' "{#}" separates path and number, so path "A.B" with number 2 gives "A.B{#}2". Filters on

@@ -180,12 +180,12 @@ Partial Public Class QueryDefinitionControl
 			defaultSet = False
 			For Each extractName As String In outputItem.AvailableExtractTypes.Keys
 				If Not defaultSet Then
-					defaultExtractType = CType(outputItem.AvailableExtractTypes.Item(extractName), csDtoQuery.LS_QUERY_OUTPUT_EXTRACT_TYPE)
+					defaultExtractType = outputItem.AvailableExtractTypes.Item(extractName)
 					defaultSet = True
 				End If
 
-				If CType(outputItem.AvailableExtractTypes.Item(extractName), csDtoQuery.LS_QUERY_OUTPUT_EXTRACT_TYPE) = outputItem.ExtractType Then
-					defaultComboBoxCell.Value = CStr(extractName)
+				If outputItem.AvailableExtractTypes.Item(extractName) = outputItem.ExtractType Then
+					defaultComboBoxCell.Value = extractName
 					currentExtractFound = True
 					Exit For
 				End If

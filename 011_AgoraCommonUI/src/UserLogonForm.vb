@@ -129,7 +129,7 @@ Public Class UserLogonForm
 
                     If Not (proditem.IconSmall) Is Nothing Then
 
-                        Dim ImageFromStream As System.Drawing.Image = System.Drawing.Bitmap.FromStream((New System.IO.MemoryStream(CType(proditem.IconSmall, Byte()))))
+                        Dim ImageFromStream As System.Drawing.Image = System.Drawing.Bitmap.FromStream((New System.IO.MemoryStream(proditem.IconSmall)))
 
                         ImageList1.Images.Add(ImageFromStream)
                         ' Only products with an icon add an image, so the index must be read

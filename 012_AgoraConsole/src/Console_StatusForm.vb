@@ -145,7 +145,7 @@ Public Class StatusForm
       'Save the form dimenstions if the window is indeed visible to the user.
       If Me._Form.Visible Then
         ' Only a visible form is saved, so a hidden one never overwrites the stored placement.
-        oNeedle.WindowMetrics.SaveFromStatusForm(CType(_Form, System.Windows.Forms.Form), "VisionConsole", "wmStatusForm")
+        oNeedle.WindowMetrics.SaveFromStatusForm(_Form, "VisionConsole", "wmStatusForm")
       End If
 
       Me._Form.IsCloseAllowed = True

@@ -168,9 +168,9 @@ Partial Public Class QueryDefinitionControl
                 Case Else
                     ' Every category except query mode and product gets a lookup button. The
                     ' "lookup" key must exist in _icons, or the indexer throws.
-                    Dim Button3 As CommonDataGridViewImageButtonCell = New CommonDataGridViewImageButtonCell(dgvFilter)
-                    Button3.Image = _icons("lookup").ToBitmap
-                    dgvFilter.Item(FilterWindowColumnIndex.Lookup, row) = Button3
+                    Dim lookupButton As CommonDataGridViewImageButtonCell = New CommonDataGridViewImageButtonCell(dgvFilter)
+                    lookupButton.Image = _icons("lookup").ToBitmap
+                    dgvFilter.Item(FilterWindowColumnIndex.Lookup, row) = lookupButton
             End Select
 
             ' The filter item is stored in the Tag of the ICON cell, so this must run before that
@@ -182,14 +182,14 @@ Partial Public Class QueryDefinitionControl
                 ' Icon failures are ignored so that the rest of the row still gets its colours and
                 ' comment.
                 Try
-                    Dim cellCellStyle As New DataGridViewImageCell
-                    cellCellStyle.Value = filterItem.Icon.ToBitmap
+                    Dim iconCell As New DataGridViewImageCell
+                    iconCell.Value = filterItem.Icon.ToBitmap
                     ' Replacing a cell drops its Tag, so the new image cell copies it over.
                     ' Without this the row would lose its filter item, and FilterItemGet would
                     ' return Nothing for it.
-                    cellCellStyle.Tag = dgvFilter.Item(FilterWindowColumnIndex.Icon, row).Tag
-                    cellCellStyle.ToolTipText = filterItem.Comments
-                    dgvFilter.Item(FilterWindowColumnIndex.Icon, row) = cellCellStyle
+                    iconCell.Tag = dgvFilter.Item(FilterWindowColumnIndex.Icon, row).Tag
+                    iconCell.ToolTipText = filterItem.Comments
+                    dgvFilter.Item(FilterWindowColumnIndex.Icon, row) = iconCell
                 Catch
                 End Try
             End If

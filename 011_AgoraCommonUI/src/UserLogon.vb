@@ -204,15 +204,15 @@ Public Class UserLogon
 
 
                 'EnabledLanguages
-                Dim __i As Integer, __itemLan As csUserLogonDetailsLanguageItem
+                Dim languageIndex As Integer, languageItem As csUserLogonDetailsLanguageItem
                 Dim _Languages As csDtoLanguageList = _Agora.Culture.ListGet()
                 .Languages.Current = _Languages.IdDefault
                 ' The language list has no check for a missing Item; an exception here goes to the
                 ' catch below and the dialog gets only the details filled so far.
-                For __i = 0 To UBound(_Languages.Item)
-                    __itemLan = .Languages.Add()
-                    __itemLan.Description = _Languages.Item(__i).Description
-                    __itemLan.Language = _Languages.Item(__i).Id
+                For languageIndex = 0 To UBound(_Languages.Item)
+                    languageItem = .Languages.Add()
+                    languageItem.Description = _Languages.Item(languageIndex).Description
+                    languageItem.Language = _Languages.Item(languageIndex).Id
                 Next
 
                 Select Case _ValidateMode
@@ -233,16 +233,16 @@ Public Class UserLogon
                 If _Alrivik Is Nothing Then
                     _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, "No Alrivik found!" & vbLf & "Please recompile and restart service or application may report more errors")
                 Else
-                    Dim __i2 As Integer, __itemProd As csUserLogonDetailsProductItem
+                    Dim productIndex As Integer, productItem As csUserLogonDetailsProductItem
                     If Not _Alrivik.Item Is Nothing Then
-                        For __i2 = 0 To UBound(_Alrivik.Item)
-                            __itemProd = .Products.Add()
-                            __itemProd.Code = _Alrivik.Item(__i2).Code
-                            __itemProd.Description = _Alrivik.Item(__i2).Description
-                            __itemProd.Version = _Alrivik.Item(__i2).Version
-                            __itemProd.IconSmall = _Alrivik.Item(__i2).Branding.IconSmall
-                            __itemProd.IconLarge = _Alrivik.Item(__i2).Branding.IconLarge
-                            __itemProd.AccessDenied = _Alrivik.Item(__i2).Permissions.Denied
+                        For productIndex = 0 To UBound(_Alrivik.Item)
+                            productItem = .Products.Add()
+                            productItem.Code = _Alrivik.Item(productIndex).Code
+                            productItem.Description = _Alrivik.Item(productIndex).Description
+                            productItem.Version = _Alrivik.Item(productIndex).Version
+                            productItem.IconSmall = _Alrivik.Item(productIndex).Branding.IconSmall
+                            productItem.IconLarge = _Alrivik.Item(productIndex).Branding.IconLarge
+                            productItem.AccessDenied = _Alrivik.Item(productIndex).Permissions.Denied
                         Next
                     End If
                 End If

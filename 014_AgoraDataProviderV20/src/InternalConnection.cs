@@ -363,8 +363,8 @@ namespace Agora.DataProvider.V20
             
             try
             {
-                string kk = keyword.ToUpper().Trim();
-                switch (kk)
+                string upperKeyword = keyword.ToUpper().Trim();
+                switch (upperKeyword)
                 {
                     case "ENGLISH":
                     case "EN":

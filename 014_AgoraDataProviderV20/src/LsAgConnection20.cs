@@ -249,10 +249,10 @@ namespace Agora.DataProvider.V20
                         String pTable = restrictionValues[0];
                         String pColumn = restrictionValues[1];
 
-                        String product1 = pTable.Split('-')[0];
+                        String pProduct = pTable.Split('-')[0];
                         String pBranch = pTable.Split('-')[2];
                         String pSuperfield = pTable.Split('-')[1];
-                        mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, product1, "");
+                        mQry = new Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.LS_UNDEFINED, pProduct, "");
                         pSuperfield = this.getSuperfieldCode(mQry);
 
                         // The branch is applied as a filter only when the product has a mandatory
@@ -286,7 +286,7 @@ namespace Agora.DataProvider.V20
                                         // Every column is reported as a nullable nvarchar with
                                         // zero precision and scale. The real engine type is
                                         // supplied only later, through the result schema.
-                                        dt.Rows.Add(new object[] { "", product1 + "-" + pSuperfield + "-" + pBranch, pColumn, trees.Item[i].CodePath, Convert.ToString(i), "nvarchar", trees.Item[i].Length, Convert.ToString(0), Convert.ToString(0), "YES", "" });
+                                        dt.Rows.Add(new object[] { "", pProduct + "-" + pSuperfield + "-" + pBranch, pColumn, trees.Item[i].CodePath, Convert.ToString(i), "nvarchar", trees.Item[i].Length, Convert.ToString(0), Convert.ToString(0), "YES", "" });
                                     }
                                 }
                             }
@@ -295,7 +295,7 @@ namespace Agora.DataProvider.V20
                             // With no table given, every table of the product is searched. Only
                             // fields whose description equals restriction [2] are kept, so a third
                             // restriction value is needed on this path.
-                            Agora.Engine.csDtoTableList tables = mInternalConnection.AgoraGateway.Fenteno.Table.ListGet(product1);
+                            Agora.Engine.csDtoTableList tables = mInternalConnection.AgoraGateway.Fenteno.Table.ListGet(pProduct);
 
                             if (tables.Item != null) {
                                 for (int i = 0; (i < tables.Item.Length); i = (i + 1)) {
@@ -314,7 +314,7 @@ namespace Agora.DataProvider.V20
                                     else {
                                         for (int j = 0; (j < trees.Item.Length); j = (j + 1)) {
                                             if (trees.Item[j].Category == Engine.csDtoTree.LS_TREE_NODE_CATEGORY.FIELD && trees.Item[j].Description == restrictionValues[2]) {
-                                                dt.Rows.Add(new object[] { "", product1 + "-" + pSuperfield + "-" + pBranch, pColumn, trees.Item[j].Description, Convert.ToString(j), "nvarchar", trees.Item[j].Length, Convert.ToString(0), Convert.ToString(0), "YES", "" });
+                                                dt.Rows.Add(new object[] { "", pProduct + "-" + pSuperfield + "-" + pBranch, pColumn, trees.Item[j].Description, Convert.ToString(j), "nvarchar", trees.Item[j].Length, Convert.ToString(0), Convert.ToString(0), "YES", "" });
                                             }
                                         }
                                     }

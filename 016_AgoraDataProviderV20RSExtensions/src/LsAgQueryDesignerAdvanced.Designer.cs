@@ -79,9 +79,9 @@ namespace Agora.DataProvider.V20.RSExtensions
                             flag = true;
                             index = connectionString.Length;
                         }
-                        string str5 = connectionString.Substring(0, connectionString.IndexOf('='));
-                        string str6 = connectionString.Substring(connectionString.IndexOf('=') + 1, (index - connectionString.IndexOf('=')) - 1);
-                        dictionary.Add(str5.ToLower(), str6);
+                        string keyName = connectionString.Substring(0, connectionString.IndexOf('='));
+                        string keyValue = connectionString.Substring(connectionString.IndexOf('=') + 1, (index - connectionString.IndexOf('=')) - 1);
+                        dictionary.Add(keyName.ToLower(), keyValue);
                         if (flag)
                         {
                             connectionString = "";

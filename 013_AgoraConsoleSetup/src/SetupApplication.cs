@@ -527,13 +527,13 @@ namespace Agora.Console.Setup
             root.ChildAdd(generalItem);
 
             //Nodes on the General Item
-            SetupTreeItem item = new SetupTreeItem(_setup, _console, _app, _menu, "Client Setup");
-            item.nodeTag = generalItem.nodeTag + "/ClientSetup";
-            generalItem.ChildAdd(item);
+            SetupTreeItem clientSetupItem = new SetupTreeItem(_setup, _console, _app, _menu, "Client Setup");
+            clientSetupItem.nodeTag = generalItem.nodeTag + "/ClientSetup";
+            generalItem.ChildAdd(clientSetupItem);
 
-            SetupTreeItem item2 = new SetupTreeItem(_setup, _console, _app, _menu, "Logging Details");
-            item2.nodeTag = generalItem.nodeTag + "/LoggingDetails";
-            generalItem.ChildAdd(item2);
+            SetupTreeItem loggingItem = new SetupTreeItem(_setup, _console, _app, _menu, "Logging Details");
+            loggingItem.nodeTag = generalItem.nodeTag + "/LoggingDetails";
+            generalItem.ChildAdd(loggingItem);
 
         }
 

@@ -16,9 +16,9 @@ Partial Public Class QueryDefinitionControl
                 If dgvFilter.SelectedCells.Count = 0 Then Exit Sub
                 Dim cr As CommonDataGridViewCellRange = dgvFilter.GetSelection
                 If cr Is Nothing Then Exit Sub
-                ' A single value cell in column 2 or 3 is cleared rather than deleted. Any other
+                ' A single Value1 or Value2 cell is cleared rather than deleted. Any other
                 ' selection deletes the selected filter rows.
-                If cr.CellCount = 1 AndAlso (cr.FromColumnIndex = 2 Or cr.FromColumnIndex = 3) Then
+                If cr.CellCount = 1 AndAlso (cr.FromColumnIndex = FilterWindowColumnIndex.Value1 Or cr.FromColumnIndex = FilterWindowColumnIndex.Value2) Then
                     If Not dgvFilter(cr.FromColumnIndex, cr.FromRowIndex).ReadOnly Then
                         dgvFilter(cr.FromColumnIndex, cr.FromRowIndex).Value = ""
                         FilterValueChange(cr.FromRowIndex, cr.FromColumnIndex)
@@ -369,7 +369,7 @@ Private Sub SelectionTreeClearAll()
                 If hti.Type <> DataGridViewHitTestType.Cell Then Exit Sub
                 ' Only drops onto a cell in the sort column swap sort values; drops anywhere else
                 ' are ignored.
-                If hti.ColumnIndex <> 3 Then Exit Sub
+                If hti.ColumnIndex <> OutputWindowColumnIndex.Sort Then Exit Sub
                 Dim sortCell As Common.UI.Controls.CommonDataGridViewSortCell = DirectCast(dgvOutput(hti.ColumnIndex, hti.RowIndex), Common.UI.Controls.CommonDataGridViewSortCell)
                 Dim dditem As qdDragDropItem = DirectCast(e.Data.GetData(New qdDragDropItem().GetType.FullName), qdDragDropItem)
                 ' Dropping a sort value onto its own row does nothing.
@@ -414,13 +414,13 @@ Private Sub SelectionTreeClearAll()
                 If cr.CellCount = 1 AndAlso Not dgvOutput.CurrentCell.ReadOnly Then
                     Dim oi As qdOutputItem = OutputItemGet(dgvOutput.CurrentCell.RowIndex)
                     Select Case dgvOutput.CurrentCell.ColumnIndex
-                        Case 7  'Label
+                        Case OutputWindowColumnIndex.DisplayName  'Label
                             oi.DisplayName = ""
-                        Case 4
+                        Case OutputWindowColumnIndex.NumberFormat
                             oi.NumberFormat = ""
-                        Case 6
+                        Case OutputWindowColumnIndex.Scaling
                             oi.Scaling = ""
-                        Case 3
+                        Case OutputWindowColumnIndex.Sort
                             ' The sort is reset both in the grid value and in the item, so the
                             ' redisplay shows it as unsorted.
                             OutputSortValueChange(dgvOutput.CurrentCell.RowIndex, "0")
@@ -438,16 +438,16 @@ Private Sub SelectionTreeClearAll()
                     cv = cv.Replace(vbCr, "")
                     cv = cv.Replace(vbLf, "")
                     Select Case dgvOutput.CurrentCell.ColumnIndex
-                        Case 7  'Display name
+                        Case OutputWindowColumnIndex.DisplayName  'Display name
                             item.DisplayName = cv
-                        Case 3
+                        Case OutputWindowColumnIndex.Sort
                             OutputSortValueChange(dgvOutput.CurrentCell.RowIndex, cv)
-                        Case 4
+                        Case OutputWindowColumnIndex.NumberFormat
                             ' A combo box in the number format column does not accept pasted text.
                             If TypeOf dgvOutput.CurrentCell Is DataGridViewComboBoxCell Then Exit Sub
                             item.NumberFormat = cv
-                        ' Columns 5, 6 and all unlisted columns ignore a paste.
-                        Case 5, 6
+                        ' The ReverseSign and Scaling columns and all unlisted columns ignore a paste.
+                        Case OutputWindowColumnIndex.ReverseSign, OutputWindowColumnIndex.Scaling
                             Exit Sub
                         Case Else
                             Exit Sub

@@ -29,12 +29,12 @@ Partial Public Class QueryDefinitionControl
             dgvFilter.RowHeadersVisible = False
 
             With dgvFilter
-                .Columns(0).DefaultCellStyle.BackColor = _colours.CellReadOnly
-                .Columns(0).Width = 21
-                .Columns(0).Resizable = DataGridViewTriState.False
-                .Columns(0).ReadOnly = True
-                .Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
-                .Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+                .Columns(FilterWindowColumnIndex.Icon).DefaultCellStyle.BackColor = _colours.CellReadOnly
+                .Columns(FilterWindowColumnIndex.Icon).Width = 21
+                .Columns(FilterWindowColumnIndex.Icon).Resizable = DataGridViewTriState.False
+                .Columns(FilterWindowColumnIndex.Icon).ReadOnly = True
+                .Columns(FilterWindowColumnIndex.Icon).SortMode = DataGridViewColumnSortMode.NotSortable
+                .Columns(FilterWindowColumnIndex.Icon).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
 
                 .Columns(FilterWindowColumnIndex.Description).HeaderText = Translate("@DESCRIPTION")
                 .Columns(FilterWindowColumnIndex.Description).Width = 150

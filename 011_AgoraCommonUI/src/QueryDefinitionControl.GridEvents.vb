@@ -628,7 +628,7 @@ Partial Public Class QueryDefinitionControl
 #Region "Selection grid event handlers"
 
     ''' <summary>
-    ''' The lookup opens from column 4 only when that cell shows an image button.
+    ''' The lookup opens from the Lookup column only when that cell shows an image button.
     ''' </summary>
     Private Sub dgvFilter_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvFilter.CellClick
 
@@ -638,7 +638,7 @@ Partial Public Class QueryDefinitionControl
 
         ' Check if correct column.
 
-        If e.ColumnIndex <> 4 Then Exit Sub
+        If e.ColumnIndex <> FilterWindowColumnIndex.Lookup Then Exit Sub
 
         ' Check if correct cell type.
 
@@ -663,15 +663,15 @@ Partial Public Class QueryDefinitionControl
 
         If e.RowIndex = -1 Then Exit Sub
 
-        ' Double-clicking column 1 opens the same lookup; column 5 opens the value in the
-        ' visualiser, and only when the cell is not empty.
+        ' Double-clicking the Description column opens the same lookup; the Resolved column opens
+        ' the value in the visualiser, and only when the cell is not empty.
         Select Case e.ColumnIndex
 
-            Case 1
+            Case FilterWindowColumnIndex.Description
 
                 FilterLookup(e.RowIndex)
 
-            Case 5
+            Case FilterWindowColumnIndex.Resolved
 
                 If dgvFilter.CurrentCell.Value = "" Then Exit Select
 
@@ -717,7 +717,7 @@ Partial Public Class QueryDefinitionControl
 
     ''' <summary>
     ''' Query mode, product, table, superfield and table modifier changes rebuild the query; all
-    ''' other rows go through FilterValueChange. For query mode and product rows only column 2
+    ''' other rows go through FilterValueChange. For query mode and product rows only the Value1 column
     ''' reacts; edits to other columns do nothing.
     ''' </summary>
     Private Sub dgvFilter_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvFilter.CellValueChanged
@@ -762,7 +762,7 @@ Partial Public Class QueryDefinitionControl
 
                 Case FilterItemStyle.QueryMode
 
-                    If column = 2 Then
+                    If column = FilterWindowColumnIndex.Value1 Then
 
                         ' _queryModes maps the shown text to a code path; text missing from it
                         ' raises KeyNotFoundException, which the Catch below logs.
@@ -797,7 +797,7 @@ Partial Public Class QueryDefinitionControl
 
                 Case FilterItemStyle.Product
 
-                    If column = 2 Then
+                    If column = FilterWindowColumnIndex.Value1 Then
 
                         filterItem.CodePath = _products.Item(dgvFilter.Item(column, row).Value)
 

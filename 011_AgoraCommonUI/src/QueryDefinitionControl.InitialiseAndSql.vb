@@ -87,11 +87,10 @@ Partial Public Class QueryDefinitionControl
             Me.OutputClearAll()
             Me.SelectionTreeClearAll()
 
-            ' These are positional column indexes, so they depend on the column order the grid is
-            ' built with.
-            Me.dgvOutput.Columns(3).Visible = False
-            Me.dgvOutput.Columns(5).Visible = False
-            Me.dgvOutput.Columns(6).Visible = False
+            ' The Sort, ReverseSign and Scaling columns start hidden.
+            Me.dgvOutput.Columns(OutputWindowColumnIndex.Sort).Visible = False
+            Me.dgvOutput.Columns(OutputWindowColumnIndex.ReverseSign).Visible = False
+            Me.dgvOutput.Columns(OutputWindowColumnIndex.Scaling).Visible = False
 
         Catch
         Finally

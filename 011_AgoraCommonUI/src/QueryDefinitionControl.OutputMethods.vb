@@ -25,7 +25,7 @@ Partial Public Class QueryDefinitionControl
 				.ColumnCount = System.Enum.GetNames(GetType(OutputWindowColumnIndex)).Length
 
 				.RowHeadersVisible = False
-				With .Columns(0)
+				With .Columns(OutputWindowColumnIndex.Icon)
 					.Width = 21
 					.Resizable = DataGridViewTriState.NotSet
 					.ReadOnly = True
@@ -33,7 +33,7 @@ Partial Public Class QueryDefinitionControl
 					.DefaultCellStyle.BackColor = _colours.CellReadOnly
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
 				End With
-				With .Columns(1)
+				With .Columns(OutputWindowColumnIndex.Description)
 					.HeaderText = CommonUIBase.Translate("@DESCRIPTION")
 					.Width = 132
 					.ReadOnly = True
@@ -41,38 +41,38 @@ Partial Public Class QueryDefinitionControl
 					.DefaultCellStyle.BackColor = _colours.CellReadOnly
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 				End With
-				With .Columns(2)
+				With .Columns(OutputWindowColumnIndex.ExtractionType)
 					.HeaderText = CommonUIBase.Translate("@EXTRACT_TYPE")
 					.Width = 100
 					.SortMode = DataGridViewColumnSortMode.NotSortable
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 				End With
-				With .Columns(3)
+				With .Columns(OutputWindowColumnIndex.Sort)
 					.HeaderText = CommonUIBase.Translate("@SORTING")
 					.Width = 70
 					.SortMode = DataGridViewColumnSortMode.NotSortable
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
 				End With
-				With .Columns(5)
+				With .Columns(OutputWindowColumnIndex.ReverseSign)
 					.HeaderText = "-"
 					.Width = 18
 					.Resizable = DataGridViewTriState.NotSet
 					.SortMode = DataGridViewColumnSortMode.NotSortable
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
 				End With
-				With .Columns(6)
+				With .Columns(OutputWindowColumnIndex.Scaling)
 					.HeaderText = CommonUIBase.Translate("@SCALING")
 					.Width = 50
 					.SortMode = DataGridViewColumnSortMode.NotSortable
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 				End With
-				With .Columns(7)
+				With .Columns(OutputWindowColumnIndex.DisplayName)
 					.HeaderText = CommonUIBase.Translate("@DISPLAY_NAME")
 					.Width = 150
 					.SortMode = DataGridViewColumnSortMode.NotSortable
 					.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 				End With
-				With .Columns(4)
+				With .Columns(OutputWindowColumnIndex.NumberFormat)
 					.HeaderText = CommonUIBase.Translate("@FORMAT")
 					.Width = 155
 					.SortMode = DataGridViewColumnSortMode.NotSortable
@@ -101,7 +101,7 @@ Partial Public Class QueryDefinitionControl
 			queryMode = CInt(_filterQueryMode.CodePath)
 
 			formatItems = {""}
-			dgvOutput.Item(1, row).Value = CommonUIBase.Translate(outputItem.Description)
+			dgvOutput.Item(OutputWindowColumnIndex.Description, row).Value = CommonUIBase.Translate(outputItem.Description)
 			Select Case outputItem.FieldItem.DataType
 				Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.DecimalType,
 				  csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.Number,
@@ -172,7 +172,7 @@ Partial Public Class QueryDefinitionControl
 			defaultComboBoxCell.Items.AddRange(keyItems)
 
 
-			dgvOutput.Item(2, row) = defaultComboBoxCell
+			dgvOutput.Item(OutputWindowColumnIndex.ExtractionType, row) = defaultComboBoxCell
 			' The combo starts on its first key. The loop below overrides this with the item's
 			' current extract type when that type is offered.
 			defaultComboBoxCell.Value = defaultComboBoxCell.Items(0)
@@ -199,13 +199,13 @@ Partial Public Class QueryDefinitionControl
 			' String and any unlisted type keep the single empty entry, so the format is shown as
 			' plain text instead of an editable list.
 			If formatItems.Length = 1 And formatItems(0) = "" Then
-				dgvOutput.Item(4, row).Value = outputItem.NumberFormat
+				dgvOutput.Item(OutputWindowColumnIndex.NumberFormat, row).Value = outputItem.NumberFormat
 			Else
 				Dim numberCell As Controls.CommonDataGridViewComboBoxCell
 				numberCell = New Controls.CommonDataGridViewComboBoxCell
 				numberCell.Items.AddRange(formatItems)
 				numberCell.IsEditable = True
-				dgvOutput.Item(4, row) = numberCell
+				dgvOutput.Item(OutputWindowColumnIndex.NumberFormat, row) = numberCell
 				' A stored custom format is added to the list so the combo value matches one of
 				' its items.
 				If Not numberCell.Items.Contains(outputItem.NumberFormat) Then
@@ -226,7 +226,7 @@ Partial Public Class QueryDefinitionControl
 					Dim imageCell As DataGridViewImageCell
 					imageCell = New DataGridViewImageCell
 					imageCell.Value = iconImage
-					dgvOutput.Item(0, row) = imageCell
+					dgvOutput.Item(OutputWindowColumnIndex.Icon, row) = imageCell
 				Catch
 				End Try
 
@@ -236,7 +236,7 @@ Partial Public Class QueryDefinitionControl
 			Dim sortcell As Controls.CommonDataGridViewSortCell
 			sortcell = New Controls.CommonDataGridViewSortCell(dgvOutput)
 			sortcell.SortData = outputItem.GetSortData
-			dgvOutput.Item(3, row) = sortcell
+			dgvOutput.Item(OutputWindowColumnIndex.Sort, row) = sortcell
 
 			' Sign reversal and scaling are editable only for these types. All other types get
 			' greyed read-only cells.
@@ -252,19 +252,19 @@ Partial Public Class QueryDefinitionControl
 					Dim reverseSignCell As DataGridViewCheckBoxCell
 					reverseSignCell = New DataGridViewCheckBoxCell
 					reverseSignCell.Value = outputItem.ReverseSign
-					dgvOutput.Item(5, row) = reverseSignCell
-					dgvOutput.Item(6, row).Value = outputItem.Scaling
+					dgvOutput.Item(OutputWindowColumnIndex.ReverseSign, row) = reverseSignCell
+					dgvOutput.Item(OutputWindowColumnIndex.Scaling, row).Value = outputItem.Scaling
 
 				Case Else
-					dgvOutput.Item(5, row).ReadOnly = True
-					dgvOutput.Item(5, row).Style.BackColor = _colours.CellReadOnly
-					dgvOutput.Item(6, row).ReadOnly = True
-					dgvOutput.Item(6, row).Style.BackColor = _colours.CellReadOnly
+					dgvOutput.Item(OutputWindowColumnIndex.ReverseSign, row).ReadOnly = True
+					dgvOutput.Item(OutputWindowColumnIndex.ReverseSign, row).Style.BackColor = _colours.CellReadOnly
+					dgvOutput.Item(OutputWindowColumnIndex.Scaling, row).ReadOnly = True
+					dgvOutput.Item(OutputWindowColumnIndex.Scaling, row).Style.BackColor = _colours.CellReadOnly
 			End Select
 
-			dgvOutput.Item(7, row).Value = outputItem.DisplayName
+			dgvOutput.Item(OutputWindowColumnIndex.DisplayName, row).Value = outputItem.DisplayName
 
-			' Column 0 is replaced by an image cell further up when the item has an icon, and a
+			' The Icon cell is replaced by an image cell further up when the item has an icon, and a
 			' replaced cell loses its Tag. So the item must be stored after that swap, or
 			' OutputItemGet would return Nothing for rows with icons.
 			OutputItemSet(outputItem, row)
@@ -300,7 +300,7 @@ Partial Public Class QueryDefinitionControl
 
 	Private Sub OutputItemSet(ByVal outputItem As qdOutputItem, ByVal row As Integer)
 		Try
-			dgvOutput.Item(0, row).Tag = outputItem
+			dgvOutput.Item(OutputWindowColumnIndex.Icon, row).Tag = outputItem
 		Catch ex As Exception
 			_agora.Debug.Warning(ex.Message)
 		End Try
@@ -308,7 +308,7 @@ Partial Public Class QueryDefinitionControl
 
 	Private Function OutputItemGet(ByVal row As Integer) As qdOutputItem
 		Try
-			OutputItemGet = CType(dgvOutput.Item(0, row).Tag, qdOutputItem)
+			OutputItemGet = CType(dgvOutput.Item(OutputWindowColumnIndex.Icon, row).Tag, qdOutputItem)
 		Catch ex As Exception
 			_agora.Debug.Warning(ex.Message)
 			OutputItemGet = Nothing
@@ -488,7 +488,7 @@ Partial Public Class QueryDefinitionControl
 			' in Finally.
 			_ignoreEvents = True
 			Select Case column
-				Case 2, 3
+				Case FilterWindowColumnIndex.Value1, FilterWindowColumnIndex.Value2
 					If dgvFilter.Item(column, row).ReadOnly = False Then
 						queryItem = FilterItemGet(row)
 						Select Case queryItem.Category
@@ -499,8 +499,8 @@ Partial Public Class QueryDefinitionControl
 						End Select
 
 						subIndex = 0
-						' Column 2 edits Value(0), and column 3 edits Value(1).
-						If column = 3 Then
+						' The Value1 column edits Value(0), and the Value2 column edits Value(1).
+						If column = FilterWindowColumnIndex.Value2 Then
 							subIndex = 1
 						End If
 
@@ -521,26 +521,26 @@ Partial Public Class QueryDefinitionControl
 						End If
 
 						' When editing the first value while the second is empty, or when the
-						' second is "<ALL>", column 3 is rewritten from the item after the set,
+						' second is "<ALL>", the Value2 column is rewritten from the item after the set,
 						' together with its colour.
 						ignoreResolve = ((subIndex = 0) And (queryItem.Value(1) = "")) Or queryItem.Value(1) = "<ALL>"
 
 						Me.FilterItemReferenceSet(queryItem, subIndex, objText)
 						If ignoreResolve Then
 							If queryItem.IsReference(1) Then
-								dgvFilter.Item(3, row).Value = queryItem.Reference(1).Name
+								dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Value = queryItem.Reference(1).Name
 							Else
-								dgvFilter.Item(3, row).Value = queryItem.Value(1)
+								dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Value = queryItem.Value(1)
 							End If
 
 							If queryItem.IsReferenceWithoutValueIndicator(1) Then
-								dgvFilter.Item(3, row).Style.BackColor = _colours.CellReference
+								dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Style.BackColor = _colours.CellReference
 							Else
-								dgvFilter.Item(3, row).Style.BackColor = _colours.CellNormal
+								dgvFilter.Item(FilterWindowColumnIndex.Value2, row).Style.BackColor = _colours.CellNormal
 							End If
 						End If
-						' Column 5 always shows the resolved value after an edit.
-						dgvFilter.Item(5, row).Value = queryItem.GetResolvedValue
+						' The Resolved column always shows the resolved value after an edit.
+						dgvFilter.Item(FilterWindowColumnIndex.Resolved, row).Value = queryItem.GetResolvedValue
 
 						If queryItem.IsReferenceWithoutValueIndicator(subIndex) Then
 							dgvFilter.Item(column, row).Style.BackColor = _colours.CellReference

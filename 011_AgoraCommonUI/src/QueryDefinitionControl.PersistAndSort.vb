@@ -57,9 +57,9 @@ Partial Public Class QueryDefinitionControl
 
                 Case FilterItemStyle.Superfield
 
-                    ' For superfield and table rows only column 2 is checked. Edits in any other
+                    ' For superfield and table rows only the Value1 column is checked. Edits in any other
                     ' column pass.
-                    If col <> 2 Then Exit Sub
+                    If col <> FilterWindowColumnIndex.Value1 Then Exit Sub
                     v = GetResolvedValue(e.FormattedValue)
                     If IsValidSuperfieldValue(dr.CodePath, v) Then Exit Sub
 
@@ -69,7 +69,7 @@ Partial Public Class QueryDefinitionControl
 
                 Case FilterItemStyle.Table
 
-                    If col <> 2 Then Exit Sub
+                    If col <> FilterWindowColumnIndex.Value1 Then Exit Sub
                     v = GetResolvedValue(e.FormattedValue)
                     If IsValidTableValue(dr.CodePath, v) Then Exit Sub
 
@@ -186,7 +186,7 @@ Partial Public Class QueryDefinitionControl
 
     ''' <summary>
     ''' Copies the sort index and mode of the query's output item at rowIndex into the stored output
-    ''' item and into the sort cell in column 3. This assumes grid rows and OutputList items are in
+    ''' item and into the cell in the Sort column. This assumes grid rows and OutputList items are in
     ''' the same order.
     ''' </summary>
     Private Sub SortValueChange(ByVal rowIndex As Integer, ByRef query As csDtoQueryItem)
@@ -197,7 +197,7 @@ Partial Public Class QueryDefinitionControl
         item.Sort.Mode = query.OutputList.Item(rowIndex).SortMode
         OutputItemSet(item, rowIndex)
 
-        Dim d As CommonDataGridViewSortCell = dgvOutput(3, rowIndex)
+        Dim d As CommonDataGridViewSortCell = dgvOutput(OutputWindowColumnIndex.Sort, rowIndex)
         d.SortData.Index = query.OutputList.Item(rowIndex).SortIndex
         d.SortData.Mode = query.OutputList.Item(rowIndex).SortMode
         d = Nothing
@@ -281,8 +281,8 @@ Partial Public Class QueryDefinitionControl
     End Sub
 
     ''' <summary>
-    ''' Columns 0 and 1 are never listed, so they cannot be hidden here. Column 5 is listed under
-    ''' the sign-reverse label rather than its header.
+    ''' The Icon and Description columns are never listed, so they cannot be hidden here. The
+    ''' ReverseSign column is listed under the sign-reverse label rather than its header.
     ''' </summary>
     Private Sub LookupColumnVisibility()
 
@@ -306,9 +306,9 @@ Partial Public Class QueryDefinitionControl
         For i As Int32 = 0 To dgvOutput.ColumnCount - 1
 
             Select Case i
-                Case 0, 1
+                Case OutputWindowColumnIndex.Icon, OutputWindowColumnIndex.Description
                     colText = ""
-                Case 5
+                Case OutputWindowColumnIndex.ReverseSign
                     colText = Translate("@SIGN_REVERSE")
                 Case Else
                     colText = dgvOutput.Columns(i).HeaderText

@@ -21,9 +21,9 @@ Partial Class FentenoUpdatesControl
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FentenoUpdatesControl))
-        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImgProducts = New System.Windows.Forms.ImageList(Me.components)
         Me.FolderBrowserDialog1 = New System.Windows.Forms.FolderBrowserDialog
-        Me.ImageList2 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImgUpdates = New System.Windows.Forms.ImageList(Me.components)
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer
         Me.grInstalledAlrivik = New System.Windows.Forms.GroupBox
         Me.lvProducts = New System.Windows.Forms.ListView
@@ -44,17 +44,17 @@ Partial Class FentenoUpdatesControl
         CType(Me.pcBusy, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'ImageList1
+        'ImgProducts
         '
-        Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ImgProducts.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ImgProducts.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImgProducts.TransparentColor = System.Drawing.Color.Transparent
         '
-        'ImageList2
+        'ImgUpdates
         '
-        Me.ImageList2.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-        Me.ImageList2.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList2.TransparentColor = System.Drawing.Color.Transparent
+        Me.ImgUpdates.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ImgUpdates.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImgUpdates.TransparentColor = System.Drawing.Color.Transparent
         '
         'SplitContainer1
         '
@@ -230,9 +230,9 @@ Partial Class FentenoUpdatesControl
 
     End Sub
 #Region "Winforms Controls"
-    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents ImgProducts As System.Windows.Forms.ImageList
     Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
-    Friend WithEvents ImageList2 As System.Windows.Forms.ImageList
+    Friend WithEvents ImgUpdates As System.Windows.Forms.ImageList
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents grInstalledAlrivik As System.Windows.Forms.GroupBox
     Friend WithEvents lvProducts As System.Windows.Forms.ListView

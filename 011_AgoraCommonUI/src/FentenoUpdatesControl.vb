@@ -35,10 +35,10 @@ Public Class FentenoUpdatesControl
 
             '  --------
             '  Display directory of installed components
-            Me.ImageList1.Images.Clear()                                    ' Erase all image items
+            Me.ImgProducts.Images.Clear()                                    ' Erase all image items
             Me.lvProducts.Clear()
             Me.lvProducts.Items.Clear()
-            Me.lvProducts.SmallImageList = Me.ImageList1                    ' Create small images workspace
+            Me.lvProducts.SmallImageList = Me.ImgProducts                    ' Create small images workspace
             Me.lvProducts.View = View.Details
             Me.lvProducts.CheckBoxes = False
             Me.lvProducts.Columns.Add(_Agora.Culture.TransMes("@DESCRIPTION"), 300, HorizontalAlignment.Left)
@@ -71,8 +71,8 @@ Public Class FentenoUpdatesControl
                     '  Get image that is to be displayed
                     If Not .Branding.IconSmall Is Nothing Then
                         Image = Global.System.Drawing.Image.FromStream(New MemoryStream(.Branding.IconSmall))
-                        Me.ImageList1.Images.Add(Image)
-                        Item.ImageIndex = Me.ImageList1.Images.Count - 1
+                        Me.ImgProducts.Images.Add(Image)
+                        Item.ImageIndex = Me.ImgProducts.Images.Count - 1
                     End If
                 End With
             Next
@@ -109,10 +109,10 @@ Public Class FentenoUpdatesControl
 
             ' -------------
             '  Compare the listobox list with the updates
-            Me.ImageList2.Images.Clear()                                    ' Erase all image items
+            Me.ImgUpdates.Images.Clear()                                    ' Erase all image items
             Me.lvUpdates.Clear()
             Me.lvUpdates.Items.Clear()
-            Me.lvUpdates.SmallImageList = Me.ImageList2                    ' Create small images workspace
+            Me.lvUpdates.SmallImageList = Me.ImgUpdates                    ' Create small images workspace
             Me.lvUpdates.View = View.Details
             Me.lvUpdates.CheckBoxes = True
             Me.lvUpdates.Columns.Add(_Agora.Culture.TransMes("@DESCRIPTION"), 200, HorizontalAlignment.Left)
@@ -235,8 +235,8 @@ Public Class FentenoUpdatesControl
                 If Not .Branding.IconSmall Is Nothing Then
                     Dim Image As Image
                     Image = Global.System.Drawing.Image.FromStream(New MemoryStream(.Branding.IconSmall))
-                    Me.ImageList2.Images.Add(Image)
-                    MyItem.ImageIndex = Me.ImageList2.Images.Count - 1
+                    Me.ImgUpdates.Images.Add(Image)
+                    MyItem.ImageIndex = Me.ImgUpdates.Images.Count - 1
                 End If
 
             End With

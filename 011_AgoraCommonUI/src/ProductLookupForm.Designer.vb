@@ -22,7 +22,7 @@ Partial Class ProductLookupForm
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ProductLookupForm))
         Me.lvProducts = New System.Windows.Forms.ListView
-        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImgProducts = New System.Windows.Forms.ImageList(Me.components)
         Me.cmCancel = New System.Windows.Forms.Button
         Me.cmOK = New System.Windows.Forms.Button
         Me.cmHelp = New System.Windows.Forms.Button
@@ -41,11 +41,11 @@ Partial Class ProductLookupForm
         Me.lvProducts.UseCompatibleStateImageBehavior = False
         Me.lvProducts.View = System.Windows.Forms.View.Details
         '
-        'ImageList1
+        'ImgProducts
         '
-        Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ImgProducts.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ImgProducts.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImgProducts.TransparentColor = System.Drawing.Color.Transparent
         '
         'cmCancel
         '
@@ -96,7 +96,7 @@ Partial Class ProductLookupForm
 
     End Sub
     Friend WithEvents lvProducts As System.Windows.Forms.ListView
-    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents ImgProducts As System.Windows.Forms.ImageList
     Friend WithEvents cmCancel As System.Windows.Forms.Button
     Friend WithEvents cmOK As System.Windows.Forms.Button
     Friend WithEvents cmHelp As System.Windows.Forms.Button

@@ -40,11 +40,11 @@ Public Class ProductLookupForm
         Try
 
             '1
-            ImageList1.Images.Clear()
+            ImgProducts.Images.Clear()
             lvProducts.Clear()
 
             '2
-            lvProducts.SmallImageList = ImageList1
+            lvProducts.SmallImageList = ImgProducts
             lvProducts.View = View.Details
             lvProducts.Columns.Add("@DESCRIPTION", 300, HorizontalAlignment.Left)
             lvProducts.Columns.Add("@VERSION", 200, HorizontalAlignment.Left)
@@ -72,10 +72,10 @@ Public Class ProductLookupForm
                     img = Image.FromStream(New System.IO.MemoryStream(PItem.IconSmall))
                     ' Images are added only for products that have one, so indexes skip icon-less
                     ' rows. If only products 1 and 3 have icons, they get indexes 0 and 1.
-                    ImageList1.Images.Add(img)
+                    ImgProducts.Images.Add(img)
 
                     'Assign the image
-                    lv.ImageIndex = ImageList1.Images.Count - 1
+                    lv.ImageIndex = ImgProducts.Images.Count - 1
 
                 End If
 

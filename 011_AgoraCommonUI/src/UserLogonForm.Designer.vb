@@ -15,8 +15,8 @@ Partial Class UserLogonForm
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents LbMode As System.Windows.Forms.Label
-    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
-    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colDescription As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colValue As System.Windows.Forms.ColumnHeader
     Friend WithEvents tcUserLogon As System.Windows.Forms.TabControl
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
     Friend WithEvents LbLanguage As System.Windows.Forms.Label
@@ -34,7 +34,7 @@ Partial Class UserLogonForm
     Friend WithEvents LbPasswordNew As System.Windows.Forms.Label
     Friend WithEvents LbPasswordConfirm As System.Windows.Forms.Label
     Friend WithEvents cmPasswordSave As System.Windows.Forms.Button
-    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents ImgProducts As System.Windows.Forms.ImageList
     Friend WithEvents lvProducts As System.Windows.Forms.ListView
     Friend WithEvents LbCopyright As System.Windows.Forms.Label
     Friend WithEvents txUserCode As System.Windows.Forms.TextBox
@@ -65,10 +65,10 @@ Partial Class UserLogonForm
         Me.txPasswordConfirm = New System.Windows.Forms.TextBox
         Me.txPasswordNew = New System.Windows.Forms.TextBox
         Me.txPasswordOld = New System.Windows.Forms.TextBox
-        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ImgProducts = New System.Windows.Forms.ImageList(Me.components)
         Me.lvProducts = New System.Windows.Forms.ListView
-        Me.ColumnHeader1 = New System.Windows.Forms.ColumnHeader
-        Me.ColumnHeader2 = New System.Windows.Forms.ColumnHeader
+        Me.colDescription = New System.Windows.Forms.ColumnHeader
+        Me.colValue = New System.Windows.Forms.ColumnHeader
         Me.LbCopyright = New System.Windows.Forms.Label
         Me.tcUserLogon.SuspendLayout()
         Me.TabPage1.SuspendLayout()
@@ -284,11 +284,11 @@ Partial Class UserLogonForm
         Me.txPasswordOld.Size = New System.Drawing.Size(192, 22)
         Me.txPasswordOld.TabIndex = 12
         '
-        'ImageList1
+        'ImgProducts
         '
-        Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ImgProducts.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ImgProducts.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImgProducts.TransparentColor = System.Drawing.Color.Transparent
         '
         'lvProducts
         '
@@ -297,7 +297,7 @@ Partial Class UserLogonForm
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lvProducts.BackColor = System.Drawing.SystemColors.Control
         Me.lvProducts.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.lvProducts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2})
+        Me.lvProducts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colDescription, Me.colValue})
         Me.lvProducts.Font = New System.Drawing.Font("Arial", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.lvProducts.FullRowSelect = True
         Me.lvProducts.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
@@ -309,17 +309,17 @@ Partial Class UserLogonForm
         Me.lvProducts.UseCompatibleStateImageBehavior = False
         Me.lvProducts.View = System.Windows.Forms.View.Details
         '
-        'ColumnHeader1
+        'colDescription
         '
-        Me.ColumnHeader1.Tag = "@DESCRIPTION"
-        Me.ColumnHeader1.Text = "Description"
-        Me.ColumnHeader1.Width = 200
+        Me.colDescription.Tag = "@DESCRIPTION"
+        Me.colDescription.Text = "Description"
+        Me.colDescription.Width = 200
         '
-        'ColumnHeader2
+        'colValue
         '
-        Me.ColumnHeader2.Tag = "@VALUE"
-        Me.ColumnHeader2.Text = "Value"
-        Me.ColumnHeader2.Width = 200
+        Me.colValue.Tag = "@VALUE"
+        Me.colValue.Text = "Value"
+        Me.colValue.Width = 200
         '
         'LbCopyright
         '

@@ -91,11 +91,11 @@ Public Class UserLogonForm
             txUserCode.Text = Details.DefaultUserCode
 
             '1. Set the Icons for each product
-            ImageList1.Images.Clear()
+            ImgProducts.Images.Clear()
 
             '2. Set the Version and license details
             lvProducts.Items.Clear()
-            lvProducts.SmallImageList = ImageList1
+            lvProducts.SmallImageList = ImgProducts
             lvProducts.View = View.Details
 
             Dim item As ListViewItem = lvProducts.Items.Add("End-User")
@@ -131,10 +131,10 @@ Public Class UserLogonForm
 
                         Dim ImageFromStream As System.Drawing.Image = System.Drawing.Bitmap.FromStream((New System.IO.MemoryStream(proditem.IconSmall)))
 
-                        ImageList1.Images.Add(ImageFromStream)
+                        ImgProducts.Images.Add(ImageFromStream)
                         ' Only products with an icon add an image, so the index must be read
                         ' straight after the add. Products without an icon keep no image.
-                        item.ImageIndex = ImageList1.Images.Count - 1
+                        item.ImageIndex = ImgProducts.Images.Count - 1
 
                     End If
 

@@ -140,8 +140,7 @@ Public Structure ConsoleApplicationDetail
         result.Append("TypeName:") : result.Append(vbTab) : result.Append(TypeName) : result.Append(vbNewLine)
         result.Append("ConsoleTreeDisplayName:") : result.Append(vbTab) : result.Append(ConsoleTreeDisplayName) : result.Append(vbNewLine)
         result.Append("ConsoleTreeIconFile:") : result.Append(vbTab) : result.Append(ConsoleTreeIconFile) : result.Append(vbNewLine)
-        Dim s As String = result.ToString
-        Return s
+        Return result.ToString
     End Function
 
     ''' <summary>

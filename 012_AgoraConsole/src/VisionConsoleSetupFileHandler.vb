@@ -115,12 +115,10 @@ Public Class VisionConsoleSetupFileHandler
             ' example, an assembly named Sales must contain Sales.VisionConsoleSetupFileDetail.
             toLoad = Assembly.LoadFrom(Path.GetFullPath(filePath)).GetName().Name & ".VisionConsoleSetupFileDetail"
 
-            Dim CAH As IVisionConsoleSetupFileDetail
             ' The type needs a parameterless constructor and must implement
             ' IVisionConsoleSetupFileDetail. A missing type or a failed cast falls through to
             ' Nothing.
-            CAH = CType(Activator.CreateInstanceFrom(filePath, toLoad).Unwrap(), IVisionConsoleSetupFileDetail)
-            Return CAH
+            Return CType(Activator.CreateInstanceFrom(filePath, toLoad).Unwrap(), IVisionConsoleSetupFileDetail)
         Catch
             'Just ignore any load failure
         End Try

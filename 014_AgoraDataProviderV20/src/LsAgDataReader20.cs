@@ -296,15 +296,13 @@ namespace Agora.DataProvider.V20
             }
             // Example: with 10 rows and no paging, positions 0..9 return true and 10 returns
             // false.
-            bool result = ((mCurrentRecord < mMaxRecords) && (mMaxRecords != 0));
-            return result;
+            return ((mCurrentRecord < mMaxRecords) && (mMaxRecords != 0));
         }
 
         private csDtoRecordSet GetNextPage()
         {
             // The requested page number is one past the page count kept in mCurrentPage.
-            csDtoRecordSet result = mCmd.NextPage(mHandle, mCurrentPage + 1);
-            return result;
+            return mCmd.NextPage(mHandle, mCurrentPage + 1);
         }
 
         public override bool Read()

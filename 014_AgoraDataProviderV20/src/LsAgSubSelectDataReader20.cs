@@ -234,14 +234,12 @@ namespace Agora.DataProvider.V20
                 this.Recordset = this.GetNextPage();
                 mCurrentRecord++;
             }
-            bool eRecordSetsC = (mCurrentRecord < mMaxRecords) && (mMaxRecords != 0);
-            return eRecordSetsC;
+            return (mCurrentRecord < mMaxRecords) && (mMaxRecords != 0);
         }
 
         private Agora.Engine.csDtoRecordSet GetNextPage()
         {                       
-            Agora.Engine.csDtoRecordSet eRecordSet = mCmd.NextPage(mHandle, mCurrentPage + 1);
-            return eRecordSet;
+            return mCmd.NextPage(mHandle, mCurrentPage + 1);
         }
 
         public override bool Read()

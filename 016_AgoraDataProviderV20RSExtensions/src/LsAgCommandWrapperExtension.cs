@@ -20,8 +20,7 @@ namespace Agora.DataProvider.V20.RSExtensions
 			// Each parameter is wrapped so a multi-value report parameter can be handed to the
 			// underlying provider through the wrapper.
 			object dataParameter = (System.Data.IDataParameter) UnderlyingCommand.CreateParameter();
-			ParameterMultiValueWrapper parameterMultiValueWrapper = new ParameterMultiValueWrapper((System.Data.IDataParameter) dataParameter);
-			return parameterMultiValueWrapper;
+			return new ParameterMultiValueWrapper((System.Data.IDataParameter) dataParameter);
 		}
 
 		public override IDataReader ExecuteReader(CommandBehavior behavior)

@@ -57,8 +57,7 @@ Public Class csStoreServer
                 ' stub instance before sending.
                 Dim Input As New Agora.WS.Stubs.Alrivik.csDtoStoreServerItem
                 _Agora.Library.CloneObject(ServerItem, Input, Nothing)
-                Dim Result As Boolean = _Agora.WebService.ServerRegisterRecordSet(_Agora.System.SessionID, Input)
-                Return Result
+                Return _Agora.WebService.ServerRegisterRecordSet(_Agora.System.SessionID, Input)
             Else
                 Return _Agora.LocalClient.DTO.Store.Server.RecordSet(ServerItem)
             End If

@@ -238,7 +238,7 @@ Public Class FentenoCategoriesControl
 
                             txSQLstatement.Enabled = True
                             txCombinationSQL.Enabled = True
-                            AlriVikeedDisplay(FentenoCode, CategoryItem)
+                            SeedSqlDisplay(FentenoCode, CategoryItem)
                         ' Other category types leave the properties cleared and the editors
                         ' disabled.
                         Case Else
@@ -264,7 +264,7 @@ Public Class FentenoCategoriesControl
                     Dim CategoryItem As csDtoCategoryTableItem = TreeNode.Parent.Tag
 
                     Dim FentenoCode As String = FentenoCodeGet(TreeNode)
-                    AlriVikeedDisplay(FentenoCode, CategoryItem)
+                    SeedSqlDisplay(FentenoCode, CategoryItem)
 
             End Select
 
@@ -277,7 +277,7 @@ Public Class FentenoCategoriesControl
     ''' Loads the seed and combination SQL of the given product from the table's Alrivik list. If
     ''' the product has no entry, both editors and their tags are cleared.
     ''' </summary>
-    Private Sub AlriVikeedDisplay(ByVal FentenoCode As String, ByRef TableItem As csDtoCategoryTableItem)
+    Private Sub SeedSqlDisplay(ByVal FentenoCode As String, ByRef TableItem As csDtoCategoryTableItem)
         If FentenoCode = "" Then Exit Sub
 
         If TableItem.Alrivik.Item Is Nothing Then Exit Sub
@@ -426,7 +426,7 @@ Public Class FentenoCategoriesControl
             lvPreview.View = View.Details
 
             ' The table that the seed SQL belongs to is kept in txSQLstatement.Tag by
-            ' AlriVikeedDisplay.
+            ' SeedSqlDisplay.
             QItem = txSQLstatement.Tag
 
             If rs.Debug IsNot Nothing Then

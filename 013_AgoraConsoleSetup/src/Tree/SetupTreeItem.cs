@@ -34,10 +34,9 @@ namespace Agora.Console.Setup.Tree
          _setup = oSetup;
          _consoleDetail = oConsole;
          _consoleApp = oApp;
-         // The double cast compiles whatever the static types are, but throws InvalidCastException
-         // here if oApp is not a SetupApplication, so this item can only be built with the setup
-         // application.
-         _setupApp = (SetupApplication)(object)oApp;
+         // The cast throws InvalidCastException here if oApp is not a SetupApplication, so this
+         // item can only be built with the setup application.
+         _setupApp = (SetupApplication)oApp;
          _menu = oMenu;
          _tool = new ToolStrip();
          _nodeTag = tag;

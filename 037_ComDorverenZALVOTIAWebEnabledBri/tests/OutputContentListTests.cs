@@ -6,9 +6,9 @@ using NUnit.Framework;
 
 namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Tests
 {
-    /// <summary>Cases for the faults of issue 59.</summary>
+    /// <summary>Reading the list of enabled output contents of an ICE workbook's primary sheet.</summary>
     [TestFixture]
-    public class ReviewFaultTests
+    public class OutputContentListTests
     {
         [Test]
         public void AnEnabledListOfThreeItemsKeepsEachItem()

@@ -5,7 +5,7 @@ using NUnit.Framework;
 
 namespace DataProviderConfigTool.Tests
 {
-    /// <summary>Cases for the faults of issue 59, on the report server that SetUp registers.</summary>
+    /// <summary>A report-server instance without a Setup key, beside the one that SetUp registers.</summary>
     public partial class UpdateConfigTests
     {
         [Test]

@@ -75,15 +75,11 @@ Public Class DorverenQAAddin
     End Function
 
     Public Function getControlEnabled(ByVal control As Microsoft.Office.Core.IRibbonControl) As Boolean
-        Dim returnsite As Boolean
-        returnsite = Application.Run("'LsAgXLB.xla'!AgXLB_GetControlEnabled", control.Id)
-        Return returnsite
+        Return Application.Run("'LsAgXLB.xla'!AgXLB_GetControlEnabled", control.Id)
     End Function
 
     Public Function getControlVisible(ByVal control As Microsoft.Office.Core.IRibbonControl) As Boolean
-        Dim returnsite As Boolean
-        returnsite = Application.Run("'LsAgXLB.xla'!AgXLB_GetControlVisible", control.Id)
-        Return returnsite
+        Return Application.Run("'LsAgXLB.xla'!AgXLB_GetControlVisible", control.Id)
     End Function
 
     Private Shared Function GetResourceText(ByVal resourceName As String) As String

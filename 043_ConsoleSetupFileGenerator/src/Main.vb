@@ -236,25 +236,25 @@ Module Main
         If _IsCommandLine And (ErrorFlag Or ErrorLines.Length <> 0) Then
             ' The usage text is printed before the collected errors. Nothing is printed in GUI
             ' mode, even if errors were recorded.
-            Dim USB As New System.Text.StringBuilder
+            Dim UsageText As New System.Text.StringBuilder
             Dim ProcessName As String
 
             ' Only the file name of the executable is shown, not its full path.
             ProcessName = Path.GetFileName(cmdLine(0))
-            USB.AppendLine("Usage:")
-            USB.AppendLine(ProcessName & " /vcsf|/vcal FilePath ConsoleApplicationDllFilePath1 [ConsoleApplicationDllFilePath2] ...")
-            USB.AppendLine()
-            USB.AppendLine("Where :")
-            USB.AppendLine("/vcsf - Generate a Vision Console Setup File used in opening the console")
-            USB.AppendLine("/vcal - Generate a Vision Console Applications Location file used by the console to locate all installed applications")
-            USB.AppendLine("FilePath - The path of the file to use/create")
-            USB.AppendLine("ConsoleApplicationDllFilePath - The path to a Vision Console Application DLL")
+            UsageText.AppendLine("Usage:")
+            UsageText.AppendLine(ProcessName & " /vcsf|/vcal FilePath ConsoleApplicationDllFilePath1 [ConsoleApplicationDllFilePath2] ...")
+            UsageText.AppendLine()
+            UsageText.AppendLine("Where :")
+            UsageText.AppendLine("/vcsf - Generate a Vision Console Setup File used in opening the console")
+            UsageText.AppendLine("/vcal - Generate a Vision Console Applications Location file used by the console to locate all installed applications")
+            UsageText.AppendLine("FilePath - The path of the file to use/create")
+            UsageText.AppendLine("ConsoleApplicationDllFilePath - The path to a Vision Console Application DLL")
             If ErrorLines.Length <> 0 Then
-                USB.AppendLine()
-                USB.Append(ErrorLines.ToString())
+                UsageText.AppendLine()
+                UsageText.Append(ErrorLines.ToString())
             End If
 
-            System.Console.Write(USB.ToString)
+            System.Console.Write(UsageText.ToString)
             Return False
         End If
 

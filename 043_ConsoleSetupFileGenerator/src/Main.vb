@@ -124,7 +124,7 @@ Module Main
             End Select
         Else
             'Run GUI app
-            Dim fMain As New Form1
+            Dim fMain As New MainForm
             ' ShowDialog blocks until the window closes. End then terminates the process.
             fMain.ShowDialog()
 

@@ -1,8 +1,8 @@
 ''' <summary>
-''' The generator's window when it starts with no arguments. The first commit holds no Form1; this is its
+''' The generator's window when it starts with no arguments. The first commit holds no such form; this is its
 ''' plainest form: the window titled with the program's display name and the usage of the command line.
 ''' </summary>
-Public Class Form1
+Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Public Sub New()

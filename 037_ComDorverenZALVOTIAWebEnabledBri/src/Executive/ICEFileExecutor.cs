@@ -11,7 +11,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
 {
     public class ICEFileExecutor
     {
-        private static readonly string SPAW = "ICEFileExecutorLogger";
+        private static readonly string LOGGER_NAME = "ICEFileExecutorLogger";
 
         private static readonly string LOG = string.Empty;
 

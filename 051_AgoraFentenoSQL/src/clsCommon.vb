@@ -1551,12 +1551,12 @@ Public Class clsCommon
             End If
 
             Dim ctr As Integer
-            Dim var2 As Integer = -1
+            Dim LastParamIndex As Integer = -1
             Dim Param()() As String
             Dim strStart, strEnd As Integer
             Dim Updated As Boolean
-            Dim ch2 As String = ""
-            Dim var5 As Boolean = False
+            Dim ParamName As String = ""
+            Dim IsQuoteProtected As Boolean = False
             Dim x As Integer
             Dim arr() As String
 
@@ -1605,33 +1605,33 @@ Public Class clsCommon
                     If InStr("~!@#$%^&*()+=-{}[]';:<>,.?/\|*" & Space(1) & """" & vbLf & vbTab & vbCr, CharStr) Then
 
                         ' Quote protection routine
-                        If InStr(1, Sqlcmd, "'^" & ch2 & "'") Then var5 = True
+                        If InStr(1, Sqlcmd, "'^" & ParamName & "'") Then IsQuoteProtected = True
                         ' When the text already holds '^name', a quoted occurrence that has been
-                        ' marked, this name is taken as literal text and not collected. var5 is
+                        ' marked, this name is taken as literal text and not collected. IsQuoteProtected is
                         ' cleared again after every name.
-                        If var5 = False Then 'var5 = TRUE only when you have quote protection along with the parameter
+                        If IsQuoteProtected = False Then 'IsQuoteProtected = TRUE only when you have quote protection along with the parameter
                             ' An "@" followed straight by a delimiter gives an empty name and adds
                             ' nothing. A name met twice is stored twice.
-                            If ch2 <> "" Then
-                                var2 = var2 + 1
+                            If ParamName <> "" Then
+                                LastParamIndex = LastParamIndex + 1
 
-                                ReDim Preserve Param(var2)
-                                Param(var2) = New String() {"@" & ch2, ""}
+                                ReDim Preserve Param(LastParamIndex)
+                                Param(LastParamIndex) = New String() {"@" & ParamName, ""}
                             End If
                         End If
-                        var5 = False
-                        ch2 = ""
+                        IsQuoteProtected = False
+                        ParamName = ""
                         Exit For
                     End If
 
-                    ch2 = ch2 + CharStr
+                    ParamName = ParamName + CharStr
                     ' ctr counts name characters over all parameters. Once it passes 1000, the
                     ' outer loop stops scanning for further "@" signs.
                     ctr = ctr + 1
                 Next
             Loop While ctr <= 1000
 
-            If var2 = -1 Then
+            If LastParamIndex = -1 Then
                 Return Nothing
             End If
 
@@ -1641,7 +1641,7 @@ Public Class clsCommon
             Updated = True
             Do While Updated = True
                 Updated = False
-                For x = 0 To var2 - 1
+                For x = 0 To LastParamIndex - 1
                     If Param(x)(0).Length < Param(x + 1)(0).Length Then
                         arr = Param(x)
                         Param(x) = Param(x + 1)

@@ -653,7 +653,7 @@ Public Class clsCommon
 
     ''' <summary>
     ''' Asks the engine for the product's superfields through the shared Query. Returns "" for none
-    ''' or on error. When the first superfield has LookupCategory 4, returns the result of the
+    ''' or on error. When the first superfield has LookupCategory IS_DYNAMIC_HIERARCHY, returns the result of the
     ''' hierarchy window; otherwise returns the code path of the last superfield listed.
     ''' </summary>
     Private Function GetSuperfield() As String
@@ -684,7 +684,7 @@ Public Class clsCommon
                 CodePath = oSuperFieldList.Item(i).CodePath
             Next
 
-            If oSuperFieldList.Item(0).Attributes.LookupCategory = 4 Then
+            If oSuperFieldList.Item(0).Attributes.LookupCategory = LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY Then
                 SuperFieldFeedBack = SuperfieldsAsHierarchyList(oSuperFieldList)
                 GetSuperfield = SuperFieldFeedBack
             Else
@@ -796,7 +796,7 @@ Public Class clsCommon
             For i = 0 To UBound(oFieldList.Item)
                 CodePath = oFieldList.Item(i).CodePath
             Next
-            If oFieldList.Item(0).Attributes.LookupCategory = 4 Then
+            If oFieldList.Item(0).Attributes.LookupCategory = LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY Then
                 SuperFieldFeedBack = SuperfieldsAsHierarchyList(oFieldList)
                 Return SuperFieldFeedBack
             Else

@@ -1788,12 +1788,12 @@ Public Class clsCommon
                                     .Cells(j, i).Value = Microsoft.VisualBasic.Format(CDate(.Cells(j, i).Value), DateWithTimeFormat)
                                 Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_CUR
                                     Cur.ShowCurrencySymbol = True
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).CellType = Cur
+                                    .Cells(j, i).CellType = Cur
                                 ' Batch-number cells share the one CurrencyCellType instance with
                                 ' currency cells. They therefore take its settings, including
                                 ' ShowCurrencySymbol once a currency column has set it.
                                 Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_BATCHNO
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).CellType = Cur
+                                    .Cells(j, i).CellType = Cur
                                 Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_TIME
                                     .Cells(j, i).Value = Microsoft.VisualBasic.Format(CDate(.Cells(j, i).Value), "HH:mm")
                                 Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_TIME_SEC
@@ -1806,13 +1806,13 @@ Public Class clsCommon
                             Select Case rs.Item(j).Category
                                 Case csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.rs_row_data
                                 Case csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.rs_row_sub_total
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).BackColor = Drawing.Color.LightGray
+                                    .Cells(j, i).BackColor = Drawing.Color.LightGray
                                 Case csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.rs_row_total
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).BackColor = Drawing.Color.LightBlue
+                                    .Cells(j, i).BackColor = Drawing.Color.LightBlue
                                 Case csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.rs_row_grand_total
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).BackColor = Drawing.Color.LightGreen
+                                    .Cells(j, i).BackColor = Drawing.Color.LightGreen
                                 Case Else
-                                    CType(.Cells(j, i), FarPoint.Win.Spread.Cell).BackColor = Drawing.Color.LightSalmon
+                                    .Cells(j, i).BackColor = Drawing.Color.LightSalmon
                             End Select
                             System.Windows.Forms.Application.DoEvents()
                         End With

@@ -20,32 +20,32 @@ Partial Class wnLookupProduct
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
-    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents lvProducts As System.Windows.Forms.ListView
+    Friend WithEvents ilProducts As System.Windows.Forms.ImageList
     Friend WithEvents cmOK As System.Windows.Forms.Button
     Friend WithEvents cmCancel As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.ListView1 = New System.Windows.Forms.ListView
-        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.lvProducts = New System.Windows.Forms.ListView
+        Me.ilProducts = New System.Windows.Forms.ImageList(Me.components)
         Me.cmOK = New System.Windows.Forms.Button
         Me.cmCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'ListView1
+        'lvProducts
         '
-        Me.ListView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvProducts.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or (System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right)), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(8, 8)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(368, 176)
-        Me.ListView1.TabIndex = 4
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvProducts.Location = New System.Drawing.Point(8, 8)
+        Me.lvProducts.Name = "lvProducts"
+        Me.lvProducts.Size = New System.Drawing.Size(368, 176)
+        Me.lvProducts.TabIndex = 4
+        Me.lvProducts.View = System.Windows.Forms.View.Details
         '
-        'ImageList1
+        'ilProducts
         '
-        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ilProducts.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ilProducts.TransparentColor = System.Drawing.Color.Transparent
         '
         'cmOK
         '
@@ -69,7 +69,7 @@ Partial Class wnLookupProduct
         Me.ClientSize = New System.Drawing.Size(392, 230)
         Me.Controls.Add(Me.cmCancel)
         Me.Controls.Add(Me.cmOK)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvProducts)
         Me.Name = "wnLookupProduct"
         Me.Text = "Lookup Product"
         Me.ResumeLayout(False)

@@ -22,20 +22,20 @@ Public Class wnLookupProduct
         Dim img As Image
         Try
             x = Fenteno.ProductListGet(SessionID)
-            ImageList1.Images.Clear()
-            ListView1.SmallImageList = ImageList1
+            ilProducts.Images.Clear()
+            lvProducts.SmallImageList = ilProducts
             ' Clear also removes the columns, so the headers are added again below.
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvProducts.Clear()
+            lvProducts.View = View.Details
             'Add Column Headers
-            ListView1.Columns.Add("Code", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 150, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Version", 80, HorizontalAlignment.Left)
+            lvProducts.Columns.Add("Code", 80, HorizontalAlignment.Left)
+            lvProducts.Columns.Add("Description", 150, HorizontalAlignment.Left)
+            lvProducts.Columns.Add("Version", 80, HorizontalAlignment.Left)
             Dim i As Integer
             For i = 0 To UBound(x.Item)
                 'Create Item 
                 Dim lsi As ListViewItem
-                lsi = ListView1.Items.Add(x.Item(i).Code)
+                lsi = lvProducts.Items.Add(x.Item(i).Code)
                 lsi.SubItems.Add(x.Item(i).Description)
                 lsi.SubItems.Add(x.Item(i).Version)
                 ' The code is kept in Tag and read back when OK is pressed.
@@ -43,10 +43,10 @@ Public Class wnLookupProduct
                 'Create Image
                 If Not x.Item(i).Branding.IconSmall Is Nothing Then
                     img = Drawing.Image.FromStream(New System.IO.MemoryStream(x.Item(i).Branding.IconSmall))
-                    ImageList1.Images.Add(img)
+                    ilProducts.Images.Add(img)
                     ' Only items with an icon get an index; it points at the image just added,
                     ' which matches because the image list was emptied first.
-                    lsi.ImageIndex = ImageList1.Images.Count - 1
+                    lsi.ImageIndex = ilProducts.Images.Count - 1
                 End If
             Next
         Catch ex As Exception
@@ -60,9 +60,9 @@ Public Class wnLookupProduct
 
     Private Sub cmOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmOK.Click
         ' With nothing selected the dialog stays open and Cancelled stays True.
-        If ListView1.SelectedItems.Count < 1 Then Exit Sub
-        ProductCode = ListView1.SelectedItems(0).Tag.ToString
-        ProductDescription = ListView1.SelectedItems(0).SubItems(1).Text
+        If lvProducts.SelectedItems.Count < 1 Then Exit Sub
+        ProductCode = lvProducts.SelectedItems(0).Tag.ToString
+        ProductDescription = lvProducts.SelectedItems(0).SubItems(1).Text
         Cancelled = False
         Me.Close()
     End Sub

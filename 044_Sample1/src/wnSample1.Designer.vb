@@ -16,9 +16,9 @@ Partial Public Class wnSample1
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents cmUseListGet As System.Windows.Forms.Button
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     Friend WithEvents cmProductListGet As System.Windows.Forms.Button
-    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents ilProducts As System.Windows.Forms.ImageList
     Friend WithEvents cmExecuteSummaryReport As System.Windows.Forms.Button
     Friend WithEvents cmExecuteSummaryLinkQuery As System.Windows.Forms.Button
     Friend WithEvents cmDetailReport As System.Windows.Forms.Button
@@ -36,9 +36,9 @@ Partial Public Class wnSample1
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.cmUseListGet = New System.Windows.Forms.Button
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.cmProductListGet = New System.Windows.Forms.Button
-        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ilProducts = New System.Windows.Forms.ImageList(Me.components)
         Me.cmExecuteSummaryReport = New System.Windows.Forms.Button
         Me.cmExecuteSummaryLinkQuery = New System.Windows.Forms.Button
         Me.cmDetailReport = New System.Windows.Forms.Button
@@ -59,17 +59,17 @@ Partial Public Class wnSample1
         Me.cmUseListGet.TabIndex = 2
         Me.cmUseListGet.Text = "Get User List"
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(12, 365)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(586, 224)
-        Me.ListView1.TabIndex = 3
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.Location = New System.Drawing.Point(12, 365)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(586, 224)
+        Me.lvResults.TabIndex = 3
+        Me.lvResults.UseCompatibleStateImageBehavior = False
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'cmProductListGet
         '
@@ -79,11 +79,11 @@ Partial Public Class wnSample1
         Me.cmProductListGet.TabIndex = 7
         Me.cmProductListGet.Text = "Get Product List"
         '
-        'ImageList1
+        'ilProducts
         '
-        Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
-        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        Me.ilProducts.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ilProducts.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ilProducts.TransparentColor = System.Drawing.Color.Transparent
         '
         'cmExecuteSummaryReport
         '
@@ -195,7 +195,7 @@ Partial Public Class wnSample1
         Me.Controls.Add(Me.cmExecuteSummaryLinkQuery)
         Me.Controls.Add(Me.cmExecuteSummaryReport)
         Me.Controls.Add(Me.cmProductListGet)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Controls.Add(Me.cmUseListGet)
         Me.Name = "wnSample1"
         Me.Text = "Sample 1"

@@ -19,19 +19,19 @@ Partial Public Class wnSample1
             Dim DtoUserList As Agora.WS.csDtoUserList = Fenteno.UserListGet(SessionID)
 
             'Tidy listview
-            ListView1.Clear()
+            lvResults.Clear()
             ' Clear also removes the columns, so each listing adds its own columns again.
-            ListView1.View = View.Details
+            lvResults.View = View.Details
 
             'Setup columns
-            ListView1.Columns.Add("User", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Category", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("User", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Category", 80, HorizontalAlignment.Left)
 
             'List Results
             For iPsn As Integer = 0 To UBound(DtoUserList.Item)
                 Dim li As ListViewItem
-                li = ListView1.Items.Add(DtoUserList.Item(iPsn).Code)
+                li = lvResults.Items.Add(DtoUserList.Item(iPsn).Code)
                 li.SubItems.Add(DtoUserList.Item(iPsn).Description)
                 li.SubItems.Add(DtoUserList.Item(iPsn).Category.ToString)
             Next
@@ -53,36 +53,36 @@ Partial Public Class wnSample1
             Dim DtoProductList As Agora.WS.csDtoProductList = Fenteno.ProductListGet(SessionID)
 
             'Tidy imagelist
-            ImageList1.Images.Clear()
+            ilProducts.Images.Clear()
             ' Icons from the previous product list are dropped before new ones are added, so
             ' indexes restart at 0.
-            ListView1.SmallImageList = ImageList1
+            lvResults.SmallImageList = ilProducts
 
             'Tidy listview
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
             'Setup columns
-            ListView1.Columns.Add("Code", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Version", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Access", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Demo Mode", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Code", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Version", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Access", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Demo Mode", 80, HorizontalAlignment.Left)
 
             'List Results
             For iPrd As Integer = 0 To UBound(DtoProductList.Item)
                 Dim li As ListViewItem
-                li = ListView1.Items.Add(DtoProductList.Item(iPrd).Code)
+                li = lvResults.Items.Add(DtoProductList.Item(iPrd).Code)
                 li.SubItems.Add(DtoProductList.Item(iPrd).Description)
                 li.SubItems.Add(DtoProductList.Item(iPrd).Version)
                 li.SubItems.Add(IIf(DtoProductList.Item(iPrd).Permissions.Denied, "Denied", "Allowed"))
                 li.SubItems.Add(IIf(DtoProductList.Item(iPrd).Permissions.DemoMode, "Demo", ""))
                 If Not DtoProductList.Item(iPrd).Branding.IconSmall Is Nothing Then
                     icoProduct = Image.FromStream(New System.IO.MemoryStream(DtoProductList.Item(iPrd).Branding.IconSmall))
-                    ImageList1.Images.Add(icoProduct)
+                    ilProducts.Images.Add(icoProduct)
                     ' Count - 1 is the icon just added, so the third icon lands at index 2.
                     ' Products without IconSmall get no image.
-                    li.ImageIndex = ImageList1.Images.Count - 1
+                    li.ImageIndex = ilProducts.Images.Count - 1
                 End If
             Next
 
@@ -169,8 +169,8 @@ Partial Public Class wnSample1
         Dim Feedbacks As Agora.WS.csDtoQueryFeedBackList
 
         'Clear List
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
         Try
             ' The open page is closed before the query runs, so feedback from this query leaves
@@ -238,8 +238,8 @@ Partial Public Class wnSample1
         Dim Feedbacks As Agora.WS.csDtoQueryFeedBackList
 
         'Clear List
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
         Try
             cmExecuteSummaryLinkQuery.Enabled = False
@@ -288,8 +288,8 @@ Partial Public Class wnSample1
         Dim Feedbacks As Agora.WS.csDtoQueryFeedBackList
 
         'Clear List
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
         Try
             cmDetailReport.Enabled = False
@@ -377,8 +377,8 @@ Partial Public Class wnSample1
         Dim ColumnWidth As Integer
 
         'Clear List
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
         'Get SQL command to send to Fenteno
         Dim AlriVikQL As String = Trim(TxSQL.Text)
@@ -418,7 +418,7 @@ Partial Public Class wnSample1
                     ColumnWidth = rs.Columns.Item(iCol).Length
                     If ColumnWidth < 5 Then ColumnWidth = 5
                     If ColumnWidth > 15 Then ColumnWidth = 15
-                    ListView1.Columns.Add(rs.Columns.Item(iCol).Description, ColumnWidth * 10, ColumnJust)
+                    lvResults.Columns.Add(rs.Columns.Item(iCol).Description, ColumnWidth * 10, ColumnJust)
                 Next
 
             End If
@@ -603,8 +603,8 @@ Partial Public Class wnSample1
     Private Sub DisplayResults(ByVal rs As Agora.WS.csDtoRecordSet)
         Try
             'Clear List
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
             'Setup columns
             If Not rs.Columns.Item Is Nothing Then
@@ -616,7 +616,7 @@ Partial Public Class wnSample1
                     colJustification = HorizontalAlignment.Left
                     If rs.Columns.Item(iCol).IsNumeric Then colJustification = HorizontalAlignment.Right
 
-                    ListView1.Columns.Add(rs.Columns.Item(iCol).Description, 100, colJustification)
+                    lvResults.Columns.Add(rs.Columns.Item(iCol).Description, 100, colJustification)
                 Next
 
             End If
@@ -629,7 +629,7 @@ Partial Public Class wnSample1
             'List Results
             For iCrt As Integer = 0 To UBound(rs.Item)
                 Dim li As ListViewItem
-                li = ListView1.Items.Add(rs.Item(iCrt).Value(0))
+                li = lvResults.Items.Add(rs.Item(iCrt).Value(0))
                 ' Value(0) already went in as the item text, so subitems start at column 2 and
                 ' read Value(iCol - 1). With ColumnCount = 4 this adds Value(1), Value(2) and
                 ' Value(3). A one-column result adds no subitems.

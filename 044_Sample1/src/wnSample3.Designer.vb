@@ -23,7 +23,7 @@ Partial Class wnSample3
     Private Sub InitializeComponent()
         Me.trSelection = New System.Windows.Forms.TreeView
         Me.cmShowTree = New System.Windows.Forms.Button
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvDetails = New System.Windows.Forms.ListView
         Me.cmShowTreeRecursive = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
@@ -47,16 +47,16 @@ Partial Class wnSample3
         Me.cmShowTree.TabIndex = 16
         Me.cmShowTree.Text = "Show Slection Tree"
         '
-        'ListView1
+        'lvDetails
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvDetails.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(16, 424)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(512, 256)
-        Me.ListView1.TabIndex = 17
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvDetails.Location = New System.Drawing.Point(16, 424)
+        Me.lvDetails.Name = "lvDetails"
+        Me.lvDetails.Size = New System.Drawing.Size(512, 256)
+        Me.lvDetails.TabIndex = 17
+        Me.lvDetails.View = System.Windows.Forms.View.Details
         '
         'cmShowTreeRecursive
         '
@@ -71,7 +71,7 @@ Partial Class wnSample3
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(544, 694)
         Me.Controls.Add(Me.cmShowTreeRecursive)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvDetails)
         Me.Controls.Add(Me.cmShowTree)
         Me.Controls.Add(Me.trSelection)
         Me.Name = "wnSample3"
@@ -81,7 +81,7 @@ Partial Class wnSample3
     End Sub
     Friend WithEvents cmShowTree As System.Windows.Forms.Button
     Friend WithEvents trSelection As System.Windows.Forms.TreeView
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvDetails As System.Windows.Forms.ListView
     Friend WithEvents cmShowTreeRecursive As System.Windows.Forms.Button
 End Class
 End Namespace

@@ -221,10 +221,10 @@ Public Class wnSample3
             '---------------------------------------------------------------------------------------------
             'Reset and prepare listview
             '---------------------------------------------------------------------------------------------
-            ListView1.Clear()
+            lvDetails.Clear()
             ' ListView.Clear removes the columns as well as the items, so the two columns are
             ' added again on every selection.
-            ListView1.View = Windows.Forms.View.Details
+            lvDetails.View = Windows.Forms.View.Details
 
             '---------------------------------------------------------------------------------------------
             'Get the apmms field object from AGORA
@@ -240,103 +240,103 @@ Public Class wnSample3
                 '---------------------------------------------------------------------------------
                 'Add column definition to ListView control
                 '---------------------------------------------------------------------------------
-                ListView1.Columns.Add("Name", 300, HorizontalAlignment.Left)
-                ListView1.Columns.Add("Value", 300, HorizontalAlignment.Left)
+                lvDetails.Columns.Add("Name", 300, HorizontalAlignment.Left)
+                lvDetails.Columns.Add("Value", 300, HorizontalAlignment.Left)
 
                 '---------------------------------------------------------------------------------
                 'Populate ListView contol with all field attribute(s)
                 '---------------------------------------------------------------------------------
-                NItem = ListView1.Items.Add("Product.Code")
+                NItem = lvDetails.Items.Add("Product.Code")
                 NItem.SubItems.Add(FieldDetails.Product.Code)
 
-                NItem = ListView1.Items.Add("Product.Description")
+                NItem = lvDetails.Items.Add("Product.Description")
                 NItem.SubItems.Add(FieldDetails.Product.Description)
 
-                NItem = ListView1.Items.Add("Table.Code")
+                NItem = lvDetails.Items.Add("Table.Code")
                 NItem.SubItems.Add(FieldDetails.Table.Code)
 
-                NItem = ListView1.Items.Add("Table.UserCode")
+                NItem = lvDetails.Items.Add("Table.UserCode")
                 NItem.SubItems.Add(FieldDetails.Table.UserCode)
 
-                NItem = ListView1.Items.Add("Table.Description")
+                NItem = lvDetails.Items.Add("Table.Description")
                 NItem.SubItems.Add(FieldDetails.Table.Description)
 
-                NItem = ListView1.Items.Add("CodePath")
+                NItem = lvDetails.Items.Add("CodePath")
                 NItem.SubItems.Add(FieldDetails.CodePath)
 
-                NItem = ListView1.Items.Add("Description")
+                NItem = lvDetails.Items.Add("Description")
                 NItem.SubItems.Add(FieldDetails.Description.ToString)
 
-                NItem = ListView1.Items.Add("DescriptionWithPath")
+                NItem = lvDetails.Items.Add("DescriptionWithPath")
                 NItem.SubItems.Add(FieldDetails.DescriptionWithPath.ToString)
 
-                NItem = ListView1.Items.Add("Comments")
+                NItem = lvDetails.Items.Add("Comments")
                 NItem.SubItems.Add(FieldDetails.Comments.ToString)
 
-                NItem = ListView1.Items.Add("Category")
+                NItem = lvDetails.Items.Add("Category")
                 NItem.SubItems.Add(FieldDetails.Category.ToString)
 
-                NItem = ListView1.Items.Add("DataType")
+                NItem = lvDetails.Items.Add("DataType")
                 NItem.SubItems.Add(FieldDetails.DataType.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.Depth")
+                NItem = lvDetails.Items.Add("Attributes.Depth")
                 NItem.SubItems.Add(FieldDetails.Attributes.Depth.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.IsMeasure")
+                NItem = lvDetails.Items.Add("Attributes.IsMeasure")
                 NItem.SubItems.Add(FieldDetails.Attributes.IsMeasure.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.IsSpecial")
+                NItem = lvDetails.Items.Add("Attributes.IsSpecial")
                 NItem.SubItems.Add(FieldDetails.Attributes.IsSpecial.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.MaxLength")
+                NItem = lvDetails.Items.Add("Attributes.MaxLength")
                 NItem.SubItems.Add(FieldDetails.Attributes.MaxLength.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.DecimalPlaces")
+                NItem = lvDetails.Items.Add("Attributes.DecimalPlaces")
                 NItem.SubItems.Add(FieldDetails.Attributes.DecimalPlaces.ToString)
 
-                NItem = ListView1.Items.Add("Attributes.LookupCategory")
+                NItem = lvDetails.Items.Add("Attributes.LookupCategory")
                 NItem.SubItems.Add(FieldDetails.Attributes.LookupCategory.ToString)
 
-                NItem = ListView1.Items.Add("Rules.IsHeader")
+                NItem = lvDetails.Items.Add("Rules.IsHeader")
                 NItem.SubItems.Add(FieldDetails.Rules.IsHeader.ToString)
 
-                NItem = ListView1.Items.Add("Rules.IsJoin")
+                NItem = lvDetails.Items.Add("Rules.IsJoin")
                 NItem.SubItems.Add(FieldDetails.Rules.IsJoin.ToString)
 
-                NItem = ListView1.Items.Add("Rules.IsJoinLookup")
+                NItem = lvDetails.Items.Add("Rules.IsJoinLookup")
                 NItem.SubItems.Add(FieldDetails.Rules.IsJoinLookup.ToString)
 
-                NItem = ListView1.Items.Add("Rules.IsManadtoryFilter")
+                NItem = lvDetails.Items.Add("Rules.IsManadtoryFilter")
                 NItem.SubItems.Add(FieldDetails.Rules.IsManadtoryFilter.ToString)
 
-                NItem = ListView1.Items.Add("Rules.FilterMode")
+                NItem = lvDetails.Items.Add("Rules.FilterMode")
                 NItem.SubItems.Add(FieldDetails.Rules.FilterMode.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowALL")
+                NItem = lvDetails.Items.Add("Rules.AllowALL")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowALL.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowOutput")
+                NItem = lvDetails.Items.Add("Rules.AllowOutput")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowOutput.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowMultipleFilters")
+                NItem = lvDetails.Items.Add("Rules.AllowMultipleFilters")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowMultipleFilters.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowLikeSearches")
+                NItem = lvDetails.Items.Add("Rules.AllowLikeSearches")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowLikeSearches.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowComparisonOperators")
+                NItem = lvDetails.Items.Add("Rules.AllowComparisonOperators")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowComparisonOperators.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowSegments")
+                NItem = lvDetails.Items.Add("Rules.AllowSegments")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowSegments.ToString)
 
-                NItem = ListView1.Items.Add("Rules.AllowHierarchies")
+                NItem = lvDetails.Items.Add("Rules.AllowHierarchies")
                 NItem.SubItems.Add(FieldDetails.Rules.AllowHierarchies.ToString)
 
-                NItem = ListView1.Items.Add("Rules.Consolidation")
+                NItem = lvDetails.Items.Add("Rules.Consolidation")
                 NItem.SubItems.Add(FieldDetails.Rules.Consolidation.ToString)
 
-                NItem = ListView1.Items.Add("Rules.DependsOnTableModifierCodePath")
+                NItem = lvDetails.Items.Add("Rules.DependsOnTableModifierCodePath")
                 NItem.SubItems.Add(FieldDetails.Rules.DependsOnTableModifierCodePath.ToString)
             End If
 

@@ -10,8 +10,8 @@ Public Class wnSample4
             Dim FB As Agora.WS.csDtoQueryFeedBackList
             ' Clear drops the columns as well as the rows, so columns are added again after each
             ' request.
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
 
             Query.QueryMode = Agora.WS.LS_QUERY_MODE.IS_SUMMARY_REPORT
@@ -25,14 +25,14 @@ Public Class wnSample4
                 Next
                 Exit Sub
             End If
-            ListView1.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 180, HorizontalAlignment.Left)
-            ListView1.Columns.Add("FilterMode", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("FilterMode", 180, HorizontalAlignment.Left)
 
             ' With no items, the headers still show but no rows are added.
             If F.Item Is Nothing Then Exit Sub
             For Index = 0 To UBound(F.Item)
-                lvItem = ListView1.Items.Add(F.Item(Index).CodePath())
+                lvItem = lvResults.Items.Add(F.Item(Index).CodePath())
                 lvItem.SubItems.Add(F.Item(Index).Description())
                 lvItem.SubItems.Add(F.Item(Index).Rules.FilterMode().ToString())
             Next
@@ -51,8 +51,8 @@ Public Class wnSample4
             Dim F As Agora.WS.csDtoFieldList
             Dim FB As Agora.WS.csDtoQueryFeedBackList
 
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
 
             Query.QueryMode = Agora.WS.LS_QUERY_MODE.IS_SUMMARY_REPORT
@@ -76,16 +76,16 @@ Public Class wnSample4
                 Next
                 Exit Sub
             End If
-            ListView1.Columns.Add("CodePath", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("FilterMode", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Default Value From", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Default Value To", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("CodePath", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("FilterMode", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Default Value From", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Default Value To", 100, HorizontalAlignment.Left)
 
 
             If F.Item Is Nothing Then Exit Sub
             For Index = 0 To UBound(F.Item)
-                lvItem = ListView1.Items.Add(F.Item(Index).CodePath())
+                lvItem = lvResults.Items.Add(F.Item(Index).CodePath())
                 lvItem.SubItems.Add(F.Item(Index).Description())
                 lvItem.SubItems.Add(F.Item(Index).Rules.FilterMode().ToString())
                 ' Each field needs at least two default values here; a shorter array throws, the
@@ -105,8 +105,8 @@ Public Class wnSample4
             Dim F As Agora.WS.csDtoQuerySuperFieldValueList
             Dim FB As Agora.WS.csDtoQueryFeedBackList
 
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
             FB = Fenteno.QuerySuperFieldValuesGet(SessionID, "SS5", F)
             If Not FB.Item Is Nothing Then
                 For Index = 0 To FB.Item.Length - 1
@@ -114,13 +114,13 @@ Public Class wnSample4
                 Next
                 Exit Sub
             End If
-            ListView1.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Code", 180, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Code", 180, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 180, HorizontalAlignment.Left)
 
             If F.Item Is Nothing Then Exit Sub
             For Index = 0 To UBound(F.Item)
-                lvItem = ListView1.Items.Add(F.Item(Index).CodePath())
+                lvItem = lvResults.Items.Add(F.Item(Index).CodePath())
                 lvItem.SubItems.Add(F.Item(Index).Code())
                 lvItem.SubItems.Add(F.Item(Index).Description())
             Next

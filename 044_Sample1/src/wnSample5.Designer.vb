@@ -14,7 +14,7 @@ Partial Class wnSample5
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     Friend WithEvents cmAccountCodeLookup As System.Windows.Forms.Button
     Friend WithEvents cmAccountTypes As System.Windows.Forms.Button
     Friend WithEvents cmBusinessUnits As System.Windows.Forms.Button
@@ -27,7 +27,7 @@ Partial Class wnSample5
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.cmAccountCodeLookup = New System.Windows.Forms.Button
         Me.cmAccountTypes = New System.Windows.Forms.Button
         Me.cmBusinessUnits = New System.Windows.Forms.Button
@@ -37,18 +37,18 @@ Partial Class wnSample5
         Me.trLookup = New System.Windows.Forms.TreeView
         Me.SuspendLayout()
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.ListView1.FullRowSelect = True
-        Me.ListView1.Location = New System.Drawing.Point(8, 104)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(728, 272)
-        Me.ListView1.TabIndex = 20
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.FullRowSelect = True
+        Me.lvResults.Location = New System.Drawing.Point(8, 104)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(728, 272)
+        Me.lvResults.TabIndex = 20
+        Me.lvResults.UseCompatibleStateImageBehavior = False
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'cmAccountCodeLookup
         '
@@ -119,7 +119,7 @@ Partial Class wnSample5
         Me.Controls.Add(Me.cmBusinessUnits)
         Me.Controls.Add(Me.cmAccountTypes)
         Me.Controls.Add(Me.cmAccountCodeLookup)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Name = "wnSample5"
         Me.Text = "Sample5"
         Me.ResumeLayout(False)

@@ -162,8 +162,8 @@ Public Class wnSample5
 
     Private Sub DisplayClear()
         ' Clear also removes the columns, so each lookup adds its own.
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
         trLookup.Nodes.Clear()
     End Sub
 
@@ -180,7 +180,7 @@ Public Class wnSample5
             ' The tree lies over the list, so only one is visible at a time. Only a dynamic
             ' hierarchy shows the tree.
             trLookup.Visible = False
-            ListView1.Visible = True
+            lvResults.Visible = True
 
             Select Case Lookup.Category
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY
@@ -192,7 +192,7 @@ Public Class wnSample5
                         With hold.Columns.Item(i)
                             ' The service width is divided by 14 to get pixels, so 1400 gives 100.
                             ' CInt rounds halves to even.
-                            ListView1.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
+                            lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
 
@@ -200,7 +200,7 @@ Public Class wnSample5
                         With hold.Item(i)
                             ' The first value is the row text and the rest become subitems. The
                             ' filter code is kept in Tag.
-                            Item = ListView1.Items.Add(.Value(0))
+                            Item = lvResults.Items.Add(.Value(0))
                             Item.Tag = .FilterCode
                             For i2 = 1 To UBound(.Value, 1)
                                 Item.SubItems.Add(.Value(i2))
@@ -210,7 +210,7 @@ Public Class wnSample5
 
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY
                     trLookup.Visible = True
-                    ListView1.Visible = False
+                    lvResults.Visible = False
                     fhold = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
                     For i = 0 To fhold.Item.Length - 1
                         With fhold.Item(i)
@@ -233,13 +233,13 @@ Public Class wnSample5
                     dhold = CType(Lookup.Details, Agora.WS.csDtoLookupDynamicList)
                     For i = 0 To UBound(dhold.Columns.Item, 1)
                         With dhold.Columns.Item(i)
-                            ListView1.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
+                            lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
 
                     For i = 0 To UBound(dhold.Item, 1)
                         With dhold.Item(i)
-                            Item = ListView1.Items.Add(.Value(0))
+                            Item = lvResults.Items.Add(.Value(0))
                             Item.Tag = .FilterCode
                             For i2 = 1 To UBound(.Value, 1)
                                 Item.SubItems.Add(.Value(i2))
@@ -282,17 +282,17 @@ Public Class wnSample5
             Link = mdSample.Fenteno.DinctionaryFindDescription(mdSample.SessionID, "TEST")
 
             List = mdSample.Fenteno.DictionaryListGet(mdSample.SessionID, "")
-            ListView1.Clear()
-            ListView1.Columns.Add("Code", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Comment", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Locked", 50, HorizontalAlignment.Left)
+            lvResults.Clear()
+            lvResults.Columns.Add("Code", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Comment", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Locked", 50, HorizontalAlignment.Left)
             For i = 0 To 17
-                ListView1.Columns.Add("F" & CStr(i), 100, HorizontalAlignment.Left)
+                lvResults.Columns.Add("F" & CStr(i), 100, HorizontalAlignment.Left)
             Next
 
             Dim sht As ListViewItem
             For i = 0 To UBound(List.Item, 1)
-                sht = ListView1.Items.Add(List.Item(i).Code)
+                sht = lvResults.Items.Add(List.Item(i).Code)
                 sht.SubItems.Add(List.Item(i).Comment)
                 sht.SubItems.Add(List.Item(i).Locked.ToString)
                 For i2 = 0 To UBound(List.Item(i).Description, 1)

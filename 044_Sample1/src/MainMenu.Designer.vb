@@ -24,7 +24,7 @@ Partial Class MainMenu
     Friend WithEvents cmSessionStart As System.Windows.Forms.Button
     Friend WithEvents cmSessionEnd As System.Windows.Forms.Button
     Friend WithEvents txSessionID As System.Windows.Forms.TextBox
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lbSessionID As System.Windows.Forms.Label
     Friend WithEvents cmSample4 As System.Windows.Forms.Button
     Friend WithEvents cmSample5 As System.Windows.Forms.Button
     Friend WithEvents gbSamples As System.Windows.Forms.GroupBox
@@ -38,7 +38,7 @@ Partial Class MainMenu
     Friend WithEvents txUserPassword As System.Windows.Forms.TextBox
     Friend WithEvents txUserCode As System.Windows.Forms.TextBox
     Friend WithEvents LbVersionBuild As System.Windows.Forms.Label
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lbTestBusinessUnit As System.Windows.Forms.Label
     Friend WithEvents TxTestBusinessUnit As System.Windows.Forms.TextBox
     Friend WithEvents cmSample7 As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -51,14 +51,14 @@ Partial Class MainMenu
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.cmSessionEnd = New System.Windows.Forms.Button
         Me.txSessionID = New System.Windows.Forms.TextBox
-        Me.Label1 = New System.Windows.Forms.Label
+        Me.lbSessionID = New System.Windows.Forms.Label
         Me.cmSample4 = New System.Windows.Forms.Button
         Me.cmSample5 = New System.Windows.Forms.Button
         Me.gbSamples = New System.Windows.Forms.GroupBox
         Me.cmSample7 = New System.Windows.Forms.Button
         Me.cmSample6 = New System.Windows.Forms.Button
         Me.gbSession = New System.Windows.Forms.GroupBox
-        Me.Label2 = New System.Windows.Forms.Label
+        Me.lbTestBusinessUnit = New System.Windows.Forms.Label
         Me.TxTestBusinessUnit = New System.Windows.Forms.TextBox
         Me.LbVersionBuild = New System.Windows.Forms.Label
         Me.LbUserPassword = New System.Windows.Forms.Label
@@ -134,14 +134,14 @@ Partial Class MainMenu
         Me.txSessionID.Size = New System.Drawing.Size(208, 20)
         Me.txSessionID.TabIndex = 17
         '
-        'Label1
+        'lbSessionID
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(11, 217)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(58, 13)
-        Me.Label1.TabIndex = 16
-        Me.Label1.Text = "Session ID"
+        Me.lbSessionID.AutoSize = True
+        Me.lbSessionID.Location = New System.Drawing.Point(11, 217)
+        Me.lbSessionID.Name = "lbSessionID"
+        Me.lbSessionID.Size = New System.Drawing.Size(58, 13)
+        Me.lbSessionID.TabIndex = 16
+        Me.lbSessionID.Text = "Session ID"
         '
         'cmSample4
         '
@@ -199,7 +199,7 @@ Partial Class MainMenu
         '
         'gbSession
         '
-        Me.gbSession.Controls.Add(Me.Label2)
+        Me.gbSession.Controls.Add(Me.lbTestBusinessUnit)
         Me.gbSession.Controls.Add(Me.TxTestBusinessUnit)
         Me.gbSession.Controls.Add(Me.LbVersionBuild)
         Me.gbSession.Controls.Add(Me.LbUserPassword)
@@ -210,7 +210,7 @@ Partial Class MainMenu
         Me.gbSession.Controls.Add(Me.lbWebServiceURL)
         Me.gbSession.Controls.Add(Me.cmSessionStart)
         Me.gbSession.Controls.Add(Me.txSessionID)
-        Me.gbSession.Controls.Add(Me.Label1)
+        Me.gbSession.Controls.Add(Me.lbSessionID)
         Me.gbSession.Controls.Add(Me.cmSessionEnd)
         Me.gbSession.Location = New System.Drawing.Point(8, 16)
         Me.gbSession.Name = "gbSession"
@@ -219,14 +219,14 @@ Partial Class MainMenu
         Me.gbSession.TabStop = False
         Me.gbSession.Text = "Sesssion"
         '
-        'Label2
+        'lbTestBusinessUnit
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(11, 309)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(101, 13)
-        Me.Label2.TabIndex = 30
-        Me.Label2.Text = "Test Busniness Unit"
+        Me.lbTestBusinessUnit.AutoSize = True
+        Me.lbTestBusinessUnit.Location = New System.Drawing.Point(11, 309)
+        Me.lbTestBusinessUnit.Name = "lbTestBusinessUnit"
+        Me.lbTestBusinessUnit.Size = New System.Drawing.Size(101, 13)
+        Me.lbTestBusinessUnit.TabIndex = 30
+        Me.lbTestBusinessUnit.Text = "Test Busniness Unit"
         '
         'TxTestBusinessUnit
         '

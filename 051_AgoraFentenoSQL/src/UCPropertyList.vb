@@ -5,13 +5,13 @@
 Public Class UCPropertyList
     Inherits System.Windows.Forms.UserControl
 
-    Friend WithEvents PropertyGrid1 As System.Windows.Forms.PropertyGrid
+    Friend WithEvents pgProperties As System.Windows.Forms.PropertyGrid
 
     Public Sub New()
         MyBase.New()
-        Me.PropertyGrid1 = New System.Windows.Forms.PropertyGrid
-        Me.PropertyGrid1.Dock = DockStyle.Fill
-        Me.PropertyGrid1.ToolbarVisible = False
-        Me.Controls.Add(Me.PropertyGrid1)
+        Me.pgProperties = New System.Windows.Forms.PropertyGrid
+        Me.pgProperties.Dock = DockStyle.Fill
+        Me.pgProperties.ToolbarVisible = False
+        Me.Controls.Add(Me.pgProperties)
     End Sub
 End Class

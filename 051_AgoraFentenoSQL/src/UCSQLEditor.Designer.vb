@@ -50,7 +50,7 @@ Partial Class UCSQLEditor
         Me.mnuSpSelAll = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSpDeselAll = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator3 = New System.Windows.Forms.ToolStripSeparator
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
+        Me.OutputToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.PrintToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ExcelToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.XmlToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -69,8 +69,8 @@ Partial Class UCSQLEditor
         Me.cmPagePrevious = New System.Windows.Forms.ToolStripButton
         Me.cmPageNext = New System.Windows.Forms.ToolStripButton
         Me.cmPageLbl = New System.Windows.Forms.ToolStripLabel
-        Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
-        Me.FontDialog1 = New System.Windows.Forms.FontDialog
+        Me.SaveOutputFileDialog = New System.Windows.Forms.SaveFileDialog
+        Me.OutputFontDialog = New System.Windows.Forms.FontDialog
         Me.EditCtrlcntextMenu.SuspendLayout()
         Me.SpreadCntxtMenu.SuspendLayout()
         Me.SplitContainer.Panel1.SuspendLayout()
@@ -235,7 +235,7 @@ Partial Class UCSQLEditor
         '
         'SpreadCntxtMenu
         '
-        Me.SpreadCntxtMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuSpCopy, Me.ToolStripSeparator2, Me.mnuSpSelAll, Me.mnuSpDeselAll, Me.ToolStripSeparator3, Me.ToolStripMenuItem1, Me.SetFontToolStripMenuItem})
+        Me.SpreadCntxtMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuSpCopy, Me.ToolStripSeparator2, Me.mnuSpSelAll, Me.mnuSpDeselAll, Me.ToolStripSeparator3, Me.OutputToolStripMenuItem, Me.SetFontToolStripMenuItem})
         Me.SpreadCntxtMenu.Name = "SpreadCntxtMenu"
         Me.SpreadCntxtMenu.Size = New System.Drawing.Size(130, 126)
         '
@@ -273,13 +273,13 @@ Partial Class UCSQLEditor
         Me.ToolStripSeparator3.Name = "ToolStripSeparator3"
         Me.ToolStripSeparator3.Size = New System.Drawing.Size(126, 6)
         '
-        'ToolStripMenuItem1
+        'OutputToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintToolStripMenuItem, Me.ExcelToolStripMenuItem, Me.XmlToolStripMenuItem})
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(129, 22)
-        Me.ToolStripMenuItem1.Tag = "@OUTPUT&"
-        Me.ToolStripMenuItem1.Text = "Output"
+        Me.OutputToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrintToolStripMenuItem, Me.ExcelToolStripMenuItem, Me.XmlToolStripMenuItem})
+        Me.OutputToolStripMenuItem.Name = "OutputToolStripMenuItem"
+        Me.OutputToolStripMenuItem.Size = New System.Drawing.Size(129, 22)
+        Me.OutputToolStripMenuItem.Tag = "@OUTPUT&"
+        Me.OutputToolStripMenuItem.Text = "Output"
         '
         'PrintToolStripMenuItem
         '
@@ -497,12 +497,12 @@ Partial Class UCSQLEditor
     Friend WithEvents RunSQLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents EditCtrl As System.Windows.Forms.RichTextBox
     Friend WithEvents ClearToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OutputToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PrintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExcelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents XmlToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents SaveOutputFileDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents PagingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LookupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents QueryModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -518,7 +518,7 @@ Partial Class UCSQLEditor
     Friend WithEvents UDOToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripStatusCharPos As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents SetFontToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents FontDialog1 As System.Windows.Forms.FontDialog
+    Friend WithEvents OutputFontDialog As System.Windows.Forms.FontDialog
     Friend WithEvents ShowParamsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
 End Class

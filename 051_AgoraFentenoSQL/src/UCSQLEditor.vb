@@ -593,10 +593,10 @@ Public Class UCSQLEditor
     End Sub
 
     Private Sub ExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExcelToolStripMenuItem.Click
-        With SaveFileDialog1
+        With SaveOutputFileDialog
             .FileName = Me.clsCommon.pSQLEditorForm.Text & ".xls"
             .Filter = "Excel (*.xls)|*.xls"
-            If SaveFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            If SaveOutputFileDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 If .CheckPathExists = False Then
                     MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@BGT_ERR6", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
                     Exit Sub
@@ -618,10 +618,10 @@ Public Class UCSQLEditor
     End Sub
 
     Private Sub XmlToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XmlToolStripMenuItem.Click
-        With SaveFileDialog1
+        With SaveOutputFileDialog
             .FileName = Me.clsCommon.pSQLEditorForm.Text & ".xml"
             .Filter = "Excel (*.xml)|*.xml"
-            If SaveFileDialog1.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            If SaveOutputFileDialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 If .CheckPathExists = False Then
                     MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@BGT_ERR6", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
                     Exit Sub
@@ -739,11 +739,11 @@ Public Class UCSQLEditor
     ''' e.g. Bold plus Italic is 3.
     ''' </summary>
     Private Sub SetFontToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetFontToolStripMenuItem.Click
-        FontDialog1.ShowEffects = False
-        FontDialog1.ShowDialog()
+        OutputFontDialog.ShowEffects = False
+        OutputFontDialog.ShowDialog()
         Dim rkey As Microsoft.Win32.RegistryKey
         Dim fnt As System.Drawing.Font
-        fnt = FontDialog1.Font
+        fnt = OutputFontDialog.Font
         FpSpreadOutput.Font = fnt
         rkey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\Font", True)
         ' The Font subkey is created under its parent, which must already exist for OpenSubKey to
@@ -778,7 +778,7 @@ Public Class UCSQLEditor
             ffamily = rkey.GetValue("family")
             fstyle = rkey.GetValue("style")
             fnt = New Font(ffamily, fsize, fstyle)
-            FontDialog1.Font = fnt
+            OutputFontDialog.Font = fnt
             FpSpreadOutput.Font = fnt
         End If
     End Sub

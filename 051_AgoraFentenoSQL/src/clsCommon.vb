@@ -1725,7 +1725,7 @@ Public Class clsCommon
                         SpreadObj.Sheets(0).ColumnHeader.Cells(0, i).Text = "[" & rs.Columns.Item(i).CodePath & "]"
                         SpreadObj.Sheets(0).ColumnHeader.Cells(1, i).Text = rs.Columns.Item(i).Description
                         SpreadObj.Sheets(0).ColumnHeader.Columns(i).Width = 150
-                        pbar.ProgressBar1.PerformStep()
+                        pbar.pbProgress.PerformStep()
                         System.Windows.Forms.Application.DoEvents()
                     Next
                 End If
@@ -1823,10 +1823,10 @@ Public Class clsCommon
                         Exit For
                     End If
                     If PagingOn = False Then
-                        pbar.ProgressBar1.PerformStep()
+                        pbar.pbProgress.PerformStep()
                     Else
                         If UBound(rs.Item) >= 100 Then
-                            pbar.ProgressBar1.PerformStep()
+                            pbar.pbProgress.PerformStep()
                         End If
                     End If
                     System.Windows.Forms.Application.DoEvents()
@@ -2589,7 +2589,7 @@ EndSearching:        'Done searching, Exit function
                 Fenteno.HasSuperField = .HasSuperFields
             End With
 
-            UserCtrlPropertyList.PropertyGrid1.SelectedObject = Fenteno
+            UserCtrlPropertyList.pgProperties.SelectedObject = Fenteno
             Fenteno = Nothing
         Catch ex As Exception
             oAgora.Debug.ShowError(System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
@@ -2628,7 +2628,7 @@ EndSearching:        'Done searching, Exit function
                     End With
                 End With
 
-                UserCtrlPropertyList.PropertyGrid1.SelectedObject = Table
+                UserCtrlPropertyList.pgProperties.SelectedObject = Table
             End If
             oFeedBackList = Nothing
             oTableItem = Nothing
@@ -2691,7 +2691,7 @@ EndSearching:        'Done searching, Exit function
                 .DependsOnTableModifierCodePath = oFieldItem.Rules.DependsOnTableModifierCodePath.ToString
             End With
 
-            UserCtrlPropertyList.PropertyGrid1.SelectedObject = Field
+            UserCtrlPropertyList.pgProperties.SelectedObject = Field
         Catch ex As Exception
             oAgora.Debug.ShowError(System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         End Try
@@ -2712,13 +2712,13 @@ EndSearching:        'Done searching, Exit function
                 .Category = "GROUP START"
             End With
 
-            UserCtrlPropertyList.PropertyGrid1.SelectedObject = Field
+            UserCtrlPropertyList.pgProperties.SelectedObject = Field
         Catch ex As Exception
             oAgora.Debug.ShowError(System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         End Try
     End Sub
     Public Sub DisplayBlankOnPropertyList()
-        UserCtrlPropertyList.PropertyGrid1.SelectedObject = Nothing
+        UserCtrlPropertyList.pgProperties.SelectedObject = Nothing
     End Sub
 #End Region
 
@@ -3015,10 +3015,10 @@ EndSearching:        'Done searching, Exit function
     ''' Value starts at 1, not 0, so a bar with Maximum n is full after n - 1 steps.
     ''' </summary>
     Public Sub SetProgressBar(ByVal ProgressBar As frmProgress, ByVal statustxt As String, ByVal RowCount As Integer)
-        ProgressBar.ProgressBar1.Minimum = 0
-        ProgressBar.ProgressBar1.Maximum = RowCount
-        ProgressBar.ProgressBar1.Value = 1
-        ProgressBar.ProgressBar1.Step = 1
+        ProgressBar.pbProgress.Minimum = 0
+        ProgressBar.pbProgress.Maximum = RowCount
+        ProgressBar.pbProgress.Value = 1
+        ProgressBar.pbProgress.Step = 1
         ProgressBar.lblProgressStatus.Text = statustxt
     End Sub
 

@@ -19,7 +19,7 @@ Partial Public Class frmFind
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmFind))
         Me.btnFind = New System.Windows.Forms.Button
         Me.txtboxFind = New System.Windows.Forms.TextBox
-        Me.Label1 = New System.Windows.Forms.Label
+        Me.lblFindWhat = New System.Windows.Forms.Label
         Me.btnCancel = New System.Windows.Forms.Button
         Me.chkFindMatchCase = New System.Windows.Forms.CheckBox
         Me.chkFindMatchWholeWord = New System.Windows.Forms.CheckBox
@@ -42,15 +42,15 @@ Partial Public Class frmFind
         Me.txtboxFind.Size = New System.Drawing.Size(345, 20)
         Me.txtboxFind.TabIndex = 3
         '
-        'Label1
+        'lblFindWhat
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(4, 5)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(59, 13)
-        Me.Label1.TabIndex = 9
-        Me.Label1.Tag = "@FIND_WHAT"
-        Me.Label1.Text = "Find What:"
+        Me.lblFindWhat.AutoSize = True
+        Me.lblFindWhat.Location = New System.Drawing.Point(4, 5)
+        Me.lblFindWhat.Name = "lblFindWhat"
+        Me.lblFindWhat.Size = New System.Drawing.Size(59, 13)
+        Me.lblFindWhat.TabIndex = 9
+        Me.lblFindWhat.Tag = "@FIND_WHAT"
+        Me.lblFindWhat.Text = "Find What:"
         '
         'btnCancel
         '
@@ -96,7 +96,7 @@ Partial Public Class frmFind
         Me.Controls.Add(Me.chkFindMatchWholeWord)
         Me.Controls.Add(Me.chkFindMatchCase)
         Me.Controls.Add(Me.btnCancel)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblFindWhat)
         Me.Controls.Add(Me.txtboxFind)
         Me.Controls.Add(Me.btnFind)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
@@ -116,5 +116,5 @@ Partial Public Class frmFind
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents chkFindMatchCase As System.Windows.Forms.CheckBox
     Friend WithEvents chkFindMatchWholeWord As System.Windows.Forms.CheckBox
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblFindWhat As System.Windows.Forms.Label
 End Class

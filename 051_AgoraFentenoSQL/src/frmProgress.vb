@@ -7,7 +7,7 @@ Public Class frmProgress
     Inherits System.Windows.Forms.Form
 
     Private clsCommon As clsCommon
-    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents pbProgress As System.Windows.Forms.ProgressBar
     Friend WithEvents lblProgressStatus As System.Windows.Forms.Label
     Friend WithEvents btnCancel As System.Windows.Forms.Button
 
@@ -15,13 +15,13 @@ Public Class frmProgress
         MyBase.New()
         Me.clsCommon = CType(classobj, clsCommon)
         Me.lblProgressStatus = New Label
-        Me.ProgressBar1 = New ProgressBar
+        Me.pbProgress = New ProgressBar
         Me.btnCancel = New Button
         Me.lblProgressStatus.SetBounds(12, 9, 360, 20)
-        Me.ProgressBar1.SetBounds(12, 32, 360, 20)
+        Me.pbProgress.SetBounds(12, 32, 360, 20)
         Me.btnCancel.SetBounds(297, 60, 75, 23)
         Me.btnCancel.Text = "Cancel"
-        Me.Controls.AddRange(New Control() {Me.lblProgressStatus, Me.ProgressBar1, Me.btnCancel})
+        Me.Controls.AddRange(New Control() {Me.lblProgressStatus, Me.pbProgress, Me.btnCancel})
         Me.ClientSize = New Size(384, 92)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.ControlBox = False

@@ -381,10 +381,10 @@ Public Class LsAgDataReader
 #Region " Cleanup "
     Private Function Groom(ByVal i As Integer) As Object
         Dim temp = Me.mDataset.Item(CInt(mCurrentRecord)).Value(i)
-        Dim myXer = GetFieldType(i).Name()
+        Dim FieldTypeName = GetFieldType(i).Name()
 
 
-        If myXer = "DateTime" AndAlso Not IsDate(temp) Then
+        If FieldTypeName = "DateTime" AndAlso Not IsDate(temp) Then
             temp = DBNull.Value
         End If
         Return temp

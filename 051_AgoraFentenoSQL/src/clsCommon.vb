@@ -3177,7 +3177,7 @@ EndSearching:        'Done searching, Exit function
 
         Catch ex As Exception
 
-            MsgBox(Err.Description, 0)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly)
         End Try
     End Function
 
@@ -3212,7 +3212,7 @@ EndSearching:        'Done searching, Exit function
             End With
         Catch ex As Exception
 
-            MsgBox(Err.Description, 0)
+            MsgBox(Err.Description, MsgBoxStyle.OkOnly)
         End Try
 
         Return Success

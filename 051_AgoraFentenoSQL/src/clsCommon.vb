@@ -1176,27 +1176,27 @@ Public Class clsCommon
                                 setting2.Category = 50
                             Else
                                 Select Case .DataType
-                                    Case 6
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_CUR
                                         NodeTextTable.ImageIndex = 14
                                         NodeTextTable.SelectedImageIndex = 14
 
-                                    Case 2, 3, 4, 5
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER, LS_ALCHEMY_FIELD_VARTYPE.IS_LONG, LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE, LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE
                                         NodeTextTable.ImageIndex = 16
                                         NodeTextTable.SelectedImageIndex = 16
 
-                                    Case 7, 110, 111
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_DATE, LS_ALCHEMY_FIELD_VARTYPE.LS_VT_DATE_TIME, LS_ALCHEMY_FIELD_VARTYPE.LS_VT_TIME_STAMP
                                         NodeTextTable.ImageIndex = 17
                                         NodeTextTable.SelectedImageIndex = 17
 
-                                    Case 100
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.IS_PERIOD
                                         NodeTextTable.ImageIndex = 18
                                         NodeTextTable.SelectedImageIndex = 18
 
-                                    Case 90 'LS_VT_BATCHNO
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_BATCHNO
                                         NodeTextTable.ImageIndex = 20
                                         NodeTextTable.SelectedImageIndex = 20
 
-                                    Case 112, 113
+                                    Case LS_ALCHEMY_FIELD_VARTYPE.LS_VT_TIME, LS_ALCHEMY_FIELD_VARTYPE.LS_VT_TIME_SEC
                                         NodeTextTable.ImageIndex = 19
                                         NodeTextTable.SelectedImageIndex = 19
 

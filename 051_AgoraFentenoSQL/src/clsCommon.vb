@@ -1089,8 +1089,8 @@ Public Class clsCommon
                             setting2.ProductInfo = Query
                             setting2.Description = .Description
                             ParentNODE.Tag = setting2
-                            ParentNODE.ImageIndex = 2
-                            ParentNODE.SelectedImageIndex = 2
+                            ParentNODE.ImageIndex = LS_IMAGE_INDEX.img_branch_folder
+                            ParentNODE.SelectedImageIndex = LS_IMAGE_INDEX.img_branch_folder
                             RootNODE.Text = ".."
                             ParentNODE.Nodes.AddRange(New TreeNode() {RootNODE})
 
@@ -1171,8 +1171,8 @@ Public Class clsCommon
                             If .Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_superfield_value Then
                                 ' Image indexes are positions in LeftImageList, which starts with
                                 ' the stock images copied from imgList.
-                                NodeTextTable.ImageIndex = 10
-                                NodeTextTable.SelectedImageIndex = 10
+                                NodeTextTable.ImageIndex = LS_IMAGE_INDEX.img_superfield_value
+                                NodeTextTable.SelectedImageIndex = LS_IMAGE_INDEX.img_superfield_value
                                 setting2.Category = 50
                             Else
                                 Select Case .DataType

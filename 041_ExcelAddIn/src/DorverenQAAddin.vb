@@ -22,8 +22,7 @@ Public Class DorverenQAAddin
 
     Public Function getImage(ByVal ImageName As String) As System.Drawing.Bitmap
         ' ImageName must match a resource name in RibbonImage.
-        Dim Bitmap As System.Drawing.Bitmap = My.Resources.RibbonImage.ResourceManager.GetObject(ImageName)
-        Return Bitmap
+        Return My.Resources.RibbonImage.ResourceManager.GetObject(ImageName)
     End Function
     Public Sub ribbonLoaded(ByVal ribbonUI As Microsoft.Office.Core.IRibbonUI)
         Me.ribbon = ribbonUI

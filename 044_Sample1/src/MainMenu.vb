@@ -52,8 +52,7 @@ Public Class MainMenu
 
         Dim sha256 As System.Security.Cryptography.SHA256Managed = New System.Security.Cryptography.SHA256Managed()
         Dim aByteHash() As Byte = sha256.ComputeHash(aByteBuffer)
-        Dim aStringHash As String = Convert.ToBase64String(aByteHash)
-        Return aStringHash
+        Return Convert.ToBase64String(aByteHash)
     End Function
 
     Private Sub cmSessionStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmSessionStart.Click

@@ -41,15 +41,12 @@ Public Class ObjectTool
         Dim fs As FileStream
         Dim sc As StreamingContext
         Dim sf As SoapFormatter
-        Dim o As Object
-        o = Nothing
         fs = Nothing
         Try
             fs = New FileStream(FileName, FileMode.Open)
             sc = New StreamingContext(StreamingContextStates.File)
             sf = New SoapFormatter(Nothing, sc)
-            o = sf.Deserialize(fs)
-            Return o
+            Return sf.Deserialize(fs)
         Catch
         Finally
             If fs IsNot Nothing Then

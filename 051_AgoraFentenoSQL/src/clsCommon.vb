@@ -660,7 +660,6 @@ Public Class clsCommon
         Dim oSuperFieldList As csDtoFieldList = Nothing
         Dim oFeedBackList As csDtoQueryFeedBackList
         Dim i As Integer
-        Dim SuperFieldFeedBack As String
         Dim CodePath, SpPram1 As String
         Dim SpPram2, Message As String
         Try
@@ -685,8 +684,7 @@ Public Class clsCommon
             Next
 
             If oSuperFieldList.Item(0).Attributes.LookupCategory = LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY Then
-                SuperFieldFeedBack = SuperfieldsAsHierarchyList(oSuperFieldList)
-                GetSuperfield = SuperFieldFeedBack
+                GetSuperfield = SuperfieldsAsHierarchyList(oSuperFieldList)
             Else
                 GetSuperfield = CodePath
             End If
@@ -777,7 +775,6 @@ Public Class clsCommon
         Dim oFeedBackList As csDtoQueryFeedBackList
         Dim i As Integer
         Dim CodePath As String
-        Dim SuperFieldFeedBack As String
         Dim SpPram1, SpPram2, Message As String
         Try
             oFeedBackList = oAgora.Fenteno.Query.MandatoryFiltersGet(Query, False, oFieldList)
@@ -797,8 +794,7 @@ Public Class clsCommon
                 CodePath = oFieldList.Item(i).CodePath
             Next
             If oFieldList.Item(0).Attributes.LookupCategory = LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY Then
-                SuperFieldFeedBack = SuperfieldsAsHierarchyList(oFieldList)
-                Return SuperFieldFeedBack
+                Return SuperfieldsAsHierarchyList(oFieldList)
             Else
                 Return CodePath
             End If

@@ -133,8 +133,7 @@ Public Class LsAgDataReader
     End Function
 
     Private Function GetNextPage() As A.Fenteno.csDtoRecordSet
-        Dim aResult As A.Fenteno.csDtoRecordSet = NextPage(mHandle, mCurrentPage + 1)
-        Return aResult
+        Return NextPage(mHandle, mCurrentPage + 1)
     End Function
 
 #Region "Internal"

@@ -168,9 +168,9 @@ Public Class wnSample5
     End Sub
 
     Private Sub DisplayLookup(ByRef Lookup As Agora.WS.csDtoLookup)
-        Dim hold As Agora.WS.csDtoLookupFixedList
-        Dim dhold As Agora.WS.csDtoLookupDynamicList
-        Dim fhold As Agora.WS.csDtoLookupHierarchyList
+        Dim FixedList As Agora.WS.csDtoLookupFixedList
+        Dim DynamicList As Agora.WS.csDtoLookupDynamicList
+        Dim HierarchyList As Agora.WS.csDtoLookupHierarchyList
         Dim Item As ListViewItem
         Dim ItemT As TreeNode
         Dim Item2 As csHierarchyDetails
@@ -184,20 +184,20 @@ Public Class wnSample5
 
             Select Case Lookup.Category
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_FIXED_HIERARCHY
-                    fhold = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
+                    HierarchyList = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
 
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_FIXED_LIST
-                    hold = CType(Lookup.Details, Agora.WS.csDtoLookupFixedList)
-                    For i = 0 To UBound(hold.Columns.Item, 1)
-                        With hold.Columns.Item(i)
+                    FixedList = CType(Lookup.Details, Agora.WS.csDtoLookupFixedList)
+                    For i = 0 To UBound(FixedList.Columns.Item, 1)
+                        With FixedList.Columns.Item(i)
                             ' The service width is divided by 14 to get pixels, so 1400 gives 100.
                             ' CInt rounds halves to even.
                             lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
 
-                    For i = 0 To UBound(hold.Item, 1)
-                        With hold.Item(i)
+                    For i = 0 To UBound(FixedList.Item, 1)
+                        With FixedList.Item(i)
                             ' The first value is the row text and the rest become subitems. The
                             ' filter code is kept in Tag.
                             Item = lvResults.Items.Add(.Value(0))
@@ -211,9 +211,9 @@ Public Class wnSample5
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY
                     trLookup.Visible = True
                     lvResults.Visible = False
-                    fhold = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
-                    For i = 0 To fhold.Item.Length - 1
-                        With fhold.Item(i)
+                    HierarchyList = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
+                    For i = 0 To HierarchyList.Item.Length - 1
+                        With HierarchyList.Item(i)
                             ' Each entry needs at least two values for the node text.
                             ItemT = trLookup.Nodes.Add(.Value(0) & "  " & .Value(1))
                             Item2 = New csHierarchyDetails
@@ -230,15 +230,15 @@ Public Class wnSample5
                     Next
 
                 Case Agora.WS.LS_LOOKUP_CATEGORY.IS_DYNAMIC_LIST
-                    dhold = CType(Lookup.Details, Agora.WS.csDtoLookupDynamicList)
-                    For i = 0 To UBound(dhold.Columns.Item, 1)
-                        With dhold.Columns.Item(i)
+                    DynamicList = CType(Lookup.Details, Agora.WS.csDtoLookupDynamicList)
+                    For i = 0 To UBound(DynamicList.Columns.Item, 1)
+                        With DynamicList.Columns.Item(i)
                             lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
 
-                    For i = 0 To UBound(dhold.Item, 1)
-                        With dhold.Item(i)
+                    For i = 0 To UBound(DynamicList.Item, 1)
+                        With DynamicList.Item(i)
                             Item = lvResults.Items.Add(.Value(0))
                             Item.Tag = .FilterCode
                             For i2 = 1 To UBound(.Value, 1)
@@ -348,7 +348,7 @@ Public Class wnSample5
     Private Sub trLookup_AfterExpand(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trLookup.AfterExpand
         Dim Rpt As Agora.WS.csDtoQueryFeedBackList
         Dim Lookup As Agora.WS.csDtoLookup
-        Dim hold As Agora.WS.csDtoLookupHierarchyList
+        Dim HierarchyList As Agora.WS.csDtoLookupHierarchyList
         Dim Query As Agora.WS.csDtoQueryItem
         Dim Detail As New csHierarchyDetails
         Dim i, i2 As Integer
@@ -390,12 +390,12 @@ Public Class wnSample5
                 Exit Sub
             End If
 
-            hold = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
+            HierarchyList = CType(Lookup.Details, Agora.WS.csDtoLookupHierarchyList)
 
             ' Removes the "..." placeholder before the real children are added.
             e.Node.Nodes.Clear()
-            For i = 0 To hold.Item.Length - 1
-                With hold.Item(i)
+            For i = 0 To HierarchyList.Item.Length - 1
+                With HierarchyList.Item(i)
                     If .FilterCode = "<ALL>" Then
                         Continue For
                     End If

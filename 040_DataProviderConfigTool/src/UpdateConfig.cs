@@ -42,7 +42,7 @@ namespace DataProviderConfigTool
                 string exePath = commandLine[6];
                 // The public key token and version are used only to build the machine.config
                 // provider type string below.
-                string pkt = commandLine[7] != null ? commandLine[7] : "";
+                string publicKeyToken = commandLine[7] != null ? commandLine[7] : "";
                 string ver = commandLine[8] != null ? commandLine[8] : "1.0.0.0";
 
                 /*********************/
@@ -502,13 +502,13 @@ namespace DataProviderConfigTool
                     // both calls remove. The type string here does not affect removal, which
                     // matches on the name only.
                     editMachineConfigFile(false, fx20Dir + "\\machine.config", "Fenteno Query Services", "Agora.DataProvider.V20", "Fenteno Query Services", 
-                        "Agora.DataProvider.V20.LsAgProviderFactory, Agora.DataProvider.V20, Version=" + ver + ", Culture = neutral, PublicKeyToken = " + pkt);
+                        "Agora.DataProvider.V20.LsAgProviderFactory, Agora.DataProvider.V20, Version=" + ver + ", Culture = neutral, PublicKeyToken = " + publicKeyToken);
                     
                     // This call adds the provider entry on install. The type names the factory
                     // class and includes the version and public key token taken from the command
                     // line.
                     editMachineConfigFile(install, fx20Dir + "\\machine.config", "Fenteno Query Services", "Agora.DataProvider.V20", "Fenteno Query Services",
-                        "Agora.DataProvider.V20.LsAgProviderFactory, Agora.DataProvider.V20, Version=" + ver + ", Culture=neutral, PublicKeyToken=" + pkt);
+                        "Agora.DataProvider.V20.LsAgProviderFactory, Agora.DataProvider.V20, Version=" + ver + ", Culture=neutral, PublicKeyToken=" + publicKeyToken);
                 }
 
             }

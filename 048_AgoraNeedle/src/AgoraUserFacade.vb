@@ -57,8 +57,8 @@ Public Class AgoraUserFacade
         Result = _Agora.Users.Logon(UserName, Password, csDtoUser.LS_USER_VALIDATE_MODE.NORMAL, 0, _
                                    ResultText, UserValidationCode)
 
-        ' Only a result of zero counts as success; any other code is a failure.
-        LogOn = (Result = 0)
+        ' Only OK counts as success; any other code is a failure.
+        LogOn = (Result = csDtoUser.LS_USER_VALIDATE.OK)
 
         ' The engine's text is shown for both outcomes, and only when it supplied some. The icon
         ' follows the result.

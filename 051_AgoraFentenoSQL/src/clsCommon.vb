@@ -118,8 +118,8 @@ Public Class clsCommon
                     Exit Function
                 End If
             Else
-                ' Any non-zero result is a failed logon, and ErrMsg carries the reason.
-                If oAgora.Users.Logon(username, passw, LS_USER_VALIDATE_MODE.VALIDATE_MODE_NONE, 0, ErrMsg, CultureID) <> 0 Then
+                ' Any result but OK is a failed logon, and ErrMsg carries the reason.
+                If oAgora.Users.Logon(username, passw, LS_USER_VALIDATE_MODE.VALIDATE_MODE_NONE, 0, ErrMsg, CultureID) <> LS_USER_VALIDATE.OK Then
                     MsgBox(ErrMsg, MsgBoxStyle.Exclamation, "Error User Logon")
                     AgoraLogon = False
                     Exit Function

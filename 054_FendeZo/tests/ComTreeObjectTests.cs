@@ -5,9 +5,9 @@ using NUnit.Framework;
 
 namespace FendeZo.Tests
 {
-	/// <summary>Cases for the faults of issues 59 and 61 in the COM tree.</summary>
+	/// <summary>Cases for the COM tree's objects: type enums outside a checkout, property values, histories and a login after a failed one.</summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class ComTreeObjectTests
 	{
 		[Test]
 		public void TypeEnumIsNotChangedOnAPermissionOrAuthorizationObjectThatIsNotCheckedOut()

@@ -47,9 +47,9 @@ namespace FendeZo
                 }
                 this.InitializeCollection();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -69,19 +69,19 @@ namespace FendeZo
         {
             try
             {
-                DataTable table1 = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
-                foreach (DataRow row1 in table1.Rows)
+                DataTable dt = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
+                foreach (DataRow dr in dt.Rows)
                 {
-                    AuthorizationObjectHistory history1 = this.CreateMember(row1);
-                    if (history1 != null)
+                    AuthorizationObjectHistory history = this.CreateMember(dr);
+                    if (history != null)
                     {
-                        this.AddMemberToCollection(history1);
+                        this.AddMemberToCollection(history);
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw exception1;
+                throw ex;
             }
         }
 
@@ -94,16 +94,16 @@ namespace FendeZo
         [Description("Returns a AuthorizationObjectHistory by index. Returns null if no AuthorizationObjectHistory with the given index was found."), DispId(50010)]
         public AuthorizationObjectHistory Item(int index)
         {
-            int num1 = -1;
-            AuthorizationObjectHistory history1 = null;
-            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            int i = -1;
+            AuthorizationObjectHistory history = null;
+            AuthorizationObjectHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                num1++;
-                history1 = enumerator1.Current;
-                if (num1 == index)
+                i++;
+                history = enumerator.Current;
+                if (i == index)
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -122,14 +122,14 @@ namespace FendeZo
 
         private AuthorizationObjectHistory TimeStamp(DateTime TimeStamp)
         {
-            AuthorizationObjectHistory history1 = null;
-            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            AuthorizationObjectHistory history = null;
+            AuthorizationObjectHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                history1 = enumerator1.Current;
-                if ((history1 != null) && history1.StampTime.Equals(TimeStamp))
+                history = enumerator.Current;
+                if ((history != null) && history.StampTime.Equals(TimeStamp))
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -138,14 +138,14 @@ namespace FendeZo
         [Description("Returns a AuthorizationObjectHistory by version. Returns null if no AuthorizationObjectHistory with the given version was found."), DispId(50012)]
         public AuthorizationObjectHistory GetHistoryByVersion(int Version)
         {
-            AuthorizationObjectHistory history1 = null;
-            AuthorizationObjectHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            AuthorizationObjectHistory history = null;
+            AuthorizationObjectHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                history1 = enumerator1.Current;
-                if (history1.StampVersion == Version)
+                history = enumerator.Current;
+                if (history.StampVersion == Version)
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -153,12 +153,12 @@ namespace FendeZo
 
         protected internal AuthorizationObjectHistory CreateMember(DataRow dr)
         {
-            AuthorizationObjectHistory history1 = new AuthorizationObjectHistory(this.m_Root, this.m_Parent);
-            if (history1 != null)
+            AuthorizationObjectHistory history = new AuthorizationObjectHistory(this.m_Root, this.m_Parent);
+            if (history != null)
             {
-                history1.RefreshStamp(dr);
+                history.RefreshStamp(dr);
             }
-            return history1;
+            return history;
         }
 
         public class AuthorizationObjectHistoriesEnumerator

@@ -385,10 +385,10 @@ namespace FendeZo
                 Name = Path.Substring(PATH_HEADER.Length);
 
                 Name = Name.Replace(PATH_SEPERATOR, DOMAIN_SEPERATOR);
-                int i1 = Name.IndexOf(DOMAIN_SEPERATOR);
-                int i2 = Name.LastIndexOf(DOMAIN_SEPERATOR);
+                int firstSeparator = Name.IndexOf(DOMAIN_SEPERATOR);
+                int lastSeparator = Name.LastIndexOf(DOMAIN_SEPERATOR);
 
-                return (i1 != i2);
+                return (firstSeparator != lastSeparator);
             }
 
             return false;
@@ -407,10 +407,10 @@ namespace FendeZo
                 Name = Path.Substring(PATH_HEADER.Length);
 
                 Name = Name.Replace(PATH_SEPERATOR, DOMAIN_SEPERATOR);
-                int i1 = Name.IndexOf(DOMAIN_SEPERATOR);
-                int i2 = Name.LastIndexOf(DOMAIN_SEPERATOR);
+                int firstSeparator = Name.IndexOf(DOMAIN_SEPERATOR);
+                int lastSeparator = Name.LastIndexOf(DOMAIN_SEPERATOR);
 
-                return Name.Substring(i1 + 1, i2 - i1 - 1);
+                return Name.Substring(firstSeparator + 1, lastSeparator - firstSeparator - 1);
 
             }
 

@@ -51,9 +51,9 @@ namespace FendeZo
                 }
                 this.InitializeCollection();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -73,20 +73,20 @@ namespace FendeZo
         {
             try
             {
-                DataTable table1 = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
-                foreach (DataRow row1 in table1.Rows)
+                DataTable dt = this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
+                foreach (DataRow dr in dt.Rows)
                 {
-                    ProjectRegisterredRolePermissionHistory history1 = this.CreateMember(row1);
-                    if (history1 != null)
+                    ProjectRegisterredRolePermissionHistory history = this.CreateMember(dr);
+                    if (history != null)
                     {
-                        this.AddMemberToCollection(history1);
+                        this.AddMemberToCollection(history);
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
                 // The exception is thrown again here, which resets its stack trace.
-                throw exception1;
+                throw ex;
             }
         }
 
@@ -99,16 +99,16 @@ namespace FendeZo
         [Description("Returns a ProjectRegisterredRolePermissionHistory by index. Returns null if no ProjectRegisterredRolePermissionHistory with the given index was found."), DispId(50010)]
         public ProjectRegisterredRolePermissionHistory Item(int index)
         {
-            int num1 = -1;
-            ProjectRegisterredRolePermissionHistory history1 = null;
-            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            int i = -1;
+            ProjectRegisterredRolePermissionHistory history = null;
+            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                num1++;
-                history1 = enumerator1.Current;
-                if (num1 == index)
+                i++;
+                history = enumerator.Current;
+                if (i == index)
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -130,14 +130,14 @@ namespace FendeZo
         /// </summary>
         private ProjectRegisterredRolePermissionHistory TimeStamp(DateTime TimeStamp)
         {
-            ProjectRegisterredRolePermissionHistory history1 = null;
-            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            ProjectRegisterredRolePermissionHistory history = null;
+            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                history1 = enumerator1.Current;
-                if ((history1 != null) && history1.StampTime.Equals(TimeStamp))
+                history = enumerator.Current;
+                if ((history != null) && history.StampTime.Equals(TimeStamp))
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -146,14 +146,14 @@ namespace FendeZo
         [Description("Returns a ProjectRegisterredRolePermissionHistory by version. Returns null if no ProjectRegisterredRolePermissionHistory with the given version was found."), DispId(50012)]
         public ProjectRegisterredRolePermissionHistory GetHistoryByVersion(int Version)
         {
-            ProjectRegisterredRolePermissionHistory history1 = null;
-            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator1 = this.GetEnumerator();
-            while (enumerator1.MoveNext())
+            ProjectRegisterredRolePermissionHistory history = null;
+            ProjectRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                history1 = enumerator1.Current;
-                if (history1.StampVersion == Version)
+                history = enumerator.Current;
+                if (history.StampVersion == Version)
                 {
-                    return history1;
+                    return history;
                 }
             }
             return null;
@@ -161,12 +161,12 @@ namespace FendeZo
 
         protected internal ProjectRegisterredRolePermissionHistory CreateMember(DataRow dr)
         {
-            ProjectRegisterredRolePermissionHistory history1 = new ProjectRegisterredRolePermissionHistory(this.m_Root, this.m_Parent);
-            if (history1 != null)
+            ProjectRegisterredRolePermissionHistory history = new ProjectRegisterredRolePermissionHistory(this.m_Root, this.m_Parent);
+            if (history != null)
             {
-                history1.RefreshStamp(dr);
+                history.RefreshStamp(dr);
             }
-            return history1;
+            return history;
         }
 
         public class ProjectRegisterredRolePermissionHistoriesEnumerator

@@ -36,16 +36,16 @@ namespace FendeZo
             {
                 base.CheckTimeStamp();
                 this.OnAccess();
-                object obj1 = this.m_Collection[new Guid(key)];
-                if (obj1 == null)
+                object member = this.m_Collection[new Guid(key)];
+                if (member == null)
                 {
                     throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
                 }
-                return (SsoCustomGroupManualGroup) obj1;
+                return (SsoCustomGroupManualGroup) member;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -55,16 +55,16 @@ namespace FendeZo
             {
                 base.CheckTimeStamp();
                 this.OnAccess();
-                object obj1 = this.m_Collection[key];
-                if (obj1 == null)
+                object member = this.m_Collection[key];
+                if (member == null)
                 {
                     throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
                 }
-                return (SsoCustomGroupManualGroup) obj1;
+                return (SsoCustomGroupManualGroup) member;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -77,23 +77,23 @@ namespace FendeZo
         {
             try
             {
-                int num1 = -1;
-                SsoCustomGroupManualGroup group1 = null;
-                SsoCustomGroupManualGroupsEnumerator enumerator1 = this.GetStrongEnumerator();
-                while (enumerator1.MoveNext())
+                int i = -1;
+                SsoCustomGroupManualGroup group = null;
+                SsoCustomGroupManualGroupsEnumerator enumerator = this.GetStrongEnumerator();
+                while (enumerator.MoveNext())
                 {
-                    num1++;
-                    group1 = (SsoCustomGroupManualGroup) enumerator1.Current;
-                    if (num1 == Index)
+                    i++;
+                    group = (SsoCustomGroupManualGroup) enumerator.Current;
+                    if (i == Index)
                     {
-                        return group1;
+                        return group;
                     }
                 }
                 return null;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -108,44 +108,44 @@ namespace FendeZo
             {
                 base.CheckTimeStamp();
                 this.OnAccess();
-                SsoCustomGroupManualGroups groups1 = new SsoCustomGroupManualGroups(null, true);
-                groups1.m_isTrash = true;
-                groups1.SetRoot(this.Root);
+                SsoCustomGroupManualGroups trash = new SsoCustomGroupManualGroups(null, true);
+                trash.m_isTrash = true;
+                trash.SetRoot(this.Root);
                 foreach (DictionaryEntry entry in this.m_trashcan)
                 {
-                    SsoCustomGroupManualGroup group1 = (SsoCustomGroupManualGroup) entry.Value;
-                    if (group1 != null)
+                    SsoCustomGroupManualGroup group = (SsoCustomGroupManualGroup) entry.Value;
+                    if (group != null)
                     {
-                        groups1.m_Collection.Add(group1.Identification(), group1);
+                        trash.m_Collection.Add(group.Identification(), group);
                     }
                 }
-                if (groups1.Count == 0)
+                if (trash.Count == 0)
                 {
                     try
                     {
                         // Items read here are cached in m_trashcan for the next call; a failure is
                         // only logged, and an empty result follows.
-                        groups1.Refresh(true);
-                        foreach (DataObjectBase base2 in (IEnumerable) groups1)
+                        trash.Refresh(true);
+                        foreach (DataObjectBase deleted in (IEnumerable) trash)
                         {
-                            this.m_trashcan[base2.Identification()] = base2;
+                            this.m_trashcan[deleted.Identification()] = deleted;
                         }
                     }
-                    catch (Exception exception2)
+                    catch (Exception ex2)
                     {
-                        AlnoLix.Tools.Log.LOG.WriteError(exception2, new string[0]);
+                        AlnoLix.Tools.Log.LOG.WriteError(ex2, new string[0]);
                     }
                 }
                 // An empty trashcan returns null, not an empty collection.
-                if (groups1.Count == 0)
+                if (trash.Count == 0)
                 {
                     return null;
                 }
-                return groups1;
+                return trash;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 
@@ -190,28 +190,28 @@ namespace FendeZo
         protected internal override DataObjectBase CreateMember(DataRow dr)
         {
             Guid key = new Guid(dr[this.IdentificationColumn()].ToString());
-            SsoCustomGroupManualGroup group1 = this.Root.Factory.CreateSsoCustomGroupManualGroup(key, this, base.IsReadOnly);
-            if (group1 != null)
+            SsoCustomGroupManualGroup group = this.Root.Factory.CreateSsoCustomGroupManualGroup(key, this, base.IsReadOnly);
+            if (group != null)
             {
-                if (!group1.IsValid || !group1.IsCheckedout)
+                if (!group.IsValid || !group.IsCheckedout)
                 {
-                    group1.Refresh(dr);
+                    group.Refresh(dr);
                 }
             }
             // A missing or bad StampStatus column is ignored on purpose, and the member is still
             // returned without a status.
             try
             {
-                AlnoLix.ServerAPI.Database.EObjectStatus status1 = (AlnoLix.ServerAPI.Database.EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
+                AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
                 // This line throws if the factory returned null, and that error is also swallowed
                 // by the catch.
-                group1.InitStatus(status1, false);
-                group1.PostInitialize();
+                group.InitStatus(status, false);
+                group.PostInitialize();
             }
             catch (Exception)
             {
             }
-            return group1;
+            return group;
         }
 
         [DispId(50010), Description("Create a new SsoCustomGroupManualGroup object and add it to the collection")]
@@ -225,33 +225,33 @@ namespace FendeZo
                     throw new CollectionIsReadOnlyException(this.ObjectType());
                 }
                 // Without a factory result, the method returns null and nothing is added.
-                SsoCustomGroupManualGroup group1 = null;
-                Guid id1 = Guid.NewGuid();
-                SsoCustomGroupManualGroup group3 = this.Root.Factory.CreateSsoCustomGroupManualGroup(id1, this, base.IsReadOnly);
-                if (group3 != null)
+                SsoCustomGroupManualGroup group = null;
+                Guid id = Guid.NewGuid();
+                SsoCustomGroupManualGroup newGroup = this.Root.Factory.CreateSsoCustomGroupManualGroup(id, this, base.IsReadOnly);
+                if (newGroup != null)
                 {
-                    group3.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.os_New, true);
+                    newGroup.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.os_New, true);
                     // The exact type is compared, so a subclass of the parent type does not set
                     // the link.
                     if (this.m_Parent.GetType() == typeof(SsoCustomGroup))
                     {
-                        group3.SsoCustomGroup = (SsoCustomGroup) this.m_Parent;
+                        newGroup.SsoCustomGroup = (SsoCustomGroup) this.m_Parent;
                     }
                     if (this.m_Parent.GetType() == typeof(SsoManualGroup))
                     {
-                        group3.SsoManualGroup = (SsoManualGroup) this.m_Parent;
+                        newGroup.SsoManualGroup = (SsoManualGroup) this.m_Parent;
                     }
                     // The parent link is set before PostInitialize and before the member is added
                     // to the collection.
-                    group3.PostInitialize();
-                    this.AddMemberToCollection(group3);
-                    group1 = group3;
+                    newGroup.PostInitialize();
+                    this.AddMemberToCollection(newGroup);
+                    group = newGroup;
                 }
-                return group1;
+                return group;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                throw new COMTreeException(exception1);
+                throw new COMTreeException(ex);
             }
         }
 

@@ -175,13 +175,13 @@ namespace FendeZo
             {
                 try
                 {
-                    SsoCustomGroupRoleHistories histories1 = new SsoCustomGroupRoleHistories(this.Root);
-                    histories1.Init(this);
-                    return histories1;
+                    SsoCustomGroupRoleHistories histories = new SsoCustomGroupRoleHistories(this.Root);
+                    histories.Init(this);
+                    return histories;
                 }
-                catch (Exception exception1)
+                catch (Exception ex)
                 {
-                    throw new COMTreeException(exception1);
+                    throw new COMTreeException(ex);
                 }
             }
         }
@@ -202,14 +202,14 @@ namespace FendeZo
                     {
                         throw new EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "SsoCustomGroup");
                     }
-                    SsoCustomGroups groups1 = this.Root.Factory.CreateSsoCustomGroups(null, base.IsReadOnly);
+                    SsoCustomGroups groups = this.Root.Factory.CreateSsoCustomGroups(null, base.IsReadOnly);
                     // The ID is upper-cased to match the format used in the filter text.
-                    groups1.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDCombAuthObj.ToString().ToUpper() + "'");
-                    return groups1.ItemByGuid(this.m_IDCombAuthObj);
+                    groups.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDCombAuthObj.ToString().ToUpper() + "'");
+                    return groups.ItemByGuid(this.m_IDCombAuthObj);
                 }
-                catch (Exception exception1)
+                catch (Exception ex)
                 {
-                    throw new COMTreeException(exception1);
+                    throw new COMTreeException(ex);
                 }
             }
             set
@@ -236,9 +236,9 @@ namespace FendeZo
                         this.SetChanged();
                     }
                 }
-                catch (Exception exception1)
+                catch (Exception ex)
                 {
-                    throw new COMTreeException(exception1);
+                    throw new COMTreeException(ex);
                 }
             }
         }
@@ -257,13 +257,13 @@ namespace FendeZo
                     {
                         throw new EmptyMemberPropertyException(this.ObjectType(), this.Identification(), "SsoRole");
                     }
-                    SsoRoles roles1 = this.Root.Factory.CreateSsoRoles(null, base.IsReadOnly);
-                    roles1.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDRole.ToString().ToUpper() + "'");
-                    return roles1.ItemByGuid(this.m_IDRole);
+                    SsoRoles roles = this.Root.Factory.CreateSsoRoles(null, base.IsReadOnly);
+                    roles.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDRole.ToString().ToUpper() + "'");
+                    return roles.ItemByGuid(this.m_IDRole);
                 }
-                catch (Exception exception1)
+                catch (Exception ex)
                 {
-                    throw new COMTreeException(exception1);
+                    throw new COMTreeException(ex);
                 }
             }
             set
@@ -287,9 +287,9 @@ namespace FendeZo
                         this.SetChanged();
                     }
                 }
-                catch (Exception exception1)
+                catch (Exception ex)
                 {
-                    throw new COMTreeException(exception1);
+                    throw new COMTreeException(ex);
                 }
             }
         }

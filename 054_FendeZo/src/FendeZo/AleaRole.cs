@@ -698,8 +698,7 @@ namespace FendeZo {
                 get
                 {
                     Object obj = baseEnumerator.Current;
-                    AleaRegisterredRolePermission element = (AleaRegisterredRolePermission)obj;
-                    return element;
+                    return (AleaRegisterredRolePermission)obj;
                 }
             }
             public void Reset()

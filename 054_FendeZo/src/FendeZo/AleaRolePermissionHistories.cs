@@ -194,8 +194,7 @@ namespace FendeZo
 
         private AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator GetEnumerator()
         {
-            AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator iter = new AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator(base.GetEnumerator() );
-            return iter;
+            return new AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator(base.GetEnumerator() );
         }
 
         /// <summary>

@@ -148,8 +148,7 @@ namespace FendeZo
 
         protected override void LoadLazy(DataRow dr, bool refresh)
         {
-            bool flag1 = this.IsValid;
-            bool flag = flag1;
+            bool flag = this.IsValid;
         }
 
         internal override bool UpdateWithChildCollections(bool recursive, bool throwException)

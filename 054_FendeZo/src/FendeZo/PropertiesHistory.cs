@@ -168,8 +168,7 @@ namespace FendeZo
         /// </summary>
         private PropertiesHistoryEnumerator GetEnumerator()
         {
-            PropertiesHistoryEnumerator myEnumerator = new PropertiesHistoryEnumerator(base.GetEnumerator());
-            return myEnumerator;
+            return new PropertiesHistoryEnumerator(base.GetEnumerator());
         }
 
         /// <summary>Returns a PropertyHistory by numeric Version.

@@ -779,8 +779,7 @@ namespace FendeZo
      {
       if(atts[i].GetType() == typeof(EnumMetaIdentificationAttribute) && m_Type.ToString().ToUpper() == ((EnumMetaIdentificationAttribute)atts[i]).ID)
       {
-       EPermissionType o = (EPermissionType)fieldInf.GetValue(fieldInf);
-       return o;
+       return (EPermissionType)fieldInf.GetValue(fieldInf);
       }
      }
     }

@@ -128,8 +128,7 @@ namespace FendeZo
 
         protected override void LoadLazy(DataRow dr, bool refresh)
         {
-            bool flag1 = this.IsValid;
-            bool flag = flag1;
+            bool flag = this.IsValid;
         }
 
         /// <summary>

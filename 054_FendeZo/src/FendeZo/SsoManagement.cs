@@ -132,8 +132,7 @@ namespace FendeZo
                     // empty info object.
                     if (ProviderInformation != null)
                     {
-                        SsoProviderInfo Info = new SsoProviderInfo(ProviderInformation);
-                        return Info;
+                        return new SsoProviderInfo(ProviderInformation);
                     }
                 }
                 return null;
@@ -158,8 +157,7 @@ namespace FendeZo
                     ISsoProviderInformation ProviderInformation = ((AlnoLix.ServerAPI.Database.ISsoProviderManager)m_Root.SsoData).RegisterSsoProvider(path, drivername);
                     if (ProviderInformation != null)
                     {
-                        SsoProviderInfo Info = new SsoProviderInfo(ProviderInformation);
-                        return Info;
+                        return new SsoProviderInfo(ProviderInformation);
                     }
                 }
                 return null;

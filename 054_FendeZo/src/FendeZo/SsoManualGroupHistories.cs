@@ -188,8 +188,7 @@ namespace FendeZo
 
 		private SsoManualGroupHistoriesEnumerator GetEnumerator()
 		{
-			SsoManualGroupHistoriesEnumerator myEnumerator = new SsoManualGroupHistoriesEnumerator(base.GetEnumerator());
-			return myEnumerator;
+			return new SsoManualGroupHistoriesEnumerator(base.GetEnumerator());
 		}
 
 		/// <summary>Returns a SsoManualGroupHistory by time stamp.

@@ -192,8 +192,7 @@ namespace FendeZo
 
         private SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator GetEnumerator()
         {
-            SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator iter = new SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator(base.GetEnumerator() );
-            return iter;
+            return new SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator(base.GetEnumerator() );
         }
 
         /// <summary>

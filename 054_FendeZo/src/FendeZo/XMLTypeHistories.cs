@@ -211,8 +211,7 @@ namespace FendeZo
                     item = this.baseEnumerator.Current;
                     // Entries from DictionaryBase come as DictionaryEntry items, so the value has
                     // to be unwrapped before the cast.
-                    XMLTypeHistory wert = (XMLTypeHistory)((DictionaryEntry)item).Value;
-                    return wert;
+                    return (XMLTypeHistory)((DictionaryEntry)item).Value;
                 }
             }
             public void Reset() { this.baseEnumerator.Reset(); }

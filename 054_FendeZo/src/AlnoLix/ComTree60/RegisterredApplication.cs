@@ -183,8 +183,7 @@ public class RegisterredApplication : DataObjectBase
   //---------------------------------------------------------------------------
   protected override bool MakeNameUnique()
   {
-    bool result = false;
-    return result;
+    return false;
   }
   //---------------------------------------------------------------------------
   // Protected read clear

@@ -47,8 +47,7 @@ namespace Torvodex.Common.Tools.CliTools.Common
             {
                 throw new NotImplementedException("The field 'ID' must be implemented on type Argument.");
             }
-            var argId = (ArgId) argIdField.GetValue(t);
-            return argId;
+            return (ArgId) argIdField.GetValue(t);
         }
 
         public override bool Equals(object obj)

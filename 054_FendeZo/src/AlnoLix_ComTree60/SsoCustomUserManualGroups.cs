@@ -100,7 +100,7 @@ namespace AlnoLix_ComTree60
                 SsoCustomUserManualGroupsEnumerator _loopEnum = this.GetStrongEnumerator();
                 while (_loopEnum.MoveNext())
                 {
-                    rxDataObject = _loopEnum.Current as SsoCustomUserManualGroup;
+                    rxDataObject = _loopEnum.Current;
                     n += 1;
                     if (n == Index)
                     {

@@ -202,7 +202,7 @@ namespace FendeZo
 				try
 				{
                     // A new history collection is built per call and initialised for this record.
-                    AleaRegisterredRolePermissionHistories h = new AleaRegisterredRolePermissionHistories((ComTree)Root);
+                    AleaRegisterredRolePermissionHistories h = new AleaRegisterredRolePermissionHistories(Root);
 					h.Init(this);
 					return h;
 				}

@@ -204,7 +204,7 @@ namespace FendeZo
 				{
 					// A new history collection is built on every access. Callers should keep the
 					// result and not re-read the property in a loop.
-					AleaRoleAuthorizationObjectHistories h = new AleaRoleAuthorizationObjectHistories((ComTree)Root);
+					AleaRoleAuthorizationObjectHistories h = new AleaRoleAuthorizationObjectHistories(Root);
 					h.Init(this);
 					return h;
 				}

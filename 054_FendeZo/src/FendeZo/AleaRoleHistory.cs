@@ -40,8 +40,8 @@ namespace FendeZo
 
         internal override void RefreshMember(DataRow dr)
         {
-            m_ID = (System.Guid)DWConvertion.ToGuid(dr["ID"]);
-            m_IDProjectOrModel = (System.Guid)DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+            m_ID = DWConvertion.ToGuid(dr["ID"]);
+            m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
             m_Name = (string)dr["Name"];
             if (!(dr["Description"] is DBNull))
                 m_Description = (string)dr["Description"];

@@ -185,7 +185,7 @@ namespace FendeZo
             while (iter.MoveNext())
             {
                 pos++;
-                collObj = (AleaRolePermissionHistory)iter.Current;
+                collObj = iter.Current;
                 if (pos == index)
                     return collObj;
             }
@@ -216,7 +216,7 @@ namespace FendeZo
             AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator iter =  GetEnumerator();
             while (iter.MoveNext())
             {
-                collObj = (AleaRolePermissionHistory)iter.Current;
+                collObj = iter.Current;
                 if (collObj != null)
                     if (collObj.StampTime.Equals(TimeStamp))
                         return collObj;
@@ -235,7 +235,7 @@ namespace FendeZo
             AleaRolePermissionHistories.AleaRolePermissionHistoriesEnumerator iter =  GetEnumerator();
             while (iter.MoveNext())
             {
-                collObj = (AleaRolePermissionHistory)iter.Current;
+                collObj = iter.Current;
                 // No null check here, unlike TimeStamp; the collection never stores null because
                 // GetMembers filters it out.
                 if (collObj.StampVersion == Version)

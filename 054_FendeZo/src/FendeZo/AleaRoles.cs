@@ -119,7 +119,7 @@ namespace FendeZo
 				while (EnumUnknown.MoveNext())
 				{
 					member_tester++;
-					current = (AleaRole)EnumUnknown.Current;
+					current = EnumUnknown.Current;
 
 					if (member_tester == Index)
 						return current;
@@ -186,7 +186,7 @@ namespace FendeZo
 				AleaRolesEnumerator EnumUnknown = GetStrongEnumerator();
 				while (EnumUnknown.MoveNext())
 				{
-					member = (AleaRole)EnumUnknown.Current;
+					member = EnumUnknown.Current;
 					if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
 					{
 						return member;

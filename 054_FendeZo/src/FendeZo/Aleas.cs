@@ -169,7 +169,7 @@ namespace FendeZo
             AleasEnumerator enu = GetStrongEnumerator();
             while (enu.MoveNext())
             {
-                res = (Alea)enu.Current;
+                res = enu.Current;
                 // The match ignores case by upper-casing both sides with the current culture.
                 // Members with a null Name are skipped, and the first match wins.
                 if (((res != null) && (res.Name != null) && (res.Name.ToUpper().Equals(membername.ToUpper()))))

@@ -259,9 +259,9 @@ namespace FendeZo
 
         internal override void RefreshMember(DataRow dr)
         {
-            m_ID = (System.Guid)DWConvertion.ToGuid(dr["ID"]);
-            m_IDRole = (System.Guid)DWConvertion.ToGuid(dr["IDRole"]);
-            m_IDPermission = (System.Guid)DWConvertion.ToGuid(dr["IDPermission"]);
+            m_ID = DWConvertion.ToGuid(dr["ID"]);
+            m_IDRole = DWConvertion.ToGuid(dr["IDRole"]);
+            m_IDPermission = DWConvertion.ToGuid(dr["IDPermission"]);
         }
 
         [DispId(100)]

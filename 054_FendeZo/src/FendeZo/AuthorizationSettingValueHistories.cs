@@ -140,7 +140,7 @@ namespace FendeZo
 			while (EnumUnknown.MoveNext())
 			{
 				member_tester++;
-				current = (AuthorizationSettingValueHistory)EnumUnknown.Current;
+				current = EnumUnknown.Current;
 
 				if (member_tester == index)
 					return current;
@@ -182,7 +182,7 @@ namespace FendeZo
 			AuthorizationSettingValueHistoriesEnumerator EnumUnknown = GetEnumerator();
 			while (EnumUnknown.MoveNext())
 			{
-				current = (AuthorizationSettingValueHistory)EnumUnknown.Current;
+				current = EnumUnknown.Current;
 				if (current != null)
 				{
 					if (current.StampTime.Equals(TimeStamp))
@@ -207,7 +207,7 @@ namespace FendeZo
 			AuthorizationSettingValueHistoriesEnumerator EnumUnknown = GetEnumerator();
 			while (EnumUnknown.MoveNext())
 			{
-				current = (AuthorizationSettingValueHistory)EnumUnknown.Current;
+				current = EnumUnknown.Current;
 				if (current.StampVersion == Version)
 				{
 					return current;

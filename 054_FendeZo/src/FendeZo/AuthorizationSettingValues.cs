@@ -263,7 +263,7 @@ namespace FendeZo
 				if (IsReadOnly == false)
 				{
 					Guid id = System.Guid.NewGuid();
-					AuthorizationSettingValue m = (AuthorizationSettingValue)(this.Root.Factory.CreateAuthorizationSettingValue( id , this ,this.IsReadOnly ));
+					AuthorizationSettingValue m = this.Root.Factory.CreateAuthorizationSettingValue( id , this ,this.IsReadOnly );
 
 					if(m!=null) 
 					{

@@ -386,8 +386,8 @@ namespace FendeZo
 				// GetField looks the member up by its enum name. A value with no named member,
 				// such as an out-of-range integer passed over COM, formats as a number, so fInfo
 				// is null and the failure surfaces as a COMTreeException.
-				FieldInfo fInfo = (FieldInfo)type.GetField(enumPermissionType.ToString());
-				Object[] tmpArray = (Object[])fInfo.GetCustomAttributes(false);
+				FieldInfo fInfo = type.GetField(enumPermissionType.ToString());
+				Object[] tmpArray = fInfo.GetCustomAttributes(false);
 				// If the attribute appears more than once, the last one found wins.
 				for (int z = 0; z < tmpArray.Length ; z++)
 				{

@@ -99,7 +99,7 @@ namespace FendeZo
                 while (iter.MoveNext())
                 {
                     ++count;
-                    item = (Permission)iter.Current;
+                    item = iter.Current;
                     if (count == Index)
                         return item;
                 }
@@ -149,7 +149,7 @@ namespace FendeZo
             PermissionsEnumerator iter = GetStrongEnumerator();
             while (iter.MoveNext())
             {
-                item = (Permission)iter.Current;
+                item = iter.Current;
                 // Case-insensitive compare with ToUpper, which uses the current culture, so
                 // results can differ between cultures; the first match in enumeration order wins
                 // if names repeat.

@@ -183,7 +183,7 @@ namespace FendeZo
             while (enumer.MoveNext())
             {
                 i++;
-                member = (ProjectHistory)enumer.Current;
+                member = enumer.Current;
 
                 if (i == index)
                 {

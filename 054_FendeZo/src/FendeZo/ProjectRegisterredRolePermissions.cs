@@ -84,7 +84,7 @@ namespace FendeZo {
                 while (enumer.MoveNext())
                 {
                     l_index += 1;
-                    restObj = (ProjectRegisterredRolePermission)enumer.Current;
+                    restObj = enumer.Current;
                     if (l_index == Index)
                     {
                         return restObj;

@@ -36,7 +36,7 @@ namespace FendeZo
         {
             // Name and Key are cast without a DBNull check, so a row with a null in either column
             // throws InvalidCastException here; only Description may be null.
-            m_ID = (System.Guid)DWConvertion.ToGuid(dr["ID"]);
+            m_ID = DWConvertion.ToGuid(dr["ID"]);
             m_Name = (string)dr["Name"];
             if (!(dr["Description"] is DBNull))
                 m_Description = (string)dr["Description"];

@@ -93,7 +93,7 @@ namespace FendeZo {
                 while (enumer.MoveNext())
                 {
                     l_index += 1;
-                    restObj = (RegisterredApplication)enumer.Current;
+                    restObj = enumer.Current;
                     if (l_index == Index)
                     {
                         return restObj;

@@ -784,7 +784,7 @@ namespace FendeZo
      }
     }
     // When no field matches, including an empty m_Type, Unknown is returned instead of throwing.
-    return (EPermissionType)EPermissionType.Unknown;
+    return EPermissionType.Unknown;
    }
    set
    {    

@@ -83,7 +83,7 @@ namespace FendeZo
                 while (enumerator.MoveNext())
                 {
                     i++;
-                    group = (SsoCustomGroupManualGroup) enumerator.Current;
+                    group = enumerator.Current;
                     if (i == Index)
                     {
                         return group;

@@ -98,7 +98,7 @@ namespace FendeZo
 				while(enu.MoveNext())
 				{
 					i++;
-					instance = (SsoCustomGroupPropertyValue)enu.Current;
+					instance = enu.Current;
 					if (i == Index)
 						return(instance);
 				}

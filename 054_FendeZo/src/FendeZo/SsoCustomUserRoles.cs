@@ -238,7 +238,7 @@ namespace FendeZo
             // A value that is not a Guid throws before the factory is called.
             Guid guid = new Guid(dr[IdentificationColumn()].ToString());
             SsoCustomUserRole Obj;
-            Obj = (SsoCustomUserRole)Root.Factory.CreateSsoCustomUserRole(guid, this, IsReadOnly);
+            Obj = Root.Factory.CreateSsoCustomUserRole(guid, this, IsReadOnly);
                 if (Obj != null)
                 {
                     // Checked-out valid objects keep their local edits instead of taking the row
@@ -275,7 +275,7 @@ namespace FendeZo
                 if (!IsReadOnly)
                 {
                     Guid guid = Guid.NewGuid();
-                    SsoCustomUserRole Obj = (SsoCustomUserRole)Root.Factory.CreateSsoCustomUserRole(guid, this, IsReadOnly);
+                    SsoCustomUserRole Obj = Root.Factory.CreateSsoCustomUserRole(guid, this, IsReadOnly);
                     if (Obj != null)
                     {
                         Obj.InitStatus(EObjectStatus.eOS_New,true);    // object will be inserted on checkin

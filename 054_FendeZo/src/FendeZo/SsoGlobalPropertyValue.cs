@@ -91,7 +91,7 @@ namespace FendeZo
 					// of returning null so callers can tell an unset reference from a failed
 					// lookup.
 					if(m_IDSsoPropertyDefinition != System.Guid.Empty){
-						SsoPropertyDefinitions col = (SsoPropertyDefinitions)this.Root.Factory.CreateSsoPropertyDefinitions(null, this.IsReadOnly);
+						SsoPropertyDefinitions col = this.Root.Factory.CreateSsoPropertyDefinitions(null, this.IsReadOnly);
 						// Builds a filter on the single referenced ID so the collection loads only
 						// that row and not every definition.
 						col.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDSsoPropertyDefinition.ToString().ToUpper() + "'");
@@ -831,7 +831,7 @@ namespace FendeZo
 				try{
 					// An unset custom group ID throws instead of returning null.
 					if(m_IDCustomGroup != System.Guid.Empty){
-						SsoCustomGroups col = (SsoCustomGroups)this.Root.Factory.CreateSsoCustomGroups(null, this.IsReadOnly);
+						SsoCustomGroups col = this.Root.Factory.CreateSsoCustomGroups(null, this.IsReadOnly);
 						col.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDCustomGroup.ToString().ToUpper() + "'");
 						return col.ItemByGuid(m_IDCustomGroup);
 					}else{
@@ -876,7 +876,7 @@ namespace FendeZo
 				try{
 					// An unset manual group ID throws instead of returning null.
 					if(m_IDManualGroup != System.Guid.Empty){
-						SsoManualGroups col = (SsoManualGroups)this.Root.Factory.CreateSsoManualGroups(null, this.IsReadOnly);
+						SsoManualGroups col = this.Root.Factory.CreateSsoManualGroups(null, this.IsReadOnly);
 						col.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDManualGroup.ToString().ToUpper() + "'");
 						return col.ItemByGuid(m_IDManualGroup);
 					}else{

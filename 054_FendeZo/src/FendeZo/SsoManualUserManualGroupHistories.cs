@@ -183,7 +183,7 @@ namespace FendeZo
             while (iter.MoveNext())
             {
                 pos++;
-                collObj = (SsoManualUserManualGroupHistory)iter.Current;
+                collObj = iter.Current;
                 if (pos == index)
                     return collObj;
             }
@@ -213,7 +213,7 @@ namespace FendeZo
             SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator iter =  GetEnumerator();
             while (iter.MoveNext())
             {
-                collObj = (SsoManualUserManualGroupHistory)iter.Current;
+                collObj = iter.Current;
                 if (collObj != null)
                     if (collObj.StampTime.Equals(TimeStamp))
                         return collObj;
@@ -232,7 +232,7 @@ namespace FendeZo
             SsoManualUserManualGroupHistories.SsoManualUserManualGroupHistoriesEnumerator iter =  GetEnumerator();
             while (iter.MoveNext())
             {
-                collObj = (SsoManualUserManualGroupHistory)iter.Current;
+                collObj = iter.Current;
                 // Needs no null check since GetMembers never adds a null member.
                 if (collObj.StampVersion == Version)
                     return collObj;

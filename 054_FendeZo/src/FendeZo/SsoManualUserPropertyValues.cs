@@ -265,7 +265,7 @@ namespace FendeZo
 				if (IsReadOnly == false)
 				{
 					Guid id = System.Guid.NewGuid();
-					SsoManualUserPropertyValue m = (SsoManualUserPropertyValue)(this.Root.Factory.CreateSsoManualUserPropertyValue( id , this ,this.IsReadOnly ));
+					SsoManualUserPropertyValue m = this.Root.Factory.CreateSsoManualUserPropertyValue( id , this ,this.IsReadOnly );
 
 					if(m!=null) 
 					{

@@ -119,7 +119,7 @@ namespace FendeZo
 				while (EnumUnknown.MoveNext())
 				{
 					member_tester++;
-					current = (SsoManualUserRole)EnumUnknown.Current;
+					current = EnumUnknown.Current;
 
 					if (member_tester == Index)
 						return current;

@@ -234,8 +234,8 @@ namespace FendeZo
 		/// </summary>
 		private SsoCustomUser Name(string membername)
 		{
-	        if (membername == null) return (SsoCustomUser)null;
-		    SsoCustomUser mo = (SsoCustomUser) null;
+	        if (membername == null) return null;
+		    SsoCustomUser mo = null;
 
 		    SsoCustomUsersEnumerator enumer = GetStrongEnumerator();
 			while (enumer.MoveNext())

@@ -314,13 +314,13 @@ namespace FendeZo
             }
             set
             {
-                Type type = ((ESsoPropertyDataType)value).GetType();
+                Type type = value.GetType();
 
                 // An enum value with no named member, such as a cast integer, gives no field, and
                 // the stored type is left unchanged.
-                FieldInfo fieldInfo = type.GetField(((ESsoPropertyDataType)value).ToString(),
+                FieldInfo fieldInfo = type.GetField(value.ToString(),
                      BindingFlags.Static | BindingFlags.Public);
-                if (fieldInfo != (FieldInfo)null && CanChange(true))
+                if (fieldInfo != null && CanChange(true))
                 {
                     object[] attrs = fieldInfo.GetCustomAttributes(false);
                     for (int i = 0; i < attrs.Length; i++)

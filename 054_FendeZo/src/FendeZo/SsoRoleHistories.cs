@@ -172,7 +172,7 @@ namespace FendeZo
       while (Coll.MoveNext())
       {
         count++;
-        element = (SsoRoleHistory)Coll.Current;
+        element = Coll.Current;
 
         if (count == index)
         {

@@ -236,7 +236,7 @@ namespace FendeZo
                 SsoPropertyDefinition Obj = this.Name(memberName);
                 if (Obj == null)
                     throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
-                return (SsoPropertyDefinition)Obj;
+                return Obj;
             }
             catch(Exception ex)
             {
@@ -400,7 +400,7 @@ namespace FendeZo
             // A value that is not a Guid throws here before any object is created.
             Guid guid = new Guid(dr[IdentificationColumn()].ToString());
             SsoPropertyDefinition Obj;
-            Obj = (SsoPropertyDefinition)Root.Factory.CreateSsoPropertyDefinition(guid, this, IsReadOnly);
+            Obj = Root.Factory.CreateSsoPropertyDefinition(guid, this, IsReadOnly);
                 if (Obj != null)
                 {
                     // Checked-out valid objects keep their local state instead of being
@@ -440,7 +440,7 @@ namespace FendeZo
                     // New members get a fresh Guid; they are inserted into the database only at
                     // checkin.
                     Guid guid = Guid.NewGuid();
-                    SsoPropertyDefinition Obj = (SsoPropertyDefinition)Root.Factory.CreateSsoPropertyDefinition(guid, this, IsReadOnly);
+                    SsoPropertyDefinition Obj = Root.Factory.CreateSsoPropertyDefinition(guid, this, IsReadOnly);
                     if(Obj!=null)
                     {
                         Obj.InitStatus(EObjectStatus.eOS_New,true);    // object will be inserted on checkin

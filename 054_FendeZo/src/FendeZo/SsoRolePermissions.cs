@@ -122,7 +122,7 @@ namespace FendeZo
 				while (enumerator.MoveNext())
 				{
 					Current++;
-					ssoRolePermission2Ret = (SsoRolePermission)enumerator.Current;
+					ssoRolePermission2Ret = enumerator.Current;
 					
 					if (Current == Index)
 						return ssoRolePermission2Ret;

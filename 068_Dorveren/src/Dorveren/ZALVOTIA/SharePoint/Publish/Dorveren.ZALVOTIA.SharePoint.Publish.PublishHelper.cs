@@ -391,7 +391,7 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish
         {
             // GetList answers with the list schema. The flags sit on the List element in the
             // SharePoint SOAP namespace, and Single requires exactly one such element.
-            XmlElement el = service.GetList(guidOrName) as XmlElement;
+            XmlElement el = service.GetList(guidOrName);
             XDocument doc = XDocument.Parse(el.OuterXml);
             var flags = doc.Descendants(XName.Get("List", "http://schemas.microsoft.com/sharepoint/soap/"))
                 .Select(p => new
@@ -420,7 +420,7 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish
 
         private bool SupportVersion(Dorveren.ZALVOTIA.SharePoint.Publish.ListReference.Lists service, string guidOrName)
         {
-            XmlElement el = service.GetList(guidOrName) as XmlElement;
+            XmlElement el = service.GetList(guidOrName);
             XDocument doc = XDocument.Parse(el.OuterXml);
             var flags = doc.Descendants(XName.Get("List", "http://schemas.microsoft.com/sharepoint/soap/"))
                 .Select(p => new

@@ -396,7 +396,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			position++;
 			// rowCount applies to the current page only, so Read returns false at the end of each
 			// page until NextResult loads the next.
-			return position < (long)page.rowCount;
+			return position < page.rowCount;
 		}
 
 		/// <summary>

@@ -549,7 +549,7 @@ Public Class wnSample1
 
     'NEXT PAGE
     Private Sub cmPageNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmPageNext.Click
-        Dim torvoDexReady As Boolean
+        Dim pageWasReady As Boolean
         Dim oRS As csDtoRecordSet = Nothing
 
         Try
@@ -566,7 +566,7 @@ Public Class wnSample1
                 Dim oRsFeedBack As csDtoQueryFeedBackList
                 'The PageGet method takes the page handle and the page number,
                 'returns the recordset of the page and states whether the page is ready
-                oRsFeedBack = oAgora.Fenteno.Query.PageGet(mPageHandle, mPageNo + 1, oRS, torvoDexReady)
+                oRsFeedBack = oAgora.Fenteno.Query.PageGet(mPageHandle, mPageNo + 1, oRS, pageWasReady)
 
                 If Not oRsFeedBack.Item Is Nothing Then
                     Dim i As Short
@@ -578,7 +578,7 @@ Public Class wnSample1
                     Exit Sub
                 End If
 
-                If torvoDexReady Then
+                If pageWasReady Then
                     'Page is ready, show results
                     DisplayResults(oRS)
                 Else
@@ -594,7 +594,7 @@ Public Class wnSample1
 
     'PREVIOUS PAGE
     Private Sub cmPagePrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmPagePrevious.Click
-        Dim torvoDexReady As Boolean
+        Dim pageWasReady As Boolean
         Dim oRS As csDtoRecordSet = Nothing
 
         Try
@@ -607,7 +607,7 @@ Public Class wnSample1
                 Dim oRsFeedBack As csDtoQueryFeedBackList
                 'The PageGet method takes the page handle and the page number,
                 'returns the recordset of the page and states whether the page is ready
-                oRsFeedBack = oAgora.Fenteno.Query.PageGet(mPageHandle, mPageNo - 1, oRS, torvoDexReady)
+                oRsFeedBack = oAgora.Fenteno.Query.PageGet(mPageHandle, mPageNo - 1, oRS, pageWasReady)
 
                 If Not oRsFeedBack.Item Is Nothing Then
                     Dim i As Short
@@ -619,7 +619,7 @@ Public Class wnSample1
                     Exit Sub
                 End If
 
-                If torvoDexReady Then
+                If pageWasReady Then
                     'Page is ready, show results
                     DisplayResults(oRS)
                 Else

@@ -28,17 +28,17 @@ Partial Class MainMenu
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.cmSessionEnd = New System.Windows.Forms.Button()
         Me.txSessionID = New System.Windows.Forms.TextBox()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lbSessionID = New System.Windows.Forms.Label()
         Me.cmSample4 = New System.Windows.Forms.Button()
         Me.cmSample5 = New System.Windows.Forms.Button()
         Me.gbSamples = New System.Windows.Forms.GroupBox()
         Me.cmSample6 = New System.Windows.Forms.Button()
         Me.gbSession = New System.Windows.Forms.GroupBox()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lbTestBusinessUnit = New System.Windows.Forms.Label()
         Me.TxTestBusinessUnit = New System.Windows.Forms.TextBox()
         Me.LbVersionBuild = New System.Windows.Forms.Label()
         Me.cmTest1 = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmTest2 = New System.Windows.Forms.Button()
         Me.cbWebServiceURL = New System.Windows.Forms.ComboBox()
         Me.lbWebServiceURL = New System.Windows.Forms.Label()
         Me.gbSamples.SuspendLayout()
@@ -108,14 +108,14 @@ Partial Class MainMenu
         Me.txSessionID.Size = New System.Drawing.Size(208, 20)
         Me.txSessionID.TabIndex = 17
         '
-        'Label1
+        'lbSessionID
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(8, 144)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(58, 13)
-        Me.Label1.TabIndex = 16
-        Me.Label1.Text = "Session ID"
+        Me.lbSessionID.AutoSize = True
+        Me.lbSessionID.Location = New System.Drawing.Point(8, 144)
+        Me.lbSessionID.Name = "lbSessionID"
+        Me.lbSessionID.Size = New System.Drawing.Size(58, 13)
+        Me.lbSessionID.TabIndex = 16
+        Me.lbSessionID.Text = "Session ID"
         '
         'cmSample4
         '
@@ -162,16 +162,16 @@ Partial Class MainMenu
         '
         'gbSession
         '
-        Me.gbSession.Controls.Add(Me.Label2)
+        Me.gbSession.Controls.Add(Me.lbTestBusinessUnit)
         Me.gbSession.Controls.Add(Me.TxTestBusinessUnit)
         Me.gbSession.Controls.Add(Me.LbVersionBuild)
         Me.gbSession.Controls.Add(Me.cmTest1)
-        Me.gbSession.Controls.Add(Me.Button1)
+        Me.gbSession.Controls.Add(Me.cmTest2)
         Me.gbSession.Controls.Add(Me.cbWebServiceURL)
         Me.gbSession.Controls.Add(Me.lbWebServiceURL)
         Me.gbSession.Controls.Add(Me.cmSessionStart)
         Me.gbSession.Controls.Add(Me.txSessionID)
-        Me.gbSession.Controls.Add(Me.Label1)
+        Me.gbSession.Controls.Add(Me.lbSessionID)
         Me.gbSession.Controls.Add(Me.cmSessionEnd)
         Me.gbSession.Location = New System.Drawing.Point(8, 16)
         Me.gbSession.Name = "gbSession"
@@ -180,14 +180,14 @@ Partial Class MainMenu
         Me.gbSession.TabStop = False
         Me.gbSession.Text = "Sesssion"
         '
-        'Label2
+        'lbTestBusinessUnit
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(8, 240)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(101, 13)
-        Me.Label2.TabIndex = 28
-        Me.Label2.Text = "Test Busniness Unit"
+        Me.lbTestBusinessUnit.AutoSize = True
+        Me.lbTestBusinessUnit.Location = New System.Drawing.Point(8, 240)
+        Me.lbTestBusinessUnit.Name = "lbTestBusinessUnit"
+        Me.lbTestBusinessUnit.Size = New System.Drawing.Size(101, 13)
+        Me.lbTestBusinessUnit.TabIndex = 28
+        Me.lbTestBusinessUnit.Text = "Test Busniness Unit"
         '
         'TxTestBusinessUnit
         '
@@ -214,13 +214,13 @@ Partial Class MainMenu
         Me.cmTest1.Text = "Misc Tests 1"
         Me.cmTest1.Visible = False
         '
-        'Button1
+        'cmTest2
         '
-        Me.Button1.Location = New System.Drawing.Point(214, 266)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(84, 32)
-        Me.Button1.TabIndex = 21
-        Me.Button1.Text = "Misc Test 2"
+        Me.cmTest2.Location = New System.Drawing.Point(214, 266)
+        Me.cmTest2.Name = "cmTest2"
+        Me.cmTest2.Size = New System.Drawing.Size(84, 32)
+        Me.cmTest2.TabIndex = 21
+        Me.cmTest2.Text = "Misc Test 2"
         '
         'cbWebServiceURL
         '
@@ -261,7 +261,7 @@ Partial Class MainMenu
     Friend WithEvents cmSessionStart As System.Windows.Forms.Button
     Friend WithEvents cmSessionEnd As System.Windows.Forms.Button
     Friend WithEvents txSessionID As System.Windows.Forms.TextBox
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lbSessionID As System.Windows.Forms.Label
     Friend WithEvents cmSample4 As System.Windows.Forms.Button
     Friend WithEvents cmSample5 As System.Windows.Forms.Button
     Friend WithEvents gbSamples As System.Windows.Forms.GroupBox
@@ -270,9 +270,9 @@ Partial Class MainMenu
     Friend WithEvents lbWebServiceURL As System.Windows.Forms.Label
     Friend WithEvents cmSample6 As System.Windows.Forms.Button
     Friend WithEvents cbWebServiceURL As System.Windows.Forms.ComboBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmTest2 As System.Windows.Forms.Button
     Friend WithEvents LbVersionBuild As System.Windows.Forms.Label
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lbTestBusinessUnit As System.Windows.Forms.Label
     Friend WithEvents TxTestBusinessUnit As System.Windows.Forms.TextBox
     Friend WithEvents cmTest1 As System.Windows.Forms.Button
 End Class

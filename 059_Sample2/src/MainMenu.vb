@@ -163,7 +163,7 @@ Public Class MainMenu
         TxTestBusinessUnit.Text = "PK1"
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub cmTest2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmTest2.Click
     End Sub
 
     Private Sub cmTest1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmTest1.Click

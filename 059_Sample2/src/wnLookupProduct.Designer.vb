@@ -15,7 +15,7 @@ Partial Public Class wnLookupProduct
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvProducts As System.Windows.Forms.ListView
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents cmOK As System.Windows.Forms.Button
     Friend WithEvents cmCancel As System.Windows.Forms.Button
@@ -24,22 +24,22 @@ Partial Public Class wnLookupProduct
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvProducts = New System.Windows.Forms.ListView
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.cmOK = New System.Windows.Forms.Button
         Me.cmCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'ListView1
+        'lvProducts
         '
-        Me.ListView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvProducts.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(8, 8)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(368, 176)
-        Me.ListView1.TabIndex = 4
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvProducts.Location = New System.Drawing.Point(8, 8)
+        Me.lvProducts.Name = "lvProducts"
+        Me.lvProducts.Size = New System.Drawing.Size(368, 176)
+        Me.lvProducts.TabIndex = 4
+        Me.lvProducts.View = System.Windows.Forms.View.Details
         '
         'ImageList1
         '
@@ -68,7 +68,7 @@ Partial Public Class wnLookupProduct
         Me.ClientSize = New System.Drawing.Size(392, 230)
         Me.Controls.Add(Me.cmCancel)
         Me.Controls.Add(Me.cmOK)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvProducts)
         Me.Name = "wnLookupProduct"
         Me.Text = "Lookup Product"
         Me.ResumeLayout(False)

@@ -33,19 +33,19 @@ Partial Public Class wnLookupProduct
 
             'Initialize the list
             Me.ImageList1.Images.Clear()
-            Me.ListView1.SmallImageList = Me.ImageList1
+            Me.lvProducts.SmallImageList = Me.ImageList1
             ' ListView.Clear also removes the columns, so they are added again on every load
             ' without duplicating.
-            Me.ListView1.Clear()
+            Me.lvProducts.Clear()
 
-            Me.ListView1.View = View.Details
-            Me.ListView1.Columns.Add("Code", 80, HorizontalAlignment.Left)
-            Me.ListView1.Columns.Add("Description", 150, HorizontalAlignment.Left)
-            Me.ListView1.Columns.Add("Version", 80, HorizontalAlignment.Left)
+            Me.lvProducts.View = View.Details
+            Me.lvProducts.Columns.Add("Code", 80, HorizontalAlignment.Left)
+            Me.lvProducts.Columns.Add("Description", 150, HorizontalAlignment.Left)
+            Me.lvProducts.Columns.Add("Version", 80, HorizontalAlignment.Left)
 
             'Fill the list
             For iIndex = 0 To CShort(UBound(oProducts.Item))
-                oItem = Me.ListView1.Items.Add(oProducts.Item(iIndex).Code)
+                oItem = Me.lvProducts.Items.Add(oProducts.Item(iIndex).Code)
                 oItem.SubItems.Add(oProducts.Item(iIndex).Description)
                 oItem.SubItems.Add(oProducts.Item(iIndex).Version)
                 oItem.Tag = oProducts.Item(iIndex).Code
@@ -70,10 +70,10 @@ Partial Public Class wnLookupProduct
 
     Private Sub cmOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmOK.Click
         ' With no row selected, OK leaves the dialog open.
-        If Me.ListView1.SelectedItems.Count < 1 Then Exit Sub
-        Me.ProductCode = CStr(Me.ListView1.SelectedItems(0).Tag)
+        If Me.lvProducts.SelectedItems.Count < 1 Then Exit Sub
+        Me.ProductCode = CStr(Me.lvProducts.SelectedItems(0).Tag)
         ' Index 1 is Description because the columns are added as Code, Description, Version.
-        Me.ProductDescription = Me.ListView1.SelectedItems(0).SubItems(1).Text
+        Me.ProductDescription = Me.lvProducts.SelectedItems(0).SubItems(1).Text
         Me.Cancelled = False
         Me.Close()
     End Sub

@@ -12,7 +12,7 @@ Partial Class wnSample1
         MyBase.Dispose(disposing)
     End Sub
     Friend WithEvents cmUseListGet As System.Windows.Forms.Button
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     Friend WithEvents cmProductListGet As System.Windows.Forms.Button
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents cmExecuteSummaryReport As System.Windows.Forms.Button
@@ -36,7 +36,7 @@ Partial Class wnSample1
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Me.cmUseListGet = New System.Windows.Forms.Button
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.cmProductListGet = New System.Windows.Forms.Button
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
         Me.cmExecuteSummaryReport = New System.Windows.Forms.Button
@@ -60,18 +60,18 @@ Partial Class wnSample1
         Me.cmUseListGet.TabIndex = 2
         Me.cmUseListGet.Text = "Get User List"
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Font = New System.Drawing.Font("Arial Unicode MS", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.ListView1.Location = New System.Drawing.Point(12, 400)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(615, 204)
-        Me.ListView1.TabIndex = 3
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.Font = New System.Drawing.Font("Arial Unicode MS", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lvResults.Location = New System.Drawing.Point(12, 400)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(615, 204)
+        Me.lvResults.TabIndex = 3
+        Me.lvResults.UseCompatibleStateImageBehavior = False
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'cmProductListGet
         '
@@ -207,7 +207,7 @@ Partial Class wnSample1
         Me.Controls.Add(Me.cmExecuteSummaryLinkQuery)
         Me.Controls.Add(Me.cmExecuteSummaryReport)
         Me.Controls.Add(Me.cmProductListGet)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Controls.Add(Me.cmUseListGet)
         Me.Name = "wnSample1"
         Me.Text = "Sample 1"

@@ -54,16 +54,16 @@ Public Class wnSample1
             If oList Is Nothing Then Exit Sub
             If oList.Item Is Nothing Then Exit Sub
 
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
-            ListView1.Columns.Add("User", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Category", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("User", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Category", 80, HorizontalAlignment.Left)
 
             ' UBound is the last index, so the loop covers every item.
             For i = 0 To UBound(oList.Item)
-                oLvi = ListView1.Items.Add(oList.Item(i).Code)
+                oLvi = lvResults.Items.Add(oList.Item(i).Code)
                 oLvi.SubItems.Add(oList.Item(i).Description)
                 oLvi.SubItems.Add(oList.Item(i).Category.ToString)
             Next
@@ -90,20 +90,20 @@ Public Class wnSample1
             ' The images are cleared before the rows are rebuilt, so image indexes count from 0
             ' for this list only.
             ImageList1.Images.Clear()
-            ListView1.SmallImageList = ImageList1
+            lvResults.SmallImageList = ImageList1
 
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
-            ListView1.Columns.Add("Code", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Description", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Version", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Access", 80, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Demo Mode", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Code", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Description", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Version", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Access", 80, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Demo Mode", 80, HorizontalAlignment.Left)
 
             For i = 0 To UBound(oList.Item)
 
-                oLvi = ListView1.Items.Add(oList.Item(i).Code)
+                oLvi = lvResults.Items.Add(oList.Item(i).Code)
                 oLvi.SubItems.Add(oList.Item(i).Description)
                 oLvi.SubItems.Add(oList.Item(i).Version)
                 oLvi.SubItems.Add(IIf(oList.Item(i).Permissions.Denied, "Denied", "Allowed"))
@@ -153,8 +153,8 @@ Public Class wnSample1
 
         'The subroutine DisplayResults grabs the recordset and populates
         'it on the listview control
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
 
         Try
@@ -267,8 +267,8 @@ Public Class wnSample1
 
         'The subroutine DisplayResults grabs the recordset and populates
         'it on the listview control
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
         Try
             cmExecuteSummaryLinkQuery.Enabled = False
@@ -324,8 +324,8 @@ Public Class wnSample1
 
         'The subroutine DisplayResults grabs the recordset and populates
         'it on the listview control
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
 
 
         Try
@@ -424,8 +424,8 @@ Public Class wnSample1
         Dim oItem As ListViewItem
 
         Try
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
             ' Debug can be Nothing, and it is active only when the query was run with DebugMode
             ' set.
@@ -445,7 +445,7 @@ Public Class wnSample1
                     'Numeric columns are right aligned
                     oAlign = System.Windows.Forms.HorizontalAlignment.Left
                     If rs.Columns.Item(x).IsNumeric Then oAlign = System.Windows.Forms.HorizontalAlignment.Right
-                    ListView1.Columns.Add(rs.Columns.Item(x).Description, 100, oAlign)
+                    lvResults.Columns.Add(rs.Columns.Item(x).Description, 100, oAlign)
                 Next
             End If
 
@@ -457,7 +457,7 @@ Public Class wnSample1
             ' shows elements 0, 1, 2 and 3. When the recordset has no rows the sub has already
             ' returned, so the page state below is not updated.
             For x = 0 To rs.Item.Length - 1
-                oItem = ListView1.Items.Add(CType(rs.Item(x).Value, Object())(0).ToString)
+                oItem = lvResults.Items.Add(CType(rs.Item(x).Value, Object())(0).ToString)
                 For y = 2 To rs.ColumnCount
                     oItem.SubItems.Add(CType(rs.Item(x).Value, Object())(y - 1).ToString)
                 Next

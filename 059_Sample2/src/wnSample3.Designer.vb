@@ -20,11 +20,11 @@ Partial Public Class wnSample3
     'Do not modify it using the code editor.
     Friend WithEvents cmShowTree As System.Windows.Forms.Button
     Friend WithEvents trSelection As System.Windows.Forms.TreeView
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.trSelection = New System.Windows.Forms.TreeView
         Me.cmShowTree = New System.Windows.Forms.Button
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.SuspendLayout()
         '
         'trSelection
@@ -47,22 +47,22 @@ Partial Public Class wnSample3
         Me.cmShowTree.TabIndex = 16
         Me.cmShowTree.Text = "Show Slection Tree"
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(16, 424)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(512, 256)
-        Me.ListView1.TabIndex = 17
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.Location = New System.Drawing.Point(16, 424)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(512, 256)
+        Me.lvResults.TabIndex = 17
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'wnSample3
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(544, 694)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Controls.Add(Me.cmShowTree)
         Me.Controls.Add(Me.trSelection)
         Me.Name = "wnSample3"

@@ -300,8 +300,8 @@ Partial Public Class wnSample3
 
             ' Clear removes the columns as well as the items, so the columns are added again on
             ' every selection.
-            ListView1.Clear()
-            ListView1.View = View.Details
+            lvResults.Clear()
+            lvResults.View = View.Details
 
             '==============================================================================================
 
@@ -321,89 +321,89 @@ Partial Public Class wnSample3
 
                 ' Two fixed columns: each attribute becomes one row, with its name first and its
                 ' value as a sub-item.
-                ListView1.Columns.Add("Name", 300, HorizontalAlignment.Left)
-                ListView1.Columns.Add("Value", 300, HorizontalAlignment.Left)
+                lvResults.Columns.Add("Name", 300, HorizontalAlignment.Left)
+                lvResults.Columns.Add("Value", 300, HorizontalAlignment.Left)
                 'The product details
-                TreeViewItem = ListView1.Items.Add("Product.Code")
+                TreeViewItem = lvResults.Items.Add("Product.Code")
                 ' These rows expect Product, Table, Attributes and Rules to be filled when there
                 ' is no feedback. If one is Nothing, the exception stops the listing at that row,
                 ' and the rows already added stay.
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Product.Code)
-                TreeViewItem = ListView1.Items.Add("Product.Description")
+                TreeViewItem = lvResults.Items.Add("Product.Description")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Product.Description)
                 'Which table is this attribure attached to ?
-                TreeViewItem = ListView1.Items.Add("Table.Code")
+                TreeViewItem = lvResults.Items.Add("Table.Code")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Table.Code)
-                TreeViewItem = ListView1.Items.Add("Table.UserCode")
+                TreeViewItem = lvResults.Items.Add("Table.UserCode")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Table.UserCode)
-                TreeViewItem = ListView1.Items.Add("Table.Description")
+                TreeViewItem = lvResults.Items.Add("Table.Description")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Table.Description)
                 ' Geerally used in Debugging, the fullyt qualified unique name
-                TreeViewItem = ListView1.Items.Add("CodePath")
+                TreeViewItem = lvResults.Items.Add("CodePath")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.CodePath)
                 ' A combination of the field description and the description of the parent table or SubTable
-                TreeViewItem = ListView1.Items.Add("Description")
+                TreeViewItem = lvResults.Items.Add("Description")
                 ' ToString on Description, DescriptionWithPath and Comments raises the same way if
                 ' the value is Nothing.
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Description.ToString)
                 ' As above but with a fully Qualified table path
-                TreeViewItem = ListView1.Items.Add("DescriptionWithPath")
+                TreeViewItem = lvResults.Items.Add("DescriptionWithPath")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.DescriptionWithPath.ToString)
                 ' Additional coments inputted when the users language was created.  Only required when
                 ' The description dosent give enough information
-                TreeViewItem = ListView1.Items.Add("Comments")
+                TreeViewItem = lvResults.Items.Add("Comments")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Comments.ToString)
                 ' Category determines what is in the structure.  In this case the DATA_ITEM
-                TreeViewItem = ListView1.Items.Add("Category")
+                TreeViewItem = lvResults.Items.Add("Category")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Category.ToString)
-                TreeViewItem = ListView1.Items.Add("DataType")
+                TreeViewItem = lvResults.Items.Add("DataType")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.DataType.ToString)
                 ' The depth to which this item is nested.  It is created as a result of information
                 ' Particularly from the sub table
-                TreeViewItem = ListView1.Items.Add("Attributes.Depth")
+                TreeViewItem = lvResults.Items.Add("Attributes.Depth")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.Depth.ToString)
                 ' Is it a measure which can be Aggregated.  If this is set true then it can be
                 ' Used on the output or when allowing a user to choose wich fields to output
                 ' Architecturally if the product is built sensibly, the client should just tell the engine
                 ' to use the field description Value, and the Engine will file out and output the descriprtion
                 ' of this field ( descriptions can be changed in client language groups)
-                TreeViewItem = ListView1.Items.Add("Attributes.IsMeasure")
+                TreeViewItem = lvResults.Items.Add("Attributes.IsMeasure")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.IsMeasure.ToString)
                 ' If IsSpecial is set to true then the fiueld is going to need soem special attention.
                 ' Generally a client would treat this field differently but possible adisplaying the
                 ' description underlinied
-                TreeViewItem = ListView1.Items.Add("Attributes.IsSpecial")
+                TreeViewItem = lvResults.Items.Add("Attributes.IsSpecial")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.IsSpecial.ToString)
                 ' Field size, Outputing a field may require this value to be any size or truncate to an
                 ' Excel limit.  If it is imported then OUtlying data should be truncated to this length
-                TreeViewItem = ListView1.Items.Add("Attributes.MaxLength")
+                TreeViewItem = lvResults.Items.Add("Attributes.MaxLength")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.MaxLength.ToString)
                 ' A decimal Field
-                TreeViewItem = ListView1.Items.Add("Attributes.DecimalPlaces")
+                TreeViewItem = lvResults.Items.Add("Attributes.DecimalPlaces")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.DecimalPlaces.ToString)
                 ' The category of data shwon in this field ( reference user defined, created by external processes )
                 ' The clientyu can decide awat to do with a field based on this
-                TreeViewItem = ListView1.Items.Add("Attributes.LookupCategory")
+                TreeViewItem = lvResults.Items.Add("Attributes.LookupCategory")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Attributes.LookupCategory.ToString)
                 ' Is the Header field of the table so can be used on its own to join the table to other
                 ' Tables
-                TreeViewItem = ListView1.Items.Add("Rules.IsHeader")
+                TreeViewItem = lvResults.Items.Add("Rules.IsHeader")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.IsHeader.ToString)
                 ' HEre it is a link to some other table
-                TreeViewItem = ListView1.Items.Add("Rules.IsJoin")
+                TreeViewItem = lvResults.Items.Add("Rules.IsJoin")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.IsJoin.ToString)
                 '   In this instane the join is to a lookup item, a field that would represent the description
                 '   of the key field.  ( In a currency chart of accounts a currency code is the Lookup, the Join is
                 '   the currency code with a value of USD, the lookup field would be the longer discription such as US Dollar
-                TreeViewItem = ListView1.Items.Add("Rules.IsJoinLookup")
+                TreeViewItem = lvResults.Items.Add("Rules.IsJoinLookup")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.IsJoinLookup.ToString)
                 '   In many tables, a mnadtory filtersetting has been set to force a client to select this value
                 '   before continuing,
-                TreeViewItem = ListView1.Items.Add("Rules.IsManadtoryFilter")
+                TreeViewItem = lvResults.Items.Add("Rules.IsManadtoryFilter")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.IsManadtoryFilter.ToString)
                 '   Can a user fiter as below an Equals For a value, an equals for a Lookup or Join
                 '   or a Range.  At the moment only the RANGE option has been set
-                TreeViewItem = ListView1.Items.Add("Rules.FilterMode")
+                TreeViewItem = lvResults.Items.Add("Rules.FilterMode")
                 ' The value is shown as it comes back, as the enum name through ToString.
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.FilterMode.ToString)
 
@@ -411,46 +411,46 @@ Partial Public Class wnSample3
                 '   A problem was found in that a field can be a duplicate, and exist twice in the same table.  In this case
                 '   A decision was made to set the Allow All filter to false as it exists elsewhere
                 '   If allowALL Outout is not set as true, then you cannot select all outputs.
-                TreeViewItem = ListView1.Items.Add("Rules.AllowALL")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowALL")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowALL.ToString)
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowOutput")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowOutput")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowOutput.ToString)
                 ' Can we Add, Greater Smaller filters for a range for example
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowMultipleFilters")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowMultipleFilters")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowMultipleFilters.ToString)
 
                 ' Can we add a Like Filter, ie equal to anything that starts At, and anything that starts with G
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowLikeSearches")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowLikeSearches")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowLikeSearches.ToString)
 
                 ' Can we add a Comparsion such as greaterthan
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowComparisonOperators")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowComparisonOperators")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowComparisonOperators.ToString)
 
                 ' Segemnts, ie where any higher level segments must be selected
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowSegments")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowSegments")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowSegments.ToString)
 
                 ' Heirarchies, this look ups do not have any hierarchies but we can see the Heirarchy
                 ' Tree Merely by amending the Filter to the BUSINESS group rather than community trust.
 
-                TreeViewItem = ListView1.Items.Add("Rules.AllowHierarchies")
+                TreeViewItem = lvResults.Items.Add("Rules.AllowHierarchies")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.AllowHierarchies.ToString)
 
                 ' Allow a field to be conslolidated if necessary.  For this fieldm only summing is available
 
-                TreeViewItem = ListView1.Items.Add("Rules.Consolidation")
+                TreeViewItem = lvResults.Items.Add("Rules.Consolidation")
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.Consolidation.ToString)
 
                 ' Are the available filters for this field dependent upon whether another table has
                 ' been selected for the query ( CodePath
 
-                TreeViewItem = ListView1.Items.Add("Rules.DependsOnTableModifierCodePath")
+                TreeViewItem = lvResults.Items.Add("Rules.DependsOnTableModifierCodePath")
                 ' Shows the CodePath of the table whose selection changes this field's filters.
                 TreeViewItem.SubItems.Add(ExplodedFieldDescription.Rules.DependsOnTableModifierCodePath.ToString)
 

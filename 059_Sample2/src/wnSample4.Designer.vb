@@ -21,24 +21,24 @@ Partial Class wnSample4
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.
     'Do not modify it using the code editor.
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.cmShowSuperFields = New System.Windows.Forms.Button
         Me.cmShowMandatoryFilters = New System.Windows.Forms.Button
         Me.cmShowSuperValues = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.Location = New System.Drawing.Point(16, 136)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(632, 360)
-        Me.ListView1.TabIndex = 5
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.Location = New System.Drawing.Point(16, 136)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(632, 360)
+        Me.lvResults.TabIndex = 5
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'cmShowSuperFields
         '
@@ -71,7 +71,7 @@ Partial Class wnSample4
         Me.Controls.Add(Me.cmShowSuperValues)
         Me.Controls.Add(Me.cmShowMandatoryFilters)
         Me.Controls.Add(Me.cmShowSuperFields)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Name = "wnSample4"
         Me.Text = "Sample4"
         Me.ResumeLayout(False)

@@ -4,7 +4,7 @@ Option Strict On
 
 Namespace Sample2
 ''' <summary>
-''' Sample screen with three buttons. Each one clears ListView1 and refills it from an
+''' Sample screen with three buttons. Each one clears lvResults and refills it from an
 ''' oAgora.Fenteno.Query call, or shows the engine's feedback messages instead.
 ''' </summary>
 Public Class wnSample4
@@ -35,10 +35,10 @@ Public Class wnSample4
     Try
 
       ' Clear the ListView
-      ListView1.Clear()
+      lvResults.Clear()
       ' ListView.Clear removes the columns as well as the items, so each handler re-adds its own
       ' column set after the call.
-      ListView1.View = System.Windows.Forms.View.Details
+      lvResults.View = System.Windows.Forms.View.Details
 
       'Call the function.
       Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5")
@@ -50,9 +50,9 @@ Public Class wnSample4
       ' In order to check the feedback data we must see if the item array exists.
       If FeedBackList.Item Is Nothing Then
         ' Add the columns.
-        ListView1.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Description", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("FilterMode", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Description", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("FilterMode", 180, HorizontalAlignment.Left)
 
         'Iterate through the reply objects
         If FieldList.Item Is Nothing Then
@@ -62,7 +62,7 @@ Public Class wnSample4
 
         For i = 0 To UBound(FieldList.Item)
 
-          ListViewItem = ListView1.Items.Add(FieldList.Item(i).CodePath)
+          ListViewItem = lvResults.Items.Add(FieldList.Item(i).CodePath)
           ListViewItem.SubItems.Add(FieldList.Item(i).Description)
           ListViewItem.SubItems.Add((FieldList.Item(i).Rules.FilterMode).ToString)
 
@@ -94,8 +94,8 @@ Public Class wnSample4
     Try
 
       ' Clear the ListView
-      ListView1.Clear()
-      ListView1.View = System.Windows.Forms.View.Details
+      lvResults.Clear()
+      lvResults.View = System.Windows.Forms.View.Details
 
       'Call the function.
       Query = New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_SUMMARY_REPORT, "SS5")
@@ -109,11 +109,11 @@ Public Class wnSample4
       If FeedBackList.Item Is Nothing Then
 
         ' Add the columns.
-        ListView1.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Description", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("FilterMode", 100, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Default From Value", 100, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Default To Value", 100, HorizontalAlignment.Left)
+        lvResults.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Description", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("FilterMode", 100, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Default From Value", 100, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Default To Value", 100, HorizontalAlignment.Left)
 
         'Iterate through the reply objects
         If FieldList.Item Is Nothing Then
@@ -121,7 +121,7 @@ Public Class wnSample4
         End If
 
         For i = 0 To UBound(FieldList.Item)
-          ListViewItem = ListView1.Items.Add(FieldList.Item(i).CodePath)
+          ListViewItem = lvResults.Items.Add(FieldList.Item(i).CodePath)
           ListViewItem.SubItems.Add(FieldList.Item(i).Description)
           ListViewItem.SubItems.Add((FieldList.Item(i).Rules.FilterMode).ToString)
           ' Index 0 fills "Default From Value" and index 1 fills "Default To Value". A field with
@@ -157,8 +157,8 @@ Public Class wnSample4
     Try
 
       ' Clear the ListView
-      ListView1.Clear()
-      ListView1.View = System.Windows.Forms.View.Details
+      lvResults.Clear()
+      lvResults.View = System.Windows.Forms.View.Details
 
       'Call the function.
       FeedBackList = oAgora.Fenteno.Query.SuperFieldValuesGet("SS5", QueryFieldValueList)
@@ -168,9 +168,9 @@ Public Class wnSample4
         'Iterate through the reply objects
 
         ' Add the columns
-        ListView1.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Code", 180, HorizontalAlignment.Left)
-        ListView1.Columns.Add("Description", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("CodePath", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Code", 180, HorizontalAlignment.Left)
+        lvResults.Columns.Add("Description", 180, HorizontalAlignment.Left)
 
         If QueryFieldValueList.Item Is Nothing Then
           Exit Sub
@@ -178,7 +178,7 @@ Public Class wnSample4
 
         For i = 0 To UBound(QueryFieldValueList.Item)
 
-          ListViewItem = ListView1.Items.Add(QueryFieldValueList.Item(i).CodePath)
+          ListViewItem = lvResults.Items.Add(QueryFieldValueList.Item(i).CodePath)
           ListViewItem.SubItems.Add(QueryFieldValueList.Item(i).Code)
           ListViewItem.SubItems.Add(QueryFieldValueList.Item(i).Description)
 

@@ -18,7 +18,7 @@ Partial Public Class wnSample5
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvResults As System.Windows.Forms.ListView
     Friend WithEvents cmAccountCodeLookup As System.Windows.Forms.Button
     Friend WithEvents cmAccountTypes As System.Windows.Forms.Button
     Friend WithEvents cmBusinessUnits As System.Windows.Forms.Button
@@ -30,7 +30,7 @@ Partial Public Class wnSample5
     Friend WithEvents cmCommonUI As System.Windows.Forms.Button
     Friend WithEvents cmDictionary As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Me.ListView1 = New System.Windows.Forms.ListView
+        Me.lvResults = New System.Windows.Forms.ListView
         Me.cmAccountCodeLookup = New System.Windows.Forms.Button
         Me.cmAccountTypes = New System.Windows.Forms.Button
         Me.cmBusinessUnits = New System.Windows.Forms.Button
@@ -43,18 +43,18 @@ Partial Public Class wnSample5
         Me.cmCommonUI = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
-        'ListView1
+        'lvResults
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvResults.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.FullRowSelect = True
-        Me.ListView1.Location = New System.Drawing.Point(8, 104)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(760, 264)
-        Me.ListView1.TabIndex = 20
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvResults.FullRowSelect = True
+        Me.lvResults.Location = New System.Drawing.Point(8, 104)
+        Me.lvResults.Name = "lvResults"
+        Me.lvResults.Size = New System.Drawing.Size(760, 264)
+        Me.lvResults.TabIndex = 20
+        Me.lvResults.UseCompatibleStateImageBehavior = False
+        Me.lvResults.View = System.Windows.Forms.View.Details
         '
         'cmAccountCodeLookup
         '
@@ -152,7 +152,7 @@ Partial Public Class wnSample5
         Me.Controls.Add(Me.cmBusinessUnits)
         Me.Controls.Add(Me.cmAccountTypes)
         Me.Controls.Add(Me.cmAccountCodeLookup)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvResults)
         Me.Name = "wnSample5"
         Me.Text = "Sample5"
         Me.ResumeLayout(False)

@@ -118,10 +118,10 @@ Partial Public Class wnSample5
     ''' The tree is hidden because it covers the same area as the list.
     ''' </summary>
     Private Sub DisplayClear()
-        ListView1.Clear()
-        ListView1.View = View.Details
+        lvResults.Clear()
+        lvResults.View = View.Details
         trSelection.Visible = False
-        ListView1.Visible = True
+        lvResults.Visible = True
     End Sub
 
     ''' <summary>
@@ -149,18 +149,18 @@ Partial Public Class wnSample5
             oAgora.Dictionary.Update(Item)
             Description = oAgora.Dictionary.FindDescription("TEST")
             List = oAgora.Dictionary.ListGet("")
-            ListView1.Clear()
-            ListView1.Columns.Add("Code", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Comment", 100, HorizontalAlignment.Left)
-            ListView1.Columns.Add("Locked", 50, HorizontalAlignment.Left)
+            lvResults.Clear()
+            lvResults.Columns.Add("Code", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Comment", 100, HorizontalAlignment.Left)
+            lvResults.Columns.Add("Locked", 50, HorizontalAlignment.Left)
             ' Sixteen columns, F0 to F15, are set aside for Description values. Rows with more
             ' values add sub-items past the last header.
             For Counter2 = 0 To 15
-                ListView1.Columns.Add("F" & CStr(Counter2), 100, HorizontalAlignment.Left)
+                lvResults.Columns.Add("F" & CStr(Counter2), 100, HorizontalAlignment.Left)
             Next
             ' UBound makes both loops inclusive; an empty Item array runs zero times.
             For Counter1 = 0 To UBound(List.Item)
-                ListViewItem = ListView1.Items.Add(List.Item(Counter1).Code)
+                ListViewItem = lvResults.Items.Add(List.Item(Counter1).Code)
                 ListViewItem.SubItems.Add(List.Item(Counter1).Comment)
                 ListViewItem.SubItems.Add(CStr(List.Item(Counter1).Locked))
                 For Counter2 = 0 To UBound(List.Item(Counter1).Description)
@@ -241,7 +241,7 @@ Partial Public Class wnSample5
             ' nodes and never clears old ones.
             trSelection.Visible = True
             trSelection.Nodes.Clear()
-            ListView1.Visible = False
+            lvResults.Visible = False
             DisplayLookup(Lookup)
         Catch ex As Exception
             oAgora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
@@ -331,11 +331,11 @@ Partial Public Class wnSample5
                     ' Five fixed columns, titled "0" to "4", hold FilterCode, Value(0), Value(1),
                     ' ParentCode and ChildCode in that order.
                     For Counter = 0 To 4
-                        ListView1.Columns.Add(Counter.ToString, 100, HorizontalAlignment.Left)
+                        lvResults.Columns.Add(Counter.ToString, 100, HorizontalAlignment.Left)
                     Next
                     For Counter = 0 To UBound(Hierarchy.Item)
                         With Hierarchy.Item(Counter)
-                            ListViewItem = ListView1.Items.Add(.FilterCode)
+                            ListViewItem = lvResults.Items.Add(.FilterCode)
                             ListViewItem.Tag = .FilterCode
                             ListViewItem.SubItems.Add(.Value(0))
                             ListViewItem.SubItems.Add(.Value(1))
@@ -350,7 +350,7 @@ Partial Public Class wnSample5
 
                 Case Agora.Engine.csDtoLookup.LS_LOOKUP_CATEGORY.IS_DYNAMIC_HIERARCHY
                     trSelection.Visible = True
-                    ListView1.Visible = False
+                    lvResults.Visible = False
                     Hierarchy2 = Lookup.Details
                     For Counter = 0 To Hierarchy2.Item.Length - 1
                         With Hierarchy2.Item(Counter)
@@ -374,14 +374,14 @@ Partial Public Class wnSample5
                         With Fixed.Columns.Item(Counter)
                             ' Width is divided by 14 to get pixels; for example, 1400 gives 100.
                             ' CInt rounds halves to even, so 1407 (100.5) also gives 100.
-                            ListView1.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
+                            lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
                     For Counter = 0 To UBound(Fixed.Item)
                         With Fixed.Item(Counter)
                             ' Value(0) becomes the row text, so the sub-item loop starts at 1.
                             ' FilterCode is kept in Tag, not shown.
-                            ListViewItem1 = ListView1.Items.Add(.Value(0))
+                            ListViewItem1 = lvResults.Items.Add(.Value(0))
                             ListViewItem1.Tag = .FilterCode
                             For Counter2 = 1 To UBound(.Value)
                                 ListViewItem1.SubItems.Add(.Value(Counter2))
@@ -397,12 +397,12 @@ Partial Public Class wnSample5
                     Dynamic = Lookup.Details
                     For Counter = 0 To UBound(Dynamic.Columns.Item)
                         With Dynamic.Columns.Item(Counter)
-                            ListView1.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
+                            lvResults.Columns.Add(.Description, CInt(.Width / 14), HorizontalAlignment.Left)
                         End With
                     Next
                     For Counter = 0 To UBound(Dynamic.Item)
                         With Dynamic.Item(Counter)
-                            ListViewItem2 = ListView1.Items.Add(.Value(0))
+                            ListViewItem2 = lvResults.Items.Add(.Value(0))
                             ListViewItem2.Tag = .FilterCode
                             For Counter2 = 1 To UBound(.Value)
                                 ListViewItem2.SubItems.Add(.Value(Counter2))

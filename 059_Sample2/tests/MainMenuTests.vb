@@ -99,7 +99,7 @@ Public Class MainMenuTests
                     Sample.Show()
                     Sample.TxSQL.Text = "SET QUERYMODE DETAIL_REPORT" & vbLf & "SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER] ORDER BY 1 ASC"
                     Assert.That(CloseMessages(Sub() Sample.cmExecuteSQL.PerformClick()), [Is].Empty)
-                    Assert.That(Sample.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text), [Is].EqualTo({"C001", "C002", "C003"}))
+                    Assert.That(Sample.lvResults.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text), [Is].EqualTo({"C001", "C002", "C003"}))
                     CloseMessages(Sub() Sample.Close())
                 End Using
 

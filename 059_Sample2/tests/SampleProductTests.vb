@@ -86,13 +86,13 @@ Public Class SampleProductTests
                 Using Sample As New wnSample4
                     Sample.Show()
                     Assert.That(CloseMessages(Sub() Sample.cmShowSuperFields.PerformClick()), [Is].Empty)
-                    Assert.That(Rows(Sample.ListView1), [Is].EqualTo({"SS5.DB.DBC|DbC|IS_RANGE"}))
+                    Assert.That(Rows(Sample.lvResults), [Is].EqualTo({"SS5.DB.DBC|DbC|IS_RANGE"}))
                     ' Table CA marks no field mandatory: the list is empty.
                     Assert.That(CloseMessages(Sub() Sample.cmShowMandatoryFilters.PerformClick()), [Is].Empty)
-                    Assert.That(Sample.ListView1.Columns.Count, [Is].EqualTo(5))
-                    Assert.That(Rows(Sample.ListView1), [Is].Empty)
+                    Assert.That(Sample.lvResults.Columns.Count, [Is].EqualTo(5))
+                    Assert.That(Rows(Sample.lvResults), [Is].Empty)
                     Assert.That(CloseMessages(Sub() Sample.cmShowSuperValues.PerformClick()), [Is].Empty)
-                    Assert.That(Rows(Sample.ListView1), [Is].EqualTo({"SS5.DB.DBC|DEM|DEM", "SS5.DB.DBC|PK1|PK1"}))
+                    Assert.That(Rows(Sample.lvResults), [Is].EqualTo({"SS5.DB.DBC|DEM|DEM", "SS5.DB.DBC|PK1|PK1"}))
                     CloseMessages(Sub() Sample.Close())
                 End Using
             End Sub)

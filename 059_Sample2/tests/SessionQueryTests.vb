@@ -156,7 +156,7 @@ Public Class SessionQueryTests
                                      Return 0
                                  End Function)
             Assert.That(Messages, [Is].Empty)
-            Assert.That(Sample.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text), [Is].EqualTo({"Birch Supplies"}))
+            Assert.That(Sample.lvResults.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text), [Is].EqualTo({"Birch Supplies"}))
             Sample.Close()
         End Using
     End Sub

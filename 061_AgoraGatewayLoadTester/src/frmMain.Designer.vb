@@ -20,7 +20,7 @@ Partial Class frmMain
 
 
     Friend WithEvents ckShowProgressBar As System.Windows.Forms.CheckBox
-    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents lbThreadNo As System.Windows.Forms.Label
     Friend WithEvents txThreadCount As System.Windows.Forms.TextBox
     Friend WithEvents cmStartThreads As System.Windows.Forms.Button
     Friend WithEvents LbRate As System.Windows.Forms.Label
@@ -31,19 +31,19 @@ Partial Class frmMain
     Friend WithEvents cmLoadQueryFile As System.Windows.Forms.Button
     Friend WithEvents cmClear As System.Windows.Forms.Button
     Friend WithEvents cmSaveQueryFile As System.Windows.Forms.Button
-    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents dlgSaveQueryFile As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents dlgOpenQueryFile As System.Windows.Forms.OpenFileDialog
     Friend WithEvents cmDeleteCounters As System.Windows.Forms.Button
-    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery1 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery2 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery3 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery4 As System.Windows.Forms.TabPage
     Friend WithEvents gbSession As System.Windows.Forms.GroupBox
     Friend WithEvents cbWebServiceURL As System.Windows.Forms.ComboBox
     Friend WithEvents lbWebServiceURL As System.Windows.Forms.Label
     Friend WithEvents cmSessionStart As System.Windows.Forms.Button
     Friend WithEvents txSessionID As System.Windows.Forms.TextBox
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lbSessionID As System.Windows.Forms.Label
     Friend WithEvents cmSessionEnd As System.Windows.Forms.Button
     Friend WithEvents TxQuery1 As System.Windows.Forms.TextBox
     Friend WithEvents TxQuery2 As System.Windows.Forms.TextBox
@@ -52,12 +52,12 @@ Partial Class frmMain
     Friend WithEvents cmStart As System.Windows.Forms.Button
     Friend WithEvents cmStop As System.Windows.Forms.Button
     Friend WithEvents TxDelay As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lbQueryDelay As System.Windows.Forms.Label
     Friend WithEvents LbStats As System.Windows.Forms.Label
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents pcRefresh As System.Windows.Forms.PictureBox
     Friend WithEvents LbChange As System.Windows.Forms.Label
-    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lbPageDelay As System.Windows.Forms.Label
     Friend WithEvents txPageDelay As System.Windows.Forms.TextBox
     Friend WithEvents pgBar As System.Windows.Forms.ProgressBar
     Friend WithEvents LbRateRecords As System.Windows.Forms.Label
@@ -66,42 +66,42 @@ Partial Class frmMain
     Friend WithEvents TxUserPassword As System.Windows.Forms.TextBox
     Friend WithEvents LbUserPassword As System.Windows.Forms.Label
     Friend WithEvents LbUserCode As System.Windows.Forms.Label
-    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery5 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery6 As System.Windows.Forms.TabPage
     Friend WithEvents TxQuery5 As System.Windows.Forms.TextBox
     Friend WithEvents TxQuery6 As System.Windows.Forms.TextBox
     Private WithEvents TabPage1 As System.Windows.Forms.TabPage
-    Friend WithEvents SSTab1 As System.Windows.Forms.TabControl
+    Friend WithEvents tabQueries As System.Windows.Forms.TabControl
     Friend WithEvents ckQueryEnabled1 As System.Windows.Forms.CheckBox
     Friend WithEvents ckQueryEnabled2 As System.Windows.Forms.CheckBox
     Friend WithEvents ckQueryEnabled3 As System.Windows.Forms.CheckBox
     Friend WithEvents ckQueryEnabled4 As System.Windows.Forms.CheckBox
     Friend WithEvents ckQueryEnabled5 As System.Windows.Forms.CheckBox
     Friend WithEvents ckQueryEnabled6 As System.Windows.Forms.CheckBox
-    Friend WithEvents TabPage8 As System.Windows.Forms.TabPage
-    Friend WithEvents TabPage9 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery7 As System.Windows.Forms.TabPage
+    Friend WithEvents tpQuery8 As System.Windows.Forms.TabPage
     Friend WithEvents ckQueryEnabled7 As System.Windows.Forms.CheckBox
     Friend WithEvents TxQuery7 As System.Windows.Forms.TextBox
     Friend WithEvents ckQueryEnabled8 As System.Windows.Forms.CheckBox
     Friend WithEvents TxQuery8 As System.Windows.Forms.TextBox
-    Friend WithEvents TabPage10 As System.Windows.Forms.TabPage
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents tpOther As System.Windows.Forms.TabPage
+    Friend WithEvents gbPingTest As System.Windows.Forms.GroupBox
     Friend WithEvents cmPing As System.Windows.Forms.Button
     Friend WithEvents TxPingSize As System.Windows.Forms.TextBox
-    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lbBufferSize As System.Windows.Forms.Label
     Friend WithEvents GpParms As System.Windows.Forms.GroupBox
-    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents LbParm3 As System.Windows.Forms.Label
     Friend WithEvents txParm3 As System.Windows.Forms.TextBox
-    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents LbParm2 As System.Windows.Forms.Label
     Friend WithEvents LbParm1 As System.Windows.Forms.Label
     Friend WithEvents txParm2 As System.Windows.Forms.TextBox
     Friend WithEvents TxParm1 As System.Windows.Forms.TextBox
-    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents LbParm5 As System.Windows.Forms.Label
     Friend WithEvents TxParm5 As System.Windows.Forms.TextBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents LbParm4 As System.Windows.Forms.Label
     Friend WithEvents TxParm4 As System.Windows.Forms.TextBox
     Friend WithEvents txPageDelayIfNotReady As System.Windows.Forms.TextBox
-    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents lbPageNotReadyDelay As System.Windows.Forms.Label
     Friend WithEvents LbPingResults As System.Windows.Forms.Label
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -111,16 +111,16 @@ Partial Class frmMain
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMain))
-        Me.SSTab1 = New System.Windows.Forms.TabControl()
+        Me.tabQueries = New System.Windows.Forms.TabControl()
         Me.TabPage1 = New System.Windows.Forms.TabPage()
         Me.LbRate = New System.Windows.Forms.Label()
         Me.pcRefresh = New System.Windows.Forms.PictureBox()
         Me.LbRateRecords = New System.Windows.Forms.Label()
         Me.txPageDelay = New System.Windows.Forms.TextBox()
-        Me.Label3 = New System.Windows.Forms.Label()
+        Me.lbPageDelay = New System.Windows.Forms.Label()
         Me.LbChange = New System.Windows.Forms.Label()
         Me.LbStats = New System.Windows.Forms.Label()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lbQueryDelay = New System.Windows.Forms.Label()
         Me.TxDelay = New System.Windows.Forms.TextBox()
         Me.cmStop = New System.Windows.Forms.Button()
         Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
@@ -134,60 +134,60 @@ Partial Class frmMain
         Me.lbWebServiceURL = New System.Windows.Forms.Label()
         Me.cmSessionStart = New System.Windows.Forms.Button()
         Me.txSessionID = New System.Windows.Forms.TextBox()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lbSessionID = New System.Windows.Forms.Label()
         Me.cmSessionEnd = New System.Windows.Forms.Button()
-        Me.TabPage2 = New System.Windows.Forms.TabPage()
+        Me.tpQuery1 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled1 = New System.Windows.Forms.CheckBox()
         Me.TxQuery1 = New System.Windows.Forms.TextBox()
-        Me.TabPage3 = New System.Windows.Forms.TabPage()
+        Me.tpQuery2 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled2 = New System.Windows.Forms.CheckBox()
         Me.TxQuery2 = New System.Windows.Forms.TextBox()
-        Me.TabPage4 = New System.Windows.Forms.TabPage()
+        Me.tpQuery3 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled3 = New System.Windows.Forms.CheckBox()
         Me.TxQuery3 = New System.Windows.Forms.TextBox()
-        Me.TabPage5 = New System.Windows.Forms.TabPage()
+        Me.tpQuery4 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled4 = New System.Windows.Forms.CheckBox()
         Me.TxQuery4 = New System.Windows.Forms.TextBox()
-        Me.TabPage6 = New System.Windows.Forms.TabPage()
+        Me.tpQuery5 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled5 = New System.Windows.Forms.CheckBox()
         Me.TxQuery5 = New System.Windows.Forms.TextBox()
-        Me.TabPage7 = New System.Windows.Forms.TabPage()
+        Me.tpQuery6 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled6 = New System.Windows.Forms.CheckBox()
         Me.TxQuery6 = New System.Windows.Forms.TextBox()
-        Me.TabPage8 = New System.Windows.Forms.TabPage()
+        Me.tpQuery7 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled7 = New System.Windows.Forms.CheckBox()
         Me.TxQuery7 = New System.Windows.Forms.TextBox()
-        Me.TabPage9 = New System.Windows.Forms.TabPage()
+        Me.tpQuery8 = New System.Windows.Forms.TabPage()
         Me.ckQueryEnabled8 = New System.Windows.Forms.CheckBox()
         Me.TxQuery8 = New System.Windows.Forms.TextBox()
-        Me.TabPage10 = New System.Windows.Forms.TabPage()
+        Me.tpOther = New System.Windows.Forms.TabPage()
         Me.cmDeleteCounters = New System.Windows.Forms.Button()
         Me.CkMinimizeThreadWindows = New System.Windows.Forms.CheckBox()
         Me.cmStartThreads = New System.Windows.Forms.Button()
         Me.ckShowProgressBar = New System.Windows.Forms.CheckBox()
-        Me.Label10 = New System.Windows.Forms.Label()
+        Me.lbThreadNo = New System.Windows.Forms.Label()
         Me.txThreadCount = New System.Windows.Forms.TextBox()
         Me.CkLogonMode = New System.Windows.Forms.CheckBox()
         Me.CkSessionMode = New System.Windows.Forms.CheckBox()
         Me.txPageDelayIfNotReady = New System.Windows.Forms.TextBox()
-        Me.Label9 = New System.Windows.Forms.Label()
+        Me.lbPageNotReadyDelay = New System.Windows.Forms.Label()
         Me.GpParms = New System.Windows.Forms.GroupBox()
         Me.cmSaveQueryFile = New System.Windows.Forms.Button()
         Me.cmLoadQueryFile = New System.Windows.Forms.Button()
         Me.cmClear = New System.Windows.Forms.Button()
-        Me.Label8 = New System.Windows.Forms.Label()
+        Me.LbParm5 = New System.Windows.Forms.Label()
         Me.TxParm5 = New System.Windows.Forms.TextBox()
-        Me.Label7 = New System.Windows.Forms.Label()
+        Me.LbParm4 = New System.Windows.Forms.Label()
         Me.TxParm4 = New System.Windows.Forms.TextBox()
-        Me.Label6 = New System.Windows.Forms.Label()
+        Me.LbParm3 = New System.Windows.Forms.Label()
         Me.txParm3 = New System.Windows.Forms.TextBox()
-        Me.Label5 = New System.Windows.Forms.Label()
+        Me.LbParm2 = New System.Windows.Forms.Label()
         Me.LbParm1 = New System.Windows.Forms.Label()
         Me.txParm2 = New System.Windows.Forms.TextBox()
         Me.TxParm1 = New System.Windows.Forms.TextBox()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.gbPingTest = New System.Windows.Forms.GroupBox()
         Me.LbPingResults = New System.Windows.Forms.Label()
-        Me.Label4 = New System.Windows.Forms.Label()
+        Me.lbBufferSize = New System.Windows.Forms.Label()
         Me.TxPingSize = New System.Windows.Forms.TextBox()
         Me.cmPing = New System.Windows.Forms.Button()
         Me.pgBar = New System.Windows.Forms.ProgressBar()
@@ -195,42 +195,42 @@ Partial Class frmMain
         Me.cmStopThread = New System.Windows.Forms.Button()
         Me.cmRefreshLog = New System.Windows.Forms.Button()
         Me.lvLog = New System.Windows.Forms.ListView()
-        Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
-        Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
-        Me.SSTab1.SuspendLayout()
+        Me.dlgSaveQueryFile = New System.Windows.Forms.SaveFileDialog()
+        Me.dlgOpenQueryFile = New System.Windows.Forms.OpenFileDialog()
+        Me.tabQueries.SuspendLayout()
         Me.TabPage1.SuspendLayout()
         CType(Me.pcRefresh, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.gbSession.SuspendLayout()
-        Me.TabPage2.SuspendLayout()
-        Me.TabPage3.SuspendLayout()
-        Me.TabPage4.SuspendLayout()
-        Me.TabPage5.SuspendLayout()
-        Me.TabPage6.SuspendLayout()
-        Me.TabPage7.SuspendLayout()
-        Me.TabPage8.SuspendLayout()
-        Me.TabPage9.SuspendLayout()
-        Me.TabPage10.SuspendLayout()
+        Me.tpQuery1.SuspendLayout()
+        Me.tpQuery2.SuspendLayout()
+        Me.tpQuery3.SuspendLayout()
+        Me.tpQuery4.SuspendLayout()
+        Me.tpQuery5.SuspendLayout()
+        Me.tpQuery6.SuspendLayout()
+        Me.tpQuery7.SuspendLayout()
+        Me.tpQuery8.SuspendLayout()
+        Me.tpOther.SuspendLayout()
         Me.GpParms.SuspendLayout()
-        Me.GroupBox1.SuspendLayout()
+        Me.gbPingTest.SuspendLayout()
         Me.SuspendLayout()
         '
-        'SSTab1
+        'tabQueries
         '
-        Me.SSTab1.Controls.Add(Me.TabPage1)
-        Me.SSTab1.Controls.Add(Me.TabPage2)
-        Me.SSTab1.Controls.Add(Me.TabPage3)
-        Me.SSTab1.Controls.Add(Me.TabPage4)
-        Me.SSTab1.Controls.Add(Me.TabPage5)
-        Me.SSTab1.Controls.Add(Me.TabPage6)
-        Me.SSTab1.Controls.Add(Me.TabPage7)
-        Me.SSTab1.Controls.Add(Me.TabPage8)
-        Me.SSTab1.Controls.Add(Me.TabPage9)
-        Me.SSTab1.Controls.Add(Me.TabPage10)
-        Me.SSTab1.Location = New System.Drawing.Point(4, 11)
-        Me.SSTab1.Name = "SSTab1"
-        Me.SSTab1.SelectedIndex = 0
-        Me.SSTab1.Size = New System.Drawing.Size(488, 312)
-        Me.SSTab1.TabIndex = 23
+        Me.tabQueries.Controls.Add(Me.TabPage1)
+        Me.tabQueries.Controls.Add(Me.tpQuery1)
+        Me.tabQueries.Controls.Add(Me.tpQuery2)
+        Me.tabQueries.Controls.Add(Me.tpQuery3)
+        Me.tabQueries.Controls.Add(Me.tpQuery4)
+        Me.tabQueries.Controls.Add(Me.tpQuery5)
+        Me.tabQueries.Controls.Add(Me.tpQuery6)
+        Me.tabQueries.Controls.Add(Me.tpQuery7)
+        Me.tabQueries.Controls.Add(Me.tpQuery8)
+        Me.tabQueries.Controls.Add(Me.tpOther)
+        Me.tabQueries.Location = New System.Drawing.Point(4, 11)
+        Me.tabQueries.Name = "tabQueries"
+        Me.tabQueries.SelectedIndex = 0
+        Me.tabQueries.Size = New System.Drawing.Size(488, 312)
+        Me.tabQueries.TabIndex = 23
         '
         'TabPage1
         '
@@ -238,10 +238,10 @@ Partial Class frmMain
         Me.TabPage1.Controls.Add(Me.pcRefresh)
         Me.TabPage1.Controls.Add(Me.LbRateRecords)
         Me.TabPage1.Controls.Add(Me.txPageDelay)
-        Me.TabPage1.Controls.Add(Me.Label3)
+        Me.TabPage1.Controls.Add(Me.lbPageDelay)
         Me.TabPage1.Controls.Add(Me.LbChange)
         Me.TabPage1.Controls.Add(Me.LbStats)
-        Me.TabPage1.Controls.Add(Me.Label2)
+        Me.TabPage1.Controls.Add(Me.lbQueryDelay)
         Me.TabPage1.Controls.Add(Me.TxDelay)
         Me.TabPage1.Controls.Add(Me.cmStop)
         Me.TabPage1.Controls.Add(Me.cmStart)
@@ -291,13 +291,13 @@ Partial Class frmMain
         Me.txPageDelay.Text = "0"
         Me.txPageDelay.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
-        'Label3
+        'lbPageDelay
         '
-        Me.Label3.Location = New System.Drawing.Point(304, 152)
-        Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(160, 16)
-        Me.Label3.TabIndex = 33
-        Me.Label3.Text = "Page delay in milliseconds"
+        Me.lbPageDelay.Location = New System.Drawing.Point(304, 152)
+        Me.lbPageDelay.Name = "lbPageDelay"
+        Me.lbPageDelay.Size = New System.Drawing.Size(160, 16)
+        Me.lbPageDelay.TabIndex = 33
+        Me.lbPageDelay.Text = "Page delay in milliseconds"
         '
         'LbChange
         '
@@ -306,7 +306,7 @@ Partial Class frmMain
         Me.LbChange.Name = "LbChange"
         Me.LbChange.Size = New System.Drawing.Size(48, 16)
         Me.LbChange.TabIndex = 32
-        Me.LbChange.Text = "Label3"
+        Me.LbChange.Text = "lbPageDelay"
         Me.LbChange.Visible = False
         '
         'LbStats
@@ -317,13 +317,13 @@ Partial Class frmMain
         Me.LbStats.TabIndex = 28
         Me.LbStats.Text = "xxxxx"
         '
-        'Label2
+        'lbQueryDelay
         '
-        Me.Label2.Location = New System.Drawing.Point(304, 112)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(160, 16)
-        Me.Label2.TabIndex = 27
-        Me.Label2.Text = "Query delay in milliseconds"
+        Me.lbQueryDelay.Location = New System.Drawing.Point(304, 112)
+        Me.lbQueryDelay.Name = "lbQueryDelay"
+        Me.lbQueryDelay.Size = New System.Drawing.Size(160, 16)
+        Me.lbQueryDelay.TabIndex = 27
+        Me.lbQueryDelay.Text = "Query delay in milliseconds"
         '
         'TxDelay
         '
@@ -375,7 +375,7 @@ Partial Class frmMain
         Me.gbSession.Controls.Add(Me.lbWebServiceURL)
         Me.gbSession.Controls.Add(Me.cmSessionStart)
         Me.gbSession.Controls.Add(Me.txSessionID)
-        Me.gbSession.Controls.Add(Me.Label1)
+        Me.gbSession.Controls.Add(Me.lbSessionID)
         Me.gbSession.Controls.Add(Me.cmSessionEnd)
         Me.gbSession.Location = New System.Drawing.Point(16, 8)
         Me.gbSession.Name = "gbSession"
@@ -449,14 +449,14 @@ Partial Class frmMain
         Me.txSessionID.Size = New System.Drawing.Size(208, 20)
         Me.txSessionID.TabIndex = 17
         '
-        'Label1
+        'lbSessionID
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(8, 168)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(58, 13)
-        Me.Label1.TabIndex = 16
-        Me.Label1.Text = "Session ID"
+        Me.lbSessionID.AutoSize = True
+        Me.lbSessionID.Location = New System.Drawing.Point(8, 168)
+        Me.lbSessionID.Name = "lbSessionID"
+        Me.lbSessionID.Size = New System.Drawing.Size(58, 13)
+        Me.lbSessionID.TabIndex = 16
+        Me.lbSessionID.Text = "Session ID"
         '
         'cmSessionEnd
         '
@@ -468,15 +468,15 @@ Partial Class frmMain
         Me.cmSessionEnd.TabIndex = 15
         Me.cmSessionEnd.Text = "End Session"
         '
-        'TabPage2
+        'tpQuery1
         '
-        Me.TabPage2.Controls.Add(Me.ckQueryEnabled1)
-        Me.TabPage2.Controls.Add(Me.TxQuery1)
-        Me.TabPage2.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage2.Name = "TabPage2"
-        Me.TabPage2.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage2.TabIndex = 1
-        Me.TabPage2.Text = "Query 1"
+        Me.tpQuery1.Controls.Add(Me.ckQueryEnabled1)
+        Me.tpQuery1.Controls.Add(Me.TxQuery1)
+        Me.tpQuery1.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery1.Name = "tpQuery1"
+        Me.tpQuery1.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery1.TabIndex = 1
+        Me.tpQuery1.Text = "Query 1"
         '
         'ckQueryEnabled1
         '
@@ -497,15 +497,15 @@ Partial Class frmMain
         Me.TxQuery1.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery1.TabIndex = 0
         '
-        'TabPage3
+        'tpQuery2
         '
-        Me.TabPage3.Controls.Add(Me.ckQueryEnabled2)
-        Me.TabPage3.Controls.Add(Me.TxQuery2)
-        Me.TabPage3.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage3.Name = "TabPage3"
-        Me.TabPage3.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage3.TabIndex = 2
-        Me.TabPage3.Text = "Query 2"
+        Me.tpQuery2.Controls.Add(Me.ckQueryEnabled2)
+        Me.tpQuery2.Controls.Add(Me.TxQuery2)
+        Me.tpQuery2.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery2.Name = "tpQuery2"
+        Me.tpQuery2.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery2.TabIndex = 2
+        Me.tpQuery2.Text = "Query 2"
         '
         'ckQueryEnabled2
         '
@@ -526,15 +526,15 @@ Partial Class frmMain
         Me.TxQuery2.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery2.TabIndex = 1
         '
-        'TabPage4
+        'tpQuery3
         '
-        Me.TabPage4.Controls.Add(Me.ckQueryEnabled3)
-        Me.TabPage4.Controls.Add(Me.TxQuery3)
-        Me.TabPage4.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage4.Name = "TabPage4"
-        Me.TabPage4.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage4.TabIndex = 3
-        Me.TabPage4.Text = "Query 3"
+        Me.tpQuery3.Controls.Add(Me.ckQueryEnabled3)
+        Me.tpQuery3.Controls.Add(Me.TxQuery3)
+        Me.tpQuery3.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery3.Name = "tpQuery3"
+        Me.tpQuery3.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery3.TabIndex = 3
+        Me.tpQuery3.Text = "Query 3"
         '
         'ckQueryEnabled3
         '
@@ -555,15 +555,15 @@ Partial Class frmMain
         Me.TxQuery3.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery3.TabIndex = 2
         '
-        'TabPage5
+        'tpQuery4
         '
-        Me.TabPage5.Controls.Add(Me.ckQueryEnabled4)
-        Me.TabPage5.Controls.Add(Me.TxQuery4)
-        Me.TabPage5.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage5.Name = "TabPage5"
-        Me.TabPage5.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage5.TabIndex = 4
-        Me.TabPage5.Text = "Query 4"
+        Me.tpQuery4.Controls.Add(Me.ckQueryEnabled4)
+        Me.tpQuery4.Controls.Add(Me.TxQuery4)
+        Me.tpQuery4.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery4.Name = "tpQuery4"
+        Me.tpQuery4.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery4.TabIndex = 4
+        Me.tpQuery4.Text = "Query 4"
         '
         'ckQueryEnabled4
         '
@@ -584,15 +584,15 @@ Partial Class frmMain
         Me.TxQuery4.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery4.TabIndex = 3
         '
-        'TabPage6
+        'tpQuery5
         '
-        Me.TabPage6.Controls.Add(Me.ckQueryEnabled5)
-        Me.TabPage6.Controls.Add(Me.TxQuery5)
-        Me.TabPage6.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage6.Name = "TabPage6"
-        Me.TabPage6.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage6.TabIndex = 5
-        Me.TabPage6.Text = "Query 5"
+        Me.tpQuery5.Controls.Add(Me.ckQueryEnabled5)
+        Me.tpQuery5.Controls.Add(Me.TxQuery5)
+        Me.tpQuery5.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery5.Name = "tpQuery5"
+        Me.tpQuery5.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery5.TabIndex = 5
+        Me.tpQuery5.Text = "Query 5"
         '
         'ckQueryEnabled5
         '
@@ -613,15 +613,15 @@ Partial Class frmMain
         Me.TxQuery5.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery5.TabIndex = 4
         '
-        'TabPage7
+        'tpQuery6
         '
-        Me.TabPage7.Controls.Add(Me.ckQueryEnabled6)
-        Me.TabPage7.Controls.Add(Me.TxQuery6)
-        Me.TabPage7.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage7.Name = "TabPage7"
-        Me.TabPage7.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage7.TabIndex = 6
-        Me.TabPage7.Text = "Query 6"
+        Me.tpQuery6.Controls.Add(Me.ckQueryEnabled6)
+        Me.tpQuery6.Controls.Add(Me.TxQuery6)
+        Me.tpQuery6.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery6.Name = "tpQuery6"
+        Me.tpQuery6.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery6.TabIndex = 6
+        Me.tpQuery6.Text = "Query 6"
         '
         'ckQueryEnabled6
         '
@@ -642,15 +642,15 @@ Partial Class frmMain
         Me.TxQuery6.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery6.TabIndex = 4
         '
-        'TabPage8
+        'tpQuery7
         '
-        Me.TabPage8.Controls.Add(Me.ckQueryEnabled7)
-        Me.TabPage8.Controls.Add(Me.TxQuery7)
-        Me.TabPage8.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage8.Name = "TabPage8"
-        Me.TabPage8.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage8.TabIndex = 7
-        Me.TabPage8.Text = "Query 7"
+        Me.tpQuery7.Controls.Add(Me.ckQueryEnabled7)
+        Me.tpQuery7.Controls.Add(Me.TxQuery7)
+        Me.tpQuery7.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery7.Name = "tpQuery7"
+        Me.tpQuery7.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery7.TabIndex = 7
+        Me.tpQuery7.Text = "Query 7"
         '
         'ckQueryEnabled7
         '
@@ -671,15 +671,15 @@ Partial Class frmMain
         Me.TxQuery7.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery7.TabIndex = 6
         '
-        'TabPage9
+        'tpQuery8
         '
-        Me.TabPage9.Controls.Add(Me.ckQueryEnabled8)
-        Me.TabPage9.Controls.Add(Me.TxQuery8)
-        Me.TabPage9.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage9.Name = "TabPage9"
-        Me.TabPage9.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage9.TabIndex = 8
-        Me.TabPage9.Text = "Query 8"
+        Me.tpQuery8.Controls.Add(Me.ckQueryEnabled8)
+        Me.tpQuery8.Controls.Add(Me.TxQuery8)
+        Me.tpQuery8.Location = New System.Drawing.Point(4, 22)
+        Me.tpQuery8.Name = "tpQuery8"
+        Me.tpQuery8.Size = New System.Drawing.Size(480, 286)
+        Me.tpQuery8.TabIndex = 8
+        Me.tpQuery8.Text = "Query 8"
         '
         'ckQueryEnabled8
         '
@@ -700,25 +700,25 @@ Partial Class frmMain
         Me.TxQuery8.Size = New System.Drawing.Size(456, 232)
         Me.TxQuery8.TabIndex = 6
         '
-        'TabPage10
+        'tpOther
         '
-        Me.TabPage10.Controls.Add(Me.cmDeleteCounters)
-        Me.TabPage10.Controls.Add(Me.CkMinimizeThreadWindows)
-        Me.TabPage10.Controls.Add(Me.cmStartThreads)
-        Me.TabPage10.Controls.Add(Me.ckShowProgressBar)
-        Me.TabPage10.Controls.Add(Me.Label10)
-        Me.TabPage10.Controls.Add(Me.txThreadCount)
-        Me.TabPage10.Controls.Add(Me.CkLogonMode)
-        Me.TabPage10.Controls.Add(Me.CkSessionMode)
-        Me.TabPage10.Controls.Add(Me.txPageDelayIfNotReady)
-        Me.TabPage10.Controls.Add(Me.Label9)
-        Me.TabPage10.Controls.Add(Me.GpParms)
-        Me.TabPage10.Controls.Add(Me.GroupBox1)
-        Me.TabPage10.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage10.Name = "TabPage10"
-        Me.TabPage10.Size = New System.Drawing.Size(480, 286)
-        Me.TabPage10.TabIndex = 9
-        Me.TabPage10.Text = "Other"
+        Me.tpOther.Controls.Add(Me.cmDeleteCounters)
+        Me.tpOther.Controls.Add(Me.CkMinimizeThreadWindows)
+        Me.tpOther.Controls.Add(Me.cmStartThreads)
+        Me.tpOther.Controls.Add(Me.ckShowProgressBar)
+        Me.tpOther.Controls.Add(Me.lbThreadNo)
+        Me.tpOther.Controls.Add(Me.txThreadCount)
+        Me.tpOther.Controls.Add(Me.CkLogonMode)
+        Me.tpOther.Controls.Add(Me.CkSessionMode)
+        Me.tpOther.Controls.Add(Me.txPageDelayIfNotReady)
+        Me.tpOther.Controls.Add(Me.lbPageNotReadyDelay)
+        Me.tpOther.Controls.Add(Me.GpParms)
+        Me.tpOther.Controls.Add(Me.gbPingTest)
+        Me.tpOther.Location = New System.Drawing.Point(4, 22)
+        Me.tpOther.Name = "tpOther"
+        Me.tpOther.Size = New System.Drawing.Size(480, 286)
+        Me.tpOther.TabIndex = 9
+        Me.tpOther.Text = "Other"
         '
         'cmDeleteCounters
         '
@@ -760,14 +760,14 @@ Partial Class frmMain
         Me.ckShowProgressBar.Text = "Show Progress Bar"
         Me.ckShowProgressBar.UseVisualStyleBackColor = True
         '
-        'Label10
+        'lbThreadNo
         '
-        Me.Label10.AutoSize = True
-        Me.Label10.Location = New System.Drawing.Point(171, 254)
-        Me.Label10.Name = "Label10"
-        Me.Label10.Size = New System.Drawing.Size(61, 13)
-        Me.Label10.TabIndex = 40
-        Me.Label10.Text = "Thread No."
+        Me.lbThreadNo.AutoSize = True
+        Me.lbThreadNo.Location = New System.Drawing.Point(171, 254)
+        Me.lbThreadNo.Name = "lbThreadNo"
+        Me.lbThreadNo.Size = New System.Drawing.Size(61, 13)
+        Me.lbThreadNo.TabIndex = 40
+        Me.lbThreadNo.Text = "Thread No."
         '
         'txThreadCount
         '
@@ -807,27 +807,27 @@ Partial Class frmMain
         Me.txPageDelayIfNotReady.Text = "100"
         Me.txPageDelayIfNotReady.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
-        'Label9
+        'lbPageNotReadyDelay
         '
-        Me.Label9.AutoSize = True
-        Me.Label9.Location = New System.Drawing.Point(10, 133)
-        Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(222, 13)
-        Me.Label9.TabIndex = 34
-        Me.Label9.Text = "Page delay in milliseconds if page is not ready"
+        Me.lbPageNotReadyDelay.AutoSize = True
+        Me.lbPageNotReadyDelay.Location = New System.Drawing.Point(10, 133)
+        Me.lbPageNotReadyDelay.Name = "lbPageNotReadyDelay"
+        Me.lbPageNotReadyDelay.Size = New System.Drawing.Size(222, 13)
+        Me.lbPageNotReadyDelay.TabIndex = 34
+        Me.lbPageNotReadyDelay.Text = "Page delay in milliseconds if page is not ready"
         '
         'GpParms
         '
         Me.GpParms.Controls.Add(Me.cmSaveQueryFile)
         Me.GpParms.Controls.Add(Me.cmLoadQueryFile)
         Me.GpParms.Controls.Add(Me.cmClear)
-        Me.GpParms.Controls.Add(Me.Label8)
+        Me.GpParms.Controls.Add(Me.LbParm5)
         Me.GpParms.Controls.Add(Me.TxParm5)
-        Me.GpParms.Controls.Add(Me.Label7)
+        Me.GpParms.Controls.Add(Me.LbParm4)
         Me.GpParms.Controls.Add(Me.TxParm4)
-        Me.GpParms.Controls.Add(Me.Label6)
+        Me.GpParms.Controls.Add(Me.LbParm3)
         Me.GpParms.Controls.Add(Me.txParm3)
-        Me.GpParms.Controls.Add(Me.Label5)
+        Me.GpParms.Controls.Add(Me.LbParm2)
         Me.GpParms.Controls.Add(Me.LbParm1)
         Me.GpParms.Controls.Add(Me.txParm2)
         Me.GpParms.Controls.Add(Me.TxParm1)
@@ -864,14 +864,14 @@ Partial Class frmMain
         Me.cmClear.TabIndex = 39
         Me.cmClear.Text = "Deselect All Queries"
         '
-        'Label8
+        'LbParm5
         '
-        Me.Label8.AutoSize = True
-        Me.Label8.Location = New System.Drawing.Point(15, 233)
-        Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(31, 13)
-        Me.Label8.TabIndex = 9
-        Me.Label8.Text = "@P5"
+        Me.LbParm5.AutoSize = True
+        Me.LbParm5.Location = New System.Drawing.Point(15, 233)
+        Me.LbParm5.Name = "LbParm5"
+        Me.LbParm5.Size = New System.Drawing.Size(31, 13)
+        Me.LbParm5.TabIndex = 9
+        Me.LbParm5.Text = "@P5"
         '
         'TxParm5
         '
@@ -880,14 +880,14 @@ Partial Class frmMain
         Me.TxParm5.Size = New System.Drawing.Size(109, 20)
         Me.TxParm5.TabIndex = 8
         '
-        'Label7
+        'LbParm4
         '
-        Me.Label7.AutoSize = True
-        Me.Label7.Location = New System.Drawing.Point(15, 209)
-        Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(31, 13)
-        Me.Label7.TabIndex = 7
-        Me.Label7.Text = "@P4"
+        Me.LbParm4.AutoSize = True
+        Me.LbParm4.Location = New System.Drawing.Point(15, 209)
+        Me.LbParm4.Name = "LbParm4"
+        Me.LbParm4.Size = New System.Drawing.Size(31, 13)
+        Me.LbParm4.TabIndex = 7
+        Me.LbParm4.Text = "@P4"
         '
         'TxParm4
         '
@@ -896,14 +896,14 @@ Partial Class frmMain
         Me.TxParm4.Size = New System.Drawing.Size(109, 20)
         Me.TxParm4.TabIndex = 6
         '
-        'Label6
+        'LbParm3
         '
-        Me.Label6.AutoSize = True
-        Me.Label6.Location = New System.Drawing.Point(15, 182)
-        Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(31, 13)
-        Me.Label6.TabIndex = 5
-        Me.Label6.Text = "@P3"
+        Me.LbParm3.AutoSize = True
+        Me.LbParm3.Location = New System.Drawing.Point(15, 182)
+        Me.LbParm3.Name = "LbParm3"
+        Me.LbParm3.Size = New System.Drawing.Size(31, 13)
+        Me.LbParm3.TabIndex = 5
+        Me.LbParm3.Text = "@P3"
         '
         'txParm3
         '
@@ -912,14 +912,14 @@ Partial Class frmMain
         Me.txParm3.Size = New System.Drawing.Size(109, 20)
         Me.txParm3.TabIndex = 4
         '
-        'Label5
+        'LbParm2
         '
-        Me.Label5.AutoSize = True
-        Me.Label5.Location = New System.Drawing.Point(15, 156)
-        Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(31, 13)
-        Me.Label5.TabIndex = 3
-        Me.Label5.Text = "@P2"
+        Me.LbParm2.AutoSize = True
+        Me.LbParm2.Location = New System.Drawing.Point(15, 156)
+        Me.LbParm2.Name = "LbParm2"
+        Me.LbParm2.Size = New System.Drawing.Size(31, 13)
+        Me.LbParm2.TabIndex = 3
+        Me.LbParm2.Text = "@P2"
         '
         'LbParm1
         '
@@ -944,18 +944,18 @@ Partial Class frmMain
         Me.TxParm1.Size = New System.Drawing.Size(109, 20)
         Me.TxParm1.TabIndex = 0
         '
-        'GroupBox1
+        'gbPingTest
         '
-        Me.GroupBox1.Controls.Add(Me.LbPingResults)
-        Me.GroupBox1.Controls.Add(Me.Label4)
-        Me.GroupBox1.Controls.Add(Me.TxPingSize)
-        Me.GroupBox1.Controls.Add(Me.cmPing)
-        Me.GroupBox1.Location = New System.Drawing.Point(13, 9)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(208, 98)
-        Me.GroupBox1.TabIndex = 0
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Ping Test"
+        Me.gbPingTest.Controls.Add(Me.LbPingResults)
+        Me.gbPingTest.Controls.Add(Me.lbBufferSize)
+        Me.gbPingTest.Controls.Add(Me.TxPingSize)
+        Me.gbPingTest.Controls.Add(Me.cmPing)
+        Me.gbPingTest.Location = New System.Drawing.Point(13, 9)
+        Me.gbPingTest.Name = "gbPingTest"
+        Me.gbPingTest.Size = New System.Drawing.Size(208, 98)
+        Me.gbPingTest.TabIndex = 0
+        Me.gbPingTest.TabStop = False
+        Me.gbPingTest.Text = "Ping Test"
         '
         'LbPingResults
         '
@@ -965,13 +965,13 @@ Partial Class frmMain
         Me.LbPingResults.TabIndex = 3
         Me.LbPingResults.Text = "xxxxx"
         '
-        'Label4
+        'lbBufferSize
         '
-        Me.Label4.Location = New System.Drawing.Point(6, 51)
-        Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(64, 16)
-        Me.Label4.TabIndex = 2
-        Me.Label4.Text = "Buffer Size"
+        Me.lbBufferSize.Location = New System.Drawing.Point(6, 51)
+        Me.lbBufferSize.Name = "lbBufferSize"
+        Me.lbBufferSize.Size = New System.Drawing.Size(64, 16)
+        Me.lbBufferSize.TabIndex = 2
+        Me.lbBufferSize.Text = "Buffer Size"
         '
         'TxPingSize
         '
@@ -1027,9 +1027,9 @@ Partial Class frmMain
         Me.lvLog.TabIndex = 35
         Me.lvLog.UseCompatibleStateImageBehavior = False
         '
-        'OpenFileDialog1
+        'dlgOpenQueryFile
         '
-        Me.OpenFileDialog1.FileName = "OpenFileDialog1"
+        Me.dlgOpenQueryFile.FileName = "dlgOpenQueryFile"
         '
         'frmMain
         '
@@ -1039,39 +1039,39 @@ Partial Class frmMain
         Me.Controls.Add(Me.cmRefreshLog)
         Me.Controls.Add(Me.cmStopThread)
         Me.Controls.Add(Me.pgBar)
-        Me.Controls.Add(Me.SSTab1)
+        Me.Controls.Add(Me.tabQueries)
         Me.Controls.Add(Me.lvLog)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "frmMain"
         Me.Text = "Agora.Gateway.LoadTester"
-        Me.SSTab1.ResumeLayout(False)
+        Me.tabQueries.ResumeLayout(False)
         Me.TabPage1.ResumeLayout(False)
         Me.TabPage1.PerformLayout()
         CType(Me.pcRefresh, System.ComponentModel.ISupportInitialize).EndInit()
         Me.gbSession.ResumeLayout(False)
         Me.gbSession.PerformLayout()
-        Me.TabPage2.ResumeLayout(False)
-        Me.TabPage2.PerformLayout()
-        Me.TabPage3.ResumeLayout(False)
-        Me.TabPage3.PerformLayout()
-        Me.TabPage4.ResumeLayout(False)
-        Me.TabPage4.PerformLayout()
-        Me.TabPage5.ResumeLayout(False)
-        Me.TabPage5.PerformLayout()
-        Me.TabPage6.ResumeLayout(False)
-        Me.TabPage6.PerformLayout()
-        Me.TabPage7.ResumeLayout(False)
-        Me.TabPage7.PerformLayout()
-        Me.TabPage8.ResumeLayout(False)
-        Me.TabPage8.PerformLayout()
-        Me.TabPage9.ResumeLayout(False)
-        Me.TabPage9.PerformLayout()
-        Me.TabPage10.ResumeLayout(False)
-        Me.TabPage10.PerformLayout()
+        Me.tpQuery1.ResumeLayout(False)
+        Me.tpQuery1.PerformLayout()
+        Me.tpQuery2.ResumeLayout(False)
+        Me.tpQuery2.PerformLayout()
+        Me.tpQuery3.ResumeLayout(False)
+        Me.tpQuery3.PerformLayout()
+        Me.tpQuery4.ResumeLayout(False)
+        Me.tpQuery4.PerformLayout()
+        Me.tpQuery5.ResumeLayout(False)
+        Me.tpQuery5.PerformLayout()
+        Me.tpQuery6.ResumeLayout(False)
+        Me.tpQuery6.PerformLayout()
+        Me.tpQuery7.ResumeLayout(False)
+        Me.tpQuery7.PerformLayout()
+        Me.tpQuery8.ResumeLayout(False)
+        Me.tpQuery8.PerformLayout()
+        Me.tpOther.ResumeLayout(False)
+        Me.tpOther.PerformLayout()
         Me.GpParms.ResumeLayout(False)
         Me.GpParms.PerformLayout()
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
+        Me.gbPingTest.ResumeLayout(False)
+        Me.gbPingTest.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub

@@ -329,7 +329,7 @@ Public Class frmMain
         QueryEnabled(8) = ckQueryEnabled8.Checked
 
         For n = 1 To 8
-            t = SSTab1.TabPages(n)
+            t = tabQueries.TabPages(n)
             If Not QueryEnabled(n) Then
                 t.BackColor = Color.LightYellow
                 t.Text = "Q" & n
@@ -1164,7 +1164,7 @@ exit_and_cleanup:
         End If
     End Sub
 
-    Private Sub cmStopThread_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmStopThread.Click
+    Private Sub cmStopThread_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmStopThread.Click
         Dim n As Integer
         Dim Count As Integer
 
@@ -1401,9 +1401,9 @@ exit_and_cleanup:
                 _FileName = "LoadTest000.xml"
             End If
 
-            SaveFileDialog1.FileName = _FileName
-            If SaveFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
-            _FileName = SaveFileDialog1.FileName
+            dlgSaveQueryFile.FileName = _FileName
+            If dlgSaveQueryFile.ShowDialog() <> DialogResult.OK Then Exit Sub
+            _FileName = dlgSaveQueryFile.FileName
 
             LoadTester = New csAgoraLoadTester
             LoadTester.UserName = TxUserCode.Text
@@ -1454,9 +1454,9 @@ exit_and_cleanup:
                 _FileName = "LoadTest000.xml"
             End If
 
-            OpenFileDialog1.FileName = _FileName
-            If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
-            _FileName = OpenFileDialog1.FileName
+            dlgOpenQueryFile.FileName = _FileName
+            If dlgOpenQueryFile.ShowDialog() <> DialogResult.OK Then Exit Sub
+            _FileName = dlgOpenQueryFile.FileName
 
             LoadTester = New csAgoraLoadTester
             Dim s As New System.Xml.Serialization.XmlSerializer(GetType(csAgoraLoadTester))

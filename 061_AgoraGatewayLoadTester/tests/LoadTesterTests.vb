@@ -69,7 +69,7 @@ Public Class LoadTesterTests
                     Assert.That(fm.cmSessionEnd.Enabled, [Is].True, String.Join(" / ", Messages) & Service.GateLog)
                     Dismissing(Messages, AddressOf fm.cmSessionEnd.PerformClick)
 
-                    fm.SSTab1.SelectedTab = fm.TabPage10
+                    fm.tabQueries.SelectedTab = fm.tpOther
                     Application.DoEvents()
                     fm.cmStartThreads.PerformClick()
 

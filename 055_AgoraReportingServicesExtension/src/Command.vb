@@ -178,7 +178,7 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
     Public Function GetParameters() As DataProcessing.IDataParameterCollection Implements DataProcessing.IDbCommandAnalysis.GetParameters
         Try
             Dim pn As String
-            Dim ObmerioParm As DataProcessing.IDataParameter
+            Dim newParm As DataProcessing.IDataParameter
 
             Dim ParameterNames As ArrayList = GetNames()
 
@@ -186,10 +186,10 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
                 Dim parms As New ParameterCollection
                 For Each pn In ParameterNames
                     If pn.Length > 0 Then
-                        ObmerioParm = New Parameter
-                        ObmerioParm.ParameterName = pn
-                        ObmerioParm.Value = ""
-                        parms.Add(ObmerioParm)
+                        newParm = New Parameter
+                        newParm.ParameterName = pn
+                        newParm.Value = ""
+                        parms.Add(newParm)
                     End If
                 Next
                 Return parms

@@ -14,8 +14,7 @@ global using ESsoPropertyDataType = AlnoLix.Tree.ESsoPropertyDataType;
 global using EnumMetaIdentificationAttribute = AlnoLix.Tree.EnumMetaIdentificationAttribute;
 global using PermissionXML = AlnoLix.Tree.PermissionXML;
 
-// The log facade as the files call it (Log.LOG) and the root under its older name.
+// The log facade as the files call it (Log.LOG).
 global using Log = AlnoLix.Tools.Log;
 // The log ids as Root.Logout names them (they sit beside the log router).
 global using LogDWCore = AlnoLix.LogAPI.LogDWCore;
-global using ComTree = FendeZo.Root;

@@ -279,7 +279,7 @@ ExitPath:
                 Case Else : xRtn = False
             End Select
             If Me.Session.Control.WorkersLimitMax <= 0 Then
-                Me.Session.Control.WorkersLimitMax = 100
+                Me.Session.Control.WorkersLimitMax = csSessionControl.LS_SESSION_WORKER_THREADS_DEFAULT_MAX
                 xRtn = False
             End If
 
@@ -287,7 +287,7 @@ ExitPath:
                 Case 1 To 9999
                     Me.Session.Control.WorkersLimitBalance = pSessionControl.WorkersLimitBalance
                     If Me.Session.Control.WorkersLimitBalance <= 0 Then
-                        Me.Session.Control.WorkersLimitBalance = 10
+                        Me.Session.Control.WorkersLimitBalance = csSessionControl.LS_SESSION_WORKER_THREADS_DEFAULT_BALANCE
                         xRtn = False
                     End If
                 Case Else
@@ -299,7 +299,7 @@ ExitPath:
             End If
             If pSessionControl.SessionTimeOutInMinutes > 0 Then Me.Session.Control.SessionTimeOutInMinutes = pSessionControl.SessionTimeOutInMinutes
             If Me.Session.Control.SessionTimeOutInMinutes <= 0 Then
-                Me.Session.Control.SessionTimeOutInMinutes = 60 * 60
+                Me.Session.Control.SessionTimeOutInMinutes = csSessionControl.LS_SESSION_TIMEOUT_MINUTES
             End If
             Me.Session.Control.SettingsSet()
 
@@ -689,7 +689,7 @@ Case7:
                 Return False
             End If
 
-            If Me.Session.Item(SessionIndex).WorkerInUseIndex = -1 Then
+            If Me.Session.Item(SessionIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
             End If
             If Me.Session.Item(SessionIndex).UserLoggedOn = False Then
                 If Me.Session.Item(SessionIndex).UserCode = UserCode Then
@@ -1033,7 +1033,7 @@ Case7:
                 If Me.Session.Item(xStateIndex).UserLoggedOn Then
                     Try
                         xWorker = .WorkerInUseIndex
-                        If xWorker = -1 Then
+                        If xWorker = csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                             xProcName = ""
                             xLS = Me.SessionWorkerAllocate(xStateIndex, "SessionTerminate", LS_JOB_CAT.IS_HEAVY, xWorker, xProcName)
                             If xLS <> LS_SESSION_START.OK Then GoTo ExitPath
@@ -1106,7 +1106,7 @@ ExitPath:
                 .Access.TotalSeconds = .Access.TotalSeconds + .Access.LastSeconds
                 .Access.LastTime = Now
                 .Access.LastTimer = Timer
-                .WorkerInUseIndex = -1
+                .WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
 
             End With
         End SyncLock
@@ -1133,14 +1133,14 @@ ExitPath:
         SyncLock Me.Session.ThreadLockObject
             Do While True
                 xList = ""
-                WorkerInUseIndex = -1
+                WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                 ErrorMessage = ""
                 Try
                     Try
                         'Build up lookup list of worker in use.
                         '--------------------------------------
                         For iCnt1 = 1 To Me.Session.Count
-                            If Me.Session.Item(iCnt1).WorkerInUseIndex <> -1 Then
+                            If Me.Session.Item(iCnt1).WorkerInUseIndex <> csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                                 xList = xList & "[" & Me.Session.Item(iCnt1).WorkerInUseIndex.ToString & "]"
                             End If
                         Next
@@ -1183,32 +1183,32 @@ ExitPath:
 
                     Catch ex As Exception
                         ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(2)  Exception  " & ex.Message
-                        Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                        Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         Return LS_SESSION_START.ERROR_OTHER
                     End Try
                     Try
                         'NO WORKER IS FREE. SO A NEW WORKER MUST BE STARTED
                         '-------------------------------------------------
-                        If Me.Session.Item(StateIndex).WorkerInUseIndex = -1 Then
+                        If Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                             xStart = Me.WorkerStart(Me.Session.Item(StateIndex), True, ErrorMessage, -1)
                             Select Case xStart
                                 Case LS_SESSION_START.OK
                                     'Don't change anything
                                 Case LS_SESSION_START.ERROR_CONNECTION_FAILED
-                                    Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                                    Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                                     Return LS_SESSION_START.ERROR_CONNECTION_FAILED
                                 Case Else
-                                    Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                                    Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                                     Return xStart
                             End Select
                         End If
 
                         WorkerInUseIndex = Me.Session.Item(StateIndex).WorkerInUseIndex
-                        If WorkerInUseIndex = -1 Then
+                        If WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                             xWaitCounter = xWaitCounter + 1
                             If xWaitCounter > 1000 Then
                                 ErrorMessage = "Alchemy Web Service SessionWorkerAllocate could not obtain free worker thread"
-                                Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                                Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                                 Return LS_SESSION_START.ERROR_OTHER
                             Else
                                 Continue Do
@@ -1216,11 +1216,11 @@ ExitPath:
                         End If
                     Catch ex As Exception
                         ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(3)  Exception  " & ex.Message
-                        Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                        Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         Return LS_SESSION_START.ERROR_OTHER
                     End Try
                     Try
-                        If WorkerInUseIndex <> -1 Then
+                        If WorkerInUseIndex <> csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                             If Me.Worker.Item(WorkerInUseIndex).ConnectionFailure = True Then
                                 ErrorMessage = "Must restart web service because database connections have failed"
                                 Return LS_SESSION_START.ERROR_CONNECTION_FAILED
@@ -1228,15 +1228,15 @@ ExitPath:
                         End If
                     Catch ex As Exception
                         ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(4b)  Exception  " & ex.Message
-                        Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                        Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         Return LS_SESSION_START.ERROR_OTHER
                     End Try
                     Try
                         'NO WORKER OBJECT FOUND ???
                         '--------------------------
-                        If WorkerInUseIndex = -1 Then
+                        If WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then
                             ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(4c) failed to find worker object"
-                            Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                            Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                             Return LS_SESSION_START.ERROR_OTHER
                         Else
 
@@ -1265,12 +1265,12 @@ ExitPath:
                         ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(5)  Exception  " & ex.Message & _
                             ControlChars.Lf & "Session.Count=" & Me.Session.Count & " Index =" & StateIndex & _
                             ControlChars.Lf & "Worker.Item() Index =" & WorkerInUseIndex
-                        Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                        Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         Return LS_SESSION_START.ERROR_OTHER
                     End Try
                 Catch ex As Exception
                     ErrorMessage = "Alchemy Web Service SessionWorkerAllocate(6)  Exception  " & ex.Message
-                    Me.Session.Item(StateIndex).WorkerInUseIndex = -1
+                    Me.Session.Item(StateIndex).WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                     Return LS_SESSION_START.ERROR_OTHER
                 Finally
                 End Try

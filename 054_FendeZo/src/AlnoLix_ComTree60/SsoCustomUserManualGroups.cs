@@ -250,25 +250,25 @@ namespace AlnoLix_ComTree60
                 {
                     // A fresh Guid gives each new link a unique key before it is stored.
                     Guid guid = Guid.NewGuid();
-                    SsoCustomUserManualGroup obj2 = this.Root.Factory.CreateSsoCustomUserManualGroup(guid, this, this.IsReadOnly);
-                    if (obj2 != null)
+                    SsoCustomUserManualGroup link = this.Root.Factory.CreateSsoCustomUserManualGroup(guid, this, this.IsReadOnly);
+                    if (link != null)
                     {
-                        obj2.InitStatus(EObjectStatus.osNew, true);
+                        link.InitStatus(EObjectStatus.osNew, true);
                         // The exact type is compared, so a subclass of either parent is not linked
                         // automatically.
                         if (this.m_Parent.GetType() == typeof(SsoCustomUser))
                         {
-                            obj2.SsoCustomUser = (SsoCustomUser)this.m_Parent;
+                            link.SsoCustomUser = (SsoCustomUser)this.m_Parent;
                         }
                         if (this.m_Parent.GetType() == typeof(SsoManualGroup))
                         {
-                            obj2.SsoManualGroup = (SsoManualGroup)this.m_Parent;
+                            link.SsoManualGroup = (SsoManualGroup)this.m_Parent;
                         }
                         // PostInitialize runs after the parent reference is set and before the
                         // object is added to the collection.
-                        obj2.PostInitialize();
-                        this.AddMemberToCollection(obj2);
-                        newObject = obj2;
+                        link.PostInitialize();
+                        this.AddMemberToCollection(link);
+                        newObject = link;
                     }
                 }
                 else

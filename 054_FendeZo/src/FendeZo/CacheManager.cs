@@ -50,8 +50,8 @@ namespace FendeZo
 			// An object type with no recorded change counts as not newer.
 			if(x!=null)
 			{
-				DateTime t2 = (DateTime)x;
-				return t2 > time;
+				DateTime changed = (DateTime)x;
+				return changed > time;
 			}
 			return false;
 		}

@@ -83,24 +83,24 @@ Partial Class wnSample6
         Me.ToolStripSeparator10 = New System.Windows.Forms.ToolStripSeparator
         Me.ToolEditClear = New System.Windows.Forms.ToolStripButton
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.cmTest = New System.Windows.Forms.Button
         Me.cmsContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.DisplayLookupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.QueryModeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem4 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem5 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem6 = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem7 = New System.Windows.Forms.ToolStripMenuItem
+        Me.AllToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.SummaryLinkToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.SummaryReportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.DataLinkToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.DetailReportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.HiddenTablesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.TaskToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator11 = New System.Windows.Forms.ToolStripSeparator
         Me.FindToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.RefreshToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.HideCodePath = New System.Windows.Forms.ToolStripMenuItem
         Me.viewClassicQuery = New System.Windows.Forms.ToolStripMenuItem
-        Me.Label1 = New System.Windows.Forms.Label
-        Me.CheckBox1 = New System.Windows.Forms.CheckBox
+        Me.lbMovementGroup = New System.Windows.Forms.Label
+        Me.ckDataAccessGroup = New System.Windows.Forms.CheckBox
         Me.TabControl1 = New System.Windows.Forms.TabControl
         Me.TabPage1 = New System.Windows.Forms.TabPage
         Me.ListView1 = New System.Windows.Forms.ListView
@@ -108,7 +108,7 @@ Partial Class wnSample6
         Me.ColumnHeader2 = New System.Windows.Forms.ColumnHeader
         Me.TabPage2 = New System.Windows.Forms.TabPage
         Me.ComboBox1 = New System.Windows.Forms.ComboBox
-        Me.UcFentenoUpdates1 = New Agora.CommonUI.FentenoUpdatesControl
+        Me.ucFentenoUpdates = New Agora.CommonUI.FentenoUpdatesControl
         Me.MainMenu.SuspendLayout()
         Me.ToolBar.SuspendLayout()
         Me.GroupBox1.SuspendLayout()
@@ -585,9 +585,9 @@ Partial Class wnSample6
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.Button1)
-        Me.GroupBox1.Controls.Add(Me.Label1)
-        Me.GroupBox1.Controls.Add(Me.CheckBox1)
+        Me.GroupBox1.Controls.Add(Me.cmTest)
+        Me.GroupBox1.Controls.Add(Me.lbMovementGroup)
+        Me.GroupBox1.Controls.Add(Me.ckDataAccessGroup)
         Me.GroupBox1.Location = New System.Drawing.Point(331, 82)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(149, 181)
@@ -596,16 +596,16 @@ Partial Class wnSample6
         Me.GroupBox1.Tag = "@GROUP"
         Me.GroupBox1.Text = "Group"
         '
-        'Button1
+        'cmTest
         '
-        Me.Button1.ContextMenuStrip = Me.cmsContextMenu
-        Me.Button1.Location = New System.Drawing.Point(21, 91)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(68, 28)
-        Me.Button1.TabIndex = 2
-        Me.Button1.Tag = "@TEST&"
-        Me.Button1.Text = "&Test"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmTest.ContextMenuStrip = Me.cmsContextMenu
+        Me.cmTest.Location = New System.Drawing.Point(21, 91)
+        Me.cmTest.Name = "cmTest"
+        Me.cmTest.Size = New System.Drawing.Size(68, 28)
+        Me.cmTest.TabIndex = 2
+        Me.cmTest.Tag = "@TEST&"
+        Me.cmTest.Text = "&Test"
+        Me.cmTest.UseVisualStyleBackColor = True
         '
         'cmsContextMenu
         '
@@ -623,62 +623,62 @@ Partial Class wnSample6
         '
         'QueryModeToolStripMenuItem
         '
-        Me.QueryModeToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem1, Me.ToolStripMenuItem2, Me.ToolStripMenuItem3, Me.ToolStripMenuItem4, Me.ToolStripMenuItem5, Me.ToolStripMenuItem6, Me.ToolStripMenuItem7})
+        Me.QueryModeToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AllToolStripMenuItem, Me.SummaryLinkToolStripMenuItem, Me.SummaryReportToolStripMenuItem, Me.DataLinkToolStripMenuItem, Me.DetailReportToolStripMenuItem, Me.HiddenTablesToolStripMenuItem, Me.TaskToolStripMenuItem})
         Me.QueryModeToolStripMenuItem.Name = "QueryModeToolStripMenuItem"
         Me.QueryModeToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
         Me.QueryModeToolStripMenuItem.Tag = "@QUERY_MODE"
         Me.QueryModeToolStripMenuItem.Text = "Query Mode"
         '
-        'ToolStripMenuItem1
+        'AllToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.Checked = True
-        Me.ToolStripMenuItem1.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem1.Tag = "@ALL"
-        Me.ToolStripMenuItem1.Text = "All"
+        Me.AllToolStripMenuItem.Checked = True
+        Me.AllToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.AllToolStripMenuItem.Name = "AllToolStripMenuItem"
+        Me.AllToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.AllToolStripMenuItem.Tag = "@ALL"
+        Me.AllToolStripMenuItem.Text = "All"
         '
-        'ToolStripMenuItem2
+        'SummaryLinkToolStripMenuItem
         '
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem2.Tag = "@QMOD_SUMLINK&"
-        Me.ToolStripMenuItem2.Text = "Summary Link"
+        Me.SummaryLinkToolStripMenuItem.Name = "SummaryLinkToolStripMenuItem"
+        Me.SummaryLinkToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.SummaryLinkToolStripMenuItem.Tag = "@QMOD_SUMLINK&"
+        Me.SummaryLinkToolStripMenuItem.Text = "Summary Link"
         '
-        'ToolStripMenuItem3
+        'SummaryReportToolStripMenuItem
         '
-        Me.ToolStripMenuItem3.Name = "ToolStripMenuItem3"
-        Me.ToolStripMenuItem3.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem3.Tag = "@QMOD_SUMREPT"
-        Me.ToolStripMenuItem3.Text = "Summary Report"
+        Me.SummaryReportToolStripMenuItem.Name = "SummaryReportToolStripMenuItem"
+        Me.SummaryReportToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.SummaryReportToolStripMenuItem.Tag = "@QMOD_SUMREPT"
+        Me.SummaryReportToolStripMenuItem.Text = "Summary Report"
         '
-        'ToolStripMenuItem4
+        'DataLinkToolStripMenuItem
         '
-        Me.ToolStripMenuItem4.Name = "ToolStripMenuItem4"
-        Me.ToolStripMenuItem4.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem4.Tag = "@QMOD_DATALINK"
-        Me.ToolStripMenuItem4.Text = "Data Link"
+        Me.DataLinkToolStripMenuItem.Name = "DataLinkToolStripMenuItem"
+        Me.DataLinkToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.DataLinkToolStripMenuItem.Tag = "@QMOD_DATALINK"
+        Me.DataLinkToolStripMenuItem.Text = "Data Link"
         '
-        'ToolStripMenuItem5
+        'DetailReportToolStripMenuItem
         '
-        Me.ToolStripMenuItem5.Name = "ToolStripMenuItem5"
-        Me.ToolStripMenuItem5.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem5.Tag = "@QMOD_DETRPT"
-        Me.ToolStripMenuItem5.Text = "Detail Report"
+        Me.DetailReportToolStripMenuItem.Name = "DetailReportToolStripMenuItem"
+        Me.DetailReportToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.DetailReportToolStripMenuItem.Tag = "@QMOD_DETRPT"
+        Me.DetailReportToolStripMenuItem.Text = "Detail Report"
         '
-        'ToolStripMenuItem6
+        'HiddenTablesToolStripMenuItem
         '
-        Me.ToolStripMenuItem6.Name = "ToolStripMenuItem6"
-        Me.ToolStripMenuItem6.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem6.Tag = "@TALBES_HIDDEN"
-        Me.ToolStripMenuItem6.Text = "Hidden Tables"
+        Me.HiddenTablesToolStripMenuItem.Name = "HiddenTablesToolStripMenuItem"
+        Me.HiddenTablesToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.HiddenTablesToolStripMenuItem.Tag = "@TALBES_HIDDEN"
+        Me.HiddenTablesToolStripMenuItem.Text = "Hidden Tables"
         '
-        'ToolStripMenuItem7
+        'TaskToolStripMenuItem
         '
-        Me.ToolStripMenuItem7.Name = "ToolStripMenuItem7"
-        Me.ToolStripMenuItem7.Size = New System.Drawing.Size(154, 22)
-        Me.ToolStripMenuItem7.Tag = "@MNU_TASKS"
-        Me.ToolStripMenuItem7.Text = "Task"
+        Me.TaskToolStripMenuItem.Name = "TaskToolStripMenuItem"
+        Me.TaskToolStripMenuItem.Size = New System.Drawing.Size(154, 22)
+        Me.TaskToolStripMenuItem.Tag = "@MNU_TASKS"
+        Me.TaskToolStripMenuItem.Text = "Task"
         '
         'ToolStripSeparator11
         '
@@ -714,26 +714,26 @@ Partial Class wnSample6
         Me.viewClassicQuery.Text = "Classic Query"
         Me.viewClassicQuery.Visible = False
         '
-        'Label1
+        'lbMovementGroup
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(21, 62)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(89, 13)
-        Me.Label1.TabIndex = 1
-        Me.Label1.Tag = "@MOVE_GRP"
-        Me.Label1.Text = "Movement Group"
+        Me.lbMovementGroup.AutoSize = True
+        Me.lbMovementGroup.Location = New System.Drawing.Point(21, 62)
+        Me.lbMovementGroup.Name = "lbMovementGroup"
+        Me.lbMovementGroup.Size = New System.Drawing.Size(89, 13)
+        Me.lbMovementGroup.TabIndex = 1
+        Me.lbMovementGroup.Tag = "@MOVE_GRP"
+        Me.lbMovementGroup.Text = "Movement Group"
         '
-        'CheckBox1
+        'ckDataAccessGroup
         '
-        Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(24, 30)
-        Me.CheckBox1.Name = "CheckBox1"
-        Me.CheckBox1.Size = New System.Drawing.Size(119, 17)
-        Me.CheckBox1.TabIndex = 0
-        Me.CheckBox1.Tag = "@DAG"
-        Me.CheckBox1.Text = "Data Access Group"
-        Me.CheckBox1.UseVisualStyleBackColor = True
+        Me.ckDataAccessGroup.AutoSize = True
+        Me.ckDataAccessGroup.Location = New System.Drawing.Point(24, 30)
+        Me.ckDataAccessGroup.Name = "ckDataAccessGroup"
+        Me.ckDataAccessGroup.Size = New System.Drawing.Size(119, 17)
+        Me.ckDataAccessGroup.TabIndex = 0
+        Me.ckDataAccessGroup.Tag = "@DAG"
+        Me.ckDataAccessGroup.Text = "Data Access Group"
+        Me.ckDataAccessGroup.UseVisualStyleBackColor = True
         '
         'TabControl1
         '
@@ -800,22 +800,22 @@ Partial Class wnSample6
         Me.ComboBox1.Size = New System.Drawing.Size(121, 21)
         Me.ComboBox1.TabIndex = 36
         '
-        'UcFentenoUpdates1
+        'ucFentenoUpdates
         '
-        Me.UcFentenoUpdates1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ucFentenoUpdates.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.UcFentenoUpdates1.Location = New System.Drawing.Point(0, 276)
-        Me.UcFentenoUpdates1.Name = "UcFentenoUpdates1"
-        Me.UcFentenoUpdates1.Size = New System.Drawing.Size(665, 384)
-        Me.UcFentenoUpdates1.TabIndex = 34
+        Me.ucFentenoUpdates.Location = New System.Drawing.Point(0, 276)
+        Me.ucFentenoUpdates.Name = "ucFentenoUpdates"
+        Me.ucFentenoUpdates.Size = New System.Drawing.Size(665, 384)
+        Me.ucFentenoUpdates.TabIndex = 34
         '
         'wnSample6
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(677, 672)
         Me.Controls.Add(Me.TabControl1)
-        Me.Controls.Add(Me.UcFentenoUpdates1)
+        Me.Controls.Add(Me.ucFentenoUpdates)
         Me.Controls.Add(Me.GroupBox1)
         Me.Controls.Add(Me.ToolBar)
         Me.Controls.Add(Me.MainMenu)
@@ -898,10 +898,10 @@ Partial Class wnSample6
     Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents ToolEditClear As System.Windows.Forms.ToolStripButton
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents UcFentenoUpdates1 As Agora.CommonUI.FentenoUpdatesControl
+    Friend WithEvents lbMovementGroup As System.Windows.Forms.Label
+    Friend WithEvents ckDataAccessGroup As System.Windows.Forms.CheckBox
+    Friend WithEvents cmTest As System.Windows.Forms.Button
+    Friend WithEvents ucFentenoUpdates As Agora.CommonUI.FentenoUpdatesControl
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
@@ -912,13 +912,13 @@ Partial Class wnSample6
     Friend WithEvents cmsContextMenu As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents DisplayLookupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents QueryModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SummaryLinkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SummaryReportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DataLinkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DetailReportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HiddenTablesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TaskToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents FindToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RefreshToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

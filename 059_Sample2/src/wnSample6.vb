@@ -170,10 +170,10 @@ Public Class wnSample6
         Try
             '
             ' Initialise the 'updates' control
-            Call UcFentenoUpdates1.Initialize(oAgora)
+            Call ucFentenoUpdates.Initialize(oAgora)
             '
             ' Now load the installed information, if any
-            Call UcFentenoUpdates1.DisplayInstalledAlrivik()
+            Call ucFentenoUpdates.DisplayInstalledAlrivik()
             '
             ' Let's translate all objects
             Call TranslateFormObjects()
@@ -197,7 +197,7 @@ Public Class wnSample6
 
             Call oAgora.Culture.TransWindowsForm(Me)
             ' The updates control's own child controls are translated in a separate call.
-            Call oAgora.Culture.TransWindowsControls(UcFentenoUpdates1.Controls)
+            Call oAgora.Culture.TransWindowsControls(ucFentenoUpdates.Controls)
 
 
         Catch ex As Exception
@@ -209,11 +209,11 @@ Public Class wnSample6
     End Sub
 
 
-    Private Sub UcFentenoUpdates1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UcFentenoUpdates1.Load
+    Private Sub ucFentenoUpdates_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ucFentenoUpdates.Load
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub cmTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmTest.Click
 
     End Sub
 End Class

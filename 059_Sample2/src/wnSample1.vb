@@ -457,9 +457,9 @@ Public Class wnSample1
             ' shows elements 0, 1, 2 and 3. When the recordset has no rows the sub has already
             ' returned, so the page state below is not updated.
             For x = 0 To rs.Item.Length - 1
-                oItem = lvResults.Items.Add(CType(rs.Item(x).Value, Object())(0).ToString)
+                oItem = lvResults.Items.Add(rs.Item(x).Value(0).ToString)
                 For y = 2 To rs.ColumnCount
-                    oItem.SubItems.Add(CType(rs.Item(x).Value, Object())(y - 1).ToString)
+                    oItem.SubItems.Add(rs.Item(x).Value(y - 1).ToString)
                 Next
                 'Color the rows by their category
                 Select Case rs.Item(x).Category

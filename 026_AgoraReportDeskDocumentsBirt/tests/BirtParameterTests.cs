@@ -5,11 +5,11 @@ using NUnit.Framework;
 namespace Agora.ReportDesk.Documents.Tests
 {
 	/// <summary>
-	/// Issue 59: a design's parameters with accents and a list value without label, and the
-	/// radio parameter control.
+	/// A design's parameters with accents and a list value without label, and the radio parameter
+	/// control.
 	/// </summary>
 	[TestFixture, Apartment(System.Threading.ApartmentState.STA)]
-	public class ReviewFaultTests
+	public class BirtParameterTests
 	{
 		private const string Parameters =
 			"<parameters>\n<scalar-parameter name=\"Région\" id=\"7\">\n<text-property name=\"promptText\">Année fiscale</text-property>\n" +

@@ -7,10 +7,10 @@ using NUnit.Framework;
 namespace Agora.ReportDesk.Documents.Tests
 {
 	/// <summary>
-	/// Issue 59: the sheets and names that ExcelAthenaImporter takes from a workbook.
+	/// The sheets and names that ExcelAthenaImporter takes from a workbook.
 	/// </summary>
 	[TestFixture]
-	public class ReviewFaultTests
+	public class ExcelAthenaImporterTests
 	{
 		/// <summary>Three visible sheets and a workbook name on the last one.</summary>
 		private static byte[] Workbook()

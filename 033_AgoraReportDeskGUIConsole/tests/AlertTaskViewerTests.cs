@@ -7,9 +7,9 @@ using NUnit.Framework;
 
 namespace Agora.ReportDesk.GUI.Console.Tests
 {
-	/// <summary>Cases for the faults of issue 59.</summary>
+	/// <summary>The alert task viewer's list of a node's task runs.</summary>
 	[TestFixture, Apartment(System.Threading.ApartmentState.STA)]
-	public class ReviewFaultTests : ConsoleFixture
+	public class AlertTaskViewerTests : ConsoleFixture
 	{
 		[Test]
 		public void ViewTasks_ShowsAnAfternoonRunInTwentyFourHourTime()

@@ -11,9 +11,9 @@ using NUnit.Framework;
 
 namespace Agora.Setup.Tests
 {
-    /// <summary>Faults of issue 59's review that a run shows, on one local engine session with the super user logged on.</summary>
+    /// <summary>Serial data reading and the user, password, profile and remote group dialogs, on one local engine session with the super user logged on.</summary>
     [TestFixture]
-    public class ReviewFaultTests
+    public class SerialDataAndUserDialogTests
     {
         private const BindingFlags ANY = BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public;
         private LocalSession Session;

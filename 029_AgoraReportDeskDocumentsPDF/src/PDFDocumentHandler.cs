@@ -163,7 +163,6 @@ namespace Agora.ReportDesk.Documents.PDF
 
 		public override string GetPortalHtml(NameValueCollection queryString, string imagePath, string sessionID, ReportDeskUser user, int pageAcross, int pageDown, bool returnBaseHTML) 
 		{
-			string returnValue = "";
 			// The link built by GetPortalNodeLink carries the node ID as "DisplayID"; a missing
 			// value throws, and a non-numeric one makes int.Parse throw.
 			string displayID = queryString["DisplayID"];
@@ -185,8 +184,7 @@ namespace Agora.ReportDesk.Documents.PDF
 			ReportDeskCommon.WriteDataToFile(blob.GetBinaryData("BLOB_SECURITY_PASSWORD_PLACEHOLDER"), imagePath + filename);
 			// The iframe path must match the folder that imagePath points to for this session; the
 			// name is escaped so spaces and symbols survive in the URL.
-			returnValue = "<iframe src=\"Images/SessionBased/" + sessionID + "/" + Uri.EscapeDataString(filename) + "\" width=100% height=100%></iframe>";
-			return returnValue;
+			return "<iframe src=\"Images/SessionBased/" + sessionID + "/" + Uri.EscapeDataString(filename) + "\" width=100% height=100%></iframe>";
 		}
 
 		public override ReportDeskNode GetPortalTreeNode(NameValueCollection queryString, ReportDeskUser user, int index) 

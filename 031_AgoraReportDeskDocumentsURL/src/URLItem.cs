@@ -103,8 +103,7 @@ namespace Agora.ReportDesk.Documents.URL
 					// no shell32 (and no url.dll) off Windows: the system's application icon
 					return SystemIcons.Application;
 				}
-				Icon retVal = Icon.FromHandle(icon);
-				return retVal;
+				return Icon.FromHandle(icon);
 			}
 		}
 

@@ -74,16 +74,12 @@ namespace Agora.Setup
         
         public csDtoProductDirectoryList DirectoryListGet(string[] SearchDirectories, string WebServiceURL)
         {
-            csDtoProductDirectoryList DirList = null;
-            DirList = oAgora.Fenteno.Product.DirectoryListGet(SearchDirectories, WebServiceURL);
-            return DirList;
+            return oAgora.Fenteno.Product.DirectoryListGet(SearchDirectories, WebServiceURL);
         }
         
         public csDtoProductDirectoryList DirectoryListGet(string[] SearchDirectories)
         {
-            csDtoProductDirectoryList DirList = null;
-            DirList = oAgora.Fenteno.Product.DirectoryListGet(SearchDirectories);
-            return DirList;
+            return oAgora.Fenteno.Product.DirectoryListGet(SearchDirectories);
         }
     }
 }

@@ -202,8 +202,7 @@ namespace Agora.Setup
             }
 
 
-            frmUserConfigurationEditUserEvo1 add = new frmUserConfigurationEditUserEvo1(this, oLibrary.IsMONO);
-            return add;
+            return new frmUserConfigurationEditUserEvo1(this, oLibrary.IsMONO);
         }
 
 

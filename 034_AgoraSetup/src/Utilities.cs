@@ -337,9 +337,7 @@ namespace Agora.Setup
                 {
                     lock (this.loadingAllocation)
                     {
-                        String[] res = null;
-                        res = this.oAgora.Users.AllocationListGet(productID, moduleID, appID);
-                        return res;
+                        return this.oAgora.Users.AllocationListGet(productID, moduleID, appID);
                     }
                 }
             }

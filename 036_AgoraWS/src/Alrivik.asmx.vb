@@ -18,9 +18,7 @@ Public Class Alrivik
 
 #Region "General and Security"
     <WebMethod()> Public Function HelloWorld() As String
-        Dim busy As String
-        busy = "Hello World2"
-        Return busy
+        Return "Hello World2"
     End Function
 
     Private Function _SessionAllocate(ByVal SessionID As String, ByVal ProcName As String, ByRef SessionIndex As Int32, ByRef ErrorMessage As String, _
@@ -1193,28 +1191,23 @@ Public Class Alrivik
     End Function
     <WebMethod(Description:="Expose Sub-Classes", EnableSession:=True)> _
     Public Function StubsQueryLookupDynamicList() As Agora.Engine.csDtoLookupDynamicList
-        Dim pResult As Agora.Engine.csDtoLookupDynamicList = Nothing
-        Return pResult
+        Return Nothing
     End Function
     <WebMethod(Description:="Expose Sub-Classes", EnableSession:=True)> _
     Public Function StubsQueryLookupFixedList() As Agora.Engine.csDtoLookupFixedList
-        Dim pResult As Agora.Engine.csDtoLookupFixedList = Nothing
-        Return pResult
+        Return Nothing
     End Function
     <WebMethod(Description:="Expose Sub-Classes", EnableSession:=True)> _
     Public Function StubsQueryLookupPeriodList() As Agora.Engine.csDtoLookupPeriodList
-        Dim pResult As Agora.Engine.csDtoLookupPeriodList = Nothing
-        Return pResult
+        Return Nothing
     End Function
     <WebMethod(Description:="Expose Sub-Classes", EnableSession:=True)> _
     Public Function StubsQueryLookupDateList() As Agora.Engine.csDtoLookupDateList
-        Dim pResult As Agora.Engine.csDtoLookupDateList = Nothing
-        Return pResult
+        Return Nothing
     End Function
     <WebMethod(Description:="Expose Sub-Classes", EnableSession:=True)> _
     Public Function StubsQueryLookupHierarchyList() As Agora.Engine.csDtoLookupHierarchyList
-        Dim pResult As Agora.Engine.csDtoLookupHierarchyList = Nothing
-        Return pResult
+        Return Nothing
     End Function
     <WebMethod(Description:="Get Field Details based on the specifed Query DTO and CodePath, check the feedback object for any problems with the query.", _
             EnableSession:=True)> _

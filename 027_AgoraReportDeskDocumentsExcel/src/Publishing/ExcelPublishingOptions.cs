@@ -322,7 +322,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
         /// <returns>The sheet name.</returns>
         public string GetSelectedSheetAt(int index)
         {
-            return (string)selectedSheets[index];
+            return selectedSheets[index];
         }
 
         /// <summary>
@@ -412,7 +412,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
         /// <returns>The named range.</returns>
         public string GetNamedRangeValueAt(int index)
         {
-            return (string)namedRanges[index];
+            return namedRanges[index];
         }
 
         /// <summary>
@@ -427,9 +427,9 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             {
                 // Prefix match on "sheet_": a sheet called "A" also matches keys of a sheet called
                 // "A_B", e.g. "A_B_X" returns "B_X".
-                if (((string)(namedRanges[i])).StartsWith(sheetName + "_"))
+                if (namedRanges[i].StartsWith(sheetName + "_"))
                 {
-                    list.Add(((string)namedRanges[i]).Substring(sheetName.Length + 1));
+                    list.Add(namedRanges[i].Substring(sheetName.Length + 1));
                 }
             }
             return list;
@@ -746,19 +746,19 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             for (int i = 0; i < selectedSheets.Count; i++)
             {
                 w.WriteStartElement("Sheet");
-                w.WriteString((string)selectedSheets[i]);
+                w.WriteString(selectedSheets[i]);
                 w.WriteFullEndElement();
             }
             for (int i = 0; i < placeholders.Count; i++)
             {
                 w.WriteStartElement("PlaceHolder");
-                w.WriteString((string)placeholders[i]);
+                w.WriteString(placeholders[i]);
                 w.WriteFullEndElement();
             }
             for (int i = 0; i < namedRanges.Count; i++)
             {
                 w.WriteStartElement("Range");
-                w.WriteString((string)namedRanges[i]);
+                w.WriteString(namedRanges[i]);
                 w.WriteFullEndElement();
             }
 
@@ -858,7 +858,7 @@ namespace Agora.ReportDesk.Documents.Excel.Publishing
             // ranges and publish flags are dropped.
             for (int i = 0; i < selectedSheets.Count; i++)
             {
-                options.SelectedSheets.Add((string)selectedSheets[i]);
+                options.SelectedSheets.Add(selectedSheets[i]);
             }
 
             return options;

@@ -46,7 +46,7 @@ namespace Agora.ReportDesk.Documents.Executive
 				return node;
 
 			//return the parent node for non-exec type nodes
-			return (ReportDeskNode) ReportDeskData.GetNode(node.Link2ID,CATEGORY,user,ReportDeskSecurity.SecurityModes.Read);
+			return ReportDeskData.GetNode(node.Link2ID,CATEGORY,user,ReportDeskSecurity.SecurityModes.Read);
 		}
 
 		public override ReportDeskPublishingOptions GetPublishingOptions(ReportDeskDefaultSettings defaultSettings, string lastPublishBuffer, bool republish, ReportDeskNode node, ReportDeskUser user)

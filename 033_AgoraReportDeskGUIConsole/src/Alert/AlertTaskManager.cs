@@ -324,7 +324,7 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 				{
 					if(_events[j].TaskID == taskID)
 					{
-						return (AlertTaskEvent)_events[j];
+						return _events[j];
 					}
 				}
 			}
@@ -368,7 +368,7 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 		{
 			get
 			{
-				return (AlertTaskEvent)_events[index];
+				return _events[index];
 			}
 		}
 
@@ -377,13 +377,13 @@ namespace Agora.ReportDesk.GUI.Console.Alert
 			// The check and the call use the field twice, so a handler removed in between on
 			// another thread can cause a null call.
 			if(AlertTaskEventFinished != null)
-				AlertTaskEventFinished((AlertTaskEvent)e);
+				AlertTaskEventFinished(e);
 		}
 
 		protected void FireAlertTaskTimedout(AlertTaskEvent e)
 		{
 			if(AlertTaskEventTimedout != null)
-				AlertTaskEventTimedout((AlertTaskEvent)e);
+				AlertTaskEventTimedout(e);
 		}
 
 		protected void FireAlertTaskEventListUpdated()

@@ -1079,7 +1079,7 @@ namespace Agora.Setup
             submenuItem = new ToolStripMenuItem(trnExit);
             // Alt+F4 is also the system close key for the window; here it runs the QUIT action,
             // which logs off first.
-            submenuItem.ShortcutKeys = (((System.Windows.Forms.Keys)(System.Windows.Forms.Keys.F4 | System.Windows.Forms.Keys.Alt)));
+            submenuItem.ShortcutKeys = System.Windows.Forms.Keys.F4 | System.Windows.Forms.Keys.Alt;
             submenuItem.ShowShortcutKeys = true;
             submenuItem.Tag = "QUIT";
             topMenu1.DropDownItems.Add(submenuItem);

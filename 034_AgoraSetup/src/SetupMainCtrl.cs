@@ -324,7 +324,7 @@ namespace Agora.Setup
                             {
                                 // The tag ends with the numeric index, e.g.
                                 // "SETUP/ALLOCATION/P1/2" for k = 2.
-                                app.Tag = productNode.Tag + "/" + Convert.ToString((Int32)k);
+                                app.Tag = productNode.Tag + "/" + Convert.ToString(k);
                                 productNode.Nodes.Add(app);
                             }
                         }
@@ -415,7 +415,7 @@ namespace Agora.Setup
                 // InvalidCastException. A null tag simply does not match.
                 if (((string)tvSelection.Nodes[i].Tag) == path)
                 {
-                    tvSelection.SelectedNode = ((TreeNode)tvSelection.Nodes[i]);
+                    tvSelection.SelectedNode = tvSelection.Nodes[i];
                     return;
                 }
                 // There are children
@@ -493,7 +493,7 @@ namespace Agora.Setup
                         UserConfiguration oUserConfiguration = oSetup.getUserConfigurationObject(ref err); 
                         if (err != "") throw new Exception(err);
                         frmUserConfigurationEditUserEvo1 form = oUserConfiguration.editUserForm(code, ref err);
-                        Form tmpForm = ((Form)form);
+                        Form tmpForm = form;
 
                         oUserConfiguration.oCulture.TransWindowsForm(ref tmpForm, Agora.Engine.csEngineConstants.LS_LANGUAGE.LS_ENG);
 
@@ -648,7 +648,7 @@ namespace Agora.Setup
                 UserConfiguration oUserConfiguration = oSetup.getUserConfigurationObject(ref err);
                 if (err != "") throw new Exception(err);
                 frmUserConfigurationEditUserEvo1 form = oUserConfiguration.addUserForm(ref err);
-                Form tmpForm = (Form)form;
+                Form tmpForm = form;
                 oUserConfiguration.oCulture.TransWindowsForm(ref tmpForm, Agora.Engine.csEngineConstants.LS_LANGUAGE.LS_ENG);
 
                 if (err != "") throw new Exception(err);
@@ -678,7 +678,7 @@ namespace Agora.Setup
                 // Form translation is skipped when running under Mono.
                 if (oSetup.oLibrary.IsMONO == false)
                 {
-                    Form tmpForm = (Form)form;
+                    Form tmpForm = form;
                     oUserProfile.oCulture.TransWindowsForm(ref tmpForm, Agora.Engine.csEngineConstants.LS_LANGUAGE.LS_ENG);
                 }
 
@@ -732,7 +732,7 @@ namespace Agora.Setup
                         frmUserProfileEdit form = oUserProfile.editProfileForm(code, ref err);
                         if (err != "") throw new Exception(err);
 
-                        Form tmpForm = ((Form)form);
+                        Form tmpForm = form;
 
                         oUserProfile.oCulture.TransWindowsForm(ref tmpForm, Agora.Engine.csEngineConstants.LS_LANGUAGE.LS_ENG);
                         form.ShowDialog();
@@ -832,7 +832,7 @@ namespace Agora.Setup
 
                         frmUserConfigurationProfileSelect form = new frmUserConfigurationProfileSelect(oUserConfiguration);                       
                         Form tmpForm;
-                        tmpForm = (Form)form;
+                        tmpForm = form;
                         // This dialog is translated into the current culture language, while the
                         // other dialogs here use English.
                         oUserConfiguration.oCulture.TransWindowsForm(ref tmpForm, oCulture.Language);

@@ -505,7 +505,7 @@ namespace Agora.Setup
 			{
 				productList.Clear();
 				// versioning status for Boss/DealerBoss
-				Agora.Engine.csDtoProductList productlist = (Agora.Engine.csDtoProductList) oAgora.Fenteno.Product.ListGet(false, true, false, false);
+				Agora.Engine.csDtoProductList productlist = oAgora.Fenteno.Product.ListGet(false, true, false, false);
 
 				if (productlist == null)
 					throw new Exception(oCulture.TransMes("@DRE_T_TARGERR", "@PROD_DET", "", "", ""));

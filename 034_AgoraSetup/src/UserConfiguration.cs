@@ -138,8 +138,8 @@ namespace Agora.Setup
                 for (int i = 0; i < recordset.Item.Length; i++)
                 {
                     // Column 0 of each row is taken as the user ID and column 1 as the user name.
-                    userIDs[i] = (string)((object[])recordset.Item[i].Value)[0];
-                    userNames[i] = (string)((object[])recordset.Item[i].Value)[1];
+                    userIDs[i] = (string)recordset.Item[i].Value[0];
+                    userNames[i] = (string)recordset.Item[i].Value[1];
                 }
             }
             catch (Exception e)

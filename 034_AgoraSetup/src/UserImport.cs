@@ -255,13 +255,13 @@ namespace Agora.Setup
 				{
 					for (int j=0; j < recordSet.Item.Length; j++)
 					{
-						string pUserCode			= (string)((object[])recordSet.Item[j].Value)[0];
-						string pUserDesc			= (string)((object[])recordSet.Item[j].Value)[1];
-						string pUserProfile			= (string)((object[])recordSet.Item[j].Value)[2]; 
-						string pUserProfileDesc		= (string)((object[])recordSet.Item[j].Value)[3];
+						string pUserCode			= (string)recordSet.Item[j].Value[0];
+						string pUserDesc			= (string)recordSet.Item[j].Value[1];
+						string pUserProfile			= (string)recordSet.Item[j].Value[2]; 
+						string pUserProfileDesc		= (string)recordSet.Item[j].Value[3];
 						// Reads column 0, the same column as the user code, so the remote group
 						// holds the user code.
-						string pUserRemoteGroup		= (string)((object[])recordSet.Item[j].Value)[0];
+						string pUserRemoteGroup		= (string)recordSet.Item[j].Value[0];
 												
 						UserImportItem iv = new UserImportItem();
 						iv.UserCode					= pUserCode;

@@ -106,8 +106,8 @@ namespace Agora.Setup
                 {
                     // Each row is expected to hold an object array with the user ID in column 0
                     // and the user name in column 1.
-                    userIDs[i] = (string)((object[])rs.Item[i].Value)[0];
-                    userNames[i] = (string)((object[])rs.Item[i].Value)[1];
+                    userIDs[i] = (string)rs.Item[i].Value[0];
+                    userNames[i] = (string)rs.Item[i].Value[1];
                 }
             }
             catch (Exception ex)

@@ -731,7 +731,7 @@ namespace Agora.Setup
 							throw new Exception(err);
 
                         frmUserConfigurationEditUserEvo1 frm =  uc.editUserForm(code,ref err);
-						Form xxx = (Form)frm;
+						Form xxx = frm;
 						// The form is always translated to EN_GB, not to the current culture
 						// language.
 						uc.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
@@ -875,7 +875,7 @@ namespace Agora.Setup
 				if(err != "")
 					throw new Exception(err);
 				frmUserConfigurationEditUserEvo1 frm =  uc.addUserForm(ref err);
-				Form xxx = (Form)frm;
+				Form xxx = frm;
 				uc.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
 				if(err != "")
 					throw new Exception(err);
@@ -898,7 +898,7 @@ namespace Agora.Setup
 				if(err != "")
 					throw new Exception(err);
 				frmUserProfileEdit frm =  up.addProfileForm(ref err);
-				Form xxx = (Form)frm;
+				Form xxx = frm;
 				up.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
 				// The "Guest" profile is used as the template for a new profile. Its code and
 				// description are blanked so that the form starts as a new entry. The error from
@@ -950,7 +950,7 @@ namespace Agora.Setup
 						frmUserProfileEdit frm =  up.editProfileForm(code,ref err);
 						if(err != "")
 							throw new Exception(err);
-						Form xxx = (Form)frm;
+						Form xxx = frm;
 						up.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
 						frm.ShowDialog();
 						frm.Dispose();
@@ -1044,7 +1044,7 @@ namespace Agora.Setup
 						if(err != "")
 							throw new Exception(err);
 						frmUserConfigurationProfileSelect frm = new Agora.Setup.frmUserConfigurationProfileSelect(uc);
-						Form xxx = (Form)frm;
+						Form xxx = frm;
 						// Unlike the edit forms, this one is translated to the current culture
 						// language.
 						uc.oCulture.TransWindowsForm(ref xxx,this.oCulture.Language);

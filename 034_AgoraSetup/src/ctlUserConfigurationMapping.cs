@@ -224,7 +224,7 @@ namespace Agora.Setup
         {
             if (this.lvUserMapping.SelectedItems.Count > 0)
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 if (this.optProfile.Checked)
                 {
                     oMap1.Details.Source = LS_USER_PRODUCT_MAPPING_SOURCE.PROFILE;
@@ -355,7 +355,7 @@ namespace Agora.Setup
             if (lvUserMapping.SelectedItems.Count > 0)
             {
                 // Populate form to match product mapping list selection
-                csDtoUserAdminProductMappingItem oEditMapping = (csDtoUserAdminProductMappingItem)oMapping.Item[lvUserMapping.SelectedIndices[0]];
+                csDtoUserAdminProductMappingItem oEditMapping = oMapping.Item[lvUserMapping.SelectedIndices[0]];
                 // Disabled product: every field is locked and blanked, including both source
                 // options.
                 if (!oEditMapping.Enabled)
@@ -434,7 +434,7 @@ namespace Agora.Setup
         {
             if (lvUserMapping.SelectedItems.Count > 0)
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 if (this.optProfile.Checked)
                 {
                     oMap1.Details.Source = LS_USER_PRODUCT_MAPPING_SOURCE.PROFILE;
@@ -479,7 +479,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0) && (optSpecified.Checked))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.Source = LS_USER_PRODUCT_MAPPING_SOURCE.SPECIFIED;
 
                 // Repopulate form controls
@@ -495,7 +495,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.SecurityEnabled = this.chkUserSecurityEnabled.Checked;
 
                 // Repopulate form controls
@@ -507,7 +507,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.UserID = this.txtMappedUserID.Text;
                 // Repopulate form controls
                 populateSelectionData();
@@ -518,7 +518,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.UserDescription = this.txtMappedUserName.Text;
 
                 // Repopulate form controls
@@ -530,7 +530,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.AdditionalOther = this.txtMappedUserOther.Text;
 
                 // Repopulate form controls
@@ -542,7 +542,7 @@ namespace Agora.Setup
         {
             if ((lvUserMapping.SelectedItems.Count > 0))
             {
-                csDtoUserAdminProductMappingItem oMap1 = ((csDtoUserAdminProductMappingItem)oMapping.Item[this.lvUserMapping.SelectedIndices[0]]);
+                csDtoUserAdminProductMappingItem oMap1 = oMapping.Item[this.lvUserMapping.SelectedIndices[0]];
                 oMap1.Details.AdditionalPassword = this.txtMappedUserPassword.Text;
 
                 // Repopulate form controls

@@ -731,10 +731,10 @@ namespace Agora.Setup
 							throw new Exception(err);
 
                         frmUserConfigurationEditUserEvo1 frm =  uc.editUserForm(code,ref err);
-						Form xxx = frm;
+						Form tmpForm = frm;
 						// The form is always translated to EN_GB, not to the current culture
 						// language.
-						uc.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
+						uc.oCulture.TransWindowsForm(ref tmpForm,csEngineConstants.LS_LANGUAGE.EN_GB);
 						if(err != "")
 							throw new Exception(err);
 						frm.ShowDialog();
@@ -875,8 +875,8 @@ namespace Agora.Setup
 				if(err != "")
 					throw new Exception(err);
 				frmUserConfigurationEditUserEvo1 frm =  uc.addUserForm(ref err);
-				Form xxx = frm;
-				uc.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
+				Form tmpForm = frm;
+				uc.oCulture.TransWindowsForm(ref tmpForm,csEngineConstants.LS_LANGUAGE.EN_GB);
 				if(err != "")
 					throw new Exception(err);
 				frm.ShowDialog();
@@ -898,8 +898,8 @@ namespace Agora.Setup
 				if(err != "")
 					throw new Exception(err);
 				frmUserProfileEdit frm =  up.addProfileForm(ref err);
-				Form xxx = frm;
-				up.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
+				Form tmpForm = frm;
+				up.oCulture.TransWindowsForm(ref tmpForm,csEngineConstants.LS_LANGUAGE.EN_GB);
 				// The "Guest" profile is used as the template for a new profile. Its code and
 				// description are blanked so that the form starts as a new entry. The error from
 				// the lookup is checked only after the form has been set up.
@@ -950,8 +950,8 @@ namespace Agora.Setup
 						frmUserProfileEdit frm =  up.editProfileForm(code,ref err);
 						if(err != "")
 							throw new Exception(err);
-						Form xxx = frm;
-						up.oCulture.TransWindowsForm(ref xxx,csEngineConstants.LS_LANGUAGE.EN_GB);
+						Form tmpForm = frm;
+						up.oCulture.TransWindowsForm(ref tmpForm,csEngineConstants.LS_LANGUAGE.EN_GB);
 						frm.ShowDialog();
 						frm.Dispose();
 					}
@@ -1044,10 +1044,10 @@ namespace Agora.Setup
 						if(err != "")
 							throw new Exception(err);
 						frmUserConfigurationProfileSelect frm = new Agora.Setup.frmUserConfigurationProfileSelect(uc);
-						Form xxx = frm;
+						Form tmpForm = frm;
 						// Unlike the edit forms, this one is translated to the current culture
 						// language.
-						uc.oCulture.TransWindowsForm(ref xxx,this.oCulture.Language);
+						uc.oCulture.TransWindowsForm(ref tmpForm,this.oCulture.Language);
 						frm.setSelectedProfile(user52.Profile.Code);
 						// The user's profile changes only when the dialog returns OK. The whole
 						// user record is then written back with the new profile code.

@@ -613,14 +613,14 @@ namespace Agora.Setup {
                 String err = "";
                 int x;
                 for (x = this.splitContainer1.Panel2.Controls.Count - 1; x >= 0; x--) {
-                    Control ctl1 = null;
+                    Control removedControl = null;
                     try {
-                        ctl1 = this.splitContainer1.Panel2.Controls[x];
-                        this.splitContainer1.Panel2.Controls.Remove(ctl1);
-                        ctl1.Dispose();
+                        removedControl = this.splitContainer1.Panel2.Controls[x];
+                        this.splitContainer1.Panel2.Controls.Remove(removedControl);
+                        removedControl.Dispose();
                     }
                     catch (Exception ex) {
-                        ctl1.Dispose();
+                        removedControl.Dispose();
                         err = ex.Message;
                     }
                 }
@@ -652,30 +652,30 @@ namespace Agora.Setup {
                         case "USERS":
                             UserConfiguration userConfig = this.oSetup.getUserConfigurationObject(ref err);
                             if (err != "") { throw new Exception(err); }
-                            ctlUserConfiguration c1 = new ctlUserConfiguration(userConfig, this.IsRunningWithMONO);
-                            this.splitContainer1.Panel2.Controls.Add(c1);
+                            ctlUserConfiguration userConfigControl = new ctlUserConfiguration(userConfig, this.IsRunningWithMONO);
+                            this.splitContainer1.Panel2.Controls.Add(userConfigControl);
                             break;
 
                         case "REMOTE":
                             UserRemote userRemote = this.oSetup.getRemoteUserObject(ref err);
                             if (err != "") { throw new Exception(err); }
-                            ctlUserRemote c2 = new ctlUserRemote(userRemote, this.IsRunningWithMONO);
-                            this.splitContainer1.Panel2.Controls.Add(c2);
+                            ctlUserRemote remoteUserControl = new ctlUserRemote(userRemote, this.IsRunningWithMONO);
+                            this.splitContainer1.Panel2.Controls.Add(remoteUserControl);
                             break;
 
                         case "PROFILES":
                             UserProfile userProfile = this.oSetup.getUserProfileObject(ref err);
                             if (err != "") { throw new Exception(err); }
-                            ctlUserProfile c3 = new ctlUserProfile(userProfile, this.IsRunningWithMONO);
-                            this.splitContainer1.Panel2.Controls.Add(c3);
+                            ctlUserProfile userProfileControl = new ctlUserProfile(userProfile, this.IsRunningWithMONO);
+                            this.splitContainer1.Panel2.Controls.Add(userProfileControl);
                             break;
 
                         case "SECURITY":
                             SecurityViews securityView = this.oSetup.getSecurityViewObject(ref err);
                             if (err != "") { throw new Exception(err); }
-                            ctlSecurityView c4 = new ctlSecurityView(securityView, this.IsRunningWithMONO, ref err);
+                            ctlSecurityView securityViewControl = new ctlSecurityView(securityView, this.IsRunningWithMONO, ref err);
                             if (err != "") { throw new Exception(err); }
-                            this.splitContainer1.Panel2.Controls.Add(c4);
+                            this.splitContainer1.Panel2.Controls.Add(securityViewControl);
                             break;
 
                         case "SERIAL":
@@ -690,11 +690,11 @@ namespace Agora.Setup {
                                     // no children. A node with children only groups its instances,
                                     // so selecting it leaves Panel2 empty.
                                     if (e.Node.Nodes.Count <= 0) {
-                                        ctlSerialisation c5 = new ctlSerialisation(serial, this.oSetup, ref err);
+                                        ctlSerialisation serialisationControl = new ctlSerialisation(serial, this.oSetup, ref err);
                                         if (err != "") { throw new Exception(err); }
-                                        c5.setModule(module, instance, IsRunningWithMONO, ref err);
+                                        serialisationControl.setModule(module, instance, IsRunningWithMONO, ref err);
                                         if (err != "") { throw new Exception(err); }
-                                        this.splitContainer1.Panel2.Controls.Add(c5);
+                                        this.splitContainer1.Panel2.Controls.Add(serialisationControl);
                                     }
                                 }
                                 else if (tag.Length == 4) {
@@ -703,11 +703,11 @@ namespace Agora.Setup {
                                     // "40000"), throws here. That exception is caught below and
                                     // shown as a tree selection error.
                                     instance = Convert.ToInt16(tag[3]);
-                                    ctlSerialisation c5 = new ctlSerialisation(serial, this.oSetup, ref err);
+                                    ctlSerialisation serialisationControl = new ctlSerialisation(serial, this.oSetup, ref err);
                                     if (err != "") { throw new Exception(err); }
-                                    c5.setModule(module, instance, IsRunningWithMONO, ref err);
+                                    serialisationControl.setModule(module, instance, IsRunningWithMONO, ref err);
                                     if (err != "") { throw new Exception(err); }
-                                    this.splitContainer1.Panel2.Controls.Add(c5);
+                                    this.splitContainer1.Panel2.Controls.Add(serialisationControl);
                                 }
                             }
                             break;
@@ -726,11 +726,11 @@ namespace Agora.Setup {
                                     if (tag.Length == 4) {
                                         type = (csEngineConstants.LS_APPLICATION)Convert.ToInt32(tag[3]);
                                     }
-                                    ctlUserAllocation c6 = new ctlUserAllocation(allocation, ref err);
+                                    ctlUserAllocation allocationControl = new ctlUserAllocation(allocation, ref err);
                                     if (err != "") { throw new Exception(err); }
-                                    c6.setInitialSelection(module, instance, type);
+                                    allocationControl.setInitialSelection(module, instance, type);
 
-                                    this.splitContainer1.Panel2.Controls.Add(c6);
+                                    this.splitContainer1.Panel2.Controls.Add(allocationControl);
                                 }
                             }
 
@@ -743,11 +743,11 @@ namespace Agora.Setup {
                                 type = (csEngineConstants.LS_APPLICATION)Convert.ToInt32(tag[4]);
                                 instance = (short)Convert.ToInt32(tag[3]);
 
-                                ctlUserAllocation c6 = new ctlUserAllocation(allocation, ref err);
+                                ctlUserAllocation allocationControl = new ctlUserAllocation(allocation, ref err);
                                 if (err != "") { throw new Exception(err); }
-                                c6.setInitialSelection(module, instance, type);
+                                allocationControl.setInitialSelection(module, instance, type);
 
-                                this.splitContainer1.Panel2.Controls.Add(c6);
+                                this.splitContainer1.Panel2.Controls.Add(allocationControl);
                             }
                             break;
 
@@ -759,8 +759,8 @@ namespace Agora.Setup {
                                 // In web service mode the data-link node shows no panel. Only the
                                 // bare "SETUP/DataLink" tag (two parts) is handled.
                                 if (!this.oSetup.oAgora.System.WebServiceMode) {
-                                    ctlDataLinkGeneral c7 = new ctlDataLinkGeneral(dataLink, this.IsRunningWithMONO);
-                                    this.splitContainer1.Panel2.Controls.Add(c7);
+                                    ctlDataLinkGeneral dataLinkControl = new ctlDataLinkGeneral(dataLink, this.IsRunningWithMONO);
+                                    this.splitContainer1.Panel2.Controls.Add(dataLinkControl);
                                 }
                             }
                             break;
@@ -776,8 +776,8 @@ namespace Agora.Setup {
                                         // instance instead of adding a panel. In web service mode
                                         // it does nothing.
                                         if (!this.oSetup.oAgora.System.WebServiceMode) {
-                                            Agora.Engine.csAgora c9 = new Agora.Engine.csAgora();
-                                            c9.Engine.System.ClientSetupWindow();
+                                            Agora.Engine.csAgora agora = new Agora.Engine.csAgora();
+                                            agora.Engine.System.ClientSetupWindow();
                                         }
                                         break;
 

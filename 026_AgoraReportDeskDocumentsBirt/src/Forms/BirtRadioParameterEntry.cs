@@ -9,7 +9,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 	{
 		private IContainer components;
 		private GroupBox gbParameter;
-		private FlowLayoutPanel flowLayoutPanel1;
+		private FlowLayoutPanel pnlValues;
 
 		/// <summary>
 		/// This stays "" until a button is added as selected or some button's checked state changes.
@@ -32,7 +32,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 		public void ClearValues()
 		{
 			// Clearing the buttons leaves _value as it was, so Value keeps the last choice.
-			this.flowLayoutPanel1.Controls.Clear();
+			this.pnlValues.Controls.Clear();
 		}
 
 		public void AddValue(BirtScalarParameter.ListValue value, bool isSelected)
@@ -53,7 +53,7 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 			}
 			butt.Tag = value.Value;
 			butt.CheckedChanged += new EventHandler(butt_CheckedChanged);
-			this.flowLayoutPanel1.Controls.Add(butt);
+			this.pnlValues.Controls.Add(butt);
 		}
 
 		private void butt_CheckedChanged(object sender, EventArgs e)
@@ -79,9 +79,9 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 		private void BirtRadioParameterEntry_EnabledChanged(object sender, EventArgs e)
 		{
 			this.gbParameter.Enabled = this.Enabled;
-			for (int i = 0; i < this.flowLayoutPanel1.Controls.Count; i++)
+			for (int i = 0; i < this.pnlValues.Controls.Count; i++)
 			{
-				this.flowLayoutPanel1.Controls[i].Enabled = this.Enabled;
+				this.pnlValues.Controls[i].Enabled = this.Enabled;
 			}
 			this.Refresh();
 		}
@@ -98,10 +98,10 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 		private void InitializeComponent()
 		{
 			this.gbParameter = new GroupBox();
-			this.flowLayoutPanel1 = new FlowLayoutPanel();
+			this.pnlValues = new FlowLayoutPanel();
 			this.gbParameter.SuspendLayout();
 			this.SuspendLayout();
-			this.gbParameter.Controls.Add(this.flowLayoutPanel1);
+			this.gbParameter.Controls.Add(this.pnlValues);
 			this.gbParameter.Dock = DockStyle.Fill;
 			this.gbParameter.Location = new Point(0, 0);
 			this.gbParameter.Name = "gbParameter";
@@ -109,12 +109,12 @@ namespace Agora.ReportDesk.Documents.Birt.Forms
 			this.gbParameter.TabIndex = 2;
 			this.gbParameter.TabStop = false;
 			this.gbParameter.Text = "Parameter:";
-			this.flowLayoutPanel1.Dock = DockStyle.Fill;
-			this.flowLayoutPanel1.FlowDirection = FlowDirection.TopDown;
-			this.flowLayoutPanel1.Location = new Point(3, 16);
-			this.flowLayoutPanel1.Name = "flowLayoutPanel1";
-			this.flowLayoutPanel1.Size = new Size(307, 53);
-			this.flowLayoutPanel1.TabIndex = 0;
+			this.pnlValues.Dock = DockStyle.Fill;
+			this.pnlValues.FlowDirection = FlowDirection.TopDown;
+			this.pnlValues.Location = new Point(3, 16);
+			this.pnlValues.Name = "pnlValues";
+			this.pnlValues.Size = new Size(307, 53);
+			this.pnlValues.TabIndex = 0;
 			this.Controls.Add(this.gbParameter);
 			this.Name = "BirtRadioParameterEntry";
 			this.EnabledChanged += new EventHandler(this.BirtRadioParameterEntry_EnabledChanged);

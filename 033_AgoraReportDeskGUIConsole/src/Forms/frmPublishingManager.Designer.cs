@@ -27,7 +27,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
             this.columnHeader1 = new System.Windows.Forms.ColumnHeader();
             this.cmdRemove = new System.Windows.Forms.Button();
             this.cmdCleanUp = new System.Windows.Forms.Button();
-            this.richTextBox1 = new System.Windows.Forms.RichTextBox();
+            this.rtbStatus = new System.Windows.Forms.RichTextBox();
             this.SuspendLayout();
             // 
             // cmdClose
@@ -124,23 +124,23 @@ namespace Agora.ReportDesk.GUI.Console.Forms
             this.cmdCleanUp.UseVisualStyleBackColor = true;
             this.cmdCleanUp.Click += new System.EventHandler(this.cmdCleanUp_Click);
             // 
-            // richTextBox1
+            // rtbStatus
             // 
-            this.richTextBox1.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)
+            this.rtbStatus.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left)
             | System.Windows.Forms.AnchorStyles.Right)));
-            this.richTextBox1.Location = new System.Drawing.Point(6, 144);
-            this.richTextBox1.Name = "richTextBox1";
-            this.richTextBox1.ReadOnly = true;
-            this.richTextBox1.Size = new System.Drawing.Size(583, 84);
-            this.richTextBox1.TabIndex = 8;
-            this.richTextBox1.Text = "";
+            this.rtbStatus.Location = new System.Drawing.Point(6, 144);
+            this.rtbStatus.Name = "rtbStatus";
+            this.rtbStatus.ReadOnly = true;
+            this.rtbStatus.Size = new System.Drawing.Size(583, 84);
+            this.rtbStatus.TabIndex = 8;
+            this.rtbStatus.Text = "";
             // 
             // frmPublishingManager
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
             this.ClientSize = new System.Drawing.Size(708, 235);
-            this.Controls.Add(this.richTextBox1);
+            this.Controls.Add(this.rtbStatus);
             this.Controls.Add(this.cmdCleanUp);
             this.Controls.Add(this.cmdRemove);
             this.Controls.Add(this.lvPublishing);
@@ -167,6 +167,6 @@ namespace Agora.ReportDesk.GUI.Console.Forms
         private System.Windows.Forms.Button cmdRemove;
         private System.Windows.Forms.ColumnHeader columnHeader1;
         private System.Windows.Forms.Button cmdCleanUp;
-        private System.Windows.Forms.RichTextBox richTextBox1;
+        private System.Windows.Forms.RichTextBox rtbStatus;
     }
 }

@@ -139,7 +139,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
                 }
                 else
                 {
-                    richTextBox1.Text = "";
+                    rtbStatus.Text = "";
                 }
             }
 
@@ -287,7 +287,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
 
         private void lvPublishing_SelectedIndexChanged(object sender, EventArgs e)
         {
-            richTextBox1.Text = "";
+            rtbStatus.Text = "";
             if (this.lvPublishing.SelectedItems.Count != 1)
             {
                 return;
@@ -316,7 +316,7 @@ namespace Agora.ReportDesk.GUI.Console.Forms
             txt = ReportDeskPublishingManager.Instance[index].Node.Title + " (% " + ReportDeskPublishingManager.Instance[index].PercentComplete + ")\r\n";
             txt += "\r\n " + ReportDeskPublishingManager.Instance[index].StatusMessage;
 
-            this.richTextBox1.Text = txt;
+            this.rtbStatus.Text = txt;
         }
 
 

@@ -204,7 +204,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							//	need to create a child node that will hold this
 							//	document version, since the other
 							//	renditions are already attached at the sheet level
-						itemNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)6);
+						itemNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)ExecSubNodeType.Document);
 						itemNode.Title = "Document";
 						// The code pairs the archive SID and sheet ID, so it matches the sheet
 						// node's source.
@@ -234,7 +234,7 @@ namespace Agora.ReportDesk.Documents.Executive
 							//	need to create a child node that will hold this
 							//	cube version, since the other
 							//	renditions are already attached at the sheet level
-						itemNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)7);
+						itemNode = new ReportDeskNode(CATEGORY, node.NodeID, (short)0, (short)ExecSubNodeType.Cube);
 						itemNode.Title = "Cube";
 						itemNode.Code = sheet.Archive.SID + "-" + sheet.SheetID;
 						itemNode.Link2ID = _relativeMountPoint;

@@ -88,7 +88,7 @@ namespace Agora.ReportDesk.GUI.Console
             {
                 for (int n=0; n<nodes.Count; n++)
                 {
-                    if (nodes[n].Category == 100000)
+                    if (nodes[n].Category == ReportDeskFolder.CATEGORY)
                     {
                         if (!defaultFirst)
                         { continue; }

@@ -105,11 +105,11 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                 // Looks up an existing child with this title; single quotes are doubled before the
                 // title is put into the query. When the lookup throws, the folder is created
                 // instead.
-                newNodeID = ReportDeskData.FindNode(100000, new string[] { "ParentID", "Title" }, new string[] { "=", "=" }, new string[] { parentNodeID.ToString(), "'" + folderName.Replace("'", "''") + "'" }, _console.User, ReportDeskSecurity.SecurityModes.None).NodeID;
+                newNodeID = ReportDeskData.FindNode(ReportDeskFolder.CATEGORY, new string[] { "ParentID", "Title" }, new string[] { "=", "=" }, new string[] { parentNodeID.ToString(), "'" + folderName.Replace("'", "''") + "'" }, _console.User, ReportDeskSecurity.SecurityModes.None).NodeID;
             }
             catch (Exception ex)
             {
-                ReportDeskNode newFolderNode = new ReportDeskNode(100000, parentNodeID, ReportDeskNodeType.Folder, ReportDeskActiveStatus.Active);
+                ReportDeskNode newFolderNode = new ReportDeskNode(ReportDeskFolder.CATEGORY, parentNodeID, ReportDeskNodeType.Folder, ReportDeskActiveStatus.Active);
                 newFolderNode.Title = folderName;
                 newFolderNode.Code = "Folder";
                 newFolderNode.Comments = ReportDeskCommon.ReportDeskTitle + " Folder";

@@ -113,7 +113,7 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                 }
             }
 
-            ReportDeskNode newNode = new ReportDeskNode(100000, parentNodeID, ReportDeskNodeType.Folder, ReportDeskActiveStatus.Active);
+            ReportDeskNode newNode = new ReportDeskNode(Agora.ReportDesk.Documents.ReportDeskFolder.CATEGORY, parentNodeID, ReportDeskNodeType.Folder, ReportDeskActiveStatus.Active);
             newNode.Title = newName;
             newNode.Code = "Folder";
             newNode.Comments = ReportDeskCommon.ReportDeskTitle + " Folder";

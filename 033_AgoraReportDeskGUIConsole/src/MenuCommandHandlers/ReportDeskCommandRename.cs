@@ -91,7 +91,7 @@ namespace Agora.ReportDesk.GUI.Console.MenuCommandHandlers
                     {
                         // Category 100000 chooses the folder wording of the duplicate message; any
                         // other category uses the file wording.
-                        if ((lSelTreeNode.Parent.ChildGet(lCt) as ReportDeskTreeNode).Category == 100000)
+                        if ((lSelTreeNode.Parent.ChildGet(lCt) as ReportDeskTreeNode).Category == Agora.ReportDesk.Documents.ReportDeskFolder.CATEGORY)
                             MessageBox.Show(_console.oAgora.Culture.TransMes("@EXISTS_NAM_AL%", "@FOLDER", lValue), ReportDeskCommon.ReportDeskTitle,
                                             MessageBoxButtons.OK, 
                                             MessageBoxIcon.Information);

@@ -57,7 +57,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards.Filters
             if (node.NodeID < 0) return false;
 
             // New document nodes are passed.
-            if (node.Category == 100000) return true;
+            if (node.Category == ReportDeskFolder.CATEGORY) return true;
 
             // Category 100000 never reaches this lookup. An item passes only when its document
             // reports it both publishable and primary, so a publishable secondary item is still

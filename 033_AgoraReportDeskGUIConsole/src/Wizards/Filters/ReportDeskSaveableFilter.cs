@@ -41,7 +41,7 @@ namespace Agora.ReportDesk.GUI.Console.Wizards.Filters
 
         public bool isValid(ReportDeskNode node, ReportDeskUser user)
         {
-            if (node.Category == 100000)
+            if (node.Category == ReportDeskFolder.CATEGORY)
             {
                 return true;
             }

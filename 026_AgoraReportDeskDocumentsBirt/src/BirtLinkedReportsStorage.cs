@@ -129,7 +129,7 @@ namespace Agora.ReportDesk.Documents.Birt
             {
                 // Each link's valid flag is overwritten here, so a stored "Yes" never survives a
                 // target that no longer exists.
-                _linkedReports[z].IsLinkValid = ReportDeskData.Exists(_linkedReports[z].LinkedNodeID, 101000, user, ReportDeskSecurity.SecurityModes.Read);
+                _linkedReports[z].IsLinkValid = ReportDeskData.Exists(_linkedReports[z].LinkedNodeID, BirtDocumentHandler.Category, user, ReportDeskSecurity.SecurityModes.Read);
 
                 if(!_linkedReports[z].IsLinkValid)
                     hasInvalid = true;

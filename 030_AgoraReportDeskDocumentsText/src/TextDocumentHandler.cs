@@ -18,7 +18,7 @@ namespace Agora.ReportDesk.Documents.Text
 {
 	public class TextDocumentHandler : ReportDeskBaseDocument, ReportDeskPortalHelperHandler, ReportDeskSettingsHandler
 	{
-		public TextDocumentHandler() : base(100500, FILE_EXTENSIONS )
+		public TextDocumentHandler() : base(CATEGORY, FILE_EXTENSIONS )
 		{
 		}
 

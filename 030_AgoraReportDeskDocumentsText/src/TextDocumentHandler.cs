@@ -611,7 +611,7 @@ namespace Agora.ReportDesk.Documents.Text
 		#region AUTO UPGRADE
 		public override bool GetSupportsAutoUpgrade(ReportDeskNode node, ReportDeskUser user)
 		{
-			return (node.Category == 100001);
+			return (node.Category == ReportDeskDefaultDocument.CATEGORY);
 		}
 
 		public override void UpgradeDocumentHandler(ReportDeskNode node, ReportDeskUser user)

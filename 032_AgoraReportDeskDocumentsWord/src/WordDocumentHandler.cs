@@ -712,7 +712,7 @@ namespace Agora.ReportDesk.Documents.Word
 		/// </summary>
 		public override bool GetSupportsAutoUpgrade(ReportDeskNode node, ReportDeskUser user)
 		{
-			return (node.Category == 100001);
+			return (node.Category == ReportDeskDefaultDocument.CATEGORY);
 		}
 		/// <summary>
 		/// The blob is moved to this category before the node so it stays reachable under the new

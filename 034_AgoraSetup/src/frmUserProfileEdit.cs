@@ -497,8 +497,8 @@ namespace Agora.Setup
 							this.userProfileOptionsPanel.Controls.Remove(ctlOld);
 							ctlOld.Dispose();
 							break;
-						case ("Agora.Setup.ctlUserProfileProductTransLimitMONO123"):
-							this.currentProfile.Settings.Products.Item[this.currentProductIndex].TransLimit = ((ctlUserProfileProductTransLimitMONO123)ctlOld).getData();
+						case ("Agora.Setup.ctlUserProfileProductTransLimitMONO"):
+							this.currentProfile.Settings.Products.Item[this.currentProductIndex].TransLimit = ((ctlUserProfileProductTransLimitMONO)ctlOld).getData();
 							this.userProfileOptionsPanel.Controls.Remove(ctlOld);
 							ctlOld.Dispose();
 							break;
@@ -590,8 +590,8 @@ namespace Agora.Setup
                             {
                                 this.currentProductIndex = this.tvOptionsSelection.SelectedNode.Parent.Index;
                                 pItem = this.currentProfile.Settings.Products.Item[this.currentProductIndex];
-								ctl = new ctlUserProfileProductTransLimitMONO123(this.oUserProfile);
-								((ctlUserProfileProductTransLimitMONO123)ctl).setData(pItem.TransLimit);
+								ctl = new ctlUserProfileProductTransLimitMONO(this.oUserProfile);
+								((ctlUserProfileProductTransLimitMONO)ctl).setData(pItem.TransLimit);
 							}
                             else
                             {
@@ -716,8 +716,8 @@ namespace Agora.Setup
 							this.userProfileOptionsPanel.Controls.Remove(ctlOld);
 							ctlOld.Dispose();
 							break;
-						case ("Agora.Setup.ctlUserProfileProductTransLimitMONO123"):
-							this.currentProfile.Settings.Products.Item[this.currentProductIndex].TransLimit = ((ctlUserProfileProductTransLimitMONO123)ctlOld).getData();
+						case ("Agora.Setup.ctlUserProfileProductTransLimitMONO"):
+							this.currentProfile.Settings.Products.Item[this.currentProductIndex].TransLimit = ((ctlUserProfileProductTransLimitMONO)ctlOld).getData();
 							this.userProfileOptionsPanel.Controls.Remove(ctlOld);
 							ctlOld.Dispose();
 							break;

@@ -11,7 +11,7 @@ namespace Agora.Setup
 	/// Edits entries 1 and 3 of the transaction-limit array set through setData, which must be
 	/// called before Load and must have at least four entries.
 	/// </summary>
-	public class ctlUserProfileProductTransLimitMONO123 : System.Windows.Forms.UserControl
+	public class ctlUserProfileProductTransLimitMONO : System.Windows.Forms.UserControl
 	{
 		private System.ComponentModel.Container components = null;
 
@@ -24,14 +24,14 @@ namespace Agora.Setup
 		{
 			this.SuspendLayout();
 			//
-			// ctlUserProfileProductTransLimitMONO123
+			// ctlUserProfileProductTransLimitMONO
 			//
-			this.Name = "ctlUserProfileProductTransLimitMONO123";
+			this.Name = "ctlUserProfileProductTransLimitMONO";
 			this.Size = new System.Drawing.Size(376, 328);
 			this.ResumeLayout(false);
 		}
 
-		public ctlUserProfileProductTransLimitMONO123(UserProfile oUserProfile)
+		public ctlUserProfileProductTransLimitMONO(UserProfile oUserProfile)
 		{
 			this.oUserProfile	= oUserProfile;
 			this.InitializeComponent();

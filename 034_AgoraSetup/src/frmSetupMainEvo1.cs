@@ -738,7 +738,7 @@ namespace Agora.Setup {
                             // example, "SETUP/ALLOCATION/MOD/2/3" gives instance 2 and type 3.
                             if (tag.Length == 5) {
                                 module = tag[2];
-                                csEngineConstants.LS_APPLICATION type = (csEngineConstants.LS_APPLICATION)0;
+                                csEngineConstants.LS_APPLICATION type = csEngineConstants.LS_APPLICATION.IS_NONE;
 
                                 type = (csEngineConstants.LS_APPLICATION)Convert.ToInt32(tag[4]);
                                 instance = (short)Convert.ToInt32(tag[3]);

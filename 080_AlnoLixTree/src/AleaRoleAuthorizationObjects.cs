@@ -58,7 +58,7 @@ namespace AlnoLix.Tree
                     while (objs.MoveNext())
                     {
                         i++;
-                        obj = (AleaRoleAuthorizationObject)objs.Current;
+                        obj = objs.Current;
                         if (i == Index)
                         {
                             return obj;
@@ -84,10 +84,10 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid id = (Guid)m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // This goes back through the Guid indexer, so a position whose item is no
                         // longer loaded gives null or throws.
-                        return (AleaRoleAuthorizationObject)this[id];
+                        return this[id];
                     }
                 }
                 return null;

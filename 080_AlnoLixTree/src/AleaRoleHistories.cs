@@ -116,7 +116,7 @@ namespace AlnoLix.Tree
 				while (enumerator.MoveNext())
 				{
 					i++;
-					currentobj = (AleaRoleHistory) enumerator.Current;
+					currentobj = enumerator.Current;
 					if (i == index) return currentobj;
 				}
 				return null;
@@ -146,7 +146,7 @@ namespace AlnoLix.Tree
 			AleaRoleHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				obj = (AleaRoleHistory) enumerator.Current;
+				obj = enumerator.Current;
 				if (obj != null)
 				{
 					if (obj.StampTime.Equals(TimeStamp)) return obj;
@@ -163,7 +163,7 @@ namespace AlnoLix.Tree
 			AleaRoleHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				obj = (AleaRoleHistory) enumerator.Current;
+				obj = enumerator.Current;
 				// There is no null check here, unlike TimeStamp, so a null entry throws.
 				if (obj.StampVersion == Version) return obj;
 			}

@@ -72,7 +72,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid ID = (Guid)m_orderlist[Index];
+						Guid ID = m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -211,7 +211,7 @@ namespace AlnoLix.Tree
 			AleaRolePermission  retObj = null; 
 			if(!IsReadOnly)
 			{
-				AleaRolePermission obj = ((Root)Root()).Factory.CreateAleaRolePermission(id,this,IsReadOnly);
+				AleaRolePermission obj = Root().Factory.CreateAleaRolePermission(id,this,IsReadOnly);
 				if(obj != null)
 				{
 					obj.InitStatus(EObjectStatus.NewUnSaved,true);

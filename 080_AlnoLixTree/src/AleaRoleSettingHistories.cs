@@ -248,7 +248,7 @@ namespace AlnoLix.Tree {
 			if (tempAleaRoleSettingHistory != null) {
 				tempAleaRoleSettingHistory.RefreshStamp(dr);
 			}
-			return (AleaRoleSettingHistory) tempAleaRoleSettingHistory;
+			return tempAleaRoleSettingHistory;
 		}
 	
 		///<summary>

@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid ID = (Guid)m_orderlist[Index];
+						Guid ID = m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 			AleaUserPermission  retObj = null; 
 			if(!IsReadOnly)
 			{
-				AleaUserPermission obj = ((Root)Root()).Factory.CreateAleaUserPermission(id,this,IsReadOnly);
+				AleaUserPermission obj = Root().Factory.CreateAleaUserPermission(id,this,IsReadOnly);
 				if(obj != null)
 				{
 					obj.InitStatus(EObjectStatus.NewUnSaved,true);

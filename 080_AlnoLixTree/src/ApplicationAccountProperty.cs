@@ -108,7 +108,7 @@ namespace AlnoLix.Tree
             }
             // Convert.ToInt32 accepts any numeric column type, for example a long 3 or a decimal
             // 3.0, and yields 3.
-            m_Enum = (int)System.Convert.ToInt32(dr[MEMBER_ENUM]);
+            m_Enum = System.Convert.ToInt32(dr[MEMBER_ENUM]);
         }
 
         /// <summary>

@@ -105,7 +105,7 @@ public class ApplicationAccountPropertys : DataCollectionBase
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid itemGuid = (Guid)m_orderlist[Index];
+                        Guid itemGuid = m_orderlist[Index];
                         // Goes through the GUID indexer, so a stale GUID in the order list yields
                         // null or an exception, not a wrong item.
                         return this[itemGuid];

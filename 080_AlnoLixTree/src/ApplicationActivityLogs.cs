@@ -68,7 +68,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count) 
                     {
                         // Explore indirect dictionary
-                        System.Guid tmpId = (System.Guid)m_orderlist[Index];
+                        System.Guid tmpId = m_orderlist[Index];
                         return this[tmpId];
                     }
                }

@@ -65,7 +65,7 @@ namespace AlnoLix.Tree
 					while (enumerator.MoveNext())
 					{
 						i++;
-						child = (ApplicationBookingData)enumerator.Current;
+						child = enumerator.Current;
 						if (i == Index)
 						{
 							return child;
@@ -92,7 +92,7 @@ namespace AlnoLix.Tree
 				
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid id = (System.Guid) m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						// Goes through the key indexer, so a listed id whose member is gone yields
 						// null or throws, depending on IndexerThrowsException.
 						return this[id];

@@ -256,7 +256,7 @@ namespace AlnoLix.Tree {
 				// When the root refuses changes, the value is silently dropped and the lock stays
 				// unchanged.
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_IDApplicationBookingStore = (Guid) value;
+					m_IDApplicationBookingStore = value;
 
 					SetChanged();
 				}
@@ -300,7 +300,7 @@ namespace AlnoLix.Tree {
 					OnAccess();	
 
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_Year = (int) value;
+					m_Year = value;
 
 					SetChanged();
 				}
@@ -321,7 +321,7 @@ namespace AlnoLix.Tree {
 					OnAccess();	
 
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_Period = (string) value;
+					m_Period = value;
 
 					SetChanged();
 				}
@@ -342,7 +342,7 @@ namespace AlnoLix.Tree {
 					OnAccess();	
 
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_Scenario = (string) value;
+					m_Scenario = value;
 
 					SetChanged();
 				}
@@ -363,7 +363,7 @@ namespace AlnoLix.Tree {
 					OnAccess();	
 
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_Company = (string) value;
+					m_Company = value;
 
 					SetChanged();
 				}
@@ -384,7 +384,7 @@ namespace AlnoLix.Tree {
 					OnAccess();	
 
 				if (CanChange(true)) { // checks to see if root is ok to make changes,bypassiscloning is if no lock is required
-					m_Consolidation = (string) value;
+					m_Consolidation = value;
 
 					SetChanged();
 				}

@@ -97,7 +97,7 @@ namespace AlnoLix.Tree
                 while (m_EnumApplicationBookingModuleHistory.MoveNext())
                 {
                     idx++;
-                    m_ApplicationBookingModuleHistory = (ApplicationBookingModuleHistory)m_EnumApplicationBookingModuleHistory.Current;
+                    m_ApplicationBookingModuleHistory = m_EnumApplicationBookingModuleHistory.Current;
                     if (idx == index)
                     {
                         return m_ApplicationBookingModuleHistory;
@@ -126,7 +126,7 @@ namespace AlnoLix.Tree
             ApplicationBookingModuleHistoriesEnumerator m_EnumApplicationBookingModuleHistory = GetEnumerator();
             while (m_EnumApplicationBookingModuleHistory.MoveNext())
             {
-                m_ApplicationBookingModuleHistory = (ApplicationBookingModuleHistory)m_EnumApplicationBookingModuleHistory.Current;
+                m_ApplicationBookingModuleHistory = m_EnumApplicationBookingModuleHistory.Current;
                 if (m_ApplicationBookingModuleHistory != null)
                 {
                     // The match needs exact DateTime equality, including ticks. No nearest-time
@@ -146,7 +146,7 @@ namespace AlnoLix.Tree
             ApplicationBookingModuleHistoriesEnumerator m_EnumApplicationBookingModuleHistory = GetEnumerator();
             while (m_EnumApplicationBookingModuleHistory.MoveNext())
             {
-                m_ApplicationBookingModuleHistory = (ApplicationBookingModuleHistory)m_EnumApplicationBookingModuleHistory.Current;
+                m_ApplicationBookingModuleHistory = m_EnumApplicationBookingModuleHistory.Current;
                 // Current is not checked for null here, unlike in TimeStamp.
                 if (m_ApplicationBookingModuleHistory.StampVersion == Version)
                 {

@@ -80,7 +80,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid key = (Guid)m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
                         return this[key];
                     }
                 }
@@ -180,7 +180,7 @@ namespace AlnoLix.Tree
             ApplicationBookingModulesEnumerator members = GetEnumerator();
             while (members.MoveNext())
             {
-                m_member = (ApplicationBookingModule)members.Current;
+                m_member = members.Current;
                 if (m_member != null)
                 {
                     if (m_member.Name != null)

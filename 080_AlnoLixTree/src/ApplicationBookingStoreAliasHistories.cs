@@ -130,7 +130,7 @@ namespace AlnoLix.Tree
 				while(enu.MoveNext())
 				{
 					i++;
-					retVal = (ApplicationBookingStoreAliasHistory)enu.Current;
+					retVal = enu.Current;
 					if (index == i)
 					{
 						return retVal;
@@ -156,7 +156,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				return (ApplicationBookingStoreAliasHistory)TimeStamp(Index);
+				return TimeStamp(Index);
 			}
 		}
 
@@ -167,7 +167,7 @@ namespace AlnoLix.Tree
 			ApplicationBookingStoreAliasHistories.ApplicationBookingStoreAliasHistoriesEnumerator enu = GetEnumerator();
 			while(enu.MoveNext())
 			{
-				tmp = (ApplicationBookingStoreAliasHistory)enu.Current;
+				tmp = enu.Current;
 				
 				if (tmp != null)
 				{
@@ -190,7 +190,7 @@ namespace AlnoLix.Tree
 			ApplicationBookingStoreAliasHistories.ApplicationBookingStoreAliasHistoriesEnumerator enu = GetEnumerator();
 			while (enu.MoveNext())
 			{
-				tmp = (ApplicationBookingStoreAliasHistory)enu.Current;
+				tmp = enu.Current;
 			    // Version is an int while the dictionary key is StampVersion, so this loop
 			    // compares values instead of using a keyed lookup.
 			    if(tmp.StampVersion == Version)

@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     { 
                         i++; 
-                        member=(ApplicationBookingStoreAlias)enumerator.Current; 
+                        member=enumerator.Current; 
                         if (i == Index)
                         {
                             return member;
@@ -94,7 +94,7 @@ namespace AlnoLix.Tree
                     // index, returns null instead of throwing.
                     if (Index<m_orderlist.Count)
                     {
-                        Guid key=((Guid)m_orderlist[Index]);
+                        Guid key=m_orderlist[Index];
                         return this[key];
                     }
                     else

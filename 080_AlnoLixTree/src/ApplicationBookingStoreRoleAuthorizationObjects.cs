@@ -87,7 +87,7 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = (Guid)(m_orderlist[Index]);
+						Guid gindex = m_orderlist[Index];
 						// Goes through the id indexer, so checks and the throw setting apply.
 						return this[gindex];
 					}

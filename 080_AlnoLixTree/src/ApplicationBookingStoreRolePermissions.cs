@@ -65,7 +65,7 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     { 
                         i++; 
-                        member=(ApplicationBookingStoreRolePermission)enumerator.Current; 
+                        member=enumerator.Current; 
                         if (i == Index)
                         {
                             return member;
@@ -97,7 +97,7 @@ namespace AlnoLix.Tree
                     // index, returns null instead of throwing.
                     if (Index<m_orderlist.Count)
                     {
-                        Guid key=((Guid)m_orderlist[Index]);
+                        Guid key=m_orderlist[Index];
                         // Goes through the key indexer, so a key whose member is gone may throw
                         // depending on the root setting.
                         return this[key];

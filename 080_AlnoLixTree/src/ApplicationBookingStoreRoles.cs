@@ -21,7 +21,7 @@ namespace AlnoLix.Tree
 				object o = m_diction[key];
 				// A missing key returns null unless the root is set to throw.
 				if (o==null && this.Root().IndexerThrowsException)
-					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), (System.Guid)key);
+					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
 				return (ApplicationBookingStoreRole)o;
 			}
 		} 
@@ -59,7 +59,7 @@ namespace AlnoLix.Tree
 						}
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid id = (System.Guid)m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						return this[id];
 					}
 				}

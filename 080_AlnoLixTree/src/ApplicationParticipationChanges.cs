@@ -75,7 +75,7 @@ namespace AlnoLix.Tree {
 					// An index still beyond the filled list falls through and returns null rather
 					// than throwing.
 					if(Index < m_orderlist.Count){
-						Guid IdForKey = (Guid) m_orderlist[Index];
+						Guid IdForKey = m_orderlist[Index];
 						// This goes through the key indexer, so a listed id whose member is gone
 						// may throw when the root is configured to throw.
 						return this[IdForKey];

@@ -101,7 +101,7 @@ namespace AlnoLix.Tree
         ApplicationParticipationHistoriesEnumerator oEnum = GetEnumerator();
         while (oEnum.MoveNext()) {
           Ind++;
-          Obj = (ApplicationParticipationHistory)oEnum.Current;
+          Obj = oEnum.Current;
           if(Ind == index)
             return Obj;
         }
@@ -130,7 +130,7 @@ namespace AlnoLix.Tree
       ApplicationParticipationHistory Obj = null;
       ApplicationParticipationHistoriesEnumerator oEnum = GetEnumerator();
       while (oEnum.MoveNext()) {
-        Obj = (ApplicationParticipationHistory)oEnum.Current;
+        Obj = oEnum.Current;
         if(Obj != null) {
           if(Obj.StampTime.Equals(TimeStamp)) {
             return Obj;
@@ -145,7 +145,7 @@ namespace AlnoLix.Tree
       ApplicationParticipationHistory Obj = null;
       ApplicationParticipationHistoriesEnumerator oEnum = GetEnumerator();
       while (oEnum.MoveNext()) {
-        Obj = (ApplicationParticipationHistory)oEnum.Current;
+        Obj = oEnum.Current;
         if(Obj.StampVersion == Version) {
           return Obj;
         }

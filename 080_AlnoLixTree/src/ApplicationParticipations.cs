@@ -76,7 +76,7 @@ namespace AlnoLix.Tree
                     {
                         
                         i++;
-                        o = (ApplicationParticipation)e.Current;
+                        o = e.Current;
                         if (i == Index)
                         {
                             return o;
@@ -102,10 +102,10 @@ namespace AlnoLix.Tree
 
                 if (Index < m_orderlist.Count)
                 {
-                    System.Guid orderListElement = (System.Guid)m_orderlist[Index];
+                    System.Guid orderListElement = m_orderlist[Index];
                     // Goes through the Guid indexer so the timestamp check and the
                     // throw-on-missing rule also apply to positional access.
-                    return (ApplicationParticipation)this[orderListElement];
+                    return this[orderListElement];
                 }
 
 				return null;
@@ -273,7 +273,7 @@ namespace AlnoLix.Tree
 			OnAccess();
 			if(!IsReadOnly)
 			{
-				ApplicationParticipation obj = (ApplicationParticipation)Root().Factory.CreateApplicationParticipation(id,this, IsReadOnly);
+				ApplicationParticipation obj = Root().Factory.CreateApplicationParticipation(id,this, IsReadOnly);
 				if(obj != null)
 				{
 				    // A new member starts without a status and flagged as new, unlike members read

@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid ID = (Guid)m_orderlist[Index];
+						Guid ID = m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -223,7 +223,7 @@ namespace AlnoLix.Tree
 			ApplicationPlanningActivityLog  retObj = null; 
 			if(!IsReadOnly)
 			{
-				ApplicationPlanningActivityLog obj = ((Root)Root()).Factory.CreateApplicationPlanningActivityLog(id,this,IsReadOnly);
+				ApplicationPlanningActivityLog obj = Root().Factory.CreateApplicationPlanningActivityLog(id,this,IsReadOnly);
 				if(obj != null)
 				{
 					// The status must be set before the parent ID is assigned and PostInitialize

@@ -22,7 +22,7 @@ namespace AlnoLix.Tree
 				// A missing key returns null unless the root is set to throw, in which case
 				// callers get MemberDoesNotExistOrIsNotAccessibleException instead.
 				if (o==null && this.Root().IndexerThrowsException)
-					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), (System.Guid)key);
+					throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
 				return (ApplicationPlanningDefinition)o;
 			}
 		} 
@@ -61,7 +61,7 @@ namespace AlnoLix.Tree
 						}
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid id = (System.Guid)m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						return this[id];
 					}
 				}

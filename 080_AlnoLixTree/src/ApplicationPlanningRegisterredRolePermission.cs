@@ -238,7 +238,7 @@ namespace AlnoLix.Tree
 		{
 			// Builds a new history collection on every read, so a caller that reads it in a loop
 			// should keep the result in a local variable.
-			get	{				ApplicationPlanningRegisterredRolePermissionHistories his = ((Root)this.Root()).Factory.CreateApplicationPlanningRegisterredRolePermissionHistories(Root(),this);				return his;}
+			get	{				ApplicationPlanningRegisterredRolePermissionHistories his = this.Root().Factory.CreateApplicationPlanningRegisterredRolePermissionHistories(Root(),this);				return his;}
 		}
 
 		/// <summary>
@@ -270,7 +270,7 @@ namespace AlnoLix.Tree
 						return (ApplicationPlanningRolePermission)obj;
 					else
 					{
-						ApplicationPlanningRolePermissions col = ((Root)Root()).Factory.CreateApplicationPlanningRolePermissions(null,IsReadOnly) ;
+						ApplicationPlanningRolePermissions col = Root().Factory.CreateApplicationPlanningRolePermissions(null,IsReadOnly) ;
 						// The GUID is written in upper case so that the text in the filter matches
 						// the text form used in the database.
 						col.Init(WC_PREFIX+ "ID='" + m_IDRolePerm.ToString().ToUpper() + "'" );
@@ -336,7 +336,7 @@ namespace AlnoLix.Tree
 						return (RegisterredApplication)obj;
 					else
 					{
-						RegisterredApplications col = ((Root)Root()).Factory.CreateRegisterredApplications(null,IsReadOnly) ;
+						RegisterredApplications col = Root().Factory.CreateRegisterredApplications(null,IsReadOnly) ;
 						col.Init(WC_PREFIX+ "ID='" + m_IDRegisterredApplication.ToString().ToUpper() + "'" );
 						return col[m_IDRegisterredApplication];
 					}

@@ -111,7 +111,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < this.m_orderlist.Count)
                     {
-                        System.Guid identific = this.m_orderlist[(int) Index];
+                        System.Guid identific = this.m_orderlist[Index];
                         return this[identific];
                     }
                 }

@@ -106,7 +106,7 @@ namespace AlnoLix.Tree
                 while (E.MoveNext())
                 {
                     x++;
-                    B = (ApplicationPlanningRoleAuthorizationObjectHistory)E.Current;
+                    B = E.Current;
                     if (x == index)
                     {
                         return B;

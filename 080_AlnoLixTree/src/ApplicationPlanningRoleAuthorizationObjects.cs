@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
 					while (iter.MoveNext())
 					{
 						i++;
-						curObj = (ApplicationPlanningRoleAuthorizationObject) iter.Current;
+						curObj = iter.Current;
 						if(i == Index)
 						{
 							return curObj;
@@ -119,7 +119,7 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object _tmp = (object) baseEnumerator.Current;
+					object _tmp = baseEnumerator.Current;
 					return (ApplicationPlanningRoleAuthorizationObject) ((System.Collections.DictionaryEntry) _tmp).Value; 
 				}
 			}

@@ -203,9 +203,9 @@ namespace AlnoLix.Tree
 		{
 			 // All three columns are read without a DBNull check, so each one is required in the
 			 // row.
-			 m_ID = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_ID].ToString());
-			 m_IDRole = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_IDROLE].ToString());
-			 m_IDPermission = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_IDPERMISSION].ToString());
+			 m_ID = DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_ID].ToString());
+			 m_IDRole = DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_IDROLE].ToString());
+			 m_IDPermission = DWConvertion.ToGuid(dr[ApplicationPlanningRolePermission.MEMBER_IDPERMISSION].ToString());
 		}
 		/// <summary>
 		/// Transfers object data member values to the server.

@@ -89,7 +89,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count) 
                     {
                         // Explore indirect dictionary
-                        System.Guid tmpId = (System.Guid)m_orderlist[Index];
+                        System.Guid tmpId = m_orderlist[Index];
                         // Goes through the Guid indexer so the timestamp check and access hook
                         // still run.
                         return this[tmpId];

@@ -88,7 +88,7 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = (Guid)(m_orderlist[Index]);
+						Guid gindex = m_orderlist[Index];
 						// Uses the id indexer so the same checks apply.
 						return this[gindex];
 					}

@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
 					while (iter.MoveNext())
 					{
 						i++;
-						curObj = (ApplicationPlanningRole) iter.Current;
+						curObj = iter.Current;
 						if(i == Index)
 						{
 							return curObj;
@@ -122,7 +122,7 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object _tmp = (object) baseEnumerator.Current;
+					object _tmp = baseEnumerator.Current;
 					return (ApplicationPlanningRole) ((System.Collections.DictionaryEntry) _tmp).Value; 
 				}
 			}

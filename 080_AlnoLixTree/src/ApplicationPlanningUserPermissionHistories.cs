@@ -104,7 +104,7 @@ namespace AlnoLix.Tree
                 while (E.MoveNext())
                 {
                     x++;
-                    B = (ApplicationPlanningUserPermissionHistory)E.Current;
+                    B = E.Current;
                     if (x == index)
                     {
                         return B;

@@ -242,7 +242,7 @@ namespace AlnoLix.Tree {
           // The back-reference is set only when the parent is an ApplicationPlanning; with any
           // other parent it is left unset.
           if (m_Parent is ApplicationPlanning)
-            ((ApplicationPlanningUserPermission)newObj).ApplicationPlanning = (ApplicationPlanning)m_Parent;
+            newObj.ApplicationPlanning = (ApplicationPlanning)m_Parent;
           newObj.PostInitialize();
           AddMemberToCollection(newObj);
         }

@@ -222,18 +222,18 @@ namespace AlnoLix.Tree
 		{
 			 // ID, IDProjectOrModel and IDSetting are read without a DBNull check. A NULL in any
 			 // of these columns reaches ToGuid as an empty string.
-			 m_ID = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_ID].ToString());
-			 m_IDProjectOrModel = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDPROJECTORMODEL].ToString());
+			 m_ID = DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_ID].ToString());
+			 m_IDProjectOrModel = DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDPROJECTORMODEL].ToString());
 			 // IDAuthorizationObject is nullable in the table. A DBNull value maps to Guid.Empty,
 			 // and UpdateMember turns Guid.Empty back into DBNull.
 			 if(!(dr[ApplicationPlanningUserSetting.MEMBER_IDAUTHORIZATIONOBJECT] is DBNull))
 			 {
-			  m_IDAuthorizationObject = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDAUTHORIZATIONOBJECT].ToString());
+			  m_IDAuthorizationObject = DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDAUTHORIZATIONOBJECT].ToString());
 			 }
 			 else
 			 {m_IDAuthorizationObject = Guid.Empty;
 			 }
-			 m_IDSetting = (System.Guid)DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDSETTING].ToString());
+			 m_IDSetting = DWConvertion.ToGuid(dr[ApplicationPlanningUserSetting.MEMBER_IDSETTING].ToString());
 			 // A DBNull Value becomes a null string, the same state that Clear() leaves.
 			 if(!(dr[ApplicationPlanningUserSetting.MEMBER_VALUE] is DBNull))
 			 {

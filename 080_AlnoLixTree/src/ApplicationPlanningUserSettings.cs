@@ -93,7 +93,7 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = (Guid)(m_orderlist[Index]);
+						Guid gindex = m_orderlist[Index];
 						// Goes back through the id indexer, so the timestamp check, access check
 						// and throw setting apply here too.
 						return this[gindex];

@@ -89,7 +89,7 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = (Guid)(m_orderlist[Index]);
+						Guid gindex = m_orderlist[Index];
 						// Resolves through the id indexer so the same checks and throw setting
 						// apply.
 						return this[gindex];

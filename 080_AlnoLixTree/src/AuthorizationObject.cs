@@ -475,7 +475,7 @@ namespace AlnoLix.Tree
 					{
 						AuthorizationObjectTypes AuthorizationObjectTypes = this.Root().Factory.CreateAuthorizationObjectTypes(null, IsReadOnly);
 						AuthorizationObjectTypes.Init(DataObjectBase.WC_PREFIX + MEMBER_ID + "='" + m_IDAuthorizationObjectType.ToString().ToUpper() + "'");
-						return (AuthorizationObjectType) AuthorizationObjectTypes[m_IDAuthorizationObjectType];
+						return AuthorizationObjectTypes[m_IDAuthorizationObjectType];
 					}
 				}
 

@@ -113,7 +113,7 @@ namespace AlnoLix.Tree
 				while (enumerator.MoveNext())
 				{
 					i++;
-					child = (AuthorizationObjectRepositoryRoleHistory)enumerator.Current;
+					child = enumerator.Current;
 					if (i == index)
 					{
 						return child;
@@ -150,7 +150,7 @@ namespace AlnoLix.Tree
 			AuthorizationObjectRepositoryRoleHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				child = (AuthorizationObjectRepositoryRoleHistory)enumerator.Current;
+				child = enumerator.Current;
 				if (child != null)
 				{
 					if (child.StampTime.Equals(TimeStamp))
@@ -172,7 +172,7 @@ namespace AlnoLix.Tree
 			AuthorizationObjectRepositoryRoleHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				retObj = (AuthorizationObjectRepositoryRoleHistory)enumerator.Current;
+				retObj = enumerator.Current;
 				if (retObj.StampVersion == Version)
 				{
 					return retObj;

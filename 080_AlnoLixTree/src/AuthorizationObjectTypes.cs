@@ -77,7 +77,7 @@ namespace AlnoLix.Tree
 					if(Index<this.m_orderlist.Count)
 					{
 						Guid id=this.m_orderlist[Index];
-						return (AuthorizationObjectType)this[id];
+						return this[id];
 					}
 				}
 				return null ;

@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
 					}
 					// Still out of range, including negative, gives null.
 					if(Index < m_orderlist.Count)
-						return(this[(System.Guid)m_orderlist[Index]]);
+						return(this[m_orderlist[Index]]);
 				}
 				return null;
 			}

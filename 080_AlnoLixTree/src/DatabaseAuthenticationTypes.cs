@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        System.Guid tempGUID = (System.Guid)m_orderlist[Index];
+                        System.Guid tempGUID = m_orderlist[Index];
                         return this[tempGUID];
                     }
                 }

@@ -104,7 +104,7 @@ namespace AlnoLix.Tree
                     //At this point within the if-statement, it will be next index for refreshed lazyloaded object.
                     if (Index < m_orderlist.Count)
                     {
-                        Guid cik = (Guid)m_orderlist[Index];
+                        Guid cik = m_orderlist[Index];
                         return this[cik];
                     }
                 }

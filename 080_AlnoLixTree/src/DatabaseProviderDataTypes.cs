@@ -107,7 +107,7 @@ namespace AlnoLix.Tree
                     {
                         // Goes through the Guid indexer, so a stale check runs and a missing
                         // member may throw when the root is set to do so.
-                        Guid cik = (Guid)m_orderlist[Index];
+                        Guid cik = m_orderlist[Index];
                         return this[cik];
                     }
                 }

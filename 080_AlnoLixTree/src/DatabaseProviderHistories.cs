@@ -95,7 +95,7 @@ public class DatabaseProviderHistories : DictionaryBase
 			while (enumerator.MoveNext())
 			{
 					iter = iter + 1;
-					obj = (DatabaseProviderHistory)enumerator.Current;
+					obj = enumerator.Current;
 					if (iter == index) {
 						return obj;
 					}
@@ -127,7 +127,7 @@ public class DatabaseProviderHistories : DictionaryBase
 		DatabaseProviderHistoriesEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (DatabaseProviderHistory)enumerator.Current;
+			member = enumerator.Current;
 			if (member!=null) {
 			  if (member.StampTime.Equals(TimeStamp)) {
 			  	  return member;
@@ -172,7 +172,7 @@ public class DatabaseProviderHistories : DictionaryBase
 		DatabaseProviderHistoriesEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (DatabaseProviderHistory)enumerator.Current;
+			member = enumerator.Current;
 			// Assumes every value is non-null, unlike the time lookup.
 			if (member.StampVersion==Version) {
 			  	  return member;

@@ -104,7 +104,7 @@ namespace AlnoLix.Tree
                     {
                         // If the length is now sufficient, we can look up the posistion
                         // requested by the index parameter of the indexer:
-                        Guid id = (Guid)base.m_orderlist[Index];
+                        Guid id = base.m_orderlist[Index];
                         // This goes through the Guid indexer, so a listed id that is no longer in
                         // m_diction can throw here when the root has IndexerThrowsException set.
                         return this[id];

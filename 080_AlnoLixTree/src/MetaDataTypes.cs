@@ -97,7 +97,7 @@ namespace AlnoLix.Tree
 					// that case the method returns null instead of throwing.
 					if (Index < m_orderlist.Count)
 					{
-						Guid MetaDataTypeId = (Guid) m_orderlist[Index];
+						Guid MetaDataTypeId = m_orderlist[Index];
 						// The lookup goes through the Guid indexer, so a listed id that is no
 						// longer in the dictionary can throw, depending on the root's
 						// IndexerThrowsException.

@@ -65,7 +65,7 @@ namespace AlnoLix.Tree{
 					}
 					if(Index<m_orderlist.Count)
 					{
-						System.Guid pk = (System.Guid)m_orderlist[Index];
+						System.Guid pk = m_orderlist[Index];
 						// Resolves through the Guid indexer, so the missing-member behaviour
 						// follows IndexerThrowsException.
 						return this[pk];
@@ -184,7 +184,7 @@ namespace AlnoLix.Tree{
 		{
 
 		// Throws if the id column does not parse as a Guid.
-		System.Guid id=(System.Guid)(new System.Guid(dr[IdentificationColumn()].ToString()));
+		System.Guid id=new System.Guid(dr[IdentificationColumn()].ToString());
 
 		ModelApplicationView retObj= Root().Factory.CreateModelApplicationView(id,this,IsReadOnly);
 

@@ -54,7 +54,7 @@ public class ModelAttributeTables : AlnoLix.Tree.DataCollectionBase
 				while (enumerator.MoveNext())
 				{
 						iter = iter + 1;
-						obj = (ModelAttributeTable) enumerator.Current;
+						obj = enumerator.Current;
 						if (iter == Index) {
 							return obj;
 						}
@@ -74,7 +74,7 @@ public class ModelAttributeTables : AlnoLix.Tree.DataCollectionBase
 				}
 				if (Index<m_orderlist.Count)
 				{
-					Guid rootId = ((Guid) m_orderlist[Index]);
+					Guid rootId = m_orderlist[Index];
 					return this[rootId];
 				}
 			}
@@ -160,7 +160,7 @@ public class ModelAttributeTables : AlnoLix.Tree.DataCollectionBase
 		ModelAttributeTablesEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (ModelAttributeTable) enumerator.Current;
+			member = enumerator.Current;
 			if (member!=null) {
 				if (member.Name!=null) {
 					if (member.Name.ToUpper().Equals(membername.ToUpper())) {

@@ -46,7 +46,7 @@ namespace AlnoLix.Tree
 
 				OnAccess();
 
-				object result = (object)m_diction[key];
+				object result = m_diction[key];
 				// A missing key returns null unless the root is configured to throw.
 				if( result == null && this.Root().IndexerThrowsException )
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
@@ -106,7 +106,7 @@ namespace AlnoLix.Tree
 					// returns null.
 					if (Index < m_orderlist.Count)
 					{
-						Guid aGuid = (Guid)m_orderlist[Index];
+						Guid aGuid = m_orderlist[Index];
 						return this[aGuid];
 					}
 				}
@@ -154,7 +154,7 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object aResult = (object)baseEnumerator.Current;
+					object aResult = baseEnumerator.Current;
 					return (AlnoLix.Tree.ModelCubeDimension)((System.Collections.DictionaryEntry)aResult).Value;
 				}
 			}

@@ -103,7 +103,7 @@ namespace AlnoLix.Tree
                 while (E.MoveNext())
                 {
                     x++;
-                    B = (ModelCubeHistory)E.Current;
+                    B = E.Current;
                     if (x == index)
                     {
                         return B;

@@ -334,7 +334,7 @@ namespace AlnoLix.Tree
 				{
 					// The cache is tried first; on a miss a one-row collection is loaded by the
 					// upper-cased ID.
-					ITreeBase obj = (ITreeBase) this.Root().Cache.GetObject(m_IDModelCube);
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDModelCube);
 					if(obj is ModelCube) return (ModelCube)obj;
 					ModelCubes objs = this.Root().Factory.CreateModelCubes(null, IsReadOnly);
 					objs.Init(WC_PREFIX + "ID='" + m_IDModelCube.ToString().ToUpper() + "'");
@@ -395,7 +395,7 @@ namespace AlnoLix.Tree
 				// the link is mandatory.
 				if(m_IDModelRule != System.Guid.Empty)
 				{
-					ITreeBase obj = (ITreeBase) this.Root().Cache.GetObject(m_IDModelRule);
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDModelRule);
 					if(obj is ModelRule) return (ModelRule)obj;
 					ModelRules objs = this.Root().Factory.CreateModelRules(null, IsReadOnly);
 					objs.Init(WC_PREFIX + "ID='" + m_IDModelRule.ToString().ToUpper() + "'");

@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
                     while (E.MoveNext())
                     {
                         x++;
-                        B = (ModelCubeRule)E.Current;
+                        B = E.Current;
                         if (x == Index)
                         {
                             return B;
@@ -58,7 +58,7 @@ namespace AlnoLix.Tree
                     {
                         foreach (System.Collections.DictionaryEntry d in m_diction)
                         {
-                            DataObjectBase ob = (DataObjectBase)((System.Collections.DictionaryEntry)d).Value;
+                            DataObjectBase ob = (DataObjectBase)d.Value;
                             System.Guid guid = ob.Identification();
                             if (!m_orderlist.ContainsValue(guid))
                             {
@@ -69,7 +69,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count)
                     {
                         System.Guid CollectionKey;
-                        CollectionKey = (System.Guid)m_orderlist[Index];
+                        CollectionKey = m_orderlist[Index];
                         // This goes back through the Guid indexer, so a stale order-list Guid can
                         // throw or return null.
                         return this[CollectionKey];
@@ -129,7 +129,7 @@ namespace AlnoLix.Tree
             Result.m_WhereClause = m_WhereClause;
             foreach (System.Collections.DictionaryEntry d in this.m_trashcan)
             {
-                ModelCubeRule ob = (ModelCubeRule)((System.Collections.DictionaryEntry)d).Value;
+                ModelCubeRule ob = (ModelCubeRule)d.Value;
                 if (ob != null)
                 {
                     Result.m_diction.Add(ob.Identification(), ob);

@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
 			m_Root = root;
 
 			if(Parent != null)
-				m_Parent = (DataObjectBase)Parent;
+				m_Parent = Parent;
 			// Init loads only when the dictionary is empty, so a second call does not reload or
 			// duplicate entries.
 			InitializeCollection();

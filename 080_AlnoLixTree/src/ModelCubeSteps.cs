@@ -299,7 +299,7 @@ namespace AlnoLix.Tree
 			ModelCubeStep reValue = null;
 			if(IsReadOnly == false)
 			{
-				ModelCubeStep new_member = (ModelCubeStep) Root().Factory.CreateModelCubeStep(id,this, IsReadOnly);
+				ModelCubeStep new_member = Root().Factory.CreateModelCubeStep(id,this, IsReadOnly);
 				if(new_member != null)
 				{
 					// Marked dirty and new before the parent ID is set, so the IDModelCube setter

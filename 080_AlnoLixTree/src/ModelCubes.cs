@@ -72,7 +72,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index<m_orderlist.Count)
 					{
-						Guid indexguid = (Guid)m_orderlist[Index];
+						Guid indexguid = m_orderlist[Index];
 						return this[indexguid];
 					}
 				}

@@ -427,7 +427,7 @@ namespace AlnoLix.Tree
                     coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDModelDimension.ToString().ToUpper() + "'");
                     // With IndexerThrowsException off, a dimension missing from the database gives
                     // null here.
-                    return (ModelDimension)coll[m_IDModelDimension];
+                    return coll[m_IDModelDimension];
                 }
                 else
                     throw new EmptyMemberPropertyException(ObjectType(), Identification(), "ModelDimension");
@@ -490,7 +490,7 @@ namespace AlnoLix.Tree
                     // Same cache-then-query lookup as for ModelDimension, with the upper-case Guid
                     // in the filter.
                     coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDModelAttributeTable.ToString().ToUpper() + "'");
-                    return (ModelAttributeTable)coll[m_IDModelAttributeTable];
+                    return coll[m_IDModelAttributeTable];
                 }
                 else
                     throw new EmptyMemberPropertyException(ObjectType(), Identification(), "ModelAttributeTable");

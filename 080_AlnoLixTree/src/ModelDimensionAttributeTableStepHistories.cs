@@ -111,7 +111,7 @@ namespace AlnoLix.Tree
                 while (E.MoveNext())
                 {
                     x++;
-                    B = (ModelDimensionAttributeTableStepHistory)E.Current;
+                    B = E.Current;
                     if (x == index)
                     {
                         return B;

@@ -100,7 +100,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = (Guid)m_orderlist[Index];
+						Guid igo = m_orderlist[Index];
 						return this[igo];
 					}
 				}
@@ -235,7 +235,7 @@ namespace AlnoLix.Tree
 			// A null or malformed ID cell throws FormatException.
 			Guid getID = new Guid(dr[IdentificationColumn()].ToString());
 		
-			ModelDimensionStep dob = (ModelDimensionStep)this.Root().Factory.CreateModelDimensionStep(getID, this, this.IsReadOnly);
+			ModelDimensionStep dob = this.Root().Factory.CreateModelDimensionStep(getID, this, this.IsReadOnly);
 			// Objects already valid or checked out are not refreshed, so pending edits are kept.
 			if (dob != null && dob.IsValid == false && dob.IsCheckedout == false)
 			{
@@ -280,7 +280,7 @@ namespace AlnoLix.Tree
 			ModelDimensionStep dob = null;
 			if (this.IsReadOnly == false)
 			{
-				dob = (ModelDimensionStep)this.Root().Factory.CreateModelDimensionStep(id, this, this.IsReadOnly);
+				dob = this.Root().Factory.CreateModelDimensionStep(id, this, this.IsReadOnly);
 				if (dob != null)
 				{
 					//Initialize the business object's management object

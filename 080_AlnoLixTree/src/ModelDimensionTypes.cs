@@ -54,7 +54,7 @@ public class ModelDimensionTypes : AlnoLix.Tree.DataCollectionBase
 				while (enumerator.MoveNext())
 				{
 						iter = iter + 1;
-						obj = (ModelDimensionType) enumerator.Current;
+						obj = enumerator.Current;
 						if (iter == Index) {
 							return obj;
 						}
@@ -74,7 +74,7 @@ public class ModelDimensionTypes : AlnoLix.Tree.DataCollectionBase
 				}
 				if (Index<m_orderlist.Count)
 				{
-					Guid rootId = ((Guid) m_orderlist[Index]);
+					Guid rootId = m_orderlist[Index];
 					return this[rootId];
 				}
 			}
@@ -159,7 +159,7 @@ public class ModelDimensionTypes : AlnoLix.Tree.DataCollectionBase
 		ModelDimensionTypesEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (ModelDimensionType) enumerator.Current;
+			member = enumerator.Current;
 			if (member!=null) {
 				if (member.Name!=null) {
 					if (member.Name.ToUpper().Equals(membername.ToUpper())) {

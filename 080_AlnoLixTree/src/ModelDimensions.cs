@@ -87,7 +87,7 @@ namespace AlnoLix.Tree
 						if(Index < m_orderlist.Count)
 						{
 							System.Guid ident;
-							ident = ((System.Guid)m_orderlist[Index]);
+							ident = m_orderlist[Index];
 							// This goes through the Guid indexer, so a listed id no longer in the
 							// collection can throw or return null depending on
 							// IndexerThrowsException.

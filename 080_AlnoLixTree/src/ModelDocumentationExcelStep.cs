@@ -468,7 +468,7 @@ namespace AlnoLix.Tree
 				{
 					// The cache is tried first; only on a miss is a one-row collection loaded by
 					// ID from the database.
-					ITreeBase obj = (ITreeBase) this.Root().Cache.GetObject(m_IDModelDocumentationExcel);
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDModelDocumentationExcel);
 					if(obj is ModelDocumentationExcel) return (ModelDocumentationExcel)obj;
 					ModelDocumentationExcels objs = this.Root().Factory.CreateModelDocumentationExcels(null, IsReadOnly);
 					// The ID is written upper-case into the filter text; it comes from a Guid, so
@@ -674,7 +674,7 @@ namespace AlnoLix.Tree
 				OnAccess();
 				if(m_IDProjectCommand != System.Guid.Empty)
 				{
-					ITreeBase obj = (ITreeBase) this.Root().Cache.GetObject(m_IDProjectCommand);
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDProjectCommand);
 					if(obj is ProjectCommand) return (ProjectCommand)obj;
 					ProjectCommands objs = this.Root().Factory.CreateProjectCommands(null, IsReadOnly);
 					objs.Init(WC_PREFIX + "ID='" + m_IDProjectCommand.ToString().ToUpper() + "'");

@@ -113,7 +113,7 @@ namespace AlnoLix.Tree
 				while (enumerator.MoveNext())
 				{
 					i++;
-					child = (ModelDocumentationExcelStepHistory)enumerator.Current;
+					child = enumerator.Current;
 					if (i == index)
 					{
 						return child;
@@ -150,7 +150,7 @@ namespace AlnoLix.Tree
 			ModelDocumentationExcelStepHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				child = (ModelDocumentationExcelStepHistory)enumerator.Current;
+				child = enumerator.Current;
 				if (child != null)
 				{
 					if (child.StampTime.Equals(TimeStamp))
@@ -172,7 +172,7 @@ namespace AlnoLix.Tree
 			ModelDocumentationExcelStepHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				retObj = (ModelDocumentationExcelStepHistory)enumerator.Current;
+				retObj = enumerator.Current;
 				if (retObj.StampVersion == Version)
 				{
 					return retObj;

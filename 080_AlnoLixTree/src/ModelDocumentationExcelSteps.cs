@@ -75,7 +75,7 @@ namespace AlnoLix.Tree{
 					// rather than throwing.
 					if(Index<m_orderlist.Count)
 					{
-						System.Guid pk = (System.Guid)m_orderlist[Index];
+						System.Guid pk = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id no longer in m_diction can
 						// throw when IndexerThrowsException is set.
 						return this[pk];
@@ -205,7 +205,7 @@ namespace AlnoLix.Tree{
 
 		// The id column is parsed from its string form; a value that is not a Guid makes the
 		// constructor throw.
-		System.Guid id=(System.Guid)(new System.Guid(dr[IdentificationColumn()].ToString()));
+		System.Guid id=new System.Guid(dr[IdentificationColumn()].ToString());
 
 		ModelDocumentationExcelStep retObj= Root().Factory.CreateModelDocumentationExcelStep(id,this,IsReadOnly);
 

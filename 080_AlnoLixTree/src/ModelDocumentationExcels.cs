@@ -55,7 +55,7 @@ public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 				while (enumerator.MoveNext())
 				{
 						iter = iter + 1;
-						obj = (ModelDocumentationExcel) enumerator.Current;
+						obj = enumerator.Current;
 						if (iter == Index) {
 							return obj;
 						}
@@ -75,7 +75,7 @@ public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 				}
 				if (Index<m_orderlist.Count)
 				{
-					Guid rootId = ((Guid) m_orderlist[Index]);
+					Guid rootId = m_orderlist[Index];
 					return this[rootId];
 				}
 			}
@@ -161,7 +161,7 @@ public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 		ModelDocumentationExcelsEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (ModelDocumentationExcel) enumerator.Current;
+			member = enumerator.Current;
 			if (member!=null) {
 				if (member.Name!=null) {
 					if (member.Name.ToUpper().Equals(membername.ToUpper())) {

@@ -100,7 +100,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = (Guid)m_orderlist[Index];
+						Guid igo = m_orderlist[Index];
 						return this[igo];
 					}
 				}
@@ -298,7 +298,7 @@ namespace AlnoLix.Tree
 			// A null or malformed ID cell throws FormatException before any object is created.
 			Guid getID = new Guid(dr[IdentificationColumn()].ToString());
 		
-			ModelField dob = (ModelField)this.Root().Factory.CreateModelField(getID, this, this.IsReadOnly);
+			ModelField dob = this.Root().Factory.CreateModelField(getID, this, this.IsReadOnly);
 			// Checked-out or already valid objects keep their state rather than being refreshed
 			// from the row.
 			if (dob != null && dob.IsValid == false && dob.IsCheckedout == false)
@@ -344,7 +344,7 @@ namespace AlnoLix.Tree
 			ModelField dob = null;
 			if (this.IsReadOnly == false)
 			{
-				dob = (ModelField)this.Root().Factory.CreateModelField(id, this, this.IsReadOnly);
+				dob = this.Root().Factory.CreateModelField(id, this, this.IsReadOnly);
 				if (dob != null)
 				{
 					//Initialize the business object's management object

@@ -57,7 +57,7 @@ public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 				while (enumerator.MoveNext())
 				{
 						iter = iter + 1;
-						obj = (ModelImportExportColumn) enumerator.Current;
+						obj = enumerator.Current;
 						if (iter == Index) {
 							return obj;
 						}
@@ -79,7 +79,7 @@ public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 				}
 				if (Index<m_orderlist.Count)
 				{
-					Guid rootId = ((Guid) m_orderlist[Index]);
+					Guid rootId = m_orderlist[Index];
 					return this[rootId];
 				}
 			}
@@ -167,7 +167,7 @@ public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 		ModelImportExportColumnsEnumerator enumerator = GetEnumerator();
 		while (enumerator.MoveNext())
 		{
-			member = (ModelImportExportColumn) enumerator.Current;
+			member = enumerator.Current;
 			if (member!=null) {
 				if (member.Name!=null) {
 					if (member.Name.ToUpper().Equals(membername.ToUpper())) {

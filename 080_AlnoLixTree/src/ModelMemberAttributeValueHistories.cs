@@ -116,7 +116,7 @@ namespace AlnoLix.Tree
 				while (enumerator.MoveNext())
 				{
 					i++;
-					child = (ModelMemberAttributeValueHistory)enumerator.Current;
+					child = enumerator.Current;
 					if (i == index)
 					{
 						return child;
@@ -154,7 +154,7 @@ namespace AlnoLix.Tree
 			ModelMemberAttributeValueHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				child = (ModelMemberAttributeValueHistory)enumerator.Current;
+				child = enumerator.Current;
 				if (child != null)
 				{
 					if (child.StampTime.Equals(TimeStamp))
@@ -176,7 +176,7 @@ namespace AlnoLix.Tree
 			ModelMemberAttributeValueHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				retObj = (ModelMemberAttributeValueHistory)enumerator.Current;
+				retObj = enumerator.Current;
 				if (retObj.StampVersion == Version)
 				{
 					return retObj;

@@ -100,7 +100,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = (Guid)m_orderlist[Index];
+						Guid igo = m_orderlist[Index];
 						return this[igo];
 					}
 				}
@@ -238,7 +238,7 @@ namespace AlnoLix.Tree
 		{
 			Guid getID = new Guid(dr[IdentificationColumn()].ToString());
 		
-			ModelMemberAttributeValue dob = (ModelMemberAttributeValue)this.Root().Factory.CreateModelMemberAttributeValue(getID, this, this.IsReadOnly);
+			ModelMemberAttributeValue dob = this.Root().Factory.CreateModelMemberAttributeValue(getID, this, this.IsReadOnly);
 			// An object that is already valid or checked out is not overwritten by the row.
 			if (dob != null && dob.IsValid == false && dob.IsCheckedout == false)
 			{
@@ -284,7 +284,7 @@ namespace AlnoLix.Tree
 			ModelMemberAttributeValue dob = null;
 			if (this.IsReadOnly == false)
 			{
-				dob = (ModelMemberAttributeValue)this.Root().Factory.CreateModelMemberAttributeValue(id, this, this.IsReadOnly);
+				dob = this.Root().Factory.CreateModelMemberAttributeValue(id, this, this.IsReadOnly);
 				if (dob != null)
 				{
 					//Initialize the business object's management object

@@ -113,7 +113,7 @@ namespace AlnoLix.Tree
 					if (Index < m_orderlist.Count)
 					{
 						Guid id;
-						id = (Guid)this.m_orderlist[Index];
+						id = this.m_orderlist[Index];
 						return this[id];
 					}
 				}

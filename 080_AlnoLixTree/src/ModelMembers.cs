@@ -103,7 +103,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = (Guid)m_orderlist[Index];
+						Guid igo = m_orderlist[Index];
 						// Resolves through the GUID indexer, so a stale entry may return null or
 						// throw.
 						return this[igo];
@@ -308,7 +308,7 @@ namespace AlnoLix.Tree
 			// here.
 			Guid getID = new Guid(dr[IdentificationColumn()].ToString());
 		
-			ModelMember dob = (ModelMember)this.Root().Factory.CreateModelMember(getID, this, this.IsReadOnly);
+			ModelMember dob = this.Root().Factory.CreateModelMember(getID, this, this.IsReadOnly);
 			// Rows refresh only an object that is not yet valid and not checked out, so local
 			// edits on a checked-out object survive reloading.
 			if (dob != null && dob.IsValid == false && dob.IsCheckedout == false)
@@ -358,7 +358,7 @@ namespace AlnoLix.Tree
 			{
 				// The read-only check comes first, so nothing is created on a read-only
 				// collection.
-				dob = (ModelMember)this.Root().Factory.CreateModelMember(id, this, this.IsReadOnly);
+				dob = this.Root().Factory.CreateModelMember(id, this, this.IsReadOnly);
 				if (dob != null)
 				{
 					//Initialize the business object's management object

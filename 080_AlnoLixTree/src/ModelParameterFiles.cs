@@ -92,7 +92,7 @@ namespace AlnoLix.Tree
 
 					if(Index < m_orderlist.Count)
 					{
-						Guid key = (Guid)m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the key indexer, so a listed ID no longer present can still
 						// throw when the root is set to throw.
 						return this[key];

@@ -30,7 +30,7 @@ namespace AlnoLix.Tree
 		public void Init(Root root, DataObjectBase Parent)
 		{
 			m_Root=root;
-			if (Parent != null) m_Parent = (DataObjectBase)Parent; 
+			if (Parent != null) m_Parent = Parent; 
 			InitializeCollection();
 		}
 

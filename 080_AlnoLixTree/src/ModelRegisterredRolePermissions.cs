@@ -87,7 +87,7 @@ namespace AlnoLix.Tree
 					// An index still out of range, including a negative one, falls through to null
 					// instead of throwing.
 					if(Index < m_orderlist.Count)
-						return(this[(System.Guid)m_orderlist[Index]]);
+						return(this[m_orderlist[Index]]);
 				}
 				return null;
 			}

@@ -77,8 +77,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid theKey = (System.Guid)m_orderlist[Index];
-						return (ModelReplicationItem)this[theKey];
+						System.Guid theKey = m_orderlist[Index];
+						return this[theKey];
 					}
 					
 				}

@@ -70,7 +70,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid key = (Guid)m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						return this[key];
 					}
 				}
@@ -166,7 +166,7 @@ namespace AlnoLix.Tree
 				if (obj == null && Root().IndexerThrowsException)
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
 				else
-					return (ModelReplicationVariableSet) obj;
+					return obj;
 			}
 		}
 

@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		internal override bool IsSsoMember()
 		{
-			return (bool)OBJECTGROUP_SSO;
+			return OBJECTGROUP_SSO;
 		}
 		/// <summary>
 		/// Indicates if Object's parent can be different. if true, it can trow a CosIDMismatchException
@@ -401,7 +401,7 @@ namespace AlnoLix.Tree
 				m_RegisterredRolePermissions = Root().Factory.CreateModelRegisterredRolePermissions( this, IsReadOnly );
 				// The filter column is IDRolePerm with the uppercase ID; the load is skipped for
 				// new objects.
-				m_RegisterredRolePermissions.Init(WC_PREFIX+"IDRolePerm='"+((Guid)Identification()).ToString().ToUpper()+"'", !IsNew);
+				m_RegisterredRolePermissions.Init(WC_PREFIX+"IDRolePerm='"+Identification().ToString().ToUpper()+"'", !IsNew);
 				}
             return m_RegisterredRolePermissions;
             }

@@ -70,7 +70,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid key = (Guid) m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
                         result = this[key];
                     }
                     else

@@ -129,7 +129,7 @@ namespace AlnoLix.Tree
 				while (myEnum.MoveNext())
 				{
 					i ++;
-					obj = (ModelRuleGroupHistory)myEnum.Current;
+					obj = myEnum.Current;
 					if (i == index) 
 					{
 						return obj;
@@ -158,7 +158,7 @@ namespace AlnoLix.Tree
 			ModelRuleGroupHistoriesEnumerator myEnum = this.GetEnumerator();
 			while (myEnum.MoveNext())
 			{
-				theObj = (ModelRuleGroupHistory)myEnum.Current;
+				theObj = myEnum.Current;
 				if (theObj != null)
 				{
 					// Needs an exact DateTime match, including ticks and Kind. A near-equal time
@@ -175,7 +175,7 @@ namespace AlnoLix.Tree
 			ModelRuleGroupHistoriesEnumerator myEnum = this.GetEnumerator();
 			while (myEnum.MoveNext())
 			{
-				theObj = (ModelRuleGroupHistory)myEnum.Current;
+				theObj = myEnum.Current;
 				// Unlike TimeStamp, this does no null check, so a null entry throws a
 				// NullReferenceException.
 				if (theObj.StampVersion == Version) return theObj;

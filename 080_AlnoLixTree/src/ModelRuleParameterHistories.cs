@@ -61,7 +61,7 @@ namespace AlnoLix.Tree{
 		{
 			try
 			{
-				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), ((DataObjectBase)m_Parent).Identification().ToString().ToUpper());
+				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 				ModelRuleParameterHistory item; 
 				foreach(DataRow dr in dt.Rows)
 				{

@@ -342,7 +342,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a new history collection on each read; cache the result if it is used
 				// more than once.
-				ModelSQLListHistories histories = (ModelSQLListHistories)Root().Factory.CreateModelSQLListHistories(Root(), this) ;
+				ModelSQLListHistories histories = Root().Factory.CreateModelSQLListHistories(Root(), this) ;
 				return histories;	
 			}
 		}		
@@ -386,12 +386,12 @@ namespace AlnoLix.Tree
 				// not a cached Model.
 				if (m_IDModel!=Guid.Empty)
 				{
-					ITreeBase obj = (ITreeBase)Root().Cache.GetObject(m_IDModel);
+					ITreeBase obj = Root().Cache.GetObject(m_IDModel);
 					if (obj is Model) 
 					{
 						return (Model)obj;
 					} 
-					Models objects = (Models)Root().Factory.CreateModels(null, IsReadOnly);
+					Models objects = Root().Factory.CreateModels(null, IsReadOnly);
 					// The where clause embeds the upper-cased Guid text, which holds only hex
 					// digits and dashes.
 					objects.Init( WC_PREFIX + "ID='" + m_IDModel.ToString().ToUpper() + "'" );
@@ -489,12 +489,12 @@ namespace AlnoLix.Tree
 				OnAccess();
 				if (m_IDProjectCommand!=Guid.Empty)
 				{
-					ITreeBase obj = (ITreeBase)Root().Cache.GetObject(m_IDProjectCommand);
+					ITreeBase obj = Root().Cache.GetObject(m_IDProjectCommand);
 					if (obj is ProjectCommand) 
 					{
 						return (ProjectCommand)obj;
 					} 
-					ProjectCommands objects = (ProjectCommands)Root().Factory.CreateProjectCommands(null, IsReadOnly);
+					ProjectCommands objects = Root().Factory.CreateProjectCommands(null, IsReadOnly);
 					objects.Init( WC_PREFIX + "ID='" + m_IDProjectCommand.ToString().ToUpper() + "'" );
 					return objects[m_IDProjectCommand];
 				}

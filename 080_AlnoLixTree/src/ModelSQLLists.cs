@@ -104,7 +104,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid id = (Guid)m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // Goes through the Guid indexer, so the timestamp and access checks run
                         // again and a member removed from the dictionary gives null or throws.
                         return this[id];
@@ -186,7 +186,7 @@ namespace AlnoLix.Tree
 				{						
 				  throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
 				}				
-				return (ModelSQLList)o;				
+				return o;				
 			}
 		}
 		

@@ -67,7 +67,7 @@ namespace AlnoLix.Tree
           // throwing.
           if(Index < m_orderlist.Count)
           {
-            Guid gg = (Guid)m_orderlist[Index];
+            Guid gg = m_orderlist[Index];
             return this[gg];
           }
         }

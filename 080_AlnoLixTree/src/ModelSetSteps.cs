@@ -66,7 +66,7 @@ namespace AlnoLix.Tree
 					// An index still out of range, or negative, returns null instead of throwing.
 					if( Index < m_orderlist.Count )
 					{
-						Guid key = (Guid)m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						return this[key]; 
 					}
 					

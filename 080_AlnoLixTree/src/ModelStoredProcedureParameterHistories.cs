@@ -222,7 +222,7 @@ namespace AlnoLix.Tree {
       ModelStoredProcedureParameterHistoriesEnumerator enu = this.GetEnumerator();
       while (enu.MoveNext())
       {
-        obj = (ModelStoredProcedureParameterHistory) enu.Current;
+        obj = enu.Current;
         if (obj != null)
         {
           // Exact DateTime equality, including ticks; the first match is returned.
@@ -249,7 +249,7 @@ namespace AlnoLix.Tree {
       ModelStoredProcedureParameterHistoriesEnumerator enu = this.GetEnumerator();
       while (enu.MoveNext())
       {
-        obj = (ModelStoredProcedureParameterHistory) enu.Current;
+        obj = enu.Current;
         // No null check here, unlike the timestamp search.
         if (obj.StampVersion == Version)
         {

@@ -62,7 +62,7 @@ public class ModelStoredProcedureParameters : DataCollectionBase
 
 				if (Index < m_orderlist.Count)
 				{
-					System.Guid key = (System.Guid) m_orderlist[Index];
+					System.Guid key = m_orderlist[Index];
 					// relies on m_orderlist value
 					// if it is accessed referes it to m_diction
 					return this[key];

@@ -116,7 +116,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		internal override bool IsSsoMember()
 		{
-			return (bool)OBJECTGROUP_SSO;
+			return OBJECTGROUP_SSO;
 		}
 		/// <summary>
 		/// Indicates if Object's parent can be different. if true, it can trow a CosIDMismatchException
@@ -587,7 +587,7 @@ namespace AlnoLix.Tree
 				// IDs are compared in upper case, e.g. a lowercase Guid string becomes its
 				// uppercase form in the filter; the load is skipped for new objects since nothing
 				// is stored yet.
-				m_ModelSubcubeSteps.Init(WC_PREFIX+"IDModelSubcube='"+((Guid)Identification()).ToString().ToUpper()+"'", !IsNew);
+				m_ModelSubcubeSteps.Init(WC_PREFIX+"IDModelSubcube='"+Identification().ToString().ToUpper()+"'", !IsNew);
 				}
             return m_ModelSubcubeSteps;
             }

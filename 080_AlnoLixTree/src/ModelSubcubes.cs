@@ -68,7 +68,7 @@ namespace AlnoLix.Tree
           // rather than throwing.
           if(Index < m_orderlist.Count)
           {
-            Guid gg = (Guid)m_orderlist[Index];
+            Guid gg = m_orderlist[Index];
             // Goes through the id indexer, so a stale order entry whose id is gone may throw when
             // IndexerThrowsException is set.
             return this[gg];

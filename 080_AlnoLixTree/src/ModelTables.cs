@@ -256,7 +256,7 @@ namespace AlnoLix.Tree
 				obj = enumerator.Current;
 				if ( obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()) )
 				{
-					return (ModelTable) obj;
+					return obj;
 				}
 			}
 			return null;

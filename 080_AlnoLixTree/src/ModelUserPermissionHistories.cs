@@ -224,7 +224,7 @@ namespace AlnoLix.Tree {
       ModelUserPermissionHistoriesEnumerator enu = this.GetEnumerator();
       while (enu.MoveNext())
       {
-        obj = (ModelUserPermissionHistory) enu.Current;
+        obj = enu.Current;
         if (obj != null)
         {
           // Needs an exact DateTime match, including ticks and Kind; the first match wins.
@@ -251,7 +251,7 @@ namespace AlnoLix.Tree {
       ModelUserPermissionHistoriesEnumerator enu = this.GetEnumerator();
       while (enu.MoveNext())
       {
-        obj = (ModelUserPermissionHistory) enu.Current;
+        obj = enu.Current;
         // Compares the stored version with the int argument. There is no null check here, unlike
         // the timestamp search.
         if (obj.StampVersion == Version)

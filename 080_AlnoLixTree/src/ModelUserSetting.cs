@@ -276,7 +276,7 @@ namespace AlnoLix.Tree
 					{
 						Models objs = Root().Factory.CreateModels(null, IsReadOnly);
 						objs.Init(WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");				
-						return (Model) objs[m_IDProjectOrModel];
+						return objs[m_IDProjectOrModel];
 					}
 				}
 				else
@@ -306,7 +306,7 @@ namespace AlnoLix.Tree
 					{
 						AuthorizationObjects objs = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
 						objs.Init(WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");				
-						return (AuthorizationObject) objs[m_IDAuthorizationObject];
+						return objs[m_IDAuthorizationObject];
 					}
 				}
 				else
@@ -367,7 +367,7 @@ namespace AlnoLix.Tree
 					{
 						Settings objs = Root().Factory.CreateSettings(null, IsReadOnly);
 						objs.Init(WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");				
-						return (Setting) objs[m_IDSetting];
+						return objs[m_IDSetting];
 					}
 				}
 				else

@@ -59,13 +59,13 @@ namespace AlnoLix.Tree
 						foreach (System.Collections.DictionaryEntry de in m_diction)
 							{
 								DataObjectBase obj = (DataObjectBase)de.Value;
-								System.Guid id = (System.Guid)obj.Identification();
+								System.Guid id = obj.Identification();
 								if (!m_orderlist.ContainsValue(id)) m_orderlist.Add(m_orderlist.Count, obj.Identification());
 							}
 					}
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid key = (System.Guid)m_orderlist[Index];
+						System.Guid key = m_orderlist[Index];
 						return this[key];
 					}
 				}

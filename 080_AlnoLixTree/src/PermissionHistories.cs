@@ -124,7 +124,7 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),m_Parent.Identification().ToString().ToUpper());
 				foreach (DataRow dr in dt.Rows)
 				{
-					PermissionHistory p = (PermissionHistory)CreateMember(dr);
+					PermissionHistory p = CreateMember(dr);
 					if (p!=null) AddMemberToCollection(p);
 				}
 			}

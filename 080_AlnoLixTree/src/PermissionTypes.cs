@@ -126,7 +126,7 @@ namespace AlnoLix.Tree
 					// Checked again because the catch-up may still leave too few entries.
 					if (Index < m_orderlist.Count)
 					{
-						Guid ix = (Guid) m_orderlist[Index];					
+						Guid ix = m_orderlist[Index];					
 						// The Guid indexer applies the same throw-or-null rule.
 						return this[ix];
 					}
@@ -266,7 +266,7 @@ namespace AlnoLix.Tree
 			PermissionTypesEnumerator enu = GetEnumerator();
 			while (enu.MoveNext())
 			{
-				obj = (PermissionType) enu.Current;
+				obj = enu.Current;
 				if (obj != null && obj.Name != null)
 				{
 				  // Culture-sensitive upper-casing on both sides; the first match wins among

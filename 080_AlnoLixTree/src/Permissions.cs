@@ -70,7 +70,7 @@ namespace AlnoLix.Tree
 					if (Index < m_orderlist.Count)
 					{
 						System.Guid ID;
-						ID=(System.Guid)m_orderlist[Index];
+						ID=m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -157,7 +157,7 @@ namespace AlnoLix.Tree
 			PermissionsEnumerator enu=GetEnumerator();
 			   while(enu.MoveNext())
 			  {
-				   memberObj=(Permission)enu.Current;
+				   memberObj=enu.Current;
 				   if ((memberObj != null) && (memberObj.Name != null) && (memberObj.Name.ToUpper().Equals( membername.ToUpper())))
 				   {
 					   return memberObj;
@@ -253,7 +253,7 @@ namespace AlnoLix.Tree
 					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.posNewAndValid, true);
 					member.PostInitialize();
 					AddMemberToCollection(member);
-					added_Member =(Permission)member;
+					added_Member =member;
 				}
 			}
 			else 

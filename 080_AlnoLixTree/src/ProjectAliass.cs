@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
 					if (Index < m_orderlist.Count)
 					{
 						System.Guid ID;
-						ID=(System.Guid)m_orderlist[Index];
+						ID=m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -160,7 +160,7 @@ namespace AlnoLix.Tree
 			ProjectAliassEnumerator enu=GetEnumerator();
 			   while(enu.MoveNext())
 			  {
-				   memberObj=(ProjectAlias)enu.Current;
+				   memberObj=enu.Current;
 				   if ((memberObj != null) && (memberObj.Name != null) && (memberObj.Name.ToUpper().Equals( membername.ToUpper())))
 				   {
 					   return memberObj;
@@ -273,7 +273,7 @@ namespace AlnoLix.Tree
 					// PostInitialize runs after the parent links are set, so it can see them.
 					member.PostInitialize();
 					AddMemberToCollection(member);
-					added_Member =(ProjectAlias)member;
+					added_Member =member;
 				}
 			}
 			else 

@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
 					if (Index < m_orderlist.Count)
 					{
 						System.Guid ID;
-						ID=(System.Guid)m_orderlist[Index];
+						ID=m_orderlist[Index];
 						return this[ID];
 					}
 				}
@@ -162,7 +162,7 @@ namespace AlnoLix.Tree
 			ProjectCacheTypesEnumerator enu=GetEnumerator();
 			   while(enu.MoveNext())
 			  {
-				   memberObj=(ProjectCacheType)enu.Current;
+				   memberObj=enu.Current;
 				   if ((memberObj != null) && (memberObj.Name != null) && (memberObj.Name.ToUpper().Equals( membername.ToUpper())))
 				   {
 					   return memberObj;
@@ -272,7 +272,7 @@ namespace AlnoLix.Tree
 					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.posNewAndValid, true);
 					member.PostInitialize();
 					AddMemberToCollection(member);
-					added_Member =(ProjectCacheType)member;
+					added_Member =member;
 				}
 			}
 			else 

@@ -125,7 +125,7 @@ public class ProjectCalculations : DataCollectionBase
 				// An Index still past the end, or a negative one, falls through to null.
 				if (Index < m_orderlist.Count)
 				{
-					System.Guid id = ((System.Guid)(m_orderlist[Index]));
+					System.Guid id = m_orderlist[Index];
 					return this[id];
 				}
 			}

@@ -135,7 +135,7 @@ namespace AlnoLix.Tree
 					// few entries.
 					if (Index < m_orderlist.Count)
 					{
-						Guid ix = (Guid) m_orderlist[Index];					
+						Guid ix = m_orderlist[Index];					
 						// This goes through the Guid indexer, so a position whose id has no member
 						// still follows the root's throw-or-null rule.
 						return this[ix];
@@ -285,7 +285,7 @@ namespace AlnoLix.Tree
 			ProjectCommandsEnumerator enu = GetEnumerator();
 			while (enu.MoveNext())
 			{
-				obj = (ProjectCommand) enu.Current;
+				obj = enu.Current;
 				// Members with a null name are skipped, so they can never be found by name.
 				if (obj != null && obj.Name != null)
 				{

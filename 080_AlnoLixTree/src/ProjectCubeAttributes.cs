@@ -139,8 +139,8 @@ namespace AlnoLix.Tree
                     // After filling, an index at or past the count still gives null.
                     if ( Index < m_orderlist.Count )
                     {
-                        Guid memberID = (Guid)m_orderlist[Index];
-                        return (ProjectCubeAttribute)this[memberID];
+                        Guid memberID = m_orderlist[Index];
+                        return this[memberID];
                     }					
                 }
 				return null;

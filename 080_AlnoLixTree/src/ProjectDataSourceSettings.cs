@@ -56,7 +56,7 @@ namespace AlnoLix.Tree
 					while (myEnum.MoveNext())
 					{
 						i ++;
-						theObj = (ProjectDataSourceSetting)myEnum.Current;
+						theObj = myEnum.Current;
 						if (i == Index)
 						{
 							return theObj;

@@ -60,7 +60,7 @@ namespace AlnoLix.Tree
             ProjectDimensionAttributeHistoriesEnumerator myEnumerator = GetEnumerator();
             while (myEnumerator.MoveNext())
             {
-                ret = (ProjectDimensionAttributeHistory)myEnumerator.Current;
+                ret = myEnumerator.Current;
                 // Linear scan that returns the first history with this stamp version, or null.
                 if (ret.StampVersion == Version)
                 {
@@ -89,7 +89,7 @@ namespace AlnoLix.Tree
                 while (myEnumerator.MoveNext())
                 {
                     i++;
-                    dob = (ProjectDimensionAttributeHistory)myEnumerator.Current;
+                    dob = myEnumerator.Current;
                     if (i == index)
                     {
                         return dob;
@@ -119,7 +119,7 @@ namespace AlnoLix.Tree
             ProjectDimensionAttributeHistoriesEnumerator myEnumerator = GetEnumerator();
             while (myEnumerator.MoveNext())
             {
-                ret = (ProjectDimensionAttributeHistory)myEnumerator.Current;
+                ret = myEnumerator.Current;
                 if (ret != null)
                 {
                     // Requires an exact DateTime match. A moment between two stamps finds nothing

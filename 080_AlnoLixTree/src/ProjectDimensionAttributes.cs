@@ -99,7 +99,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid indexGuid = (Guid)m_orderlist[Index];
+                        Guid indexGuid = m_orderlist[Index];
                         return this[indexGuid];
                     }
                     return null;

@@ -710,7 +710,7 @@ public ProjectSharedStringValues ProjectSharedStringValues
 			collection = this.Root().Factory.CreateProjectSharedStringValues(this, this.IsReadOnly);
 			// Existing objects load from the database; a new object's collection starts without a
 			// query, since no rows can point to it yet.
-			collection.Init(WC_PREFIX + @"IDProjectLanguage='" + Identification().ToString().ToUpper() + @"'", ((bool)(!(IsNew))), true);
+			collection.Init(WC_PREFIX + @"IDProjectLanguage='" + Identification().ToString().ToUpper() + @"'", (!(IsNew)), true);
 		}
 		return collection;
 	}
@@ -792,7 +792,7 @@ public ProjectSharedStringValues ProjectSharedStringValues
 			ProjectSharedStringValues tempProjectSharedStringValues =  this.Root().Factory.CreateProjectSharedStringValues(this, this.IsReadOnly);
 			
 			// Each batch loads its own collection and copies the members into the cached one.
-			tempProjectSharedStringValues.Init(whereClause, ((bool)(!(IsNew))), true);
+			tempProjectSharedStringValues.Init(whereClause, (!(IsNew)), true);
 			
 			foreach (ProjectSharedStringValue projsharstring in tempProjectSharedStringValues)
 			{

@@ -148,7 +148,7 @@ namespace AlnoLix.Tree
             {
                 CheckTimeStamp();
                 OnAccess();
-                ProjectListType item = (ProjectListType)(Name(memberName));
+                ProjectListType item = Name(memberName);
                 if ((item == null) && (this.Root().IndexerThrowsException))
                 {
                     throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
@@ -169,7 +169,7 @@ namespace AlnoLix.Tree
         /// <returns>True if a member with Name is found</returns>
         public bool ContainsName(string name)
         {
-            ProjectListType member = (ProjectListType)Name(name);
+            ProjectListType member = Name(name);
             if (member == null)
             {
                 return (false);
@@ -253,7 +253,7 @@ namespace AlnoLix.Tree
         {
             // new Guid throws FormatException when the id column holds text that is not a GUID.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
-            ProjectListType newMember = (ProjectListType)this.Root().Factory.CreateProjectListType(id, this, IsReadOnly);
+            ProjectListType newMember = this.Root().Factory.CreateProjectListType(id, this, IsReadOnly);
             // Refreshes from the row only when the factory gave back an object that is neither
             // valid nor checked out, so a cached, already loaded member keeps its state.
             if (newMember != null && !(newMember.IsValid || newMember.IsCheckedout))
@@ -340,7 +340,7 @@ namespace AlnoLix.Tree
                     {
                         // The position gives an id, which then goes through the Guid indexer and
                         // its missing-member rule.
-                        Guid id = (Guid)m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         return this[id];
                     }
                 }
@@ -358,11 +358,11 @@ namespace AlnoLix.Tree
             ProjectListType result = null;
             if (!this.IsReadOnly)
             {
-                ProjectListType newdataObjectmember = (ProjectListType)this.Root().Factory.CreateProjectListType(id, this, IsReadOnly);
+                ProjectListType newdataObjectmember = this.Root().Factory.CreateProjectListType(id, this, IsReadOnly);
                 if (newdataObjectmember != null)
                 {
                     // A new member starts as new and valid, so the next Update inserts it.
-                    newdataObjectmember.InitStatus((EObjectStatus)(EObjectStatus.IsNew | EObjectStatus.IsValid), true);
+                    newdataObjectmember.InitStatus((EObjectStatus.IsNew | EObjectStatus.IsValid), true);
                     newdataObjectmember.PostInitialize();
                     this.AddMemberToCollection((ProjectListType)newdataObjectmember);
                     result = newdataObjectmember;

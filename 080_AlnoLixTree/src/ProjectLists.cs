@@ -59,7 +59,7 @@ namespace AlnoLix.Tree
                     while (myEnumerator.MoveNext())
                     {
                         i++;
-                        ret = (ProjectList)myEnumerator.Current;
+                        ret = myEnumerator.Current;
                         if (i == Index)
                         {
                             return ret;
@@ -82,7 +82,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        System.Guid key = (Guid)m_orderlist[Index];
+                        System.Guid key = m_orderlist[Index];
                         return this[key];
                     }
                 }
@@ -193,7 +193,7 @@ namespace AlnoLix.Tree
             ProjectListsEnumerator myEnumerator = GetEnumerator();
             while (myEnumerator.MoveNext())
             {
-                tmp = (ProjectList)myEnumerator.Current;
+                tmp = myEnumerator.Current;
                 // The name compare is case-insensitive, ignores null names, and returns the first
                 // match.
                 if (tmp != null && tmp.Name != null && tmp.Name.ToUpper().Equals(membername.ToUpper()))

@@ -65,7 +65,7 @@ namespace AlnoLix.Tree
 
 					if ( Index < m_orderlist.Count )
 					{
-						Guid g1 = (Guid) m_orderlist[Index];
+						Guid g1 = m_orderlist[Index];
 						return this[g1];
 					}
 				}

@@ -251,7 +251,7 @@ namespace AlnoLix.Tree
                 {
                     // The root cache is tried first; when it misses, the project is loaded through
                     // a collection filtered to this one id.
-                    ITreeBase obj = (ITreeBase)this.Root().Cache.GetObject(m_IDProjectOrModel);
+                    ITreeBase obj = this.Root().Cache.GetObject(m_IDProjectOrModel);
                     if (obj is Project)
                     {
                         return (Project)obj;
@@ -319,7 +319,7 @@ namespace AlnoLix.Tree
 			{
                 if (m_IDAuthorizationObject != Guid.Empty)
                 {
-                    ITreeBase obj = (ITreeBase)this.Root().Cache.GetObject(m_IDAuthorizationObject);
+                    ITreeBase obj = this.Root().Cache.GetObject(m_IDAuthorizationObject);
                     if (obj is AuthorizationObject)
                     {
                         return (AuthorizationObject)obj;
@@ -380,7 +380,7 @@ namespace AlnoLix.Tree
 			{
                 if (m_IDRole != Guid.Empty)
                 {
-                    ITreeBase obj = (ITreeBase)this.Root().Cache.GetObject(m_IDRole);
+                    ITreeBase obj = this.Root().Cache.GetObject(m_IDRole);
                     if (obj is ProjectRole)
                     {
                         return (ProjectRole)obj;

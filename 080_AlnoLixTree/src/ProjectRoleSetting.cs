@@ -312,7 +312,7 @@ namespace AlnoLix.Tree
 					{
 						// On a cache miss a read-only collection is loaded with a where clause on
 						// the ID, and its indexer gives the result.
-						ProjectRoles obj = (ProjectRoles)Root().Factory.CreateProjectRoles(null, IsReadOnly);
+						ProjectRoles obj = Root().Factory.CreateProjectRoles(null, IsReadOnly);
 						obj.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
 						return obj[m_IDRole];
 					}
@@ -356,7 +356,7 @@ namespace AlnoLix.Tree
 						return (Setting)tb;
 					else
 					{
-						Settings obj = (Settings)Root().Factory.CreateSettings(null, IsReadOnly);
+						Settings obj = Root().Factory.CreateSettings(null, IsReadOnly);
 						obj.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");
 						return obj[m_IDSetting];
 					}

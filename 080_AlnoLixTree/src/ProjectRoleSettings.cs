@@ -133,7 +133,7 @@ public class ProjectRoleSettings : DataCollectionBase
 				// null.
 				if (Index < m_orderlist.Count)
 				{
-					System.Guid id = ((System.Guid)(m_orderlist[Index]));
+					System.Guid id = m_orderlist[Index];
 					// This goes through the Guid indexer, so a listed member that has since left
 					// the dictionary may throw when the root is set to throw.
 					return this[id];

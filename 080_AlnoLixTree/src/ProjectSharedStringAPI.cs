@@ -1479,7 +1479,7 @@ namespace AlnoLix.Tree
 					// now get the object throug out the order list
 					if (Index < m_orderlist.Count) 
 					{
-						Guid key = (Guid)m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Going through the Guid indexer repeats the timestamp check and the
 						// missing-key handling.
 						return this[key];

@@ -120,7 +120,7 @@ namespace AlnoLix.Tree
                     // null rather than throwing.
                     if (Index < m_orderlist.Count)
                     {
-                        Guid dataid = (Guid)m_orderlist[Index];
+                        Guid dataid = m_orderlist[Index];
                         // Goes through the Guid indexer, so a listed identifier with no member
                         // throws when the root has IndexerThrowsException set.
                         return this[dataid];

@@ -80,7 +80,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid objID = (Guid) m_orderlist[Index];
+						Guid objID = m_orderlist[Index];
 						// This goes through the Guid indexer, so a listed ID whose member is gone
 						// throws when IndexerThrowsException is set.
 						return this[objID];

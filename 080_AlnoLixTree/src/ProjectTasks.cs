@@ -60,7 +60,7 @@ namespace AlnoLix.Tree
                     while (myEnumerator.MoveNext())
                     {
                         i++;
-                        ret = (ProjectTask)myEnumerator.Current;
+                        ret = myEnumerator.Current;
                         if (i == Index)
                         {
                             return ret;
@@ -88,7 +88,7 @@ namespace AlnoLix.Tree
                     // A negative Index or one past the end returns null here and does not throw.
                     if (Index < m_orderlist.Count)
                     {
-                        System.Guid key = (Guid)m_orderlist[Index];
+                        System.Guid key = m_orderlist[Index];
                         // This goes through the key indexer, so a listed key that is missing from
                         // the dictionary may throw, depending on IndexerThrowsException.
                         return this[key];
@@ -209,7 +209,7 @@ namespace AlnoLix.Tree
             ProjectTasksEnumerator myEnumerator = GetEnumerator();
             while (myEnumerator.MoveNext())
             {
-                tmp = (ProjectTask)myEnumerator.Current;
+                tmp = myEnumerator.Current;
                 // Members with a null Name never match. Both sides are upper-cased with the
                 // current culture before comparing.
                 if (tmp != null && tmp.Name != null && tmp.Name.ToUpper().Equals(membername.ToUpper()))

@@ -224,10 +224,10 @@ namespace AlnoLix.Tree
         {
             // DWConvertion.ToGuid receives the raw column value, while ProjectVariable converts it
             // with ToString first.
-            m_ID = (Guid)DWConvertion.ToGuid(dr["ID"]);
-            m_IDPermission = (Guid)DWConvertion.ToGuid(dr["IDPermission"]);
-            m_IDAuthorizationObject = (Guid)DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
-            m_IDProjectOrModel = (Guid)DWConvertion.ToGuid(dr["IDProjectOrModel"]);
+            m_ID = DWConvertion.ToGuid(dr["ID"]);
+            m_IDPermission = DWConvertion.ToGuid(dr["IDPermission"]);
+            m_IDAuthorizationObject = DWConvertion.ToGuid(dr["IDAuthorizationObject"]);
+            m_IDProjectOrModel = DWConvertion.ToGuid(dr["IDProjectOrModel"]);
         }
         #endregion
         #region object members

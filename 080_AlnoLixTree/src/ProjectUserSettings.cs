@@ -82,7 +82,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oi = (Guid)m_orderlist[Index];
+                        Guid oi = m_orderlist[Index];
                         // Goes through the Guid indexer, so a stale order entry whose member is
                         // gone can still throw when IndexerThrowsException is set.
                         return this[oi];

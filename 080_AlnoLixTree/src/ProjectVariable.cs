@@ -173,8 +173,8 @@ namespace AlnoLix.Tree
             // Name, Persistency and ProjectContentState must be non-null in the row, because the
             // direct casts and Convert.ToInt32 throw on DBNull. Description, OldName and
             // IDProjectContent map DBNull to null or Guid.Empty.
-            m_ID = (Guid)DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
-            m_IDProject = (Guid)DWConvertion.ToGuid(dr[MEMBER_IDPROJECT].ToString());
+            m_ID = DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
+            m_IDProject = DWConvertion.ToGuid(dr[MEMBER_IDPROJECT].ToString());
             m_Name = (String)dr[MEMBER_NAME];
             if (dr[MEMBER_DESCRIPTION] is System.DBNull)
             {
@@ -201,7 +201,7 @@ namespace AlnoLix.Tree
             }
             else
             {
-                m_IDProjectContent =  (Guid)DWConvertion.ToGuid(dr[MEMBER_IDPROJECTCONTENT].ToString());
+                m_IDProjectContent =  DWConvertion.ToGuid(dr[MEMBER_IDPROJECTCONTENT].ToString());
 
             }
             m_ProjectContentState = Convert.ToInt32(dr[MEMBER_PROJECTCONTENTSTATE]);
@@ -370,7 +370,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDProject != Guid.Empty)
                 {
-                    ITreeBase o = (ITreeBase)Root().Cache.GetObject(m_IDProject);
+                    ITreeBase o = Root().Cache.GetObject(m_IDProject);
                     if (o is Project)
                     {
                         return (Project)o;
@@ -515,7 +515,7 @@ namespace AlnoLix.Tree
                 OnAccess();            
                 if (m_IDProjectContent != Guid.Empty)
                 {
-                    ITreeBase o = (ITreeBase)Root().Cache.GetObject(m_IDProjectContent);
+                    ITreeBase o = Root().Cache.GetObject(m_IDProjectContent);
                     if (o is ProjectContent)
                     {
                         return (ProjectContent)o;

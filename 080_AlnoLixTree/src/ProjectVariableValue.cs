@@ -279,7 +279,7 @@ namespace AlnoLix.Tree
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for
                     // this one ID.
-                    ITreeBase objectBase = (ITreeBase)this.Root().Cache.GetObject(this.m_IDProjectVariable);
+                    ITreeBase objectBase = this.Root().Cache.GetObject(this.m_IDProjectVariable);
                     if (objectBase is ProjectVariable)
                     {
                         return (ProjectVariable)objectBase;
@@ -349,7 +349,7 @@ namespace AlnoLix.Tree
                 {
                     // The cache is tried first; otherwise a filtered collection is loaded just for
                     // this one ID.
-                    ITreeBase objectBase = (ITreeBase)this.Root().Cache.GetObject(this.m_IDUser);
+                    ITreeBase objectBase = this.Root().Cache.GetObject(this.m_IDUser);
                     if (objectBase is AuthorizationObject)
                     {
                         return (AuthorizationObject)objectBase;

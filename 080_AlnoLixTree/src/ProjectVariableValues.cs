@@ -143,7 +143,7 @@ namespace AlnoLix.Tree
 			{
 				try
 				{
-					((ProjectVariableValues)(tcoll)).Refresh(true);
+					tcoll.Refresh(true);
 					foreach (DataObjectBase fobj in tcoll)
 					{
 						this.m_trashcan[fobj.Identification()] = fobj;

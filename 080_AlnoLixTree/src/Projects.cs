@@ -71,7 +71,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oi = (Guid)m_orderlist[Index];
+                        Guid oi = m_orderlist[Index];
                         return this[oi];
                     }
                 }

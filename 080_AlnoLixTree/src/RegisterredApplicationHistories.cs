@@ -104,7 +104,7 @@ namespace AlnoLix.Tree
 					while (Enum.MoveNext())
 					{
 						i++;
-						Obj = (RegisterredApplicationHistory) Enum.Current;
+						Obj = Enum.Current;
 						if (i == index)
 						{
 							return Obj;

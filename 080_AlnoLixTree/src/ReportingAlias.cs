@@ -257,7 +257,7 @@ namespace AlnoLix.Tree
 		    {
 				if (m_IDProjectAlias==Guid.Empty) { throw new EmptyMemberPropertyException(ObjectType(),Identification(),"ProjectAlias"); }
 				
-				ITreeBase o = (ITreeBase)(this.Root().Cache.GetObject(m_IDProjectAlias));
+				ITreeBase o = this.Root().Cache.GetObject(m_IDProjectAlias);
 				if (o is ProjectAlias) {return (ProjectAlias)o;}
 
 				ProjectAliass list = this.Root().Factory.CreateProjectAliass(null, this.IsReadOnly);
@@ -315,7 +315,7 @@ namespace AlnoLix.Tree
 		    {
 				if (m_IDReporting==Guid.Empty) { throw new EmptyMemberPropertyException(ObjectType(),Identification(),"Reporting"); }
 				
-				ITreeBase o = (ITreeBase)(this.Root().Cache.GetObject(m_IDReporting));
+				ITreeBase o = this.Root().Cache.GetObject(m_IDReporting);
 				if (o is Reporting) {return (Reporting)o;}
 
 				Reportings list = this.Root().Factory.CreateReportings(null, this.IsReadOnly);

@@ -121,7 +121,7 @@ namespace AlnoLix.Tree
 					} // if
 					if ((Index < m_orderlist.Count))
 					{
-						Guid im = (Guid)m_orderlist[Index];
+						Guid im = m_orderlist[Index];
 						return this[im];
 					} // if
 				} // if (m_orderlist == null)

@@ -75,7 +75,7 @@ namespace AlnoLix.Tree
 
 					if (Index < m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 
                         // m_diction.Contains(id) could be removed m_diction needs to be rebuild to reset the collection.
                         // Partial work is done by CheckTimestamp

@@ -83,7 +83,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid m = (Guid)m_orderlist[Index];
+						Guid m = m_orderlist[Index];
 						return this[m];
 					}
 				}

@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
 					
 					if (Index < m_orderlist.Count)
 					{
-						Guid guid = (Guid)m_orderlist[Index];
+						Guid guid = m_orderlist[Index];
 						return this[guid];
 					}
 				}

@@ -75,7 +75,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid id = (Guid)m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // Goes through the id indexer, so a listed id with no book behind it may
                         // throw when the root is set to throw.
                         return this[id];

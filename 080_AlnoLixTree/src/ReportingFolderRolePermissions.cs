@@ -51,7 +51,7 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         index++;
-                        dw = (ReportingFolderRolePermission)enumerator.Current;
+                        dw = enumerator.Current;
 
                         if (index == Index)
                         {
@@ -82,7 +82,7 @@ namespace AlnoLix.Tree
                     // and the indexer returns null instead of throwing.
                     if (Index < m_orderlist.Count)
                     {
-                        Guid key = (Guid)m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
                         // Resolves through the Guid indexer, so a missing member either throws or
                         // gives null according to IndexerThrowsException.
                         return this[key];
@@ -396,7 +396,7 @@ namespace AlnoLix.Tree
                 while (enumerator.MoveNext())
                 {
                     i++;
-                    dw = (ReportingFolderRolePermissionHistory)enumerator.Current;
+                    dw = enumerator.Current;
 
                     if (i == index)
                     {
@@ -433,7 +433,7 @@ namespace AlnoLix.Tree
 
             while (enumerator.MoveNext())
             {
-                dw = (ReportingFolderRolePermissionHistory)enumerator.Current;
+                dw = enumerator.Current;
 
                 if (dw != null)
                 {
@@ -458,7 +458,7 @@ namespace AlnoLix.Tree
 
             while (enumerator.MoveNext())
             {
-                dw = (ReportingFolderRolePermissionHistory)enumerator.Current;
+                dw = enumerator.Current;
 
                 if (dw.StampVersion == Version)
                 {

@@ -149,7 +149,7 @@ namespace AlnoLix.Tree
 			{
 				try
 				{
-					((ReportingFolderTypes)(tcoll)).Refresh(true);
+					tcoll.Refresh(true);
 					foreach (DataObjectBase fobj in tcoll)
 					{
 						this.m_trashcan[fobj.Identification()] = fobj;

@@ -144,7 +144,7 @@ namespace AlnoLix.Tree
 					}
 					if ( Index < m_orderlist.Count )
 					{
-						Guid key = (Guid) m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						return (this[key]); 
 					}
 				}
@@ -323,7 +323,7 @@ namespace AlnoLix.Tree
                     // inherits its IDReporting; otherwise the parent's own ID becomes IDReporting.
                     if (newMember.GetType() == m_Parent.GetType())
                     {
-                        ((ReportingFolder)newMember).IDReportingParentFolder = m_Parent.Identification();
+                        newMember.IDReportingParentFolder = m_Parent.Identification();
                     }
                     if (newMember.GetType() == m_Parent.GetType())
                     {

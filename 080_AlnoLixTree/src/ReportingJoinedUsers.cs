@@ -66,7 +66,7 @@ namespace AlnoLix.Tree
 					while( enumerator.MoveNext() )
 					{
 						i++;
-						RJU = (ReportingJoinedUser)enumerator.Current;
+						RJU = enumerator.Current;
 						if ( i == Index )
 						{
 							return (RJU);
@@ -94,7 +94,7 @@ namespace AlnoLix.Tree
 					
 					if (Index < base.m_orderlist.Count)
 					{
-						Guid key = (Guid)base.m_orderlist[Index];
+						Guid key = base.m_orderlist[Index];
 						return this[key];
 					}
 				}

@@ -67,7 +67,7 @@ namespace AlnoLix.Tree
 					while( enumerator.MoveNext() )
 					{
 						i++;
-						RPASB = (ReportingPOVAreaBackground)enumerator.Current;
+						RPASB = enumerator.Current;
 						if ( i == Index )
 						{
 							return (RPASB);
@@ -98,7 +98,7 @@ namespace AlnoLix.Tree
 					
 					if (Index < base.m_orderlist.Count)
 					{
-						Guid key = (Guid)base.m_orderlist[Index];
+						Guid key = base.m_orderlist[Index];
 						// Going through the key indexer repeats the timestamp check and applies
 						// the same throw-or-null rule as a direct key lookup.
 						return this[key];
@@ -231,7 +231,7 @@ namespace AlnoLix.Tree
 			//
 			while(enumerator.MoveNext())
 			{
-				member = (ReportingPOVAreaBackground)enumerator.Current;
+				member = enumerator.Current;
 				if ( member != null )
 				{
 					if	((member.Name != null) && (member.Name.ToUpper().Equals(membername.ToUpper())))

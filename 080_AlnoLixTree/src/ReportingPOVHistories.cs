@@ -194,7 +194,7 @@ namespace AlnoLix.Tree
                     /// </summary>
                     public bool MoveNext()
                     {
-                        return (bool)baseEnumerator.MoveNext();
+                        return baseEnumerator.MoveNext();
                     }
                     /// <summary>
                     /// Gets the current element in the enumeration

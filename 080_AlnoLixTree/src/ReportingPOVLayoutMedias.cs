@@ -210,7 +210,7 @@ namespace AlnoLix.Tree
                 {
                     return null;
                 }
-                guid = (Guid) base.m_orderlist[Index];
+                guid = base.m_orderlist[Index];
                 return this[guid];
             }
         }

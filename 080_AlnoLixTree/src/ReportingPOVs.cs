@@ -96,7 +96,7 @@ namespace AlnoLix.Tree
 					if (Index < m_orderlist.Count)
 					{
 						
-						Guid guid = (Guid)m_orderlist[Index];
+						Guid guid = m_orderlist[Index];
 						return this[guid];
 					}
 				
@@ -251,7 +251,7 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object k = (object)(baseEnumerator.Current);
+					object k = baseEnumerator.Current;
 					return (ReportingPOV)((DictionaryEntry)k).Value;
 				}
 			}

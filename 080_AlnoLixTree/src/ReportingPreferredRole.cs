@@ -513,7 +513,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count) 
 					{
-						Guid m_id = (Guid) m_orderlist[Index];
+						Guid m_id = m_orderlist[Index];
 						return this[m_id];
 					}
 				}
@@ -863,7 +863,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count) 
 					{
-						Guid m_id = (Guid) m_orderlist[Index];
+						Guid m_id = m_orderlist[Index];
 						return this[m_id];
 					}
 				}

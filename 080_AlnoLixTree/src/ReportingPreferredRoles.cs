@@ -86,7 +86,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = (Guid)m_orderlist[Index];
+                        Guid oge = m_orderlist[Index];
                         // A removed member still in the order list yields null or an exception
                         // here.
                         return this[oge];

@@ -49,7 +49,7 @@ namespace AlnoLix.Tree
 						while (Enum.MoveNext())
 						{
 							index++;
-							Obj = (ReportingRegisterredRolePermission) Enum.Current;
+							Obj = Enum.Current;
 							if (index == Index)
 							{
 								return Obj;
@@ -74,7 +74,7 @@ namespace AlnoLix.Tree
 
 						if (Index<m_orderlist.Count)
 						{
-							Guid i = (Guid) m_orderlist[Index];
+							Guid i = m_orderlist[Index];
 							return this[i];
 						}
 					}
@@ -199,7 +199,7 @@ namespace AlnoLix.Tree
 			protected internal override DataObjectBase CreateMember(DataRow dr)
 			{
 				Guid id = new Guid(dr[IdentificationColumn()].ToString());
-                ReportingRegisterredRolePermission objMember = (ReportingRegisterredRolePermission)(Root().Factory.CreateReportingRegisterredRolePermission(id, this, IsReadOnly));
+                ReportingRegisterredRolePermission objMember = Root().Factory.CreateReportingRegisterredRolePermission(id, this, IsReadOnly);
 				if (objMember != null)
 				{
 					if (!objMember.IsValid && ! objMember.IsCheckedout)

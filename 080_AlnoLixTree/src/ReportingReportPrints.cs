@@ -87,7 +87,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = (Guid)m_orderlist[Index];
+                        Guid oge = m_orderlist[Index];
                         // A Guid left in the order list after its member was removed resolves to
                         // null or throws, depending on IndexerThrowsException.
                         return this[oge];

@@ -39,7 +39,7 @@ namespace AlnoLix.Tree
         /// Without an order list this walks the enumerator. With one, an index past the end first
         /// extends the list with unlisted ids. Out-of-range indexes return null.
         /// </summary>
-        public ReportingReportRolePermission this[int Index] { get { int i = -1; ReportingReportRolePermission o = null; if (m_orderlist == null) { ReportingReportRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = (System.Guid)m_orderlist[Index]; return (ReportingReportRolePermission)this[id]; } } return null; } }
+        public ReportingReportRolePermission this[int Index] { get { int i = -1; ReportingReportRolePermission o = null; if (m_orderlist == null) { ReportingReportRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// Checks the timestamp and access before handing out an enumerator.

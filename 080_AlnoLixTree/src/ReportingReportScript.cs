@@ -269,7 +269,7 @@ namespace AlnoLix.Tree
                         objects.Init(WC_PREFIX + "ID='" + m_IDReportingReport.ToString().ToUpper() + "'");
                         // May return null when the report is missing and the Root does not make
                         // indexers throw.
-                        return (ReportingReport)objects[m_IDReportingReport];
+                        return objects[m_IDReportingReport];
                     }
                     else
                     {
@@ -346,7 +346,7 @@ namespace AlnoLix.Tree
                         // Else a Load is required
                         ReportingScripts objects = Root().Factory.CreateReportingScripts(null, IsReadOnly);
                         objects.Init(WC_PREFIX + "ID='" + m_IDReportingScript.ToString().ToUpper() + "'");
-                        return (ReportingScript)objects[m_IDReportingScript];
+                        return objects[m_IDReportingScript];
                     }
                     else
                     {

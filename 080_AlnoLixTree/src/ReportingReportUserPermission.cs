@@ -220,7 +220,7 @@ namespace AlnoLix.Tree
         /// Each read creates a new history collection from the factory, so repeated reads do not
         /// share one instance.
         /// </summary>
-        public ReportingReportUserPermissionHistories History { get { ReportingReportUserPermissionHistories objs = ((ReportingReportUserPermissionHistories)Root().Factory.CreateReportingReportUserPermissionHistories(Root(), this)); return objs; } } 
+        public ReportingReportUserPermissionHistories History { get { ReportingReportUserPermissionHistories objs = Root().Factory.CreateReportingReportUserPermissionHistories(Root(), this); return objs; } } 
 
         public Guid ReportingReportID
         {
@@ -250,7 +250,7 @@ namespace AlnoLix.Tree
                     // The GUID is upper-cased before going into the where clause, matching the
                     // form used in the other lookups.
                     objs.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDFolderReport.ToString().ToUpper() + "'");
-                    return (ReportingReport)objs[m_IDFolderReport];
+                    return objs[m_IDFolderReport];
                 }
                 throw new EmptyMemberPropertyException(ObjectType(), Identification(), "ReportingReport");
             }
@@ -315,7 +315,7 @@ namespace AlnoLix.Tree
 
                     AuthorizationObjects objs = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
                     objs.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-                    return (AuthorizationObject)objs[m_IDAuthorizationObject];
+                    return objs[m_IDAuthorizationObject];
                 }
                 throw new EmptyMemberPropertyException(ObjectType(), Identification(), "AuthorizationObject");
             }
@@ -375,7 +375,7 @@ namespace AlnoLix.Tree
 
                     Permissions objs = Root().Factory.CreatePermissions(null, IsReadOnly);
                     objs.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDPermission.ToString().ToUpper() + "'");
-                    return (Permission)objs[m_IDPermission];
+                    return objs[m_IDPermission];
                 }
                 throw new EmptyMemberPropertyException(ObjectType(), Identification(), "Permission");
             }

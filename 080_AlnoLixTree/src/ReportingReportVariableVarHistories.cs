@@ -29,7 +29,7 @@ public class ReportingReportVariableVarHistories:System.Collections.DictionaryBa
 	public void Init(AlnoLix.Tree.Root root, DataObjectBase Parent) {
 		m_Root = root;
 		if (Parent != null)
-			m_Parent = (DataObjectBase) Parent;
+			m_Parent = Parent;
 
 
 		InitializeCollection();

@@ -203,7 +203,7 @@ namespace AlnoLix.Tree
 			// status nor post-initialisation is applied.
 			try
 			{
-				int val = (int)System.Convert.ToInt32(dr["StampStatus"]);
+				int val = System.Convert.ToInt32(dr["StampStatus"]);
 				AlnoLix.ServerAPI.Database.EObjectStatus s = (AlnoLix.ServerAPI.Database.EObjectStatus)val;
 				reportingReportVariableVar.InitStatus(s, false);
 				reportingReportVariableVar.PostInitialize();

@@ -90,7 +90,7 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = (Guid)m_orderlist[Index];
+                        Guid oge = m_orderlist[Index];
                         // Goes through the Guid indexer, so a stale order entry can still throw
                         // when IndexerThrowsException is set.
                         return this[oge];

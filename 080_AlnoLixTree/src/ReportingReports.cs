@@ -49,7 +49,7 @@ namespace AlnoLix.Tree
 						while (Enum.MoveNext())
 						{
 							index++;
-							Obj = (ReportingReport) Enum.Current;
+							Obj = Enum.Current;
 							if (index == Index)
 							{
 								return Obj;
@@ -76,7 +76,7 @@ namespace AlnoLix.Tree
 
 						if (Index<m_orderlist.Count)
 						{
-							Guid i = (Guid) m_orderlist[Index];
+							Guid i = m_orderlist[Index];
 							return this[i];
 						}
 					}
@@ -259,7 +259,7 @@ namespace AlnoLix.Tree
 				Guid id = new Guid(dr[IdentificationColumn()].ToString());
 				// The row must carry IDReportingReportType as a Guid string, or the Guid
 				// constructor throws before any member is created.
-				ReportingReport objMember = (ReportingReport) (Root().Factory.CreateReportingReport(id,new Guid(dr["IDReportingReportType"].ToString()),this, IsReadOnly));
+				ReportingReport objMember = Root().Factory.CreateReportingReport(id,new Guid(dr["IDReportingReportType"].ToString()),this, IsReadOnly);
 				if (objMember != null)
 				{
 					if (!objMember.IsValid && ! objMember.IsCheckedout)

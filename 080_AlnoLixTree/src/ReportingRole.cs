@@ -257,7 +257,7 @@ namespace AlnoLix.Tree {
 						// ID, which may still return null depending on the indexer setting.
 						ITreeBase obj = this.Root().Cache.GetObject(m_IDProjectOrModel); 
 						if (obj is Reporting)return (Reporting)obj; 
-						else { AlnoLix.Tree.Reportings collection = this.Root().Factory.CreateReportings(null,(bool) IsReadOnly); 
+						else { AlnoLix.Tree.Reportings collection = this.Root().Factory.CreateReportings(null,IsReadOnly); 
 							collection.Init(WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'"); 
 							return collection[m_IDProjectOrModel]; } } 
 					else throw new EmptyMemberPropertyException(ObjectType(),Identification(),"Reporting"); }
@@ -291,21 +291,21 @@ namespace AlnoLix.Tree {
 		/// <remarks/>
 		public AlnoLix.Tree.ReportingRoleSettings ReportingRoleSettings 
 { get { if (m_ReportingRoleSettings == null && this.Identification() != System.Guid.Empty)
-					{ m_ReportingRoleSettings = this.Root().Factory.CreateReportingRoleSettings(this, this.IsReadOnly); m_ReportingRoleSettings.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", (bool) !IsNew); }
+					{ m_ReportingRoleSettings = this.Root().Factory.CreateReportingRoleSettings(this, this.IsReadOnly); m_ReportingRoleSettings.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", !IsNew); }
 				return m_ReportingRoleSettings; }
 		}
 
 		/// <remarks/>
 		public AlnoLix.Tree.ReportingRoleAuthorizationObjects ReportingRoleAuthorizationObjects 
 { get { if (m_RoleAuthorizationObjects == null && this.Identification() != System.Guid.Empty)
-					{ m_RoleAuthorizationObjects = this.Root().Factory.CreateReportingRoleAuthorizationObjects(this, this.IsReadOnly); m_RoleAuthorizationObjects.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", (bool) !IsNew); }
+					{ m_RoleAuthorizationObjects = this.Root().Factory.CreateReportingRoleAuthorizationObjects(this, this.IsReadOnly); m_RoleAuthorizationObjects.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", !IsNew); }
 				return m_RoleAuthorizationObjects; }
 		}
 
 		/// <remarks/>
 		public AlnoLix.Tree.ReportingRolePermissions ReportingRolePermissions 
 { get { if (m_RolePermissions == null && this.Identification() != System.Guid.Empty)
-					{ m_RolePermissions = this.Root().Factory.CreateReportingRolePermissions(this, this.IsReadOnly); m_RolePermissions.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", (bool) !IsNew); }
+					{ m_RolePermissions = this.Root().Factory.CreateReportingRolePermissions(this, this.IsReadOnly); m_RolePermissions.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + "IDRole='" + this.Identification().ToString().ToUpper() + "'", !IsNew); }
 				return m_RolePermissions; }
 		}
 		#endregion

@@ -34,7 +34,7 @@ namespace AlnoLix.Tree {
 					ReportingRoleAuthorizationObjectsEnumerator enumerator = GetEnumerator();
 					while(enumerator.MoveNext() ) {
 						++i;
-						tmp = (ReportingRoleAuthorizationObject)enumerator.Current;
+						tmp = enumerator.Current;
 						if(i==Index)
 							return tmp;
 					}
@@ -59,7 +59,7 @@ namespace AlnoLix.Tree {
 					// An index still out of range after the catch-up, or a negative one, falls
 					// through and returns null rather than throwing.
 					if(Index < m_orderlist.Count) {
-						System.Guid key = (System.Guid) m_orderlist[Index];
+						System.Guid key = m_orderlist[Index];
 						return this[key]; 
 					}
 				}

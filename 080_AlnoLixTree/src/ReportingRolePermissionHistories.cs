@@ -171,7 +171,7 @@ namespace AlnoLix.Tree
 		
 		protected internal ReportingRolePermissionHistory CreateMember(DataRow dr) 
 		{
-			ReportingRolePermissionHistory retval = (ReportingRolePermissionHistory)m_Root.Factory.CreateReportingRolePermissionHistory(m_Root, m_Parent);
+			ReportingRolePermissionHistory retval = m_Root.Factory.CreateReportingRolePermissionHistory(m_Root, m_Parent);
 			if(retval != null){
 					retval.RefreshStamp(dr);
 			}

@@ -40,7 +40,7 @@ namespace AlnoLix.Tree
         /// Without an order list this walks the enumerator in O(n). An index past the order list's
         /// end first appends unlisted member ids. Out-of-range indexes return null.
         /// </summary>
-        public ReportingRolePermission this[int Index] { get { int i = -1; ReportingRolePermission o = null; if (m_orderlist == null) { ReportingRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = (System.Guid)m_orderlist[Index]; return (ReportingRolePermission)this[id]; } } return null; } }
+        public ReportingRolePermission this[int Index] { get { int i = -1; ReportingRolePermission o = null; if (m_orderlist == null) { ReportingRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// The timestamp check and access hook run before enumeration.

@@ -71,7 +71,7 @@ namespace AlnoLix.Tree
                     // An index still out of range after catching up falls through and yields null
                     // rather than throwing.
                     if (Index < m_orderlist.Count) {
-                        Guid gid = (Guid) m_orderlist[Index];
+                        Guid gid = m_orderlist[Index];
                         return this[gid];
                     }
                 }
@@ -166,7 +166,7 @@ namespace AlnoLix.Tree
         protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
         {
             Guid createguid = new Guid(dr[IdentificationColumn()].ToString());
-            ReportingRoleSetting createdObj = (ReportingRoleSetting)Root().Factory.CreateReportingRoleSetting(createguid, this, IsReadOnly);
+            ReportingRoleSetting createdObj = Root().Factory.CreateReportingRoleSetting(createguid, this, IsReadOnly);
             if (createdObj != null && !createdObj.IsValid && !createdObj.IsCheckedout)
                 createdObj.Refresh(dr); 
             
@@ -202,7 +202,7 @@ namespace AlnoLix.Tree
             // A read-only collection throws instead of returning null.
             if (!this.IsReadOnly)
             {
-                ReportingRoleSetting createdObject = (ReportingRoleSetting)this.Root().Factory.CreateReportingRoleSetting(id, (AlnoLix.Tree.DataCollectionBase)this, this.IsReadOnly);
+                ReportingRoleSetting createdObject = this.Root().Factory.CreateReportingRoleSetting(id, (AlnoLix.Tree.DataCollectionBase)this, this.IsReadOnly);
                 if (createdObject != null)
                 {
                     createdObject.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW, true);

@@ -534,8 +534,8 @@ namespace AlnoLix.Tree {
                   }
 					}
 					if (Index < m_orderlist.Count) {
-						Guid id = (Guid)m_orderlist[Index];
-						return (ReportingBookUserSetting)this[id];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;
@@ -728,8 +728,8 @@ namespace AlnoLix.Tree {
                   }
 					}
 					if (Index < m_orderlist.Count) {
-						Guid id = (Guid)m_orderlist[Index];
-						return (ReportingBookRoleSetting)this[id];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;

@@ -99,7 +99,7 @@ namespace AlnoLix.Tree
 
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid key2 = (System.Guid) m_orderlist[Index];
+						System.Guid key2 = m_orderlist[Index];
 						// Goes through the key indexer, so the timestamp check and the throw rule
 						// apply here too.
 						return this[key2];

@@ -63,7 +63,7 @@ namespace AlnoLix.Tree
 					while(enu.MoveNext())
 					{
 						i++;
-						retVal = (ReportingScheduleFormatType)enu.Current;
+						retVal = enu.Current;
 						if (Index == i)
 						{
 							return retVal;
@@ -89,8 +89,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid orderKey = (Guid)this.m_orderlist[Index];
-						return (ReportingScheduleFormatType)this[orderKey];
+						Guid orderKey = this.m_orderlist[Index];
+						return this[orderKey];
 					}
 				}
 				return null;
@@ -188,7 +188,7 @@ namespace AlnoLix.Tree
 			ReportingScheduleFormatTypes.ReportingScheduleFormatTypesEnumerator enu = GetEnumerator();
 			while(enu.MoveNext())
 			{
-				retVal = (ReportingScheduleFormatType)enu.Current;
+				retVal = enu.Current;
 				if (retVal!=null && retVal.Name != null)
 				{
 					// Names are compared without regard to case through ToUpper, so names that

@@ -60,7 +60,7 @@ namespace AlnoLix.Tree
 					while( enm.MoveNext() )
 					{
 						i++;
-						ChildObject = (ReportingSchedule) ( enm.Current );
+						ChildObject = enm.Current;
 						if( i == Index )
 						{
 							return( ChildObject );
@@ -86,7 +86,7 @@ namespace AlnoLix.Tree
 
 					if( Index < m_orderlist.Count )
 					{
-						System.Guid value = (System.Guid) ( m_orderlist[Index] );
+						System.Guid value = m_orderlist[Index];
 						// Goes through the key indexer, so a listed id whose member is gone can
 						// yield null or throw depending on the root setting.
 						return( this[value] );

@@ -126,7 +126,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid gid = (Guid)m_orderlist[Index];
+						Guid gid = m_orderlist[Index];
 						// The lookup goes through the Guid indexer, so a member that has since
 						// been removed can throw or return null.
 						return this[gid];

@@ -152,7 +152,7 @@ namespace AlnoLix.Tree
 
 		protected internal ReportingTaskReportHistory CreateMember(DataRow dr)
 		{
-			ReportingTaskReportHistory obj = (ReportingTaskReportHistory) m_Root.Factory.CreateReportingTaskReportHistory(m_Root, m_Parent);
+			ReportingTaskReportHistory obj = m_Root.Factory.CreateReportingTaskReportHistory(m_Root, m_Parent);
 			if (obj !=null)
 			{
 				obj.RefreshStamp(dr); // Refreshen des Objekts

@@ -67,7 +67,7 @@ namespace AlnoLix.Tree
 
 					if (Index<m_orderlist.Count) 
 					{	
-						System.Guid idx=(System.Guid) m_orderlist[Index];
+						System.Guid idx=m_orderlist[Index];
 						return this[idx];
 					}
 				}
@@ -155,7 +155,7 @@ namespace AlnoLix.Tree
 		
 		protected internal override DataObjectBase CreateMember(DataRow dr)
 		{
-	 		System.Guid key=(System.Guid) new System.Guid(dr[IdentificationColumn()].ToString());
+	 		System.Guid key=new System.Guid(dr[IdentificationColumn()].ToString());
 			ReportingTaskReport dob = this.Root().Factory.CreateReportingTaskReport(key, this, IsReadOnly);
 			if (dob != null)
 			{

@@ -51,7 +51,7 @@ namespace AlnoLix.Tree
 				OnAccess();
 				// A missing key gives null unless the root's IndexerThrowsException is set, in
 				// which case it throws.
-				object ret = (object) m_diction[key];
+				object ret = m_diction[key];
 				if (ret == null
 				    && Root().IndexerThrowsException )
 					throw new MemberDoesNotExistOrIsNotAccessibleException(
@@ -108,7 +108,7 @@ namespace AlnoLix.Tree
 					Guid key;
 					if (Index < m_orderlist.Count)
 					{
-						key = (Guid) m_orderlist[Index];
+						key = m_orderlist[Index];
 						return this[key];
 					}
 				}

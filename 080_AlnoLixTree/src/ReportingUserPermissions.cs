@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
         /// so members added later get the next positions. Out-of-range or negative indexes return
         /// null.
         /// </summary>
-        public ReportingUserPermission this[int Index] { get { int i = -1; ReportingUserPermission o = null; if (m_orderlist == null) { ReportingUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = (System.Guid)m_orderlist[Index]; return (ReportingUserPermission)this[id]; } } return null; } }
+        public ReportingUserPermission this[int Index] { get { int i = -1; ReportingUserPermission o = null; if (m_orderlist == null) { ReportingUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// CheckTimeStamp and OnAccess run before enumeration so the members reflect current state

@@ -154,7 +154,7 @@ namespace AlnoLix.Tree
 
 		protected internal ReportingUserSettingHistory CreateMember(DataRow dr)
 		{
-			ReportingUserSettingHistory obj = (ReportingUserSettingHistory) m_Root.Factory.CreateReportingUserSettingHistory(m_Root, m_Parent);
+			ReportingUserSettingHistory obj = m_Root.Factory.CreateReportingUserSettingHistory(m_Root, m_Parent);
 			if (obj !=null)
 			{
 				obj.RefreshStamp(dr); // Refreshen des Objekts

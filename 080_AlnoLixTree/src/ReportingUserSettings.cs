@@ -103,9 +103,9 @@ namespace AlnoLix.Tree
 					while(enumerator.MoveNext())
 					{
 						i++;
-						obj = (ReportingUserSetting)enumerator.Current;
+						obj = enumerator.Current;
 						if (i == Index)
-							return (ReportingUserSetting)obj;
+							return obj;
 					}
 				}
 				else
@@ -127,7 +127,7 @@ namespace AlnoLix.Tree
 
 					if (Index < this.m_orderlist.Count)
 					{
-						Guid objId = (Guid)this.m_orderlist[Index];
+						Guid objId = this.m_orderlist[Index];
 						return this[objId];
 					}
 				}

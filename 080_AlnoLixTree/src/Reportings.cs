@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid v = (Guid)m_orderlist[Index];
+						Guid v = m_orderlist[Index];
 						return this[v];
 					}
 				}

@@ -88,7 +88,7 @@ namespace AlnoLix.Tree
 					// extended, returns null rather than throwing.
 					if (Index < m_orderlist.Count)
 					{
-						Guid v = (Guid)m_orderlist[Index];
+						Guid v = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id that is missing from the
 						// dictionary throws only when IndexerThrowsException is set.
 						return this[v];

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count) 
 					{
-						Guid g =(Guid) m_orderlist[Index];
+						Guid g =m_orderlist[Index];
 						return this[g];
 					}
 				}
@@ -217,7 +217,7 @@ namespace AlnoLix.Tree
 		{
 			// The ID column must hold a GUID string, or the Guid constructor throws.
 			Guid id = new Guid(dr[this.IdentificationColumn()].ToString());
-			RepositoryRole obj = (RepositoryRole) Root().Factory.CreateRepositoryRole(id,this, IsReadOnly); // Filter auf sich selbst setzen
+			RepositoryRole obj = Root().Factory.CreateRepositoryRole(id,this, IsReadOnly); // Filter auf sich selbst setzen
 			// Objects already valid or checked out keep their state and are not overwritten from
 			// the row.
 			if (obj !=null && !obj.IsValid && !obj.IsCheckedout)
@@ -251,7 +251,7 @@ namespace AlnoLix.Tree
 			// A read-only collection throws instead of returning null.
 			if (!this.IsReadOnly)
 			{
-				obj = (RepositoryRole) Root().Factory.CreateRepositoryRole(id,this,this.IsReadOnly); // Filter auf sich selbst setzen
+				obj = Root().Factory.CreateRepositoryRole(id,this,this.IsReadOnly); // Filter auf sich selbst setzen
 				if (obj != null)
 				{
 					// Status must be set to New before the object is added, so a later save

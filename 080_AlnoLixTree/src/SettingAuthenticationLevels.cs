@@ -78,7 +78,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid index = (Guid)m_orderlist[Index];
+						Guid index = m_orderlist[Index];
 						return this[index];
 					}
 				}

@@ -53,7 +53,7 @@ namespace AlnoLix.Tree
 						while (Enum.MoveNext())
 						{
 							index++;
-							Obj = (SettingDataType) Enum.Current;
+							Obj = Enum.Current;
 							if (index == Index)
 							{
 								return Obj;
@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
 
 						if (Index<m_orderlist.Count)
 						{
-							Guid i = (Guid) m_orderlist[Index];
+							Guid i = m_orderlist[Index];
 							return this[i];
 						}
 					}
@@ -275,7 +275,7 @@ namespace AlnoLix.Tree
 			protected internal override DataObjectBase CreateMember(DataRow dr)
 			{
 				Guid id = new Guid(dr[IdentificationColumn()].ToString());
-				SettingDataType objMember = (SettingDataType) (Root().Factory.CreateSettingDataType(id,this, IsReadOnly));
+				SettingDataType objMember = Root().Factory.CreateSettingDataType(id,this, IsReadOnly);
 				if (objMember != null)
 				{
 					if (!objMember.IsValid && ! objMember.IsCheckedout)

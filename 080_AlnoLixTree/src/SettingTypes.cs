@@ -66,7 +66,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count)
                     {
                         Guid id;
-                        id = (Guid)m_orderlist[Index];
+                        id = m_orderlist[Index];
                         return this[id];
                     }
                 }
@@ -277,7 +277,7 @@ namespace AlnoLix.Tree
                 }
 		else
 			throw new CollectionIsReadOnlyException(this.ObjectType());			
-                return (SettingType)item;
+                return item;
 	}  
         #endregion
 

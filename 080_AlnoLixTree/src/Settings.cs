@@ -66,7 +66,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count)
                     {
                         Guid id;
-                        id = (Guid)m_orderlist[Index];
+                        id = m_orderlist[Index];
                         return this[id];
                     }
                 }
@@ -276,7 +276,7 @@ namespace AlnoLix.Tree
                 }
 		else
 			throw new CollectionIsReadOnlyException(this.ObjectType());			
-                return (Setting)item;
+                return item;
 	}  
         #endregion
 

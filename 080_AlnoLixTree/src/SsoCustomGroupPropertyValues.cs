@@ -77,7 +77,7 @@ namespace AlnoLix.Tree
 
 					if (Index<m_orderlist.Count) 
 					{	
-						System.Guid idx=(System.Guid) m_orderlist[Index];
+						System.Guid idx=m_orderlist[Index];
 						return this[idx];
 					}
 				}
@@ -179,7 +179,7 @@ namespace AlnoLix.Tree
 		{
 	 		// The id column is parsed through its string form; a value that is not a Guid throws
 	 		// here.
-	 		System.Guid key=(System.Guid) new System.Guid(dr[IdentificationColumn()].ToString());
+	 		System.Guid key=new System.Guid(dr[IdentificationColumn()].ToString());
 			SsoCustomGroupPropertyValue dob = this.Root().Factory.CreateSsoCustomGroupPropertyValue(key, this, IsReadOnly);
 			if (dob != null)
 			{

@@ -67,7 +67,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < this.m_orderlist.Count)
                     {
-                        Guid guid = (Guid)this.m_orderlist[Index];
+                        Guid guid = this.m_orderlist[Index];
                         return this[guid];
                     }
                 }

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid index = (Guid)m_orderlist[Index];
+						Guid index = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id no longer in the
 						// collection can throw or give null.
 						return this[index];

@@ -36,7 +36,7 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = (object) baseEnumerator.Current;
+					object res = baseEnumerator.Current;
 					return (SsoCustomUser) ((DictionaryEntry) res).Value;
 				}
 			}
@@ -109,7 +109,7 @@ namespace AlnoLix.Tree
 					// null.
 					if ( Index < m_orderlist.Count )
 					{
-						Guid key = (Guid) m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						return this[key];
 					}
 
@@ -254,7 +254,7 @@ namespace AlnoLix.Tree
 			// Rows without a readable StampStatus are skipped silently.
 			try
 			{
-				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus) System.Convert.ToInt32((object) dr["StampStatus"]);
+				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus) System.Convert.ToInt32(dr["StampStatus"]);
 				obj.InitStatus(status,false);
 				obj.PostInitialize();
 			}

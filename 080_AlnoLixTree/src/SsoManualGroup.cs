@@ -499,7 +499,7 @@ namespace AlnoLix.Tree
             }
             set
             {
-                ValidityDate vDate = (ValidityDate)value;
+                ValidityDate vDate = value;
                 Validity = vDate.Serialize();
             }
         }

@@ -54,7 +54,7 @@ namespace AlnoLix.Tree
 			// The root is kept for later factory and data calls. The parent is needed by
 			// GetMembers, which reads its type and id.
 			if(Parent is DataObjectBase)
-				m_Parent = (DataObjectBase)Parent;
+				m_Parent = Parent;
 			// Loads from the store only if the collection is still empty, so calling Init again
 			// does not duplicate rows.
 			InitializeCollection();

@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
                     }
                     if (Index < this.m_orderlist.Count)
                     {
-                        Guid guid = (Guid)this.m_orderlist[Index];
+                        Guid guid = this.m_orderlist[Index];
                         // Goes through the key indexer so the timestamp check and the
                         // throw-on-missing option apply here too.
                         return this[guid];

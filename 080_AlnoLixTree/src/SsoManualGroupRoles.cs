@@ -109,9 +109,9 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         i++;
-                        obj = (SsoManualGroupRole)(enumerator.Current);
+                        obj = enumerator.Current;
                         if (i == Index)
-                            return (SsoManualGroupRole)(obj);
+                            return obj;
                     }
                 }
                 else
@@ -132,7 +132,7 @@ namespace AlnoLix.Tree
                     // rather than throwing.
                     if (Index < this.m_orderlist.Count)
                     {
-                        Guid objId = (Guid)this.m_orderlist[Index];
+                        Guid objId = this.m_orderlist[Index];
                         return this[objId];
                     }
                 }

@@ -44,7 +44,7 @@ namespace AlnoLix.Tree
                     while (we.MoveNext())
                     {
                         i++;
-                        h = (SsoManualUserPropertyValue)we.Current;
+                        h = we.Current;
                         if (i == Index)
                         {
                             return h;
@@ -72,7 +72,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count)
                     {
                         System.Guid tempid;
-                        tempid = (System.Guid)m_orderlist[Index];
+                        tempid = m_orderlist[Index];
                         return this[tempid];
                     }
                 }

@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
 					foreach (SsoManualUserRole o in this)
 					{
 						count ++;
-						ctd = (SsoManualUserRole)o; 
+						ctd = o; 
 						if (count == Index)
 							return ctd;
 					}
@@ -62,8 +62,8 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
-						return (SsoManualUserRole)this[id];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;

@@ -43,7 +43,7 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = (object) baseEnumerator.Current;
+					object res = baseEnumerator.Current;
 					return (SsoPermissionHistory) ((DictionaryEntry) res).Value;
 				}
 			}

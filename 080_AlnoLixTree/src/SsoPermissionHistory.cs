@@ -84,7 +84,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_ID;
+                return m_ID;
             }
         }
         public string Name
@@ -95,7 +95,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (string)m_Name;
+                return m_Name;
             }
         }
         public string Description
@@ -106,7 +106,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (string)m_Description;
+                return m_Description;
             }
         }
         public string XMLDefinition
@@ -117,7 +117,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (string)m_XMLDefinition;
+                return m_XMLDefinition;
             }
         }
         public System.Guid IDXMLDefinition
@@ -128,7 +128,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_IDXMLDefinition;
+                return m_IDXMLDefinition;
             }
         }
         #endregion //Properties

@@ -70,7 +70,7 @@ namespace AlnoLix.Tree
                     if (Index < m_orderlist.Count)
                     {
                         Guid id;
-                        id = (Guid)m_orderlist[Index];
+                        id = m_orderlist[Index];
                         // Goes back through the Guid indexer, so a member listed in the order list
                         // but gone from the dictionary throws or returns null according to
                         // IndexerThrowsException.
@@ -279,7 +279,7 @@ namespace AlnoLix.Tree
                 }
 		else
 			throw new CollectionIsReadOnlyException(this.ObjectType());			
-                return (SsoPermission)item;
+                return item;
 	}  
         #endregion
 

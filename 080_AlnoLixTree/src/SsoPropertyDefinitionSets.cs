@@ -27,7 +27,7 @@ namespace AlnoLix.Tree
 				object obj = m_diction[key];
 
 				//return null if member doesn't exist in collection
-				if(obj == null && ((Root)Root()).IndexerThrowsException) 
+				if(obj == null && Root().IndexerThrowsException) 
 				{
 					throw(new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key));
 				}
@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid wd = (Guid) m_orderlist[Index];
+						Guid wd = m_orderlist[Index];
 						// Goes through the GUID indexer, so a stale id may throw when
 						// IndexerThrowsException is set.
 						return this[wd];
@@ -164,7 +164,7 @@ namespace AlnoLix.Tree
 				SsoPropertyDefinitionSet md = this.Name(memberName); //find corresponding member by name.
 
 				//return null if member doesn't exist in collection
-				if(md == null && ((Root)Root()).IndexerThrowsException) 
+				if(md == null && Root().IndexerThrowsException) 
 				{
 					throw(new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName));
 				}

@@ -43,7 +43,7 @@ namespace AlnoLix.Tree
 					foreach (SsoPropertyDefinition o in this)
 					{
 						count ++;
-						ctd = (SsoPropertyDefinition)o; 
+						ctd = o; 
 						if (count == Index)
 							return ctd;
 					}
@@ -63,8 +63,8 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
-						return (SsoPropertyDefinition)this[id];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;
@@ -147,7 +147,7 @@ namespace AlnoLix.Tree
 			
 			foreach(SsoPropertyDefinition act in this )
 			{
-				ac = (SsoPropertyDefinition)act;
+				ac = act;
 				if(ac != null && ac.Name != null && ac.Name.ToUpper().Equals(membername.ToUpper()) )
 				{
 					return ac;

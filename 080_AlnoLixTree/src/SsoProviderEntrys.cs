@@ -77,7 +77,7 @@ namespace AlnoLix.Tree
 					while (enu.MoveNext ()) 
 					{
 						i++;
-						SsoProviderEntry = (SsoProviderEntry) enu.Current;
+						SsoProviderEntry = enu.Current;
 						if ( i == Index )
 							return SsoProviderEntry;
 					}
@@ -105,7 +105,7 @@ namespace AlnoLix.Tree
 					{
 						// Goes through the Guid indexer, so a missing member can throw when
 						// IndexerThrowsException is set.
-						System.Guid id = (System.Guid)m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						return this[id]; 
 					}
 				}
@@ -252,7 +252,7 @@ namespace AlnoLix.Tree
 
 			// Create a SsoProviderEntry.
 			System.Guid id = new System.Guid (dr[IdentificationColumn()].ToString());
-			SsoProviderEntry SsoProviderEntry = (SsoProviderEntry) this.Root().Factory.CreateSsoProviderEntry(id, this, IsReadOnly);
+			SsoProviderEntry SsoProviderEntry = this.Root().Factory.CreateSsoProviderEntry(id, this, IsReadOnly);
 			// Valid or checked-out instances are not refreshed, so local changes and checkouts are
 			// not overwritten by the row.
 			if (SsoProviderEntry != null && !SsoProviderEntry.IsValid && !SsoProviderEntry.IsCheckedout)
@@ -297,7 +297,7 @@ namespace AlnoLix.Tree
 			// A read-only collection throws instead of returning null.
 			if (!this.IsReadOnly) 
 			{
-				SsoProviderEntry = (SsoProviderEntry) this.Root().Factory.CreateSsoProviderEntry(id, this, IsReadOnly);
+				SsoProviderEntry = this.Root().Factory.CreateSsoProviderEntry(id, this, IsReadOnly);
 				if (SsoProviderEntry != null)
 				{
 					// Initialize Status

@@ -290,7 +290,7 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = (object)baseEnumerator.Current;
+                    object o = baseEnumerator.Current;
                     return (SsoProvider)((DictionaryEntry)o).Value;
                 }
             }

@@ -57,7 +57,7 @@ namespace AlnoLix.Tree
 			// GetMembers, which reads its type and id.
 			m_Root = root;
 			if(Parent is DataObjectBase)
-				m_Parent = (DataObjectBase)Parent;
+				m_Parent = Parent;
 			// Loads from the store only if the collection is still empty, so calling Init again
 			// does not duplicate rows.
 			InitializeCollection();

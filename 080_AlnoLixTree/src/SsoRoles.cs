@@ -36,7 +36,7 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = (object) baseEnumerator.Current;
+					object res = baseEnumerator.Current;
 					return (SsoRole) ((DictionaryEntry) res).Value;
 				}
 			}
@@ -110,7 +110,7 @@ namespace AlnoLix.Tree
 					// null instead of throwing.
 					if ( Index < m_orderlist.Count )
 					{
-						Guid key = (Guid) m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						return this[key];
 					}
 
@@ -258,7 +258,7 @@ namespace AlnoLix.Tree
 			// an initial status.
 			try
 			{
-				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus) System.Convert.ToInt32((object) dr["StampStatus"]);
+				ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus) System.Convert.ToInt32(dr["StampStatus"]);
 				obj.InitStatus(status,false);
 				obj.PostInitialize();
 			}

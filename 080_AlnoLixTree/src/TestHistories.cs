@@ -119,7 +119,7 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = (object)baseEnumerator.Current;
+					object o = baseEnumerator.Current;
 					return (TestHistory)((DictionaryEntry)o).Value;
 				}
 			}

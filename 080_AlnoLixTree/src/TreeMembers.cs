@@ -29,7 +29,7 @@ public class ReportingPOVLayoutHistories:System.Collections.DictionaryBase {
 	public void Init(AlnoLix.Tree.Root root, DataObjectBase Parent) {
 		m_Root = root;
 		if (Parent != null)
-			m_Parent = (DataObjectBase)Parent;
+			m_Parent = Parent;
 
 
 		InitializeCollection();
@@ -201,7 +201,7 @@ public class ReportingHistories:System.Collections.DictionaryBase {
 	public void Init(AlnoLix.Tree.Root root, DataObjectBase Parent) {
 		m_Root = root;
 		if (Parent != null)
-			m_Parent = (DataObjectBase)Parent;
+			m_Parent = Parent;
 
 
 		InitializeCollection();

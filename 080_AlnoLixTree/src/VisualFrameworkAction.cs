@@ -220,7 +220,7 @@ namespace AlnoLix.Tree
             {
                 m_Description = null;
             }
-            m_Name = (string)(string)dr[MEMBER_NAME];
+            m_Name = (string)dr[MEMBER_NAME];
         }
 
         /// <summary>

@@ -98,7 +98,7 @@ namespace AlnoLix.Tree
 					// returned rather than an exception.
 					if (Index<m_orderlist.Count)
 					{
-						System.Guid id=(System.Guid)m_orderlist[Index];
+						System.Guid id=m_orderlist[Index];
 						// Resolving through the Guid indexer means a listed id that is no longer
 						// in the dictionary can throw when the root makes indexers throw.
 						return(this[id]);

@@ -267,7 +267,7 @@ namespace AlnoLix.Tree
         {
             get{
                 
-                return (System.Guid)m_ID;
+                return m_ID;
                 
                 }
         }
@@ -312,7 +312,7 @@ namespace AlnoLix.Tree
 		    get
 		    {
                 OnAccess();
-				return (System.Guid)m_IDVisualFramework;
+				return m_IDVisualFramework;
 		    }
             set 
 			{
@@ -360,7 +360,7 @@ namespace AlnoLix.Tree
 		    get
 		    {
                 OnAccess();
-				return (int)m_Identifier;
+				return m_Identifier;
 		    }
             set 
 			{
@@ -382,7 +382,7 @@ namespace AlnoLix.Tree
 		    get
 		    {
                 OnAccess();
-				return (string)m_Description;
+				return m_Description;
 		    }
             set 
 			{
@@ -404,7 +404,7 @@ namespace AlnoLix.Tree
 		    get
 		    {
                 OnAccess();
-				return (string)m_Name;
+				return m_Name;
 		    }
             set 
 			{

@@ -80,8 +80,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index<m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
-						return (VisualFrameworkMenuAction)this[id];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;

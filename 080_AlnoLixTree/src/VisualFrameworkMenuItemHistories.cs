@@ -152,7 +152,7 @@ namespace AlnoLix.Tree
 				while (enu.MoveNext ()) 
 				{
 					i++;
-					VisualFrameworkMenuItemHistory = (VisualFrameworkMenuItemHistory) enu.Current;
+					VisualFrameworkMenuItemHistory = enu.Current;
 					if ( i == index )
 						return VisualFrameworkMenuItemHistory;
 				}
@@ -201,7 +201,7 @@ namespace AlnoLix.Tree
 			VisualFrameworkMenuItemHistories.VisualFrameworkMenuItemHistoriesEnumerator enu = this.GetEnumerator();
 			while (enu.MoveNext ()) 
 			{
-				VisualFrameworkMenuItemHistory = (VisualFrameworkMenuItemHistory) enu.Current;
+				VisualFrameworkMenuItemHistory = enu.Current;
 
 				if ( VisualFrameworkMenuItemHistory != null )
 				{
@@ -229,7 +229,7 @@ namespace AlnoLix.Tree
 			VisualFrameworkMenuItemHistories.VisualFrameworkMenuItemHistoriesEnumerator enu = this.GetEnumerator();
 			while (enu.MoveNext ()) 
 			{
-				VisualFrameworkMenuItemHistory = (VisualFrameworkMenuItemHistory) enu.Current;
+				VisualFrameworkMenuItemHistory = enu.Current;
 				
 				// Scans linearly even though StampVersion is the key. The int is compared with
 				// StampVersion after numeric widening.

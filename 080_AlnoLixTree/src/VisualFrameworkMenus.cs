@@ -87,7 +87,7 @@ namespace AlnoLix.Tree
 				
 					if(Index < m_orderlist.Count)
 					{
-						Guid index = (Guid)m_orderlist[Index];
+						Guid index = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id whose member is gone can
 						// throw when the root is set to throw.
 						return this[index];

@@ -277,7 +277,7 @@ namespace AlnoLix.Tree
 			{
 				// The factory builds a new history collection on every access. Keep the result
 				// instead of reading History repeatedly.
-				VisualFrameworkRegisterredRolePermissionHistories historyColl = (VisualFrameworkRegisterredRolePermissionHistories) Root().Factory.CreateVisualFrameworkRegisterredRolePermissionHistories(Root(),this);
+				VisualFrameworkRegisterredRolePermissionHistories historyColl = Root().Factory.CreateVisualFrameworkRegisterredRolePermissionHistories(Root(),this);
 				return historyColl;                
 			}            
 		}        

@@ -73,7 +73,7 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid id = (Guid) m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes through the key indexer, so the timestamp check and the access hook
 						// run again.
 						return this[id];

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
 
 					if (Index < m_orderlist.Count)
 					{
-						Guid key = (Guid)m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the Guid indexer, so the time-stamp check and the
 						// throw-on-missing rule apply here too.
 						return this[key];						

@@ -146,7 +146,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index< m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes through the Guid indexer, so a stale id may throw or return null
 						// depending on IndexerThrowsException.
 						return this[id];
@@ -359,7 +359,7 @@ namespace AlnoLix.Tree
 			// The ID column must hold Guid text; anything else throws FormatException before a
 			// member is built.
 			Guid id = new Guid(dr[IdentificationColumn()].ToString());
-			VisualFrameworkSubSystem newObject = (VisualFrameworkSubSystem)this.Root().Factory.CreateVisualFrameworkSubSystem(id, this, IsReadOnly);
+			VisualFrameworkSubSystem newObject = this.Root().Factory.CreateVisualFrameworkSubSystem(id, this, IsReadOnly);
 			// A member that is already valid or checked out is not overwritten, so local edits
 			// survive a reload.
 			if (newObject != null && newObject.IsValid==false && newObject.IsCheckedout==false)
@@ -401,7 +401,7 @@ namespace AlnoLix.Tree
 
 			if (!IsReadOnly)
 			{
-				newObject = (VisualFrameworkSubSystem)this.Root().Factory.CreateVisualFrameworkSubSystem(id, this, IsReadOnly);
+				newObject = this.Root().Factory.CreateVisualFrameworkSubSystem(id, this, IsReadOnly);
 				if(newObject != null)
 				{
 					newObject.InitStatus(EObjectStatus.NEW,true);

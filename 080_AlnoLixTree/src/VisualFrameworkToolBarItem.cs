@@ -379,7 +379,7 @@ namespace AlnoLix.Tree
                 OnAccess();
 				if(m_IDVisualFrameworkToolBar != Guid.Empty)
 				{
-					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDVisualFrameworkToolBar);
+					ITreeBase Obj = Root().Cache.GetObject(m_IDVisualFrameworkToolBar);
                     if (Obj is VisualFrameworkToolBar)
                         return (VisualFrameworkToolBar)Obj;
 
@@ -469,7 +469,7 @@ namespace AlnoLix.Tree
                 OnAccess();
 				if(m_IDToolBarItemType != Guid.Empty)
 				{
-					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDToolBarItemType);
+					ITreeBase Obj = Root().Cache.GetObject(m_IDToolBarItemType);
                     if (Obj is VisualFrameworkToolBarItemType)
                         return (VisualFrameworkToolBarItemType)Obj;
 
@@ -561,7 +561,7 @@ namespace AlnoLix.Tree
                 OnAccess();
 				if(m_IDVisualFrameworkMenuItem != Guid.Empty)
 				{
-					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDVisualFrameworkMenuItem);
+					ITreeBase Obj = Root().Cache.GetObject(m_IDVisualFrameworkMenuItem);
                     if (Obj is VisualFrameworkMenuItem)
                         return (VisualFrameworkMenuItem)Obj;
 
@@ -617,7 +617,7 @@ namespace AlnoLix.Tree
                 OnAccess();
 				if(m_IDSharedMediaIcon != Guid.Empty)
 				{
-					ITreeBase Obj = (ITreeBase)Root().Cache.GetObject(m_IDSharedMediaIcon);
+					ITreeBase Obj = Root().Cache.GetObject(m_IDSharedMediaIcon);
                     if (Obj is ProjectSharedMedia)
                         return (ProjectSharedMedia)Obj;
 

@@ -99,7 +99,7 @@ namespace AlnoLix.Tree
         VisualFrameworkToolBarItemHistoriesEnumerator oEnum = GetEnumerator();
         while (oEnum.MoveNext()) {
           Ind++;
-          Obj = (VisualFrameworkToolBarItemHistory)oEnum.Current;
+          Obj = oEnum.Current;
           if(Ind == index)
             return Obj;
         }
@@ -128,7 +128,7 @@ namespace AlnoLix.Tree
       VisualFrameworkToolBarItemHistory Obj = null;
       VisualFrameworkToolBarItemHistoriesEnumerator oEnum = GetEnumerator();
       while (oEnum.MoveNext()) {
-        Obj = (VisualFrameworkToolBarItemHistory)oEnum.Current;
+        Obj = oEnum.Current;
         if(Obj != null) {
           if(Obj.StampTime.Equals(TimeStamp)) {
             return Obj;
@@ -143,7 +143,7 @@ namespace AlnoLix.Tree
       VisualFrameworkToolBarItemHistory Obj = null;
       VisualFrameworkToolBarItemHistoriesEnumerator oEnum = GetEnumerator();
       while (oEnum.MoveNext()) {
-        Obj = (VisualFrameworkToolBarItemHistory)oEnum.Current;
+        Obj = oEnum.Current;
         if(Obj.StampVersion == Version) {
           return Obj;
         }

@@ -62,7 +62,7 @@ namespace AlnoLix.Tree
 					VisualFrameworkToolBarItemsEnumerator oEnum = GetEnumerator();
 					while(oEnum.MoveNext()) {
 						Ind++;
-						visualframeworkitemtype = (VisualFrameworkToolBarItem)oEnum.Current;
+						visualframeworkitemtype = oEnum.Current;
 						if (Ind == Index)
 							return visualframeworkitemtype;
 					}
@@ -77,7 +77,7 @@ namespace AlnoLix.Tree
 						}
 					}
 					if(Index < this.m_orderlist.Count) {
-						Guid tmpid = (Guid)this.m_orderlist[Index];
+						Guid tmpid = this.m_orderlist[Index];
 						return this[tmpid];
 					}		
 				}

@@ -146,7 +146,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index< m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes through the Guid indexer, so a stale id may throw or return null
 						// depending on IndexerThrowsException.
 						return this[id];
@@ -355,7 +355,7 @@ namespace AlnoLix.Tree
 			// The ID column must hold Guid text; anything else throws FormatException before a
 			// member is built.
 			Guid id = new Guid(dr[IdentificationColumn()].ToString());
-			VisualFrameworkToolBar newObject = (VisualFrameworkToolBar)this.Root().Factory.CreateVisualFrameworkToolBar(id, this, IsReadOnly);
+			VisualFrameworkToolBar newObject = this.Root().Factory.CreateVisualFrameworkToolBar(id, this, IsReadOnly);
 			// A member that is already valid or checked out is not overwritten, so local edits
 			// survive a reload.
 			if (newObject != null && newObject.IsValid==false && newObject.IsCheckedout==false)
@@ -398,7 +398,7 @@ namespace AlnoLix.Tree
 			// On a read-only collection Add throws and never returns null for that case.
 			if (!IsReadOnly)
 			{
-				newObject = (VisualFrameworkToolBar)this.Root().Factory.CreateVisualFrameworkToolBar(id, this, IsReadOnly);
+				newObject = this.Root().Factory.CreateVisualFrameworkToolBar(id, this, IsReadOnly);
 				if(newObject != null)
 				{
 					// The status is set before the parent id and PostInitialize, so the member is

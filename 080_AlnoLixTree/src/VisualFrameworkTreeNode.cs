@@ -536,7 +536,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDVisualFramework != Guid.Empty)
                 {
-                    ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDVisualFramework);
+                    ITreeBase member = this.Root().Cache.GetObject(m_IDVisualFramework);
                     if (member != null && member is VisualFramework)
                     {
                         return (VisualFramework)member;
@@ -626,7 +626,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDProjectSharedString != Guid.Empty)
                 {
-                    ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDProjectSharedString);
+                    ITreeBase member = this.Root().Cache.GetObject(m_IDProjectSharedString);
                     if (member != null && member is ProjectSharedString)
                     {
                         return (ProjectSharedString)member;
@@ -688,7 +688,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDVisualFrameworkMenu != Guid.Empty)
                 {
-                    ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDVisualFrameworkMenu);
+                    ITreeBase member = this.Root().Cache.GetObject(m_IDVisualFrameworkMenu);
                     if (member != null && member is VisualFrameworkMenu)
                     {
                         return (VisualFrameworkMenu)member;
@@ -783,7 +783,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDSharedMediaIconExpanded != Guid.Empty)
                 {
-                    ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDSharedMediaIconExpanded);
+                    ITreeBase member = this.Root().Cache.GetObject(m_IDSharedMediaIconExpanded);
                     if (member != null && member is ProjectSharedMedia)
                     {
                         return (ProjectSharedMedia)member;
@@ -843,7 +843,7 @@ namespace AlnoLix.Tree
                 OnAccess();
                 if (m_IDSharedMediaIconCollapsed != Guid.Empty)
                 {
-                    ITreeBase member = (ITreeBase)this.Root().Cache.GetObject(m_IDSharedMediaIconCollapsed);
+                    ITreeBase member = this.Root().Cache.GetObject(m_IDSharedMediaIconCollapsed);
                     if (member != null && member is ProjectSharedMedia)
                     {
                         return (ProjectSharedMedia)member;

@@ -81,7 +81,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid oid = (Guid)m_orderlist[Index];
+						Guid oid = m_orderlist[Index];
 						// The lookup goes through the Guid indexer, so it can throw for a missing
 						// member.
 						return this[oid];
@@ -211,7 +211,7 @@ namespace AlnoLix.Tree
             // The ID column must parse as a Guid, or a FormatException is thrown.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
 
-            VisualFrameworkTreeNodeAction element = (VisualFrameworkTreeNodeAction)Root().Factory.CreateVisualFrameworkTreeNodeAction(id, this, IsReadOnly);
+            VisualFrameworkTreeNodeAction element = Root().Factory.CreateVisualFrameworkTreeNodeAction(id, this, IsReadOnly);
             // An object already valid or checked out is not refreshed, so a checked-out object
             // keeps its local edits.
             if (element != null && !element.IsValid && !element.IsCheckedout)
@@ -253,7 +253,7 @@ namespace AlnoLix.Tree
             {
 				// Create a new base object for the member.
                 
-                VisualFrameworkTreeNodeAction element = (VisualFrameworkTreeNodeAction)Root().Factory.CreateVisualFrameworkTreeNodeAction(id, this, IsReadOnly);
+                VisualFrameworkTreeNodeAction element = Root().Factory.CreateVisualFrameworkTreeNodeAction(id, this, IsReadOnly);
                 if (element != null)
                 {
                     // The element starts with status New, so a later update inserts it.

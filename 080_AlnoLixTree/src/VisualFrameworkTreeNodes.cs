@@ -69,7 +69,7 @@ namespace AlnoLix.Tree
                     foreach(VisualFrameworkTreeNode obj in this)
                     {
                         i++;
-                        TempObject = (VisualFrameworkTreeNode)obj;
+                        TempObject = obj;
                         if (i==Index)
                         {
                             return( TempObject );
@@ -99,7 +99,7 @@ namespace AlnoLix.Tree
 		            // throw-on-missing rule apply here too.
 		            if( Index < m_orderlist.Count )
 		            {
-			            System.Guid guid = (System.Guid)m_orderlist[Index];
+			            System.Guid guid = m_orderlist[Index];
 			            return( this[guid] );
                     }
                 }

@@ -111,7 +111,7 @@ namespace AlnoLix.Tree
 					while (enm.MoveNext())
 					{
 						count++;
-						currentSpec=(VisualFrameworkUserPermission)enm.Current;
+						currentSpec=enm.Current;
 						if (count==Index) 
 						{
 							return currentSpec;
@@ -137,7 +137,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index<m_orderlist.Count)
 					{
-						Guid id=(Guid)m_orderlist[Index];
+						Guid id=m_orderlist[Index];
 						// Goes through the key indexer, so the timestamp check and the
 						// IndexerThrowsException rule apply here too.
 						return this[id];

@@ -79,7 +79,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_ID;
+                return m_ID;
             }
         }
         public System.Guid IDProjectOrModel
@@ -90,7 +90,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_IDProjectOrModel;
+                return m_IDProjectOrModel;
             }
         }
         public System.Guid IDAuthorizationObject
@@ -101,7 +101,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_IDAuthorizationObject;
+                return m_IDAuthorizationObject;
             }
         }
         public System.Guid IDSetting
@@ -112,7 +112,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (System.Guid)m_IDSetting;
+                return m_IDSetting;
             }
         }
         public string Value
@@ -123,7 +123,7 @@ namespace AlnoLix.Tree
                 {
                     GetMembers();
                 }
-                return (string)m_Value;
+                return m_Value;
             }
         }
         #endregion //Properties

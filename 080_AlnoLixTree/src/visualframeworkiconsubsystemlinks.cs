@@ -88,7 +88,7 @@ else
 if (Index < m_orderlist.Count)
 {
     // Resolving the id through the Guid indexer applies its timestamp and throw rules again.
-    System.Guid id = (System.Guid)m_orderlist[Index];
+    System.Guid id = m_orderlist[Index];
     return this[id];
 }
 }
@@ -213,7 +213,7 @@ return null;
 		/// <returns>Das neu erstellte Objekt von VisualFrameworkIconSubsystemLink.</returns>		
 		protected internal override DataObjectBase CreateMember(DataRow dr)
 		{
-            System.Guid id = new Guid((string)dr[IdentificationColumn()].ToString());
+            System.Guid id = new Guid(dr[IdentificationColumn()].ToString());
             // The ID cell is read through ToString, and a malformed value throws in the Guid
             // constructor.
             VisualFrameworkIconSubsystemLink VisualFrameworkIconSubsystemLink = this.Root().Factory.CreateVisualFrameworkIconSubsystemLink(id, this, this.IsReadOnly);

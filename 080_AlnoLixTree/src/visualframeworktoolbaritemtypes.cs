@@ -92,7 +92,7 @@ if (Index < m_orderlist.Count)
 {
     // The lookup goes back through the Guid indexer, so the timestamp check and the
     // IndexerThrowsException rule apply to position lookups too.
-    System.Guid id = (System.Guid)m_orderlist[Index];
+    System.Guid id = m_orderlist[Index];
     return this[id];
 }
 }
@@ -290,7 +290,7 @@ return null;
 		{
             // The ID cell goes through ToString, so both string and Guid columns work. A malformed
             // value makes the Guid constructor throw.
-            System.Guid id = new Guid((string)dr[IdentificationColumn()].ToString());
+            System.Guid id = new Guid(dr[IdentificationColumn()].ToString());
             VisualFrameworkToolBarItemType VisualFrameworkToolBarItemType = this.Root().Factory.CreateVisualFrameworkToolBarItemType(id, this, this.IsReadOnly);
 			
 			// The row is applied only to an object that is not yet valid and not checked out. An

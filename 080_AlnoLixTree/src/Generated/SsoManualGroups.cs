@@ -91,7 +91,7 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid id = (Guid)m_orderlist[Index];					
+						Guid id = m_orderlist[Index];					
 						// Going through the Guid indexer repeats the timestamp check and may throw
 						// if the member has since gone and the Root throws on misses.
 						return this[id];

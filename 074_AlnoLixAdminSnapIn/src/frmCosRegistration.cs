@@ -876,7 +876,7 @@ namespace AlnoLix.Admin.SnapIn
                     blnReturn = (CommonBox.ShowCritical(
                         SnapinEnvironment.Singleton.ProductName
                         , StringExtensions.RFormat(Strings_Snapin_Forms.Error_CosRegistrationFailedRegisterAnway, oEx.Message)
-                        , (Exception)oEx
+                        , oEx
                         , CommonBoxButtons.YesNo
                         , CommonBoxDefaultButton.Button1) == CommonBoxResult.Yes);
                 }
@@ -885,7 +885,7 @@ namespace AlnoLix.Admin.SnapIn
                     blnReturn = (CommonBox.ShowCritical(
                         SnapinEnvironment.Singleton.ProductName
                         , StringExtensions.RFormat(Strings_Snapin_Forms.Error_CosRegistrationFailedModifyAnway, oEx.Message)
-                        , (Exception)oEx
+                        , oEx
                         , CommonBoxButtons.YesNo
                         , CommonBoxDefaultButton.Button1) == CommonBoxResult.Yes);
                 }

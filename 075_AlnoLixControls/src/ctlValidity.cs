@@ -134,7 +134,7 @@ namespace AlnoLix.Controls
 			if(m_ValidityDate.IsStartSet)
 			{
 				this.cbStartDateLimit.Checked = true;
-				this.dtpStartDate.Value = (DateTime)m_ValidityDate.StartDate;
+				this.dtpStartDate.Value = m_ValidityDate.StartDate;
 			}
 			else
 			{
@@ -147,7 +147,7 @@ namespace AlnoLix.Controls
 			if(m_ValidityDate.IsEndSet)
 			{
 				this.cbEndDateLimit.Checked = true;
-				this.dtpEndDate.Value = (DateTime)m_ValidityDate.EndDate;
+				this.dtpEndDate.Value = m_ValidityDate.EndDate;
 			}
 			else
 			{

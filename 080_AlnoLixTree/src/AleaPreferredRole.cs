@@ -230,8 +230,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				AleaPreferredRoleHistories Histories = this.Root().Factory.CreateAleaPreferredRoleHistories(this.Root(),this);
-				return Histories;
+				return this.Root().Factory.CreateAleaPreferredRoleHistories(this.Root(),this);
 			}
 		}
 

@@ -167,9 +167,7 @@ namespace AlnoLix.Tree
 		{ 
 			get
 			{
-				AleaRegisterredRolePermissionHistories History = Root().Factory.CreateAleaRegisterredRolePermissionHistories(this.Root(), this);
-				
-				return History;
+				return Root().Factory.CreateAleaRegisterredRolePermissionHistories(this.Root(), this);
 			}
 		}
 

@@ -256,8 +256,7 @@ public class AleaUserPermission : DataObjectBase
             {
 				// Builds a new collection on every read; keep the result in a local to avoid
 				// repeated creation.
-				AleaUserPermissionHistories childcol = Root().Factory.CreateAleaUserPermissionHistories(Root(), this);
-				return childcol;
+				return Root().Factory.CreateAleaUserPermissionHistories(Root(), this);
             }
         }
 

@@ -400,9 +400,7 @@ namespace AlnoLix.Tree {
 			get {
 				// Each access builds a new history list, so repeated calls reload from the
 				// database.
-				ApplicationBookingLockHistories list=this.Root().Factory.CreateApplicationBookingLockHistories(this.Root(), this);
-
-				return list;
+				return this.Root().Factory.CreateApplicationBookingLockHistories(this.Root(), this);
 			}
 		}
 

@@ -324,8 +324,7 @@ namespace AlnoLix.Tree
             get 
             {
                 // A new history collection is created on each read.
-                ApplicationBookingStoreAliasHistories retVal = this.Root().Factory.CreateApplicationBookingStoreAliasHistories (this.Root(), this);
-                return retVal;
+                return this.Root().Factory.CreateApplicationBookingStoreAliasHistories (this.Root(), this);
             }
         }
 

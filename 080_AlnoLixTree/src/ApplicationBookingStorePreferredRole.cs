@@ -242,8 +242,7 @@ namespace AlnoLix.Tree
             {
                 // Every read of History asks the factory again instead of returning a cached
                 // collection.
-                ApplicationBookingStorePreferredRoleHistories tmp = Root().Factory.CreateApplicationBookingStorePreferredRoleHistories(Root(), this);
-                return tmp;
+                return Root().Factory.CreateApplicationBookingStorePreferredRoleHistories(Root(), this);
             }
         }
 

@@ -228,8 +228,7 @@ namespace AlnoLix.Tree
          // Each read asks the factory again; the shown code keeps no cached instance.
          get
          {
-            ApplicationBookingStoreRegisterredRolePermissionHistories objs = this.Root().Factory.CreateApplicationBookingStoreRegisterredRolePermissionHistories(this.Root(), this);
-            return objs;
+            return this.Root().Factory.CreateApplicationBookingStoreRegisterredRolePermissionHistories(this.Root(), this);
          }
       }
       #endregion

@@ -382,8 +382,7 @@ namespace AlnoLix.Tree
 			// reading the property repeatedly.
 			get
 			{
-				ApplicationBookingStoreRoleHistories hist = this.Root().Factory.CreateApplicationBookingStoreRoleHistories(this.Root(), this);
-				return hist;
+				return this.Root().Factory.CreateApplicationBookingStoreRoleHistories(this.Root(), this);
 			}
 		}
 

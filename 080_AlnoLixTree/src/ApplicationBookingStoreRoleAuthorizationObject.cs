@@ -321,8 +321,7 @@ namespace AlnoLix.Tree
 			{
 				// A new histories collection is built through the factory on every read, so
 				// callers should keep the result rather than read the property repeatedly.
-				ApplicationBookingStoreRoleAuthorizationObjectHistories coll = this.Root().Factory.CreateApplicationBookingStoreRoleAuthorizationObjectHistories(this.Root(), this);
-				return coll;
+				return this.Root().Factory.CreateApplicationBookingStoreRoleAuthorizationObjectHistories(this.Root(), this);
 			}
 		}
 

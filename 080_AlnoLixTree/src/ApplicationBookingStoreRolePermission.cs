@@ -54,8 +54,7 @@ namespace AlnoLix.Tree
         {
             // The order and spelling here must match the column names read in RefreshMember and
             // written in UpdateMember.
-            StringCollection keyList = new StringCollection {MEMBER_ID, MEMBER_IDROLE, MEMBER_IDPERMISSION};
-            return keyList;
+            return new StringCollection {MEMBER_ID, MEMBER_IDROLE, MEMBER_IDPERMISSION};
         }
         protected internal ApplicationBookingStoreRolePermission(DataCollectionBase Parent,
                                                                     Boolean ReadOnly)
@@ -244,8 +243,7 @@ namespace AlnoLix.Tree
             {
                 // Each access builds a new history collection through the factory, so results are
                 // not cached.
-                ApplicationBookingStoreRolePermissionHistories historyList = Root().Factory.CreateApplicationBookingStoreRolePermissionHistories(Root(), this);
-                return historyList;
+                return Root().Factory.CreateApplicationBookingStoreRolePermissionHistories(Root(), this);
             }
         }
 

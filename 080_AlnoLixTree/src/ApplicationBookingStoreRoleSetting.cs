@@ -174,8 +174,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                ApplicationBookingStoreRoleSettingHistories obj = this.Root().Factory.CreateApplicationBookingStoreRoleSettingHistories(this.Root(), this);
-                return obj;
+                return this.Root().Factory.CreateApplicationBookingStoreRoleSettingHistories(this.Root(), this);
             }
         }
         #endregion

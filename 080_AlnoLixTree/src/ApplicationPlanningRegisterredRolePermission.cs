@@ -238,7 +238,7 @@ namespace AlnoLix.Tree
 		{
 			// Builds a new history collection on every read, so a caller that reads it in a loop
 			// should keep the result in a local variable.
-			get	{				ApplicationPlanningRegisterredRolePermissionHistories his = this.Root().Factory.CreateApplicationPlanningRegisterredRolePermissionHistories(Root(),this);				return his;}
+			get	{				return this.Root().Factory.CreateApplicationPlanningRegisterredRolePermissionHistories(Root(),this);}
 		}
 
 		/// <summary>

@@ -194,8 +194,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is built and loaded from the database on every read;
                 // keep the result instead of reading History repeatedly.
-                ApplicationPlanningRoleAuthorizationObjectHistories obj = this.Root().Factory.CreateApplicationPlanningRoleAuthorizationObjectHistories(this.Root(), this);
-                return obj;
+                return this.Root().Factory.CreateApplicationPlanningRoleAuthorizationObjectHistories(this.Root(), this);
             }
         }
         #endregion

@@ -297,8 +297,7 @@ namespace AlnoLix.Tree
 			get
 			{  
 				// Every read of this property creates a new history collection.
-				ApplicationPlanningRolePermissionHistories collection = Root().Factory.CreateApplicationPlanningRolePermissionHistories(Root(),this);
-				return collection;
+				return Root().Factory.CreateApplicationPlanningRolePermissionHistories(Root(),this);
 			}
 		}
 		

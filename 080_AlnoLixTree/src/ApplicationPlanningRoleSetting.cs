@@ -343,8 +343,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is built on every read; keep the returned reference to
                 // reuse it.
-                ApplicationPlanningRoleSettingHistories retVal = this.Root().Factory.CreateApplicationPlanningRoleSettingHistories (this.Root(), this);
-                return retVal;
+                return this.Root().Factory.CreateApplicationPlanningRoleSettingHistories (this.Root(), this);
             }
         }
 

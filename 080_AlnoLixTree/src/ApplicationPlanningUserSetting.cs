@@ -331,8 +331,7 @@ namespace AlnoLix.Tree
 			{  
 				// Every read of this property creates a new history collection. Nothing is cached
 				// in this object.
-				ApplicationPlanningUserSettingHistories collection = Root().Factory.CreateApplicationPlanningUserSettingHistories(Root(),this);
-				return collection;
+				return Root().Factory.CreateApplicationPlanningUserSettingHistories(Root(),this);
 			}
 		}
 		

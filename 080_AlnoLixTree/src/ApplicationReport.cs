@@ -320,7 +320,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Get collection containing the history
 		/// </summary>
-		public ApplicationReportHistories History { get { ApplicationReportHistories Nah = this.Root().Factory.CreateApplicationReportHistories(this.Root(), this); return Nah; } }
+		public ApplicationReportHistories History { get { return this.Root().Factory.CreateApplicationReportHistories(this.Root(), this); } }
 		
 		/// <summary>
 		/// Foreign key ApplicationBookingStore

@@ -366,8 +366,7 @@ namespace AlnoLix.Tree
 			{ 
                 // Each access builds a new history collection through the factory, so the result
                 // is not cached.
-                AuthorizationObjectHistories result = this.Root().Factory.CreateAuthorizationObjectHistories(this.Root(), this);
-				return result;
+                return this.Root().Factory.CreateAuthorizationObjectHistories(this.Root(), this);
 			}
 		}
 		#endregion
@@ -405,8 +404,7 @@ namespace AlnoLix.Tree
 						{
 							// A Guid with no matching attribute yields Unknown instead of
 							// throwing.
-							EAuthorizationObjectType val = (EAuthorizationObjectType) fi.GetValue(fi);
-							return val;
+							return (EAuthorizationObjectType) fi.GetValue(fi);
 						}
 					}
 				}

@@ -318,8 +318,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				AuthorizationSettingValueHistories m = this.Root().Factory.CreateAuthorizationSettingValueHistories(this.Root(), this);
-				return m;
+				return this.Root().Factory.CreateAuthorizationSettingValueHistories(this.Root(), this);
 			}
 		}
 

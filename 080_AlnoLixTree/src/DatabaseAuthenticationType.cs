@@ -91,15 +91,13 @@ namespace AlnoLix.Tree
         /// </summary>
         internal override StringCollection DataMembers()
         {
-            StringCollection ss = new StringCollection
+            return new StringCollection
             {
                 MEMBER_ID,
                 MEMBER_NAME,
                 MEMBER_DESCRIPTION,
                 MEMBER_ENUM
             };
-
-            return ss;
         }
 
         private Guid m_ID; // Private data member for AlnoLix.Tree.DatabaseAuthenticationType.ID

@@ -312,8 +312,7 @@ namespace AlnoLix.Tree
 			{
 				// Each access builds a new histories object through the factory, so the result
 				// should be held by the caller instead of read again.
-				DatabaseProviderAuthenticationHistories histories = this.Root().Factory.CreateDatabaseProviderAuthenticationHistories(this.Root(), this);
-				return histories;
+				return this.Root().Factory.CreateDatabaseProviderAuthenticationHistories(this.Root(), this);
 			}
 		}
 

@@ -154,8 +154,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                DatabaseProviderTypeHistories Histories = Root().Factory.CreateDatabaseProviderTypeHistories(Root(), this);
-                return Histories;
+                return Root().Factory.CreateDatabaseProviderTypeHistories(Root(), this);
             }
         }
 

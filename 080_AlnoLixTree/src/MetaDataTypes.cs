@@ -245,8 +245,7 @@ namespace AlnoLix.Tree
             {
                 // convert enum to guid id for the internal dictionary (metadata types are part of the tree)
                 Guid key = MetaDataType.GetEnumID(enumKey);
-                MetaDataType obj = this[key];
-                return obj;
+                return this[key];
             }
         }
         #endregion

@@ -231,8 +231,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ModelCubeDimensionHistories coll = this.Root().Factory.CreateModelCubeDimensionHistories(this.Root(), this);
-				return coll;
+				return this.Root().Factory.CreateModelCubeDimensionHistories(this.Root(), this);
 			}
 		}
 		#endregion

@@ -171,9 +171,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		protected override bool MakeNameUnique()
 		{
-			bool retValue = false;
-
-			return retValue;
+			return false;
 		}
 		
 		/// <summary>
@@ -304,8 +302,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ModelCubeRuleHistories retVal = Root().Factory.CreateModelCubeRuleHistories(this.Root(), this);
-				return retVal;
+				return Root().Factory.CreateModelCubeRuleHistories(this.Root(), this);
 			}
 		}
 

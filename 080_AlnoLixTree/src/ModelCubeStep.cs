@@ -316,8 +316,7 @@ namespace AlnoLix.Tree
 		{ 
 			get 
 			{
-				ModelCubeStepHistories history = Root().Factory.CreateModelCubeStepHistories(Root(),this);
-				return history;
+				return Root().Factory.CreateModelCubeStepHistories(Root(),this);
 			}
 		}
 		

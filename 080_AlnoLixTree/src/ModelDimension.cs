@@ -395,9 +395,7 @@ namespace AlnoLix.Tree
 			get 
 			{ 
 				// A new history collection is created on every read; nothing is cached.
-				AlnoLix.Tree.ModelDimensionHistories anObject = 
-					this.Root().Factory.CreateModelDimensionHistories(this.Root(), this); 
-				return anObject; 
+				return this.Root().Factory.CreateModelDimensionHistories(this.Root(), this); 
 			} 
 		}
 		/// <summary>

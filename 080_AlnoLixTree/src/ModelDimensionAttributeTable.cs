@@ -384,8 +384,7 @@ namespace AlnoLix.Tree
 			{
                 // Each access builds a new history collection through the factory; keep the result
                 // to avoid repeated loads.
-                ModelDimensionAttributeTableHistories  modelDimensionAttributeTableHistories = this.Root().Factory.CreateModelDimensionAttributeTableHistories(this.Root(),this);
-				return modelDimensionAttributeTableHistories;
+                return this.Root().Factory.CreateModelDimensionAttributeTableHistories(this.Root(),this);
 			}
 		}
         // MEMBERS

@@ -302,8 +302,7 @@ namespace AlnoLix.Tree{
 			{
 				// A new histories collection is built on every access, which costs a database read
 				// each time.
-				ModelDimensionAttributeTableStepHistories histories=this.Root().Factory.CreateModelDimensionAttributeTableStepHistories(this.Root(),this);
-				return histories;
+				return this.Root().Factory.CreateModelDimensionAttributeTableStepHistories(this.Root(),this);
 			}
 		}
 		/// <summary> Property <c>Ordinal</c> represents the field "Ordinal" in table ModelDimensionAttributeTableStep</summary>

@@ -241,9 +241,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		protected override bool MakeNameUnique()
 		{
-			bool retValue = false;
-
-			return retValue;
+			return false;
 		}
 		
 		/// <summary>
@@ -424,8 +422,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a fresh history collection on every access; callers that read it
 				// repeatedly should keep the result.
-				ModelDocumentationExcelStepHistories retVal = Root().Factory.CreateModelDocumentationExcelStepHistories(this.Root(), this);
-				return retVal;
+				return Root().Factory.CreateModelDocumentationExcelStepHistories(this.Root(), this);
 			}
 		}
 

@@ -209,8 +209,7 @@ namespace AlnoLix.Tree {
 		{
 			get
 			{
-				ModelImportExportHistories Histories = this.Root().Factory.CreateModelImportExportHistories(this.Root(), this);
-				return Histories;
+				return this.Root().Factory.CreateModelImportExportHistories(this.Root(), this);
 			} 
 		}
 		public Guid IDModelTable

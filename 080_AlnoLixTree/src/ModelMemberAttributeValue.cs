@@ -221,8 +221,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ModelMemberAttributeValueHistories Histories = this.Root().Factory.CreateModelMemberAttributeValueHistories(this.Root(), this);
-				return Histories;
+				return this.Root().Factory.CreateModelMemberAttributeValueHistories(this.Root(), this);
 			} 
 		}
 

@@ -263,8 +263,7 @@ namespace AlnoLix.Tree
 		{
 			get 
 			{
-				ModelParameterFileHistories Histories = Root().Factory.CreateModelParameterFileHistories(Root(), this);
-				return Histories;
+				return Root().Factory.CreateModelParameterFileHistories(Root(), this);
 			}
 		}
 

@@ -365,8 +365,7 @@ namespace AlnoLix.Tree
 			{
 			    // A new history collection comes from the factory on each read; none is cached on
 			    // this object.
-			    ModelRegisterredRolePermissionHistories collection = this.Root().Factory.CreateModelRegisterredRolePermissionHistories(this.Root(), this);
-			    return collection;
+			    return this.Root().Factory.CreateModelRegisterredRolePermissionHistories(this.Root(), this);
 			}
 		}
 		

@@ -1237,8 +1237,7 @@ namespace AlnoLix.Tree
       {
         // A new history collection is built on every read, so callers should keep the result
         // rather than read the property repeatedly.
-        AuthorizationObjectRepositoryRoleHistories history = this.Root().Factory.CreateAuthorizationObjectRepositoryRoleHistories( this.Root(), this );
-        return history;
+        return this.Root().Factory.CreateAuthorizationObjectRepositoryRoleHistories( this.Root(), this );
       }
     }
     #endregion

@@ -264,8 +264,7 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    ModelReplicationVariableHistories hObject = this.Root().Factory.CreateModelReplicationVariableHistories(this.Root(), this);
-                    return hObject;
+                    return this.Root().Factory.CreateModelReplicationVariableHistories(this.Root(), this);
                 }
             }
 

@@ -316,8 +316,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// A new history collection is created on every access; it is not cached.
-				ModelReplicationVariableSetHistories history = this.Root().Factory.CreateModelReplicationVariableSetHistories(this.Root(), this);
-				return history;
+				return this.Root().Factory.CreateModelReplicationVariableSetHistories(this.Root(), this);
 			}
 		}
 		

@@ -134,8 +134,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ModelRoleAuthorizationObjectHistories coll = Root().Factory.CreateModelRoleAuthorizationObjectHistories(Root(), this);
-				return coll;
+				return Root().Factory.CreateModelRoleAuthorizationObjectHistories(Root(), this);
 			}
 		}
 		

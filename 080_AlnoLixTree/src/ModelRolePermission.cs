@@ -261,8 +261,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-				ModelRolePermissionHistories retObj = Root().Factory.CreateModelRolePermissionHistories(Root(), this);
-				return retObj;
+				return Root().Factory.CreateModelRolePermissionHistories(Root(), this);
             }
         }
 

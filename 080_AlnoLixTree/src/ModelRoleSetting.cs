@@ -349,8 +349,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a new history collection on every read, so each access queries again
 				// rather than sharing a cached result.
-				ModelRoleSettingHistories c = this.Root().Factory.CreateModelRoleSettingHistories(this.Root(),this);
-				return c;
+				return this.Root().Factory.CreateModelRoleSettingHistories(this.Root(),this);
 			}
 		}
 

@@ -261,8 +261,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                ModelRuleHistories coll = Root().Factory.CreateModelRuleHistories(Root(), this);
-                return coll ; 
+                return Root().Factory.CreateModelRuleHistories(Root(), this); 
             }
         }
 

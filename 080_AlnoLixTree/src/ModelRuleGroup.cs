@@ -324,8 +324,7 @@ namespace AlnoLix.Tree
                 {
                     // A new history collection is built from the factory on every read; it is
                     // never cached here.
-                    ModelRuleGroupHistories hObject = this.Root().Factory.CreateModelRuleGroupHistories(this.Root(), this);
-                    return hObject;
+                    return this.Root().Factory.CreateModelRuleGroupHistories(this.Root(), this);
                 }
             }
 

@@ -133,8 +133,7 @@ namespace AlnoLix.Tree
     }
     public bool ContainsName(string name)
     {
-      bool res = Name(name) != null;
-      return res;
+      return Name(name) != null;
     }
 
     /// <summary>

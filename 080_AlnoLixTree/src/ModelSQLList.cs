@@ -342,8 +342,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a new history collection on each read; cache the result if it is used
 				// more than once.
-				ModelSQLListHistories histories = Root().Factory.CreateModelSQLListHistories(Root(), this) ;
-				return histories;	
+				return Root().Factory.CreateModelSQLListHistories(Root(), this);	
 			}
 		}		
 		/// <summary>

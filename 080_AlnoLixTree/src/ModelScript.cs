@@ -502,8 +502,7 @@ namespace AlnoLix.Tree
 			{
 			    // A new history collection comes from the factory on each read; none is cached on
 			    // this object.
-			    ModelScriptHistories collection = this.Root().Factory.CreateModelScriptHistories(this.Root(), this);
-			    return collection;
+			    return this.Root().Factory.CreateModelScriptHistories(this.Root(), this);
 			}
 		}
 		

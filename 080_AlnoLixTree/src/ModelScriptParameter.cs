@@ -244,8 +244,7 @@ namespace AlnoLix.Tree
 			get{
 				// Builds a new history collection on each access, so each access may query the
 				// database again.
-				ModelScriptParameterHistories histories = Root().Factory.CreateModelScriptParameterHistories( this.Root() , this );
-				return histories;
+				return Root().Factory.CreateModelScriptParameterHistories( this.Root() , this );
 			}
 
 		}

@@ -132,8 +132,7 @@ namespace AlnoLix.Tree
     }
     public bool ContainsName(string name)
     {
-      bool res = Name(name) != null;
-      return res;
+      return Name(name) != null;
     }
 
     /// <summary>

@@ -341,8 +341,7 @@ namespace AlnoLix.Tree
       { 
         // A new history collection comes from the factory on every read; callers should keep the
         // result rather than read the property again.
-        ModelSetMemberHistories obj = Root().Factory.CreateModelSetMemberHistories (Root(), this);
-        return obj;
+        return Root().Factory.CreateModelSetMemberHistories (Root(), this);
       }
     }
 

@@ -106,11 +106,7 @@ namespace AlnoLix.Tree
 
 			public bool MoveNext()
 			{
-				bool         next;
-
-				next = baseEnumerator.MoveNext();
-
-				return next;
+				return baseEnumerator.MoveNext();
 			}
 
 			public ModelSet Current

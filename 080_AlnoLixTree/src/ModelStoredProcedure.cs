@@ -315,8 +315,7 @@ namespace AlnoLix.Tree
             get
             {
                 // A new history collection is created on every access.
-                ModelStoredProcedureHistories coll = Root().Factory.CreateModelStoredProcedureHistories(Root(), this);
-                return coll;
+                return Root().Factory.CreateModelStoredProcedureHistories(Root(), this);
 			}
 		}
 		#endregion 

@@ -348,8 +348,7 @@ namespace AlnoLix.Tree
             {
 				// A new history collection is built on every access, so callers should keep the
 				// result rather than read the property repeatedly.
-				ModelSubcubeHistories retObj = Root().Factory.CreateModelSubcubeHistories(Root(), this);
-				return retObj;
+				return Root().Factory.CreateModelSubcubeHistories(Root(), this);
             }
         }
 

@@ -329,9 +329,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                ModelSubcubeStepHistories coll =
-                    this.Root().Factory.CreateModelSubcubeStepHistories(this.Root(), this);
-                return coll;
+                return this.Root().Factory.CreateModelSubcubeStepHistories(this.Root(), this);
             }
         }
 

@@ -353,8 +353,7 @@ public class ModelTable : DataObjectBase
 	{
 		get {
 			// A new history collection is created on every read and is not cached.
-			ModelTableHistories obj = Root().Factory.CreateModelTableHistories ( Root(), this ) ;
-			return			obj;
+			return Root().Factory.CreateModelTableHistories ( Root(), this );
 		}
 	}
 	

@@ -183,8 +183,7 @@ m_IDProjectOrModel = Guid.Empty;
 		{
 			get
 			{
-				ModelUserPermissionHistories hisCol = this.Root().Factory.CreateModelUserPermissionHistories(this.Root(), this);
-				return hisCol;
+				return this.Root().Factory.CreateModelUserPermissionHistories(this.Root(), this);
 			}
 		}
 		#endregion Fixed Members

@@ -231,8 +231,7 @@ namespace AlnoLix.Tree
 			{
 				// A new history collection is built on every read, so keep a local copy rather
 				// than reading this property in a loop.
-				ModelUserSettingHistories history = Root().Factory.CreateModelUserSettingHistories(Root(), this);
-				return history;
+				return Root().Factory.CreateModelUserSettingHistories(Root(), this);
 			}
 		}		public Guid IDProjectOrModel
 		{

@@ -320,8 +320,7 @@ namespace AlnoLix.Tree
 			// if you read it repeatedly.
 			get
 			{
-				ModelViewHistories childObj = this.Root().Factory.CreateModelViewHistories(this.Root(), this);
-				return childObj;
+				return this.Root().Factory.CreateModelViewHistories(this.Root(), this);
 			}
 		}
   

@@ -241,8 +241,7 @@ namespace AlnoLix.Tree
 		public bool ContainsName (string name)
 		{
 			// Goes through the private scan, so a miss gives false and never throws.
-			bool retValue = (Name (name) != null);
-		  return retValue;
+			return (Name (name) != null);
 		}
 
 		///*********************************************************************
@@ -309,8 +308,7 @@ namespace AlnoLix.Tree
 		///*********************************************************************
 		public override string ObjectType()
 		{
-		  string retValue = "PermissionType";
-		  return retValue;
+		  return "PermissionType";
 		}
 		///*********************************************************************
 		/// <summary>

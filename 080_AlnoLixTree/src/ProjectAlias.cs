@@ -320,8 +320,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is built from the factory on every access and is never
                 // cached, so each read reflects the current stored history.
-                ProjectAliasHistories retval = this.Root().Factory.CreateProjectAliasHistories(this.Root(), this);
-                return retval;
+                return this.Root().Factory.CreateProjectAliasHistories(this.Root(), this);
             }
         }
 

@@ -305,8 +305,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// Builds a new history collection on every access; cache it if used repeatedly.
-				ProjectCommandHistories histories = this.Root().Factory.CreateProjectCommandHistories(this.Root(), this);
-				return histories;
+				return this.Root().Factory.CreateProjectCommandHistories(this.Root(), this);
 			}
 		}
 		public System.Guid IDProject

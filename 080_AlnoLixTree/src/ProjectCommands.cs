@@ -260,8 +260,7 @@ namespace AlnoLix.Tree
 		{
 			// This goes through the private scan rather than the indexer, so a missing name
 			// returns false and never throws.
-			bool retValue = (Name (name) != null);
-		  return retValue;
+			return (Name (name) != null);
 		}
 
 		///*********************************************************************
@@ -308,8 +307,7 @@ namespace AlnoLix.Tree
 		///*********************************************************************
 		public override string ObjectType()
 		{
-		  string retValue = "ProjectCommand";
-		  return retValue;
+		  return "ProjectCommand";
 		}
 		///*********************************************************************
 		/// <summary>

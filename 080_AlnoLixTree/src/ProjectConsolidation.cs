@@ -335,8 +335,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ProjectConsolidationHistories results = this.Root().Factory.CreateProjectConsolidationHistories(this.Root(), this);
-				return results;
+				return this.Root().Factory.CreateProjectConsolidationHistories(this.Root(), this);
 			}
 		}
 		public Guid IDProject

@@ -221,8 +221,7 @@ namespace AlnoLix.Tree
             /// </summary>
             public bool MoveNext()
             {
-                bool ret = baseEnumerator.MoveNext();
-                return ret;
+                return baseEnumerator.MoveNext();
             }
             /// <summary>
             /// Gets the ProjectDimensionAttributeHistory

@@ -517,8 +517,7 @@ public ProjectLanguageHistories History
 	{
 		// A new history collection is built on every read; keep the result instead of reading the
 		// property repeatedly.
-		ProjectLanguageHistories hists = this.Root().Factory.CreateProjectLanguageHistories(this.Root(), this);
-		return hists;
+		return this.Root().Factory.CreateProjectLanguageHistories(this.Root(), this);
 	}
 }
 

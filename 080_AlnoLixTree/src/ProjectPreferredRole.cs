@@ -224,9 +224,7 @@ namespace AlnoLix.Tree
 		{
             get
             {
-                ProjectPreferredRoleHistories histories = this.Root().Factory.CreateProjectPreferredRoleHistories(this.Root(), this);
-
-                return histories;
+                return this.Root().Factory.CreateProjectPreferredRoleHistories(this.Root(), this);
             }
 		}
         //Only IDs Access

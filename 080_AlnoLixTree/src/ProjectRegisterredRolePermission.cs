@@ -207,8 +207,7 @@ namespace AlnoLix.Tree
 		{
 			get
             {
-                var result = Root().Factory.CreateProjectRegisterredRolePermissionHistories(Root(), this);
-			    return result;
+                return Root().Factory.CreateProjectRegisterredRolePermissionHistories(Root(), this);
 			}
 		}
 	

@@ -203,8 +203,7 @@ namespace AlnoLix.Tree
 		{
 			get
             {
-                var result = Root().Factory.CreateProjectRoleAuthorizationObjectHistories(Root(), this);
-			    return result;
+                return Root().Factory.CreateProjectRoleAuthorizationObjectHistories(Root(), this);
 			}
 		}
 	

@@ -229,8 +229,7 @@ namespace AlnoLix.Tree
 			{
 				// A new history collection is built on every read, so hold the result instead of
 				// reading the property in a loop.
-				ProjectRolePermissionHistories tc = this.Root().Factory.CreateProjectRolePermissionHistories(this.Root(), this);
-        return tc;
+				return this.Root().Factory.CreateProjectRolePermissionHistories(this.Root(), this);
 			}
 		}
 

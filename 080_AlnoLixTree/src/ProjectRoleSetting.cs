@@ -262,8 +262,7 @@ namespace AlnoLix.Tree
 			{
                 // Each read builds a new history collection through the factory, so keep the
                 // result rather than reading History again inside a loop.
-                ProjectRoleSettingHistories history = this.Root().Factory.CreateProjectRoleSettingHistories(this.Root(), this);
-				return history;
+                return this.Root().Factory.CreateProjectRoleSettingHistories(this.Root(), this);
 			}
 		}
 

@@ -426,8 +426,7 @@ namespace AlnoLix.Tree
 		{
             get
             {
-                ProjectSharedStringHistories histories = Root().Factory.CreateProjectSharedStringHistories(Root(), this);
-                return histories;
+                return Root().Factory.CreateProjectSharedStringHistories(Root(), this);
             }
 		}
 		
@@ -627,8 +626,7 @@ namespace AlnoLix.Tree
 							{
 								// The field is static, so the argument passed to GetValue is
 								// ignored.
-								EProjectSharedStringType xyz = (EProjectSharedStringType) idfieldinfo.GetValue(idfieldinfo);
-								return xyz;
+								return (EProjectSharedStringType) idfieldinfo.GetValue(idfieldinfo);
 							}
 						}
 					}

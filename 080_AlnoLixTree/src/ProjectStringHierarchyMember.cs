@@ -306,8 +306,7 @@ namespace AlnoLix.Tree
 			{
 				// Each access builds a new history collection, so callers should keep the result
 				// rather than read this repeatedly.
-				ProjectStringHierarchyMemberHistories hists = Root().Factory.CreateProjectStringHierarchyMemberHistories(Root(), this);
-				return hists;
+				return Root().Factory.CreateProjectStringHierarchyMemberHistories(Root(), this);
 			}
 		}
 		

@@ -474,8 +474,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// A new history collection is created on every read, so each access queries again.
-				ProjectTaskHistories h = this.Root().Factory.CreateProjectTaskHistories(this.Root(), this);
-				return h;
+				return this.Root().Factory.CreateProjectTaskHistories(this.Root(), this);
 			}
 		}
 

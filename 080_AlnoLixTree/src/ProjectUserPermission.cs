@@ -193,8 +193,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ProjectUserPermissionHistories hisColl = Root().Factory.CreateProjectUserPermissionHistories(Root(), this);
-				return hisColl;
+				return Root().Factory.CreateProjectUserPermissionHistories(Root(), this);
 			}
 		}
 

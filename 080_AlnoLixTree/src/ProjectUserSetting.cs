@@ -253,8 +253,7 @@ namespace AlnoLix.Tree
 		{
 			get
             {
-                var result = Root().Factory.CreateProjectUserSettingHistories(Root(), this);
-			    return result;
+                return Root().Factory.CreateProjectUserSettingHistories(Root(), this);
 			}
 		}
 	

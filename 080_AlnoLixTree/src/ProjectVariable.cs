@@ -325,8 +325,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is built on every access and nothing is cached.
                 // Repeated reads query again.
-                ProjectVariableHistories ReturnValue = Root().Factory.CreateProjectVariableHistories(Root(), this);
-                return ReturnValue;
+                return Root().Factory.CreateProjectVariableHistories(Root(), this);
             }
         }
         /// <value>
@@ -723,8 +722,7 @@ namespace AlnoLix.Tree
                 valueCollection.Init(clause);
                 if (valueCollection.Count > 0)
                 {
-                    ProjectVariableValue uservalue = valueCollection[0];
-                    return uservalue;
+                    return valueCollection[0];
                 }
             }
             return null;
@@ -770,8 +768,7 @@ namespace AlnoLix.Tree
                 globalValueCollection.Init(clause);
                 if (globalValueCollection.Count > 0)
                 {
-                    ProjectVariableRoleValue globalValue = globalValueCollection[0];
-                    return globalValue;
+                    return globalValueCollection[0];
                 }
             }
             return null;
@@ -794,8 +791,7 @@ namespace AlnoLix.Tree
                     roleValueCollection.Init(clause);
                     if (roleValueCollection.Count > 0)
                     {
-                        ProjectVariableRoleValue value = roleValueCollection[0];
-                        return value;
+                        return roleValueCollection[0];
                     }
                 }
             }

@@ -125,8 +125,7 @@ namespace AlnoLix.Tree
 
                 // Creates a new history collection on every read, so each access goes to the
                 // factory again.
-                ProjectVariableRoleValueHistories retVal = Root().Factory.CreateProjectVariableRoleValueHistories(Root(), this);
-                return retVal;
+                return Root().Factory.CreateProjectVariableRoleValueHistories(Root(), this);
             }
         }
 

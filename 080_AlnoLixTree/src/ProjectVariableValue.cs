@@ -251,8 +251,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                ProjectVariableValueHistories histories = this.Root().Factory.CreateProjectVariableValueHistories(this.Root(), this);
-                return histories;
+                return this.Root().Factory.CreateProjectVariableValueHistories(this.Root(), this);
             }
         }
 

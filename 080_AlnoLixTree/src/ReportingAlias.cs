@@ -229,8 +229,7 @@ namespace AlnoLix.Tree
 	    {
 	        get
 	        {
-			    ReportingAliasHistories cos = this.Root().Factory.CreateReportingAliasHistories(this.Root(),this);
-			    return cos;
+			    return this.Root().Factory.CreateReportingAliasHistories(this.Root(),this);
 	        }
 	    }
 	    	    

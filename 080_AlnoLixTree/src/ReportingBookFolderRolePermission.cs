@@ -195,8 +195,7 @@ namespace AlnoLix.Tree
 			// Builds a new history collection on each access rather than caching one.
 			get
 			{
-				ReportingBookFolderRolePermissionHistories hist = this.Root().Factory.CreateReportingBookFolderRolePermissionHistories( this.Root(), this );
-				return hist;
+				return this.Root().Factory.CreateReportingBookFolderRolePermissionHistories( this.Root(), this );
 			}
 		}
 		public  System.Guid ReportingBookFolderID

@@ -435,8 +435,7 @@ public partial class ReportingBookReport : DataObjectBase
 	{
 		get
 		{
-            ReportingBookReportHistories objs = Root().Factory.CreateReportingBookReportHistories(Root(), this);
-            return objs;
+            return Root().Factory.CreateReportingBookReportHistories(Root(), this);
 		}
 	}
 #endregion	

@@ -242,9 +242,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// Creates a new collection through the factory on every get.
-				ReportingBookUserPermissionHistories history = Root().Factory.CreateReportingBookUserPermissionHistories(Root(), this);
-
-				return history;
+				return Root().Factory.CreateReportingBookUserPermissionHistories(Root(), this);
 			}
 		}
 

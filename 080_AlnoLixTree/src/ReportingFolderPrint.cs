@@ -458,8 +458,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a new history collection on every read, so callers should keep the result
 				// instead of reading this property again.
-				ReportingFolderPrintHistories cfrprints = this.Root().Factory.CreateReportingFolderPrintHistories(this.Root(), this);
-				return cfrprints;
+				return this.Root().Factory.CreateReportingFolderPrintHistories(this.Root(), this);
 			} //  get
 		} //  History
 

@@ -226,9 +226,7 @@ namespace AlnoLix.Tree
 			{
 				// Every access builds a new history collection, which loads from the database
 				// again.
-				ReportingFolderUserSettingHistories h = Root().Factory.CreateReportingFolderUserSettingHistories(Root(), this);
-				
-				return h;
+				return Root().Factory.CreateReportingFolderUserSettingHistories(Root(), this);
 			}
 		}
 

@@ -291,9 +291,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ReportingPOVHistories oHistories;
-				oHistories = this.Root().Factory.CreateReportingPOVHistories(this.Root(), this);
-				return oHistories;
+				return this.Root().Factory.CreateReportingPOVHistories(this.Root(), this);
 			}
 		}
 

@@ -243,8 +243,7 @@ namespace AlnoLix.Tree
 			{
 				// A history collection is requested from the factory on every read. Nothing is
 				// stored on this object.
-				ReportingPreferredRoleHistories histories = this.Root().Factory.CreateReportingPreferredRoleHistories(this.Root(), this);
-				return histories;
+				return this.Root().Factory.CreateReportingPreferredRoleHistories(this.Root(), this);
 			}
 		}
 

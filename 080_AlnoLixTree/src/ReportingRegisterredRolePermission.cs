@@ -213,9 +213,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ReportingRegisterredRolePermissionHistories oHistories;
-				oHistories = this.Root().Factory.CreateReportingRegisterredRolePermissionHistories(this.Root(), this);
-				return oHistories;
+				return this.Root().Factory.CreateReportingRegisterredRolePermissionHistories(this.Root(), this);
 			}
 		}
 

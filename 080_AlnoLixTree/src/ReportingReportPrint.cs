@@ -341,8 +341,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is created on every access; callers should keep the
                 // result rather than read the property repeatedly.
-                ReportingReportPrintHistories oReportingReportPrintHistories = this.Root().Factory.CreateReportingReportPrintHistories(this.Root(),this);
-                return oReportingReportPrintHistories;
+                return this.Root().Factory.CreateReportingReportPrintHistories(this.Root(),this);
             }
         }
 

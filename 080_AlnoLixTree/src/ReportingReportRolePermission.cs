@@ -239,8 +239,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                ReportingReportRolePermissionHistories retVal = this.Root().Factory.CreateReportingReportRolePermissionHistories(this.Root(),this);
-                return retVal;
+                return this.Root().Factory.CreateReportingReportRolePermissionHistories(this.Root(),this);
             }
         }
 

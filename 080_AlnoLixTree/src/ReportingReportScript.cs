@@ -221,8 +221,7 @@ namespace AlnoLix.Tree
                 {
                     // A new history collection is built through the factory on every access;
                     // callers holding it will not see later changes.
-                    ReportingReportScriptHistories obj = Root().Factory.CreateReportingReportScriptHistories(Root(), this);
-                    return obj;
+                    return Root().Factory.CreateReportingReportScriptHistories(Root(), this);
                 }
             }
             #endregion

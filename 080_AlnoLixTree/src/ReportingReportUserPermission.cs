@@ -220,7 +220,7 @@ namespace AlnoLix.Tree
         /// Each read creates a new history collection from the factory, so repeated reads do not
         /// share one instance.
         /// </summary>
-        public ReportingReportUserPermissionHistories History { get { ReportingReportUserPermissionHistories objs = Root().Factory.CreateReportingReportUserPermissionHistories(Root(), this); return objs; } } 
+        public ReportingReportUserPermissionHistories History { get { return Root().Factory.CreateReportingReportUserPermissionHistories(Root(), this); } } 
 
         public Guid ReportingReportID
         {

@@ -252,8 +252,7 @@ public class ReportingReportUserSetting : DataObjectBase
 	public ReportingReportUserSettingHistories History {
 		get {
 			// A new history collection is built on each read of this property.
-			ReportingReportUserSettingHistories childColl = this.Root().Factory.CreateReportingReportUserSettingHistories(this.Root(), this);
-			return childColl;
+			return this.Root().Factory.CreateReportingReportUserSettingHistories(this.Root(), this);
 		}
 	}// History
 

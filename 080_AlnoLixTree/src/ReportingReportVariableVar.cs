@@ -248,8 +248,7 @@ namespace AlnoLix.Tree {
 		public ReportingReportVariableVarHistories History
 		{
 			get {
-				ReportingReportVariableVarHistories history = this.Root().Factory.CreateReportingReportVariableVarHistories(this.Root(), this);
-				return history;
+				return this.Root().Factory.CreateReportingReportVariableVarHistories(this.Root(), this);
 			}
 		}
 		

@@ -209,8 +209,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				ReportingRolePermissionHistories objColl = Root().Factory.CreateReportingRolePermissionHistories(Root(),this);
-				return objColl;
+				return Root().Factory.CreateReportingRolePermissionHistories(Root(),this);
 			}
 		}
 

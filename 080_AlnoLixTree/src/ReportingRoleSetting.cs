@@ -132,9 +132,7 @@ namespace AlnoLix.Tree
 
 		protected override bool MakeNameUnique() 
 		{
-			bool retval = false;
-			
-			return retval;
+			return false;
 		}
 
 		protected internal override void Clear()
@@ -279,8 +277,7 @@ namespace AlnoLix.Tree
 
 		public ReportingRoleSettingHistories History {
 			get {
-				ReportingRoleSettingHistories members = this.Root().Factory.CreateReportingRoleSettingHistories(this.Root(), this);
-				return members;
+				return this.Root().Factory.CreateReportingRoleSettingHistories(this.Root(), this);
 			}
 		}
 

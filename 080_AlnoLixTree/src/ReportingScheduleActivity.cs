@@ -228,7 +228,7 @@ namespace AlnoLix.Tree {
         /// Builds a new history collection on every access, so callers should keep the result
         /// instead of reading the property repeatedly.
         /// </summary>
-        public ReportingScheduleActivityHistories History { get { ReportingScheduleActivityHistories hlist = this.Root().Factory.CreateReportingScheduleActivityHistories(this.Root(), this); return hlist; } }
+        public ReportingScheduleActivityHistories History { get { return this.Root().Factory.CreateReportingScheduleActivityHistories(this.Root(), this); } }
 
         public Guid IDReportingSchedule
         {

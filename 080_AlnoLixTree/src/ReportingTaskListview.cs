@@ -201,8 +201,7 @@ namespace AlnoLix.Tree
 			{
 				// Builds a new history collection on every read, so each access goes through the
 				// factory again.
-				ReportingTaskListviewHistories objHistories = this.Root().Factory.CreateReportingTaskListviewHistories(this.Root(), this);
-				return objHistories;
+				return this.Root().Factory.CreateReportingTaskListviewHistories(this.Root(), this);
 			}
 		}
 		#endregion

@@ -242,8 +242,7 @@ public class ReportingTaskPOV : DataObjectBase
 	/// get History collection
 	public ReportingTaskPOVHistories History {
 		get {
-			ReportingTaskPOVHistories childColl = this.Root().Factory.CreateReportingTaskPOVHistories(this.Root(), this);
-			return childColl;
+			return this.Root().Factory.CreateReportingTaskPOVHistories(this.Root(), this);
 		}
 	}// History
 

@@ -331,8 +331,7 @@ namespace AlnoLix.Tree
 		{
 			get 
 			{ 
-				ReportingTaskReportHistories retColl = Root().Factory.CreateReportingTaskReportHistories(Root(), this); 
-				return retColl;
+				return Root().Factory.CreateReportingTaskReportHistories(Root(), this);
 			}
 		} // History
 

@@ -141,9 +141,7 @@ namespace AlnoLix.Tree
 
 		protected override bool MakeNameUnique() 
 		{
-			bool retval = false;
-			
-			return retval;
+			return false;
 		}
 
 		protected internal override void Clear()
@@ -289,8 +287,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public ReportingUserPermissionHistories History {
 			get {
-				ReportingUserPermissionHistories members = this.Root().Factory.CreateReportingUserPermissionHistories(this.Root(), this);
-				return members;
+				return this.Root().Factory.CreateReportingUserPermissionHistories(this.Root(), this);
 			}
 		}
 

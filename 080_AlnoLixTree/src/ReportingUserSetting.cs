@@ -267,8 +267,7 @@ public class ReportingUserSetting : DataObjectBase
 		get {
 			// A fresh history collection is built through the factory on each read, so callers
 			// should keep the result rather than read the property again in a loop.
-			ReportingUserSettingHistories childColl = this.Root().Factory.CreateReportingUserSettingHistories(this.Root(), this);
-			return childColl;
+			return this.Root().Factory.CreateReportingUserSettingHistories(this.Root(), this);
 		}
 	}// History
 

@@ -340,8 +340,7 @@ namespace AlnoLix.Tree
 			get 
 			{ 
 				// A fresh history collection is built on every read and is never cached.
-				RepositoryRoleHistories retColl = Root().Factory.CreateRepositoryRoleHistories(Root(), this); 
-				return retColl;
+				return Root().Factory.CreateRepositoryRoleHistories(Root(), this);
 			}
 		} // History
 

@@ -132,8 +132,7 @@ namespace AlnoLix.Tree
 
     protected override bool MakeNameUnique()
     {
-      bool result = false;
-      return result;
+      return false;
     }
 
     protected internal override void Clear()
@@ -228,8 +227,7 @@ namespace AlnoLix.Tree
     {
 			get
       {
-        SsoCustomGroupManualGroupHistories _sit = Root().Factory.CreateSsoCustomGroupManualGroupHistories(Root(), this);
-        return _sit;
+        return Root().Factory.CreateSsoCustomGroupManualGroupHistories(Root(), this);
       }
     }
 

@@ -322,8 +322,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// A new history collection is created on every access.
-				SsoCustomGroupPropertyValueHistories ret = this.Root().Factory.CreateSsoCustomGroupPropertyValueHistories(this.Root(),this);
-				return ret;
+				return this.Root().Factory.CreateSsoCustomGroupPropertyValueHistories(this.Root(),this);
 			}
 		}
 		
@@ -516,8 +515,7 @@ namespace AlnoLix.Tree
 			string theaderName = "oPropValue";
 			string fieldName = "BVal";
 			string propName = "IDPropValue";
-			Stream stream = GetBlobStream(theaderName, fieldName, propName, m_ID, access);
-			return stream;
+			return GetBlobStream(theaderName, fieldName, propName, m_ID, access);
 		}
 
 				

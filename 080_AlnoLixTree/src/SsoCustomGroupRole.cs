@@ -242,8 +242,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-                SsoCustomGroupRoleHistories hist = this.Root().Factory.CreateSsoCustomGroupRoleHistories(this.Root(), this);
-				return hist;
+                return this.Root().Factory.CreateSsoCustomGroupRoleHistories(this.Root(), this);
 			}
 		}
 

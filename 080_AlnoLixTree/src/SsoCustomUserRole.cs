@@ -256,8 +256,7 @@ namespace AlnoLix.Tree
             {
 				// Every read builds a new history collection through the factory, so keep the
 				// result instead of reading the property repeatedly.
-				SsoCustomUserRoleHistories hist = Root().Factory.CreateSsoCustomUserRoleHistories(Root(), this);
-                return hist;
+				return Root().Factory.CreateSsoCustomUserRoleHistories(Root(), this);
             }
         }        
         #region IDCombAuthObj / SsoCustomUser

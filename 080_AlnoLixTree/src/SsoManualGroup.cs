@@ -304,8 +304,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                SsoManualGroupHistories retVal = this.Root().Factory.CreateSsoManualGroupHistories(this.Root(), this);
-                return retVal;
+                return this.Root().Factory.CreateSsoManualGroupHistories(this.Root(), this);
             }
         }
         public string Name 

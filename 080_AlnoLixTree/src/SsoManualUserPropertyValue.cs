@@ -309,8 +309,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				SsoManualUserPropertyValueHistories obj = this.Root().Factory.CreateSsoManualUserPropertyValueHistories(this.Root(),this);
-				return obj;
+				return this.Root().Factory.CreateSsoManualUserPropertyValueHistories(this.Root(),this);
 			}
 		}
 		public System.Guid SsoPropertyDefinitionID 
@@ -506,12 +505,11 @@ namespace AlnoLix.Tree
 			string tableName = "oPropValue";
 			string columnName = "BVal";
 			string idcolumnName = "IDPropValue";
-			Stream strm = base.GetBlobStream(tableName,
+			return base.GetBlobStream(tableName,
 											columnName,
 											idcolumnName,
 											this.m_ID,
 											access);
-			return strm;
 		}
 
 		#endregion

@@ -220,8 +220,7 @@ namespace AlnoLix.Tree
 			{
 				// A new history collection is built from the factory on each access, so callers
 				// should keep the result rather than read it repeatedly.
-				SsoManualUserRoleHistories obj = this.Root().Factory.CreateSsoManualUserRoleHistories(this.Root(),this);
-				return obj;
+				return this.Root().Factory.CreateSsoManualUserRoleHistories(this.Root(),this);
 			}
 		}
 		public System.Guid SsoManualUserID 

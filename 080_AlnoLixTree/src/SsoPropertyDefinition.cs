@@ -157,8 +157,7 @@ namespace AlnoLix.Tree
 
     protected override bool MakeNameUnique()
     {
-      bool result = false;
-      return result;
+      return false;
     }
 
     /// <summary>
@@ -275,8 +274,7 @@ namespace AlnoLix.Tree
       {
         // A new history collection is built on every read, so callers that need it more than once
         // should keep the result.
-        SsoPropertyDefinitionHistories _sit = Root().Factory.CreateSsoPropertyDefinitionHistories(Root(), this);
-        return _sit;
+        return Root().Factory.CreateSsoPropertyDefinitionHistories(Root(), this);
       }
     }
 

@@ -241,8 +241,7 @@ namespace AlnoLix.Tree
     {
       get
       {
-        SsoPropertyDefinitionSetHistories hst = Root().Factory.CreateSsoPropertyDefinitionSetHistories(Root(), this);
-        return hst;
+        return Root().Factory.CreateSsoPropertyDefinitionSetHistories(Root(), this);
       }
     }
 

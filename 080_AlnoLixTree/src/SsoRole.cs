@@ -301,8 +301,7 @@ namespace AlnoLix.Tree
     {
       get
       {
-        SsoRoleHistories hst = Root().Factory.CreateSsoRoleHistories(Root(), this);
-        return hst;
+        return Root().Factory.CreateSsoRoleHistories(Root(), this);
       }
     }
 

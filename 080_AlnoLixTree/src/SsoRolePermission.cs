@@ -210,8 +210,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				SsoRolePermissionHistories objColl = Root().Factory.CreateSsoRolePermissionHistories(Root(),this);
-				return objColl;
+				return Root().Factory.CreateSsoRolePermissionHistories(Root(),this);
 			}
 		}
 

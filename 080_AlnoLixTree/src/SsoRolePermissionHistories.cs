@@ -99,8 +99,7 @@ namespace AlnoLix.Tree
 
         private SsoRolePermissionHistoriesEnumerator GetEnumerator()
         {
-            SsoRolePermissionHistoriesEnumerator em = new SsoRolePermissionHistoriesEnumerator(base.GetEnumerator());
-            return em;
+            return new SsoRolePermissionHistoriesEnumerator(base.GetEnumerator());
         }
 
 		public SsoRolePermissionHistory this[DateTime Index]

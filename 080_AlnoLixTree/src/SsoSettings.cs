@@ -598,8 +598,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				SsoProviderHistories result = Root().Factory.CreateSsoProviderHistories(Root(), this);
-				return result;
+				return Root().Factory.CreateSsoProviderHistories(Root(), this);
 			}
 		}
 		
@@ -702,8 +701,7 @@ namespace AlnoLix.Tree
 			string tableName = "oCustomSSO";
 			string blobMemberName = MEMBER_ASSEMBLY;
 			string idMemberName = "IDCustomSSO";
-			System.IO.Stream result = GetBlobStream(tableName, blobMemberName, idMemberName, m_ID, access);
-			return result;
+			return GetBlobStream(tableName, blobMemberName, idMemberName, m_ID, access);
 		}
 		public string Parameter
 		{

@@ -311,8 +311,7 @@ namespace AlnoLix.Tree
 			{
 				// Each access builds a new history collection from the factory. Nothing is cached,
 				// so keep the returned instance when it is needed more than once.
-				ReportingJoinedUserHistories repHistories = this.Root().Factory.CreateReportingJoinedUserHistories(this.Root(), this); 
-				return repHistories;
+				return this.Root().Factory.CreateReportingJoinedUserHistories(this.Root(), this);
 			}
 		}
 
@@ -1165,8 +1164,7 @@ namespace AlnoLix.Tree
 			{
 				// A new history collection is created on every access. Keep the reference when it
 				// is reused.
-				RegisterredRolePermissionHistories repHistories = this.Root().Factory.CreateRegisterredRolePermissionHistories(this.Root(), this); 
-				return repHistories;
+				return this.Root().Factory.CreateRegisterredRolePermissionHistories(this.Root(), this);
 			}
 		}
 
@@ -1629,8 +1627,7 @@ namespace AlnoLix.Tree
 			{
 				// A new history collection is created on every access. Keep the reference when it
 				// is reused.
-				RegisterredApplicationHistories repHistories = this.Root().Factory.CreateRegisterredApplicationHistories(this.Root(), this); 
-				return repHistories;
+				return this.Root().Factory.CreateRegisterredApplicationHistories(this.Root(), this);
 			}
 		}
 

@@ -297,8 +297,7 @@ namespace AlnoLix.Tree
         public VisualFrameworkActionHistories History
         {
             get {
-                VisualFrameworkActionHistories objectHistories = Root().Factory.CreateVisualFrameworkActionHistories(Root(), this);
-                return objectHistories;
+                return Root().Factory.CreateVisualFrameworkActionHistories(Root(), this);
             }
         }
 

@@ -202,8 +202,7 @@ namespace AlnoLix.Tree
 			get {
 				// A new history collection is built on each read, so callers that need it more
 				// than once should keep the result.
-				VisualFrameworkIconSubsystemLinkHistories Collection = Root().Factory.CreateVisualFrameworkIconSubsystemLinkHistories(Root(), this);
-				return Collection;
+				return Root().Factory.CreateVisualFrameworkIconSubsystemLinkHistories(Root(), this);
 			}
 		}
 		/// <summary>(SubSetting GUID) Internal property to get value of class member IDVisualFrameworkSubSystem for use and for XML replication.</summary>

@@ -236,9 +236,7 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				VisualFrameworkMainMenuHistories fHistories;
-				fHistories = this.Root().Factory.CreateVisualFrameworkMainMenuHistories(this.Root(), this);
-				return fHistories;
+				return this.Root().Factory.CreateVisualFrameworkMainMenuHistories(this.Root(), this);
 
 			}
 		}

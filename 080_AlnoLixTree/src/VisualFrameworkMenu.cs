@@ -292,8 +292,7 @@ namespace AlnoLix.Tree
             {
                 // A new history collection is built on every read, so each access queries the
                 // database again.
-                VisualFrameworkMenuHistories histories = this.Root().Factory.CreateVisualFrameworkMenuHistories(this.Root(), this);
-                return histories;
+                return this.Root().Factory.CreateVisualFrameworkMenuHistories(this.Root(), this);
             }
         }
 		

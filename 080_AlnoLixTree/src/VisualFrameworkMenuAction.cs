@@ -179,8 +179,7 @@ namespace AlnoLix.Tree
 			{ 				
 				// Each access builds a new history collection through the factory, so keep the
 				// result in a local instead of reading the property repeatedly.
-				VisualFrameworkMenuActionHistories histories = this.Root().Factory.CreateVisualFrameworkMenuActionHistories(this.Root(), this);
-				return histories;
+				return this.Root().Factory.CreateVisualFrameworkMenuActionHistories(this.Root(), this);
 			}
 		}	
 	

@@ -262,8 +262,7 @@ public VisualFrameworkMenuItemHistories History
 	{
 		// A new history collection is created on every access, so each read of History queries the
 		// stored versions again.
-		VisualFrameworkMenuItemHistories ret = Root().Factory.CreateVisualFrameworkMenuItemHistories( Root(), this);
-		return ret;
+		return Root().Factory.CreateVisualFrameworkMenuItemHistories( Root(), this);
 	}
 }
 

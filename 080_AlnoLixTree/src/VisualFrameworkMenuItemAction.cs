@@ -105,7 +105,7 @@ namespace AlnoLix.Tree
 		public System.Guid ID { get { return m_ID; } }
 
 		public VisualFrameworkMenuItemActions Parent { get { this.OnAccess(); return (VisualFrameworkMenuItemActions)m_Parent; } }
-		public VisualFrameworkMenuItemActionHistories History { get { VisualFrameworkMenuItemActionHistories __history = this.Root().Factory.CreateVisualFrameworkMenuItemActionHistories(this.Root(), this); return __history; } }
+		public VisualFrameworkMenuItemActionHistories History { get { return this.Root().Factory.CreateVisualFrameworkMenuItemActionHistories(this.Root(), this); } }
 		/// <summary>
 		/// Raw ID access without OnAccess and without change tracking; the internal setter does not
 		/// call SetChanged.

@@ -99,8 +99,7 @@ namespace AlnoLix.Tree
 
         private VisualFrameworkPreferredRoleHistoriesEnumerator GetEnumerator()
         {
-            VisualFrameworkPreferredRoleHistoriesEnumerator em = new VisualFrameworkPreferredRoleHistoriesEnumerator(base.GetEnumerator());
-            return em;
+            return new VisualFrameworkPreferredRoleHistoriesEnumerator(base.GetEnumerator());
         }
 
 		public VisualFrameworkPreferredRoleHistory this[DateTime Index]

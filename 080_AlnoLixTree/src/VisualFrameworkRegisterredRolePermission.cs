@@ -277,8 +277,7 @@ namespace AlnoLix.Tree
 			{
 				// The factory builds a new history collection on every access. Keep the result
 				// instead of reading History repeatedly.
-				VisualFrameworkRegisterredRolePermissionHistories historyColl = Root().Factory.CreateVisualFrameworkRegisterredRolePermissionHistories(Root(),this);
-				return historyColl;                
+				return Root().Factory.CreateVisualFrameworkRegisterredRolePermissionHistories(Root(),this);                
 			}            
 		}        
 		/// <summary>

@@ -243,8 +243,7 @@ namespace AlnoLix.Tree
 			get{
 				// Each read builds a new history collection through the factory; the result is not
 				// cached.
-				VisualFrameworkRoleHistories oReturn = this.Root().Factory.CreateVisualFrameworkRoleHistories(this.Root(),this);
-				return oReturn;
+				return this.Root().Factory.CreateVisualFrameworkRoleHistories(this.Root(),this);
 			}
 		}
 		

@@ -240,8 +240,7 @@ namespace AlnoLix.Tree
 			{
 				// Each read builds a new history collection through the factory; nothing is kept
 				// between calls.
-				VisualFrameworkRoleAuthorizationObjectHistories members = this.Root().Factory.CreateVisualFrameworkRoleAuthorizationObjectHistories(this.Root(), this);
-				return members;
+				return this.Root().Factory.CreateVisualFrameworkRoleAuthorizationObjectHistories(this.Root(), this);
 			}
 		}
 

@@ -262,8 +262,7 @@ namespace AlnoLix.Tree
         public VisualFrameworkRolePermissionHistories History
         {
             get {
-                VisualFrameworkRolePermissionHistories objectHistories = Root().Factory.CreateVisualFrameworkRolePermissionHistories(Root(), this);
-                return objectHistories;
+                return Root().Factory.CreateVisualFrameworkRolePermissionHistories(Root(), this);
             }
         }
 

@@ -195,7 +195,7 @@ namespace AlnoLix.Tree
 		/// <summary>
 		/// Builds a new history collection on every read, nothing is cached.
 		/// </summary>
-		public VisualFrameworkSubSystemHistories History { get { VisualFrameworkSubSystemHistories __history = this.Root().Factory.CreateVisualFrameworkSubSystemHistories(this.Root(), this); return __history; } }
+		public VisualFrameworkSubSystemHistories History { get { return this.Root().Factory.CreateVisualFrameworkSubSystemHistories(this.Root(), this); } }
 		public System.Guid IDVisualFramework
 		{
 			get { this.OnAccess(); return m_IDVisualFramework; }

@@ -344,8 +344,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				// Each read creates a new history collection through the factory.
-				VisualFrameworkToolBarItemHistories Histories = Root().Factory.CreateVisualFrameworkToolBarItemHistories(Root(), this);
-				return Histories;	
+				return Root().Factory.CreateVisualFrameworkToolBarItemHistories(Root(), this);	
 			}
 		}
 
@@ -416,8 +415,7 @@ namespace AlnoLix.Tree
 							if(m_IDToolBarItemType.ToString().ToUpper() == ((EnumMetaIdentificationAttribute)attbs[j]).ID)
 							{
 								// For a static field, GetValue ignores its argument.
-								EVisualFrameworkToolBarItemType Obj = (EVisualFrameworkToolBarItemType)fields[i].GetValue(fields[i]);
-								return Obj;
+								return (EVisualFrameworkToolBarItemType)fields[i].GetValue(fields[i]);
 							}
 						}
                     }

@@ -492,8 +492,7 @@ namespace AlnoLix.Tree
         {
             get
             {
-                VisualFrameworkTreeNodeHistories objHistory = Root().Factory.CreateVisualFrameworkTreeNodeHistories(this.Root(), this);
-                return objHistory;
+                return Root().Factory.CreateVisualFrameworkTreeNodeHistories(this.Root(), this);
             }
         }
 

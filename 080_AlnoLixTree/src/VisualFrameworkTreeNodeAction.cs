@@ -274,9 +274,7 @@ namespace AlnoLix.Tree
 			// A new history collection is made from the factory on every read; keep the result if
 			// it is used more than once.
 			get {
-				VisualFrameworkTreeNodeActionHistories Histories;
-				Histories = this.Root().Factory.CreateVisualFrameworkTreeNodeActionHistories(this.Root(), this); 
-				return Histories;
+				return this.Root().Factory.CreateVisualFrameworkTreeNodeActionHistories(this.Root(), this);
 			}
 		}
 		/// <summary>Internally maintained property</summary>

@@ -82,8 +82,7 @@ namespace AlnoLix.Tree
 			this.CheckTimeStamp();
 			this.OnAccess();
 				
-			VisualFrameworksEnumerator em = new VisualFrameworksEnumerator(base.GetEnumerator());
-			return em;
+			return new VisualFrameworksEnumerator(base.GetEnumerator());
 		}
 
 		public VisualFrameworks RummageTrashcan()

@@ -125,14 +125,12 @@ namespace AlnoLix.LdapSsoProvider
 
       internal string GetUserNameFilter(string userName)
       {
-         var filter = GetNameFilter(userName, UserAttributes);
-         return filter;
+         return GetNameFilter(userName, UserAttributes);
       }
 
       internal string GetGroupNameFilter(string groupName)
       {
-         var filter = GetNameFilter(groupName, GroupAttributes);
-         return filter;
+         return GetNameFilter(groupName, GroupAttributes);
       }
 
       /// <summary>
@@ -380,14 +378,12 @@ namespace AlnoLix.LdapSsoProvider
 
       internal string GetUserIdFilter(string identifier)
       {
-         var filter = GetIdFilter(identifier, UserAttributes);
-         return filter;
+         return GetIdFilter(identifier, UserAttributes);
       }
 
       internal string GetGroupIdFilter(string identifier)
       {
-         var filter = GetIdFilter(identifier, GroupAttributes);
-         return filter;
+         return GetIdFilter(identifier, GroupAttributes);
       }
 
       /// <summary>
@@ -725,8 +721,7 @@ namespace AlnoLix.LdapSsoProvider
             using (var rootEntry = new DirectoryEntry(address, null, null, authTypes))
             {
                var filter = GetUserNameFilter(userName);
-               var fqn = GetFqn(rootEntry, filter, userAttributes);
-               return fqn;
+               return GetFqn(rootEntry, filter, userAttributes);
             }
          }
          catch (Exception)
@@ -965,8 +960,7 @@ namespace AlnoLix.LdapSsoProvider
       private DirectoryEntry GetRootEntry()
       {
          var authTypes = GetAuthTypes();
-         var root = GetRootEntry(authTypes);
-         return root;
+         return GetRootEntry(authTypes);
       }
 
       /// <summary>

@@ -97,8 +97,7 @@ namespace AlnoLix.Tools
             posEnd = source.IndexOf(endDelimiter, posBegin);
             if (posEnd == -1)
                 posEnd = source.Length;
-            string result = source.Substring(posBegin, posEnd - posBegin).Trim();
-            return result;
+            return source.Substring(posBegin, posEnd - posBegin).Trim();
         }
 
         public static string ReplaceInitialCatalog(string connectionString, string newInitialCatalog)

@@ -93,8 +93,7 @@ namespace AlnoLix.Tools.Configuration
         }
 
         internal ID DeepCopy() {
-            var id = new ID(_from, _to);
-            return id;
+            return new ID(_from, _to);
         }
 
         internal void Save(XmlBuilder builder) {

@@ -80,8 +80,7 @@ namespace AlnoLix.Tools.Configuration
 
         internal Link DeepCopy()
         {
-            var l = new Link(this.Parent, _name, this.Description, _scope, _source);
-            return l;
+            return new Link(this.Parent, _name, this.Description, _scope, _source);
         }
 
         internal void Save(XmlBuilder builder)

@@ -199,8 +199,8 @@ namespace AlnoLix.Tree {
 			/// </summary>
       		public ApplicationBookingAccountingHistory Current {
 				get {
-					object _o = baseEnumerator.Current;
-					return (ApplicationBookingAccountingHistory) ((DictionaryEntry) _o).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationBookingAccountingHistory) ((DictionaryEntry) current).Value;
 				}
 			}
 

@@ -265,8 +265,8 @@ namespace AlnoLix.Tree {
 			/// </summary>
       		public ApplicationBookingStorePreferredRoleHistory Current {
 				get {
-					object _o = baseEnumerator.Current;
-					return (ApplicationBookingStorePreferredRoleHistory) ((DictionaryEntry) _o).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationBookingStorePreferredRoleHistory) ((DictionaryEntry) current).Value;
 				}
 			}
 

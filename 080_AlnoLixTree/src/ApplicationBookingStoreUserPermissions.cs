@@ -87,11 +87,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase nobj = (DataObjectBase)entry.Value;
-							Guid gobj = nobj.Identification();
-							if(!m_orderlist.ContainsValue(gobj))
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid memberId = member.Identification();
+							if(!m_orderlist.ContainsValue(memberId))
 							{
-								m_orderlist.Add(m_orderlist.Count, nobj.Identification());	
+								m_orderlist.Add(m_orderlist.Count, member.Identification());	
 							}
 						}
 					}

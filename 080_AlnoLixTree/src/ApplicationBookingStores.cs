@@ -213,8 +213,8 @@ namespace AlnoLix.Tree {
 			/// </summary>
       		public ApplicationBookingStore Current {
 				get {
-					object _o = baseEnumerator.Current;
-					return (ApplicationBookingStore) ((DictionaryEntry) _o).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationBookingStore) ((DictionaryEntry) current).Value;
 				}
 			}
 

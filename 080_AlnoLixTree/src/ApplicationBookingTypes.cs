@@ -229,9 +229,9 @@ namespace AlnoLix.Tree {
 			/// </summary>
       		public ApplicationBookingType Current {
 				get {
-					object _o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Each base item is a dictionary entry; only its value is the member.
-					return (ApplicationBookingType) ((DictionaryEntry) _o).Value;
+					return (ApplicationBookingType) ((DictionaryEntry) current).Value;
 				}
 			}
 

@@ -119,8 +119,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object _tmp = baseEnumerator.Current;
-					return (ApplicationPlanningRoleAuthorizationObject) ((System.Collections.DictionaryEntry) _tmp).Value; 
+					object current = baseEnumerator.Current;
+					return (ApplicationPlanningRoleAuthorizationObject) ((System.Collections.DictionaryEntry) current).Value; 
 				}
 			}
 
@@ -164,9 +164,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					collEntities.Refresh(true);
-					foreach (DataObjectBase obv in collEntities)
+					foreach (DataObjectBase member in collEntities)
 					{
-						m_trashcan[obv.Identification()] = obv;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception _e)

@@ -122,8 +122,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object _tmp = baseEnumerator.Current;
-					return (ApplicationPlanningRole) ((System.Collections.DictionaryEntry) _tmp).Value; 
+					object current = baseEnumerator.Current;
+					return (ApplicationPlanningRole) ((System.Collections.DictionaryEntry) current).Value; 
 				}
 			}
 
@@ -167,9 +167,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					collEntities.Refresh(true);
-					foreach (DataObjectBase obv in collEntities)
+					foreach (DataObjectBase member in collEntities)
 					{
-						m_trashcan[obv.Identification()] = obv;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception _e)

@@ -198,9 +198,9 @@ namespace AlnoLix.Tree
 			if (membername == null) return null;
 			AuthorizationObject returnObj = null;
 			AuthorizationObject obj = null;
-			foreach(AuthorizationObject mobj in this)
+			foreach(AuthorizationObject member in this)
 			{
-				obj= mobj;
+				obj= member;
 				if(obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))
 				{
 					// Among names that match case-insensitively, an active object replaces an

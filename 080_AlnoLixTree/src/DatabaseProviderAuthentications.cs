@@ -88,14 +88,14 @@ namespace AlnoLix.Tree
                     if (Index >= m_orderlist.Count)
                     {
                         DataObjectBase cb;
-                        Guid cid;
+                        Guid memberId;
                         // Members loaded after the order list was built are appended at the end,
                         // each once, so earlier positions keep pointing at the same Guid.
                         foreach (DictionaryEntry ce in m_diction)
                         {
                             cb = (DataObjectBase)ce.Value;
-                            cid = cb.Identification();
-                            if (!m_orderlist.ContainsValue(cid))
+                            memberId = cb.Identification();
+                            if (!m_orderlist.ContainsValue(memberId))
                             {
                                 m_orderlist.Add(m_orderlist.Count, cb.Identification());
                             }
@@ -104,8 +104,8 @@ namespace AlnoLix.Tree
                     //At this point within the if-statement, it will be next index for refreshed lazyloaded object.
                     if (Index < m_orderlist.Count)
                     {
-                        Guid cik = m_orderlist[Index];
-                        return this[cik];
+                        Guid id = m_orderlist[Index];
+                        return this[id];
                     }
                 }
                 // An index that is negative or beyond the last member gives null, never an

@@ -89,14 +89,14 @@ namespace AlnoLix.Tree
                     if (Index >= m_orderlist.Count)
                     {
                         DataObjectBase cb;
-                        Guid cid;
+                        Guid memberId;
                         // Members loaded after the order list was built are appended at the end,
                         // each once, so earlier positions keep pointing at the same Guid.
                         foreach (DictionaryEntry ce in m_diction)
                         {
                             cb = (DataObjectBase)ce.Value;
-                            cid = cb.Identification();
-                            if (!m_orderlist.ContainsValue(cid))
+                            memberId = cb.Identification();
+                            if (!m_orderlist.ContainsValue(memberId))
                             {
                                 m_orderlist.Add(m_orderlist.Count, cb.Identification());
                             }
@@ -107,8 +107,8 @@ namespace AlnoLix.Tree
                     {
                         // Goes through the Guid indexer, so a stale check runs and a missing
                         // member may throw when the root is set to do so.
-                        Guid cik = m_orderlist[Index];
-                        return this[cik];
+                        Guid id = m_orderlist[Index];
+                        return this[id];
                     }
                 }
                 // An index that is negative or beyond the last member gives null, never an

@@ -201,9 +201,9 @@ namespace AlnoLix.Tree
 		{
 			if (membername == null) return null;
 			ModelAttribute obj = null;
-			foreach(ModelAttribute mobj in this)
+			foreach(ModelAttribute member in this)
 			{
-				obj= mobj;
+				obj= member;
 				// Names compare case-insensitively through ToUpper on both sides, using the
 				// current culture; the first match in hash order wins.
 				if(obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))

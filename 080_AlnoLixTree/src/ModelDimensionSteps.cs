@@ -100,8 +100,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = m_orderlist[Index];
-						return this[igo];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;

@@ -103,10 +103,10 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid igo = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Resolves through the GUID indexer, so a stale entry may return null or
 						// throw.
-						return this[igo];
+						return this[id];
 					}
 				}
 				return null;

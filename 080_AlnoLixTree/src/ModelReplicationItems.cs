@@ -262,8 +262,8 @@ namespace AlnoLix.Tree
 				{
 					// When the row has no StampStatus column, the exception is swallowed and
 					// neither InitStatus nor PostInitialize runs.
-					AlnoLix.ServerAPI.Database.EObjectStatus stampStatus1 = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-					hObject.InitStatus(stampStatus1, false);
+					AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+					hObject.InitStatus(status, false);
 					hObject.PostInitialize();
 				}
 				catch (Exception)

@@ -68,8 +68,8 @@ namespace AlnoLix.Tree
           // throwing.
           if(Index < m_orderlist.Count)
           {
-            Guid gg = m_orderlist[Index];
-            return this[gg];
+            Guid id = m_orderlist[Index];
+            return this[id];
           }
         }
         return null;

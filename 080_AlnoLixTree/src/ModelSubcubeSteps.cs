@@ -53,11 +53,11 @@ public class ModelSubcubeSteps : DataCollectionBase
 			} else {
 				if (Index >= m_orderlist.Count)
 					foreach (DictionaryEntry ob in m_diction) {
-						DataObjectBase ox = (DataObjectBase) ob.Value;
-						System.Guid oxId = ox.Identification();
-						if (!m_orderlist.ContainsValue(oxId))
+						DataObjectBase member = (DataObjectBase) ob.Value;
+						System.Guid memberId = member.Identification();
+						if (!m_orderlist.ContainsValue(memberId))
 						{
-							m_orderlist.Add(m_orderlist.Count, ox.Identification());
+							m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 

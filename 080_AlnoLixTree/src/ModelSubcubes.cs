@@ -68,10 +68,10 @@ namespace AlnoLix.Tree
           // rather than throwing.
           if(Index < m_orderlist.Count)
           {
-            Guid gg = m_orderlist[Index];
+            Guid id = m_orderlist[Index];
             // Goes through the id indexer, so a stale order entry whose id is gone may throw when
             // IndexerThrowsException is set.
-            return this[gg];
+            return this[id];
           }
         }
         return null;

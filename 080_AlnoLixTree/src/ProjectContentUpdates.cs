@@ -265,8 +265,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object r1 =baseEnumerator.Current;
-					return (ProjectContentUpdate)((DictionaryEntry)r1).Value;
+					object current =baseEnumerator.Current;
+					return (ProjectContentUpdate)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

@@ -65,8 +65,8 @@ namespace AlnoLix.Tree
 
 					if ( Index < m_orderlist.Count )
 					{
-						Guid g1 = m_orderlist[Index];
-						return this[g1];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				return null;

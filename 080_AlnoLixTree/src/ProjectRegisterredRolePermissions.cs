@@ -124,8 +124,8 @@ namespace AlnoLix.Tree
 				try
 				{
 					result.Refresh(true);
-					foreach(DataObjectBase xch in result)
-						m_trashcan[xch.Identification()]=xch;
+					foreach(DataObjectBase member in result)
+						m_trashcan[member.Identification()]=member;
 						
 				}
 				catch (Exception ex)

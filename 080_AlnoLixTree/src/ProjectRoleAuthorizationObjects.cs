@@ -69,10 +69,10 @@ namespace AlnoLix.Tree
 
 					if ( Index < m_orderlist.Count )
 					{
-						Guid g1 = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id no longer in the
 						// dictionary can throw when the root's IndexerThrowsException is set.
-						return this[g1];
+						return this[id];
 					}
 				}
 				return null;

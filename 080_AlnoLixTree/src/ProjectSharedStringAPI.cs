@@ -1616,8 +1616,8 @@ namespace AlnoLix.Tree
 			{
 				// If StampStatus is missing or not numeric, the object is returned without status
 				// setup or PostInitialize.
-				EObjectStatus tepm = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-				obj.InitStatus(tepm, false);
+				EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
+				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}
 			catch(Exception)

@@ -157,9 +157,9 @@ namespace AlnoLix.Tree
 			tempc.m_WhereClause= m_WhereClause;
 			
 			// first add objects already in the trashcan to the collection
-			foreach (object o1 in m_trashcan)
+			foreach (object entry in m_trashcan)
 			{
-				ProjectStringHierarchyMember mtemp = (ProjectStringHierarchyMember)((DictionaryEntry)o1).Value;
+				ProjectStringHierarchyMember mtemp = (ProjectStringHierarchyMember)((DictionaryEntry)entry).Value;
 				if (!(mtemp == null))
 				{
 					tempc.m_diction.Add(mtemp.Identification(),mtemp);

@@ -687,10 +687,10 @@ namespace AlnoLix.Tree
                 }
 
                 //check database value
-                string and = "IDProjectVariable";
-                string uio = "IDUser";
+                string projectVariableColumn = "IDProjectVariable";
+                string userColumn = "IDUser";
                 ProjectVariableValues valueCollection = Root().Factory.CreateProjectVariableValues(null, IsReadOnly);
-                string clause = WC_PREFIX + and + " = '" + Identification().ToString().ToUpper() + "' AND (" + WC_PREFIX + uio + " = '"  + Root().User().ID.ToString().ToUpper() + "')";
+                string clause = WC_PREFIX + projectVariableColumn + " = '" + Identification().ToString().ToUpper() + "' AND (" + WC_PREFIX + userColumn + " = '"  + Root().User().ID.ToString().ToUpper() + "')";
                 valueCollection.Init(clause);
                 // With several matching rows, only the first in collection order is used.
                 if (valueCollection.Count > 0)
@@ -713,12 +713,12 @@ namespace AlnoLix.Tree
             if (authorizationObjectID != Guid.Empty)
             {
                 //check database value
-                string and = "IDProjectVariable";
-                string uio = "IDUser";
+                string projectVariableColumn = "IDProjectVariable";
+                string userColumn = "IDUser";
                 ProjectVariableValues valueCollection = Root().Factory.CreateProjectVariableValues(null, IsReadOnly);
                 // The given ID is matched against the IDUser column. Guid.Empty skips the query
                 // and returns null.
-                string clause = WC_PREFIX + and + " = '" + Identification().ToString().ToUpper() + "' AND (" + WC_PREFIX + uio + " = '" + authorizationObjectID.ToString().ToUpper() + "')";
+                string clause = WC_PREFIX + projectVariableColumn + " = '" + Identification().ToString().ToUpper() + "' AND (" + WC_PREFIX + userColumn + " = '" + authorizationObjectID.ToString().ToUpper() + "')";
                 valueCollection.Init(clause);
                 if (valueCollection.Count > 0)
                 {

@@ -230,8 +230,8 @@ namespace AlnoLix.Tree
 			{
 				// The status is read from the row's StampStatus column; a missing or null value
 				// throws and is swallowed below, skipping InitStatus and PostInitialize.
-				AlnoLix.ServerAPI.Database.EObjectStatus stts = ((AlnoLix.ServerAPI.Database.EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"])));
-				obj.InitStatus(stts, false);
+				AlnoLix.ServerAPI.Database.EObjectStatus status = ((AlnoLix.ServerAPI.Database.EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"])));
+				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}
 			catch (Exception)

@@ -153,10 +153,10 @@ namespace AlnoLix.Tree
 			rcol.m_WhereClause = m_WhereClause;
 			foreach (object Obj in m_trashcan)
 			{
-				ReportingAlias rob = (ReportingAlias)((DictionaryEntry)Obj).Value;
-				if ((rob != null))
+				ReportingAlias member = (ReportingAlias)((DictionaryEntry)Obj).Value;
+				if ((member != null))
 				{
-					rcol.m_diction.Add(rob.Identification(), rob);
+					rcol.m_diction.Add(member.Identification(), member);
 				} // if
 			} // foreach
 			if ((rcol.Count == 0))
@@ -164,9 +164,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					rcol.Refresh(true);
-					foreach (DataObjectBase robj in rcol)
+					foreach (DataObjectBase member in rcol)
 					{
-						m_trashcan[robj.Identification()] = robj;
+						m_trashcan[member.Identification()] = member;
 					} // foreach
 				}
 				catch (Exception ex)

@@ -266,8 +266,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object r1 =baseEnumerator.Current;
-					return (ReportingBookFolderRolePermission)((DictionaryEntry)r1).Value;
+					object current =baseEnumerator.Current;
+					return (ReportingBookFolderRolePermission)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

@@ -143,8 +143,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object r1 =baseEnumerator.Current;
-					return (ReportingBookFolderRoleSettingHistory)((DictionaryEntry)r1).Value;
+					object current =baseEnumerator.Current;
+					return (ReportingBookFolderRoleSettingHistory)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

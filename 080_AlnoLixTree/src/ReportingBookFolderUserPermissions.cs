@@ -74,8 +74,8 @@ namespace AlnoLix.Tree
 						foreach (DictionaryEntry pair in m_diction)
 						    {
 						        DataObjectBase o = (DataObjectBase)pair.Value;
-						        Guid oid = o.Identification();
-						        if (m_orderlist.ContainsValue(oid) == false)
+						        Guid memberId = o.Identification();
+						        if (m_orderlist.ContainsValue(memberId) == false)
 						        {
 						            m_orderlist.Add(m_orderlist.Count, o.Identification());
 						        }

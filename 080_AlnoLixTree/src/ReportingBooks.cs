@@ -131,8 +131,8 @@ namespace AlnoLix.Tree
                     // A failed load is logged and swallowed, so the caller sees null, the same as
                     // for an empty trashcan.
                     trash.Refresh(true);
-                    foreach (ReportingBook book1 in trash)
-                        m_trashcan[book1.Identification()] = book1;
+                    foreach (ReportingBook trashed in trash)
+                        m_trashcan[trashed.Identification()] = trashed;
                 }
                 catch (Exception exc)
                 {

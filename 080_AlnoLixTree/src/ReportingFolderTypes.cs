@@ -209,9 +209,9 @@ namespace AlnoLix.Tree
 				return null;
 			}
 			ReportingFolderType obj = null;
-			foreach (ReportingFolderType aobj in this)
+			foreach (ReportingFolderType member in this)
 			{
-				obj = aobj;
+				obj = member;
 				// The comparison upper-cases both sides with the current culture, so matching is
 				// case-insensitive and returns the first member found.
 				if (((obj != null) 
@@ -300,10 +300,10 @@ namespace AlnoLix.Tree
 			{
 				// Folder types always start with status zero because this table's rows carry no
 				// stamp status.
-				AlnoLix.ServerAPI.Database.EObjectStatus stts = 0;
+				AlnoLix.ServerAPI.Database.EObjectStatus status = 0;
 				// Errors from status setup are swallowed, so the member is still returned even if
 				// initialisation failed.
-				obj.InitStatus(stts, false);
+				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}
 			catch (Exception)

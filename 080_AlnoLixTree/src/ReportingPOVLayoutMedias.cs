@@ -37,23 +37,23 @@ namespace AlnoLix.Tree
             ReportingPOVLayoutMedia item = null;
             if (!base.IsReadOnly)
             {
-                ReportingPOVLayoutMedia media2 = base.Root().Factory.CreateReportingPOVLayoutMedia(id, this, base.IsReadOnly);
-                if (media2 == null)
+                ReportingPOVLayoutMedia media = base.Root().Factory.CreateReportingPOVLayoutMedia(id, this, base.IsReadOnly);
+                if (media == null)
                 {
                     return item;
                 }
                 // The member is marked changed before PostInitialize, so it counts as unsaved from
                 // the start.
-                media2.InitStatus(EObjectStatus.eChanged, true);
+                media.InitStatus(EObjectStatus.eChanged, true);
                 // The layout link is set only when the owner is a ReportingPOVLayout, because this
                 // collection may have parents of more than one type.
                 if (base.m_Parent is ReportingPOVLayout)
                 {
-                    media2.ReportingPOVLayout = (ReportingPOVLayout) base.m_Parent;
+                    media.ReportingPOVLayout = (ReportingPOVLayout) base.m_Parent;
                 }
-                media2.PostInitialize();
-                base.AddMemberToCollection(media2);
-                item = media2;
+                media.PostInitialize();
+                base.AddMemberToCollection(media);
+                item = media;
             }
             else
             {

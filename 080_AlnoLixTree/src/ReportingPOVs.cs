@@ -84,11 +84,11 @@ namespace AlnoLix.Tree
 					{
 						foreach (DictionaryEntry pair in m_diction)
 						{
-							DataObjectBase oo = (DataObjectBase)pair.Value;
-							Guid ID = oo.Identification();
+							DataObjectBase member = (DataObjectBase)pair.Value;
+							Guid ID = member.Identification();
 							if (! m_orderlist.ContainsValue(ID))
 							{
-								m_orderlist.Add(m_orderlist.Count, oo.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}

@@ -162,10 +162,10 @@ namespace AlnoLix.Tree
 			rcol.m_WhereClause = m_WhereClause;
 			foreach (object Obj in m_trashcan)
 			{
-				ReportingReportType rob = (ReportingReportType)((DictionaryEntry)Obj).Value;
-				if ((rob != null))
+				ReportingReportType member = (ReportingReportType)((DictionaryEntry)Obj).Value;
+				if ((member != null))
 				{
-					rcol.m_diction.Add(rob.Identification(), rob);
+					rcol.m_diction.Add(member.Identification(), member);
 				} // if
 			} // foreach
 			// Only when no deleted members are cached does it ask the database, and it then caches
@@ -175,9 +175,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					rcol.Refresh(true);
-					foreach (DataObjectBase robj in rcol)
+					foreach (DataObjectBase member in rcol)
 					{
-						m_trashcan[robj.Identification()] = robj;
+						m_trashcan[member.Identification()] = member;
 					} // foreach
 				}
 				catch (Exception ex)

@@ -225,19 +225,19 @@ namespace AlnoLix.Tree
 			ReportingReportVariableVar reportingReportVariableVar = null;
 			if (!base.IsReadOnly)
 			{
-				ReportingReportVariableVar reportingReportVariableVar2 = this.Root().Factory.CreateReportingReportVariableVar(id, this, base.IsReadOnly);
-				if (reportingReportVariableVar2 != null)
+				ReportingReportVariableVar newMember = this.Root().Factory.CreateReportingReportVariableVar(id, this, base.IsReadOnly);
+				if (newMember != null)
 				{
 					// Every added member starts with status new and is linked to the parent
 					// variable when the parent is a ReportingReportVariable.
-					reportingReportVariableVar2.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.osNew, true);
+					newMember.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.osNew, true);
 					if (this.m_Parent is ReportingReportVariable)
 					{
-						reportingReportVariableVar2.ReportingReportVariable = (ReportingReportVariable)this.m_Parent;
+						newMember.ReportingReportVariable = (ReportingReportVariable)this.m_Parent;
 					}
-					reportingReportVariableVar2.PostInitialize();
-					base.AddMemberToCollection(reportingReportVariableVar2);
-					reportingReportVariableVar = reportingReportVariableVar2;
+					newMember.PostInitialize();
+					base.AddMemberToCollection(newMember);
+					reportingReportVariableVar = newMember;
 				}
 			}
 			else

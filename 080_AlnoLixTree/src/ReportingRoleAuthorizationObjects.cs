@@ -120,8 +120,8 @@ namespace AlnoLix.Tree {
 			if (items.Count == 0) {
 				try {
 					items.Refresh(true);
-					foreach (DataObjectBase member2 in items) {
-						m_trashcan[member2.Identification()] = member2;
+					foreach (DataObjectBase trashed in items) {
+						m_trashcan[trashed.Identification()] = trashed;
 					}
 				}
 				catch (System.Exception ex) {

@@ -99,10 +99,10 @@ namespace AlnoLix.Tree
 
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid key2 = m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						// Goes through the key indexer, so the timestamp check and the throw rule
 						// apply here too.
-						return this[key2];
+						return this[id];
 					}
 				}
 				return null;

@@ -351,11 +351,11 @@ namespace AlnoLix.Tree
 							return (SsoPropertyDefinition)tb;
 						}		
 
-						SsoPropertyDefinitions dobc = this.Root().Factory.CreateSsoPropertyDefinitions(null, IsReadOnly);
+						SsoPropertyDefinitions collection = this.Root().Factory.CreateSsoPropertyDefinitions(null, IsReadOnly);
 						// Not in the cache: loads the definition by its upper-case Guid through a
 						// where clause; the indexer may return null or throw per root settings.
-						dobc.Init(DataObjectBase.WC_PREFIX + "ID='"+ m_IDSsoPropertyDefinition.ToString().ToUpper() + "'");
-						return dobc[m_IDSsoPropertyDefinition];
+						collection.Init(DataObjectBase.WC_PREFIX + "ID='"+ m_IDSsoPropertyDefinition.ToString().ToUpper() + "'");
+						return collection[m_IDSsoPropertyDefinition];
 						
 					}
 					else
@@ -422,9 +422,9 @@ namespace AlnoLix.Tree
 							return (SsoCustomGroup)tb;
 						}		
 
-						SsoCustomGroups dobc = this.Root().Factory.CreateSsoCustomGroups(null, IsReadOnly);
-						dobc.Init(DataObjectBase.WC_PREFIX + "ID='"+ m_IDCombAuthObj.ToString().ToUpper() + "'");
-						return dobc[m_IDCombAuthObj];
+						SsoCustomGroups collection = this.Root().Factory.CreateSsoCustomGroups(null, IsReadOnly);
+						collection.Init(DataObjectBase.WC_PREFIX + "ID='"+ m_IDCombAuthObj.ToString().ToUpper() + "'");
+						return collection[m_IDCombAuthObj];
 						
 					}
 					else

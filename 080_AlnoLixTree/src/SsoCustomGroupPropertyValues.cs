@@ -108,10 +108,10 @@ namespace AlnoLix.Tree
 			c.m_WhereClause = m_WhereClause;
 			foreach (object objLoopVariable in m_trashcan) 
 			{
-				SsoCustomGroupPropertyValue dobt =  (SsoCustomGroupPropertyValue)((DictionaryEntry)objLoopVariable).Value;
-				if (dobt != null)
+				SsoCustomGroupPropertyValue member =  (SsoCustomGroupPropertyValue)((DictionaryEntry)objLoopVariable).Value;
+				if (member != null)
 				{
-					c.m_diction.Add(dobt.Identification(), dobt);
+					c.m_diction.Add(member.Identification(), member);
 				}
 			}
 			//load member but apply local trashcan behavior...

@@ -78,10 +78,10 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid wd = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the GUID indexer, so a stale id may throw when
 						// IndexerThrowsException is set.
-						return this[wd];
+						return this[key];
 					}
 				}
 

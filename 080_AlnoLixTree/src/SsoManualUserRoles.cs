@@ -91,9 +91,9 @@ namespace AlnoLix.Tree
             o.m_isTrash = true;
             o.Root(this.Root());
             o.m_WhereClause = m_WhereClause;
-            foreach (object oo in this.m_trashcan)
+            foreach (object entry in this.m_trashcan)
             {
-                SsoManualUserRole t  = (SsoManualUserRole)((System.Collections.DictionaryEntry)oo).Value;
+                SsoManualUserRole t  = (SsoManualUserRole)((System.Collections.DictionaryEntry)entry).Value;
                 if (t != null)
                     o.m_diction.Add(t.Identification(), t);
             }

@@ -70,10 +70,10 @@ namespace AlnoLix.Tree
           {
             foreach (System.Collections.DictionaryEntry de in m_diction)
             {
-              DataObjectBase docb = (DataObjectBase)de.Value;
-              System.Guid tmp = docb.Identification();
+              DataObjectBase member = (DataObjectBase)de.Value;
+              System.Guid tmp = member.Identification();
               if (!m_orderlist.ContainsValue(tmp))
-                m_orderlist.Add(m_orderlist.Count, docb.Identification());
+                m_orderlist.Add(m_orderlist.Count, member.Identification());
             }
           }
           if (Index < m_orderlist.Count)
@@ -181,10 +181,10 @@ namespace AlnoLix.Tree
 
       SsoPropertyDataType obj = null;
 
-      SsoPropertyDataTypesEnumerator e1 = GetEnumerator();
-      while (e1.MoveNext())
+      SsoPropertyDataTypesEnumerator enumerator = GetEnumerator();
+      while (enumerator.MoveNext())
       {
-        obj = e1.Current;
+        obj = enumerator.Current;
         // Compares upper-cased strings using the current culture, so the match can depend on the
         // thread's culture.
         if (obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))

@@ -79,10 +79,10 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid wd = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the GUID indexer, so a stale id may throw when
 						// IndexerThrowsException is set.
-						return this[wd];
+						return this[key];
 					}
 				}
 
@@ -186,18 +186,18 @@ namespace AlnoLix.Tree
 			{
 				return null;
 			}
-			SsoPropertyDefinitionSet ssod = null;
+			SsoPropertyDefinitionSet definitionSet = null;
 			SsoPropertyDefinitionSetsEnumerator enm =  GetEnumerator();
 
 			while(enm.MoveNext())
 			{
-				ssod = enm.Current;
+				definitionSet = enm.Current;
 
-				if((ssod != null)
-					&&(ssod.Name!=null)
-					&&(ssod.Name.ToUpper().Equals(membername.ToUpper())))
+				if((definitionSet != null)
+					&&(definitionSet.Name!=null)
+					&&(definitionSet.Name.ToUpper().Equals(membername.ToUpper())))
 				{
-					return ssod;
+					return definitionSet;
 				}
 			}
 			return null;		

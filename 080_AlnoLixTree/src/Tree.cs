@@ -748,9 +748,9 @@ namespace AlnoLix.Tree
 
 			RegisterredRolePermission obj;
 			// Null entries in the trash can are skipped, so only live trashed objects are copied.
-			foreach (DictionaryEntry obi in m_trashcan)
+			foreach (DictionaryEntry member in m_trashcan)
 			{
-				obj = (RegisterredRolePermission)obi.Value;
+				obj = (RegisterredRolePermission)member.Value;
 				if (obj != null)
 				{
 					trn.m_diction.Add(obj.Identification(),obj);
@@ -764,9 +764,9 @@ namespace AlnoLix.Tree
 				{
 					trn.Refresh(true);
 
-					foreach (DataObjectBase obi in trn)
+					foreach (DataObjectBase member in trn)
 					{
-						m_trashcan[obi.Identification()] = obi;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception ex)

@@ -143,10 +143,10 @@ namespace AlnoLix.Tree
 		{
 			VisualFrameworkMainMenuHistory hist = null;
 
-			VisualFrameworkMainMenuHistoriesEnumerator vh = GetEnumerator();
-			while (vh.MoveNext())
+			VisualFrameworkMainMenuHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				hist = vh.Current;
+				hist = enumerator.Current;
 				if (hist != null)
 				{
 					// Matches only an exact StampTime, and returns null when none equals it.
@@ -166,10 +166,10 @@ namespace AlnoLix.Tree
 		{
 			VisualFrameworkMainMenuHistory History = null;
 
-			VisualFrameworkMainMenuHistoriesEnumerator vh = GetEnumerator();
-			while (vh.MoveNext())
+			VisualFrameworkMainMenuHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				History = vh.Current;
+				History = enumerator.Current;
 				// Compares the int argument with each StampVersion, and returns null when none
 				// matches.
 				if (History.StampVersion == Version)

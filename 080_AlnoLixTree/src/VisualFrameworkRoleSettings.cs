@@ -78,10 +78,10 @@ namespace AlnoLix.Tree
           {
             foreach (System.Collections.DictionaryEntry de in m_diction)
             {
-              DataObjectBase docb = (DataObjectBase)de.Value;
-              System.Guid tmp = docb.Identification();
+              DataObjectBase member = (DataObjectBase)de.Value;
+              System.Guid tmp = member.Identification();
               if (!m_orderlist.ContainsValue(tmp))
-                m_orderlist.Add(m_orderlist.Count, docb.Identification());
+                m_orderlist.Add(m_orderlist.Count, member.Identification());
             }
           }
           if (Index < m_orderlist.Count)

@@ -136,12 +136,12 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction)
 						{
-							DataObjectBase member1 = (DataObjectBase)de.Value;
-							Guid id = member1.Identification();
+							DataObjectBase item = (DataObjectBase)de.Value;
+							Guid id = item.Identification();
 							// Skipping ids already listed keeps each member at one position; the
 							// next free slot is always Count.
 							if(!m_orderlist.ContainsValue(id))
-								m_orderlist.Add(m_orderlist.Count, member1.Identification());
+								m_orderlist.Add(m_orderlist.Count, item.Identification());
 						}
 					}
 					if(Index< m_orderlist.Count)
@@ -274,12 +274,12 @@ namespace AlnoLix.Tree
 
 				// Name matches without regard to case, and the first match in enumeration order
 				// wins.
-				VisualFrameworkSubSystem tmpM1 = Name(memberName);
+				VisualFrameworkSubSystem member = Name(memberName);
 
-				if(tmpM1==null && Root().IndexerThrowsException) 
+				if(member==null && Root().IndexerThrowsException) 
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
 
-				return tmpM1;			
+				return member;			
 			}
 		}
 

@@ -81,10 +81,10 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count)
 					{
-						Guid oid = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// The lookup goes through the Guid indexer, so it can throw for a missing
 						// member.
-						return this[oid];
+						return this[key];
 					}
 				}
 				return null;

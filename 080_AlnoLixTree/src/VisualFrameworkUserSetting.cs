@@ -213,11 +213,11 @@ namespace AlnoLix.Tree
 		{
 			get 
 			{
-				VisualFrameworkUserSettingHistories vld;
+				VisualFrameworkUserSettingHistories histories;
 				// Each access builds a new history collection through the factory; nothing is kept
 				// on this object.
-				vld = this.Root().Factory.CreateVisualFrameworkUserSettingHistories(this.Root(), this);
-				return vld;
+				histories = this.Root().Factory.CreateVisualFrameworkUserSettingHistories(this.Root(), this);
+				return histories;
 			}
 		}
 	
@@ -255,12 +255,12 @@ namespace AlnoLix.Tree
 						return (VisualFramework)obj;
 					else
 					{
-						VisualFrameworks vds = this.Root().Factory.CreateVisualFrameworks(null, this.IsReadOnly);
+						VisualFrameworks visualFrameworks = this.Root().Factory.CreateVisualFrameworks(null, this.IsReadOnly);
 						// The object is looked up in the cache first. Failing that, it is loaded
 						// with a filter on the upper-cased guid text, since Guid.ToString gives
 						// lower case.
-						vds.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
-						return vds[m_IDProjectOrModel];
+						visualFrameworks.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
+						return visualFrameworks[m_IDProjectOrModel];
 					}
 				}
 				else
@@ -294,9 +294,9 @@ namespace AlnoLix.Tree
 						return (AuthorizationObject)obj;
 					else
 					{
-						AuthorizationObjects drs = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-						drs.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-						return drs[m_IDAuthorizationObject];
+						AuthorizationObjects collection = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+						collection.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
+						return collection[m_IDAuthorizationObject];
 					}
 				}
 				else
@@ -346,9 +346,9 @@ namespace AlnoLix.Tree
 						return (Setting)obj;
 					else
 					{
-						Settings drs = this.Root().Factory.CreateSettings(null, this.IsReadOnly);
-						drs.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");
-						return drs[m_IDSetting];
+						Settings collection = this.Root().Factory.CreateSettings(null, this.IsReadOnly);
+						collection.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");
+						return collection[m_IDSetting];
 					}
 				}
 				else
@@ -414,13 +414,13 @@ namespace AlnoLix.Tree
 			{
 				this.CheckTimeStamp();
 				this.OnAccess();
-				object tobj = m_diction[key];
+				object member = m_diction[key];
 				// An unknown key returns null unless the root is set to throw from indexers.
-				if(tobj == null && this.Root().IndexerThrowsException)
+				if(member == null && this.Root().IndexerThrowsException)
 				{
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);
 				}
-				return (VisualFrameworkUserSetting)tobj;
+				return (VisualFrameworkUserSetting)member;
 			}
 		}
 	
@@ -456,17 +456,17 @@ namespace AlnoLix.Tree
 						foreach(System.Collections.DictionaryEntry dict in m_diction)
 						{
 							DataObjectBase temp;
-							System.Guid tid;
+							System.Guid memberId;
 							temp = (DataObjectBase)dict.Value;
-							tid = temp.Identification();
-							if(!m_orderlist.ContainsValue(tid))
+							memberId = temp.Identification();
+							if(!m_orderlist.ContainsValue(memberId))
 								m_orderlist.Add(m_orderlist.Count,temp.Identification());
 						}
 					}
 					if(Index < m_orderlist.Count)
 					{
-						System.Guid sid = m_orderlist[Index];
-						return this[sid];
+						System.Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				// An index still out of range gives null, not an exception.

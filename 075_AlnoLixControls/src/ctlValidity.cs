@@ -24,26 +24,26 @@ namespace AlnoLix.Controls
 			{
 				// Lock-free add: build the combined delegate and swap it in only if the field
 				// still holds the one just read; otherwise retry with the newer list.
-				OnValueChanged onValueChanged = this.m_ValueChanged;
-				OnValueChanged onValueChanged2;
+				OnValueChanged current = this.m_ValueChanged;
+				OnValueChanged expected;
 				do
 				{
-					onValueChanged2 = onValueChanged;
-					OnValueChanged value2 = (OnValueChanged)Delegate.Combine(onValueChanged2 , value);
-					onValueChanged = Interlocked.CompareExchange<OnValueChanged>(ref this.m_ValueChanged , value2 , onValueChanged2);
-				}while(onValueChanged != onValueChanged2);
+					expected = current;
+					OnValueChanged updated = (OnValueChanged)Delegate.Combine(expected , value);
+					current = Interlocked.CompareExchange<OnValueChanged>(ref this.m_ValueChanged , updated , expected);
+				}while(current != expected);
 			}
 			remove
 			{
 				// Same retry loop for removal, so a concurrent add or remove is never lost.
-				OnValueChanged onValueChanged = this.m_ValueChanged;
-				OnValueChanged onValueChanged2;
+				OnValueChanged current = this.m_ValueChanged;
+				OnValueChanged expected;
 				do
 				{
-					onValueChanged2 = onValueChanged;
-					OnValueChanged value2 = (OnValueChanged)Delegate.Remove(onValueChanged2 , value);
-					onValueChanged = Interlocked.CompareExchange<OnValueChanged>(ref this.m_ValueChanged , value2 , onValueChanged2);
-				}while(onValueChanged != onValueChanged2);
+					expected = current;
+					OnValueChanged updated = (OnValueChanged)Delegate.Remove(expected , value);
+					current = Interlocked.CompareExchange<OnValueChanged>(ref this.m_ValueChanged , updated , expected);
+				}while(current != expected);
 			}
 		}
 

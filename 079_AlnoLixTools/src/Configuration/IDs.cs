@@ -122,7 +122,7 @@ namespace AlnoLix.Tools.Configuration
 			if (m.Success)
 				throw new DWCoreToolsConfigurationBadLogFilterMatchException();
 
-			int i1 = 0, i2 = 0;
+			int from = 0, to = 0;
 
 			string[] parts = ids.Split(';');
 			foreach (string s in parts)
@@ -130,7 +130,7 @@ namespace AlnoLix.Tools.Configuration
 				// Empty segments from doubled or trailing separators are skipped; the parse
 				// results are ignored because only the syntax check matters here.
 				if(!String.IsNullOrEmpty(s))
-					ID.TryParse(s, out i1, out i2);
+					ID.TryParse(s, out from, out to);
 			}
 		}
 
@@ -138,7 +138,7 @@ namespace AlnoLix.Tools.Configuration
 		{
 			_ids.Clear();
 
-			int i1, i2;
+			int from, to;
 
 			string[] parts = ids.Split(';');
 			foreach (string s in parts)
@@ -146,10 +146,10 @@ namespace AlnoLix.Tools.Configuration
 				if (!s.IsNullOrEmptyAfterTrim())
 				{
 					// Reset per segment so an unparsed part does not inherit the previous range.
-					i1 = 0; i2 = 0;
-					ID.TryParse(s, out i1, out i2);
+					from = 0; to = 0;
+					ID.TryParse(s, out from, out to);
 
-					_ids.Add(new ID(i1, i2));
+					_ids.Add(new ID(from, to));
 				}
 			}
 		}

@@ -47,11 +47,11 @@ namespace AlnoLix.Tools.Log
                         }
                     }
 
-                    TcpChannel refChannel1 = null;
+                    TcpChannel refNewChannel = null;
                     if (!blnChannelExist)
                     {
-                        refChannel1 = new TcpChannel();
-                        ChannelServices.RegisterChannel(refChannel1, false);
+                        refNewChannel = new TcpChannel();
+                        ChannelServices.RegisterChannel(refNewChannel, false);
                     }
 
                     m_refLogSink = (ILogSink)Activator.GetObject(typeof(ILogSink), strRemotingString);

@@ -214,7 +214,7 @@ namespace AlnoLix.Tree
 				AleaRolePermission obj = Root().Factory.CreateAleaRolePermission(id,this,IsReadOnly);
 				if(obj != null)
 				{
-					obj.InitStatus(EObjectStatus.NewUnSaved,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					// Only an AleaRole parent is linked; with any other parent type the link is
 					// left unset.
 					if(m_Parent is AleaRole)

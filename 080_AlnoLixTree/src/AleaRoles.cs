@@ -337,7 +337,7 @@ namespace AlnoLix.Tree
 				newtreeobj = this.Root().Factory.CreateAleaRole(id, this, this.IsReadOnly);
 				if (newtreeobj != null)
 				{					
-					newtreeobj.InitStatus(EObjectStatus.NewUnConnected, true); // New unconnected
+					newtreeobj.InitStatus(EObjectStatus.New, true); // New unconnected
           if (m_Parent is Alea)
             newtreeobj.Alea = (Alea)m_Parent;
 					newtreeobj.PostInitialize();

@@ -216,7 +216,7 @@ namespace AlnoLix.Tree
 				AleaUserPermission obj = Root().Factory.CreateAleaUserPermission(id,this,IsReadOnly);
 				if(obj != null)
 				{
-					obj.InitStatus(EObjectStatus.NewUnSaved,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					// The parent link is set only when the parent is an Alea; with any other
 					// parent the link stays unset.
 					if(m_Parent is Alea)

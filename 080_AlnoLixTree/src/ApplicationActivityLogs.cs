@@ -187,7 +187,7 @@ namespace AlnoLix.Tree
 				{
 					// Loaded log entries are always marked Stable; the row's StampStatus is not
 					// read.
-					EObjectStatus tmpState = EObjectStatus.Stable;
+					EObjectStatus tmpState = EObjectStatus.New;
 					obj.InitStatus( tmpState, false);
 
 					// Indicate completed loading
@@ -222,7 +222,7 @@ namespace AlnoLix.Tree
                 ApplicationActivityLog objTmp = this.Root().Factory.CreateApplicationActivityLog(id, this, this.IsReadOnly);
                 if (objTmp != null)
 				{
-					objTmp.InitStatus( EObjectStatus.Fresh, true);
+					objTmp.InitStatus( EObjectStatus.New, true);
 
                     // Adding requires a parent, since m_Parent is dereferenced here. On a
                     // parentless collection this throws NullReferenceException.

@@ -298,7 +298,7 @@ namespace AlnoLix.Tree
 				{
 					// The status is set before the parent id is assigned and PostInitialize runs,
 					// and the object joins the collection last.
-					buf.InitStatus(EObjectStatus.E_UNINITIALIZED, true);
+					buf.InitStatus(EObjectStatus.New, true);
 					buf.IDApplicationBookingStore = this.m_Parent.Identification();
 					buf.PostInitialize();
 					this.AddMemberToCollection(buf);

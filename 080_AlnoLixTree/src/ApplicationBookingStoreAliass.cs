@@ -280,7 +280,7 @@ namespace AlnoLix.Tree
 				member = this.Root().Factory.CreateApplicationBookingStoreAlias(id, this, this.IsReadOnly); 
 				if (member!=null)
 				{
-					member.InitStatus(EObjectStatus.NEW, true);
+					member.InitStatus(EObjectStatus.New, true);
 					// The back reference is set only when the parent is a booking store; with
 					// other parent types it is left unset.
 					if((object)m_Parent is ApplicationBookingStore)

@@ -290,7 +290,7 @@ namespace AlnoLix.Tree
 				{
 					// The member is marked new before linking and post-initialization, matching
 					// the order used when loading from a row.
-					member.InitStatus(EObjectStatus.NEW, true);
+					member.InitStatus(EObjectStatus.New, true);
 					// The back reference is set only when the parent is a role; with other parent
 					// types it is left unset.
 					if((object)m_Parent is ApplicationBookingStoreRole)

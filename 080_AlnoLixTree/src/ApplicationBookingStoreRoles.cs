@@ -227,7 +227,7 @@ namespace AlnoLix.Tree
 				ApplicationBookingStoreRole treeobj = this.Root().Factory.CreateApplicationBookingStoreRole(id, this, this.IsReadOnly);
 				if (treeobj != null)
 				{
-					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Unchanged, true);
+					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The store link is set only when the owner is a booking store; other parent
 					// types leave it empty, and reading it later throws.
 					if (m_Parent is ApplicationBookingStore)

@@ -302,7 +302,7 @@ namespace AlnoLix.Tree
 				ApplicationBookingStoreUserPermission obj = Root().Factory.CreateApplicationBookingStoreUserPermission(id, this, this.IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.IsNew, true);
+					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The new member is linked to its parent only when this collection belongs to
 					// an ApplicationBookingStore.
 					if(this.m_Parent is ApplicationBookingStore)

@@ -311,7 +311,7 @@ namespace AlnoLix.Tree {
 				ApplicationBookingStore newMember = this.Root().Factory.CreateApplicationBookingStore(id, this, IsReadOnly);
 				
 				if (newMember != null) {
-					newMember.InitStatus(EObjectStatus.IsNewObject, true);
+					newMember.InitStatus(EObjectStatus.New, true);
 					// The owning project's ID is set before post-initialisation and before the
 					// member joins the collection.
 					newMember.IDProject = this.m_Parent.Identification();

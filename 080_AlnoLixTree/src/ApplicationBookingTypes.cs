@@ -285,7 +285,7 @@ namespace AlnoLix.Tree {
       {
         // Booking types always start with no status, since these rows carry no stamp status column
         // for this type.
-        EObjectStatus eObjectStatus = EObjectStatus.None;
+        EObjectStatus eObjectStatus = EObjectStatus.New;
         newMember.InitStatus(eObjectStatus, false);
 
         newMember.PostInitialize();
@@ -324,7 +324,7 @@ namespace AlnoLix.Tree {
 				if (newMember != null) {
 					// Status is set to new before adding, so the member is inserted rather than
 					// updated on save.
-					newMember.InitStatus(EObjectStatus.IsNewObject, true);
+					newMember.InitStatus(EObjectStatus.New, true);
 					newMember.PostInitialize();
 					AddMemberToCollection(newMember);
 					member = newMember;

@@ -278,7 +278,7 @@ namespace AlnoLix.Tree
 				{
 				    // A new member starts without a status and flagged as new, unlike members read
 				    // from rows.
-				    obj.InitStatus(EObjectStatus.eNotSet, true);
+				    obj.InitStatus(EObjectStatus.New, true);
 					// The booking store id is set before PostInitialize so that step already sees
 					// the link to the parent.
 					obj.IDBookingStore = m_Parent.Identification();

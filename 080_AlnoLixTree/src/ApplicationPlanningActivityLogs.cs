@@ -228,7 +228,7 @@ namespace AlnoLix.Tree
 				{
 					// The status must be set before the parent ID is assigned and PostInitialize
 					// runs, so that the object starts out marked as new and unsaved.
-					obj.InitStatus(EObjectStatus.NewUnSaved,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					// Unlike the other collections, the parent ID is set without a type check, so
 					// m_Parent must not be null here.
 					obj.IDApplicationPlanning = m_Parent.Identification();

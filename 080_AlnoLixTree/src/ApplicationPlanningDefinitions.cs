@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
 				ApplicationPlanningDefinition treeobj = this.Root().Factory.CreateApplicationPlanningDefinition(id, this, this.IsReadOnly);
 				if (treeobj != null)
 				{
-					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Unchanged, true);
+					treeobj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The new member is bound to the parent's Guid before PostInitialize, which
 					// therefore sees the parent link.
 					treeobj.IDApplicationPlanning = this.m_Parent.Identification();

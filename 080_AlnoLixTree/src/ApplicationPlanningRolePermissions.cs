@@ -302,7 +302,7 @@ namespace AlnoLix.Tree
 				{
 					// New members start as Fresh, and the object is linked to its role only when
 					// the parent actually is an ApplicationPlanningRole.
-					objTmp.InitStatus( EObjectStatus.Fresh, true);
+					objTmp.InitStatus( EObjectStatus.New, true);
 					if (m_Parent is ApplicationPlanningRole)
 						objTmp.ApplicationPlanningRole = (ApplicationPlanningRole) m_Parent;
 

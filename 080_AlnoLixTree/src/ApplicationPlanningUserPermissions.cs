@@ -238,7 +238,7 @@ namespace AlnoLix.Tree {
         if (newObj != null) {
           // InitStatus runs before PostInitialize and before the member joins the collection, so
           // it is already marked as checked-out-added when it is added.
-          newObj.InitStatus(DB.EObjectStatus.CheckedOutAdded, true); // everything is checked out, as we are dealing with a new member.
+          newObj.InitStatus(DB.EObjectStatus.New, true); // everything is checked out, as we are dealing with a new member.
           // The back-reference is set only when the parent is an ApplicationPlanning; with any
           // other parent it is left unset.
           if (m_Parent is ApplicationPlanning)

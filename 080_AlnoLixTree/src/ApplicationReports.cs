@@ -191,7 +191,7 @@ namespace AlnoLix.Tree
                 Obj = Root().Factory.CreateApplicationReport(id, this, IsReadOnly);
                 if (Obj != null)
                 {
-                    Obj.InitStatus(EObjectStatus.isNew, true);
+                    Obj.InitStatus(EObjectStatus.New, true);
                     // New reports are linked to the parent store's ID before insertion.
                     Obj.IDApplicationBookingStore = m_Parent.Identification();
                     Obj.PostInitialize();

@@ -234,7 +234,7 @@ namespace AlnoLix.Tree
 			// Errors while setting the status are swallowed; the member is still returned.
 			try
 			{
-				AlnoLix.ServerAPI.Database.EObjectStatus _status = AlnoLix.ServerAPI.Database.EObjectStatus.Valid;
+				AlnoLix.ServerAPI.Database.EObjectStatus _status = AlnoLix.ServerAPI.Database.EObjectStatus.New;
 				col.InitStatus(_status,false);
 				col.PostInitialize();
 		

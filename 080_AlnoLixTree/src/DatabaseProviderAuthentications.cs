@@ -297,7 +297,7 @@ namespace AlnoLix.Tree
                 if (o != null)
                 {
                     // Set modified status for the member
-                    o.InitStatus(EObjectStatus.EObjectStatus_Modified, true);
+                    o.InitStatus(EObjectStatus.New, true);
                     // Set the reference to the parent.
                     if (m_Parent is DatabaseProvider)
                     {

@@ -367,7 +367,7 @@ namespace AlnoLix.Tree
                 if (o != null)
                 {
                     // Set modified status for the member
-                    o.InitStatus(EObjectStatus.EObjectStatus_Modified, true);
+                    o.InitStatus(EObjectStatus.New, true);
                     // Set the reference to the parent.
                     o.IDDatabaseProvider = m_Parent.Identification();
                     // Tell member object that its initialization is done

@@ -297,7 +297,7 @@ namespace AlnoLix.Tree
 				{
 					// New members start as created and locked before the project id is set and
 					// PostInitialize runs, so they enter the collection already marked as new.
-					newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.eCreatedLocked, true);
+					newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// m_Parent must be set; a parentless collection fails here with a
 					// NullReferenceException.
 					newObj.IDProject = m_Parent.Identification();

@@ -354,7 +354,7 @@ namespace AlnoLix.Tree
                 {
                 // The Create status marks the object as new, so it is not persistent until it is
                 // saved.
-                obj.InitStatus(ServerAPI.Database.EObjectStatus.Create, true);
+                obj.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
                 obj.PostInitialize();
                 AddMemberToCollection(obj);
                 }

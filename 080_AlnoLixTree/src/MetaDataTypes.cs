@@ -299,7 +299,7 @@ namespace AlnoLix.Tree
 			{
 				// Every loaded row is marked valid. Exceptions from initialisation are ignored, so
 				// the member is returned even if PostInitialize fails.
-				EObjectStatus status = EObjectStatus.Valid;                // memorize as valid object
+				EObjectStatus status = EObjectStatus.New;                // memorize as valid object
 				ret.InitStatus(status, false);
 				ret.PostInitialize();
 			}

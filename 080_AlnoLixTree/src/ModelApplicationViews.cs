@@ -228,7 +228,7 @@ namespace AlnoLix.Tree{
 			if(retObj!=null)
 			{
 				 // Marked NEW before the parent link is set, so the link is saved with the insert.
-				 retObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW,true);
+				 retObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 				//always link to the parent object
 				 retObj.IDModel=this.m_Parent.Identification();
 				 

@@ -243,7 +243,7 @@ public class ModelAttributeTables : AlnoLix.Tree.DataCollectionBase
 	   if (!IsReadOnly) {
 	   	   ModelAttributeTable newObject = this.Root().Factory.CreateModelAttributeTable(id,this,IsReadOnly);
 		   if (newObject!=null) {
-		   	newObject.InitStatus(EObjectStatus.DWObjectCreated, true);
+		   	newObject.InitStatus(EObjectStatus.New, true);
 			newObject.IDModel = m_Parent.Identification();		   	
 		   	newObject.PostInitialize();
 		   	this.AddMemberToCollection(newObject);

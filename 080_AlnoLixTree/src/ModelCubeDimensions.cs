@@ -348,7 +348,7 @@ namespace AlnoLix.Tree
 				{
 					// New members start checked out and marked new, so UpdateWithChildCollections
 					// saves them.
-					fModelCubeDimension.InitStatus(ServerAPI.Database.EObjectStatus.Checkedout | ServerAPI.Database.EObjectStatus.IsNew , true);
+					fModelCubeDimension.InitStatus(ServerAPI.Database.EObjectStatus.New | ServerAPI.Database.EObjectStatus.New , true);
 
 					// We want to assign parents if set for us to do so
 					if (m_Parent is AlnoLix.Tree.ModelCube)

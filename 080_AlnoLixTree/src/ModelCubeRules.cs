@@ -229,7 +229,7 @@ namespace AlnoLix.Tree
                 ModelCubeRule i = this.Root().Factory.CreateModelCubeRule(id, this, IsReadOnly);
                 if (i != null)
                 {
-                    i.InitStatus(ServerAPI.Database.EObjectStatus.Add, true);
+                    i.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
                     // The back-reference is set only when the owning object is a ModelCube,
                     // because this collection can have several parent types.
                     if (m_Parent is ModelCube) { i.ModelCube = ((ModelCube)m_Parent); }

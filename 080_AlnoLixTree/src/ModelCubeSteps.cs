@@ -304,7 +304,7 @@ namespace AlnoLix.Tree
 				{
 					// Marked dirty and new before the parent ID is set, so the IDModelCube setter
 					// is allowed to change it.
-					new_member.InitStatus(EObjectStatus.Dirty, true);
+					new_member.InitStatus(EObjectStatus.New, true);
 					
 					// Ties the step to the owning cube; a collection with no parent fails here
 					// with NullReferenceException.

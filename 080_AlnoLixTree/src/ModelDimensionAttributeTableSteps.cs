@@ -342,7 +342,7 @@ namespace AlnoLix.Tree
                 if (obj != null)
                 {
 					
-					obj.InitStatus (EObjectStatus.InsertMe, true);
+					obj.InitStatus (EObjectStatus.New, true);
                     // The foreign key is taken from the owning object, so Add needs a non-null
                     // parent; on a parentless collection this throws.
                     obj.IDModelDimensionAttributTable = m_Parent.Identification();

@@ -251,7 +251,7 @@ public class ModelDimensionTypes : AlnoLix.Tree.DataCollectionBase
 	   if (!IsReadOnly) {
 	   	   ModelDimensionType newObject = this.Root().Factory.CreateModelDimensionType(id,this,IsReadOnly);
 		   if (newObject!=null) {
-		   	newObject.InitStatus(EObjectStatus.DWObjectCreated, true);
+		   	newObject.InitStatus(EObjectStatus.New, true);
 		   	newObject.PostInitialize();
 		   	this.AddMemberToCollection(newObject);
 		   	retobj = newObject;

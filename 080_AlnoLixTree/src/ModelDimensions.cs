@@ -318,7 +318,7 @@ namespace AlnoLix.Tree
 				{
 					// A new member starts as changed and bound to this collection's model before
 					// PostInitialize and insertion.
-					member.InitStatus(EObjectStatus.Changed, true);
+					member.InitStatus(EObjectStatus.New, true);
 					member.IDModel = this.m_Parent.Identification();
 					member.PostInitialize();
 					AddMemberToCollection(member);

@@ -255,7 +255,7 @@ namespace AlnoLix.Tree{
 			{
 				 // The NEW status comes first, so the parent link set afterwards is part of the
 				 // pending insert.
-				 retObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW,true);
+				 retObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 				//always link to the parent object
 				 retObj.IDModelDocumentationExcel=this.m_Parent.Identification();
 				 

@@ -244,7 +244,7 @@ public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 	   if (!IsReadOnly) {
 	   	   ModelDocumentationExcel newObject = this.Root().Factory.CreateModelDocumentationExcel(id,this,IsReadOnly);
 		   if (newObject!=null) {
-		   	newObject.InitStatus(EObjectStatus.DWObjectCreated, true);
+		   	newObject.InitStatus(EObjectStatus.New, true);
 			// The new entry is tied to the parent model before PostInitialize.
 			newObject.IDModel = m_Parent.Identification();		   	
 		   	newObject.PostInitialize();

@@ -252,7 +252,7 @@ public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 	   if (!IsReadOnly) {
 	   	   ModelImportExportColumn newObject = this.Root().Factory.CreateModelImportExportColumn(id,this,IsReadOnly);
 		   if (newObject!=null) {
-		   	newObject.InitStatus(EObjectStatus.DWObjectCreated, true);
+		   	newObject.InitStatus(EObjectStatus.New, true);
 			// The new column is linked to the owning import/export object before PostInitialize
 			// runs.
 			newObject.IDModelImportExport = m_Parent.Identification();		   	

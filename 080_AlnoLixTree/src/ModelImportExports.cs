@@ -261,7 +261,7 @@ namespace AlnoLix.Tree {
 				ModelImportExport newMember = this.Root().Factory.CreateModelImportExport(id, this, this.IsReadOnly);
 				if (newMember != null)
 				{
-					newMember.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.ADD, true);
+					newMember.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					newMember.IDModelTable = this.m_Parent.Identification();
 
 					newMember.PostInitialize();

@@ -334,7 +334,7 @@ namespace AlnoLix.Tree
 					
 					// The status is set before the parent link and PostInitialize, so both run on
 					// an object already marked for insert.
-					obj.InitStatus (EObjectStatus.InsertMe, true);
+					obj.InitStatus (EObjectStatus.New, true);
                     
                     // The parent link is set only when the owner is a ModelMember; under any other
                     // parent it stays unset.

@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 				if( item != null )
 				{
 					
-					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.objNew,true);
+					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 					// The model link is set only when the parent is a Model; under another parent
 					// the new item stays unlinked.
 					if(m_Parent is Model)

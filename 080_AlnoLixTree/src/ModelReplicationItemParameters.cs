@@ -277,7 +277,7 @@ namespace AlnoLix.Tree
         {
           // The member is marked new before the parent link and PostInitialize, so initialisation
           // sees it as unsaved. It is added only to memory, not to the database.
-          mrip.InitStatus( EObjectStatus.IsNew, true );
+          mrip.InitStatus( EObjectStatus.New, true );
           // The new parameter takes its replication item from the collection's parent, so the
           // collection must have a parent when Add is called.
           mrip.IDReplicationItem = m_Parent.Identification();
@@ -647,7 +647,7 @@ namespace AlnoLix.Tree
         if( mrip != null )
         {
           // The map is flagged new before PostInitialize and before it joins the collection.
-          mrip.InitStatus( EObjectStatus.IsNew, true );
+          mrip.InitStatus( EObjectStatus.New, true );
           // The table link is set only when the collection hangs under a ModelAttributeTable.
           // Under any other parent type the new map is left without a table and must be linked by
           // the caller.

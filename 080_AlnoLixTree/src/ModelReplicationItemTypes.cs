@@ -317,7 +317,7 @@ namespace AlnoLix.Tree
 				{
 					// Unlike a replication, no parent id is set on the new item type before it is
 					// added.
-					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NewCheckedOut, true);
+					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					obj.PostInitialize();
 					AddMemberToCollection(obj);
 					retVal = obj;

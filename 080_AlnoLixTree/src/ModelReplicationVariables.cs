@@ -312,7 +312,7 @@ namespace AlnoLix.Tree
                 ModelReplicationVariable obj = this.Root().Factory.CreateModelReplicationVariable(id, this, IsReadOnly);
                 if (obj != null)
                 {
-                    obj.InitStatus(EObjectStatus.AUTO_NEW, true);
+                    obj.InitStatus(EObjectStatus.New, true);
 
                     // The new variable always takes the owner's ID as its set ID, so a collection
                     // without a parent throws here.

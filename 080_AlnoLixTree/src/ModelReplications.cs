@@ -312,7 +312,7 @@ namespace AlnoLix.Tree
 				ModelReplication obj = Root().Factory.CreateModelReplication(id, this, IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NewCheckedOut, true);
+					obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The new replication is linked to the parent model by id before
 					// PostInitialize and before it is added to the collection.
 					obj.IDModel = m_Parent.Identification();

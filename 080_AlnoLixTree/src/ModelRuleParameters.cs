@@ -262,7 +262,7 @@ namespace AlnoLix.Tree
                 {
                     // The status is set before the parent link so the object is new while its
                     // properties are set.
-                    obj.InitStatus(EObjectStatus.AUTO_NEW, true);
+                    obj.InitStatus(EObjectStatus.New, true);
 
                     // The ModelRule link is set only when the owner is a ModelRule; under any
                     // other owner it stays unset.

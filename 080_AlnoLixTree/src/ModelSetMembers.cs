@@ -327,7 +327,7 @@ namespace AlnoLix.Tree
 					if(member != null)
 					{
 						// initialise Status if new object
-						member.InitStatus(EObjectStatus.osNew, true);
+						member.InitStatus(EObjectStatus.New, true);
 						// The owning set is assigned only when the parent is a ModelSet; under any
 						// other parent type the member stays unlinked.
 						if(m_Parent is ModelSet) { member.ModelSet = (ModelSet) m_Parent; }

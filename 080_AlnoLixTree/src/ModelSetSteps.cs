@@ -223,7 +223,7 @@ namespace AlnoLix.Tree
 				if( item != null )
 				{
 					
-					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.objNew,true);
+					item.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 					// The parent link is set before PostInitialize and before the item joins the
 					// collection.
 					item.IDModelSet = m_Parent.Identification();

@@ -335,7 +335,7 @@ namespace AlnoLix.Tree
 					if(member != null)
 					{
 						// initialise Status if new object
-						member.InitStatus(EObjectStatus.osNew, true);
+						member.InitStatus(EObjectStatus.New, true);
 						// The new set is bound to the parent dimension before PostInitialize and
 						// before it enters the collection.
 						member.IDModelDimension = m_Parent.Identification();

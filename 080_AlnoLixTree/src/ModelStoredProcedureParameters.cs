@@ -242,7 +242,7 @@ public class ModelStoredProcedureParameters : DataCollectionBase
 		if ( !IsReadOnly ) {
 			ModelStoredProcedureParameter obj = Root().Factory.CreateModelStoredProcedureParameter( id, this, IsReadOnly );
 			if ( obj != null ) {
-				obj.InitStatus ( EObjectStatus.SPS_NEW, true );
+				obj.InitStatus ( EObjectStatus.New, true );
 
 				// The parameter is tied to its parent stored procedure before PostInitialize and
 				// before it is added to the collection.

@@ -252,7 +252,7 @@ namespace AlnoLix.Tree
 				ModelStoredProcedure newMember = this.Root().Factory.CreateModelStoredProcedure(id, this, IsReadOnly);
 				if(newMember != null)
 				{
-					newMember.InitStatus(EObjectStatus.OS_APPENDED, true);
+					newMember.InitStatus(EObjectStatus.New, true);
 					newMember.IDModel = m_Parent.Identification();
 					newMember.PostInitialize();
 					AddMemberToCollection(newMember);

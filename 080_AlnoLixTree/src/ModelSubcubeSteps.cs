@@ -208,7 +208,7 @@ public class ModelSubcubeSteps : DataCollectionBase
 			if ( obj != null ) {
 				// New entries are marked new and bound to the parent's ID before they join the
 				// collection; a read-only collection throws instead.
-				obj.InitStatus ( EObjectStatus.SPS_NEW, true );
+				obj.InitStatus ( EObjectStatus.New, true );
 
 				obj.IDModelSubcube = this.m_Parent.Identification() ;
 

@@ -360,7 +360,7 @@ namespace AlnoLix.Tree
                 obj = Root().Factory.CreateModelTable(id, this, IsReadOnly);
 				if ( obj != null )
 				{
-					obj.InitStatus(EObjectStatus.NotPersistent, true);
+					obj.InitStatus(EObjectStatus.New, true);
 					obj.IDModel = m_Parent.Identification(); // set relation
 					obj.PostInitialize();
 					AddMemberToCollection(obj);

@@ -303,7 +303,7 @@ namespace AlnoLix.Tree
 				{
 					// The member is marked checked out as new before IDModel is set, so the
 					// setter's CanChange check lets the change through.
-					o.InitStatus(ServerAPI.Database.EObjectStatus.osCreatedByUserAndCheckedOut, true);
+					o.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
 					// Ties the new member to the owning model; it is added only to this in-memory
 					// collection until the member is saved.
 					o.IDModel = m_Parent.Identification(); // change only in collection 

@@ -335,7 +335,7 @@ namespace AlnoLix.Tree
 					if(member != null)
 					{
 						// initialise Status if new object
-						member.InitStatus(EObjectStatus.osNew, true);
+						member.InitStatus(EObjectStatus.New, true);
 						// The new model takes its project id from the parent before
 						// PostInitialize; a collection with no parent fails here.
 						member.IDProject = m_Parent.Identification();

@@ -429,7 +429,7 @@ namespace AlnoLix.Tree
 				{
 					// The status is set before PostInitialize and before the member enters the
 					// dictionaries.
-					child.InitStatus (EObjectStatus.Alive, true);
+					child.InitStatus (EObjectStatus.New, true);
 				  
 					child.PostInitialize ();
 

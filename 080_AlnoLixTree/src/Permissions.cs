@@ -250,7 +250,7 @@ namespace AlnoLix.Tree
 				if (member != null) 
 				{
 					// New members start as new and valid so the next update inserts them.
-					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.posNewAndValid, true);
+					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					member.PostInitialize();
 					AddMemberToCollection(member);
 					added_Member =member;

@@ -264,7 +264,7 @@ namespace AlnoLix.Tree
 				ProjectAlias member = this.Root().Factory.CreateProjectAlias(id, this, IsReadOnly);
 				if (member != null) 
 				{
-					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.posNewAndValid, true);
+					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// The alias is tied to the owning data source and to the project two levels
 					// above it; this assumes the parent is a ProjectDataSource with a non-null
 					// chain.

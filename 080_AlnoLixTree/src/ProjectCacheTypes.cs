@@ -269,7 +269,7 @@ namespace AlnoLix.Tree
 				if (member != null) 
 				{
 					// New members start as new and valid, so they are inserted on the next update.
-					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.posNewAndValid, true);
+					member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					member.PostInitialize();
 					AddMemberToCollection(member);
 					added_Member =member;

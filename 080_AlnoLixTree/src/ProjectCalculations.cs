@@ -427,7 +427,7 @@ protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
 			if (member != null)
 			{
 				// The member is marked Created so the next update inserts a row.
-				member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Created, true);
+				member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
 				// Auto generated code - Reference to foreign key
 				member.IDProjectAlias = m_Parent.Identification();

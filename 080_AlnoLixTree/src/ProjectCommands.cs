@@ -447,7 +447,7 @@ namespace AlnoLix.Tree
 				{
 					// The status must be set before PostInitialize, and IDProject before the
 					// member enters the dictionaries.
-					child.InitStatus (EObjectStatus.Alive, true);
+					child.InitStatus (EObjectStatus.New, true);
 					// The owning project's id comes from the collection's parent, so a parentless
 					// collection fails here.
 					child.IDProject = this.m_Parent.Identification();

@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
                 Obj = Root().Factory.CreateProjectContent(id, this, IsReadOnly);
                 if (Obj != null)
                 {
-                    Obj.InitStatus(EObjectStatus.isNew, true);
+                    Obj.InitStatus(EObjectStatus.New, true);
                     Obj.IDProject = m_Parent.Identification();
                     Obj.PostInitialize();
                     AddMemberToCollection(Obj);

@@ -249,7 +249,7 @@ namespace AlnoLix.Tree
 				theObj = this.Root().Factory.CreateProjectDataSourceSetting(id, this, this.IsReadOnly);
 				if (theObj != null)
 				{
-					theObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.IsNew, true);
+					theObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// Only a ProjectDataSource parent is linked. Members added under any other
 					// parent type keep an unset ProjectDataSource.
 					if (this.m_Parent is ProjectDataSource) 

@@ -276,7 +276,7 @@ namespace AlnoLix.Tree
                 ProjectDimensionAttribute d = Root().Factory.CreateProjectDimensionAttribute(id, this, IsReadOnly);
                 if (d != null)
                 {
-                    d.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.eNew, true);
+                    d.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     // New attributes are always tied to the parent's identity, so a null parent
                     // throws here.
                     d.IDProjectAlias = this.m_Parent.Identification();

@@ -305,7 +305,7 @@ namespace AlnoLix.Tree
                 ProjectList tmp = Root().Factory.CreateProjectList(id, idIDProjectListType, this, IsReadOnly);
                 if (tmp != null)
                 {
-                    tmp.InitStatus(EObjectStatus.Inserted, true);
+                    tmp.InitStatus(EObjectStatus.New, true);
                     // The list type is set on the member as well as passed to the factory, before
                     // the project link and post-initialization.
                     tmp.ProjectListTypeID = idIDProjectListType;

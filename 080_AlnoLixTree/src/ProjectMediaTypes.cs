@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 			{
 				// Every loaded media type is marked Valid; no StampStatus column is read from the
 				// row.
-				EObjectStatus stampstatus = EObjectStatus.Valid;
+				EObjectStatus stampstatus = EObjectStatus.New;
 				obj.InitStatus( stampstatus , false );
 				obj.PostInitialize();
 			}

@@ -209,7 +209,7 @@ namespace AlnoLix.Tree
 			{
 				ProjectRegisterredRolePermission mem=Root().Factory.CreateProjectRegisterredRolePermission(id,this,IsReadOnly);
 				if(mem!=null)
-				{mem.InitStatus(EObjectStatus.impNew,true);
+				{mem.InitStatus(EObjectStatus.New,true);
 				
 				// The role permission is linked only when the parent is a ProjectRolePermission.
 				// Otherwise it is left unset.

@@ -378,7 +378,7 @@ protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
 			{
 				// The member is marked Created so the next update inserts a row instead of
 				// updating one.
-				member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Created, true);
+				member.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
 				// Auto generated code - Reference to foreign key
 				member.IDRole = m_Parent.Identification();

@@ -326,7 +326,7 @@ namespace AlnoLix.Tree
                 ProjectRole d = Root().Factory.CreateProjectRole(id, this, IsReadOnly);
                 if (d != null)
                 {
-                    d.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.eNew, true);
+                    d.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     // The project link is set only when the parent is a Project; for other parent
                     // types it stays unset.
                     if (m_Parent is Project)

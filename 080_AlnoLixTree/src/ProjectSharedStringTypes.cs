@@ -303,7 +303,7 @@ namespace AlnoLix.Tree
             // either way.
             try
             {
-                EObjectStatus os = EObjectStatus.preInit;
+                EObjectStatus os = EObjectStatus.New;
                 tmp_member.InitStatus(os, false);
                 tmp_member.PostInitialize();
             }

@@ -310,7 +310,7 @@ namespace AlnoLix.Tree
 				{
 					// The Inserted status is set before the fields so the member is marked as new
 					// when it is later saved.
-					newMember.InitStatus(EObjectStatus.Inserted, true);
+					newMember.InitStatus(EObjectStatus.New, true);
 					newMember.ProjectSharedStringTypeID = idIDProjectSharedStringType;
 					// The new string is bound to the owning project through the parent's ID.
 					newMember.IDProject = this.m_Parent.Identification();

@@ -333,7 +333,7 @@ namespace AlnoLix.Tree
                 if (newmember != null)
 				{
 					// New Object Must be Created with insert SP until refreshing.
-					newmember.InitStatus(EObjectStatus.INSERT_MANAGED, true);
+					newmember.InitStatus(EObjectStatus.New, true);
 
 					// Inherits the Parent ID if same typed
 					if (newmember.GetType() == m_Parent.GetType())

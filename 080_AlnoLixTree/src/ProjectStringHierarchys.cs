@@ -272,7 +272,7 @@ namespace AlnoLix.Tree
 				{
 					// The new member is marked impNew and tied to the parent project before
 					// PostInitialize, then added.
-					mem.InitStatus(EObjectStatus.impNew,true);
+					mem.InitStatus(EObjectStatus.New,true);
 				
 					// This needs m_Parent to be set. A collection without a parent throws here.
 					mem.IDProject=m_Parent.Identification();

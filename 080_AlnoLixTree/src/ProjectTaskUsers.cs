@@ -200,7 +200,7 @@ namespace AlnoLix.Tree
 				{
 					// The status is set to new before the parent link is assigned and before the
 					// member is added to the collection.
-					Obj.InitStatus(EObjectStatus.NewObject, true);
+					Obj.InitStatus(EObjectStatus.New, true);
 					// The parent task is filled in only when the collection belongs to a
 					// ProjectTask.
 					if (m_Parent is ProjectTask) { Obj.ProjectTask = (ProjectTask)m_Parent; }

@@ -324,7 +324,7 @@ namespace AlnoLix.Tree
                 {
                     // The member is marked Inserted before its project link is set. It is linked
                     // to this collection's parent project before being added.
-                    tmp.InitStatus(EObjectStatus.Inserted, true);
+                    tmp.InitStatus(EObjectStatus.New, true);
                     tmp.IDProject = m_Parent.Identification();
                     tmp.PostInitialize();
                     AddMemberToCollection(tmp);

@@ -197,7 +197,7 @@ namespace AlnoLix.Tree
                 ProjectVariableRoleValue value2 = this.Root().Factory.CreateProjectVariableRoleValue(id, this, base.IsReadOnly);
                 if (value2 != null)
                 {
-                    value2.InitStatus(EObjectStatus.eNew, true);
+                    value2.InitStatus(EObjectStatus.New, true);
                     // The variable is linked only when the parent is a ProjectVariable; otherwise
                     // the new value has no variable set.
                     if (this.m_Parent is ProjectVariable)

@@ -265,7 +265,7 @@ namespace AlnoLix.Tree
 				#region "InitializeNewObject"
 				if ((o != null))
 				{
-					o.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.isNew, true);
+					o.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					// Only when the collection hangs under a ProjectVariable is the new value
 					// linked to it; otherwise the link stays unset.
 					if ((m_Parent is ProjectVariable))

@@ -301,7 +301,7 @@ namespace AlnoLix.Tree
         {
             // Status is set to NEW before IDProject is assigned, so the setter's CanChange check
             // applies to a new object. PostInitialize runs before the member joins the collection.
-            obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW, true);
+            obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
             obj.IDProject = m_Parent.Identification();
             obj.PostInitialize();
 			AddMemberToCollection(obj);

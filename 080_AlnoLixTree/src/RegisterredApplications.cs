@@ -262,7 +262,7 @@ namespace AlnoLix.Tree
                 RegisterredApplication newObj = Root().Factory.CreateRegisterredApplication(id, this, IsReadOnly);
                 if (newObj != null)
                 {
-                    newObj.InitStatus(EObjectStatus.eInCreation, true);
+                    newObj.InitStatus(EObjectStatus.New, true);
                     newObj.PostInitialize();
                     AddMemberToCollection(newObj);
                     retval = newObj;

@@ -255,7 +255,7 @@ namespace AlnoLix.Tree
 				ReportingAlias t = this.Root().Factory.CreateReportingAlias(id, this, this.IsReadOnly);
 				if ((t != null))
 				{
-					t.InitStatus(EObjectStatus.logNew, true);
+					t.InitStatus(EObjectStatus.New, true);
 					// A new alias is linked to its parent Reporting automatically, before
 					// PostInitialize runs.
 					if (m_Parent is Reporting)

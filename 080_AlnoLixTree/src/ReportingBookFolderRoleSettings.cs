@@ -239,7 +239,7 @@ namespace AlnoLix.Tree
 				newtreeobj = this.Root().Factory.CreateReportingBookFolderRoleSetting(id, this, this.IsReadOnly);
 				if (newtreeobj != null)
 				{					
-					newtreeobj.InitStatus(EObjectStatus.NewUnConnected, true); // New unconnected
+					newtreeobj.InitStatus(EObjectStatus.New, true); // New unconnected
 					newtreeobj.IDFolderReport = this.m_Parent.Identification();
 					newtreeobj.PostInitialize();
 					this.AddMemberToCollection(newtreeobj);

@@ -241,7 +241,7 @@ namespace AlnoLix.Tree
 				ReportingBookFolderUserPermission innerObj = Root().Factory.CreateReportingBookFolderUserPermission(id, this, IsReadOnly);
 				if (innerObj != null)
 				{
-					innerObj.InitStatus(EObjectStatus.StampStatus_New, true);
+					innerObj.InitStatus(EObjectStatus.New, true);
 					// The folder link is set only when the parent is a ReportingBookFolder. For
 					// any other parent the new permission has no folder assigned.
 					if (m_Parent is ReportingBookFolder)

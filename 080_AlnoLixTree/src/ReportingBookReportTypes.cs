@@ -211,7 +211,7 @@ namespace AlnoLix.Tree
 			}
 			try
 			{
-				EObjectStatus objStatus = EObjectStatus.Original;
+				EObjectStatus objStatus = EObjectStatus.New;
 				// Loaded types always start as Original; initialization errors are swallowed, so a
 				// member can be returned only partly initialized.
 				Member.InitStatus(objStatus, false);

@@ -248,7 +248,7 @@ namespace AlnoLix.Tree
 				{
 					// Status is set to new before the type and parent links are assigned, and
 					// PostInitialize runs last, after all of them are set.
-					innerObj.InitStatus(EObjectStatus.StampStatus_New, true);
+					innerObj.InitStatus(EObjectStatus.New, true);
 					innerObj.ReportingBookReportTypeID = idIDReportingBookReportType;
 					// The parent can be either a ReportingBook or a ReportingReport, and only the
 					// matching link is filled.

@@ -246,7 +246,7 @@ namespace AlnoLix.Tree
 			{
 				// Errors during status setup are swallowed, and a null member from the factory
 				// also ends up here.
-				EObjectStatus status = EObjectStatus.Clean;
+				EObjectStatus status = EObjectStatus.New;
 				member.InitStatus(status, false);
 				member.PostInitialize();
 			}
@@ -284,7 +284,7 @@ namespace AlnoLix.Tree
 				if (obj != null)
 				{
 					// New members start as SelfNewDirty so that the next update inserts them.
-					obj.InitStatus(EObjectStatus.SelfNewDirty, true);
+					obj.InitStatus(EObjectStatus.New, true);
 					obj.PostInitialize();
 					AddMemberToCollection(obj);
 				}

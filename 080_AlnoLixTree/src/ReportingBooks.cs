@@ -279,7 +279,7 @@ namespace AlnoLix.Tree
                 if (newReportingBook != null)
                 {
                     // Set new object status to Added
-                    newReportingBook.InitStatus(EObjectStatus.Added, true);
+                    newReportingBook.InitStatus(EObjectStatus.New, true);
 
                     // Set uninitialized attributes to the default
                     newReportingBook.ReportingBookTypeID = idIDReportingBookType;

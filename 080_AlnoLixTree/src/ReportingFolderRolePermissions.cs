@@ -237,7 +237,7 @@ namespace AlnoLix.Tree
                 dw = Root().Factory.CreateReportingFolderRolePermission(id, this, IsReadOnly);
                 if (dw != null)
                 {
-                    dw.InitStatus(EObjectStatus.INSERT, true);
+                    dw.InitStatus(EObjectStatus.New, true);
 
                     // Only a folder parent is linked; with another parent type the folder
                     // reference stays unset.

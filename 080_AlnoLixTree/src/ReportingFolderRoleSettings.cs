@@ -207,7 +207,7 @@ namespace AlnoLix.Tree
                 ReportingFolderRoleSetting setting2 = this.Root().Factory.CreateReportingFolderRoleSetting(id, this, base.IsReadOnly);
                 if (setting2 != null)
                 {
-                    setting2.InitStatus(EObjectStatus.eNew, true);
+                    setting2.InitStatus(EObjectStatus.New, true);
                     // The new setting is tied to this collection's parent, so a collection without
                     // a parent fails here.
                     setting2.IDFolderReport = this.m_Parent.Identification();

@@ -340,7 +340,7 @@ namespace AlnoLix.Tree
 				{
 					// New members are marked new before PostInitialize so any defaults it sets
 					// apply to an unsaved object.
-					o.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.isNew, true);
+					o.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					o.PostInitialize();
 					AddMemberToCollection(o);
 					obj = o;

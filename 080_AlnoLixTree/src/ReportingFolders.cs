@@ -317,7 +317,7 @@ namespace AlnoLix.Tree
 				{
 					// The Inserted status is set before the fields so the member is marked as new
 					// when it is later saved.
-					newMember.InitStatus(EObjectStatus.Inserted, true);
+					newMember.InitStatus(EObjectStatus.New, true);
 					newMember.ReportingFolderTypeID = idIDReportingFolderType;
                     // When the parent is itself a folder, the new folder is nested under it and
                     // inherits its IDReporting; otherwise the parent's own ID becomes IDReporting.

@@ -255,7 +255,7 @@ namespace AlnoLix.Tree
 				rju = Root().Factory.CreateReportingJoinedUser(id,this,this.IsReadOnly );
 				if (rju != null)
 				{
-					rju.InitStatus(EObjectStatus.ePersistent,true);
+					rju.InitStatus(EObjectStatus.New,true);
 				#region 'Where condition properties'
 					//	Any properties that is also 'Where condition' need to be initialised
                     if (m_Parent is Reporting)

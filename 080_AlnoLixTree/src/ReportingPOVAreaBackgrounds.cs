@@ -331,7 +331,7 @@ namespace AlnoLix.Tree
 				rpasb = Root().Factory.CreateReportingPOVAreaBackground(id,this,this.IsReadOnly );
 				if (rpasb != null)
 				{
-					rpasb.InitStatus(EObjectStatus.ePersistent,true);
+					rpasb.InitStatus(EObjectStatus.New,true);
 				#region 'Where condition properties'
 					//	Any properties that is also 'Where condition' need to be initialised
                     rpasb.IDReporting = m_Parent.Identification();

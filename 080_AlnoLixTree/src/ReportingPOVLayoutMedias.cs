@@ -44,7 +44,7 @@ namespace AlnoLix.Tree
                 }
                 // The member is marked changed before PostInitialize, so it counts as unsaved from
                 // the start.
-                media.InitStatus(EObjectStatus.eChanged, true);
+                media.InitStatus(EObjectStatus.New, true);
                 // The layout link is set only when the owner is a ReportingPOVLayout, because this
                 // collection may have parents of more than one type.
                 if (base.m_Parent is ReportingPOVLayout)

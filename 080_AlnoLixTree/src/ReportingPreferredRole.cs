@@ -725,7 +725,7 @@ namespace AlnoLix.Tree
 				{
 					// The new member is marked changed and linked to the parent ID before
 					// PostInitialize runs and before it joins the collection.
-					obj.InitStatus(EObjectStatus.isChanged, true);
+					obj.InitStatus(EObjectStatus.New, true);
 					obj.IDReportingPOV = this.m_Parent.Identification();
 					obj.PostInitialize();
 					AddMemberToCollection(obj);
@@ -1009,7 +1009,7 @@ namespace AlnoLix.Tree
 				ProjectSharedStringValue obj = Root().Factory.CreateProjectSharedStringValue(id , this, this.IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(EObjectStatus.isChanged, true);
+					obj.InitStatus(EObjectStatus.New, true);
 					// The parent ID is set before PostInitialize and before the member is added.
 					obj.IDProjectSharedString = this.m_Parent.Identification();
 					obj.PostInitialize();

@@ -234,7 +234,7 @@ namespace AlnoLix.Tree
                 m_ = Root().Factory.CreateReportingPreferredRole(id, this, IsReadOnly);
                 if (m_ != null)
                 {
-                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.AddNew, true);
+                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
                     // The Reporting link is set only when the parent is a Reporting. Parents of
                     // other types leave it unset.

@@ -236,7 +236,7 @@ namespace AlnoLix.Tree
 					ReportingRegisterredRolePermission objMember = Root().Factory.CreateReportingRegisterredRolePermission(id, this, IsReadOnly);
 					if (objMember != null)
 					{
-						objMember.InitStatus(EObjectStatus.WConsistent | EObjectStatus.Initializing, true);
+						objMember.InitStatus(EObjectStatus.New | EObjectStatus.Initializing, true);
                         // The back-reference is set only when the parent is a
                         // ReportingRolePermission; other parents leave it unset.
                         if (m_Parent is ReportingRolePermission)

@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
                 {
                     // AddNew must be set first so that the parent assignments below run on an
                     // unsaved object.
-                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.AddNew, true);
+                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
                     // Parent links go through the property setters. The ReportingReport setter
                     // throws if the roots differ. A parent of any other type leaves both links

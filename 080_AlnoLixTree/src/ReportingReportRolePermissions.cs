@@ -175,7 +175,7 @@ namespace AlnoLix.Tree
                 ReportingReportRolePermission val = Root().Factory.CreateReportingReportRolePermission(id, this, IsReadOnly);
                 if (val != null)
                 {
-                    val.InitStatus(EObjectStatus.ADDED, true);
+                    val.InitStatus(EObjectStatus.New, true);
                     // The back-reference is set only when the parent is a ReportingReport.
                     if (m_Parent is AlnoLix.Tree.ReportingReport)
                     {

@@ -328,7 +328,7 @@ namespace AlnoLix.Tree
 				ReportingReportType t = this.Root().Factory.CreateReportingReportType(id, this, this.IsReadOnly);
 				if ((t != null))
 				{
-					t.InitStatus(EObjectStatus.logNew, true);
+					t.InitStatus(EObjectStatus.New, true);
 					t.PostInitialize();
 					AddMemberToCollection(t);
 					ham = t;

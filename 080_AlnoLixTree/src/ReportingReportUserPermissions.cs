@@ -176,7 +176,7 @@ namespace AlnoLix.Tree
                 ReportingReportUserPermission val = Root().Factory.CreateReportingReportUserPermission(id, this, IsReadOnly);
                 if (val != null)
                 {
-                    val.InitStatus(EObjectStatus.ADDED, true);
+                    val.InitStatus(EObjectStatus.New, true);
                     // The back-reference is set only when the parent is a ReportingReport.
                     if (m_Parent is AlnoLix.Tree.ReportingReport)
                     {

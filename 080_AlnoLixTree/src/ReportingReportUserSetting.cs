@@ -571,7 +571,7 @@ public class ReportingReportUserSettings : DataCollectionBase {
         if (!this.IsReadOnly) {
 			ReportingReportUserSetting newchild = this.Root().Factory.CreateReportingReportUserSetting(id, this, this.IsReadOnly);
 			if (newchild != null) {
-				newchild.InitStatus(EObjectStatus.Created, true);
+				newchild.InitStatus(EObjectStatus.New, true);
                     // The new setting is tied to the owning report by the parent's ID; this needs
                     // a non-null parent.
                     newchild.IDFolderReport = this.m_Parent.Identification();

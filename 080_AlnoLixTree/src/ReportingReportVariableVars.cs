@@ -230,7 +230,7 @@ namespace AlnoLix.Tree
 				{
 					// Every added member starts with status new and is linked to the parent
 					// variable when the parent is a ReportingReportVariable.
-					newMember.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.osNew, true);
+					newMember.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 					if (this.m_Parent is ReportingReportVariable)
 					{
 						newMember.ReportingReportVariable = (ReportingReportVariable)this.m_Parent;

@@ -293,7 +293,7 @@ namespace AlnoLix.Tree
                 {
                     // AddNew status has to be set before the parent ID and PostInitialize so that
                     // the new object is treated as unsaved.
-                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.AddNew, true);
+                    m_.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
                     // The parent's ID is copied from m_Parent; a collection with no parent would
                     // fail here.

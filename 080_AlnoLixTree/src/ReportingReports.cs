@@ -297,7 +297,7 @@ namespace AlnoLix.Tree
 					ReportingReport objMember = Root().Factory.CreateReportingReport(id, idIDReportingReportType, this, IsReadOnly);
 					if (objMember != null)
 					{
-						objMember.InitStatus(EObjectStatus.WConsistent | EObjectStatus.Initializing, true);
+						objMember.InitStatus(EObjectStatus.New | EObjectStatus.Initializing, true);
 						// Type and parent folder are set before PostInitialize so it sees a
 						// complete object.
 						objMember.ReportingReportTypeID = idIDReportingReportType;

@@ -178,7 +178,7 @@ namespace AlnoLix.Tree
                 ReportingRolePermission val = Root().Factory.CreateReportingRolePermission(id, this, IsReadOnly);
                 if (val != null)
                 {
-                    val.InitStatus(EObjectStatus.ADDED, true);
+                    val.InitStatus(EObjectStatus.New, true);
                     // The back-reference is set only when the parent is a ReportingRole.
                     if (m_Parent is AlnoLix.Tree.ReportingRole)
                     {

@@ -205,7 +205,7 @@ namespace AlnoLix.Tree
                 ReportingRoleSetting createdObject = this.Root().Factory.CreateReportingRoleSetting(id, (AlnoLix.Tree.DataCollectionBase)this, this.IsReadOnly);
                 if (createdObject != null)
                 {
-                    createdObject.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW, true);
+                    createdObject.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     createdObject.IDRole = this.m_Parent.Identification();
                     createdObject.PostInitialize(); 
                

@@ -633,7 +633,7 @@ namespace AlnoLix.Tree {
                 cosMember = Root().Factory.CreateReportingBookUserSetting(cosID, this, IsReadOnly);
                 if (cosMember != null)
                 {
-                    cosMember.InitStatus(EObjectStatus.Prepared, true);
+                    cosMember.InitStatus(EObjectStatus.New, true);
                     cosMember.IDFolderReport = this.m_Parent.Identification();
                     cosMember.PostInitialize();
                     AddMemberToCollection(cosMember);
@@ -824,7 +824,7 @@ namespace AlnoLix.Tree {
                 cosMember = Root().Factory.CreateReportingBookRoleSetting(cosID, this, IsReadOnly);
                 if (cosMember != null)
                 {
-                    cosMember.InitStatus(EObjectStatus.Prepared, true);
+                    cosMember.InitStatus(EObjectStatus.New, true);
                     cosMember.IDFolderReport = this.m_Parent.Identification();
                     cosMember.PostInitialize();
                     AddMemberToCollection(cosMember);

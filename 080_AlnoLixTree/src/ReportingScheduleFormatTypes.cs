@@ -261,7 +261,7 @@ namespace AlnoLix.Tree
 			// member is still returned.
 			try
 			{
-				AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.Normal; 
+				AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.New; 
 				member.InitStatus(status, false);
 				member.PostInitialize();
 			}
@@ -296,7 +296,7 @@ namespace AlnoLix.Tree
 				ReportingScheduleFormatType member = this.Root().Factory.CreateReportingScheduleFormatType(id, this, this.IsReadOnly);
 				if(member != null)
 				{
-					AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.Inserted;
+					AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.New;
 					// New members are marked Inserted before they are added, so that saving treats
 					// them as new rows.
 					member.InitStatus(status, true);

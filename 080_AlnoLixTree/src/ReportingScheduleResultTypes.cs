@@ -275,7 +275,7 @@ namespace AlnoLix.Tree
 
 				try
 				{
-					EObjectStatus stampStatus = EObjectStatus.Original;
+					EObjectStatus stampStatus = EObjectStatus.New;
 					newTreeObj.InitStatus(stampStatus, false);
 					newTreeObj.PostInitialize();
 				}
@@ -302,7 +302,7 @@ namespace AlnoLix.Tree
 				newtreeobj = this.Root().Factory.CreateReportingScheduleResultType(id, this, this.IsReadOnly);
 				if (newtreeobj != null)
 				{					
-					newtreeobj.InitStatus(EObjectStatus.NewUnConnected, true); // New unconnected
+					newtreeobj.InitStatus(EObjectStatus.New, true); // New unconnected
 						newtreeobj.PostInitialize();
 					this.AddMemberToCollection(newtreeobj);
 				}

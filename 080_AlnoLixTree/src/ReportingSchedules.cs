@@ -267,7 +267,7 @@ namespace AlnoLix.Tree
 				{
 					// The ADDED status is set before the parent keys are copied so the new member
 					// is marked for insertion when saved.
-					newMemObj.InitStatus(EObjectStatus.ADDED, true);
+					newMemObj.InitStatus(EObjectStatus.New, true);
 					// When the parent is itself a schedule, its report and report-book keys are
 					// inherited; otherwise both keys take the parent's own identification.
 					if(newMemObj.GetType() == m_Parent.GetType())

@@ -234,7 +234,7 @@ namespace AlnoLix.Tree
 				ReportingTaskListview newMem = Root().Factory.CreateReportingTaskListview(id, this, IsReadOnly);
 				if (newMem != null)
 				{
-					newMem.InitStatus( EObjectStatus.CheckedOutUnsaved, true );
+					newMem.InitStatus( EObjectStatus.New, true );
 					// The new list view is tied to the owning report's id before it enters the
 					// collection.
 					newMem.IDReportingTaskReport = m_Parent.Identification();

@@ -559,7 +559,7 @@ public class ReportingTaskPOVs : DataCollectionBase {
         if (!this.IsReadOnly) {
 			ReportingTaskPOV newchild = this.Root().Factory.CreateReportingTaskPOV(id, this, this.IsReadOnly);
 			if (newchild != null) {
-				newchild.InitStatus(EObjectStatus.Created, true);
+				newchild.InitStatus(EObjectStatus.New, true);
                     // The new POV is tied to the owning task report by taking the parent's ID, so
                     // the collection must have a parent; one built with a null parent, like the
                     // trash view, would fail here.

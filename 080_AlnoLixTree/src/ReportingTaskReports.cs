@@ -193,7 +193,7 @@ namespace AlnoLix.Tree
 				ReportingTaskReport dob =  this.Root().Factory.CreateReportingTaskReport(id, this, IsReadOnly);
 				if (dob != null)
 				{
-					dob.InitStatus(EObjectStatus.EE_ObjectNew, true);
+					dob.InitStatus(EObjectStatus.New, true);
 					// The parent link is set only when the owner is a project task; otherwise the
 					// report has no task.
 					if (m_Parent is ProjectTask)

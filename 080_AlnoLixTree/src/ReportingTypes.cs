@@ -396,7 +396,7 @@ namespace AlnoLix.Tree
 				ReportingType o = Root().Factory.CreateReportingType(id, this, IsReadOnly);
 				if (o != null)
 				{
-               		EObjectStatus os = EObjectStatus.Added;
+               		EObjectStatus os = EObjectStatus.New;
                 	// The new object is marked Added, so the next update inserts it.
                 	o.InitStatus(os, true);
                 	o.PostInitialize();

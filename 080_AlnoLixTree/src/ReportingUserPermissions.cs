@@ -186,7 +186,7 @@ namespace AlnoLix.Tree
                 ReportingUserPermission val = Root().Factory.CreateReportingUserPermission(id, this, IsReadOnly);
                 if (val != null)
                 {
-                    val.InitStatus(EObjectStatus.ADDED, true);
+                    val.InitStatus(EObjectStatus.New, true);
                     // The back-reference is set only when the parent is a Reporting. Other parent
                     // types, which MultipleParentType allows, leave it unset.
                     if (m_Parent is AlnoLix.Tree.Reporting)

@@ -265,7 +265,7 @@ namespace AlnoLix.Tree
 			}
 			try
 			{
-				EObjectStatus objStatus = EObjectStatus.Ok;
+				EObjectStatus objStatus = EObjectStatus.New;
 				newMem.InitStatus(objStatus,false);
 				newMem.PostInitialize();
 			}
@@ -301,7 +301,7 @@ namespace AlnoLix.Tree
 				{
 					// A new member starts checked out and unsaved; unlike the other collections no
 					// parent id is set on it.
-					newMem.InitStatus( EObjectStatus.CheckedOutUnsaved, true );
+					newMem.InitStatus( EObjectStatus.New, true );
 					newMem.PostInitialize();
 					this.AddMemberToCollection(newMem);
 					value = newMem;

@@ -324,7 +324,7 @@ namespace AlnoLix.Tree
 					{
 						// New members start as consistent and initializing; the true flag marks
 						// the status as freshly set for a new object.
-						objMember.InitStatus(EObjectStatus.WConsistent | EObjectStatus.Initializing, true);
+						objMember.InitStatus(EObjectStatus.New | EObjectStatus.Initializing, true);
 						objMember.PostInitialize();
 						AddMemberToCollection(objMember);
 						objReturn = objMember;

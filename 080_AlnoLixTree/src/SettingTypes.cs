@@ -269,7 +269,7 @@ namespace AlnoLix.Tree
 			SettingType obj = this.Root().Factory.CreateSettingType(id, this, this.IsReadOnly);
                         if (obj != null)
                         {
-                            obj.InitStatus(EObjectStatus.Inserted, true);
+                            obj.InitStatus(EObjectStatus.New, true);
                             obj.PostInitialize();
                             AddMemberToCollection(obj);
                             item = obj;

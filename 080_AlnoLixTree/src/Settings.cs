@@ -264,7 +264,7 @@ namespace AlnoLix.Tree
 			Setting obj = this.Root().Factory.CreateSetting(id, this, this.IsReadOnly);
                         if (obj != null)
                         {
-                            obj.InitStatus(EObjectStatus.Inserted, true);
+                            obj.InitStatus(EObjectStatus.New, true);
                             // Only a child of another Setting gets IDParentSetting; members under
                             // any other parent type keep it unset.
                             if (this.m_Parent != null && obj.GetType() == m_Parent.GetType())

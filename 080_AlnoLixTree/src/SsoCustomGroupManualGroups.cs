@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
 				SsoCustomGroupManualGroup ss = this.Root().Factory.CreateSsoCustomGroupManualGroup(id, this, IsReadOnly);
 				if (ss != null)
 				{
-					ss.InitStatus(EObjectStatus.DataNeverSaved,true);
+					ss.InitStatus(EObjectStatus.New,true);
 					// The link is set from whichever side owns this collection, custom or manual
 					// group, and before PostInitialize runs. Any other parent type leaves both
 					// links unset.

@@ -222,7 +222,7 @@ namespace AlnoLix.Tree
 				SsoCustomGroupPropertyValue dob =  this.Root().Factory.CreateSsoCustomGroupPropertyValue(id, this, IsReadOnly);
 				if (dob != null)
 				{
-					dob.InitStatus(EObjectStatus.EE_ObjectNew, true);
+					dob.InitStatus(EObjectStatus.New, true);
 					// New values are bound to the owning custom group through its id.
 					dob.IDCombAuthObj = this.m_Parent.Identification();
 					dob.PostInitialize();

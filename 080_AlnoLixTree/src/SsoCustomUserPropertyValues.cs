@@ -244,7 +244,7 @@ namespace AlnoLix.Tree
 				{
 					// A new member starts as checked out and unsaved, and is linked to the
 					// parent's id before it enters the collection.
-					newMem.InitStatus( EObjectStatus.CheckedOutUnsaved, true );
+					newMem.InitStatus( EObjectStatus.New, true );
 					newMem.IDCombAuthObj = m_Parent.Identification();
 					newMem.PostInitialize();
 					this.AddMemberToCollection(newMem);

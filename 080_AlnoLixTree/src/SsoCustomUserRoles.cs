@@ -217,7 +217,7 @@ namespace AlnoLix.Tree
         {
           // The status is set to new before the parent links are set, so that the setters'
           // CanChange check lets them through.
-          newsit.InitStatus(EObjectStatus.tnew, true);
+          newsit.InitStatus(EObjectStatus.New, true);
           if ((m_Parent is SsoCustomUser))
           {
             newsit.SsoCustomUser = (SsoCustomUser)m_Parent;

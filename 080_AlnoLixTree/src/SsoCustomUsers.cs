@@ -313,7 +313,7 @@ namespace AlnoLix.Tree
 				if ( obj != null )
 				{
 					// The new user is marked Added so it is inserted when saved.
-					obj.InitStatus(ServerAPI.Database.EObjectStatus.Added,true);
+					obj.InitStatus(ServerAPI.Database.EObjectStatus.New,true);
 					obj.PostInitialize();
 					this.AddMemberToCollection(obj);					
 				}

@@ -243,7 +243,7 @@ namespace AlnoLix.Tree
 				SsoManualUserManualGroup ss = this.Root().Factory.CreateSsoManualUserManualGroup(id, this, IsReadOnly);
 				if (ss != null)
 				{
-					ss.InitStatus(EObjectStatus.DataNeverSaved,true);
+					ss.InitStatus(EObjectStatus.New,true);
 					// The link is set from whichever side owns this collection, user or group, and
 					// before PostInitialize runs. Any other parent type leaves both links unset.
 					if(m_Parent is SsoManualUser)

@@ -271,7 +271,7 @@ namespace AlnoLix.Tree
 			SsoPermission obj = this.Root().Factory.CreateSsoPermission(id, this, this.IsReadOnly);
                         if (obj != null)
                         {
-                            obj.InitStatus(EObjectStatus.Inserted, true);
+                            obj.InitStatus(EObjectStatus.New, true);
                             obj.PostInitialize();
                             AddMemberToCollection(obj);
                             item = obj;

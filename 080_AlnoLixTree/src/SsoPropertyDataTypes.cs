@@ -251,7 +251,7 @@ namespace AlnoLix.Tree
         }
         try
         {
-          AlnoLix.ServerAPI.Database.EObjectStatus st = AlnoLix.ServerAPI.Database.EObjectStatus.Valid;
+          AlnoLix.ServerAPI.Database.EObjectStatus st = AlnoLix.ServerAPI.Database.EObjectStatus.New;
           newObj.InitStatus(st, false);
 
           newObj.PostInitialize();

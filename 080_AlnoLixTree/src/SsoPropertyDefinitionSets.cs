@@ -293,7 +293,7 @@ namespace AlnoLix.Tree
 				{
 					// A new member is marked never saved before PostInitialize and before it joins
 					// the collection.
-					ss.InitStatus(EObjectStatus.DataNeverSaved,true);
+					ss.InitStatus(EObjectStatus.New,true);
 					ss.PostInitialize();
 					AddMemberToCollection(ss);
 					member = ss;

@@ -283,7 +283,7 @@ namespace AlnoLix.Tree
 				if ( obj != null )
 				{
 					// The new role is marked Added so it is inserted, not updated, when saved.
-					obj.InitStatus(ServerAPI.Database.EObjectStatus.Added,true);
+					obj.InitStatus(ServerAPI.Database.EObjectStatus.New,true);
 					obj.PostInitialize();
 					this.AddMemberToCollection(obj);					
 				}

@@ -258,7 +258,7 @@ namespace AlnoLix.Tree
 			if (!this.IsReadOnly) {
 				Test m = this.Root().Factory.CreateTest (id,this,this.IsReadOnly);
 				if (m!=null) {
-					m.InitStatus(EObjectStatus.NEW,true);
+					m.InitStatus(EObjectStatus.New,true);
 					m.PostInitialize();
 					AddMemberToCollection(m);
 				test = m;

@@ -234,7 +234,7 @@ namespace AlnoLix.Tree
 				newObj = this.Root().Factory.CreateVisualFrameworkStatusBarItemAction(id, this, IsReadOnly);
 				if (newObj !=null) 
 				{
-					newObj.InitStatus(EObjectStatus.OB_NEW, true);
+					newObj.InitStatus(EObjectStatus.New, true);
 					if (this.m_Parent is VisualFrameworkStatusBarItem)
 					{
 						newObj.VisualFrameworkStatusBarItem = (VisualFrameworkStatusBarItem)m_Parent;
@@ -684,7 +684,7 @@ namespace AlnoLix.Tree
 				newObj = this.Root().Factory.CreateVisualFrameworkRolePermission(id, this, IsReadOnly);
 				if (newObj !=null) 
 				{
-					newObj.InitStatus(EObjectStatus.OB_NEW, true);
+					newObj.InitStatus(EObjectStatus.New, true);
 					// The role link is set only when the parent is a role; with any other parent
 					// the permission is added without it.
 					if (this.m_Parent is VisualFrameworkRole)
@@ -1113,7 +1113,7 @@ namespace AlnoLix.Tree
 				newObj = this.Root().Factory.CreateVisualFrameworkMenuItemAction(id, this, IsReadOnly);
 				if (newObj !=null) 
 				{
-					newObj.InitStatus(EObjectStatus.OB_NEW, true);
+					newObj.InitStatus(EObjectStatus.New, true);
 					if (this.m_Parent is VisualFrameworkMenuItem)
 					{
 						newObj.VisualFrameworkMenuItem = (VisualFrameworkMenuItem)m_Parent;

@@ -213,7 +213,7 @@ namespace AlnoLix.Tree
 				VisualFrameworkMainMenu obj = this.Root().Factory.CreateVisualFrameworkMainMenu(id, this, IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(EObjectStatus.LOKALNEW,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					if (m_Parent is VisualFramework)
 					{
 						obj.VisualFramework = (VisualFramework)m_Parent;

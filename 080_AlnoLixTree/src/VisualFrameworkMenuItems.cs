@@ -221,7 +221,7 @@ namespace AlnoLix.Tree
 				VisualFrameworkMenuItem obj = this.Root().Factory.CreateVisualFrameworkMenuItem(id, this, IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(EObjectStatus.LOKALNEW,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					// Under a menu item, the new item takes the parent's menu id and records the
 					// parent as IDParentMenuItem. Under anything else, the parent's own id becomes
 					// the menu id and IDParentMenuItem is left unset.

@@ -224,7 +224,7 @@ namespace AlnoLix.Tree
 				VisualFrameworkPreferredRole obj = this.Root().Factory.CreateVisualFrameworkPreferredRole(id, this, IsReadOnly);
 				if (obj != null)
 				{
-					obj.InitStatus(EObjectStatus.LOKALNEW,true);
+					obj.InitStatus(EObjectStatus.New,true);
 					if (m_Parent is VisualFramework)
 					{
 						obj.VisualFramework = (VisualFramework)m_Parent;

@@ -220,7 +220,7 @@ namespace AlnoLix.Tree
 			if (!this.IsReadOnly) {
 				VisualFrameworkRoleAuthorizationObject m = this.Root().Factory.CreateVisualFrameworkRoleAuthorizationObject (id,this,this.IsReadOnly);
 				if (m!=null) {
-					m.InitStatus(EObjectStatus.NEW,true);
+					m.InitStatus(EObjectStatus.New,true);
 					// The role link is set only when the parent is a VisualFrameworkRole, and
 					// before PostInitialize so that step sees the link.
 					if (m_Parent is VisualFrameworkRole)

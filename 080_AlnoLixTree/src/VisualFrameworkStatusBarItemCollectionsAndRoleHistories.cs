@@ -313,7 +313,7 @@ namespace AlnoLix.Tree
                 {
                     // Members of this collection are always initialised as Unstable, whatever the
                     // row says.
-                    AlnoLix.ServerAPI.Database.EObjectStatus objectStatus = EObjectStatus.Unstable;
+                    AlnoLix.ServerAPI.Database.EObjectStatus objectStatus = EObjectStatus.New;
 
 
                     // Failures in status setup are swallowed and the member is still returned.

@@ -404,7 +404,7 @@ namespace AlnoLix.Tree
 				newObject = this.Root().Factory.CreateVisualFrameworkSubSystem(id, this, IsReadOnly);
 				if(newObject != null)
 				{
-					newObject.InitStatus(EObjectStatus.NEW,true);
+					newObject.InitStatus(EObjectStatus.New,true);
 					// For a nested subsystem the framework id is taken from the parent subsystem,
 					// so every level points to the same VisualFramework.
 					if (newObject.GetType()== m_Parent.GetType() )

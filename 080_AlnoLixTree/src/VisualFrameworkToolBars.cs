@@ -403,7 +403,7 @@ namespace AlnoLix.Tree
 				{
 					// The status is set before the parent id and PostInitialize, so the member is
 					// NEW from the start.
-					newObject.InitStatus(EObjectStatus.NEW,true);
+					newObject.InitStatus(EObjectStatus.New,true);
 					// Assumes the parent is the owning VisualFramework; its id becomes the foreign
 					// key.
 					newObject.IDVisualFramework = m_Parent.Identification();

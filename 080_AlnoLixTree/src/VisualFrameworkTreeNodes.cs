@@ -334,7 +334,7 @@ namespace AlnoLix.Tree
                 if (obj != null)
                 {
                     // New members start as Dirty.
-                    obj.InitStatus(EObjectStatus.Dirty, true);
+                    obj.InitStatus(EObjectStatus.New, true);
                     // Test if parent is same type as object
                     if(obj.GetType() == m_Parent.GetType()) obj.IDVisualFramework = ((VisualFrameworkTreeNode)m_Parent).IDVisualFramework;
                     else obj.IDVisualFramework = m_Parent.Identification ();

@@ -293,7 +293,7 @@ namespace AlnoLix.Tree
 				{
 					// The member is marked TouchedNew before it joins the collection, so it is
 					// treated as a new record when saved.
-					member.InitStatus (EObjectStatus.TouchedNew, true);
+					member.InitStatus (EObjectStatus.New, true);
 
                     // The VisualFramework link is only set when the owning object is a
                     // VisualFramework. Under any other parent it stays unset.

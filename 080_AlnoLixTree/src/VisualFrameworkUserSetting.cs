@@ -599,7 +599,7 @@ namespace AlnoLix.Tree
 				{
 					// The status is set to new before the IDProjectOrModel assignment, which goes
 					// through CanChange.
-					temp.InitStatus(EObjectStatus.EST_NEW,true);
+					temp.InitStatus(EObjectStatus.New,true);
 					temp.IDProjectOrModel = this.m_Parent.Identification();
 					temp.PostInitialize();
 					AddMemberToCollection(temp);					

@@ -214,7 +214,7 @@ namespace AlnoLix.Tree
                 ProjectRolePermission newObj = Root().Factory.CreateProjectRolePermission(id, this, IsReadOnly);
                 if (newObj != null)
                 {
-                    newObj.InitStatus(EObjectStatus.eInCreation, true);
+                    newObj.InitStatus(EObjectStatus.New, true);
                     // The role link is set only when the owner is a ProjectRole. Under any other
                     // parent the role stays unset.
                     if (m_Parent is ProjectRole)      

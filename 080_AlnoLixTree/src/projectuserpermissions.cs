@@ -214,7 +214,7 @@ namespace AlnoLix.Tree
                 ProjectUserPermission newObj = Root().Factory.CreateProjectUserPermission(id, this, IsReadOnly);
                 if (newObj != null)
                 {
-                    newObj.InitStatus(EObjectStatus.eInCreation, true);
+                    newObj.InitStatus(EObjectStatus.New, true);
                     // The project link is set only when the owner is a Project. A permission added
                     // under another kind of parent has no project until it is set.
                     if (m_Parent is Project)      

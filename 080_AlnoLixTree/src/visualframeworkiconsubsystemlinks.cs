@@ -261,7 +261,7 @@ return null;
                 VisualFrameworkIconSubsystemLink = this.Root().Factory.CreateVisualFrameworkIconSubsystemLink(id, this, this.IsReadOnly);
 				if (VisualFrameworkIconSubsystemLink!=null)
 				{
-					VisualFrameworkIconSubsystemLink.InitStatus(ServerAPI.Database.EObjectStatus.IsNew, true);
+					VisualFrameworkIconSubsystemLink.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
                     // The parent's type decides which side of the link is filled in. A parent of
                     // any other type leaves both sides unset.
                     if (m_Parent is VisualFrameworkSubSystem)

@@ -342,7 +342,7 @@ return null;
 				{
 					// The object is marked new and post-initialized before it enters the
 					// collection, so it is complete when it becomes reachable.
-					VisualFrameworkToolBarItemType.InitStatus(ServerAPI.Database.EObjectStatus.IsNew, true);
+					VisualFrameworkToolBarItemType.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
 					VisualFrameworkToolBarItemType.PostInitialize();
 					this.AddMemberToCollection(VisualFrameworkToolBarItemType);
 				}

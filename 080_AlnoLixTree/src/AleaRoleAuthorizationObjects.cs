@@ -73,12 +73,12 @@ namespace AlnoLix.Tree
                         // ... but m_diction.Values gives everytime different order ???
                         foreach (DictionaryEntry de in m_diction)
                         {
-                            DataObjectBase dtitem = (DataObjectBase)de.Value;
-                            if (!m_orderlist.ContainsValue(dtitem.Identification()))
+                            DataObjectBase member = (DataObjectBase)de.Value;
+                            if (!m_orderlist.ContainsValue(member.Identification()))
                             {
                                 // The next free position is used as the key, so positions run 0,
                                 // 1, 2 in the order items were first seen.
-                                m_orderlist.Add(m_orderlist.Count, dtitem.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                             }
                         }
                     }
@@ -141,9 +141,9 @@ namespace AlnoLix.Tree
                 {
                     allobj.Refresh(true);
                     // mark all new objects as beeing in the trashcan
-                    foreach (DataObjectBase obj2 in allobj)
+                    foreach (DataObjectBase member in allobj)
                     {
-                        m_trashcan[obj2.Identification()] = obj2;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception e)

@@ -60,13 +60,13 @@ namespace AlnoLix.Tree
 					// indexing.
 					if(Index >= m_orderlist.Count) // So there is added object
 					{
-						foreach(DictionaryEntry t in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase obj2 = (DataObjectBase)t.Value;
-							Guid ID2 = obj2.Identification();
-							if (!m_orderlist.ContainsValue(ID2))
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
+							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}

@@ -61,13 +61,13 @@ namespace AlnoLix.Tree
 					// order, so indexes of older entries stay stable.
 					if(Index >= m_orderlist.Count) // So there is added object
 					{
-						foreach(DictionaryEntry t in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase obj2 = (DataObjectBase)t.Value;
-							Guid ID2 = obj2.Identification();
-							if (!m_orderlist.ContainsValue(ID2))
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
+							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}

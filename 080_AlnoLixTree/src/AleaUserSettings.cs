@@ -63,8 +63,8 @@ namespace AlnoLix.Tree {
 					if(Index >= m_orderlist.Count){//in DEFAULT ORDER but not ordered yet
 						DataObjectBase Obj;
 						Guid guidObj;
-						foreach(DictionaryEntry dictobj in m_diction){
-							Obj = (DataObjectBase) dictobj.Value;
+						foreach(DictionaryEntry entry in m_diction){
+							Obj = (DataObjectBase) entry.Value;
 							guidObj = Obj.Identification();
 							// The containment check keeps an id from being listed twice when this
 							// fill runs again.

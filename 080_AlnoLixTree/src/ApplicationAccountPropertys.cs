@@ -90,9 +90,9 @@ public class ApplicationAccountPropertys : DataCollectionBase
                     // their item.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry i in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase itemObj = (DataObjectBase)i.Value;
+                            DataObjectBase itemObj = (DataObjectBase)entry.Value;
                             Guid itemGuid = itemObj.Identification();
                             if (!m_orderlist.ContainsValue(itemGuid))
                             {

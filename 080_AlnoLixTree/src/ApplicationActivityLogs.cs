@@ -55,9 +55,9 @@ namespace AlnoLix.Tree
                     // Sync needed?
                     if (Index >= m_orderlist.Count) 
                     {
-                        foreach(DictionaryEntry ent in m_diction)
+                        foreach(DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase tmpObj = (DataObjectBase)ent.Value;
+                            DataObjectBase tmpObj = (DataObjectBase)entry.Value;
                             System.Guid tmpObjId = tmpObj.Identification();
                             if (!m_orderlist.ContainsValue(tmpObjId))
                                 m_orderlist.Add(m_orderlist.Count,tmpObj.Identification());

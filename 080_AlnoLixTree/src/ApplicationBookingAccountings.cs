@@ -97,10 +97,10 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid TmpIdentification = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// This goes through the key indexer, so a stale ID may throw, depending on
 						// the root setting.
-						return this[TmpIdentification];
+						return this[id];
 					}
 				}
 

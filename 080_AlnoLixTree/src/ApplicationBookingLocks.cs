@@ -83,10 +83,10 @@ namespace AlnoLix.Tree
 						// assigns positions 3 and 4.
 						foreach (DictionaryEntry de in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase) de.Value;
-							System.Guid id = o.Identification();
+							DataObjectBase member = (DataObjectBase) de.Value;
+							System.Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 				

@@ -187,8 +187,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (ApplicationBookingModuleHistory)((DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (ApplicationBookingModuleHistory)((DictionaryEntry)current).Value;
                 }
             }
             public void Reset()

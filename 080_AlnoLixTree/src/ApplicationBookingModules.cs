@@ -294,8 +294,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (ApplicationBookingModule)((DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (ApplicationBookingModule)((DictionaryEntry)current).Value;
                 }
             }
             public void Reset()

@@ -232,10 +232,10 @@ namespace AlnoLix.Tree
 			public ApplicationBookingStoreAliasHistory Current
 			{
 				get { 
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// The base enumerator yields DictionaryEntry items, so the history object is
 					// taken from Value.
-					return (ApplicationBookingStoreAliasHistory)((DictionaryEntry)o).Value; 
+					return (ApplicationBookingStoreAliasHistory)((DictionaryEntry)current).Value; 
 				}
 			}
 

@@ -76,17 +76,17 @@ namespace AlnoLix.Tree
                     // order.
                     if (Index>=m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry h in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-							DataObjectBase dm=(DataObjectBase)h.Value;
-                            Guid key=dm.Identification();
+							DataObjectBase dataObject=(DataObjectBase)entry.Value;
+                            Guid key=dataObject.Identification();
 							// Keys already in the order list are skipped so each member keeps its
 							// first position and is never listed twice.
 							if (!m_orderlist.ContainsValue(key))
 							{
                                 // Using the current count as the key keeps positions contiguous,
                                 // for example 0, 1, 2 then 3 for the next new member.
-                                m_orderlist.Add(m_orderlist.Count, dm.Identification());
+                                m_orderlist.Add(m_orderlist.Count, dataObject.Identification());
                             }     
                         }
                     }

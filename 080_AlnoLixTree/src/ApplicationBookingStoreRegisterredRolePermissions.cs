@@ -93,9 +93,9 @@ namespace AlnoLix.Tree
                // ones get positions 3 and 4.
                if (Index >= this.m_orderlist.Count)
                {
-                  foreach (DictionaryEntry ent in this.m_diction)
+                  foreach (DictionaryEntry entry in this.m_diction)
                   {
-                     DataObjectBase obj_new = (DataObjectBase)ent.Value;
+                     DataObjectBase obj_new = (DataObjectBase)entry.Value;
                      Guid id_new = obj_new.Identification();
                      // The ContainsValue check keeps an identification from being listed twice
                      // when the list is extended more than once.

@@ -164,8 +164,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object T = baseEnumerator.Current;
-					return (ApplicationBookingStoreRoleAuthorizationObjectHistory)((System.Collections.DictionaryEntry)T).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationBookingStoreRoleAuthorizationObjectHistory)((System.Collections.DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

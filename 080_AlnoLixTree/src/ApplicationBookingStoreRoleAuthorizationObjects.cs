@@ -87,9 +87,9 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes through the id indexer, so checks and the throw setting apply.
-						return this[gindex];
+						return this[id];
 					}
 				}
 				// Negative or out-of-range indexes return null.
@@ -306,9 +306,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Returns the value part of each dictionary entry.
-					return (ApplicationBookingStoreRoleAuthorizationObject)(((DictionaryEntry) o).Value);
+					return (ApplicationBookingStoreRoleAuthorizationObject)(((DictionaryEntry) current).Value);
 				}
 			}
 			

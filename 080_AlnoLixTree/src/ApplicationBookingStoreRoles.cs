@@ -258,8 +258,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object T = baseEnumerator.Current;
-					return (ApplicationBookingStoreRole)((System.Collections.DictionaryEntry)T).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationBookingStoreRole)((System.Collections.DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

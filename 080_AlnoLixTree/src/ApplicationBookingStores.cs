@@ -108,8 +108,8 @@ namespace AlnoLix.Tree {
 			list.Root(this.Root());
 			list.m_WhereClause = m_WhereClause;
 			
-			foreach(DictionaryEntry e in m_trashcan) {
-				ApplicationBookingStore d=(ApplicationBookingStore)e.Value;
+			foreach(DictionaryEntry entry in m_trashcan) {
+				ApplicationBookingStore d=(ApplicationBookingStore)entry.Value;
 				if (d!=null)
 					list.m_diction.Add(d.Identification(), d);
 			}
@@ -122,8 +122,8 @@ namespace AlnoLix.Tree {
 				try {
 					list.Refresh(true);
 
-					foreach(DataObjectBase d in list) {
-						m_trashcan[d.Identification()]=d;
+					foreach(DataObjectBase member in list) {
+						m_trashcan[member.Identification()]=member;
 					}
 				}
 				catch(Exception e) {

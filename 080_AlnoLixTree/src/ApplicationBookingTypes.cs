@@ -109,8 +109,8 @@ namespace AlnoLix.Tree {
 			list.Root(this.Root());
 			list.m_WhereClause = m_WhereClause;
 			
-			foreach(DictionaryEntry e in m_trashcan) {
-				ApplicationBookingType d=(ApplicationBookingType)e.Value;
+			foreach(DictionaryEntry entry in m_trashcan) {
+				ApplicationBookingType d=(ApplicationBookingType)entry.Value;
 				if (d!=null)
 					list.m_diction.Add(d.Identification(), d);
 			}
@@ -123,8 +123,8 @@ namespace AlnoLix.Tree {
 				try {
 					list.Refresh(true);
 
-					foreach(DataObjectBase d in list) {
-						m_trashcan[d.Identification()]=d;
+					foreach(DataObjectBase member in list) {
+						m_trashcan[member.Identification()]=member;
 					}
 				}
 				catch(Exception e) {

@@ -232,10 +232,10 @@ namespace AlnoLix.Tree
 			public ApplicationParticipationReserveHistory Current
 			{
 				get { 
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// The base enumerator yields DictionaryEntry items, so the history object is
 					// taken from Value.
-					return (ApplicationParticipationReserveHistory)((DictionaryEntry)o).Value; 
+					return (ApplicationParticipationReserveHistory)((DictionaryEntry)current).Value; 
 				}
 			}
 

@@ -174,9 +174,9 @@ namespace AlnoLix.Tree
             Trash.Root(Root());
             Trash.m_WhereClause = m_WhereClause;
 
-            foreach (DictionaryEntry obj in m_trashcan)
+            foreach (DictionaryEntry entry in m_trashcan)
             {
-                ApplicationParticipationReserve o = (ApplicationParticipationReserve)obj.Value;
+                ApplicationParticipationReserve o = (ApplicationParticipationReserve)entry.Value;
                 if (o != null)
                     Trash.m_diction.Add(o.Identification(), o);
             }

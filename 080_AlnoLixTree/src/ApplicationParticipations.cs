@@ -90,9 +90,9 @@ namespace AlnoLix.Tree
                 // appended at the end before lookup, each under the next free position.
                 if (Index >= m_orderlist.Count)
                 {
-                    foreach (DictionaryEntry DE in m_diction)
+                    foreach (DictionaryEntry entry in m_diction)
                     {
-                        DataObjectBase currentObject = (DataObjectBase)DE.Value;
+                        DataObjectBase currentObject = (DataObjectBase)entry.Value;
                         Guid currentMemberID = currentObject.Identification();
                         // Skipping ids already listed keeps every member at one position only.
                         if (m_orderlist.ContainsValue(currentMemberID)) continue; 
@@ -162,9 +162,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					apObj.Refresh(true);
-                    foreach (DataObjectBase m in apObj)
+                    foreach (DataObjectBase member in apObj)
                     {
-                        m_trashcan[m.Identification()] = m;
+                        m_trashcan[member.Identification()] = member;
                     }
 				}
 				catch(Exception e)
@@ -310,9 +310,9 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // The base enumerator yields dictionary entries; only the value is the member.
-                    return (ApplicationParticipation)((DictionaryEntry)o).Value;
+                    return (ApplicationParticipation)((DictionaryEntry)current).Value;
                 }
             }
             public void Reset()

@@ -253,9 +253,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Exposes the value of each dictionary entry.
-					return (ApplicationPlanningDefinitionHistory)(((DictionaryEntry) o).Value);
+					return (ApplicationPlanningDefinitionHistory)(((DictionaryEntry) current).Value);
 				}
 			}
 			

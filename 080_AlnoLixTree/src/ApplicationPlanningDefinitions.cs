@@ -277,8 +277,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object T = baseEnumerator.Current;
-					return (ApplicationPlanningDefinition)((System.Collections.DictionaryEntry)T).Value;
+					object current = baseEnumerator.Current;
+					return (ApplicationPlanningDefinition)((System.Collections.DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

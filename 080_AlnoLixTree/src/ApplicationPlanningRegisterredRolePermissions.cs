@@ -102,8 +102,8 @@ namespace AlnoLix.Tree
                             foreach (System.Collections.DictionaryEntry item in m_diction)
                             {
                                 DataObjectBase dobj = (DataObjectBase)item.Value;
-                                System.Guid k = dobj.Identification();
-                                if(!this.m_orderlist.ContainsValue(k))
+                                System.Guid id = dobj.Identification();
+                                if(!this.m_orderlist.ContainsValue(id))
                                 {
                                     this.m_orderlist.Add(m_orderlist.Count, dobj.Identification());
                                 }
@@ -111,8 +111,8 @@ namespace AlnoLix.Tree
                     }
                     if (Index < this.m_orderlist.Count)
                     {
-                        System.Guid identific = this.m_orderlist[Index];
-                        return this[identific];
+                        System.Guid key = this.m_orderlist[Index];
+                        return this[key];
                     }
                 }
                 

@@ -136,8 +136,8 @@ namespace AlnoLix.Tree
         {
             get
             {
-                object o = baseEnumerator.Current;
-                return (ApplicationPlanningRoleAuthorizationObjectHistory)((System.Collections.DictionaryEntry)o).Value;
+                object current = baseEnumerator.Current;
+                return (ApplicationPlanningRoleAuthorizationObjectHistory)((System.Collections.DictionaryEntry)current).Value;
             }
         }
         public void Reset() { baseEnumerator.Reset(); }

@@ -134,8 +134,8 @@ namespace AlnoLix.Tree
         {
             get
             {
-                object o = baseEnumerator.Current;
-                return (ApplicationPlanningRolePermissionHistory)((System.Collections.DictionaryEntry)o).Value;
+                object current = baseEnumerator.Current;
+                return (ApplicationPlanningRolePermissionHistory)((System.Collections.DictionaryEntry)current).Value;
             }
         }
         public void Reset() { baseEnumerator.Reset(); }

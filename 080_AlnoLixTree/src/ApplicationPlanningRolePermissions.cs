@@ -76,9 +76,9 @@ namespace AlnoLix.Tree
                         // When the order list is shorter than the requested index, members not yet
                         // listed are appended at the end. For example, 3 listed and 5 in the
                         // dictionary gives the two new ones slots 3 and 4.
-                        foreach(DictionaryEntry ent in m_diction)
+                        foreach(DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase tmpObj = (DataObjectBase)ent.Value;
+                            DataObjectBase tmpObj = (DataObjectBase)entry.Value;
                             System.Guid tmpObjId = tmpObj.Identification();
                             if (!m_orderlist.ContainsValue(tmpObjId))
                                 m_orderlist.Add(m_orderlist.Count,tmpObj.Identification());

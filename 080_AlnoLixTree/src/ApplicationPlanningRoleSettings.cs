@@ -88,9 +88,9 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Uses the id indexer so the same checks apply.
-						return this[gindex];
+						return this[id];
 					}
 				}
 				// Out-of-range indexes give null.
@@ -311,8 +311,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
-					return (ApplicationPlanningRoleSetting)(((DictionaryEntry) o).Value);
+					object current = baseEnumerator.Current;
+					return (ApplicationPlanningRoleSetting)(((DictionaryEntry) current).Value);
 				}
 			}
 			

@@ -76,9 +76,9 @@ namespace AlnoLix.Tree
 					// is given index 2.
 					if(Index >= m_orderlist.Count)
 					{
-						foreach ( System.Collections.DictionaryEntry objent in m_diction)
+						foreach ( System.Collections.DictionaryEntry entry in m_diction)
 						{
-							curObj = (ApplicationPlanningRole) objent.Value;
+							curObj = (ApplicationPlanningRole) entry.Value;
 							System.Guid id = curObj.Identification();
 							//Build items now into the m_orderlist for this index to be working
 							if (!m_orderlist.ContainsValue(id))

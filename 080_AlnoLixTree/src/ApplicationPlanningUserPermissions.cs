@@ -109,10 +109,10 @@ namespace AlnoLix.Tree {
 
       public ApplicationPlanningUserPermission Current {
         get {
-          object o = baseEnumerator.Current;
+          object current = baseEnumerator.Current;
           // Each item from the base enumerator must be a DictionaryEntry whose Value is an
           // ApplicationPlanningUserPermission, or the casts throw.
-          return (ApplicationPlanningUserPermission) ((System.Collections.DictionaryEntry) o).Value;
+          return (ApplicationPlanningUserPermission) ((System.Collections.DictionaryEntry) current).Value;
         }
       }
 
@@ -157,8 +157,8 @@ namespace AlnoLix.Tree {
       if (colTrash.Count == 0) {
         try {
           colTrash.Refresh(true);
-          foreach(DataObjectBase dO in colTrash) {
-            m_trashcan[dO.Identification()] = dO;
+          foreach(DataObjectBase member in colTrash) {
+            m_trashcan[member.Identification()] = member;
           }
         }
         catch (Exception e) {

@@ -93,10 +93,10 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Goes back through the id indexer, so the timestamp check, access check
 						// and throw setting apply here too.
-						return this[gindex];
+						return this[id];
 					}
 				}
 				// Reached for negative indexes and for any index at or past the member count.
@@ -329,10 +329,10 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Each base item is a dictionary entry, and only its value, the member, is
 					// exposed.
-					return (ApplicationPlanningUserSetting)(((DictionaryEntry) o).Value);
+					return (ApplicationPlanningUserSetting)(((DictionaryEntry) current).Value);
 				}
 			}
 			

@@ -89,10 +89,10 @@ namespace AlnoLix.Tree
 					 
 					if(Index < m_orderlist.Count)
 					{
-						Guid gindex = m_orderlist[Index];
+						Guid id = m_orderlist[Index];
 						// Resolves through the id indexer so the same checks and throw setting
 						// apply.
-						return this[gindex];
+						return this[id];
 					}
 				}
 				// Returned for negative or out-of-range indexes.
@@ -381,9 +381,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Unwraps the dictionary entry to its value.
-					return (ApplicationPlanning)(((DictionaryEntry) o).Value);
+					return (ApplicationPlanning)(((DictionaryEntry) current).Value);
 				}
 			}
 			

@@ -254,9 +254,9 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // Unwraps the DictionaryEntry to its stored value.
-                    return (ApplicationReportHistory) (((DictionaryEntry)(o)).Value);
+                    return (ApplicationReportHistory) (((DictionaryEntry)(current)).Value);
                 }
             }
             

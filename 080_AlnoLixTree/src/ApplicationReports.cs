@@ -66,8 +66,8 @@ namespace AlnoLix.Tree
                         foreach (DictionaryEntry de in m_diction)
                         {
                             DataObjectBase dob = (DataObjectBase)de.Value;
-                            Guid ise = dob.Identification();
-                            if (!m_orderlist.ContainsValue(ise))
+                            Guid id = dob.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
                             }
@@ -75,8 +75,8 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid g = m_orderlist[Index];
-                        return (this[g]);
+                        Guid key = m_orderlist[Index];
+                        return (this[key]);
                     }
                 }
                 return null;
@@ -114,9 +114,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     objects.Refresh(true);
-                    foreach (DataObjectBase o in objects)
+                    foreach (DataObjectBase member in objects)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception ex)

@@ -100,8 +100,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid ide = m_orderlist[Index];
-						return this[ide];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				// Null is returned for an index that is out of range or negative. No exception is

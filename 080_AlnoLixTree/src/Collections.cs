@@ -354,10 +354,10 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object c=baseEnumerator.Current;
+					object current=baseEnumerator.Current;
 					// The base enumerator yields DictionaryEntry items. The key is the version and
 					// the value is the history object.
-					return (ReportingReportPrintHistory) ((DictionaryEntry) c).Value; 
+					return (ReportingReportPrintHistory) ((DictionaryEntry) current).Value; 
 				}
 			}
 

@@ -68,19 +68,19 @@ namespace AlnoLix.Tree
                     {
                         foreach (System.Collections.DictionaryEntry keypair in m_diction)
                         {
-                            DataObjectBase tmpEntry = (DataObjectBase)keypair.Value;
-                            System.Guid tmpKeyValue = tmpEntry.Identification();
-                            if (!m_orderlist.ContainsValue(tmpKeyValue))
+                            DataObjectBase member = (DataObjectBase)keypair.Value;
+                            System.Guid id = member.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
-                                m_orderlist.Add(m_orderlist.Count, tmpEntry.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                             }
                         }
                         
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        System.Guid tempGUID = m_orderlist[Index];
-                        return this[tempGUID];
+                        System.Guid key = m_orderlist[Index];
+                        return this[key];
                     }
                 }
 				return null;

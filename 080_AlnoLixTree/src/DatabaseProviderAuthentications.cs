@@ -91,9 +91,9 @@ namespace AlnoLix.Tree
                         Guid memberId;
                         // Members loaded after the order list was built are appended at the end,
                         // each once, so earlier positions keep pointing at the same Guid.
-                        foreach (DictionaryEntry ce in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            cb = (DataObjectBase)ce.Value;
+                            cb = (DataObjectBase)entry.Value;
                             memberId = cb.Identification();
                             if (!m_orderlist.ContainsValue(memberId))
                             {
@@ -352,8 +352,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object ie = baseEnumerator.Current;
-                    return (DatabaseProviderAuthentication)((DictionaryEntry)ie).Value;
+                    object current = baseEnumerator.Current;
+                    return (DatabaseProviderAuthentication)((DictionaryEntry)current).Value;
                 }
             }
 

@@ -92,9 +92,9 @@ namespace AlnoLix.Tree
                         Guid memberId;
                         // Members loaded after the order list was built are appended at the end,
                         // each once, so earlier positions keep pointing at the same Guid.
-                        foreach (DictionaryEntry ce in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            cb = (DataObjectBase)ce.Value;
+                            cb = (DataObjectBase)entry.Value;
                             memberId = cb.Identification();
                             if (!m_orderlist.ContainsValue(memberId))
                             {
@@ -417,10 +417,10 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object ie = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // The base enumerator yields dictionary entries; only the value, the member
                     // object, is exposed.
-                    return (DatabaseProviderDataType)((DictionaryEntry)ie).Value;
+                    return (DatabaseProviderDataType)((DictionaryEntry)current).Value;
                 }
             }
 

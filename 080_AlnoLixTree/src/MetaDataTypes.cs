@@ -371,10 +371,10 @@ namespace AlnoLix.Tree
 
 			public MetaDataType Current {
 				get {
-					object o = this.baseEnumerator.Current;
+					object current = this.baseEnumerator.Current;
 					// The base enumerator yields DictionaryEntry items. Only their Value is
 					// exposed, cast to MetaDataType.
-					return (MetaDataType) (((System.Collections.DictionaryEntry) o).Value);
+					return (MetaDataType) (((System.Collections.DictionaryEntry) current).Value);
 				}
 			}
 

@@ -65,10 +65,10 @@ namespace AlnoLix.Tree{
 					}
 					if(Index<m_orderlist.Count)
 					{
-						System.Guid pk = m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						// Resolves through the Guid indexer, so the missing-member behaviour
 						// follows IndexerThrowsException.
-						return this[pk];
+						return this[id];
 					}					
 				}
 				return null;
@@ -111,9 +111,9 @@ namespace AlnoLix.Tree{
 			if(poolObject.Count==0){ // not found in trashcan, try to hard and find it on disk
 				try{
 					poolObject.Refresh(true);
-					foreach(DataObjectBase o in poolObject){
+					foreach(DataObjectBase member in poolObject){
 						// Caches what was found so later calls skip the database.
-						m_trashcan[o.Identification()]=o;
+						m_trashcan[member.Identification()]=member;
 					}
 				}catch(Exception e){AlnoLix.Tools.Log.LOG.WriteError(e);}
 			}

@@ -73,10 +73,10 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase treebase = (DataObjectBase) entry.Value;
-							System.Guid ID = treebase.Identification();
+							DataObjectBase member = (DataObjectBase) entry.Value;
+							System.Guid ID = member.Identification();
 							if(!m_orderlist.ContainsValue(ID))
-								m_orderlist.Add(m_orderlist.Count,treebase.Identification());
+								m_orderlist.Add(m_orderlist.Count,member.Identification());
 						}
 					}
 					// An index still out of range, including a negative one, gives null.

@@ -106,8 +106,8 @@ namespace AlnoLix.Tree
 					// returns null.
 					if (Index < m_orderlist.Count)
 					{
-						Guid aGuid = m_orderlist[Index];
-						return this[aGuid];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 

@@ -133,8 +133,8 @@ namespace AlnoLix.Tree
         {
             get
             {
-                object o = baseEnumerator.Current;
-                return (ModelCubeHistory)((System.Collections.DictionaryEntry)o).Value;
+                object current = baseEnumerator.Current;
+                return (ModelCubeHistory)((System.Collections.DictionaryEntry)current).Value;
             }
         }
         public void Reset() { baseEnumerator.Reset(); }

@@ -56,9 +56,9 @@ namespace AlnoLix.Tree
                     // and 2 unlisted rules, index 4 becomes valid once it is at 5 entries.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (System.Collections.DictionaryEntry d in m_diction)
+                        foreach (System.Collections.DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase ob = (DataObjectBase)d.Value;
+                            DataObjectBase ob = (DataObjectBase)entry.Value;
                             System.Guid guid = ob.Identification();
                             if (!m_orderlist.ContainsValue(guid))
                             {
@@ -102,8 +102,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (ModelCubeRule)((System.Collections.DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (ModelCubeRule)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
             public void Reset() { baseEnumerator.Reset(); }
@@ -127,9 +127,9 @@ namespace AlnoLix.Tree
             Result.m_isTrash = true;
             Result.Root(Root());
             Result.m_WhereClause = m_WhereClause;
-            foreach (System.Collections.DictionaryEntry d in this.m_trashcan)
+            foreach (System.Collections.DictionaryEntry entry in this.m_trashcan)
             {
-                ModelCubeRule ob = (ModelCubeRule)d.Value;
+                ModelCubeRule ob = (ModelCubeRule)entry.Value;
                 if (ob != null)
                 {
                     Result.m_diction.Add(ob.Identification(), ob);
@@ -142,9 +142,9 @@ namespace AlnoLix.Tree
                     // A load failure is only logged, so the caller sees null, the same as an empty
                     // trash.
                     Result.Refresh(true);
-                    foreach (DataObjectBase ob in Result)
+                    foreach (DataObjectBase member in Result)
                     {
-                        m_trashcan[ob.Identification()] = ob;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception ex)
@@ -199,8 +199,8 @@ namespace AlnoLix.Tree
             // PostInitialize is then skipped.
             try
             {
-                ServerAPI.Database.EObjectStatus X = (ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
-                Member.InitStatus(X, false);
+                ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+                Member.InitStatus(status, false);
                 Member.PostInitialize();
             }
             catch (System.Exception)

@@ -78,13 +78,13 @@ namespace AlnoLix.Tree
 					{
 						// Objects added after the order list was built are appended at the end in
 						// dictionary order, so positions of existing items stay fixed.
-						foreach(System.Collections.DictionaryEntry e in m_diction)
+						foreach(System.Collections.DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase d = (DataObjectBase) e.Value;
-							System.Guid id = d.Identification();
+							DataObjectBase member = (DataObjectBase) entry.Value;
+							System.Guid id = member.Identification();
 							if(!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count,d.Identification());
+								m_orderlist.Add(m_orderlist.Count,member.Identification());
 							}
 						}
 					}
@@ -175,9 +175,9 @@ namespace AlnoLix.Tree
 
 			retValue.m_WhereClause = this.m_WhereClause;
 			// Current build only for new object
-			foreach(System.Collections.DictionaryEntry e in this.m_trashcan)
+			foreach(System.Collections.DictionaryEntry entry in this.m_trashcan)
 			{
-				ModelCubeStep obj = (ModelCubeStep) e.Value;
+				ModelCubeStep obj = (ModelCubeStep) entry.Value;
 				if(obj != null) retValue.m_diction.Add(obj.Identification(),obj);
 			}
 
@@ -188,8 +188,8 @@ namespace AlnoLix.Tree
 				try
 				{
 					retValue.Refresh(true); // showPurged = TRUE!!!!
-					foreach(DataObjectBase t in retValue)
-						m_trashcan[t.Identification()] = t;
+					foreach(DataObjectBase member in retValue)
+						m_trashcan[member.Identification()] = member;
 				}
 				catch(Exception e){AlnoLix.Tools.Log.LOG.WriteError(e);}
 			}

@@ -141,8 +141,8 @@ namespace AlnoLix.Tree
         {
             get
             {
-                object o = baseEnumerator.Current;
-                return (ModelDimensionAttributeTableStepHistory)((DictionaryEntry)o).Value;
+                object current = baseEnumerator.Current;
+                return (ModelDimensionAttributeTableStepHistory)((DictionaryEntry)current).Value;
             }
         }
         public void Reset() { baseEnumerator.Reset(); }

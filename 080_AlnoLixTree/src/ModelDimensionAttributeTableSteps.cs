@@ -96,10 +96,10 @@ namespace AlnoLix.Tree
 					// the lookup, so newly added steps still get an index.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry objDiction in this.m_diction)
+						foreach (DictionaryEntry entry in this.m_diction)
 						{
 							DataObjectBase tb;
-							tb = (DataObjectBase)objDiction.Value;
+							tb = (DataObjectBase)entry.Value;
 							Guid id = tb.Identification();
 							if (!(this.m_orderlist.ContainsValue(id)))
 							{
@@ -173,9 +173,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					coll.Refresh(true);
-					foreach (DataObjectBase tb in coll)
+					foreach (DataObjectBase member in coll)
 					{
-						this.m_trashcan[tb.Identification()] = tb;
+						this.m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception ex)

@@ -90,11 +90,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction )
 						{
-							DataObjectBase o = (DataObjectBase)de.Value;
-							Guid go = o.Identification();
-							if (!m_orderlist.ContainsValue(go))
+							DataObjectBase member = (DataObjectBase)de.Value;
+							Guid memberId = member.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -149,10 +149,10 @@ namespace AlnoLix.Tree
 				try
 				{
 					result.Refresh(true);
-					foreach(DataObjectBase c in result)
+					foreach(DataObjectBase member in result)
 					{
 						//set all objects as deleted
-						m_trashcan[c.Identification()] = c;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)
@@ -245,8 +245,8 @@ namespace AlnoLix.Tree
 			try
 			{
 				// Errors while setting status are swallowed; PostInitialize may be skipped.
-				EObjectStatus eo = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				dob.InitStatus(eo);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				dob.InitStatus(status);
 				dob.PostInitialize();
 			}
 			catch(Exception)
@@ -345,9 +345,9 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// The DictionaryEntry value is cast to ModelDimensionStep.
-					return (ModelDimensionStep)((DictionaryEntry)o).Value;					
+					return (ModelDimensionStep)((DictionaryEntry)current).Value;					
 				}
 			}
 			/// <summary>

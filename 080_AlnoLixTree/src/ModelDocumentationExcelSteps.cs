@@ -75,10 +75,10 @@ namespace AlnoLix.Tree{
 					// rather than throwing.
 					if(Index<m_orderlist.Count)
 					{
-						System.Guid pk = m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id no longer in m_diction can
 						// throw when IndexerThrowsException is set.
-						return this[pk];
+						return this[id];
 					}					
 				}
 				return null;
@@ -124,10 +124,10 @@ namespace AlnoLix.Tree{
 			if(poolObject.Count==0){ // not found in trashcan, try to hard and find it on disk
 				try{
 					poolObject.Refresh(true);
-					foreach(DataObjectBase o in poolObject){
+					foreach(DataObjectBase member in poolObject){
 						// Found objects are cached in m_trashcan, so a later call is served from
 						// memory.
-						m_trashcan[o.Identification()]=o;
+						m_trashcan[member.Identification()]=member;
 					}
 				}catch(Exception e){AlnoLix.Tools.Log.LOG.WriteError(e);}
 			}

@@ -64,12 +64,12 @@ public class ModelDocumentationExcels : AlnoLix.Tree.DataCollectionBase
 				// Members not yet in the order list are appended, so an index beyond its count may
 				// still find one.
 				if (Index>=m_orderlist.Count) {
-					foreach (System.Collections.DictionaryEntry obj1 in m_diction)
+					foreach (System.Collections.DictionaryEntry entry in m_diction)
 					{
-						DataObjectBase obj2 =(DataObjectBase) obj1.Value;
-						Guid id = obj2.Identification();
+						DataObjectBase member =(DataObjectBase) entry.Value;
+						Guid id = member.Identification();
 						if (!(m_orderlist.ContainsValue(id))) {
-							m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+							m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 				}

@@ -76,9 +76,9 @@ namespace AlnoLix.Tree
 					{
 						// Appends missing members to the order list in dictionary order, so
 						// earlier positions keep their meaning.
-						foreach(DictionaryEntry i in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase tmp  = (DataObjectBase) i.Value;
+							DataObjectBase tmp  = (DataObjectBase) entry.Value;
 							Guid Identification = tmp.Identification();
 
 							if(!this.m_orderlist.ContainsValue(Identification))
@@ -166,9 +166,9 @@ namespace AlnoLix.Tree
 				{
 					// Database errors are logged and swallowed, so the caller just gets null.
 					col.Refresh(true);
-					foreach(DataObjectBase b in col)
+					foreach(DataObjectBase member in col)
 					{
-						m_trashcan[b.Identification()] = b;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 

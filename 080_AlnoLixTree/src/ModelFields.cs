@@ -90,11 +90,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction )
 						{
-							DataObjectBase o = (DataObjectBase)de.Value;
-							Guid go = o.Identification();
-							if (!m_orderlist.ContainsValue(go))
+							DataObjectBase member = (DataObjectBase)de.Value;
+							Guid memberId = member.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -150,10 +150,10 @@ namespace AlnoLix.Tree
 				try
 				{
 					result.Refresh(true);
-					foreach(DataObjectBase c in result)
+					foreach(DataObjectBase member in result)
 					{
 						//set all objects as deleted
-						m_trashcan[c.Identification()] = c;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)
@@ -309,8 +309,8 @@ namespace AlnoLix.Tree
 			try
 			{
 				// Status failures are swallowed and PostInitialize may not run.
-				EObjectStatus eo = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				dob.InitStatus(eo);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				dob.InitStatus(status);
 				dob.PostInitialize();
 			}
 			catch(Exception)
@@ -408,8 +408,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = baseEnumerator.Current;
-					return (ModelField)((DictionaryEntry)o).Value;					
+					object current = baseEnumerator.Current;
+					return (ModelField)((DictionaryEntry)current).Value;					
 				}
 			}
 			/// <summary>

@@ -66,14 +66,14 @@ public class ModelImportExportColumns : AlnoLix.Tree.DataCollectionBase
 				// Members added to m_diction after the order list was built get appended at the
 				// end, so an index past the list may still resolve.
 				if (Index>=m_orderlist.Count) {
-					foreach (System.Collections.DictionaryEntry obj1 in m_diction)
+					foreach (System.Collections.DictionaryEntry entry in m_diction)
 					{
-						DataObjectBase obj2 =(DataObjectBase) obj1.Value;
-						Guid id = obj2.Identification();
+						DataObjectBase member =(DataObjectBase) entry.Value;
+						Guid id = member.Identification();
 						// ContainsValue skips ids already listed, so repeated calls do not add the
 						// same member twice.
 						if (!(m_orderlist.ContainsValue(id))) {
-							m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+							m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 				}

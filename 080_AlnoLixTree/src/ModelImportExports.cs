@@ -59,9 +59,9 @@ namespace AlnoLix.Tree {
 					{
 						DataObjectBase o;
 						Guid key;
-						foreach (DictionaryEntry d in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							o = (DataObjectBase)d.Value;
+							o = (DataObjectBase)entry.Value;
 							key = o.Identification();
 							if (!m_orderlist.ContainsValue(key))
 								m_orderlist.Add(m_orderlist.Count,o.Identification());

@@ -90,11 +90,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction )
 						{
-							DataObjectBase o = (DataObjectBase)de.Value;
-							Guid go = o.Identification();
-							if (!m_orderlist.ContainsValue(go))
+							DataObjectBase member = (DataObjectBase)de.Value;
+							Guid memberId = member.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -151,10 +151,10 @@ namespace AlnoLix.Tree
 				try
 				{
 					result.Refresh(true);
-					foreach(DataObjectBase c in result)
+					foreach(DataObjectBase member in result)
 					{
 						//set all objects as deleted
-						m_trashcan[c.Identification()] = c;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)
@@ -249,8 +249,8 @@ namespace AlnoLix.Tree
 			{
 				// Status errors are swallowed; the object is still returned, possibly without
 				// PostInitialize.
-				EObjectStatus eo = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				dob.InitStatus(eo);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				dob.InitStatus(status);
 				dob.PostInitialize();
 			}
 			catch(Exception)
@@ -356,10 +356,10 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Base entries are DictionaryEntry pairs; the value is cast to the element
 					// type.
-					return (ModelMemberAttributeValue)((DictionaryEntry)o).Value;					
+					return (ModelMemberAttributeValue)((DictionaryEntry)current).Value;					
 				}
 			}
 			/// <summary>

@@ -93,11 +93,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction )
 						{
-							DataObjectBase o = (DataObjectBase)de.Value;
-							Guid go = o.Identification();
-							if (!m_orderlist.ContainsValue(go))
+							DataObjectBase member = (DataObjectBase)de.Value;
+							Guid memberId = member.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -156,10 +156,10 @@ namespace AlnoLix.Tree
 				try
 				{
 					result.Refresh(true);
-					foreach(DataObjectBase c in result)
+					foreach(DataObjectBase member in result)
 					{
 						//set all objects as deleted
-						m_trashcan[c.Identification()] = c;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)
@@ -320,8 +320,8 @@ namespace AlnoLix.Tree
 			{
 				// Failures while setting status, such as a missing StampStatus column, are
 				// swallowed, and the object is returned without PostInitialize.
-				EObjectStatus eo = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				dob.InitStatus(eo);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				dob.InitStatus(status);
 				dob.PostInitialize();
 			}
 			catch(Exception)
@@ -423,10 +423,10 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Base entries are DictionaryEntry pairs; the value is cast, so a foreign type
 					// throws InvalidCastException.
-					return (ModelMember)((DictionaryEntry)o).Value;					
+					return (ModelMember)((DictionaryEntry)current).Value;					
 				}
 			}
 			/// <summary>

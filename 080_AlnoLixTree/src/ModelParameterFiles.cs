@@ -79,9 +79,9 @@ namespace AlnoLix.Tree
 					{
 						// Appends members not yet in the order list under the next free position,
 						// keeping earlier positions stable.
-						foreach(DictionaryEntry i in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase tmp  = (DataObjectBase) i.Value;
+							DataObjectBase tmp  = (DataObjectBase) entry.Value;
 							Guid Identification = tmp.Identification();
 
 							if(!this.m_orderlist.ContainsValue(Identification))
@@ -173,9 +173,9 @@ namespace AlnoLix.Tree
 					// Reloads from the database and caches the result back into this trash; any
 					// failure is logged and null is returned.
 					col.Refresh(true);
-					foreach(DataObjectBase b in col)
+					foreach(DataObjectBase member in col)
 					{
-						m_trashcan[b.Identification()] = b;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 

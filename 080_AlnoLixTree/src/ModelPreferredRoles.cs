@@ -53,9 +53,9 @@ namespace AlnoLix.Tree
 					// order before the index is checked again.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (System.Collections.DictionaryEntry en in m_diction)
+						foreach (System.Collections.DictionaryEntry entry in m_diction)
                         {
-							DataObjectBase dataObjectBase = (DataObjectBase)en.Value;
+							DataObjectBase dataObjectBase = (DataObjectBase)entry.Value;
 							Guid guid = dataObjectBase.Identification();
 							if (!m_orderlist.ContainsValue(guid))
                             {
@@ -123,9 +123,9 @@ namespace AlnoLix.Tree
 			ModelPreferredRoles col = new ModelPreferredRoles(null, true); col.m_isTrash = true;
 			col.Root(this.Root());
 			col.m_WhereClause = m_WhereClause;
-			foreach(System.Collections.DictionaryEntry en in m_trashcan)
+			foreach(System.Collections.DictionaryEntry entry in m_trashcan)
 			{
-				ModelPreferredRole item = (ModelPreferredRole)en.Value;
+				ModelPreferredRole item = (ModelPreferredRole)entry.Value;
 				if(item != null) { col.m_diction.Add(item.Identification(), item); }
 			}
 			// Database is consulted only when no deleted members are held in memory; loaded items

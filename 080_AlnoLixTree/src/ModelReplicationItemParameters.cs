@@ -135,9 +135,9 @@ namespace AlnoLix.Tree
         try
         {
           trashcan.Refresh(true);
-          foreach (DataObjectBase o_mrip in trashcan)
+          foreach (DataObjectBase member in trashcan)
           {
-            this.m_trashcan[o_mrip.Identification()] = o_mrip;
+            this.m_trashcan[member.Identification()] = member;
           }            
         }
         catch (Exception ex)
@@ -240,8 +240,8 @@ namespace AlnoLix.Tree
         //get the status of the member
         try
         {
-          EObjectStatus eos = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
-          mrip.InitStatus( eos ); //don't set as changed or the parent would be set as changed as well.
+          EObjectStatus status = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
+          mrip.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
           mrip.PostInitialize();
         }
         catch
@@ -527,9 +527,9 @@ namespace AlnoLix.Tree
         try
         {
           trashcan.Refresh(true);
-          foreach (DataObjectBase o_mrip in trashcan)
+          foreach (DataObjectBase member in trashcan)
           {
-            this.m_trashcan[o_mrip.Identification()] = o_mrip;
+            this.m_trashcan[member.Identification()] = member;
           }            
         }
         catch (Exception ex)
@@ -613,8 +613,8 @@ namespace AlnoLix.Tree
         try
         {
           // Status errors are swallowed, so a row without StampStatus still produces a member.
-          EObjectStatus eos = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
-          mrip.InitStatus( eos ); //don't set as changed or the parent would be set as changed as well.
+          EObjectStatus status = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
+          mrip.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
           mrip.PostInitialize();
         }
         catch

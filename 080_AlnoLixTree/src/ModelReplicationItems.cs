@@ -77,8 +77,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						System.Guid theKey = m_orderlist[Index];
-						return this[theKey];
+						System.Guid id = m_orderlist[Index];
+						return this[id];
 					}
 					
 				}

@@ -62,10 +62,10 @@ namespace AlnoLix.Tree
 					{
 						foreach (DictionaryEntry de in m_diction)
 						{
-							DataObjectBase inst = (DataObjectBase) de.Value;
-							Guid id = inst.Identification();
+							DataObjectBase member = (DataObjectBase) de.Value;
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
-								m_orderlist.Add(m_orderlist.Count, inst.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 					if (Index < m_orderlist.Count)

@@ -102,9 +102,9 @@ namespace AlnoLix.Tree
             result.m_isTrash     = true;
             result.Root(this.Root());
             result.m_WhereClause = this.m_WhereClause;
-            foreach (DictionaryEntry di in m_trashcan)
+            foreach (DictionaryEntry entry in m_trashcan)
             {
-                ModelRoleSetting allT = (ModelRoleSetting) di.Value;
+                ModelRoleSetting allT = (ModelRoleSetting) entry.Value;
                 if (allT != null)
                     result.m_diction.Add(allT.Identification(), allT);
             }

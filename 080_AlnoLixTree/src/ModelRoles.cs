@@ -130,9 +130,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					trashed.Refresh(true);
-					foreach (DataObjectBase tree in trashed)
+					foreach (DataObjectBase member in trashed)
 					{
-						m_trashcan[tree.Identification()] = tree;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (System.Exception exc)

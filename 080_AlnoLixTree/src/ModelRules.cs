@@ -57,8 +57,8 @@ namespace AlnoLix.Tree
             foreach(DictionaryEntry de in m_diction)
             {
               DataObjectBase dob = (DataObjectBase)de.Value;
-              Guid g = dob.Identification();
-              if(!m_orderlist.ContainsValue(g))
+              Guid memberId = dob.Identification();
+              if(!m_orderlist.ContainsValue(memberId))
               {
                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
               }
@@ -251,8 +251,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ModelRule) ((DictionaryEntry) o).Value;
+          object current = baseEnumerator.Current;
+          return (ModelRule) ((DictionaryEntry) current).Value;
         }
       }
       public void Reset()

@@ -175,8 +175,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ModelSQLListHistory) ((DictionaryEntry) o).Value;
+          object current = baseEnumerator.Current;
+          return (ModelSQLListHistory) ((DictionaryEntry) current).Value;
         }
       }
       public void Reset()

@@ -56,8 +56,8 @@ namespace AlnoLix.Tree
             foreach(DictionaryEntry de in m_diction)
             {
               DataObjectBase dob = (DataObjectBase)de.Value;
-              Guid g = dob.Identification();
-              if(!m_orderlist.ContainsValue(g))
+              Guid memberId = dob.Identification();
+              if(!m_orderlist.ContainsValue(memberId))
               {
                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
               }
@@ -235,8 +235,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ModelScript) ((DictionaryEntry) o).Value;
+          object current = baseEnumerator.Current;
+          return (ModelScript) ((DictionaryEntry) current).Value;
         }
       }
       public void Reset()

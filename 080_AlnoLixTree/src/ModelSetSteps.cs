@@ -53,9 +53,9 @@ namespace AlnoLix.Tree
 					// order, so a requested index past the list can still be found.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (System.Collections.DictionaryEntry en in m_diction)
+						foreach (System.Collections.DictionaryEntry entry in m_diction)
                         {
-							DataObjectBase dataObjectBase = (DataObjectBase)en.Value;
+							DataObjectBase dataObjectBase = (DataObjectBase)entry.Value;
 							Guid guid = dataObjectBase.Identification();
 							if (!m_orderlist.ContainsValue(guid))
                             {
@@ -124,9 +124,9 @@ namespace AlnoLix.Tree
 			ModelSetSteps col = new ModelSetSteps(null, true); col.m_isTrash = true;
 			col.Root(this.Root());
 			col.m_WhereClause = m_WhereClause;
-			foreach(System.Collections.DictionaryEntry en in m_trashcan)
+			foreach(System.Collections.DictionaryEntry entry in m_trashcan)
 			{
-				ModelSetStep item = (ModelSetStep)en.Value;
+				ModelSetStep item = (ModelSetStep)entry.Value;
 				if(item != null) { col.m_diction.Add(item.Identification(), item); }
 			}
 			// Only when no deleted members are held in memory is the trash read from the database,

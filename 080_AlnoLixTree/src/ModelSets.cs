@@ -113,8 +113,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-	                 object o = baseEnumerator.Current;
-					 return (ModelSet)((System.Collections.DictionaryEntry)o).Value;
+	                 object current = baseEnumerator.Current;
+					 return (ModelSet)((System.Collections.DictionaryEntry)current).Value;
 				}
 			}
 

@@ -323,9 +323,9 @@ namespace AlnoLix.Tree {
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Unwraps the entry value; a wrong type throws.
-					return (ModelStoredProcedureParameterHistory ) ((DictionaryEntry) o).Value;
+					return (ModelStoredProcedureParameterHistory ) ((DictionaryEntry) current).Value;
 				}
 			}
 			///*********************************************************************

@@ -51,8 +51,8 @@ public class ModelStoredProcedureParameters : DataCollectionBase
 				}
 			} else {
 				if (Index >= m_orderlist.Count)
-					foreach (DictionaryEntry ob in m_diction) {
-						DataObjectBase member = (DataObjectBase) ob.Value;
+					foreach (DictionaryEntry entry in m_diction) {
+						DataObjectBase member = (DataObjectBase) entry.Value;
 						System.Guid memberId = member.Identification();
 						if (!m_orderlist.ContainsValue(memberId))
 						{
@@ -276,8 +276,8 @@ public class ModelStoredProcedureParameters : DataCollectionBase
 		{
 			get 
 			{
-				object ob = this.baseEnumerator.Current;
-				return (ModelStoredProcedureParameter) ((DictionaryEntry) ob).Value;
+				object current = this.baseEnumerator.Current;
+				return (ModelStoredProcedureParameter) ((DictionaryEntry) current).Value;
 			}
 		}
 

@@ -119,9 +119,9 @@ namespace AlnoLix.Tree
 					// Database results are cached into m_trashcan so the next call does not query
 					// again. Failures are logged and the method goes on to return null.
 					removedObjs.Refresh(true);
-					foreach(DataObjectBase ob in removedObjs)
+					foreach(DataObjectBase member in removedObjs)
 					{
-						m_trashcan[ob.Identification()] = ob;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception ex)

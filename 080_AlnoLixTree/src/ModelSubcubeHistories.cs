@@ -175,8 +175,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ModelSubcubeHistory) ((DictionaryEntry) o).Value;
+          object current = baseEnumerator.Current;
+          return (ModelSubcubeHistory) ((DictionaryEntry) current).Value;
         }
       }
       public void Reset()

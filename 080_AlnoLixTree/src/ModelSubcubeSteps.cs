@@ -52,8 +52,8 @@ public class ModelSubcubeSteps : DataCollectionBase
 				}
 			} else {
 				if (Index >= m_orderlist.Count)
-					foreach (DictionaryEntry ob in m_diction) {
-						DataObjectBase member = (DataObjectBase) ob.Value;
+					foreach (DictionaryEntry entry in m_diction) {
+						DataObjectBase member = (DataObjectBase) entry.Value;
 						System.Guid memberId = member.Identification();
 						if (!m_orderlist.ContainsValue(memberId))
 						{
@@ -240,8 +240,8 @@ public class ModelSubcubeSteps : DataCollectionBase
 		{
 			get 
 			{
-				object ob = this.baseEnumerator.Current;
-				return (ModelSubcubeStep) ((DictionaryEntry) ob).Value;
+				object current = this.baseEnumerator.Current;
+				return (ModelSubcubeStep) ((DictionaryEntry) current).Value;
 			}
 		}
 

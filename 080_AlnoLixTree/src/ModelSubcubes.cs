@@ -57,8 +57,8 @@ namespace AlnoLix.Tree
             foreach(DictionaryEntry de in m_diction)
             {
               DataObjectBase dob = (DataObjectBase)de.Value;
-              Guid g = dob.Identification();
-              if(!m_orderlist.ContainsValue(g))
+              Guid memberId = dob.Identification();
+              if(!m_orderlist.ContainsValue(memberId))
               {
                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
               }
@@ -243,8 +243,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ModelSubcube) ((DictionaryEntry) o).Value;
+          object current = baseEnumerator.Current;
+          return (ModelSubcube) ((DictionaryEntry) current).Value;
         }
       }
       public void Reset()

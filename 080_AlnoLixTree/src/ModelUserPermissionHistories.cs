@@ -326,9 +326,9 @@ namespace AlnoLix.Tree {
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Unwraps the DictionaryEntry value; a wrong type throws.
-					return (ModelUserPermissionHistory ) ((DictionaryEntry) o).Value;
+					return (ModelUserPermissionHistory ) ((DictionaryEntry) current).Value;
 				}
 			}
 			///*********************************************************************

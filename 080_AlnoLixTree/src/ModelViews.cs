@@ -140,9 +140,9 @@ namespace AlnoLix.Tree
 			col.Root(Root());			
 			col.m_WhereClause = m_WhereClause;
 			
-			foreach (DictionaryEntry ent in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-				ModelView m = (ModelView)ent.Value;
+				ModelView m = (ModelView)entry.Value;
 				if (m != null)
 				{
 					col.m_diction.Add(m.Identification(), m);							
@@ -155,9 +155,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					col.Refresh(true);
-					foreach (DataObjectBase m in col)
+					foreach (DataObjectBase member in col)
 					{
-						m_trashcan[m.Identification()] = m;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception e)

@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
 					// Example: with 2 listed ids, the next missing id gets key 2.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry diction in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase dobj = (DataObjectBase)diction.Value;
+							DataObjectBase dobj = (DataObjectBase)entry.Value;
 							Guid id = dobj.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
@@ -126,9 +126,9 @@ namespace AlnoLix.Tree
 					// Checked again because the catch-up may still leave too few entries.
 					if (Index < m_orderlist.Count)
 					{
-						Guid ix = m_orderlist[Index];					
+						Guid key = m_orderlist[Index];					
 						// The Guid indexer applies the same throw-or-null rule.
-						return this[ix];
+						return this[key];
 					}
 				}
 				return null;
@@ -171,9 +171,9 @@ namespace AlnoLix.Tree
 		  col.m_isTrash = true;
 		  col.Root (Root());
 		  col.m_WhereClause = m_WhereClause;
-			foreach (DictionaryEntry itr in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-			  PermissionType obj = (PermissionType)itr.Value;
+			  PermissionType obj = (PermissionType)entry.Value;
 			  if (obj != null)
 			  {
 		      col.m_diction.Add (obj.Identification(), obj);
@@ -185,10 +185,10 @@ namespace AlnoLix.Tree
 			  try
 			  {
 		      col.Refresh (true);
-		      foreach (DataObjectBase itr in col)
+		      foreach (DataObjectBase member in col)
 		      {
 		        // Loaded trash is cached in this collection's trashcan for later calls.
-		        m_trashcan [itr.Identification()] = itr;
+		        m_trashcan [member.Identification()] = member;
 		      }
 			  }
 			  catch (Exception ex)
@@ -379,8 +379,8 @@ namespace AlnoLix.Tree
 		  try 
 		  {
 			  // Set object status
-			  EObjectStatus itm =	default(EObjectStatus);
-			  child.InitStatus (itm, false);
+			  EObjectStatus status =	default(EObjectStatus);
+			  child.InitStatus (status, false);
 			  child.PostInitialize ();
 		  }
 		  catch {}
@@ -500,9 +500,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Throws if a dictionary value is not a PermissionType.
-					return (PermissionType ) ((DictionaryEntry) o).Value;
+					return (PermissionType ) ((DictionaryEntry) current).Value;
 				}
 			}
 		  

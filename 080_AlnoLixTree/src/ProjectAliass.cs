@@ -62,11 +62,11 @@ namespace AlnoLix.Tree
 					{
 						foreach (DictionaryEntry item in m_diction) 
 						{
-							DataObjectBase o=(DataObjectBase)item.Value;
-							System.Guid ID=o.Identification();
+							DataObjectBase member=(DataObjectBase)item.Value;
+							System.Guid ID=member.Identification();
 							if (!m_orderlist.ContainsValue(ID)) 
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -115,9 +115,9 @@ namespace AlnoLix.Tree
 				try 
 				{
 					trashCollection.Refresh(true);
-					foreach (DataObjectBase d in trashCollection)
+					foreach (DataObjectBase trashed in trashCollection)
 					{
-						m_trashcan[d.Identification()]=d;
+						m_trashcan[trashed.Identification()]=trashed;
 					}
 				}
 				catch (Exception exc)

@@ -118,9 +118,9 @@ namespace AlnoLix.Tree
 					// listed, so members added after the list was built get positions too.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry diction in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase dobj = (DataObjectBase)diction.Value;
+							DataObjectBase dobj = (DataObjectBase)entry.Value;
 							Guid id = dobj.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
@@ -135,10 +135,10 @@ namespace AlnoLix.Tree
 					// few entries.
 					if (Index < m_orderlist.Count)
 					{
-						Guid ix = m_orderlist[Index];					
+						Guid key = m_orderlist[Index];					
 						// This goes through the Guid indexer, so a position whose id has no member
 						// still follows the root's throw-or-null rule.
-						return this[ix];
+						return this[key];
 					}
 				}
 				return null;
@@ -184,9 +184,9 @@ namespace AlnoLix.Tree
 		  col.m_isTrash = true;
 		  col.Root (Root());
 		  col.m_WhereClause = m_WhereClause;
-			foreach (DictionaryEntry itr in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-			  ProjectCommand obj = (ProjectCommand)itr.Value;
+			  ProjectCommand obj = (ProjectCommand)entry.Value;
 			  // Null trashcan entries are skipped so that they never reach the result.
 			  if (obj != null)
 			  {
@@ -202,9 +202,9 @@ namespace AlnoLix.Tree
 		      // Whatever the refresh loads is written back into this collection's trashcan, so the
 		      // next call is served from memory.
 		      col.Refresh (true);
-		      foreach (DataObjectBase itr in col)
+		      foreach (DataObjectBase member in col)
 		      {
-		        m_trashcan [itr.Identification()] = itr;
+		        m_trashcan [member.Identification()] = member;
 		      }
 			  }
 			  catch (Exception ex)
@@ -393,10 +393,10 @@ namespace AlnoLix.Tree
 		  try 
 		  {
 			  // Set object status
-			  EObjectStatus itm =	(EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
+			  EObjectStatus status =	(EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
 			  // The status comes from the row's StampStatus integer. The false argument separates
 			  // this load path from Add, which passes true.
-			  child.InitStatus (itm, false);
+			  child.InitStatus (status, false);
 			  child.PostInitialize ();
 		  }
 		  catch {}
@@ -523,9 +523,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Throws InvalidCastException if a dictionary value is not a ProjectCommand.
-					return (ProjectCommand ) ((DictionaryEntry) o).Value;
+					return (ProjectCommand ) ((DictionaryEntry) current).Value;
 				}
 			}
 		  

@@ -148,9 +148,9 @@ namespace AlnoLix.Tree
 					Col.Refresh(true);
 					
 					//Move the trash to the trashcan
-					foreach(DataObjectBase d in Col)
+					foreach(DataObjectBase member in Col)
 					{
-                        m_trashcan[d.Identification()] = d;
+                        m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception ex)

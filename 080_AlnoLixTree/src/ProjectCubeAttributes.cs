@@ -58,8 +58,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object o = this.baseEnumerator.Current;
-					DictionaryEntry de = (DictionaryEntry)o;
+					object current = this.baseEnumerator.Current;
+					DictionaryEntry de = (DictionaryEntry)current;
 					return (ProjectCubeAttribute)de.Value;
 				}
 			}
@@ -176,9 +176,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					objs.Refresh(true);
-                    foreach (DataObjectBase o in objs)
+                    foreach (DataObjectBase member in objs)
 					{
-						m_trashcan[o.Identification()] = o;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception Exc)

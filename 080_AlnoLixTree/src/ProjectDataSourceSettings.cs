@@ -70,9 +70,9 @@ namespace AlnoLix.Tree
 					// ordered IDs and 5 members, Index 4 first grows the list to 5 entries.
 					if (Index >= this.m_orderlist.Count)
 					{
-						foreach (System.Collections.DictionaryEntry dic in this.m_diction)
+						foreach (System.Collections.DictionaryEntry entry in this.m_diction)
 						{
-							DataObjectBase item = (DataObjectBase)dic.Value;
+							DataObjectBase item = (DataObjectBase)entry.Value;
 							Guid itemID = item.Identification();
 
 							if (!this.m_orderlist.ContainsValue(itemID))
@@ -83,8 +83,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < this.m_orderlist.Count)
 					{
-						Guid idotherObjects = m_orderlist[Index];
-						return this[idotherObjects];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 
 				}

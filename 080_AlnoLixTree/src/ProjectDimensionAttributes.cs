@@ -85,9 +85,9 @@ namespace AlnoLix.Tree
                     // with 2 ordered entries and 4 members, the new ones get positions 2 and 3.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry diction in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase member = (DataObjectBase)diction.Value;
+                            DataObjectBase member = (DataObjectBase)entry.Value;
                             Guid indexguid = member.Identification();
                             if (!m_orderlist.ContainsValue(indexguid))
                             {
@@ -332,9 +332,9 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
 
-                    return (ProjectDimensionAttribute)((DictionaryEntry)o).Value;
+                    return (ProjectDimensionAttribute)((DictionaryEntry)current).Value;
                 }
             }
             /// <summary>

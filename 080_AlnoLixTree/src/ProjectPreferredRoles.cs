@@ -60,21 +60,21 @@ namespace AlnoLix.Tree
           // list grows to cover all loaded members.
           if (Index >= m_orderlist.Count)
           {
-            foreach (DictionaryEntry di in m_diction)
+            foreach (DictionaryEntry entry in m_diction)
             {
-              DataObjectBase doTmp = (DataObjectBase)di.Value;
-              Guid id = doTmp.Identification();
+              DataObjectBase member = (DataObjectBase)entry.Value;
+              Guid id = member.Identification();
               if (!m_orderlist.ContainsValue(id))
               {
-                m_orderlist.Add(m_orderlist.Count, doTmp.Identification());
+                m_orderlist.Add(m_orderlist.Count, member.Identification());
               }
             }
           }
           
           if (Index < m_orderlist.Count)
           {
-            Guid gd = m_orderlist[Index];
-            return this[gd];
+            Guid key = m_orderlist[Index];
+            return this[key];
           }
         }
 
@@ -105,9 +105,9 @@ public ProjectPreferredRoles RummageTrashcan()
   
   tc.m_WhereClause = m_WhereClause;
 
-  foreach (DictionaryEntry di in m_trashcan)
+  foreach (DictionaryEntry entry in m_trashcan)
   {
-    ProjectPreferredRole _objectTmp = (ProjectPreferredRole)di.Value;
+    ProjectPreferredRole _objectTmp = (ProjectPreferredRole)entry.Value;
     if (_objectTmp!=null)
     {
       tc.m_diction.Add(_objectTmp.Identification(), _objectTmp);
@@ -121,9 +121,9 @@ public ProjectPreferredRoles RummageTrashcan()
     try
     {
       tc.Refresh(true);
-      foreach (DataObjectBase doTmp in tc)
+      foreach (DataObjectBase member in tc)
       {
-        m_trashcan[doTmp.Identification()] = doTmp;
+        m_trashcan[member.Identification()] = member;
       }
     }
     catch (Exception exTmp)
@@ -244,8 +244,8 @@ public ProjectPreferredRoles RummageTrashcan()
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ProjectPreferredRole)((DictionaryEntry)o).Value;
+          object current = baseEnumerator.Current;
+          return (ProjectPreferredRole)((DictionaryEntry)current).Value;
         }
       }
 

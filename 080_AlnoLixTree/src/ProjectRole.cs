@@ -849,8 +849,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object utEvent = baseEnumerator.Current;
-                    return (ProjectListHistory)((System.Collections.DictionaryEntry)utEvent).Value;
+                    object current = baseEnumerator.Current;
+                    return (ProjectListHistory)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -60,10 +60,10 @@ namespace AlnoLix.Tree
 					{
 						foreach( DictionaryEntry entry in m_diction )
 						{
-							DataObjectBase obj1 = (DataObjectBase)entry.Value;
-							Guid g = obj1.Identification();
-							if ( ! m_orderlist.ContainsValue( g ) )
-								m_orderlist.Add( m_orderlist.Count , obj1.Identification() );
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid memberId = member.Identification();
+							if ( ! m_orderlist.ContainsValue( memberId ) )
+								m_orderlist.Add( m_orderlist.Count , member.Identification() );
 						}
 					}					
 
@@ -112,8 +112,8 @@ namespace AlnoLix.Tree
 				try
 				{
 					newthis.Refresh( true );
-					foreach ( DataObjectBase obj1 in  newthis )
-						this.m_trashcan[obj1.Identification()] = obj1;
+					foreach ( DataObjectBase member in  newthis )
+						this.m_trashcan[member.Identification()] = member;
 				}
 				catch( Exception ex)
 				{

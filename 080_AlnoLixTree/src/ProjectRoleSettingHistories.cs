@@ -152,8 +152,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = this.baseEnumerator.Current;
-					DictionaryEntry de = (DictionaryEntry)o;
+					object current = this.baseEnumerator.Current;
+					DictionaryEntry de = (DictionaryEntry)current;
 					return (ProjectRoleSettingHistory)de.Value;
 				}
 			}

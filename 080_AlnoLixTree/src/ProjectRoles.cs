@@ -87,9 +87,9 @@ namespace AlnoLix.Tree
                     // with 3 ordered entries and 5 members, the other two get positions 3 and 4.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry diction in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase member = (DataObjectBase)diction.Value;
+                            DataObjectBase member = (DataObjectBase)entry.Value;
                             Guid indexguid = member.Identification();
                             if (!m_orderlist.ContainsValue(indexguid))
                             {
@@ -383,9 +383,9 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
 
-                    return (ProjectRole)((DictionaryEntry)o).Value;
+                    return (ProjectRole)((DictionaryEntry)current).Value;
                 }
             }
             /// <summary>

@@ -1507,9 +1507,9 @@ namespace AlnoLix.Tree
 
 			// Trashed members already known to this collection are reused first. The database is
 			// queried only when none are known.
-			foreach(DictionaryEntry T in this.m_trashcan)
+			foreach(DictionaryEntry entry in this.m_trashcan)
 			{
-				ModelUserPermission o = (ModelUserPermission) T.Value;
+				ModelUserPermission o = (ModelUserPermission) entry.Value;
 				if (o != null) objs.m_diction.Add(o.Identification(), o);
 			}
 			if (objs.Count == 0)
@@ -1519,9 +1519,9 @@ namespace AlnoLix.Tree
 					// Loaded trash members are stored back in m_trashcan, so the next call is
 					// served from memory.
 					objs.Refresh(true);
-					foreach(DataObjectBase B in objs)
+					foreach(DataObjectBase member in objs)
 					{
-						m_trashcan[B.Identification()] = B;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)

@@ -106,11 +106,11 @@ namespace AlnoLix.Tree
                     // get positions 3 and 4 in dictionary order.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry d in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase dob = (DataObjectBase)d.Value;
-                            Guid did = dob.Identification();
-                            if (!m_orderlist.ContainsValue(did))
+                            DataObjectBase dob = (DataObjectBase)entry.Value;
+                            Guid id = dob.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
                             }
@@ -120,10 +120,10 @@ namespace AlnoLix.Tree
                     // null rather than throwing.
                     if (Index < m_orderlist.Count)
                     {
-                        Guid dataid = m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
                         // Goes through the Guid indexer, so a listed identifier with no member
                         // throws when the root has IndexerThrowsException set.
-                        return this[dataid];
+                        return this[key];
                     }
                 }
                 return null;
@@ -152,9 +152,9 @@ namespace AlnoLix.Tree
             // The trash collection has no parent, so it is given this collection's root and filter
             // explicitly; Refresh below depends on both.
             trashCollection.m_WhereClause = this.m_WhereClause;
-            foreach (DictionaryEntry m in m_trashcan)
+            foreach (DictionaryEntry entry in m_trashcan)
             {
-                ProjectSharedStringType ro = (ProjectSharedStringType)m.Value;
+                ProjectSharedStringType ro = (ProjectSharedStringType)entry.Value;
                 if (ro != null)
                 {
                     trashCollection.m_diction.Add(ro.Identification(), ro);
@@ -168,9 +168,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     trashCollection.Refresh(true);
-                    foreach (DataObjectBase ro in trashCollection)
+                    foreach (DataObjectBase member in trashCollection)
                     {
-                        m_trashcan[ro.Identification()] = ro;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception e)
@@ -303,8 +303,8 @@ namespace AlnoLix.Tree
             // either way.
             try
             {
-                EObjectStatus os = EObjectStatus.New;
-                tmp_member.InitStatus(os, false);
+                EObjectStatus status = EObjectStatus.New;
+                tmp_member.InitStatus(status, false);
                 tmp_member.PostInitialize();
             }
             catch (Exception)

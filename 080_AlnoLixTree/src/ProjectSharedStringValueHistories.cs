@@ -174,8 +174,8 @@ namespace AlnoLix.Tree
       {
         get
         {
-          object o = baseEnumerator.Current;
-          return (ProjectSharedStringValueHistory)((DictionaryEntry)o).Value;
+          object current = baseEnumerator.Current;
+          return (ProjectSharedStringValueHistory)((DictionaryEntry)current).Value;
         }
       }
 

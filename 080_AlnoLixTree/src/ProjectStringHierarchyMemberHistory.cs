@@ -379,9 +379,9 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object utEvent = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // Each base entry is a DictionaryEntry, so the history is its Value.
-                    return (ProjectRoleHistory)((System.Collections.DictionaryEntry)utEvent).Value;
+                    return (ProjectRoleHistory)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

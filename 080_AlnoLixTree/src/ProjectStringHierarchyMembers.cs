@@ -77,8 +77,8 @@ namespace AlnoLix.Tree
 						foreach (DictionaryEntry objectEntry in m_diction)
 						{
 							DataObjectBase obj = (DataObjectBase)objectEntry.Value;
-							Guid newOrder = obj.Identification();
-							if (!m_orderlist.ContainsValue(newOrder))
+							Guid memberId = obj.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
 							{
 								m_orderlist.Add(m_orderlist.Count,obj.Identification());
 							}
@@ -173,9 +173,9 @@ namespace AlnoLix.Tree
 					tempc.Refresh(true);
 					
 					// add the refreshed objects to the trashcan.
-					foreach (DataObjectBase o2 in tempc)
+					foreach (DataObjectBase member in tempc)
 					{
-						m_trashcan[o2.Identification()] = o2;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception e)
@@ -302,8 +302,8 @@ namespace AlnoLix.Tree
 			// without error.
 			try
 			{
-                var eos = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				newmember.InitStatus(eos);
+                var status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				newmember.InitStatus(status);
 				
 				newmember.PostInitialize();
 			}

@@ -75,9 +75,9 @@ namespace AlnoLix.Tree
                     // and 4 are assigned.
                     if (Index >= m_orderlist.Count)
                     {
-                        foreach (DictionaryEntry diction in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase dataObject = (DataObjectBase)diction.Value;
+                            DataObjectBase dataObject = (DataObjectBase)entry.Value;
                             System.Guid key = dataObject.Identification();
                             if (!m_orderlist.ContainsValue(key))
                             {

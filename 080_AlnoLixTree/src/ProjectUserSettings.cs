@@ -69,23 +69,23 @@ namespace AlnoLix.Tree
                     {
                         foreach (DictionaryEntry de in m_diction)
                         {
-                            DataObjectBase bo = (DataObjectBase)de.Value;
-                            Guid oi = bo.Identification();
-                            if (!m_orderlist.ContainsValue(oi))
+                            DataObjectBase member = (DataObjectBase)de.Value;
+                            Guid id = member.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 // The key is the current Count, so positions stay dense from 0
                                 // upward as long as nothing is removed from the order list.
-                                m_orderlist.Add(m_orderlist.Count, bo.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                             }
                         }
                     }
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oi = m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
                         // Goes through the Guid indexer, so a stale order entry whose member is
                         // gone can still throw when IndexerThrowsException is set.
-                        return this[oi];
+                        return this[key];
                     }
                 }
 
@@ -131,11 +131,11 @@ namespace AlnoLix.Tree
                     // Store failures are only logged, so the caller sees null rather than an
                     // exception.
                     subres.Refresh(true);
-                    foreach (DataObjectBase bo in subres)
+                    foreach (DataObjectBase member in subres)
                     {
                         // Found items are cached here, so the next call is served from m_trashcan
                         // without a database hit.
-                        m_trashcan[bo.Identification()] = bo;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exp)
@@ -266,8 +266,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object val = baseEnumerator.Current;
-                    return (ProjectUserSetting)((DictionaryEntry)val).Value;
+                    object current = baseEnumerator.Current;
+                    return (ProjectUserSetting)((DictionaryEntry)current).Value;
                 }
             }
 

@@ -61,11 +61,11 @@ namespace AlnoLix.Tree
                 {
                     foreach (DictionaryEntry entry in this.m_diction)
                     {
-                        DataObjectBase base2 = (DataObjectBase)entry.Value;
-                        Guid key = base2.Identification();
+                        DataObjectBase member = (DataObjectBase)entry.Value;
+                        Guid key = member.Identification();
                         if (!this.m_orderlist.ContainsValue(key))
                         {
-                            this.m_orderlist.Add(this.m_orderlist.Count, base2.Identification());
+                            this.m_orderlist.Add(this.m_orderlist.Count, member.Identification());
                         }
                     }
                 }
@@ -98,9 +98,9 @@ namespace AlnoLix.Tree
             };
             values.Root(this.Root());
             values.m_WhereClause = base.m_WhereClause;
-            foreach (DictionaryEntry entry2 in this.m_trashcan)
+            foreach (DictionaryEntry entry in this.m_trashcan)
             {
-                ProjectVariableRoleValue value2 = (ProjectVariableRoleValue)entry2.Value;
+                ProjectVariableRoleValue value2 = (ProjectVariableRoleValue)entry.Value;
                 if (value2 != null)
                 {
                     values.m_diction.Add(value2.Identification(), value2);
@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     values.Refresh(true);
-                    foreach (DataObjectBase base2 in values)
+                    foreach (DataObjectBase member in values)
                     {
-                        this.m_trashcan[base2.Identification()] = base2;
+                        this.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exception)

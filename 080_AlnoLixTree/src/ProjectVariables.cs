@@ -84,13 +84,13 @@ namespace AlnoLix.Tree
                 	{
                 		foreach (System.Collections.DictionaryEntry kvp in m_diction)
                 		{
-                			DataObjectBase dtoB = (DataObjectBase)kvp.Value;
-                			Guid ID = dtoB.Identification();
+                			DataObjectBase member = (DataObjectBase)kvp.Value;
+                			Guid ID = member.Identification();
                 			if (!m_orderlist.ContainsValue(ID))
                 			{
                 				// The key is the current Count, so positions stay contiguous: with
                 				// 3 entries, the next member gets position 3.
-                				m_orderlist.Add(m_orderlist.Count, dtoB.Identification());
+                				m_orderlist.Add(m_orderlist.Count, member.Identification());
                 			}
                 		}
                 	}
@@ -134,9 +134,9 @@ namespace AlnoLix.Tree
             ReturnValue.Root(Root());
             ReturnValue.m_WhereClause = m_WhereClause;
 
-            foreach (System.Collections.DictionaryEntry o in m_trashcan)
+            foreach (System.Collections.DictionaryEntry entry in m_trashcan)
             {
-                ProjectVariable ADDME = (ProjectVariable)o.Value;
+                ProjectVariable ADDME = (ProjectVariable)entry.Value;
                 if (ADDME != null)
                 {
                     ReturnValue.m_diction.Add(ADDME.Identification(), ADDME);
@@ -150,9 +150,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     ReturnValue.Refresh(true);
-                    foreach (DataObjectBase dto in ReturnValue)
+                    foreach (DataObjectBase member in ReturnValue)
                     {
-                        m_trashcan[dto.Identification()] = dto;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch(Exception ex)

@@ -60,19 +60,19 @@ namespace AlnoLix.Tree
                     {
                         foreach (DictionaryEntry de in m_diction)
                         {
-                            DataObjectBase bo = (DataObjectBase)de.Value;
-                            Guid oi = bo.Identification();
-                            if (!m_orderlist.ContainsValue(oi))
+                            DataObjectBase member = (DataObjectBase)de.Value;
+                            Guid id = member.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
-                                m_orderlist.Add(m_orderlist.Count, bo.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                             }
                         }
                     }
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oi = m_orderlist[Index];
-                        return this[oi];
+                        Guid key = m_orderlist[Index];
+                        return this[key];
                     }
                 }
 
@@ -112,9 +112,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     subres.Refresh(true);
-                    foreach (DataObjectBase bo in subres)
+                    foreach (DataObjectBase member in subres)
                     {
-                        m_trashcan[bo.Identification()] = bo;  
+                        m_trashcan[member.Identification()] = member;  
                     }
                 }
                 catch (Exception exp)
@@ -274,8 +274,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object val = baseEnumerator.Current;
-                    return (Project)((DictionaryEntry)val).Value;
+                    object current = baseEnumerator.Current;
+                    return (Project)((DictionaryEntry)current).Value;
                 }
             }
 

@@ -136,8 +136,8 @@ namespace AlnoLix.Tree
                 try
                 {
                     retcol.Refresh(true);
-                    foreach (DataObjectBase x in retcol)
-                        m_trashcan[x.Identification()] = x;
+                    foreach (DataObjectBase member in retcol)
+                        m_trashcan[member.Identification()] = member;
                 }
                 catch (Exception e)
                 {

@@ -44,8 +44,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object i = baseEnumerator.Current;
-					return (ReportingAlias)((DictionaryEntry)i).Value;
+					object current = baseEnumerator.Current;
+					return (ReportingAlias)((DictionaryEntry)current).Value;
 				}
 			}
 
@@ -121,8 +121,8 @@ namespace AlnoLix.Tree
 					} // if
 					if ((Index < m_orderlist.Count))
 					{
-						Guid im = m_orderlist[Index];
-						return this[im];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					} // if
 				} // if (m_orderlist == null)
 				// An index out of range, or a negative one, returns null.

@@ -261,10 +261,10 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // Each base element is a DictionaryEntry whose Value is the stored history
                     // object.
-                    return (ReportingBookFolderRolePermissionHistory) (((DictionaryEntry)(o)).Value);
+                    return (ReportingBookFolderRolePermissionHistory) (((DictionaryEntry)(current)).Value);
                 }
             }
             

@@ -80,9 +80,9 @@ namespace AlnoLix.Tree
                         foreach (DictionaryEntry de in m_diction)
                         {
                             DataObjectBase dob = (DataObjectBase)de.Value;
-                            Guid g = dob.Identification();
+                            Guid id = dob.Identification();
 
-                            if (!m_orderlist.ContainsValue(g))
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
                             }
@@ -91,11 +91,11 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid g = m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
 
                         // Goes through the id indexer, so a stale id can throw when the root is
                         // set to throw.
-                        return this[g];
+                        return this[key];
                     }
                 }
 
@@ -357,8 +357,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    var res = baseEnumerator.Current;
-                    return (ReportingBookFolderType)((DictionaryEntry)res).Value;
+                    var current = baseEnumerator.Current;
+                    return (ReportingBookFolderType)((DictionaryEntry)current).Value;
                 }
             }
 

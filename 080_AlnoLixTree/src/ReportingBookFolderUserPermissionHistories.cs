@@ -268,10 +268,10 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
                     // Each element of the base enumerator is a DictionaryEntry whose Value is the
                     // stored history object.
-                    return (ReportingBookFolderUserPermissionHistory) (((DictionaryEntry)(o)).Value);
+                    return (ReportingBookFolderUserPermissionHistory) (((DictionaryEntry)(current)).Value);
                 }
             }
             

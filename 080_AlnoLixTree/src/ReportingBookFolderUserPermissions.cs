@@ -73,18 +73,18 @@ namespace AlnoLix.Tree
 					{
 						foreach (DictionaryEntry pair in m_diction)
 						    {
-						        DataObjectBase o = (DataObjectBase)pair.Value;
-						        Guid memberId = o.Identification();
+						        DataObjectBase member = (DataObjectBase)pair.Value;
+						        Guid memberId = member.Identification();
 						        if (m_orderlist.ContainsValue(memberId) == false)
 						        {
-						            m_orderlist.Add(m_orderlist.Count, o.Identification());
+						            m_orderlist.Add(m_orderlist.Count, member.Identification());
 						        }
 						    }
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid m = m_orderlist[Index];
-						return this[m];
+						Guid id = m_orderlist[Index];
+						return this[id];
 					}
 				}
 				// An index that is negative or past the last member returns null rather than
@@ -121,9 +121,9 @@ namespace AlnoLix.Tree
 			ret.Root(Root());
 			ret.m_WhereClause = m_WhereClause;
 			
-			foreach (DictionaryEntry o in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-				ReportingBookFolderUserPermission child = (ReportingBookFolderUserPermission)o.Value;
+				ReportingBookFolderUserPermission child = (ReportingBookFolderUserPermission)entry.Value;
 				if (child != null)
 				{
 					ret.m_diction.Add(child.Identification(), child);
@@ -137,9 +137,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					ret.Refresh(true);
-				    foreach (DataObjectBase o in ret)
+				    foreach (DataObjectBase member in ret)
 				    {
-				        this.m_trashcan[o.Identification()] = o;
+				        this.m_trashcan[member.Identification()] = member;
 				    }
 				}
 				catch (Exception ex)
@@ -286,8 +286,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object ret = this.baseEnumerator.Current;
-					return (ReportingBookFolderUserPermission)((DictionaryEntry)ret).Value;
+					object current = this.baseEnumerator.Current;
+					return (ReportingBookFolderUserPermission)((DictionaryEntry)current).Value;
 				}
 			}
 

@@ -78,14 +78,14 @@ namespace AlnoLix.Tree
 					if (Index >= m_orderlist.Count)
 					{
 						//// Make sure any added objects are in the m_orderlist
-						foreach (System.Collections.DictionaryEntry items in m_diction)
+						foreach (System.Collections.DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase dataset = (DataObjectBase)items.Value;
-							Guid id = dataset.Identification();
+							DataObjectBase dataObject = (DataObjectBase)entry.Value;
+							Guid id = dataObject.Identification();
 
 							// add new item
 							if (!m_orderlist.ContainsValue(id))
-								m_orderlist.Add(m_orderlist.Count , dataset.Identification());
+								m_orderlist.Add(m_orderlist.Count , dataObject.Identification());
 						}// end for each
 					}// end if
 
@@ -131,9 +131,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					trashcan.Refresh(true);					
-					foreach (DataObjectBase dataset_loopVariable in trashcan)
+					foreach (DataObjectBase member in trashcan)
 					{
-						this.m_trashcan[dataset_loopVariable.Identification()] = dataset_loopVariable;
+						this.m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception ex)

@@ -71,11 +71,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction) 
 						{
-							DataObjectBase d = (DataObjectBase)de.Value;
-							Guid l = d.Identification();
-							if (!(m_orderlist.ContainsValue(l)))
+							DataObjectBase member = (DataObjectBase)de.Value;
+							Guid id = member.Identification();
+							if (!(m_orderlist.ContainsValue(id)))
 							{
-								m_orderlist.Add(m_orderlist.Count, d.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 						

@@ -221,8 +221,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    var res = baseEnumerator.Current;
-                    return (ReportingBookUserPermissionHistory)((DictionaryEntry)res).Value;
+                    var current = baseEnumerator.Current;
+                    return (ReportingBookUserPermissionHistory)((DictionaryEntry)current).Value;
                 }
             }
 

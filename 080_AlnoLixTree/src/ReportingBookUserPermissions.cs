@@ -73,13 +73,13 @@ public partial class ReportingBookUserPermissions : DataCollectionBase
                 {
                     foreach (System.Collections.DictionaryEntry entry in m_diction)
                     {
-                        DataObjectBase o = (DataObjectBase)entry.Value;
-                        Guid id = o.Identification();
+                        DataObjectBase member = (DataObjectBase)entry.Value;
+                        Guid id = member.Identification();
                         if (!m_orderlist.ContainsValue(id))
                         {
                             // The next free slot is the current count, so with three ordered ids a
                             // new member gets index 3.
-                            m_orderlist.Add(m_orderlist.Count, o.Identification());
+                            m_orderlist.Add(m_orderlist.Count, member.Identification());
                         }
                     }
                 }
@@ -120,9 +120,9 @@ public partial class ReportingBookUserPermissions : DataCollectionBase
 		objs.m_isTrash = true;
 		objs.Root( Root() );
 		objs.m_WhereClause = m_WhereClause;
-		foreach ( DictionaryEntry o in m_trashcan )
+		foreach ( DictionaryEntry entry in m_trashcan )
 		{
-			ReportingBookUserPermission item = (ReportingBookUserPermission)o.Value;
+			ReportingBookUserPermission item = (ReportingBookUserPermission)entry.Value;
 			if ( item != null )
 			{
 				objs.m_diction.Add( item.Identification(), item ); 

@@ -66,9 +66,9 @@ namespace AlnoLix.Tree
                         // Positions past the known order are filled by appending every loaded
                         // member not yet ordered, so a lookup past the end first extends the order
                         // list in dictionary order.
-                        foreach (DictionaryEntry dicten in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            DataObjectBase obj = (DataObjectBase)dicten.Value;
+                            DataObjectBase obj = (DataObjectBase)entry.Value;
                             Guid key = obj.Identification();
 
                             if (!m_orderlist.ContainsValue(key))

@@ -150,9 +150,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					tcoll.Refresh(true);
-					foreach (DataObjectBase fobj in tcoll)
+					foreach (DataObjectBase member in tcoll)
 					{
-						this.m_trashcan[fobj.Identification()] = fobj;
+						this.m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception ex)

@@ -61,11 +61,11 @@ namespace AlnoLix.Tree
                 {
                     foreach (DictionaryEntry entry in this.m_diction)
                     {
-                        DataObjectBase base2 = (DataObjectBase)entry.Value;
-                        Guid key = base2.Identification();
+                        DataObjectBase member = (DataObjectBase)entry.Value;
+                        Guid key = member.Identification();
                         if (!this.m_orderlist.ContainsValue(key))
                         {
-                            this.m_orderlist.Add(this.m_orderlist.Count, base2.Identification());
+                            this.m_orderlist.Add(this.m_orderlist.Count, member.Identification());
                         }
                     }
                 }
@@ -98,9 +98,9 @@ namespace AlnoLix.Tree
             };
             settings.Root(this.Root());
             settings.m_WhereClause = base.m_WhereClause;
-            foreach (DictionaryEntry entry2 in this.m_trashcan)
+            foreach (DictionaryEntry entry in this.m_trashcan)
             {
-                ReportingFolderUserSetting setting = (ReportingFolderUserSetting)entry2.Value;
+                ReportingFolderUserSetting setting = (ReportingFolderUserSetting)entry.Value;
                 if (setting != null)
                 {
                     settings.m_diction.Add(setting.Identification(), setting);
@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     settings.Refresh(true);
-                    foreach (DataObjectBase base2 in settings)
+                    foreach (DataObjectBase member in settings)
                     {
-                        this.m_trashcan[base2.Identification()] = base2;
+                        this.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exception)

@@ -83,11 +83,11 @@ namespace AlnoLix.Tree
 						//It may happen when reload the collection from the DB.
 						foreach( System.Collections.DictionaryEntry theObj in this.m_diction )
 						{
-							DataObjectBase dtBase = (DataObjectBase)theObj.Value;
-							Guid objID = dtBase.Identification();
+							DataObjectBase member = (DataObjectBase)theObj.Value;
+							Guid objID = member.Identification();
 							if (!base.m_orderlist.ContainsValue(objID))
 							{
-								base.m_orderlist.Add(base.m_orderlist.Count, dtBase.Identification());
+								base.m_orderlist.Add(base.m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -132,9 +132,9 @@ namespace AlnoLix.Tree
 			trash.m_WhereClause = this.m_WhereClause;
 			
 			//	Read all the members in Memory of this collection
-			foreach (System.Collections.DictionaryEntry anm in this.m_trashcan)
+			foreach (System.Collections.DictionaryEntry entry in this.m_trashcan)
 			{
-				ReportingJoinedUser anmi  =  (ReportingJoinedUser)anm.Value;
+				ReportingJoinedUser anmi  =  (ReportingJoinedUser)entry.Value;
 				if ( anmi != null )
 				{
 					//	The member is added to this new collection without loading the member from the DB

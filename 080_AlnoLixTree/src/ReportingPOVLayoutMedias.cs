@@ -150,9 +150,9 @@ namespace AlnoLix.Tree
                     // Rows loaded here are copied back into the trash cache, so later calls skip
                     // the query. A failed load is logged and treated as an empty trash.
                     medias.Refresh(true);
-                    foreach (DataObjectBase base2 in medias)
+                    foreach (DataObjectBase member in medias)
                     {
-                        base.m_trashcan[base2.Identification()] = base2;
+                        base.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exception)

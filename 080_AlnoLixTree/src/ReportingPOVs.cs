@@ -150,9 +150,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					objs.Refresh(true);
-					foreach (DataObjectBase obj1 in objs)
+					foreach (DataObjectBase member in objs)
 					{
-						m_trashcan[obj1.Identification()] = obj1;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception exc)
@@ -251,8 +251,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object k = baseEnumerator.Current;
-					return (ReportingPOV)((DictionaryEntry)k).Value;
+					object current = baseEnumerator.Current;
+					return (ReportingPOV)((DictionaryEntry)current).Value;
 				}
 			}
 

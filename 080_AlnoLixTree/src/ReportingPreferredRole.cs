@@ -503,8 +503,8 @@ namespace AlnoLix.Tree
 						foreach (DictionaryEntry entry in m_diction)
 						{
 							DataObjectBase dataObject = (DataObjectBase) entry.Value;
-							Guid mid = dataObject.Identification();
-							if(!m_orderlist.ContainsValue(mid))
+							Guid id = dataObject.Identification();
+							if(!m_orderlist.ContainsValue(id))
 							{
 								m_orderlist.Add(m_orderlist.Count, dataObject.Identification());
 							}				
@@ -512,8 +512,8 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count) 
 					{
-						Guid m_id = m_orderlist[Index];
-						return this[m_id];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					}
 				}
 				return null;
@@ -853,8 +853,8 @@ namespace AlnoLix.Tree
 						foreach (DictionaryEntry entry in m_diction)
 						{
 							DataObjectBase dataObject = (DataObjectBase) entry.Value;
-							Guid mid = dataObject.Identification();
-							if(!m_orderlist.ContainsValue(mid))
+							Guid id = dataObject.Identification();
+							if(!m_orderlist.ContainsValue(id))
 							{
 								m_orderlist.Add(m_orderlist.Count, dataObject.Identification());
 							}				
@@ -862,8 +862,8 @@ namespace AlnoLix.Tree
 					}
 					if(Index < m_orderlist.Count) 
 					{
-						Guid m_id = m_orderlist[Index];
-						return this[m_id];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					}
 				}
 				return null;
@@ -1320,8 +1320,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object c=baseEnumerator.Current;
-					return (ProjectSharedMediaHistory) ((DictionaryEntry) c).Value; 
+					object current=baseEnumerator.Current;
+					return (ProjectSharedMediaHistory) ((DictionaryEntry) current).Value; 
 				}
 			}
 

@@ -86,10 +86,10 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // A removed member still in the order list yields null or an exception
                         // here.
-                        return this[oge];
+                        return this[id];
                     }
                 }
         
@@ -275,8 +275,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    DictionaryEntry de = (DictionaryEntry)o;
+                    object current = baseEnumerator.Current;
+                    DictionaryEntry de = (DictionaryEntry)current;
                     object o2 = de.Value;
                     return (ReportingPreferredRole)o2;
 

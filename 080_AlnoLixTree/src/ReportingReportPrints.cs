@@ -87,10 +87,10 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // A Guid left in the order list after its member was removed resolves to
                         // null or throws, depending on IndexerThrowsException.
-                        return this[oge];
+                        return this[id];
                     }
                 }
         
@@ -290,8 +290,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    DictionaryEntry de = (DictionaryEntry)o;
+                    object current = baseEnumerator.Current;
+                    DictionaryEntry de = (DictionaryEntry)current;
                     object o2 = de.Value;
                     return (ReportingReportPrint)o2;
 

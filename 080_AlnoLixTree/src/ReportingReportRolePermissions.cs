@@ -39,7 +39,7 @@ namespace AlnoLix.Tree
         /// Without an order list this walks the enumerator. With one, an index past the end first
         /// extends the list with unlisted ids. Out-of-range indexes return null.
         /// </summary>
-        public ReportingReportRolePermission this[int Index] { get { int i = -1; ReportingReportRolePermission o = null; if (m_orderlist == null) { ReportingReportRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
+        public ReportingReportRolePermission this[int Index] { get { int i = -1; ReportingReportRolePermission o = null; if (m_orderlist == null) { ReportingReportRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase member = (DataObjectBase)de.Value; System.Guid id = member.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, member.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// Checks the timestamp and access before handing out an enumerator.
@@ -79,9 +79,9 @@ namespace AlnoLix.Tree
                     // The database is hit only when the local trashcan is empty. Loaded members
                     // are cached in m_trashcan for later calls.
                     Members.Refresh(true);
-                    foreach (DataObjectBase o in Members)
+                    foreach (DataObjectBase member in Members)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch(Exception ex)
@@ -199,7 +199,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingReportRolePermissionsEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingReportRolePermission Current { get { object o = baseEnumerator.Current; return (ReportingReportRolePermission)((DictionaryEntry)o).Value; } }
+            public ReportingReportRolePermission Current { get { object current = baseEnumerator.Current; return (ReportingReportRolePermission)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

@@ -284,8 +284,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    Object o = baseEnumerator.Current;
-                    return (ReportingReportRoleSettingHistory)((DictionaryEntry)o).Value;
+                    Object current = baseEnumerator.Current;
+                    return (ReportingReportRoleSettingHistory)((DictionaryEntry)current).Value;
                 }
             }
 

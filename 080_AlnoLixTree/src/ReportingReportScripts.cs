@@ -77,9 +77,9 @@ namespace AlnoLix.Tree
                         foreach (DictionaryEntry de in m_diction)
                         {
                             DataObjectBase dob = (DataObjectBase)de.Value;
-                            Guid r = dob.Identification();
+                            Guid id = dob.Identification();
 
-                            if (!m_orderlist.ContainsValue(r))
+                            if (!m_orderlist.ContainsValue(id))
                                 m_orderlist.Add(m_orderlist.Count, dob.Identification());
                         }
                     }
@@ -208,8 +208,8 @@ namespace AlnoLix.Tree
             // that column still give a member.
             try
             {
-                EObjectStatus st = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                member.InitStatus(st, false);
+                EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                member.InitStatus(status, false);
                 member.PostInitialize();
             }
             catch (Exception)

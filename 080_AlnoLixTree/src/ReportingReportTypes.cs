@@ -44,10 +44,10 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object i = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Each base item is a DictionaryEntry whose Value is the member, so the cast
 					// fails if the collection holds anything else.
-					return (ReportingReportType)((DictionaryEntry)i).Value;
+					return (ReportingReportType)((DictionaryEntry)current).Value;
 				}
 			}
 
@@ -130,8 +130,8 @@ namespace AlnoLix.Tree
 					} // if
 					if ((Index < m_orderlist.Count))
 					{
-						Guid im = m_orderlist[Index];
-						return this[im];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					} // if
 				} // if (m_orderlist == null)
 				// An index out of range, or a negative one, returns null instead of throwing.

@@ -39,7 +39,7 @@ namespace AlnoLix.Tree
         /// Without an order list this walks the enumerator in O(n). Otherwise an index past the end
         /// first appends member ids that are not yet listed. Out-of-range indexes return null.
         /// </summary>
-        public ReportingReportUserPermission this[int Index] { get { int i = -1; ReportingReportUserPermission o = null; if (m_orderlist == null) { ReportingReportUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
+        public ReportingReportUserPermission this[int Index] { get { int i = -1; ReportingReportUserPermission o = null; if (m_orderlist == null) { ReportingReportUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase member = (DataObjectBase)de.Value; System.Guid id = member.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, member.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// Checks the timestamp and access before handing out an enumerator.
@@ -81,9 +81,9 @@ namespace AlnoLix.Tree
                     // Loads from the database only when nothing is cached locally, then caches
                     // each loaded member in m_trashcan.
                     Members.Refresh(true);
-                    foreach (DataObjectBase o in Members)
+                    foreach (DataObjectBase member in Members)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch(Exception ex)
@@ -200,7 +200,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingReportUserPermissionsEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingReportUserPermission Current { get { object o = baseEnumerator.Current; return (ReportingReportUserPermission)((DictionaryEntry)o).Value; } }
+            public ReportingReportUserPermission Current { get { object current = baseEnumerator.Current; return (ReportingReportUserPermission)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

@@ -435,10 +435,10 @@ public class ReportingReportUserSettings : DataCollectionBase {
 				// index still beyond the end, or negative, gives null.
 				if (Index >= this.m_orderlist.Count) {
 					foreach (System.Collections.DictionaryEntry de in m_diction) {
-						DataObjectBase o = (DataObjectBase)de.Value ;
-						System.Guid id = o.Identification();
+						DataObjectBase member = (DataObjectBase)de.Value ;
+						System.Guid id = member.Identification();
 						if (!this.m_orderlist.ContainsValue(id)) {
-							this.m_orderlist.Add(this.m_orderlist.Count, o.Identification());
+							this.m_orderlist.Add(this.m_orderlist.Count, member.Identification());
 						} // if
 					}
 					} // if

@@ -212,8 +212,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    DictionaryEntry de = (DictionaryEntry)o;
+                    object current = baseEnumerator.Current;
+                    DictionaryEntry de = (DictionaryEntry)current;
                     return (ReportingReportUserSettingHistory)de.Value;
                 }
             }

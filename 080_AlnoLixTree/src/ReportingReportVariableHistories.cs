@@ -152,7 +152,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingReportVariableHistoriesEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingReportVariableHistory Current { get { object o = baseEnumerator.Current; return (ReportingReportVariableHistory)((DictionaryEntry)o).Value; } }
+            public ReportingReportVariableHistory Current { get { object current = baseEnumerator.Current; return (ReportingReportVariableHistory)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

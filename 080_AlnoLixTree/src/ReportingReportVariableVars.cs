@@ -95,8 +95,8 @@ namespace AlnoLix.Tree
 						foreach (System.Collections.DictionaryEntry dictionaryEntry in this.m_diction)
 						{
 							DataObjectBase dataObjectBase = (DataObjectBase)dictionaryEntry.Value;
-							System.Guid value = dataObjectBase.Identification();
-							if (!base.m_orderlist.ContainsValue(value))
+							System.Guid id = dataObjectBase.Identification();
+							if (!base.m_orderlist.ContainsValue(id))
 							{
 								base.m_orderlist.Add(base.m_orderlist.Count, dataObjectBase.Identification());
 							}

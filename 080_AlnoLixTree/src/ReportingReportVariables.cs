@@ -90,10 +90,10 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid oge = m_orderlist[Index];
+                        Guid id = m_orderlist[Index];
                         // Goes through the Guid indexer, so a stale order entry can still throw
                         // when IndexerThrowsException is set.
-                        return this[oge];
+                        return this[id];
                     }
                 }
         
@@ -335,8 +335,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    DictionaryEntry de = (DictionaryEntry)o;
+                    object current = baseEnumerator.Current;
+                    DictionaryEntry de = (DictionaryEntry)current;
                     object o2 = de.Value;
                     return (ReportingReportVariable)o2;
 

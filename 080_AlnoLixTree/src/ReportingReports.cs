@@ -76,8 +76,8 @@ namespace AlnoLix.Tree
 
 						if (Index<m_orderlist.Count)
 						{
-							Guid i = m_orderlist[Index];
-							return this[i];
+							Guid id = m_orderlist[Index];
+							return this[id];
 						}
 					}
 					return null;

@@ -45,8 +45,8 @@ namespace AlnoLix.Tree {
 					// built; append any unlisted keys at the end so existing positions stay fixed.
 					if(Index >= m_orderlist.Count ) {
 
-						foreach (System.Collections.DictionaryEntry e in m_diction) {
-							DataObjectBase obj = (DataObjectBase)e.Value;
+						foreach (System.Collections.DictionaryEntry entry in m_diction) {
+							DataObjectBase obj = (DataObjectBase)entry.Value;
 							System.Guid key = obj.Identification();
 							// this line can be false if the grid was shown a call to this member previously.
 							// We need to add the object to the end of the list, instead of simply updating the list.
@@ -170,8 +170,8 @@ namespace AlnoLix.Tree {
 			{
 				// Rows without a usable StampStatus column are tolerated: the exception is
 				// swallowed and the member is returned without status or post-initialization.
-				AlnoLix.ServerAPI.Database.EObjectStatus st = (AlnoLix.ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
-				obj.InitStatus(st, false);
+				AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}
 			catch (System.Exception) { }

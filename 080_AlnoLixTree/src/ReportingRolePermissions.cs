@@ -40,7 +40,7 @@ namespace AlnoLix.Tree
         /// Without an order list this walks the enumerator in O(n). An index past the order list's
         /// end first appends unlisted member ids. Out-of-range indexes return null.
         /// </summary>
-        public ReportingRolePermission this[int Index] { get { int i = -1; ReportingRolePermission o = null; if (m_orderlist == null) { ReportingRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
+        public ReportingRolePermission this[int Index] { get { int i = -1; ReportingRolePermission o = null; if (m_orderlist == null) { ReportingRolePermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase member = (DataObjectBase)de.Value; System.Guid id = member.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, member.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// The timestamp check and access hook run before enumeration.
@@ -81,9 +81,9 @@ namespace AlnoLix.Tree
                     // The database is queried only when the local trashcan is empty. Results are
                     // cached in m_trashcan for the next call.
                     Members.Refresh(true);
-                    foreach (DataObjectBase o in Members)
+                    foreach (DataObjectBase member in Members)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch(Exception ex)
@@ -202,7 +202,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingRolePermissionsEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingRolePermission Current { get { object o = baseEnumerator.Current; return (ReportingRolePermission)((DictionaryEntry)o).Value; } }
+            public ReportingRolePermission Current { get { object current = baseEnumerator.Current; return (ReportingRolePermission)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

@@ -208,8 +208,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object t = baseEnumerator.Current;
-					return (AlnoLix.Tree.ReportingRoleSettingHistory) ((DictionaryEntry) t).Value;
+					object current = baseEnumerator.Current;
+					return (AlnoLix.Tree.ReportingRoleSettingHistory) ((DictionaryEntry) current).Value;
 				}
 			}
 			public void Reset()

@@ -60,11 +60,11 @@ namespace AlnoLix.Tree
                     // Entries not yet in the order list are appended at the end, so an index past
                     // the known order still finds members added after the list was built.
                     if(Index >= m_orderlist.Count) {
-                        foreach(DictionaryEntry entr in m_diction) {
-                            DataObjectBase dba = (DataObjectBase) entr.Value;
-                            Guid gid = dba.Identification();
+                        foreach(DictionaryEntry entry in m_diction) {
+                            DataObjectBase member = (DataObjectBase) entry.Value;
+                            Guid gid = member.Identification();
                             if(!m_orderlist.ContainsValue(gid)) {
-                                m_orderlist.Add(m_orderlist.Count, dba.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                             }
                         }
                     }
@@ -237,8 +237,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    Object o = baseEnumerator.Current;
-                    return (ReportingRoleSetting)((DictionaryEntry)o).Value;
+                    Object current = baseEnumerator.Current;
+                    return (ReportingRoleSetting)((DictionaryEntry)current).Value;
                 }
             }
 

@@ -67,8 +67,8 @@ namespace AlnoLix.Tree
 				{
 
 					if(Index >= m_orderlist.Count){
-						foreach(System.Collections.DictionaryEntry directoryEntry in m_diction){
-							DataObjectBase member = (DataObjectBase)directoryEntry.Value;
+						foreach(System.Collections.DictionaryEntry entry in m_diction){
+							DataObjectBase member = (DataObjectBase)entry.Value;
 							Guid memberID = member.Identification();
 							if(!m_orderlist.ContainsValue(memberID)){
 								m_orderlist.Add(m_orderlist.Count,member.Identification());
@@ -106,8 +106,8 @@ namespace AlnoLix.Tree
 			col.m_isTrash = true;
 			col.Root(Root());
 			col.m_WhereClause = m_WhereClause;
-			foreach(DictionaryEntry di in m_trashcan){
-				ReportingRole obj = (ReportingRole) di.Value;
+			foreach(DictionaryEntry entry in m_trashcan){
+				ReportingRole obj = (ReportingRole) entry.Value;
 				if(obj != null){
 					col.m_diction.Add(obj.Identification() ,obj);
 				}

@@ -573,9 +573,9 @@ namespace AlnoLix.Tree {
                 try
                 {
                     l.Refresh(true);
-                    foreach (DataObjectBase d in l)
+                    foreach (DataObjectBase member in l)
                     {
-                        this.m_trashcan[d.Identification()] = d;
+                        this.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (System.Exception e)
@@ -606,8 +606,8 @@ namespace AlnoLix.Tree {
             if (cosMember != null && !cosMember.IsValid && !cosMember.IsCheckedout) cosMember.Refresh(dr);
             try
             {
-                EObjectStatus os = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                cosMember.InitStatus(os, false);
+                EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                cosMember.InitStatus(status, false);
                 cosMember.PostInitialize();
             }
             catch { }
@@ -665,8 +665,8 @@ namespace AlnoLix.Tree {
             public ReportingBookUserSetting Current { 
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (ReportingBookUserSetting)((System.Collections.DictionaryEntry)o).Value;}
+                    object current = baseEnumerator.Current;
+                    return (ReportingBookUserSetting)((System.Collections.DictionaryEntry)current).Value;}
             }
             public void Reset()  { this.baseEnumerator.Reset(); }
         }
@@ -766,9 +766,9 @@ namespace AlnoLix.Tree {
                 try
                 {
                     l.Refresh(true);
-                    foreach (DataObjectBase d in l)
+                    foreach (DataObjectBase member in l)
                     {
-                        this.m_trashcan[d.Identification()] = d;
+                        this.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (System.Exception e)
@@ -798,8 +798,8 @@ namespace AlnoLix.Tree {
             if (cosMember != null && !cosMember.IsValid && !cosMember.IsCheckedout) cosMember.Refresh(dr);
             try
             {
-                EObjectStatus os = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                cosMember.InitStatus(os, false);
+                EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                cosMember.InitStatus(status, false);
                 cosMember.PostInitialize();
             }
             catch { }
@@ -852,8 +852,8 @@ namespace AlnoLix.Tree {
             public ReportingBookRoleSetting Current { 
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (ReportingBookRoleSetting)((System.Collections.DictionaryEntry)o).Value;}
+                    object current = baseEnumerator.Current;
+                    return (ReportingBookRoleSetting)((System.Collections.DictionaryEntry)current).Value;}
             }
             public void Reset()  { this.baseEnumerator.Reset(); }
         }

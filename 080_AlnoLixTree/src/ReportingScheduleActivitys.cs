@@ -227,8 +227,8 @@ namespace AlnoLix.Tree
 			// Status then stays uninitialised and PostInitialize is skipped.
 			try
 			{
-				EObjectStatus es = (EObjectStatus) System.Convert.ToInt32(dr["StampStatus"]);
-				dob.InitStatus(es, false);
+				EObjectStatus status = (EObjectStatus) System.Convert.ToInt32(dr["StampStatus"]);
+				dob.InitStatus(status, false);
 				dob.PostInitialize();
 			}
 			catch (System.Exception)

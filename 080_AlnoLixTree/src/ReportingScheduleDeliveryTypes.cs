@@ -84,9 +84,9 @@ namespace AlnoLix.Tree
                         foreach (DictionaryEntry de in m_diction)
                         {
                             DataObjectBase dob = (DataObjectBase)de.Value;
-                            Guid g = dob.Identification();
+                            Guid id = dob.Identification();
 
-                            if (!m_orderlist.ContainsValue(g))
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 // The key is the current count, so appended positions stay
                                 // contiguous: with 3 entries the next one gets position 3.
@@ -97,11 +97,11 @@ namespace AlnoLix.Tree
 
                     if (Index < m_orderlist.Count)
                     {
-                        Guid g = m_orderlist[Index];
+                        Guid key = m_orderlist[Index];
 
                         // Goes through the id indexer, so a stale id in the order list can throw
                         // when the root is set to throw.
-                        return this[g];
+                        return this[key];
                     }
                 }
 
@@ -372,10 +372,10 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    var res = baseEnumerator.Current;
+                    var current = baseEnumerator.Current;
                     // Assumes the base enumerator yields DictionaryEntry items whose values are
                     // delivery types.
-                    return (ReportingScheduleDeliveryType)((DictionaryEntry)res).Value;
+                    return (ReportingScheduleDeliveryType)((DictionaryEntry)current).Value;
                 }
             }
 

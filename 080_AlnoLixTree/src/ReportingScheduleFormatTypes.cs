@@ -332,8 +332,8 @@ namespace AlnoLix.Tree
 			public ReportingScheduleFormatType Current
 			{
 				get { 
-					object o = baseEnumerator.Current;
-					return (ReportingScheduleFormatType)((DictionaryEntry)o).Value; 
+					object current = baseEnumerator.Current;
+					return (ReportingScheduleFormatType)((DictionaryEntry)current).Value; 
 				}
 			}
 

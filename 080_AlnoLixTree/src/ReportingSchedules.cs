@@ -86,10 +86,10 @@ namespace AlnoLix.Tree
 
 					if( Index < m_orderlist.Count )
 					{
-						System.Guid value = m_orderlist[Index];
+						System.Guid id = m_orderlist[Index];
 						// Goes through the key indexer, so a listed id whose member is gone can
 						// yield null or throw depending on the root setting.
-						return( this[value] );
+						return( this[id] );
 					}
 				}
 

@@ -73,8 +73,8 @@ namespace AlnoLix.Tree
 					// Members missing from the order list are appended in dictionary order, so a
 					// high index can still reach members that were added later.
 					if(Index >= m_orderlist.Count){
-						foreach(System.Collections.DictionaryEntry directoryEntry in m_diction){
-							DataObjectBase member = (DataObjectBase)directoryEntry.Value;
+						foreach(System.Collections.DictionaryEntry entry in m_diction){
+							DataObjectBase member = (DataObjectBase)entry.Value;
 							Guid memberID = member.Identification();
 							if(!m_orderlist.ContainsValue(memberID)){
 								m_orderlist.Add(m_orderlist.Count,member.Identification());
@@ -116,8 +116,8 @@ namespace AlnoLix.Tree
 			col.m_isTrash = true;
 			col.Root(Root());
 			col.m_WhereClause = m_WhereClause;
-			foreach(DictionaryEntry di in m_trashcan){
-				ReportingScriptLanguage obj = (ReportingScriptLanguage) di.Value;
+			foreach(DictionaryEntry entry in m_trashcan){
+				ReportingScriptLanguage obj = (ReportingScriptLanguage) entry.Value;
 				if(obj != null){
 					col.m_diction.Add(obj.Identification() ,obj);
 				}

@@ -199,9 +199,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object a = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					
-					DictionaryEntry entry = (DictionaryEntry)a;
+					DictionaryEntry entry = (DictionaryEntry)current;
 					return (ReportingTaskListviewHistory)entry.Value;
 				}
 			}

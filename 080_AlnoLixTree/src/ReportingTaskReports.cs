@@ -67,8 +67,8 @@ namespace AlnoLix.Tree
 
 					if (Index<m_orderlist.Count) 
 					{	
-						System.Guid idx=m_orderlist[Index];
-						return this[idx];
+						System.Guid key=m_orderlist[Index];
+						return this[key];
 					}
 				}
 				return null;
@@ -167,8 +167,8 @@ namespace AlnoLix.Tree
 				// Missing or bad StampStatus skips status setup and PostInitialize silently.
 				try
 				{
-					EObjectStatus eos = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-					dob.InitStatus(eos, false);
+					EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+					dob.InitStatus(status, false);
 					dob.PostInitialize();
 				}
 				catch (Exception)
@@ -232,8 +232,8 @@ namespace AlnoLix.Tree
 			public ReportingTaskReport Current
 			{
 				get{
-					object ret=baseEnumerator.Current;
-					return (ReportingTaskReport)((DictionaryEntry)ret).Value;
+					object current=baseEnumerator.Current;
+					return (ReportingTaskReport)((DictionaryEntry)current).Value;
 				}
 			}
 

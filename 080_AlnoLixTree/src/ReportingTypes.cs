@@ -350,8 +350,8 @@ namespace AlnoLix.Tree
 			// A failure while setting status is ignored, and the member is returned anyway.
 			try 
 			{
-            	EObjectStatus os = new EObjectStatus();
-            	m.InitStatus(os, false);
+            	EObjectStatus status = new EObjectStatus();
+            	m.InitStatus(status, false);
             	m.PostInitialize();
 			}
 		  	catch(System.Exception)
@@ -396,9 +396,9 @@ namespace AlnoLix.Tree
 				ReportingType o = Root().Factory.CreateReportingType(id, this, IsReadOnly);
 				if (o != null)
 				{
-               		EObjectStatus os = EObjectStatus.New;
+               		EObjectStatus status = EObjectStatus.New;
                 	// The new object is marked Added, so the next update inserts it.
-                	o.InitStatus(os, true);
+                	o.InitStatus(status, true);
                 	o.PostInitialize();
                 	this.AddMemberToCollection(o);
                 	retObject = o;
@@ -436,8 +436,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object t = baseEnumerator.Current;
-					return (AlnoLix.Tree.ReportingType) ((System.Collections.DictionaryEntry) t).Value;
+					object current = baseEnumerator.Current;
+					return (AlnoLix.Tree.ReportingType) ((System.Collections.DictionaryEntry) current).Value;
 				}
 			}
 			public void Reset()

@@ -158,7 +158,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingUserPermissionHistoriesEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingUserPermissionHistory Current { get { object o = baseEnumerator.Current; return (ReportingUserPermissionHistory)((DictionaryEntry)o).Value; } }
+            public ReportingUserPermissionHistory Current { get { object current = baseEnumerator.Current; return (ReportingUserPermissionHistory)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
         /// so members added later get the next positions. Out-of-range or negative indexes return
         /// null.
         /// </summary>
-        public ReportingUserPermission this[int Index] { get { int i = -1; ReportingUserPermission o = null; if (m_orderlist == null) { ReportingUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase dm = (DataObjectBase)de.Value; System.Guid id = dm.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, dm.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
+        public ReportingUserPermission this[int Index] { get { int i = -1; ReportingUserPermission o = null; if (m_orderlist == null) { ReportingUserPermissionsEnumerator oEnum = GetEnumerator(); while (oEnum.MoveNext()) { i++; o = oEnum.Current; if (i == Index) { return o; } } } else { if (Index >= m_orderlist.Count) { foreach (DictionaryEntry de in m_diction) { DataObjectBase member = (DataObjectBase)de.Value; System.Guid id = member.Identification(); if (!m_orderlist.ContainsValue(id)) { m_orderlist.Add(m_orderlist.Count, member.Identification()); } } } if (Index < m_orderlist.Count) { System.Guid id = m_orderlist[Index]; return this[id]; } } return null; } }
 
         /// <summary>
         /// CheckTimeStamp and OnAccess run before enumeration so the members reflect current state
@@ -86,9 +86,9 @@ namespace AlnoLix.Tree
                     // A database load only fills the local trashcan when it is empty. Loaded
                     // members are cached in m_trashcan so the next call serves them from memory.
                     Members.Refresh(true);
-                    foreach (DataObjectBase o in Members)
+                    foreach (DataObjectBase member in Members)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch(Exception ex)
@@ -215,7 +215,7 @@ namespace AlnoLix.Tree
             private IEnumerator baseEnumerator;
             public ReportingUserPermissionsEnumerator(IEnumerator baseEnum) { this.baseEnumerator = baseEnum; }
             public bool MoveNext() { return baseEnumerator.MoveNext(); }
-            public ReportingUserPermission Current { get { object o = baseEnumerator.Current; return (ReportingUserPermission)((DictionaryEntry)o).Value; } }
+            public ReportingUserPermission Current { get { object current = baseEnumerator.Current; return (ReportingUserPermission)((DictionaryEntry)current).Value; } }
             public void Reset() { baseEnumerator.Reset(); }
         }
     }

@@ -67,20 +67,20 @@ namespace AlnoLix.Tree
 					if (Index >= m_orderlist.Count)
 					{
 						// this may happen when the order list does not contain all members
-						foreach(DictionaryEntry o in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase v = (DataObjectBase)o.Value;
-							Guid id = v.Identification();
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, v.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid v = m_orderlist[Index];
-						return this[v];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					}
 				}
 				return null;
@@ -130,11 +130,11 @@ namespace AlnoLix.Tree
 				try
 				{
 					retColl.Refresh(true);
-					foreach(DataObjectBase o in retColl)
+					foreach(DataObjectBase member in retColl)
 					{
 						// Reloaded trash members are written back into the owner's trashcan, so
 						// later calls are served from the cache.
-						m_trashcan[ o.Identification() ] = o;
+						m_trashcan[ member.Identification() ] = member;
 					}
 				}
 				catch (Exception e)
@@ -380,8 +380,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{ 
-					object o = baseEnumerator.Current;
-					return (Reporting)((DictionaryEntry)o).Value;
+					object current = baseEnumerator.Current;
+					return (Reporting)((DictionaryEntry)current).Value;
 				}
 			}
 

@@ -74,13 +74,13 @@ namespace AlnoLix.Tree
 					if (Index >= m_orderlist.Count)
 					{
 						// this may happen when the order list does not contain all members
-						foreach(DictionaryEntry o in m_diction)
+						foreach(DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase v = (DataObjectBase)o.Value;
-							Guid id = v.Identification();
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, v.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -88,10 +88,10 @@ namespace AlnoLix.Tree
 					// extended, returns null rather than throwing.
 					if (Index < m_orderlist.Count)
 					{
-						Guid v = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id that is missing from the
 						// dictionary throws only when IndexerThrowsException is set.
-						return this[v];
+						return this[key];
 					}
 				}
 				return null;
@@ -143,11 +143,11 @@ namespace AlnoLix.Tree
 				try
 				{
 					retColl.Refresh(true);
-					foreach(DataObjectBase o in retColl)
+					foreach(DataObjectBase member in retColl)
 					{
 						// Reloaded trash members are written back into the owner's trashcan, so
 						// later calls are served from the cache.
-						m_trashcan[ o.Identification() ] = o;
+						m_trashcan[ member.Identification() ] = member;
 					}
 				}
 				catch (Exception e)
@@ -332,10 +332,10 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{ 
-					object o = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					// Members are stored as DictionaryEntry values, so the cast expects the base
 					// enumerator to be a dictionary enumerator.
-					return (RepositoryRolePermission)((DictionaryEntry)o).Value;
+					return (RepositoryRolePermission)((DictionaryEntry)current).Value;
 				}
 			}
 

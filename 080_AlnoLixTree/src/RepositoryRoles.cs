@@ -69,20 +69,20 @@ namespace AlnoLix.Tree
 					// second appended member.
 					if (Index>=m_orderlist.Count)
 					{
-						foreach (DictionaryEntry dict in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase) dict.Value;
-							Guid g = o.Identification();
-							if(!m_orderlist.ContainsValue(g))
+							DataObjectBase member = (DataObjectBase) entry.Value;
+							Guid id = member.Identification();
+							if(!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
 					if (Index < m_orderlist.Count) 
 					{
-						Guid g =m_orderlist[Index];
-						return this[g];
+						Guid key =m_orderlist[Index];
+						return this[key];
 					}
 				}
 		
@@ -121,9 +121,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					cln.Refresh(true);
-					foreach (DataObjectBase o in cln)
+					foreach (DataObjectBase member in cln)
 					{
-						m_trashcan[o.Identification()] = o;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception ex)
@@ -228,8 +228,8 @@ namespace AlnoLix.Tree
 			{
 				// Rows without a StampStatus column skip status and PostInitialize; the error is
 				// ignored.
-				EObjectStatus stm = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-				obj.InitStatus(stm,false);
+				EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
+				obj.InitStatus(status,false);
 				obj.PostInitialize();
 			}
 			catch(Exception e) 

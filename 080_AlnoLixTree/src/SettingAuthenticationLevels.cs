@@ -78,8 +78,8 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid index = m_orderlist[Index];
-						return this[index];
+						Guid key = m_orderlist[Index];
+						return this[key];
 					}
 				}
 				return null;
@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object a = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					
-					DictionaryEntry entry = (DictionaryEntry)a;
+					DictionaryEntry entry = (DictionaryEntry)current;
 					return (SettingAuthenticationLevel)entry.Value;
 				}
 			}

@@ -81,8 +81,8 @@ namespace AlnoLix.Tree
 
 						if (Index<m_orderlist.Count)
 						{
-							Guid i = m_orderlist[Index];
-							return this[i];
+							Guid id = m_orderlist[Index];
+							return this[id];
 						}
 					}
 					// Negative or past-the-end indexes return null instead of throwing.

@@ -55,9 +55,9 @@ namespace AlnoLix.Tree
                     {
                         DataObjectBase m;
                         Guid id;
-                        foreach (DictionaryEntry itm in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            m = ((DataObjectBase)itm.Value);
+                            m = ((DataObjectBase)entry.Value);
                             id = m.Identification();
                             if (!m_orderlist.ContainsValue(id)) 
                                 m_orderlist.Add(m_orderlist.Count, m.Identification());
@@ -186,8 +186,8 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-                                object o = baseEnumerator.Current;
-                                return (SettingType)((DictionaryEntry)o).Value;
+                                object current = baseEnumerator.Current;
+                                return (SettingType)((DictionaryEntry)current).Value;
 			}
 		}
 

@@ -183,8 +183,8 @@ namespace AlnoLix.Tree
 			{
 				get{
 					//get the Value-Entry   
-					object ret=baseEnumerator.Current;
-					return (SettingValueHistory)((DictionaryEntry)ret).Value;
+					object current=baseEnumerator.Current;
+					return (SettingValueHistory)((DictionaryEntry)current).Value;
 				}
 			}
 

@@ -64,8 +64,8 @@ namespace AlnoLix.Tree
                         foreach (System.Collections.DictionaryEntry entry in m_diction)
                         {
                             DataObjectBase dataObjectBase = (DataObjectBase)entry.Value;
-                            Guid g = dataObjectBase.Identification();
-                            if (!m_orderlist.ContainsValue(g))
+                            Guid id = dataObjectBase.Identification();
+                            if (!m_orderlist.ContainsValue(id))
                             {
                                 m_orderlist.Add(m_orderlist.Count, dataObjectBase.Identification());
                             }
@@ -73,8 +73,8 @@ namespace AlnoLix.Tree
                     }
                     if (Index < m_orderlist.Count)
                     {
-                        Guid g = m_orderlist[Index];
-                        return this[g];
+                        Guid key = m_orderlist[Index];
+                        return this[key];
                     }
                 }
                 return null;
@@ -118,9 +118,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     results.Refresh(true);
-                    foreach (DataObjectBase o in results)
+                    foreach (DataObjectBase trashed in results)
                     {
-                        m_trashcan[o.Identification()] = o;
+                        m_trashcan[trashed.Identification()] = trashed;
                     }
                 }
                 catch (Exception error)

@@ -184,8 +184,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (SsoCustomGroupManualGroupHistory)((System.Collections.DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoCustomGroupManualGroupHistory)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -77,8 +77,8 @@ namespace AlnoLix.Tree
 
 					if (Index<m_orderlist.Count) 
 					{	
-						System.Guid idx=m_orderlist[Index];
-						return this[idx];
+						System.Guid key=m_orderlist[Index];
+						return this[key];
 					}
 				}
 				// An index that is negative or past the last member returns null rather than
@@ -193,8 +193,8 @@ namespace AlnoLix.Tree
 				{
 					// Rows without a usable StampStatus column skip status setup and
 					// PostInitialize silently because of the empty catch.
-					EObjectStatus eos = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-					dob.InitStatus(eos, false);
+					EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+					dob.InitStatus(status, false);
 					dob.PostInitialize();
 				}
 				catch (Exception)
@@ -261,8 +261,8 @@ namespace AlnoLix.Tree
 			public SsoCustomGroupPropertyValue Current
 			{
 				get{
-					object ret=baseEnumerator.Current;
-					return (SsoCustomGroupPropertyValue)((DictionaryEntry)ret).Value;
+					object current=baseEnumerator.Current;
+					return (SsoCustomGroupPropertyValue)((DictionaryEntry)current).Value;
 				}
 			}
 

@@ -280,8 +280,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (SsoCustomGroup)((System.Collections.DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoCustomGroup)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -81,10 +81,10 @@ namespace AlnoLix.Tree
 					}
 					if (Index < m_orderlist.Count)
 					{
-						Guid index = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id no longer in the
 						// collection can throw or give null.
-						return this[index];
+						return this[key];
 					}
 				}
 				return null;
@@ -118,9 +118,9 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object a = baseEnumerator.Current;
+					object current = baseEnumerator.Current;
 					
-					DictionaryEntry entry = (DictionaryEntry)a;
+					DictionaryEntry entry = (DictionaryEntry)current;
 					return (SsoCustomUserPropertyValue)entry.Value;
 				}
 			}

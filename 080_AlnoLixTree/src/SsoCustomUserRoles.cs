@@ -65,13 +65,13 @@ namespace AlnoLix.Tree
           // index is looked up.
           if ((Index >= m_orderlist.Count))
           {
-            foreach (System.Collections.DictionaryEntry obj in m_diction)
+            foreach (System.Collections.DictionaryEntry entry in m_diction)
             {
-              DataObjectBase _sit = (DataObjectBase)obj.Value;
-              Guid id = _sit.Identification();
+              DataObjectBase member = (DataObjectBase)entry.Value;
+              Guid id = member.Identification();
               if (!m_orderlist.ContainsValue(id))
               {
-                m_orderlist.Add(m_orderlist.Count, _sit.Identification());
+                m_orderlist.Add(m_orderlist.Count, member.Identification());
               }
             }
           }

@@ -103,9 +103,9 @@ namespace AlnoLix.Tree
 			tmpList.m_isTrash = true;
 			tmpList.Root(this.Root());
 			tmpList.m_WhereClause = this.m_WhereClause;
-			foreach(DictionaryEntry obj in m_trashcan)
+			foreach(DictionaryEntry entry in m_trashcan)
 			{
-				SsoGlobalPropertyValue dob = (SsoGlobalPropertyValue)obj.Value ;
+				SsoGlobalPropertyValue dob = (SsoGlobalPropertyValue)entry.Value ;
 				if (dob != null)
 				{
 					tmpList.m_diction.Add(dob.Identification(), dob);
@@ -120,9 +120,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					tmpList.Refresh(true);
-					foreach(DataObjectBase s in tmpList)
+					foreach(DataObjectBase member in tmpList)
 					{
-						m_trashcan[s.Identification()] = s ;
+						m_trashcan[member.Identification()] = member ;
 					}
 				}
 				catch(Exception ex)

@@ -240,8 +240,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (SsoManualGroupPropertyValue)((System.Collections.DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoManualGroupPropertyValue)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -184,8 +184,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-                    object o = baseEnumerator.Current;
-                    return (SsoManualUserHistory)((DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoManualUserHistory)((DictionaryEntry)current).Value;
 				}
 			}
 

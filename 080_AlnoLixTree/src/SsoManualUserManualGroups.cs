@@ -68,11 +68,11 @@ namespace AlnoLix.Tree
 					{
 						foreach(DictionaryEntry de in m_diction)
 						{
-							DataObjectBase ss = (DataObjectBase) de.Value;
-							Guid id = ss.Identification();
+							DataObjectBase member = (DataObjectBase) de.Value;
+							Guid id = member.Identification();
 							if(!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count,ss.Identification());
+								m_orderlist.Add(m_orderlist.Count,member.Identification());
 							}
 						}
 					}
@@ -131,9 +131,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					thecollection.Refresh(true);
-					foreach(DataObjectBase qow in thecollection)
+					foreach(DataObjectBase member in thecollection)
 					{
-						m_trashcan[qow.Identification()] = qow;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(Exception e)

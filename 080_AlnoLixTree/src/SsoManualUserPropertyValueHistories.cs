@@ -187,8 +187,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-                    object o = baseEnumerator.Current;
-                    return (SsoManualUserPropertyValueHistory)((DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoManualUserPropertyValueHistory)((DictionaryEntry)current).Value;
 				}
 			}
 

@@ -61,9 +61,9 @@ namespace AlnoLix.Tree
                         // nicht in der Orderlist -> irgendwie drangaengen.
                         DataObjectBase o;
                         System.Guid id;
-                        foreach (DictionaryEntry m_entry in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            o = (DataObjectBase)m_entry.Value;
+                            o = (DataObjectBase)entry.Value;
                             id = o.Identification();
                             if (!m_orderlist.ContainsValue(id))
                                 m_orderlist.Add(m_orderlist.Count, o.Identification());
@@ -100,9 +100,9 @@ namespace AlnoLix.Tree
             SsoManualUserPropertyValues_trash.Root(this.Root());
             SsoManualUserPropertyValues_trash.m_WhereClause = m_WhereClause;
             SsoManualUserPropertyValue temp_member;
-            foreach (DictionaryEntry m_entry in m_trashcan)
+            foreach (DictionaryEntry entry in m_trashcan)
             {
-                temp_member = (SsoManualUserPropertyValue)m_entry.Value;
+                temp_member = (SsoManualUserPropertyValue)entry.Value;
                 if (temp_member != null)
                     SsoManualUserPropertyValues_trash.m_diction.Add(temp_member.Identification(), temp_member);
             }
@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
                     // Reloaded members are stored in m_trashcan so that later calls are served
                     // from memory. A load failure is only logged.
                     SsoManualUserPropertyValues_trash.Refresh(true);
-                    foreach (DataObjectBase temp_object in SsoManualUserPropertyValues_trash)
+                    foreach (DataObjectBase member in SsoManualUserPropertyValues_trash)
                     {
-                        m_trashcan[temp_object.Identification()] = temp_object;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exp)

@@ -222,8 +222,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return ((SsoManualUserRoleHistory)((DictionaryEntry)o).Value);
+                    object current = baseEnumerator.Current;
+                    return ((SsoManualUserRoleHistory)((DictionaryEntry)current).Value);
                 }
             }
 

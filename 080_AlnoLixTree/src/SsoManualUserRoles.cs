@@ -52,12 +52,12 @@ namespace AlnoLix.Tree
 					//the ordered list doesn't match the diction
 					if(Index >= m_orderlist.Count)
 					{
-						foreach(System.Collections.DictionaryEntry dc in m_diction)
+						foreach(System.Collections.DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase dt = (DataObjectBase)dc.Value;
-							Guid did = dt.Identification();
-							if (!m_orderlist.ContainsValue(did))
-								m_orderlist.Add(m_orderlist.Count, dt.Identification() );
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid memberId = member.Identification();
+							if (!m_orderlist.ContainsValue(memberId))
+								m_orderlist.Add(m_orderlist.Count, member.Identification() );
 						}
 					}
 					if(Index < m_orderlist.Count)
@@ -103,9 +103,9 @@ namespace AlnoLix.Tree
                 try
                 {
                     o.Refresh(true);
-                    foreach (DataObjectBase od in o)
+                    foreach (DataObjectBase member in o)
                     {
-                        this.m_trashcan[od.Identification()] = od;
+                        this.m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (System.Exception exc)
@@ -231,8 +231,8 @@ namespace AlnoLix.Tree
 
                 get
                 {
-                    object o = this.baseEnumerator.Current;
-                    return (SsoManualUserRole)((System.Collections.DictionaryEntry)o).Value;
+                    object current = this.baseEnumerator.Current;
+                    return (SsoManualUserRole)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -43,8 +43,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = baseEnumerator.Current;
-					return (SsoPermissionHistory) ((DictionaryEntry) res).Value;
+					object current = baseEnumerator.Current;
+					return (SsoPermissionHistory) ((DictionaryEntry) current).Value;
 				}
 			}
 			// reset enumerator

@@ -57,9 +57,9 @@ namespace AlnoLix.Tree
                     {
                         DataObjectBase m;
                         Guid id;
-                        foreach (DictionaryEntry itm in m_diction)
+                        foreach (DictionaryEntry entry in m_diction)
                         {
-                            m = ((DataObjectBase)itm.Value);
+                            m = ((DataObjectBase)entry.Value);
                             id = m.Identification();
                             // ContainsValue is a linear scan, so this catch-up costs O(n²) on a
                             // large collection.
@@ -186,8 +186,8 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-                                object o = baseEnumerator.Current;
-                                return (SsoPermission)((DictionaryEntry)o).Value;
+                                object current = baseEnumerator.Current;
+                                return (SsoPermission)((DictionaryEntry)current).Value;
 			}
 		}
 

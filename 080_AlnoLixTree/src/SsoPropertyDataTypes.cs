@@ -71,15 +71,15 @@ namespace AlnoLix.Tree
             foreach (System.Collections.DictionaryEntry de in m_diction)
             {
               DataObjectBase member = (DataObjectBase)de.Value;
-              System.Guid tmp = member.Identification();
-              if (!m_orderlist.ContainsValue(tmp))
+              System.Guid id = member.Identification();
+              if (!m_orderlist.ContainsValue(id))
                 m_orderlist.Add(m_orderlist.Count, member.Identification());
             }
           }
           if (Index < m_orderlist.Count)
           {
-            System.Guid g = m_orderlist[Index];
-            return this[g];
+            System.Guid key = m_orderlist[Index];
+            return this[key];
           }
         }
         return null;
@@ -251,8 +251,8 @@ namespace AlnoLix.Tree
         }
         try
         {
-          AlnoLix.ServerAPI.Database.EObjectStatus st = AlnoLix.ServerAPI.Database.EObjectStatus.New;
-          newObj.InitStatus(st, false);
+          AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.New;
+          newObj.InitStatus(status, false);
 
           newObj.PostInitialize();
         }

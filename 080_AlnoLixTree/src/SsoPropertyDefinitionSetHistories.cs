@@ -43,8 +43,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = baseEnumerator.Current;
-					return (SsoPropertyDefinitionSetHistory) ((DictionaryEntry) res).Value;
+					object current = baseEnumerator.Current;
+					return (SsoPropertyDefinitionSetHistory) ((DictionaryEntry) current).Value;
 				}
 			}
 			// reset enumerator

@@ -89,9 +89,9 @@ namespace AlnoLix.Tree
 					{
 						DataObjectBase member;
 						System.Guid idMember;
-						foreach (DictionaryEntry e in this.m_diction)
+						foreach (DictionaryEntry entry in this.m_diction)
 						{
-							member = (DataObjectBase)e.Value;
+							member = (DataObjectBase)entry.Value;
 							idMember = member.Identification();
 							if (!m_orderlist.ContainsValue(idMember)) 
 							{
@@ -150,10 +150,10 @@ namespace AlnoLix.Tree
 
 			// Entries may still be empty placeholders holding only an ID. Those are skipped until
 			// a refresh fills them.
-			foreach (DictionaryEntry o in this.m_trashcan)
+			foreach (DictionaryEntry entry in this.m_trashcan)
 			{
 				//Only IDs in trashcan
-				SsoProviderEntry SsoProviderEntry = (SsoProviderEntry)o.Value;
+				SsoProviderEntry SsoProviderEntry = (SsoProviderEntry)entry.Value;
 				// SsoProviderEntry is null until a refresh is done. The where-clause is applied on database level.
 				// The programmer may iterate over this collection even if the refresh through RummageTrashcan is not done.
 				if ( SsoProviderEntry != null )

@@ -218,8 +218,8 @@ namespace AlnoLix.Tree
 
                 get
                 {
-                    object o = this.baseEnumerator.Current;
-                    return (SsoProviderHistory)((System.Collections.DictionaryEntry)o).Value;
+                    object current = this.baseEnumerator.Current;
+                    return (SsoProviderHistory)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -75,8 +75,8 @@ namespace AlnoLix.Tree
                         foreach (DictionaryEntry entry in m_diction)
                         {
                             DataObjectBase obj = (DataObjectBase)entry.Value;
-                            Guid gd = obj.Identification();
-                            if (!m_orderlist.ContainsValue(gd))
+                            Guid memberId = obj.Identification();
+                            if (!m_orderlist.ContainsValue(memberId))
                             {
                                 // The key is the current count, so positions stay contiguous from
                                 // 0; for example, with 3 listed entries the next one goes to key
@@ -290,8 +290,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (SsoProvider)((DictionaryEntry)o).Value;
+                    object current = baseEnumerator.Current;
+                    return (SsoProvider)((DictionaryEntry)current).Value;
                 }
             }
             /// <summary>

@@ -102,8 +102,8 @@ namespace AlnoLix.Tree
 			public SsoRolePermission Current
 			{
 				get {
-					object o = baseEnumerator.Current;
-					return (SsoRolePermission)((DictionaryEntry)o).Value;
+					object current = baseEnumerator.Current;
+					return (SsoRolePermission)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()
@@ -124,9 +124,9 @@ namespace AlnoLix.Tree
 			SubSettingSsoRolePermissions.m_isTrash = true;
 			SubSettingSsoRolePermissions.Root(Root());
 			SubSettingSsoRolePermissions.m_WhereClause = m_WhereClause;
-			foreach (DictionaryEntry dc in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-				SsoRolePermission obj = (SsoRolePermission)dc.Value;
+				SsoRolePermission obj = (SsoRolePermission)entry.Value;
 				if(obj != null)
 				{
 					SubSettingSsoRolePermissions.m_diction.Add(obj.Identification(), (SsoRolePermission)obj);

@@ -36,8 +36,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object res = baseEnumerator.Current;
-					return (SsoRole) ((DictionaryEntry) res).Value;
+					object current = baseEnumerator.Current;
+					return (SsoRole) ((DictionaryEntry) current).Value;
 				}
 			}
 			// reset enumerator
@@ -96,9 +96,9 @@ namespace AlnoLix.Tree
 					{
 						DataObjectBase obj;
 						Guid id;
-						foreach ( DictionaryEntry patitem in m_diction)
+						foreach ( DictionaryEntry entry in m_diction)
 						{
-							obj = (DataObjectBase) patitem.Value;
+							obj = (DataObjectBase) entry.Value;
 							id = obj.Identification();
 							if ( !m_orderlist.ContainsValue(id) )
 							{
@@ -159,9 +159,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					col.Refresh(true);
-					foreach ( DataObjectBase o in col)
+					foreach ( DataObjectBase member in col)
 					{
-						this.m_trashcan[o.Identification()] = o;
+						this.m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception ex)

@@ -67,13 +67,13 @@ namespace AlnoLix.Tree
 				{
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry d in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase)d.Value;
-							Guid id = o.Identification();
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -132,9 +132,9 @@ namespace AlnoLix.Tree
 					// exception.
 					result.Refresh(true);
 					
-					foreach (DataObjectBase o in result)
+					foreach (DataObjectBase member in result)
 					{
-						m_trashcan[o.Identification()] = o;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(System.Exception x)

@@ -119,8 +119,8 @@ namespace AlnoLix.Tree
 			{
 				get 
 				{
-					object o = baseEnumerator.Current;
-					return (TestHistory)((DictionaryEntry)o).Value;
+					object current = baseEnumerator.Current;
+					return (TestHistory)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

@@ -67,12 +67,12 @@ namespace AlnoLix.Tree
 					// example, with 2 ordered keys, index 2 takes the first unlisted member.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach(System.Collections.DictionaryEntry dic in m_diction)
+						foreach(System.Collections.DictionaryEntry dictionaryEntry in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase)dic.Value;
-							Guid key = o.Identification();
+							DataObjectBase member = (DataObjectBase)dictionaryEntry.Value;
+							Guid key = member.Identification();
 							if (!m_orderlist.ContainsValue(key))
-								m_orderlist.Add(m_orderlist.Count,o.Identification());
+								m_orderlist.Add(m_orderlist.Count,member.Identification());
 						}
 					}
 
@@ -118,8 +118,8 @@ namespace AlnoLix.Tree
 			if (test.Count==0) {
 				try {
 					test.Refresh(true);
-					foreach(DataObjectBase o in test)
-						m_trashcan[o.Identification()] = o;
+					foreach(DataObjectBase member in test)
+						m_trashcan[member.Identification()] = member;
 				}
 				catch (Exception ex) {
 					Log.LOG.WriteError(ex);
@@ -229,8 +229,8 @@ namespace AlnoLix.Tree
 			try {
 				// A missing or non-numeric StampStatus is swallowed, leaving the test without its
 				// status and without PostInitialize.
-				EObjectStatus m_status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				test.InitStatus(m_status,false);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				test.InitStatus(status,false);
 				test.PostInitialize();
 			}
 			catch(Exception) {}

@@ -205,8 +205,8 @@ namespace AlnoLix.Tree
 				// Now set it's status as Valid to timestamp latest=DB timestamp.
 				try
 				{
-					EObjectStatus OB_Status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
-					newObj.InitStatus(OB_Status, false);
+					EObjectStatus status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
+					newObj.InitStatus(status, false);
 					newObj.PostInitialize();
 				}
 				catch (Exception)
@@ -659,8 +659,8 @@ namespace AlnoLix.Tree
 				// Now set it's status as Valid to timestamp latest=DB timestamp.
 				try
 				{
-					EObjectStatus OB_Status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
-					newObj.InitStatus(OB_Status, false);
+					EObjectStatus status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
+					newObj.InitStatus(status, false);
 					newObj.PostInitialize();
 				}
 				catch (Exception)
@@ -1087,8 +1087,8 @@ namespace AlnoLix.Tree
 				// Now set it's status as Valid to timestamp latest=DB timestamp.
 				try
 				{
-					EObjectStatus OB_Status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
-					newObj.InitStatus(OB_Status, false);
+					EObjectStatus status = (EObjectStatus)(System.Convert.ToInt32(dr["StampStatus"]));
+					newObj.InitStatus(status, false);
 					newObj.PostInitialize();
 				}
 				catch (Exception)

@@ -365,10 +365,10 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-                    object o = baseEnumerator.Current;
+                    object current = baseEnumerator.Current;
 					// Each entry of the base enumerator is a dictionary pair; the item is its
 					// value.
-					return((VisualFrameworkAction)((DictionaryEntry)o).Value);
+					return((VisualFrameworkAction)((DictionaryEntry)current).Value);
 				}
 			}
 

@@ -132,8 +132,8 @@ namespace AlnoLix.Tree
 			public VisualFrameworkHistory Current
 			{
 				get {
-					object o = baseEnumerator.Current;
-					return (VisualFrameworkHistory)((DictionaryEntry)o).Value;
+					object current = baseEnumerator.Current;
+					return (VisualFrameworkHistory)((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset()

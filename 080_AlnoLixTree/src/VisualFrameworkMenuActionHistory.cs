@@ -207,8 +207,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{	
-					object ret = this.baseEnumerator.Current;
-					return (VisualFrameworkMenuActionHistory)  ((DictionaryEntry)ret).Value;
+					object current = this.baseEnumerator.Current;
+					return (VisualFrameworkMenuActionHistory)  ((DictionaryEntry)current).Value;
 				}
 			}
 			public void Reset() { this.baseEnumerator.Reset();}

@@ -115,9 +115,9 @@ namespace AlnoLix.Tree
 			{
 				try { 
 					ret.Refresh( true);
-					foreach(DataObjectBase m in ret)
+					foreach(DataObjectBase member in ret)
 					{
-                        m_trashcan[m.Identification( )] = m;
+                        m_trashcan[member.Identification( )] = member;
 					}
 				} 
 				catch (Exception e) {AlnoLix.Tools.Log.LOG.WriteError(e);}

@@ -120,9 +120,9 @@ namespace AlnoLix.Tree
 			myColl.m_isTrash = true;
 			myColl.Root(this.Root());
 			myColl.m_WhereClause = m_WhereClause;
-			foreach (System.Collections.DictionaryEntry di in this.m_trashcan)
+			foreach (System.Collections.DictionaryEntry entry in this.m_trashcan)
 			{
-				VisualFrameworkMenuItem obj = (VisualFrameworkMenuItem)di.Value;
+				VisualFrameworkMenuItem obj = (VisualFrameworkMenuItem)entry.Value;
 				if (obj != null)
 				{
 					myColl.m_diction.Add(obj.Identification(), obj);
@@ -196,8 +196,8 @@ namespace AlnoLix.Tree
 			}
 			try
 			{
-				EObjectStatus objSt = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				obj.InitStatus(objSt, false);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				obj.InitStatus(status, false);
 				obj.PostInitialize();                
 			}
 			catch (Exception) { }

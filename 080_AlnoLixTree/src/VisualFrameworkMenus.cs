@@ -77,8 +77,8 @@ namespace AlnoLix.Tree
 						foreach(System.Collections.DictionaryEntry entry in m_diction)
 						{
 							DataObjectBase obj = (DataObjectBase)entry.Value;
-							Guid nKey = obj.Identification();
-							if(!m_orderlist.ContainsValue(nKey))
+							Guid id = obj.Identification();
+							if(!m_orderlist.ContainsValue(id))
 							{
 								m_orderlist.Add(m_orderlist.Count,obj.Identification());
 							}
@@ -87,10 +87,10 @@ namespace AlnoLix.Tree
 				
 					if(Index < m_orderlist.Count)
 					{
-						Guid index = m_orderlist[Index];
+						Guid key = m_orderlist[Index];
 						// Goes through the Guid indexer, so a listed id whose member is gone can
 						// throw when the root is set to throw.
-						return this[index];
+						return this[key];
 					}
 				}
 
@@ -288,8 +288,8 @@ namespace AlnoLix.Tree
 			try
 			{				
 				//Get the status of this member.
-				EObjectStatus i = (EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
-				bObj.InitStatus(i, false);
+				EObjectStatus status = (EObjectStatus)System.Convert.ToInt32(dr["StampStatus"]);
+				bObj.InitStatus(status, false);
 				bObj.PostInitialize();
 			}
 			catch(Exception)

@@ -165,8 +165,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object tmp = baseEnumerator.Current;
-					DictionaryEntry de = (DictionaryEntry)tmp;
+					object current = baseEnumerator.Current;
+					DictionaryEntry de = (DictionaryEntry)current;
 					return (VisualFrameworkPreferredRoleHistory)de.Value;
 				}
 			}

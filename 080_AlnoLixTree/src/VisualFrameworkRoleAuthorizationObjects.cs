@@ -70,12 +70,12 @@ namespace AlnoLix.Tree
 					// new members, indexes 3 and 4 become the new ones.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach(System.Collections.DictionaryEntry dic in m_diction)
+						foreach(System.Collections.DictionaryEntry dictionaryEntry in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase)dic.Value;
-							Guid key = o.Identification();
+							DataObjectBase member = (DataObjectBase)dictionaryEntry.Value;
+							Guid key = member.Identification();
 							if (!m_orderlist.ContainsValue(key))
-								m_orderlist.Add(m_orderlist.Count,o.Identification());
+								m_orderlist.Add(m_orderlist.Count,member.Identification());
 						}
 					}
 
@@ -123,8 +123,8 @@ namespace AlnoLix.Tree
 			if (visualframeworkroleauthorizationobjects.Count==0) {
 				try {
 					visualframeworkroleauthorizationobjects.Refresh(true);
-					foreach(DataObjectBase o in visualframeworkroleauthorizationobjects)
-						m_trashcan[o.Identification()] = o;
+					foreach(DataObjectBase member in visualframeworkroleauthorizationobjects)
+						m_trashcan[member.Identification()] = member;
 				}
 				catch (Exception ex) {
 					Log.LOG.WriteError(ex);
@@ -192,8 +192,8 @@ namespace AlnoLix.Tree
 			try {
 				// A missing or non-numeric StampStatus is swallowed by the empty catch, leaving
 				// the member without its status and without PostInitialize.
-				EObjectStatus m_status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-				visualframeworkroleauthorizationobject.InitStatus(m_status,false);
+				EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+				visualframeworkroleauthorizationobject.InitStatus(status,false);
 				visualframeworkroleauthorizationobject.PostInitialize();
 			}
 			catch(Exception) {}

@@ -213,8 +213,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					Object oDiction = baseEnumerator.Current;
-					return ((VisualFrameworkRoleSettingHistory)((DictionaryEntry)oDiction).Value);
+					Object current = baseEnumerator.Current;
+					return ((VisualFrameworkRoleSettingHistory)((DictionaryEntry)current).Value);
 				}
 			}
 			

@@ -79,17 +79,17 @@ namespace AlnoLix.Tree
             foreach (System.Collections.DictionaryEntry de in m_diction)
             {
               DataObjectBase member = (DataObjectBase)de.Value;
-              System.Guid tmp = member.Identification();
-              if (!m_orderlist.ContainsValue(tmp))
+              System.Guid id = member.Identification();
+              if (!m_orderlist.ContainsValue(id))
                 m_orderlist.Add(m_orderlist.Count, member.Identification());
             }
           }
           if (Index < m_orderlist.Count)
           {
-            System.Guid g = m_orderlist[Index];
+            System.Guid key = m_orderlist[Index];
             // Goes through the key indexer, so a stale order entry gives null or an exception
             // depending on IndexerThrowsException.
-            return this[g];
+            return this[key];
           }
         }
         return null;
@@ -216,8 +216,8 @@ namespace AlnoLix.Tree
         {
           // A missing or non-numeric StampStatus column is swallowed, leaving the status and
           // PostInitialize unapplied.
-          AlnoLix.ServerAPI.Database.EObjectStatus st = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-          newObj.InitStatus(st, false);
+          AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+          newObj.InitStatus(status, false);
 
           newObj.PostInitialize();
         }

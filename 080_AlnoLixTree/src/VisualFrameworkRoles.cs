@@ -71,13 +71,13 @@ namespace AlnoLix.Tree
 					// inside it is used as it is.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry d in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase o = (DataObjectBase)d.Value;
-							Guid id = o.Identification();
+							DataObjectBase member = (DataObjectBase)entry.Value;
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, o.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -136,9 +136,9 @@ namespace AlnoLix.Tree
 					// A load failure is logged and not thrown, so the caller then sees null.
 					result.Refresh(true);
 					
-					foreach (DataObjectBase o in result)
+					foreach (DataObjectBase member in result)
 					{
-						m_trashcan[o.Identification()] = o;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch(System.Exception x)

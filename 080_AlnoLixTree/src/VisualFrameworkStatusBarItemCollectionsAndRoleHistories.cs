@@ -390,8 +390,8 @@ namespace AlnoLix.Tree
 				{
 					get
 					{
-						object o = this.baseEnumerator.Current;
-						return (VisualFrameworkStatusBarItemType) ((System.Collections.DictionaryEntry) o).Value;
+						object current = this.baseEnumerator.Current;
+						return (VisualFrameworkStatusBarItemType) ((System.Collections.DictionaryEntry) current).Value;
 					}
 				}
 
@@ -747,8 +747,8 @@ namespace AlnoLix.Tree
 				{
 					get
 					{
-						object o = this.baseEnumerator.Current;
-						return (VisualFrameworkStatusBarItem) ((System.Collections.DictionaryEntry) o).Value;
+						object current = this.baseEnumerator.Current;
+						return (VisualFrameworkStatusBarItem) ((System.Collections.DictionaryEntry) current).Value;
 					}
 				}
 
@@ -1075,8 +1075,8 @@ namespace AlnoLix.Tree
 				{
 					get
 					{
-						object o = this.baseEnumerator.Current;
-						return (VisualFrameworkRegisterredRolePermissionHistory) ((System.Collections.DictionaryEntry) o).Value;
+						object current = this.baseEnumerator.Current;
+						return (VisualFrameworkRegisterredRolePermissionHistory) ((System.Collections.DictionaryEntry) current).Value;
 					}
 				}
 

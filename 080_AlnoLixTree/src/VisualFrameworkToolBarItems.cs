@@ -69,16 +69,16 @@ namespace AlnoLix.Tree
 				} else {
 					// Build or redo build complete index
 					if (Index >= this.m_orderlist.Count) {
-						foreach(DictionaryEntry DE in this.m_diction)  {
-							DataObjectBase tmp = (DataObjectBase)DE.Value;
+						foreach(DictionaryEntry entry in this.m_diction)  {
+							DataObjectBase tmp = (DataObjectBase)entry.Value;
 							Guid tmpid = tmp.Identification();
 							if(!this.m_orderlist.ContainsValue(tmpid))
 								this.m_orderlist.Add(this.m_orderlist.Count, tmp.Identification());
 						}
 					}
 					if(Index < this.m_orderlist.Count) {
-						Guid tmpid = this.m_orderlist[Index];
-						return this[tmpid];
+						Guid id = this.m_orderlist[Index];
+						return this[id];
 					}		
 				}
 				return null;

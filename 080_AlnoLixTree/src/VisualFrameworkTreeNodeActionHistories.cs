@@ -220,8 +220,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    var res = baseEnumerator.Current;
-                    return (VisualFrameworkTreeNodeActionHistory)((DictionaryEntry)res).Value;
+                    var current = baseEnumerator.Current;
+                    return (VisualFrameworkTreeNodeActionHistory)((DictionaryEntry)current).Value;
                 }
             }
 

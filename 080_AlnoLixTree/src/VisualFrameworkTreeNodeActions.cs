@@ -222,8 +222,8 @@ namespace AlnoLix.Tree
 			{
                 // If StampStatus is missing or not numeric, both InitStatus and PostInitialize are
                 // skipped without notice.
-                ServerAPI.Database.EObjectStatus eos = (ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                element.InitStatus(eos, false);
+                ServerAPI.Database.EObjectStatus status = (ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                element.InitStatus(status, false);
                 element.PostInitialize();
 			} 
 			catch(Exception){}

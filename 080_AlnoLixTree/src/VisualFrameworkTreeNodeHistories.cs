@@ -221,10 +221,10 @@ namespace AlnoLix.Tree
 
                 get
                 {
-                    object o = this.baseEnumerator.Current;
+                    object current = this.baseEnumerator.Current;
                     // Unwraps the DictionaryEntry so callers get the history object rather than
                     // the key/value pair.
-                    return (VisualFrameworkTreeNodeHistory)((System.Collections.DictionaryEntry)o).Value;
+                    return (VisualFrameworkTreeNodeHistory)((System.Collections.DictionaryEntry)current).Value;
                 }
             }
 

@@ -84,9 +84,9 @@ namespace AlnoLix.Tree
                     {
                         DataObjectBase dobj;
             		    Guid     id;
-                        foreach(System.Collections.DictionaryEntry x in m_diction)
+                        foreach(System.Collections.DictionaryEntry entry in m_diction)
                         {
-                            dobj = (DataObjectBase)x.Value;
+                            dobj = (DataObjectBase)entry.Value;
                             id = dobj.Identification ();
                             if( !m_orderlist.ContainsValue( id ) )
                             {
@@ -200,8 +200,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (VisualFrameworkTreeNode) (((DictionaryEntry)(o)).Value);
+                    object current = baseEnumerator.Current;
+                    return (VisualFrameworkTreeNode) (((DictionaryEntry)(current)).Value);
                 }
             }
             
@@ -292,8 +292,8 @@ namespace AlnoLix.Tree
             {
                 // Sets status from the row's StampStatus; a missing or non-numeric value is
                 // ignored and leaves the object as created.
-                EObjectStatus eos = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                obj.InitStatus(eos, false );
+                EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                obj.InitStatus(status, false );
                 obj.PostInitialize();
             }
             catch ( Exception )

@@ -189,9 +189,9 @@ namespace AlnoLix.Tree
 				try
 				{
 					coll.Refresh (true);
-					foreach (DataObjectBase o in coll)
+					foreach (DataObjectBase trashed in coll)
 					{
-						m_trashcan[o.Identification()]=o;
+						m_trashcan[trashed.Identification()]=trashed;
 					}
 				}
 				catch (Exception e)

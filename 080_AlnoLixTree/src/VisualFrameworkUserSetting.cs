@@ -453,11 +453,11 @@ namespace AlnoLix.Tree
 					// Index 4 appends the two missing ids at positions 3 and 4.
 					if(Index >= m_orderlist.Count)
 					{
-						foreach(System.Collections.DictionaryEntry dict in m_diction)
+						foreach(System.Collections.DictionaryEntry entry in m_diction)
 						{
 							DataObjectBase temp;
 							System.Guid memberId;
-							temp = (DataObjectBase)dict.Value;
+							temp = (DataObjectBase)entry.Value;
 							memberId = temp.Identification();
 							if(!m_orderlist.ContainsValue(memberId))
 								m_orderlist.Add(m_orderlist.Count,temp.Identification());

@@ -54,11 +54,11 @@ namespace AlnoLix.Tree
 						//add the rest items from diction to m_orderlist
 						foreach (DictionaryEntry de in m_diction)
 						{
-							var dbo = (DataObjectBase)de.Value;
-							System.Guid id = dbo.Identification();
+							var member = (DataObjectBase)de.Value;
+							System.Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
 							{
-								m_orderlist.Add(m_orderlist.Count, dbo.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 					}
@@ -270,8 +270,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object tmp = baseEnumerator.Current;
-					DictionaryEntry de = (DictionaryEntry)tmp;
+					object current = baseEnumerator.Current;
+					DictionaryEntry de = (DictionaryEntry)current;
 					return (VisualFramework) de.Value;
 				}
 			}

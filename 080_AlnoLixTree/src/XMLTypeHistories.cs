@@ -253,8 +253,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    object o = baseEnumerator.Current;
-                    return (XMLTypeHistory) (((DictionaryEntry)(o)).Value);
+                    object current = baseEnumerator.Current;
+                    return (XMLTypeHistory) (((DictionaryEntry)(current)).Value);
                 }
             }
             

@@ -71,9 +71,9 @@ namespace AlnoLix.Tree
 					// appended in dictionary order and the lookup is retried.
 					if (Index >= m_orderlist.Count)
 					{
-						foreach (DictionaryEntry di in m_diction)
+						foreach (DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase Obj = (DataObjectBase)di.Value;
+							DataObjectBase Obj = (DataObjectBase)entry.Value;
 							Guid ID = Obj.Identification();
 							if (!m_orderlist.ContainsValue(ID))
 								m_orderlist.Add(m_orderlist.Count, Obj.Identification());
@@ -126,8 +126,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					Object oDiction = baseEnumerator.Current;
-					return ((XMLType)((DictionaryEntry)oDiction).Value);
+					Object current = baseEnumerator.Current;
+					return ((XMLType)((DictionaryEntry)current).Value);
 				}
 			}
 

@@ -74,9 +74,9 @@ else
     if (Index >= m_orderlist.Count)
     {
 
-        foreach (DictionaryEntry en in this.m_diction)
+        foreach (DictionaryEntry entry in this.m_diction)
         {
-            DataObjectBase obj =(DataObjectBase) en.Value;
+            DataObjectBase obj =(DataObjectBase) entry.Value;
             Guid id = obj.Identification();
             if (!m_orderlist.ContainsValue(id))
             {
@@ -228,8 +228,8 @@ return null;
             try
             {
                 // The status comes from the row's StampStatus column as an integer.
-                AlnoLix.ServerAPI.Database.EObjectStatus eos = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                VisualFrameworkIconSubsystemLink.InitStatus(eos, false);
+                AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                VisualFrameworkIconSubsystemLink.InitStatus(status, false);
                 VisualFrameworkIconSubsystemLink.PostInitialize();
             }
             catch { }
@@ -312,9 +312,9 @@ return null;
 			{
 				get
 				{
-					object curr = this.baseEnumerator.Current;
+					object current = this.baseEnumerator.Current;
 					// Entries are DictionaryEntry pairs, and Current returns only the value.
-					return (VisualFrameworkIconSubsystemLink)((DictionaryEntry)curr).Value;
+					return (VisualFrameworkIconSubsystemLink)((DictionaryEntry)current).Value;
 				}
 			}
 			/// <summary>

@@ -209,8 +209,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object curr = this.baseEnumerator.Current;
-					return (VisualFrameworkMenuHistory)((DictionaryEntry)curr).Value;
+					object current = this.baseEnumerator.Current;
+					return (VisualFrameworkMenuHistory)((DictionaryEntry)current).Value;
 				}
 			}
 			/// <summary>

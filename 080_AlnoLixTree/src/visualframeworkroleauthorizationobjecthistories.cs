@@ -215,8 +215,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					object curr = this.baseEnumerator.Current;
-					return (VisualFrameworkRoleAuthorizationObjectHistory)((DictionaryEntry)curr).Value;
+					object current = this.baseEnumerator.Current;
+					return (VisualFrameworkRoleAuthorizationObjectHistory)((DictionaryEntry)current).Value;
 				}
 			}
 			/// <summary>

@@ -77,9 +77,9 @@ else
     if (Index >= m_orderlist.Count)
     {
 
-        foreach (DictionaryEntry en in this.m_diction)
+        foreach (DictionaryEntry entry in this.m_diction)
         {
-            DataObjectBase obj =(DataObjectBase) en.Value;
+            DataObjectBase obj =(DataObjectBase) entry.Value;
             Guid id = obj.Identification();
             if (!m_orderlist.ContainsValue(id))
             {
@@ -306,8 +306,8 @@ return null;
             {
                 // The status passed on is always the enum's zero value. It is not read from the
                 // row.
-                AlnoLix.ServerAPI.Database.EObjectStatus eos = (AlnoLix.ServerAPI.Database.EObjectStatus)0;
-                VisualFrameworkToolBarItemType.InitStatus(eos, false);
+                AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)0;
+                VisualFrameworkToolBarItemType.InitStatus(status, false);
                 VisualFrameworkToolBarItemType.PostInitialize();
             }
             catch { }
@@ -381,10 +381,10 @@ return null;
 			{
 				get
 				{
-					object curr = this.baseEnumerator.Current;
+					object current = this.baseEnumerator.Current;
 					// The base enumerator yields DictionaryEntry pairs, and only the value is
 					// exposed. Reading Current before MoveNext throws.
-					return (VisualFrameworkToolBarItemType)((DictionaryEntry)curr).Value;
+					return (VisualFrameworkToolBarItemType)((DictionaryEntry)current).Value;
 				}
 			}
 			/// <summary>

@@ -383,8 +383,8 @@ namespace AlnoLix.Tree
 
 		public void UndeleteAll()
 		{
-			foreach (DataObjectBase o in new ArrayList(m_isTrash ? m_diction.Values : m_trashcan.Values))
-				o.Undelete();
+			foreach (DataObjectBase member in new ArrayList(m_isTrash ? m_diction.Values : m_trashcan.Values))
+				member.Undelete();
 		}
 		#endregion
 	}

@@ -350,9 +350,9 @@ namespace AlnoLix.Tree
 				{
 					foreach (System.Collections.DictionaryEntry de in m_Parent.m_diction)
 					{
-						DataObjectBase other = (DataObjectBase)de.Value;
-						if (other != this && string.Equals(other.IdentificationName(), IdentificationName(), StringComparison.OrdinalIgnoreCase))
-							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Name, ObjectType(), Identification(), other.Identification());
+						DataObjectBase member = (DataObjectBase)de.Value;
+						if (member != this && string.Equals(member.IdentificationName(), IdentificationName(), StringComparison.OrdinalIgnoreCase))
+							throw new InconsistentMemberPropertyException(InconsistentMemberPropertyException.Property.Name, ObjectType(), Identification(), member.Identification());
 					}
 				}
 				DataTable dt = Data.SelectSchema(ObjectType());

@@ -54,12 +54,12 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    AleaPreferredRolesEnumerator ie = GetEnumerator();
+                    AleaPreferredRolesEnumerator enumerator = GetEnumerator();
 
-                    while (ie.MoveNext())
+                    while (enumerator.MoveNext())
                     {
                         j++;
-                        Result = ie.Current;
+                        Result = enumerator.Current;
                         if (j == Index)
                         {
                             return Result;

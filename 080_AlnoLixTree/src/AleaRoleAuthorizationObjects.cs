@@ -54,11 +54,11 @@ namespace AlnoLix.Tree
                 // between calls.
                 if (m_orderlist == null)
                 {
-                    AleaRoleAuthorizationObjectsEnumerator objs = this.GetEnumerator();
-                    while (objs.MoveNext())
+                    AleaRoleAuthorizationObjectsEnumerator enumerator = this.GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         i++;
-                        obj = objs.Current;
+                        obj = enumerator.Current;
                         if (i == Index)
                         {
                             return obj;

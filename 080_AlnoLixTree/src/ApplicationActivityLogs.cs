@@ -42,11 +42,11 @@ namespace AlnoLix.Tree
                 // the Guid indexer.
                 if (m_orderlist == null) {
                     // Enumerieren bis index-tes Element erreicht
-                    ApplicationActivityLogsEnumerator numer = this.GetEnumerator();
-                    while (numer.MoveNext()) 
+                    ApplicationActivityLogsEnumerator enumerator = this.GetEnumerator();
+                    while (enumerator.MoveNext()) 
                     {
                         i++;
-                        obj = numer.Current;
+                        obj = enumerator.Current;
 
                         if (i==Index)
                             return obj;

@@ -51,11 +51,11 @@ namespace AlnoLix.Tree
                 // not be insertion order.
                 if (m_orderlist == null)
                 {
-                    ApplicationBookingModulesEnumerator def = GetEnumerator();
-                    while (def.MoveNext())
+                    ApplicationBookingModulesEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         idx++;
-                        ApplicationBookingModule dataObjectBase = def.Current;
+                        ApplicationBookingModule dataObjectBase = enumerator.Current;
                         if (idx == Index)
                         {
                             return dataObjectBase;
@@ -177,10 +177,10 @@ namespace AlnoLix.Tree
                 return null;
             }
             ApplicationBookingModule m_member = null;
-            ApplicationBookingModulesEnumerator members = GetEnumerator();
-            while (members.MoveNext())
+            ApplicationBookingModulesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                m_member = members.Current;
+                m_member = enumerator.Current;
                 if (m_member != null)
                 {
                     if (m_member.Name != null)

@@ -173,10 +173,10 @@ namespace AlnoLix.Tree
             get {
                 int count = -1; // count will start at 0 when the loop below starts.
                 ApplicationBookingStoreRegisterredRolePermissionHistory current = null;
-                ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-                while (temp.MoveNext ()) {
+                ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+                while (enumerator.MoveNext ()) {
                     count++;
-                    current = temp.Current;
+                    current = enumerator.Current;
                     if (count == index) {
                         return current;
                     }
@@ -213,10 +213,10 @@ namespace AlnoLix.Tree
 		{
 
 			ApplicationBookingStoreRegisterredRolePermissionHistory current = null;
-			ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			if (current != null)
 				{
 				// An exact tick match is needed. Nearby times do not match.
@@ -236,10 +236,10 @@ namespace AlnoLix.Tree
 		public ApplicationBookingStoreRegisterredRolePermissionHistory GetHistoryByVersion (Int32 Version)
 		{
 			ApplicationBookingStoreRegisterredRolePermissionHistory current = null;
-			ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreRegisterredRolePermissionHistories.ApplicationBookingStoreRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			// No null check on current, unlike the time lookup.
 			if (current.StampVersion == Version)
 				{

@@ -81,10 +81,10 @@ namespace AlnoLix.Tree
 
                 foreach (DataRow dr in dt.Rows)
                 {
-					ApplicationBookingStoreRoleHistory tmp = CreateMember(dr);
-                    if (tmp != null)
+					ApplicationBookingStoreRoleHistory member = CreateMember(dr);
+                    if (member != null)
                     {
-                        AddMemberToCollection(tmp);
+                        AddMemberToCollection(member);
                     }
                 }
             }

@@ -166,10 +166,10 @@ namespace AlnoLix.Tree
             get {
                 int count = -1; // count will start at 0 when the loop below starts.
                 ApplicationBookingStoreRolePermissionHistory current = null;
-                ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-                while (temp.MoveNext ()) {
+                ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+                while (enumerator.MoveNext ()) {
                     count++;
-                    current = temp.Current;
+                    current = enumerator.Current;
                     if (count == index) {
                         return current;
                     }
@@ -206,10 +206,10 @@ namespace AlnoLix.Tree
 		{
 
 			ApplicationBookingStoreRolePermissionHistory current = null;
-			ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			if (current != null)
 				{
 				// The DateTime comparison is exact to the tick.
@@ -229,10 +229,10 @@ namespace AlnoLix.Tree
 		public ApplicationBookingStoreRolePermissionHistory GetHistoryByVersion (Int32 Version)
 		{
 			ApplicationBookingStoreRolePermissionHistory current = null;
-			ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreRolePermissionHistories.ApplicationBookingStoreRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			// current is used without a null check here.
 			if (current.StampVersion == Version)
 				{

@@ -169,10 +169,10 @@ namespace AlnoLix.Tree
             get {
                 int count = -1; // count will start at 0 when the loop below starts.
                 ApplicationBookingStoreUserPermissionHistory current = null;
-                ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator temp = this.GetEnumerator ();
-                while (temp.MoveNext ()) {
+                ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+                while (enumerator.MoveNext ()) {
                     count++;
-                    current = temp.Current;
+                    current = enumerator.Current;
                     if (count == index) {
                         return current;
                     }
@@ -209,10 +209,10 @@ namespace AlnoLix.Tree
 		{
 
 			ApplicationBookingStoreUserPermissionHistory current = null;
-			ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			if (current != null)
 				{
 				// Only an exact DateTime match counts. The first hit is returned.
@@ -232,10 +232,10 @@ namespace AlnoLix.Tree
 		public ApplicationBookingStoreUserPermissionHistory GetHistoryByVersion (Int32 Version)
 		{
 			ApplicationBookingStoreUserPermissionHistory current = null;
-			ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator temp = this.GetEnumerator ();
-			while (temp.MoveNext ())
+			ApplicationBookingStoreUserPermissionHistories.ApplicationBookingStoreUserPermissionHistoriesEnumerator enumerator = this.GetEnumerator ();
+			while (enumerator.MoveNext ())
 			{
-			current = temp.Current;
+			current = enumerator.Current;
 			// There is no null check on current here, unlike TimeStamp.
 			if (current.StampVersion == Version)
 				{

@@ -68,11 +68,11 @@ namespace AlnoLix.Tree
 				ApplicationBookingStoreUserPermission returnObject = null;
 				if (m_orderlist == null)
 				{
-					ApplicationBookingStoreUserPermissions.ApplicationBookingStoreUserPermissionsEnumerator obj = GetEnumerator();
-					while (obj.MoveNext())
+					ApplicationBookingStoreUserPermissions.ApplicationBookingStoreUserPermissionsEnumerator enumerator = GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						pos++;
-						returnObject = obj.Current;
+						returnObject = enumerator.Current;
 						if (pos == Index)
 						{
 							return returnObject;
@@ -170,9 +170,9 @@ namespace AlnoLix.Tree
 						this.m_trashcan[projectOrModelUserPermission.Identification()] = projectOrModelUserPermission;
 					}
 				}
-				catch(Exception r)
+				catch(Exception ex)
 				{
-					Log.LOG.WriteError(r);
+					Log.LOG.WriteError(ex);
 				}
 			}
 			if(returnList.Count == 0)

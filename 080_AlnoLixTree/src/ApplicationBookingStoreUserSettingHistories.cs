@@ -85,11 +85,11 @@ namespace AlnoLix.Tree
 
                 foreach (DataRow dr in dt.Rows)
                 {
-					ApplicationBookingStoreUserSettingHistory tmp = CreateMember(dr);
+					ApplicationBookingStoreUserSettingHistory member = CreateMember(dr);
                     // A row for which the factory returns null is skipped rather than added.
-                    if (tmp != null)
+                    if (member != null)
                     {
-                        AddMemberToCollection(tmp);
+                        AddMemberToCollection(member);
                     }
                 }
             }

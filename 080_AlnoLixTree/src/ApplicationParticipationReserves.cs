@@ -47,12 +47,12 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    ApplicationParticipationReservesEnumerator ie = GetEnumerator();
+                    ApplicationParticipationReservesEnumerator enumerator = GetEnumerator();
 
-                    while (ie.MoveNext())
+                    while (enumerator.MoveNext())
                     {
                         j++;
-                        Result = ie.Current;
+                        Result = enumerator.Current;
                         if (j == Index)
                         {
                             return Result;

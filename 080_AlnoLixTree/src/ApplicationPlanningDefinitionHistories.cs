@@ -89,10 +89,10 @@ namespace AlnoLix.Tree
 				foreach (DataRow dr in dt.Rows)
 				{
 					// A null from the factory is skipped instead of being added.
-					ApplicationPlanningDefinitionHistory hc =  CreateMember(dr);
-					if(hc != null) 
+					ApplicationPlanningDefinitionHistory member =  CreateMember(dr);
+					if(member != null) 
 					{
-						AddMemberToCollection(hc);
+						AddMemberToCollection(member);
 					}
 				}
 			}

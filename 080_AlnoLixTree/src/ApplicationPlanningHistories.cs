@@ -113,11 +113,11 @@ namespace AlnoLix.Tree
 				ApplicationPlanningHistory temp = null;
 				
 				// Enumerieren bis index-tes Element erreicht
-				ApplicationPlanningHistoriesEnumerator numer = this.GetEnumerator();
-				while (numer.MoveNext()) 
+				ApplicationPlanningHistoriesEnumerator enumerator = this.GetEnumerator();
+				while (enumerator.MoveNext()) 
 				{
 					i++;
-					temp = numer.Current;
+					temp = enumerator.Current;
 
 					if (i==index)
 						return temp;
@@ -151,10 +151,10 @@ namespace AlnoLix.Tree
 			ApplicationPlanningHistory tmpObj = null;
 
 			//  Ergebnis liefern
-			ApplicationPlanningHistoriesEnumerator numer = this.GetEnumerator();
-			while (numer.MoveNext()) 
+			ApplicationPlanningHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext()) 
 			{
-				tmpObj = numer.Current;
+				tmpObj = enumerator.Current;
 				if (tmpObj != null)
 				{
 					// The match is on exact equality, so the timestamp must equal StampTime
@@ -175,10 +175,10 @@ namespace AlnoLix.Tree
 			ApplicationPlanningHistory tmpObj = null;
 			
 			//  Ergebnis liefern
-			ApplicationPlanningHistoriesEnumerator numer = this.GetEnumerator();
-			while (numer.MoveNext()) 
+			ApplicationPlanningHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext()) 
 			{
-				tmpObj = numer.Current;
+				tmpObj = enumerator.Current;
 				// Unlike TimeStamp, this does not skip null members.
 				if (tmpObj.StampVersion == Version)
 					return tmpObj;

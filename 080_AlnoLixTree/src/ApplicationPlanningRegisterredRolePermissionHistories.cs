@@ -176,11 +176,11 @@ namespace AlnoLix.Tree
             {
                 int count = -1; // count will start at 0 when the loop below starts.
                 ApplicationPlanningRegisterredRolePermissionHistory current = null;
-                ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator();
-                while (temp.MoveNext())
+                ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     count++;
-                    current = temp.Current;
+                    current = enumerator.Current;
                     if (count == index)
                     {
                         return current;
@@ -218,10 +218,10 @@ namespace AlnoLix.Tree
         {
 
             ApplicationPlanningRegisterredRolePermissionHistory current = null;
-            ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator();
-            while (temp.MoveNext())
+            ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                current = temp.Current;
+                current = enumerator.Current;
                 if (current != null)
                 {
                     // Matching is exact to the DateTime tick, and Kind is ignored. The first match
@@ -242,10 +242,10 @@ namespace AlnoLix.Tree
         public ApplicationPlanningRegisterredRolePermissionHistory GetHistoryByVersion(Int32 Version)
         {
             ApplicationPlanningRegisterredRolePermissionHistory current = null;
-            ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator temp = this.GetEnumerator();
-            while (temp.MoveNext())
+            ApplicationPlanningRegisterredRolePermissionHistories.ApplicationPlanningRegisterredRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                current = temp.Current;
+                current = enumerator.Current;
                 // A linear scan even though the keys are versions. Unlike TimeStamp, there is no
                 // null check on current here.
                 if (current.StampVersion == Version)

@@ -102,11 +102,11 @@ namespace AlnoLix.Tree
             {
                 int x = -1;
                 ApplicationPlanningRoleAuthorizationObjectHistory B;
-                ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator E = GetEnumerator();
-                while (E.MoveNext())
+                ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator enumerator = GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     x++;
-                    B = E.Current;
+                    B = enumerator.Current;
                     if (x == index)
                     {
                         return B;
@@ -161,10 +161,10 @@ namespace AlnoLix.Tree
         private ApplicationPlanningRoleAuthorizationObjectHistory TimeStamp(System.DateTime TimeStamp)
         {
             ApplicationPlanningRoleAuthorizationObjectHistory value = null;
-            ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 if (value != null)
                 {
                     // Exact DateTime equality, so a nearby time gives null.
@@ -180,10 +180,10 @@ namespace AlnoLix.Tree
         public ApplicationPlanningRoleAuthorizationObjectHistory GetHistoryByVersion(int Version)
         {
             ApplicationPlanningRoleAuthorizationObjectHistory value = null;
-            ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 // Assumes no null entries, unlike the time lookup.
                 if (value.StampVersion == Version)
                 {

@@ -169,9 +169,9 @@ namespace AlnoLix.Tree
 						m_trashcan[member.Identification()] = member;
 					}
 				}
-				catch (Exception _e)
+				catch (Exception ex)
 				{
-					Log.LOG.WriteError(_e);
+					Log.LOG.WriteError(ex);
 				}
 			}
 			if(collEntities.Count == 0)

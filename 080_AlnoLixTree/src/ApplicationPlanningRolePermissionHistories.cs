@@ -100,11 +100,11 @@ namespace AlnoLix.Tree
             {
                 int x = -1;
                 ApplicationPlanningRolePermissionHistory B;
-                ApplicationPlanningRolePermissionHistoriesEnumerator E = GetEnumerator();
-                while (E.MoveNext())
+                ApplicationPlanningRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     x++;
-                    B = E.Current;
+                    B = enumerator.Current;
                     if (x == index)
                     {
                         return B;
@@ -159,10 +159,10 @@ namespace AlnoLix.Tree
         private ApplicationPlanningRolePermissionHistory TimeStamp(System.DateTime TimeStamp)
         {
             ApplicationPlanningRolePermissionHistory value = null;
-            ApplicationPlanningRolePermissionHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 if (value != null)
                 {
                     // Matches the exact tick value only.
@@ -178,10 +178,10 @@ namespace AlnoLix.Tree
         public ApplicationPlanningRolePermissionHistory GetHistoryByVersion(int Version)
         {
             ApplicationPlanningRolePermissionHistory value = null;
-            ApplicationPlanningRolePermissionHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 // No null guard before reading StampVersion.
                 if (value.StampVersion == Version)
                 {

@@ -60,11 +60,11 @@ namespace AlnoLix.Tree
                 // Unordered list?
                 if (m_orderlist == null) {
                     // Enumerate to access Index item
-                    ApplicationPlanningRolePermissionsEnumerator numer = this.GetEnumerator();
-                    while (numer.MoveNext()) 
+                    ApplicationPlanningRolePermissionsEnumerator enumerator = this.GetEnumerator();
+                    while (enumerator.MoveNext()) 
                     {
                         i++;
-                        obj = numer.Current;
+                        obj = enumerator.Current;
 
                         if (i==Index)
                             return obj;

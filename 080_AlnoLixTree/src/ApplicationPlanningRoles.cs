@@ -172,9 +172,9 @@ namespace AlnoLix.Tree
 						m_trashcan[member.Identification()] = member;
 					}
 				}
-				catch (Exception _e)
+				catch (Exception ex)
 				{
-					Log.LOG.WriteError(_e);
+					Log.LOG.WriteError(ex);
 				}
 			}
 			// An empty trash gives null, not an empty collection.

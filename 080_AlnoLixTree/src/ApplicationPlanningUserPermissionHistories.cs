@@ -100,11 +100,11 @@ namespace AlnoLix.Tree
             {
                 int x = -1;
                 ApplicationPlanningUserPermissionHistory B;
-                ApplicationPlanningUserPermissionHistoriesEnumerator E = GetEnumerator();
-                while (E.MoveNext())
+                ApplicationPlanningUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     x++;
-                    B = E.Current;
+                    B = enumerator.Current;
                     if (x == index)
                     {
                         return B;
@@ -159,10 +159,10 @@ namespace AlnoLix.Tree
         private ApplicationPlanningUserPermissionHistory TimeStamp(System.DateTime TimeStamp)
         {
             ApplicationPlanningUserPermissionHistory value = null;
-            ApplicationPlanningUserPermissionHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 if (value != null)
                 {
                     // Only an exact DateTime, to the tick, finds an entry.
@@ -178,10 +178,10 @@ namespace AlnoLix.Tree
         public ApplicationPlanningUserPermissionHistory GetHistoryByVersion(int Version)
         {
             ApplicationPlanningUserPermissionHistory value = null;
-            ApplicationPlanningUserPermissionHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ApplicationPlanningUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 // Entries are assumed non-null here.
                 if (value.StampVersion == Version)
                 {

@@ -132,11 +132,11 @@ namespace AlnoLix.Tree
 				// Positions follow the hashtable's enumeration order, not the version order.
 				int pos                 = -1;
 				ApplicationPlanningUserSettingHistory returnObject = null;
-				ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator obj = GetEnumerator();
-				while (obj.MoveNext())
+				ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator enumerator = GetEnumerator();
+				while (enumerator.MoveNext())
 				{
 					pos++;
-					returnObject = obj.Current;
+					returnObject = enumerator.Current;
 					if (pos == index)
 					{
 						return returnObject;
@@ -181,10 +181,10 @@ namespace AlnoLix.Tree
 		private ApplicationPlanningUserSettingHistory TimeStamp(System.DateTime TimeStamp)
 		{
 			ApplicationPlanningUserSettingHistory returnObj = null;
-			ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator obj = GetEnumerator();
-			while (obj.MoveNext())
+			ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				returnObj = obj.Current;
+				returnObj = enumerator.Current;
 				if (returnObj != null)
 				{
 					if (returnObj.StampTime.Equals(TimeStamp))
@@ -205,10 +205,10 @@ namespace AlnoLix.Tree
 		public ApplicationPlanningUserSettingHistory GetHistoryByVersion(int Version)
 		{
 			ApplicationPlanningUserSettingHistory Obj = null;
-			ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator obj = GetEnumerator();
-			while (obj.MoveNext())
+			ApplicationPlanningUserSettingHistories.ApplicationPlanningUserSettingHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				Obj = obj.Current;
+				Obj = enumerator.Current;
 				if (Obj.StampVersion == Version)
 				{
 					return Obj;

@@ -70,11 +70,11 @@ namespace AlnoLix.Tree
 				AuthorizationObjectRepositoryRole returnObject = null;
 				if (m_orderlist == null)
 				{
-					AuthorizationObjectRepositoryRoles.AuthorizationObjectRepositoryRolesEnumerator obj = GetEnumerator();
-					while (obj.MoveNext())
+					AuthorizationObjectRepositoryRoles.AuthorizationObjectRepositoryRolesEnumerator enumerator = GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						pos++;
-						returnObject = obj.Current;
+						returnObject = enumerator.Current;
 						if (pos == Index)
 						{
 							return returnObject;
@@ -174,9 +174,9 @@ namespace AlnoLix.Tree
 						this.m_trashcan[authorizationObjectRepositoryRole.Identification()] = authorizationObjectRepositoryRole;
 					}
 				}
-				catch(Exception r)
+				catch(Exception ex)
 				{
-					Log.LOG.WriteError(r);
+					Log.LOG.WriteError(ex);
 				}
 			}
 			// An empty trash gives null, not an empty collection, so callers must check for null.

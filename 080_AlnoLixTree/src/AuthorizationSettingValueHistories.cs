@@ -103,10 +103,10 @@ namespace AlnoLix.Tree
 			{
                 // History rows are chosen by the parent's object type and its upper-case ID
                 // string.
-                System.Data.DataTable t = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                System.Data.DataTable table = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
                 AuthorizationSettingValueHistory member;
 
-				foreach (DataRow dr in t.Rows)
+				foreach (DataRow dr in table.Rows)
 				{
 					member = CreateMember (dr);
 					if (member != null)

@@ -241,11 +241,11 @@ namespace AlnoLix.Tree
 				// or past the end returns null.
 				int i=-1;
 				ReportingReportPrintHistory ret=null;
-				ReportingReportPrintHistoriesEnumerator enum1=GetEnumerator();
-				while(enum1.MoveNext())	
+				ReportingReportPrintHistoriesEnumerator enumerator=GetEnumerator();
+				while(enumerator.MoveNext())	
 				{
 					i++;
-					ret=enum1.Current;
+					ret=enumerator.Current;
 					if (i==index) 
 						return ret;
 				}
@@ -274,10 +274,10 @@ namespace AlnoLix.Tree
 		ReportingReportPrintHistory TimeStamp(DateTime TimeStamp)
 		{
 			ReportingReportPrintHistory ret=null;
-			ReportingReportPrintHistoriesEnumerator enum1=GetEnumerator();
-			while(enum1.MoveNext())	
+			ReportingReportPrintHistoriesEnumerator enumerator=GetEnumerator();
+			while(enumerator.MoveNext())	
 			{
-				ret=enum1.Current;
+				ret=enumerator.Current;
 				
 				if (ret!=null)
 				{
@@ -298,10 +298,10 @@ namespace AlnoLix.Tree
 		public ReportingReportPrintHistory GetHistoryByVersion(int Version)
 		{
 			ReportingReportPrintHistory ret=null;
-			ReportingReportPrintHistoriesEnumerator enum1=GetEnumerator();
-			while(enum1.MoveNext())
+			ReportingReportPrintHistoriesEnumerator enumerator=GetEnumerator();
+			while(enumerator.MoveNext())
 			{
-				ret=enum1.Current;
+				ret=enumerator.Current;
 				// The first entry whose StampVersion equals Version is returned. Null means no
 				// such version is loaded.
 				if (ret.StampVersion==Version)

@@ -71,11 +71,11 @@ namespace AlnoLix.Tree
                 // which is not guaranteed to be stable between loads.
                 if (m_orderlist == null)
                 {
-                    DatabaseProviderAuthenticationsEnumerator ie = GetEnumerator();
-                    while (ie.MoveNext())
+                    DatabaseProviderAuthenticationsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         COUNTERINDEX++;
-                        o = ie.Current;
+                        o = enumerator.Current;
                         if (COUNTERINDEX == Index)
                         {
                             return o;

@@ -72,11 +72,11 @@ namespace AlnoLix.Tree
                 // which is not guaranteed to be stable between loads.
                 if (m_orderlist == null)
                 {
-                    DatabaseProviderDataTypesEnumerator ie = GetEnumerator();
-                    while (ie.MoveNext())
+                    DatabaseProviderDataTypesEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         COUNTERINDEX++;
-                        o = ie.Current;
+                        o = enumerator.Current;
                         if (COUNTERINDEX == Index)
                         {
                             return o;
@@ -242,10 +242,10 @@ namespace AlnoLix.Tree
             }
 
             DatabaseProviderDataType o = null;
-            DatabaseProviderDataTypesEnumerator ie = GetEnumerator();
-            while (ie.MoveNext())
+            DatabaseProviderDataTypesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                o = ie.Current;
+                o = enumerator.Current;
                 // Both sides are upper-cased with the current culture, and members with a null
                 // name never match.
                 if (o != null && o.Name != null && o.Name.ToUpper().Equals(membername.ToUpper()))

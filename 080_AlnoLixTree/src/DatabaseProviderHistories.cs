@@ -63,9 +63,9 @@ public class DatabaseProviderHistories : DictionaryBase
 		try {
 			// The parent id is passed as an upper-case string, and Init must already have set
 			// m_Root and m_Parent.
-			DataTable t = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+			DataTable table = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 			DatabaseProviderHistory member;
-			foreach (DataRow dr in t.Rows) {
+			foreach (DataRow dr in table.Rows) {
 				member = CreateMember(dr);
 				if (member!=null) {
 					AddMemberToCollection(member);

@@ -143,11 +143,11 @@ namespace AlnoLix.Tree
                     // from the start, and an index out of range returns null.
                     int i =-1;
                     DatabaseProviderTypeHistory Obj = null;
-                    DatabaseProviderTypeHistoriesEnumerator Enumer = GetEnumerator();
-                    while(Enumer.MoveNext()) 
+                    DatabaseProviderTypeHistoriesEnumerator enumerator = GetEnumerator();
+                    while(enumerator.MoveNext()) 
                     {
                         i = i+1;
-                        Obj = Enumer.Current;
+                        Obj = enumerator.Current;
                         if(i == index)
                             return Obj;
                     }
@@ -232,10 +232,10 @@ namespace AlnoLix.Tree
 		private DatabaseProviderTypeHistory TimeStamp(DateTime TimeStamp)
 		{
 			DatabaseProviderTypeHistory Obj = null;
-			DatabaseProviderTypeHistoriesEnumerator Enumer = GetEnumerator();
-			while(Enumer.MoveNext()) 
+			DatabaseProviderTypeHistoriesEnumerator enumerator = GetEnumerator();
+			while(enumerator.MoveNext()) 
 			{
-				Obj = Enumer.Current;
+				Obj = enumerator.Current;
 				if(Obj != null) 
 				{
 					if(Obj.StampTime.Equals(TimeStamp))
@@ -256,10 +256,10 @@ namespace AlnoLix.Tree
 		{
 			DatabaseProviderTypeHistory Obj = null;
 
-			DatabaseProviderTypeHistoriesEnumerator Enumer = GetEnumerator();
-			while(Enumer.MoveNext()) 
+			DatabaseProviderTypeHistoriesEnumerator enumerator = GetEnumerator();
+			while(enumerator.MoveNext()) 
 			{
-				Obj = Enumer.Current;
+				Obj = enumerator.Current;
 				// No null check is needed here because only non-null objects are ever added.
 				if(Obj.StampVersion == Version)
 				{

@@ -70,11 +70,11 @@ namespace AlnoLix.Tree
                     // If arraylist of objects does not exist yet,
                     // it doesn't matter that much which order we take the objects in,
                     // so we just get them linearly from the collections hash table:
-                    DatabaseProviders.DatabaseProvidersEnumerator temp = this.GetEnumerator();
-                    while (temp.MoveNext())
+                    DatabaseProviders.DatabaseProvidersEnumerator enumerator = this.GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         count++;
-                        current = temp.Current;
+                        current = enumerator.Current;
                         if (count == Index)
                             return current;
                     }

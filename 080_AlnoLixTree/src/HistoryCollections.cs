@@ -76,10 +76,10 @@ namespace AlnoLix.Tree
 
 				foreach(System.Data.DataRow dr in dt.Rows)
 				{
-					ProjectAliasHistory p = CreateMember(dr);
-					if(p != null)
+					ProjectAliasHistory member = CreateMember(dr);
+					if(member != null)
 					{
-						AddMemberToCollection(p);
+						AddMemberToCollection(member);
 					}				
 				}
 			}
@@ -291,10 +291,10 @@ namespace AlnoLix.Tree
 
 				foreach(System.Data.DataRow dr in dt.Rows)
 				{
-					ModelStoredProcedureHistory m = CreateMember(dr);
-					if(m != null)
+					ModelStoredProcedureHistory member = CreateMember(dr);
+					if(member != null)
 					{
-						AddMemberToCollection(m);
+						AddMemberToCollection(member);
 					}				
 				}
 			}

@@ -211,11 +211,11 @@ namespace AlnoLix.Tree
                         m_trashcan[anObject.Identification()] = anObject;
                     }
                 }
-                catch (Exception x)
+                catch (Exception ex)
                 {
                     // Load errors are logged and swallowed; the result then counts as empty and
                     // null is returned.
-                    LOG.WriteError(x);
+                    LOG.WriteError(ex);
                 }
 			}
 			// An empty trashcan yields null rather than an empty collection.

@@ -99,11 +99,11 @@ namespace AlnoLix.Tree
             {
                 int x = -1;
                 ModelCubeHistory B;
-                ModelCubeHistoriesEnumerator E = GetEnumerator();
-                while (E.MoveNext())
+                ModelCubeHistoriesEnumerator enumerator = GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     x++;
-                    B = E.Current;
+                    B = enumerator.Current;
                     if (x == index)
                     {
                         return B;
@@ -158,10 +158,10 @@ namespace AlnoLix.Tree
         private ModelCubeHistory TimeStamp(System.DateTime TimeStamp)
         {
             ModelCubeHistory value = null;
-            ModelCubeHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ModelCubeHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 if (value != null)
                 {
                     // Requires an exact tick-level match.
@@ -177,10 +177,10 @@ namespace AlnoLix.Tree
         public ModelCubeHistory GetHistoryByVersion(int Version)
         {
             ModelCubeHistory value = null;
-            ModelCubeHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ModelCubeHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 // No null check here, unlike the time lookup.
                 if (value.StampVersion == Version)
                 {

@@ -38,11 +38,11 @@ namespace AlnoLix.Tree
                 ModelCubeRule B;
                 if (m_orderlist == null)
                 {
-                    ModelCubeRulesEnumerator E = GetEnumerator();
-                    while (E.MoveNext())
+                    ModelCubeRulesEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         x++;
-                        B = E.Current;
+                        B = enumerator.Current;
                         if (x == Index)
                         {
                             return B;

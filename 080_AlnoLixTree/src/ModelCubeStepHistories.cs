@@ -94,9 +94,9 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),m_Parent.Identification().ToString().ToUpper());
 				foreach(DataRow dr in dt.Rows)
 				{
-					ModelCubeStepHistory ModelCubeStepHistory = CreateMember(dr);
-					if(ModelCubeStepHistory != null)
-						AddMemberToCollection(ModelCubeStepHistory);
+					ModelCubeStepHistory member = CreateMember(dr);
+					if(member != null)
+						AddMemberToCollection(member);
 				}
 			}
 			catch(System.Exception e)

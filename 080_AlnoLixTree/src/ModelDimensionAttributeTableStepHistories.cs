@@ -107,11 +107,11 @@ namespace AlnoLix.Tree
             {
                 int x = -1;
                 ModelDimensionAttributeTableStepHistory B;
-                ModelDimensionAttributeTableStepHistoriesEnumerator E = GetEnumerator();
-                while (E.MoveNext())
+                ModelDimensionAttributeTableStepHistoriesEnumerator enumerator = GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     x++;
-                    B = E.Current;
+                    B = enumerator.Current;
                     if (x == index)
                     {
                         return B;
@@ -166,10 +166,10 @@ namespace AlnoLix.Tree
         private ModelDimensionAttributeTableStepHistory TimeStamp(System.DateTime TimeStamp)
         {
             ModelDimensionAttributeTableStepHistory value = null;
-            ModelDimensionAttributeTableStepHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ModelDimensionAttributeTableStepHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 if (value != null)
                 {
                     // Exact DateTime match, including ticks. A nearby time returns null.
@@ -185,10 +185,10 @@ namespace AlnoLix.Tree
         public ModelDimensionAttributeTableStepHistory GetHistoryByVersion(int Version)
         {
             ModelDimensionAttributeTableStepHistory value = null;
-            ModelDimensionAttributeTableStepHistoriesEnumerator x = GetEnumerator();
-            while (x.MoveNext())
+            ModelDimensionAttributeTableStepHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                value = x.Current;
+                value = enumerator.Current;
                 // Unlike the time lookup, this does not skip null entries.
                 if (value.StampVersion == Version)
                 {

@@ -127,9 +127,9 @@ namespace AlnoLix.Tree
 						m_trashcan[dob.Identification()] = dob;
 					}
 				}
-				catch(Exception ec)
+				catch(Exception ex)
 				{
-					LOG.WriteError(ec);
+					LOG.WriteError(ex);
 				}
 			} 
 			if (list.Count==0) 
@@ -170,9 +170,9 @@ namespace AlnoLix.Tree
 					member.InitStatus(status,false);
 					member.PostInitialize();
 				} 
-				catch(Exception ec)
+				catch(Exception ex)
 				{
-					ec.GetType();
+					ex.GetType();
 				}
 			}
 			return member;

@@ -100,9 +100,9 @@ namespace AlnoLix.Tree
 					}
 				}
 			}
-			catch (Exception ec)
+			catch (Exception ex)
 			{
-				throw ec;
+				throw ex;
 			}
 		}
 		/// <summary>

@@ -79,10 +79,10 @@ namespace AlnoLix.Tree
 					this.m_Parent.ObjectType(),
 					m_Parent.Identification().ToString().ToUpper());
 
-				foreach(DataRow i in dt.Rows)
+				foreach(DataRow dr in dt.Rows)
 				{
-					ModelDocumentationWordHistory temp = CreateMember(i);
-					if(temp != null) AddMemberToCollection(temp);
+					ModelDocumentationWordHistory member = CreateMember(dr);
+					if(member != null) AddMemberToCollection(member);
 				}
 			}
 

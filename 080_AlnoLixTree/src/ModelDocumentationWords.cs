@@ -55,15 +55,15 @@ namespace AlnoLix.Tree
 				//starting from the first item and count off Index objects.
 				if(m_orderlist == null)
 				{
-					ModelDocumentationWordsEnumerator enumm = GetEnumerator();
+					ModelDocumentationWordsEnumerator enumerator = GetEnumerator();
 
-					while(enumm.MoveNext())
+					while(enumerator.MoveNext())
 					{
 						driver++;
 
 						if(driver == Index)
 						{
-							return enumm.Current;
+							return enumerator.Current;
 						}
 					}
 				}
@@ -219,11 +219,11 @@ namespace AlnoLix.Tree
 
 			ModelDocumentationWord obj = null;
 
-			ModelDocumentationWords.ModelDocumentationWordsEnumerator enumm = GetEnumerator();
+			ModelDocumentationWords.ModelDocumentationWordsEnumerator enumerator = GetEnumerator();
 
-			while(enumm.MoveNext())
+			while(enumerator.MoveNext())
 			{
-				obj = enumm.Current;
+				obj = enumerator.Current;
 				if(obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))
 				{
 					return obj;

@@ -58,15 +58,15 @@ namespace AlnoLix.Tree
 				{
 					// With no order list this walks the dictionary, so the position follows hash
 					// order and each lookup costs O(Index).
-					ModelParameterFilesEnumerator enumm = GetEnumerator();
+					ModelParameterFilesEnumerator enumerator = GetEnumerator();
 
-					while(enumm.MoveNext())
+					while(enumerator.MoveNext())
 					{
 						driver++;
 
 						if(driver == Index)
 						{
-							return enumm.Current;
+							return enumerator.Current;
 						}
 					}
 				}
@@ -226,11 +226,11 @@ namespace AlnoLix.Tree
 
 			ModelParameterFile obj = null;
 
-			ModelParameterFiles.ModelParameterFilesEnumerator enumm = GetEnumerator();
+			ModelParameterFiles.ModelParameterFilesEnumerator enumerator = GetEnumerator();
 
-			while(enumm.MoveNext())
+			while(enumerator.MoveNext())
 			{
-				obj = enumm.Current;
+				obj = enumerator.Current;
 				if(obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))
 				{
 					return obj;

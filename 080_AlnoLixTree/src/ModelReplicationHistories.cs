@@ -99,9 +99,9 @@ namespace AlnoLix.Tree
 					}
 				}
 			}
-			catch (Exception ec)
+			catch (Exception ex)
 			{
-				throw ec;
+				throw ex;
 			}
 		}
 		/// <summary>

@@ -45,8 +45,8 @@ namespace AlnoLix.Tree
         // guaranteed to be stable.
         if (m_orderlist == null)
         {
-          ModelRulesEnumerator m = this.GetEnumerator ();
-          while ( m.MoveNext() ) {i++;obj = m.Current; if (i == Index) {return obj;}}
+          ModelRulesEnumerator enumerator = this.GetEnumerator ();
+          while ( enumerator.MoveNext() ) {i++;obj = enumerator.Current; if (i == Index) {return obj;}}
         }
         else
         {
@@ -146,11 +146,11 @@ namespace AlnoLix.Tree
 
       ModelRule dim = null;
 
-      ModelRulesEnumerator im = this.GetEnumerator ();
+      ModelRulesEnumerator enumerator = this.GetEnumerator ();
 
-      while ( im.MoveNext () )
+      while ( enumerator.MoveNext () )
       {
-        dim = im.Current;
+        dim = enumerator.Current;
         if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
         {
           return dim;

@@ -68,8 +68,8 @@ namespace AlnoLix.Tree
         DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
         foreach (DataRow dr in dt.Rows)
         {
-          ModelSQLListHistory dobs = this.CreateMember(dr);
-          if(dobs!=null) AddMemberToCollection(dobs);
+          ModelSQLListHistory member = this.CreateMember(dr);
+          if(member!=null) AddMemberToCollection(member);
         }
       }
       catch (Exception e)
@@ -92,11 +92,11 @@ namespace AlnoLix.Tree
       {
         int i=-1;
         ModelSQLListHistory dob = null;
-        ModelSQLListHistoriesEnumerator m = this.GetEnumerator ();
-        while ( m.MoveNext() )
+        ModelSQLListHistoriesEnumerator enumerator = this.GetEnumerator ();
+        while ( enumerator.MoveNext() )
         {
           i++;
-          dob = m.Current;
+          dob = enumerator.Current;
           if (i == index) { return dob; }
         }
         return null;
@@ -121,10 +121,10 @@ namespace AlnoLix.Tree
     {
       ModelSQLListHistory dobs = null;
 
-      ModelSQLListHistoriesEnumerator mc = this.GetEnumerator ();
-      while ( mc.MoveNext() )
+      ModelSQLListHistoriesEnumerator enumerator = this.GetEnumerator ();
+      while ( enumerator.MoveNext() )
       {
-        dobs = mc.Current;
+        dobs = enumerator.Current;
         if(dobs!=null)
         {
           if(dobs.StampTime.Equals(TimeStamp))
@@ -141,10 +141,10 @@ namespace AlnoLix.Tree
     public ModelSQLListHistory GetHistoryByVersion(int Version)
     {
       ModelSQLListHistory dobs = null;
-      ModelSQLListHistoriesEnumerator mc = this.GetEnumerator ();
-      while ( mc.MoveNext() )
+      ModelSQLListHistoriesEnumerator enumerator = this.GetEnumerator ();
+      while ( enumerator.MoveNext() )
       {
-        dobs = mc.Current;
+        dobs = enumerator.Current;
         if(dobs.StampVersion == Version)
         {
           return dobs;

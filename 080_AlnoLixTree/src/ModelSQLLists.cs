@@ -71,11 +71,11 @@ namespace AlnoLix.Tree
                 // not guaranteed to stay stable.
                 if (m_orderlist == null)
                 {
-                    ModelSQLListsEnumerator osenum = GetEnumerator();
-                    while (osenum.MoveNext())
+                    ModelSQLListsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         count++;
-                        o = osenum.Current;
+                        o = enumerator.Current;
                         if (count == Index)
                         {
                             return o;
@@ -200,10 +200,10 @@ namespace AlnoLix.Tree
 			if (membername == null) return null;
 			
 			ModelSQLList o = null;
-			ModelSQLListsEnumerator osenum = GetEnumerator();
-			while (osenum.MoveNext())
+			ModelSQLListsEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				o = osenum.Current;
+				o = enumerator.Current;
 				if (o != null)
 				{
 					// Names are compared without regard to case through ToUpper, and the first

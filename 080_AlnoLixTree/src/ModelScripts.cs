@@ -44,8 +44,8 @@ namespace AlnoLix.Tree
         // guaranteed to be stable.
         if (m_orderlist == null)
         {
-          ModelScriptsEnumerator m = this.GetEnumerator ();
-          while ( m.MoveNext() ) {i++;obj = m.Current; if (i == Index) {return obj;}}
+          ModelScriptsEnumerator enumerator = this.GetEnumerator ();
+          while ( enumerator.MoveNext() ) {i++;obj = enumerator.Current; if (i == Index) {return obj;}}
         }
         else
         {
@@ -145,11 +145,11 @@ namespace AlnoLix.Tree
 
       ModelScript dim = null;
 
-      ModelScriptsEnumerator im = this.GetEnumerator ();
+      ModelScriptsEnumerator enumerator = this.GetEnumerator ();
 
-      while ( im.MoveNext () )
+      while ( enumerator.MoveNext () )
       {
-        dim = im.Current;
+        dim = enumerator.Current;
         if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
         {
           return dim;

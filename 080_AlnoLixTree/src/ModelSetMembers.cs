@@ -54,11 +54,11 @@ namespace AlnoLix.Tree
 				// is not guaranteed to be stable.
 				if(m_orderlist == null)
 				{
-					ModelSetMembers.ModelSetMembersEnumerator i = GetEnumerator();
-					while(i.MoveNext())
+					ModelSetMembers.ModelSetMembersEnumerator enumerator = GetEnumerator();
+					while(enumerator.MoveNext())
 					{
 						position++;
-						member = i.Current;
+						member = enumerator.Current;
 						if(position == Index) { return member; }
 					}
 				}
@@ -222,10 +222,10 @@ namespace AlnoLix.Tree
             if (membername == null) { return null; }
             ModelSetMember member;
 
-            ModelSetMembers.ModelSetMembersEnumerator i = this.GetEnumerator();
-            while (i.MoveNext())
+            ModelSetMembers.ModelSetMembersEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                member = i.Current;
+                member = enumerator.Current;
 
                 if (member != null &&
                     member.Name != null &&

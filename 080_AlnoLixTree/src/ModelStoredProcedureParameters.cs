@@ -111,8 +111,8 @@ public class ModelStoredProcedureParameters : DataCollectionBase
 				foreach (DataObjectBase obj in objs )
 					   this.m_trashcan[obj.Identification()]= obj;
 			}
-			catch( System.Exception x) {
-				LOG.WriteError(x);	
+			catch( System.Exception ex) {
+				LOG.WriteError(ex);	
 			}
 
 		}

@@ -45,8 +45,8 @@ namespace AlnoLix.Tree
         // guaranteed to be stable.
         if (m_orderlist == null)
         {
-          ModelSubcubesEnumerator m = this.GetEnumerator ();
-          while ( m.MoveNext() ) {i++;obj = m.Current; if (i == Index) {return obj;}}
+          ModelSubcubesEnumerator enumerator = this.GetEnumerator ();
+          while ( enumerator.MoveNext() ) {i++;obj = enumerator.Current; if (i == Index) {return obj;}}
         }
         else
         {
@@ -150,11 +150,11 @@ namespace AlnoLix.Tree
 
       ModelSubcube dim = null;
 
-      ModelSubcubesEnumerator im = this.GetEnumerator ();
+      ModelSubcubesEnumerator enumerator = this.GetEnumerator ();
 
-      while ( im.MoveNext () )
+      while ( enumerator.MoveNext () )
       {
-        dim = im.Current;
+        dim = enumerator.Current;
         if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
         {
           return dim;

@@ -79,9 +79,9 @@ namespace AlnoLix.Tree
                 // string.
                 DataTable IDs = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
                 ModelUserSettingHistory historyObject;
-                foreach (DataRow Id in IDs.Rows)
+                foreach (DataRow dr in IDs.Rows)
                 {
-                    historyObject = CreateMember(Id);
+                    historyObject = CreateMember(dr);
                     if (historyObject != null)
                     {
                         AddMemberToCollection(historyObject);
@@ -157,10 +157,10 @@ namespace AlnoLix.Tree
         {
             ModelUserSettingHistory rv = null;
 
-            ModelUserSettingHistoriesEnumerator memEnu = GetEnumerator();
-            while (memEnu.MoveNext())
+            ModelUserSettingHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                rv = memEnu.Current;
+                rv = enumerator.Current;
                 if (rv != null)
                 {
                     if (rv.StampTime.Equals(TimeStamp))
@@ -177,10 +177,10 @@ namespace AlnoLix.Tree
         {
             ModelUserSettingHistory rv = null;
 
-            ModelUserSettingHistoriesEnumerator memEnu = GetEnumerator();
-            while (memEnu.MoveNext())
+            ModelUserSettingHistoriesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                rv = memEnu.Current;
+                rv = enumerator.Current;
                 // Unlike the time lookup, this does not skip null entries.
                 if (rv.StampVersion == Version)
                 {

@@ -124,8 +124,8 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),m_Parent.Identification().ToString().ToUpper());
 				foreach (DataRow dr in dt.Rows)
 				{
-					PermissionHistory p = CreateMember(dr);
-					if (p!=null) AddMemberToCollection(p);
+					PermissionHistory member = CreateMember(dr);
+					if (member!=null) AddMemberToCollection(member);
 				}
 			}
 			catch(Exception e)
@@ -151,11 +151,11 @@ namespace AlnoLix.Tree
 				// and each call walks from the start.
 				int count = -1;
 				PermissionHistory o = null;
-				PermissionHistoriesEnumerator osenum = GetEnumerator();
-				while (osenum.MoveNext())
+				PermissionHistoriesEnumerator enumerator = GetEnumerator();
+				while (enumerator.MoveNext())
 				{
 					count++;
-					o = osenum.Current;
+					o = enumerator.Current;
 					if (count == index)
 					{
 						return o;
@@ -182,10 +182,10 @@ namespace AlnoLix.Tree
 		private PermissionHistory TimeStamp(DateTime TimeStamp)
 		{
 			PermissionHistory o = null;
-			PermissionHistoriesEnumerator osenum = GetEnumerator();
-			while (osenum.MoveNext())
+			PermissionHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				o = osenum.Current;
+				o = enumerator.Current;
 				if (o != null)
 				{					
 					// Requires an exact DateTime match, ticks included; the nearest stamp is never
@@ -203,10 +203,10 @@ namespace AlnoLix.Tree
 		public PermissionHistory GetHistoryByVersion(int Version)
 		{			
 			PermissionHistory o = null;
-			PermissionHistoriesEnumerator osenum = GetEnumerator();
-			while (osenum.MoveNext())
+			PermissionHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				o = osenum.Current;
+				o = enumerator.Current;
 				// Unlike TimeStamp this does not skip null entries before reading StampVersion.
 				if( o.StampVersion == Version )
 				{						

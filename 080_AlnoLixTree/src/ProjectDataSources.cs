@@ -150,10 +150,10 @@ namespace AlnoLix.Tree
 				return null;
 
 			ProjectDataSource obj = null;
-			ProjectDataSourcesEnumerator denum = GetEnumerator();
-			while( denum.MoveNext() )
+			ProjectDataSourcesEnumerator enumerator = GetEnumerator();
+			while( enumerator.MoveNext() )
 			{
-				obj = denum.Current;
+				obj = enumerator.Current;
 				if ( obj != null && obj.Name != null && obj.Name.ToUpper().Equals( membername.ToUpper() ) )
 					return obj;
 			}

@@ -174,10 +174,10 @@ namespace AlnoLix.Tree
                 DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
                 foreach (DataRow dr in dt.Rows)
                 {
-                    ProjectDimensionAttributeHistory dob = CreateMember(dr);
-                    if (dob != null)
+                    ProjectDimensionAttributeHistory member = CreateMember(dr);
+                    if (member != null)
                     {
-                        AddMemberToCollection(dob);
+                        AddMemberToCollection(member);
                     }
                 }
             }

@@ -189,10 +189,10 @@ namespace AlnoLix.Tree
             // first match wins, even if the name appears more than once.
             if (membername == null) return (null);
             ProjectListType result = null;
-            ProjectListTypes.ProjectListTypesEnumerator chs = this.GetEnumerator();
-            while (chs.MoveNext())
+            ProjectListTypes.ProjectListTypesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                result = chs.Current;
+                result = enumerator.Current;
                 if (result != null)
                 {
                     if (result.Name != null)
@@ -307,11 +307,11 @@ namespace AlnoLix.Tree
                 ProjectListType result = null;
                 if (m_orderlist == null)
                 {
-                    ProjectListTypes.ProjectListTypesEnumerator chs = GetEnumerator();
-                    while (chs.MoveNext())
+                    ProjectListTypes.ProjectListTypesEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         i++;
-                        result = chs.Current;
+                        result = enumerator.Current;
                         if (i == Index)
                         {
                             return result;

@@ -151,10 +151,10 @@ namespace AlnoLix.Tree
 				return null;
 
 			ProjectMediaType obj = null;
-			ProjectMediaTypesEnumerator denum = GetEnumerator();
-			while( denum.MoveNext() )
+			ProjectMediaTypesEnumerator enumerator = GetEnumerator();
+			while( enumerator.MoveNext() )
 			{
-				obj = denum.Current;
+				obj = enumerator.Current;
 				if ( obj != null && obj.Name != null && obj.Name.ToUpper().Equals( membername.ToUpper() ) )
 					return obj;
 			}

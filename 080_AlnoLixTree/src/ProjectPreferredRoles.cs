@@ -126,10 +126,10 @@ public ProjectPreferredRoles RummageTrashcan()
         m_trashcan[member.Identification()] = member;
       }
     }
-    catch (Exception exTmp)
+    catch (Exception ex)
     {
       // A failing repository read is logged and gives a null result instead of an exception.
-      Log.LOG.WriteError(exTmp);
+      Log.LOG.WriteError(ex);
     }
   }
   

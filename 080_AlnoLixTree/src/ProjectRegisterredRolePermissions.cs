@@ -49,11 +49,11 @@ namespace AlnoLix.Tree
 				// With no order list, position follows the dictionary's enumeration order.
 				if (m_orderlist == null)
 				{
-					ProjectRegisterredRolePermissions.ProjectRegisterredRolePermissionsEnumerator enume = GetEnumerator();
-					while( enume.MoveNext() )
+					ProjectRegisterredRolePermissions.ProjectRegisterredRolePermissionsEnumerator enumerator = GetEnumerator();
+					while( enumerator.MoveNext() )
 					{
 						i = i + 1 ;
-						obj = enume.Current ;
+						obj = enumerator.Current ;
 						if ( i == Index )
 						{
 							return obj;

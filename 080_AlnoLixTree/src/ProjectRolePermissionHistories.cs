@@ -111,12 +111,12 @@ namespace AlnoLix.Tree
                 int i = -1;
                 ProjectRolePermissionHistory result = null;
 
-                ProjectRolePermissionHistoriesEnumerator chs = GetEnumerator();
+                ProjectRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
-                while (chs.MoveNext())
+                while (enumerator.MoveNext())
                 {
                     i++;
-                    result = chs.Current;
+                    result = enumerator.Current;
                     if (i == index)
                     {
                         return result;
@@ -148,11 +148,11 @@ namespace AlnoLix.Tree
             //because returning null always has been enough.
             ProjectRolePermissionHistory result = null;
 
-            ProjectRolePermissionHistories.ProjectRolePermissionHistoriesEnumerator chs = GetEnumerator();
+            ProjectRolePermissionHistories.ProjectRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
-            while (chs.MoveNext())
+            while (enumerator.MoveNext())
             {
-                result = chs.Current;
+                result = enumerator.Current;
                 if (result != null)
                 {
                     if (result.StampTime.Equals(TimeStamp))
@@ -170,11 +170,11 @@ namespace AlnoLix.Tree
         public ProjectRolePermissionHistory GetHistoryByVersion(int Version)
         {
             ProjectRolePermissionHistory result = null;
-            ProjectRolePermissionHistories.ProjectRolePermissionHistoriesEnumerator chs = GetEnumerator();
+            ProjectRolePermissionHistories.ProjectRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
-            while (chs.MoveNext())
+            while (enumerator.MoveNext())
             {
-                result = chs.Current;
+                result = enumerator.Current;
                 if (result.StampVersion == Version)
                 {
                     return result;

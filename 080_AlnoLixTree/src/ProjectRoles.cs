@@ -222,10 +222,10 @@ namespace AlnoLix.Tree
 
             ProjectRole rv = null;
 
-            ProjectRolesEnumerator memEnu = GetEnumerator();
-            while (memEnu.MoveNext())
+            ProjectRolesEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                rv = memEnu.Current;
+                rv = enumerator.Current;
                 // The name match is case-insensitive through ToUpper, which depends on the current
                 // culture; members with no name are skipped.
                 if ((rv != null) && rv.Name != null && rv.Name.ToUpper().Equals(membername.ToUpper()))

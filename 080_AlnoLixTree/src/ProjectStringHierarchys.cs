@@ -50,11 +50,11 @@ namespace AlnoLix.Tree
 				// With no order list, position follows the dictionary's enumeration order.
 				if (m_orderlist == null)
 				{
-					ProjectStringHierarchys.ProjectStringHierarchysEnumerator enume = GetEnumerator();
-					while( enume.MoveNext() )
+					ProjectStringHierarchys.ProjectStringHierarchysEnumerator enumerator = GetEnumerator();
+					while( enumerator.MoveNext() )
 					{
 						i = i + 1 ;
-						obj = enume.Current ;
+						obj = enumerator.Current ;
 						if ( i == Index )
 						{
 							return obj;
@@ -179,10 +179,10 @@ namespace AlnoLix.Tree
 			if (membername == null) return null;
 			
 			ProjectStringHierarchy obj = null;
-			ProjectStringHierarchys.ProjectStringHierarchysEnumerator enume = GetEnumerator();
-            while (enume.MoveNext())
+			ProjectStringHierarchys.ProjectStringHierarchysEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                obj = enume.Current;
+                obj = enumerator.Current;
                 // Names match ignoring case, by upper-casing both sides. Members with a null name
                 // never match, and the first match in enumeration order wins.
                 if (obj != null && obj.Name != null && obj.Name.ToUpper().Equals(membername.ToUpper()))

@@ -67,10 +67,10 @@ namespace AlnoLix.Tree
 				{
 					// A row whose StampVersion repeats an existing key makes Add throw, which
 					// aborts the whole load.
-					ProjectTaskUserHistory mre = CreateMember(dr);
-					if(mre != null)
+					ProjectTaskUserHistory member = CreateMember(dr);
+					if(member != null)
 					{
-						AddMemberToCollection(mre);
+						AddMemberToCollection(member);
 					}
 				}
 

@@ -58,10 +58,10 @@ namespace AlnoLix.Tree
                 DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
                 foreach (DataRow dr in dt.Rows)
                 {
-                    ProjectUserSettingHistory myTemp = CreateMember(dr);
-                    if (myTemp != null)
+                    ProjectUserSettingHistory member = CreateMember(dr);
+                    if (member != null)
                     {
-                        AddMemberToCollection(myTemp);
+                        AddMemberToCollection(member);
                     }
                 }
             }

@@ -49,11 +49,11 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    ProjectUserSettingsEnumerator mratorM = GetEnumerator();
-                    while (mratorM.MoveNext())
+                    ProjectUserSettingsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         aktindex++;
-                        elem = mratorM.Current;
+                        elem = enumerator.Current;
                         if (aktindex == Index)
                         {
                             return elem;

@@ -104,11 +104,11 @@ namespace AlnoLix.Tree
 				// from the start.
 				int i = -1 ;
 				ProjectVariableRoleValueHistory obj = null ;
-				ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enume = GetEnumerator();
-				while( enume.MoveNext() )
+				ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enumerator = GetEnumerator();
+				while( enumerator.MoveNext() )
 				{
 					i = i + 1 ;
-					obj = enume.Current ;
+					obj = enumerator.Current ;
 					if ( i == index )
 					{
 						return obj;
@@ -134,10 +134,10 @@ namespace AlnoLix.Tree
 		private ProjectVariableRoleValueHistory TimeStamp(DateTime TimeStamp)
 		{
 			ProjectVariableRoleValueHistory history = null;
-			ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enume = GetEnumerator();
-			while (enume.MoveNext())
+			ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				history = enume.Current;
+				history = enumerator.Current;
             if (history != null)
 			   {
 				    // Only an exact DateTime match counts, down to the tick.
@@ -156,10 +156,10 @@ namespace AlnoLix.Tree
 		public ProjectVariableRoleValueHistory GetHistoryByVersion(int Version)
 		{
 			ProjectVariableRoleValueHistory history = null;
-			ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enume = GetEnumerator();
-			while( enume.MoveNext())
+			ProjectVariableRoleValueHistories.ProjectVariableRoleValueHistoriesEnumerator enumerator = GetEnumerator();
+			while( enumerator.MoveNext())
 			{
-				history = enume.Current ;
+				history = enumerator.Current ;
 				// Unlike the time stamp lookup, this loop has no null check, so a null entry would
 				// throw here.
 				if( history.StampVersion == Version)

@@ -41,11 +41,11 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    ProjectsEnumerator mratorM = GetEnumerator();
-                    while (mratorM.MoveNext())
+                    ProjectsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         aktindex++;
-                        elem = mratorM.Current;
+                        elem = enumerator.Current;
                         if (aktindex == Index)
                         {
                             return elem;
@@ -162,10 +162,10 @@ namespace AlnoLix.Tree
 				return null;
 			}
 			Project val = null;
-			ProjectsEnumerator mratorM = GetEnumerator();
-            while (mratorM.MoveNext())
+			ProjectsEnumerator enumerator = GetEnumerator();
+            while (enumerator.MoveNext())
 			{
-				val = mratorM.Current;
+				val = enumerator.Current;
 				// ToUpper uses the current culture, so the result of the match can depend on the
 				// thread culture.
 				if (val != null && val.Name != null && val.Name.ToUpper().Equals(membername.ToUpper()))

@@ -100,11 +100,11 @@ namespace AlnoLix.Tree
             {
                 int i = -1;
                 PropertyHistory current = null;
-                PropertiesHistoryEnumerator edum = this.GetEnumerator();
-                while (edum.MoveNext())
+                PropertiesHistoryEnumerator enumerator = this.GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     i++;
-                    current = edum.Current;
+                    current = enumerator.Current;
                     if (i == Index)
                     {
                         return current;
@@ -128,10 +128,10 @@ namespace AlnoLix.Tree
                 if (PropertyName == null)
                     return null;
                 PropertyHistory theProp = null;
-                PropertiesHistoryEnumerator edum = this.GetEnumerator();
-                while (edum.MoveNext())
+                PropertiesHistoryEnumerator enumerator = this.GetEnumerator();
+                while (enumerator.MoveNext())
                 {
-                    theProp = edum.Current;
+                    theProp = enumerator.Current;
                     if (theProp != null && theProp.PropertyName.ToUpper().Equals(PropertyName.ToUpper()))
                         return theProp;
                 }

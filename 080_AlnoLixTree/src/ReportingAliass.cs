@@ -92,11 +92,11 @@ namespace AlnoLix.Tree
 				ReportingAlias order = null;
 				if ((m_orderlist == null))
 				{
-					ReportingAliass.ReportingAliassEnumerator __enum = this.GetEnumerator();
-					while (__enum.MoveNext())
+					ReportingAliass.ReportingAliassEnumerator enumerator = this.GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = __enum.Current;
+						order = enumerator.Current;
 						if ((counter == Index))
 						{
 							return order;

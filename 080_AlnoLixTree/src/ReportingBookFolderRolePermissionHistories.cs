@@ -101,11 +101,11 @@ namespace AlnoLix.Tree
 			{
 				// Queries stamp rows by the parent's object type and its identification as an
 				// upper-case string; m_Parent must be set or this throws.
-				DataTable members = m_Root.Data.SelectHistoryIDs( m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+				DataTable table = m_Root.Data.SelectHistoryIDs( m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 
 				ReportingBookFolderRolePermissionHistory obj;
 
-				foreach(DataRow dr in members.Rows)
+				foreach(DataRow dr in table.Rows)
 				{
                 	// A factory that returns null makes that row be skipped.
                 	obj = CreateMember(dr);

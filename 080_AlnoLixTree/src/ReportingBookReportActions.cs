@@ -35,11 +35,11 @@ namespace AlnoLix.Tree
 				if (m_orderlist == null) 
 				{
 					ReportingBookReportAction ReportingBookReportAction = null;
-					ReportingBookReportActionsEnumerator allitems = GetEnumerator();
-					while(allitems.MoveNext()) 
+					ReportingBookReportActionsEnumerator enumerator = GetEnumerator();
+					while(enumerator.MoveNext()) 
 					{
 						root++;
-						ReportingBookReportAction = allitems.Current;
+						ReportingBookReportAction = enumerator.Current;
 						if (root == Index)
 							return ReportingBookReportAction;
 					}

@@ -41,11 +41,11 @@ namespace AlnoLix.Tree
                 if (m_orderlist == null) 
                 {
                     ReportingBookReportType ReportingBookReportType = null;
-                    ReportingBookReportTypesEnumerator allitems = GetEnumerator();
-                    while(allitems.MoveNext()) 
+                    ReportingBookReportTypesEnumerator enumerator = GetEnumerator();
+                    while(enumerator.MoveNext()) 
                     {
                         root++;
-                        ReportingBookReportType = allitems.Current;
+                        ReportingBookReportType = enumerator.Current;
                         if (root == Index)
                             return ReportingBookReportType;
                     }
@@ -147,10 +147,10 @@ namespace AlnoLix.Tree
 		{
 			if (membername == null) return null;
 			ReportingBookReportType item = null;
-			ReportingBookReportTypesEnumerator allitems = GetEnumerator();
-			while(allitems.MoveNext())	
+			ReportingBookReportTypesEnumerator enumerator = GetEnumerator();
+			while(enumerator.MoveNext())	
 			{
-				item = allitems.Current;
+				item = enumerator.Current;
 				 // Name matching ignores case through ToUpper; the first match in enumeration
 				 // order wins.
 				 if (item != null && item.Name != null && item.Name.ToUpper().Equals(membername.ToUpper()))

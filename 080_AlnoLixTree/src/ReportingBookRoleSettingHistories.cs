@@ -99,10 +99,10 @@ namespace AlnoLix.Tree
             {
                 int root = -1;
                 ReportingBookRoleSettingHistory ChildObject = null;
-                ReportingBookRoleSettingHistoriesEnumerator allitems = GetEnumerator();
-                while(allitems.MoveNext()) {
+                ReportingBookRoleSettingHistoriesEnumerator enumerator = GetEnumerator();
+                while(enumerator.MoveNext()) {
                     root++;
-                    ChildObject = allitems.Current;
+                    ChildObject = enumerator.Current;
                     if (root == index) return ChildObject;
                 }
                 return null;
@@ -126,9 +126,9 @@ namespace AlnoLix.Tree
         private ReportingBookRoleSettingHistory TimeStamp(DateTime TimeStamp)
         {
             ReportingBookRoleSettingHistory sdoHistory = null;
-            ReportingBookRoleSettingHistoriesEnumerator allitems = GetEnumerator();
-            while(allitems.MoveNext()) {
-                sdoHistory = allitems.Current;
+            ReportingBookRoleSettingHistoriesEnumerator enumerator = GetEnumerator();
+            while(enumerator.MoveNext()) {
+                sdoHistory = enumerator.Current;
                 if (sdoHistory != null) {
                     // Exact DateTime equality, so a timestamp that differs by any tick does not
                     // match.
@@ -145,10 +145,10 @@ namespace AlnoLix.Tree
         public ReportingBookRoleSettingHistory GetHistoryByVersion (int Version)
         {
             ReportingBookRoleSettingHistory item = null;
-            ReportingBookRoleSettingHistoriesEnumerator allitems = GetEnumerator();
-            while(allitems.MoveNext()) 
+            ReportingBookRoleSettingHistoriesEnumerator enumerator = GetEnumerator();
+            while(enumerator.MoveNext()) 
             {
-                item = allitems.Current;
+                item = enumerator.Current;
                 // The key is long but the version parameter is int, so versions above int.MaxValue
                 // cannot be found this way.
                 if (item.StampVersion == Version) {

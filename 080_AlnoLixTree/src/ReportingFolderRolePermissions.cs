@@ -360,9 +360,9 @@ namespace AlnoLix.Tree
                 System.Data.DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
                 foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ReportingFolderRolePermissionHistory dw = CreateMember(dr);
-                    if (dw != null)
-                        AddMemberToCollection(dw);
+                    ReportingFolderRolePermissionHistory member = CreateMember(dr);
+                    if (member != null)
+                        AddMemberToCollection(member);
                 }
             }
             catch (Exception ex)

@@ -132,10 +132,10 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 				foreach(DataRow dr in dt.Rows)
 				{
-					ReportingJoinedUserHistory o = CreateMember(dr);
-					if (o != null)
+					ReportingJoinedUserHistory member = CreateMember(dr);
+					if (member != null)
 					{
-						AddMemberToCollection(o);
+						AddMemberToCollection(member);
 					}
 				}
 			}

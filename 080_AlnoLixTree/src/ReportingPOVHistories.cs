@@ -64,9 +64,9 @@ namespace AlnoLix.Tree
             {
                 // The parent identification is upper-cased before it is handed to the history
                 // query.
-                foreach (DataRow r in this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper()).Rows)
+                foreach (DataRow dr in this.m_Root.Data.SelectHistoryIDs(this.m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper()).Rows)
                 {
-                    ReportingPOVHistory obj = this.CreateMember(r);
+                    ReportingPOVHistory obj = this.CreateMember(dr);
                     if (obj != null)
                     {
                         this.AddMemberToCollection(obj);

@@ -55,11 +55,11 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    ReportingPOVLayoutsEnumerator ae = GetEnumerator();
-                    while (ae.MoveNext())
+                    ReportingPOVLayoutsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         i++;
-                        obj = ae.Current;
+                        obj = enumerator.Current;
                         if (i == Index)
                             return obj;
                     }
@@ -193,11 +193,11 @@ namespace AlnoLix.Tree
                 return null;
 
             ReportingPOVLayout member = null;
-            ReportingPOVLayoutsEnumerator ae = GetEnumerator();
+            ReportingPOVLayoutsEnumerator enumerator = GetEnumerator();
 
-            while (ae.MoveNext())
+            while (enumerator.MoveNext())
             {
-                member = ae.Current;
+                member = enumerator.Current;
 
                 if (member != null && member.Name != null &&
                     member.Name.ToUpper().Equals(membername.ToUpper()))

@@ -64,12 +64,12 @@ namespace AlnoLix.Tree
 				// with Index.
 				if (m_orderlist == null)
 				{
-					ReportingPOVsEnumerator E = this.GetEnumerator();
+					ReportingPOVsEnumerator enumerator = this.GetEnumerator();
 					
-					while (E.MoveNext())
+					while (enumerator.MoveNext())
 					{
 						j += 1;
-						obj = E.Current;
+						obj = enumerator.Current;
 						if (j == Index)
 						{
 							return obj;

@@ -483,11 +483,11 @@ namespace AlnoLix.Tree
 				// Without an order list, the position follows dictionary enumeration order.
 				if (m_orderlist == null)
 				{
-					ReportingPOVSettingsEnumerator enum1=GetEnumerator();
-					while(enum1.MoveNext())	
+					ReportingPOVSettingsEnumerator enumerator=GetEnumerator();
+					while(enumerator.MoveNext())	
 					{
 						i++;
-						ret=enum1.Current;
+						ret=enumerator.Current;
 						if (i==Index) 
 							return ret;
 					}					
@@ -613,10 +613,10 @@ namespace AlnoLix.Tree
 			// A null name never matches, so ContainsName(null) is false.
 			if (membername == null) return null;
 			ReportingPOVSetting ret = null;			
-			ReportingPOVSettingsEnumerator enum1=GetEnumerator();
-			while(enum1.MoveNext())	
+			ReportingPOVSettingsEnumerator enumerator=GetEnumerator();
+			while(enumerator.MoveNext())	
 			{
-				ret=enum1.Current;
+				ret=enumerator.Current;
 				// The name match ignores case by comparing ToUpper of both names, using the
 				// current culture. Members with a null name never match.
 				if (ret != null && ret.Name != null && ret.Name.ToUpper().Equals(membername.ToUpper()))	
@@ -837,11 +837,11 @@ namespace AlnoLix.Tree
 				// to the order list in dictionary order.
 				if (m_orderlist == null)
 				{
-					ProjectSharedStringValuesEnumerator enum1=GetEnumerator();
-					while(enum1.MoveNext())	
+					ProjectSharedStringValuesEnumerator enumerator=GetEnumerator();
+					while(enumerator.MoveNext())	
 					{
 						i++;
-						ret=enum1.Current;
+						ret=enumerator.Current;
 						if (i==Index) 
 							return ret;
 					}					
@@ -1046,10 +1046,10 @@ namespace AlnoLix.Tree
 				{
 					ProjectLanguage obj = objectCollection[0];
 					ProjectSharedStringValue obj2 = null;
-					ProjectSharedStringValuesEnumerator enum1=GetEnumerator();
-					while(enum1.MoveNext())	
+					ProjectSharedStringValuesEnumerator enumerator=GetEnumerator();
+					while(enumerator.MoveNext())	
 					{						
-						obj2 = enum1.Current;
+						obj2 = enumerator.Current;
 						if (obj2.ProjectLanguage.Culture == obj.Culture)
 						{
 							return obj2;
@@ -1208,11 +1208,11 @@ namespace AlnoLix.Tree
 			{
 				int i=-1;
 				ProjectSharedMediaHistory ret=null;
-				ProjectSharedMediaHistoriesEnumerator enum1=GetEnumerator();
-				while(enum1.MoveNext())	
+				ProjectSharedMediaHistoriesEnumerator enumerator=GetEnumerator();
+				while(enumerator.MoveNext())	
 				{
 					i++;
-					ret=enum1.Current;
+					ret=enumerator.Current;
 					// The position follows hashtable enumeration order, not version order. An
 					// index out of range returns null.
 					if (i==index) 
@@ -1243,10 +1243,10 @@ namespace AlnoLix.Tree
 		ProjectSharedMediaHistory TimeStamp(DateTime TimeStamp)
 		{
 			ProjectSharedMediaHistory ret=null;
-			ProjectSharedMediaHistoriesEnumerator enum1=GetEnumerator();
-			while(enum1.MoveNext())	
+			ProjectSharedMediaHistoriesEnumerator enumerator=GetEnumerator();
+			while(enumerator.MoveNext())	
 			{
-				ret=enum1.Current;
+				ret=enumerator.Current;
 				
 				if (ret!=null)
 				{
@@ -1266,10 +1266,10 @@ namespace AlnoLix.Tree
 		public ProjectSharedMediaHistory GetHistoryByVersion(int Version)
 		{
 			ProjectSharedMediaHistory ret=null;
-			ProjectSharedMediaHistoriesEnumerator enum1=GetEnumerator();
-			while(enum1.MoveNext())
+			ProjectSharedMediaHistoriesEnumerator enumerator=GetEnumerator();
+			while(enumerator.MoveNext())
 			{
-				ret=enum1.Current;
+				ret=enumerator.Current;
 				if (ret.StampVersion==Version)
 				{
 					return ret;

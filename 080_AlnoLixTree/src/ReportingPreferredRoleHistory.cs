@@ -190,11 +190,11 @@ namespace AlnoLix.Tree
 			{
 				Int32 i = -1;
 				ReportingPreferredRoleHistory obj = null;
-				ReportingPreferredRoleHistoriesEnumerator ae = GetEnumerator();
-				while(ae.MoveNext())
+				ReportingPreferredRoleHistoriesEnumerator enumerator = GetEnumerator();
+				while(enumerator.MoveNext())
 				{
 					i++;
-                    obj = ae.Current;
+                    obj = enumerator.Current;
 					if(i == index)
 						return obj;
 				}
@@ -222,12 +222,12 @@ namespace AlnoLix.Tree
 
             ReportingPreferredRoleHistory obj = null;
 
-            ReportingPreferredRoleHistoriesEnumerator ae =  GetEnumerator();
+            ReportingPreferredRoleHistoriesEnumerator enumerator =  GetEnumerator();
 			
-			while(ae.MoveNext())
+			while(enumerator.MoveNext())
 			{
 
-                obj = ae.Current;
+                obj = enumerator.Current;
             
                 if (obj != null)
 				{
@@ -250,12 +250,12 @@ namespace AlnoLix.Tree
 
 			ReportingPreferredRoleHistory obj = null;
 
-			ReportingPreferredRoleHistoriesEnumerator ae =  GetEnumerator();
+			ReportingPreferredRoleHistoriesEnumerator enumerator =  GetEnumerator();
 
-			while(ae.MoveNext())
+			while(enumerator.MoveNext())
 			{
 
-                obj = ae.Current;
+                obj = enumerator.Current;
 
                 if (obj.StampVersion == Version)
 				{

@@ -161,10 +161,10 @@ namespace AlnoLix.Tree
             
                 foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ReportingReportRoleSettingHistory o = CreateMember(dr);
-                    if (o != null)
+                    ReportingReportRoleSettingHistory member = CreateMember(dr);
+                    if (member != null)
                     {
-                        AddMemberToCollection(o);
+                        AddMemberToCollection(member);
                     }
                 }
             }

@@ -59,11 +59,11 @@ namespace AlnoLix.Tree
 
                 if (m_orderlist == null)
                 {
-                    ReportingReportScriptsEnumerator ae = GetEnumerator();
-                    while (ae.MoveNext())
+                    ReportingReportScriptsEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         i++;
-                        obj = ae.Current;
+                        obj = enumerator.Current;
                         if (i == Index)
                             return obj;
                     }

@@ -98,11 +98,11 @@ namespace AlnoLix.Tree
 				// which is not a stable ordering.
 				if ((m_orderlist == null))
 				{
-					ReportingReportTypes.ReportingReportTypesEnumerator __enum = this.GetEnumerator();
-					while (__enum.MoveNext())
+					ReportingReportTypes.ReportingReportTypesEnumerator enumerator = this.GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = __enum.Current;
+						order = enumerator.Current;
 						if ((counter == Index))
 						{
 							return order;
@@ -232,10 +232,10 @@ namespace AlnoLix.Tree
 				return null;
 			} // if
 			ReportingReportType o = null;
-			ReportingReportTypes.ReportingReportTypesEnumerator __enum = this.GetEnumerator();
-			while (__enum.MoveNext())
+			ReportingReportTypes.ReportingReportTypesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				o = __enum.Current;
+				o = enumerator.Current;
 				if ((o != null && o.Name != null && o.Name.ToUpper().Equals(membername.ToUpper())))
 				{
 					return o;

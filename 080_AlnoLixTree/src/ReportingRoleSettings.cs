@@ -115,9 +115,9 @@ namespace AlnoLix.Tree
                     foreach (DataObjectBase obj in objects)
                         m_trashcan[obj.Identification()] = obj;
                 }
-                catch (Exception g)
+                catch (Exception ex)
                 {
-                    AlnoLix.Tools.Log.LOG.WriteError(g);
+                    AlnoLix.Tools.Log.LOG.WriteError(ex);
                 }
             }
             // Returns null, not an empty collection, when nothing is in the trash.

@@ -111,9 +111,9 @@ namespace AlnoLix.Tree
 						m_trashcan[dob.Identification()] = dob;
 					}
 				}
-				catch (Exception ed){
+				catch (Exception ex){
           // Load errors are logged and ignored; an empty result returns null.
-          LOG.WriteError(ed);
+          LOG.WriteError(ex);
           // ignore any error
 				}
 			}

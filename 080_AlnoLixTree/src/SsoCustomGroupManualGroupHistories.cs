@@ -124,10 +124,10 @@ namespace AlnoLix.Tree
         private SsoCustomGroupManualGroupHistory TimeStamp(DateTime TimeStamp)
         {
             SsoCustomGroupManualGroupHistory retVal = null;
-            SsoCustomGroupManualGroupHistoriesEnumerator seo = this.GetEnumerator();
-            while (seo.MoveNext())
+            SsoCustomGroupManualGroupHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                retVal = seo.Current;
+                retVal = enumerator.Current;
                 if (retVal != null)
                 {
                     if (retVal.StampTime.Equals(TimeStamp))
@@ -144,10 +144,10 @@ namespace AlnoLix.Tree
         public SsoCustomGroupManualGroupHistory GetHistoryByVersion(int Version)
         {
             SsoCustomGroupManualGroupHistory retVal = null;
-            SsoCustomGroupManualGroupHistoriesEnumerator seo = this.GetEnumerator();
-            while (seo.MoveNext())
+            SsoCustomGroupManualGroupHistoriesEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                retVal = seo.Current;
+                retVal = enumerator.Current;
                 if (retVal.StampVersion == Version)
                 {
                     return retVal;

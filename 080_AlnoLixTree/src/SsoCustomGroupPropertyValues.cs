@@ -125,10 +125,10 @@ namespace AlnoLix.Tree
 						m_trashcan[dob.Identification()] = dob;
 					}
 				}
-				catch (Exception ed){
+				catch (Exception ex){
           // A failed trash load is logged and swallowed, so the caller sees an empty trash as
           // null.
-          LOG.WriteError(ed);
+          LOG.WriteError(ex);
           // ignore any error
 				}
 			}

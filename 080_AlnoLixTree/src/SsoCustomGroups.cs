@@ -149,10 +149,10 @@ namespace AlnoLix.Tree
             if (membername == null)
                 return null;
             SsoCustomGroup retVal = null;
-            SsoCustomGroupsEnumerator seo = this.GetEnumerator();
-            while (seo.MoveNext())
+            SsoCustomGroupsEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                retVal = seo.Current;
+                retVal = enumerator.Current;
                 if (retVal != null && retVal.Name != null && retVal.Name.ToUpper().Equals(membername.ToUpper()))
                 {
                     return retVal;
@@ -169,10 +169,10 @@ namespace AlnoLix.Tree
             if (identifier == null)
                 return null;
             SsoCustomGroup retVal = null;
-            SsoCustomGroupsEnumerator seo = this.GetEnumerator();
-            while (seo.MoveNext())
+            SsoCustomGroupsEnumerator enumerator = this.GetEnumerator();
+            while (enumerator.MoveNext())
             {
-                retVal = seo.Current;
+                retVal = enumerator.Current;
                 if (retVal != null && retVal.Identifier != null && retVal.Identifier.ToUpper().Equals(identifier.ToUpper()) && retVal.SSOType == SSOType)
                 {
                     return retVal;

@@ -78,9 +78,9 @@ namespace AlnoLix.Tree
 				// collections.
 				DataTable tab = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType() , m_Parent.Identification().ToString().ToUpper());
 				SsoCustomUserHistory obj = null;
-				foreach (DataRow o in tab.Rows)
+				foreach (DataRow dr in tab.Rows)
 				{
-					obj = CreateMember(o);
+					obj = CreateMember(dr);
 					if (obj != null)
 					{
 						AddMemberToCollection(obj);

@@ -84,11 +84,11 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 				foreach(DataRow dr in dt.Rows)
 				{
-					SsoManualGroupHistory q = CreateMember(dr);
+					SsoManualGroupHistory member = CreateMember(dr);
 					// A null from the factory is skipped rather than stored.
-					if(q != null)
+					if(member != null)
 					{
-						AddMemberToCollection(q);
+						AddMemberToCollection(member);
 					}
 				}
 			}

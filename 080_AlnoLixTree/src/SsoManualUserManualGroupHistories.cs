@@ -80,9 +80,9 @@ namespace AlnoLix.Tree
 				// the same case on every load.
 				DataTable tab = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType() , m_Parent.Identification().ToString().ToUpper());
 				SsoManualUserManualGroupHistory obj = null;
-				foreach (DataRow o in tab.Rows)
+				foreach (DataRow dr in tab.Rows)
 				{
-					obj = CreateMember(o);
+					obj = CreateMember(dr);
 					// A null from the factory skips that row instead of stopping the load.
 					if (obj != null)
 					{

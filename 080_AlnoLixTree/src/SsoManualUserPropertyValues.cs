@@ -40,11 +40,11 @@ namespace AlnoLix.Tree
                 SsoManualUserPropertyValue h;
                 if ( m_orderlist == null )
                 {
-                    SsoManualUserPropertyValuesEnumerator we = GetEnumerator();
-                    while (we.MoveNext())
+                    SsoManualUserPropertyValuesEnumerator enumerator = GetEnumerator();
+                    while (enumerator.MoveNext())
                     {
                         i++;
-                        h = we.Current;
+                        h = enumerator.Current;
                         if (i == Index)
                         {
                             return h;

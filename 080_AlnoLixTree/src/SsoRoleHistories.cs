@@ -87,11 +87,11 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 				foreach(DataRow dr in dt.Rows)
 				{
-					SsoRoleHistory q = CreateMember(dr);
+					SsoRoleHistory member = CreateMember(dr);
 					// A null from the factory is skipped rather than stored.
-					if(q != null)
+					if(member != null)
 					{
-						AddMemberToCollection(q);
+						AddMemberToCollection(member);
 					}
 				}
 			}

@@ -85,11 +85,11 @@ namespace AlnoLix.Tree
                 // Position follows hash order of the keys, not version or time order.
                 int i = -1;
                 SsoRolePermissionHistory o = null;
-                SsoRolePermissionHistoriesEnumerator em2 = this.GetEnumerator();
-                while (em2.MoveNext())
+                SsoRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+                while (enumerator.MoveNext())
                 {
                     i++;
-                    o = em2.Current;
+                    o = enumerator.Current;
                     if (i == index) return o;
                 }
 
@@ -113,10 +113,10 @@ namespace AlnoLix.Tree
 		private SsoRolePermissionHistory TimeStamp(DateTime TimeStamp)
 		{
 			SsoRolePermissionHistory lastmember = null;
-			SsoRolePermissionHistoriesEnumerator em = this.GetEnumerator();
-			while (em.MoveNext())
+			SsoRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				lastmember = em.Current;
+				lastmember = enumerator.Current;
 				// Needs an exact DateTime match, including ticks and Kind.
 				if (lastmember != null) if (lastmember.StampTime.Equals(TimeStamp)) return lastmember;
 			}
@@ -127,10 +127,10 @@ namespace AlnoLix.Tree
 		public SsoRolePermissionHistory GetHistoryByVersion(int Version)
 		{
 			SsoRolePermissionHistory lastmember = null;
-			SsoRolePermissionHistoriesEnumerator em = this.GetEnumerator();
-			while (em.MoveNext())
+			SsoRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				lastmember = em.Current;
+				lastmember = enumerator.Current;
 				// Assumes no null members; a null value here would throw.
 				if (lastmember.StampVersion == Version) return lastmember;
 			}

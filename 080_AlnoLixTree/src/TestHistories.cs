@@ -56,8 +56,8 @@ namespace AlnoLix.Tree
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 				foreach (DataRow dr in dt.Rows)
 				{
-					TestHistory o = CreateMember(dr);
-					if (o != null) AddMemberToCollection(o);
+					TestHistory member = CreateMember(dr);
+					if (member != null) AddMemberToCollection(member);
 				}
 			}
 			catch (Exception ex)

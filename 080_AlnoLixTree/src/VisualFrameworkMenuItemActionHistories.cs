@@ -75,9 +75,9 @@ namespace AlnoLix.Tree
 				// matched against the upper-case GUID text.
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper()) ;
 				foreach(DataRow dr in dt.Rows) {
-					VisualFrameworkMenuItemActionHistory o = CreateMember(dr) ;
-					if (o!=null)
-						this.AddMemberToCollection(o) ;
+					VisualFrameworkMenuItemActionHistory member = CreateMember(dr) ;
+					if (member!=null)
+						this.AddMemberToCollection(member) ;
 				}
 			} 
 			catch (Exception ex) {

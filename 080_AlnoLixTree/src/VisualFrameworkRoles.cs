@@ -141,9 +141,9 @@ namespace AlnoLix.Tree
 						m_trashcan[member.Identification()] = member;
 					}
 				}
-				catch(System.Exception x)
+				catch(System.Exception ex)
 				{
-					Log.LOG.WriteError(x);
+					Log.LOG.WriteError(ex);
 				}
 			}
 			if (result.Count == 0)

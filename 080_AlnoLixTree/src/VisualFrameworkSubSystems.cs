@@ -116,12 +116,12 @@ namespace AlnoLix.Tree
 				if(m_orderlist==null)
 				{
 
-					VisualFrameworkSubSystemsEnumerator denum = this.GetEnumerator();
+					VisualFrameworkSubSystemsEnumerator enumerator = this.GetEnumerator();
 
-					while(denum.MoveNext())
+					while(enumerator.MoveNext())
 					{
 						i++;
-						member =  denum.Current;
+						member =  enumerator.Current;
 						if(i==Index)
 						{
 							return member;

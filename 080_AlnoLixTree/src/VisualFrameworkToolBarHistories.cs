@@ -76,9 +76,9 @@ namespace AlnoLix.Tree
 				// matched against the upper-case GUID text.
 				DataTable dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper()) ;
 				foreach(DataRow dr in dt.Rows) {
-					VisualFrameworkToolBarHistory o = CreateMember(dr) ;
-					if (o!=null)
-						this.AddMemberToCollection(o) ;
+					VisualFrameworkToolBarHistory member = CreateMember(dr) ;
+					if (member!=null)
+						this.AddMemberToCollection(member) ;
 				}
 			} 
 			catch (Exception ex) {

@@ -116,12 +116,12 @@ namespace AlnoLix.Tree
 				if(m_orderlist==null)
 				{
 
-					VisualFrameworkToolBarsEnumerator denum = this.GetEnumerator();
+					VisualFrameworkToolBarsEnumerator enumerator = this.GetEnumerator();
 
-					while(denum.MoveNext())
+					while(enumerator.MoveNext())
 					{
 						i++;
-						member =  denum.Current;
+						member =  enumerator.Current;
 						if(i==Index)
 						{
 							return member;

@@ -56,11 +56,11 @@ namespace AlnoLix.Tree
 				// Without an order list, the position follows the dictionary enumeration order.
 				if(m_orderlist == null) 
 				{
-					VisualFrameworkTreeNodeActionsEnumerator Enumer = GetEnumerator();
-					while(Enumer.MoveNext()) 
+					VisualFrameworkTreeNodeActionsEnumerator enumerator = GetEnumerator();
+					while(enumerator.MoveNext()) 
 					{
 						i = i + 1;
-						Obj = Enumer.Current;
+						Obj = enumerator.Current;
 						if(i == Index)
 							return Obj;
 					}

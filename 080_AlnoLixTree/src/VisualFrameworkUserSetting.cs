@@ -435,11 +435,11 @@ namespace AlnoLix.Tree
 				// dictionary order and costs a scan per call.
 				if(m_orderlist == null)
 				{
-					VisualFrameworkUserSettingsEnumerator edum = this.GetEnumerator();
-					while(edum.MoveNext())
+					VisualFrameworkUserSettingsEnumerator enumerator = this.GetEnumerator();
+					while(enumerator.MoveNext())
 					{
 						i++;
-						current = edum.Current;
+						current = enumerator.Current;
 						if(i == Index)
 						{
 							return current;

@@ -38,11 +38,11 @@ namespace AlnoLix.Tree
 				if (m_orderlist == null)
 				{
 					//if order list is empty
-					VisualFrameworksEnumerator em2 = this.GetEnumerator();
-					while (em2.MoveNext())
+					VisualFrameworksEnumerator enumerator = this.GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						i++;
-						o = em2.Current;
+						o = enumerator.Current;
 						if (i == Index) return o;
 					}
 				}
@@ -149,10 +149,10 @@ namespace AlnoLix.Tree
 		{
 			if (membername == null) return null;
 			VisualFramework lastmember = null;
-			VisualFrameworksEnumerator em = this.GetEnumerator();
-			while (em.MoveNext())
+			VisualFrameworksEnumerator enumerator = this.GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				lastmember = em.Current;
+				lastmember = enumerator.Current;
 				// Name match ignores case by upper-casing both sides; the first match in
 				// enumeration order wins.
 				if (lastmember != null) if (lastmember.Name != null) if (lastmember.Name.ToUpper().Equals(membername.ToUpper())) return lastmember;

@@ -97,11 +97,11 @@ namespace AlnoLix.Tree
 			{
 				// Rows are selected by the parent's object type and upper-case identification
 				// string.
-				DataTable members = m_Root.Data.SelectHistoryIDs( m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+				DataTable table = m_Root.Data.SelectHistoryIDs( m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
 
 				XMLTypeHistory obj;
 
-				foreach(DataRow dr in members.Rows)
+				foreach(DataRow dr in table.Rows)
 				{
                 	// Rows for which the factory returns null are skipped.
                 	obj = CreateMember(dr);

@@ -219,9 +219,9 @@ namespace AlnoLix.Tree
 					}
 				}
 			}
-			catch(System.Exception x)
+			catch(System.Exception ex)
 			{
-				throw x;
+				throw ex;
 			}
 		}
 		

@@ -57,11 +57,11 @@ namespace AlnoLix.Tree
 				// That order is not guaranteed to be the insertion order.
 				if (m_orderlist == null)
 				{
-					XMLTypesEnumerator It = GetEnumerator();
-					while (It.MoveNext())
+					XMLTypesEnumerator enumerator = GetEnumerator();
+					while (enumerator.MoveNext())
 					{
 						++ix;
-						member = It.Current;
+						member = enumerator.Current;
 						if (ix == Index) return member;
 					}
 				}
@@ -235,10 +235,10 @@ namespace AlnoLix.Tree
 				return null;
 
 			XMLType member = null;
-			XMLTypesEnumerator el = GetEnumerator();
-			while(el.MoveNext())
+			XMLTypesEnumerator enumerator = GetEnumerator();
+			while(enumerator.MoveNext())
 			{
-				member = el.Current;
+				member = enumerator.Current;
 				if(member != null && member.Name != null)
 				{
 					if(member.Name.ToUpper().Equals(membername.ToUpper()))

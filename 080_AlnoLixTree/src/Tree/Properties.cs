@@ -88,12 +88,12 @@ namespace AlnoLix.Tree
 		public Property Item(int Index)
 		{
 			int i = -1;
-			PropertiesEnumerator member = GetEnumerator();
-			while (member.MoveNext())
+			PropertiesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
 				i++;
 				if (i == Index)
-					return member.Current;
+					return enumerator.Current;
 			}
 			return null;
 		}
@@ -106,11 +106,11 @@ namespace AlnoLix.Tree
 			{
 				if (PropertyName == null)
 					return null;
-				PropertiesEnumerator member = GetEnumerator();
-				while (member.MoveNext())
+				PropertiesEnumerator enumerator = GetEnumerator();
+				while (enumerator.MoveNext())
 				{
-					if (member.Current.PropertyName.ToUpper().Equals(PropertyName.ToUpper()))
-						return member.Current;
+					if (enumerator.Current.PropertyName.ToUpper().Equals(PropertyName.ToUpper()))
+						return enumerator.Current;
 				}
 				return null;
 			}

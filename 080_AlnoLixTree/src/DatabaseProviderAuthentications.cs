@@ -175,9 +175,9 @@ namespace AlnoLix.Tree
                     // Members the server still reports for the trash query are written back to
                     // this collection's trashcan, keyed by their Guid, so the next call finds them
                     // locally.
-                    foreach (DatabaseProviderAuthentication o2 in coll)
+                    foreach (DatabaseProviderAuthentication member in coll)
                     {
-                        m_trashcan[o2.Identification()] = o2;
+                        m_trashcan[member.Identification()] = member;
                     }
                 }
                 catch (Exception exp)

@@ -73,15 +73,15 @@ namespace AlnoLix.Tree
 						// and 4 the two unlisted ones.
 						if(Index >= m_orderlist.Count)
 						{
-							DataObjectBase obj2;
+							DataObjectBase member;
 							System.Guid ident;
 							foreach (System.Collections.DictionaryEntry entry in m_diction)
 							{
-								obj2 = (DataObjectBase)entry.Value;
-								ident = obj2.Identification();
+								member = (DataObjectBase)entry.Value;
+								ident = member.Identification();
 								// not already in sortlist --> add
 								if(!m_orderlist.ContainsValue(ident))
-									m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+									m_orderlist.Add(m_orderlist.Count, member.Identification());
 							}
 						}
 						if(Index < m_orderlist.Count)

@@ -95,9 +95,9 @@ namespace AlnoLix.Tree
 			newthis.m_WhereClause = this.m_WhereClause;
 			foreach ( object obj  in m_trashcan )
 			{
-				ProjectDataSource obj1 = (ProjectDataSource)((DictionaryEntry)obj).Value;
-				if ( obj1 != null )
-					newthis.m_diction.Add( obj1.Identification() , obj1 );
+				ProjectDataSource trashed = (ProjectDataSource)((DictionaryEntry)obj).Value;
+				if ( trashed != null )
+					newthis.m_diction.Add( trashed.Identification() , trashed );
 			}
 			// The database is queried only when the cached trash is empty, and the results are
 			// cached back into this trashcan.

@@ -101,9 +101,9 @@ namespace AlnoLix.Tree
 			newthis.m_WhereClause = this.m_WhereClause;
 			foreach ( object obj  in m_trashcan )
 			{
-				ProjectRoleAuthorizationObject obj1 = (ProjectRoleAuthorizationObject)((DictionaryEntry)obj).Value;
-				if ( obj1 != null )
-					newthis.m_diction.Add( obj1.Identification() , obj1 );
+				ProjectRoleAuthorizationObject trashed = (ProjectRoleAuthorizationObject)((DictionaryEntry)obj).Value;
+				if ( trashed != null )
+					newthis.m_diction.Add( trashed.Identification() , trashed );
 			}
 			// Only when the cached trash is empty is the database queried, and the results are
 			// cached back into this collection's trashcan for later calls.

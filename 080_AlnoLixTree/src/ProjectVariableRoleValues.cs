@@ -24,12 +24,12 @@ namespace AlnoLix.Tree
                 this.CheckTimeStamp();
                 base.OnAccess();
                 // A missing key yields null unless the root asks indexers to throw.
-                object obj2 = m_diction[key];
-                if ((obj2 == null) && this.Root().IndexerThrowsException)
+                object member = m_diction[key];
+                if ((member == null) && this.Root().IndexerThrowsException)
                 {
                     throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
                 }
-                return (ProjectVariableRoleValue)obj2;
+                return (ProjectVariableRoleValue)member;
             }
         }
 
@@ -38,7 +38,7 @@ namespace AlnoLix.Tree
             get
             {
                 int num = -1;
-                ProjectVariableRoleValue value2 = null;
+                ProjectVariableRoleValue roleValue = null;
                 // Without an order list the index follows dictionary enumeration order; an
                 // out-of-range index returns null.
                 if (this.m_orderlist == null)
@@ -47,10 +47,10 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         num++;
-                        value2 = enumerator.Current;
+                        roleValue = enumerator.Current;
                         if (num == Index)
                         {
-                            return value2;
+                            return roleValue;
                         }
                     }
                     return null;
@@ -71,10 +71,10 @@ namespace AlnoLix.Tree
                 }
                 if (Index < this.m_orderlist.Count)
                 {
-                    object obj2 = this.m_orderlist[Index];
-                    return this[(Guid)obj2];
+                    object id = this.m_orderlist[Index];
+                    return this[(Guid)id];
                 }
-                return value2;
+                return roleValue;
             }
         }
 
@@ -100,10 +100,10 @@ namespace AlnoLix.Tree
             values.m_WhereClause = base.m_WhereClause;
             foreach (DictionaryEntry entry in this.m_trashcan)
             {
-                ProjectVariableRoleValue value2 = (ProjectVariableRoleValue)entry.Value;
-                if (value2 != null)
+                ProjectVariableRoleValue roleValue = (ProjectVariableRoleValue)entry.Value;
+                if (roleValue != null)
                 {
-                    values.m_diction.Add(value2.Identification(), value2);
+                    values.m_diction.Add(roleValue.Identification(), roleValue);
                 }
             }
             // Only when nothing is cached in the trashcan is the database asked; the loaded
@@ -194,19 +194,19 @@ namespace AlnoLix.Tree
             ProjectVariableRoleValue item = null;
             if (!base.IsReadOnly)
             {
-                ProjectVariableRoleValue value2 = this.Root().Factory.CreateProjectVariableRoleValue(id, this, base.IsReadOnly);
-                if (value2 != null)
+                ProjectVariableRoleValue roleValue = this.Root().Factory.CreateProjectVariableRoleValue(id, this, base.IsReadOnly);
+                if (roleValue != null)
                 {
-                    value2.InitStatus(EObjectStatus.New, true);
+                    roleValue.InitStatus(EObjectStatus.New, true);
                     // The variable is linked only when the parent is a ProjectVariable; otherwise
                     // the new value has no variable set.
                     if (this.m_Parent is ProjectVariable)
                     {
-                        value2.ProjectVariable = (ProjectVariable)this.m_Parent;
+                        roleValue.ProjectVariable = (ProjectVariable)this.m_Parent;
                     }
-                    value2.PostInitialize();
-                    base.AddMemberToCollection(value2);
-                    item = value2;
+                    roleValue.PostInitialize();
+                    base.AddMemberToCollection(roleValue);
+                    item = roleValue;
                 }
                 return item;
             }

@@ -24,12 +24,12 @@ namespace AlnoLix.Tree
                 this.CheckTimeStamp();
                 base.OnAccess();
                 // A missing key yields null unless the root asks indexers to throw.
-                object obj2 = m_diction[key];
-                if ((obj2 == null) && this.Root().IndexerThrowsException)
+                object member = m_diction[key];
+                if ((member == null) && this.Root().IndexerThrowsException)
                 {
                     throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), key);
                 }
-                return (ReportingFolderRoleSetting)obj2;
+                return (ReportingFolderRoleSetting)member;
             }
         }
 
@@ -71,8 +71,8 @@ namespace AlnoLix.Tree
                 }
                 if (Index < this.m_orderlist.Count)
                 {
-                    object obj2 = this.m_orderlist[Index];
-                    return this[(Guid)obj2];
+                    object id = this.m_orderlist[Index];
+                    return this[(Guid)id];
                 }
                 return setting;
             }

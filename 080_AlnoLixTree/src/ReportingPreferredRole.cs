@@ -1045,14 +1045,14 @@ namespace AlnoLix.Tree
 				if (objectCollection.Count > 0)
 				{
 					ProjectLanguage obj = objectCollection[0];
-					ProjectSharedStringValue obj2 = null;
+					ProjectSharedStringValue value = null;
 					ProjectSharedStringValuesEnumerator enumerator=GetEnumerator();
 					while(enumerator.MoveNext())	
 					{						
-						obj2 = enumerator.Current;
-						if (obj2.ProjectLanguage.Culture == obj.Culture)
+						value = enumerator.Current;
+						if (value.ProjectLanguage.Culture == obj.Culture)
 						{
-							return obj2;
+							return value;
 						}
 					}
 					

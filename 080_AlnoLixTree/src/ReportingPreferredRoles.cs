@@ -277,8 +277,8 @@ namespace AlnoLix.Tree
                 {
                     object current = baseEnumerator.Current;
                     DictionaryEntry de = (DictionaryEntry)current;
-                    object o2 = de.Value;
-                    return (ReportingPreferredRole)o2;
+                    object member = de.Value;
+                    return (ReportingPreferredRole)member;
 
                 }
             }

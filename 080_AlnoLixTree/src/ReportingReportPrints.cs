@@ -292,8 +292,8 @@ namespace AlnoLix.Tree
                 {
                     object current = baseEnumerator.Current;
                     DictionaryEntry de = (DictionaryEntry)current;
-                    object o2 = de.Value;
-                    return (ReportingReportPrint)o2;
+                    object member = de.Value;
+                    return (ReportingReportPrint)member;
 
                 }
             }

@@ -337,8 +337,8 @@ namespace AlnoLix.Tree
                 {
                     object current = baseEnumerator.Current;
                     DictionaryEntry de = (DictionaryEntry)current;
-                    object o2 = de.Value;
-                    return (ReportingReportVariable)o2;
+                    object member = de.Value;
+                    return (ReportingReportVariable)member;
 
                 }
             }

@@ -68,11 +68,11 @@ namespace AlnoLix.Tree
 				// dictionary.
 				if (m_orderlist == null)
 				{
-					foreach (ReportingScheduleActivity o2 in this)
+					foreach (ReportingScheduleActivity activity in this)
 					{
 						i++;
 
-						o = o2;
+						o = activity;
 						if (i == Index)
 						{
 							return o;

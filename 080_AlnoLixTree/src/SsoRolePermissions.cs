@@ -63,10 +63,10 @@ namespace AlnoLix.Tree
 					if(Index >= m_orderlist.Count) {
 						foreach(object key in m_diction)
 						{
-							SsoRolePermission obj2 = (SsoRolePermission)((DictionaryEntry)key).Value;
-							Guid guid = obj2.Identification();
+							SsoRolePermission member = (SsoRolePermission)((DictionaryEntry)key).Value;
+							Guid guid = member.Identification();
 							if(!m_orderlist.ContainsValue(guid))
-								m_orderlist.Add(m_orderlist.Count, obj2.Identification());
+								m_orderlist.Add(m_orderlist.Count, member.Identification());
 						}
 					}
 					if(Index < m_orderlist.Count)

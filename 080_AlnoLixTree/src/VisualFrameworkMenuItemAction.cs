@@ -125,8 +125,8 @@ namespace AlnoLix.Tree
 			{
 				if (m_IDVisualFrameworkAction != System.Guid.Empty)
 				{
-					ITreeBase o0 = this.Root().Cache.GetObject(m_IDVisualFrameworkAction);
-					if (o0 is AlnoLix.Tree.VisualFrameworkAction) return (AlnoLix.Tree.VisualFrameworkAction)o0;
+					ITreeBase cached = this.Root().Cache.GetObject(m_IDVisualFrameworkAction);
+					if (cached is AlnoLix.Tree.VisualFrameworkAction) return (AlnoLix.Tree.VisualFrameworkAction)cached;
 					AlnoLix.Tree.VisualFrameworkActions __VisualFrameworkAction = this.Root().Factory.CreateVisualFrameworkActions(null, this.IsReadOnly);
 					__VisualFrameworkAction.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDVisualFrameworkAction.ToString().ToUpper() + "'");
 					return __VisualFrameworkAction[m_IDVisualFrameworkAction];
@@ -174,8 +174,8 @@ namespace AlnoLix.Tree
 			{
 				if (m_IDVisualFrameworkMenuItem != System.Guid.Empty)
 				{
-					ITreeBase o0 = this.Root().Cache.GetObject(m_IDVisualFrameworkMenuItem);
-					if (o0 is AlnoLix.Tree.VisualFrameworkMenuItem) return (AlnoLix.Tree.VisualFrameworkMenuItem)o0;
+					ITreeBase cached = this.Root().Cache.GetObject(m_IDVisualFrameworkMenuItem);
+					if (cached is AlnoLix.Tree.VisualFrameworkMenuItem) return (AlnoLix.Tree.VisualFrameworkMenuItem)cached;
 					AlnoLix.Tree.VisualFrameworkMenuItems __VisualFrameworkMenuItem = this.Root().Factory.CreateVisualFrameworkMenuItems(null, this.IsReadOnly);
 					__VisualFrameworkMenuItem.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDVisualFrameworkMenuItem.ToString().ToUpper() + "'");
 					return __VisualFrameworkMenuItem[m_IDVisualFrameworkMenuItem];

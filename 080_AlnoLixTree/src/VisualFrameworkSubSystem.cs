@@ -213,8 +213,8 @@ namespace AlnoLix.Tree
 			{
 				if (m_IDVisualFramework != System.Guid.Empty)
 				{
-					ITreeBase o0 = Root().Cache.GetObject(m_IDVisualFramework);
-					if (o0 is AlnoLix.Tree.VisualFramework) return (AlnoLix.Tree.VisualFramework)o0;
+					ITreeBase cached = Root().Cache.GetObject(m_IDVisualFramework);
+					if (cached is AlnoLix.Tree.VisualFramework) return (AlnoLix.Tree.VisualFramework)cached;
 					AlnoLix.Tree.VisualFrameworks __VisualFramework = Root().Factory.CreateVisualFrameworks(null, this.IsReadOnly);
 					// The ID is upper-cased to match the form used in the other where clauses
 					// built here.

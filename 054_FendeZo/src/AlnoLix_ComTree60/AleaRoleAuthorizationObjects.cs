@@ -269,7 +269,7 @@ namespace  AlnoLix_ComTree60
 					{
 						// The object is marked new before AleaRole is assigned, and PostInitialize
 						// runs only after that.
-						m.InitStatus(EObjectStatus.isNew, true);
+						m.InitStatus(EObjectStatus.New, true);
 						
 						// This is an exact type match. The parent link is set only when the parent
 						// is an AleaRole itself.

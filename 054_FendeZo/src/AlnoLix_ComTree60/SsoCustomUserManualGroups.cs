@@ -253,7 +253,7 @@ namespace AlnoLix_ComTree60
                     SsoCustomUserManualGroup link = this.Root.Factory.CreateSsoCustomUserManualGroup(guid, this, this.IsReadOnly);
                     if (link != null)
                     {
-                        link.InitStatus(EObjectStatus.osNew, true);
+                        link.InitStatus(EObjectStatus.New, true);
                         // The exact type is compared, so a subclass of either parent is not linked
                         // automatically.
                         if (this.m_Parent.GetType() == typeof(SsoCustomUser))

@@ -653,7 +653,7 @@ namespace FendeZo {
                         // A new member gets the newly-created status, and the exact parent type
                         // decides whether it is linked to its AleaRolePermission. The link is set
                         // before PostInitialize and before the member is added to the collection.
-                        factoryModel.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.csNewlyCreatedOrUnchecked, true);
+                        factoryModel.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                         // The type must match exactly, so a subclass of AleaRolePermission would
                         // not be linked.
                         if (this.m_Parent.GetType() == typeof(AleaRolePermission))

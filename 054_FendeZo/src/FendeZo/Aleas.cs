@@ -321,7 +321,7 @@ namespace FendeZo
                         // New members start in CMO status and get the parent's ID as IDProject
                         // before PostInitialize runs, then join the collection. A null from the
                         // factory gives null and adds nothing.
-                        newmemb.InitStatus(EObjectStatus.CMO, true);
+                        newmemb.InitStatus(EObjectStatus.New, true);
                         newmemb.IDProject = m_Parent.Identification();
                         newmemb.PostInitialize();
                         AddMemberToCollection(newmemb);

@@ -302,7 +302,7 @@ namespace FendeZo{
 					AuthorizationObjectType m = this.Root.Factory.CreateAuthorizationObjectType(key, this, this.IsReadOnly);
 					if (m != null)
 					{
-						m.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.itemIsNew | AlnoLix.ServerAPI.Database.EObjectStatus.itemIsCheckedout, true);
+						m.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New | AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 						m.PostInitialize();
 						AddMemberToCollection(m);
 						member = m;

@@ -269,7 +269,7 @@ namespace FendeZo
 					{
 						// Status is set to new before PostInitialize and before the member joins
 						// the collection.
-						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.eNew , true );
+						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.New , true );
 						m.PostInitialize();
 						AddMemberToCollection( m );
 						result = m;

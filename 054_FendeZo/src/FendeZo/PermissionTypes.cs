@@ -315,7 +315,7 @@ namespace FendeZo
 				// Every loaded PermissionType is marked as the current record regardless of the
 				// row, because this collection never takes part in checkout. Errors here are
 				// swallowed and the member is still returned.
-				AlnoLix.ServerAPI.Database.EObjectStatus objStatus = AlnoLix.ServerAPI.Database.EObjectStatus.CurrentRecord;
+				AlnoLix.ServerAPI.Database.EObjectStatus objStatus = AlnoLix.ServerAPI.Database.EObjectStatus.New;
 				tmpObj.InitStatus(objStatus, false);
 				tmpObj.PostInitialize();
 			}
@@ -349,7 +349,7 @@ namespace FendeZo
 					{
 						// Marked as a new record before PostInitialize and before it joins the
 						// collection.
-						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NewRecord,true);
+						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 						tmpObj.PostInitialize();
 						AddMemberToCollection( tmpObj );
 						rVal = tmpObj;
@@ -734,7 +734,7 @@ namespace FendeZo
 					AuthorizationObjectRepositoryRole tmpObj = Root.Factory.CreateAuthorizationObjectRepositoryRole( guid, this, IsReadOnly );
 					if( tmpObj != null)
 					{
-						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NewRecord,true);
+						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 						// The role is linked only when the parent's exact runtime type is
 						// RepositoryRole, not a subclass. It is assigned before PostInitialize and
 						// AddMemberToCollection, so both run with the role already set.
@@ -1068,7 +1068,7 @@ namespace FendeZo
 					AleaRolePermission tmpObj = Root.Factory.CreateAleaRolePermission( guid, this, IsReadOnly );
 					if( tmpObj != null)
 					{
-						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NewRecord,true);
+						tmpObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 						// The role is linked only when the parent's exact runtime type is
 						// AleaRole. It is assigned before PostInitialize and
 						// AddMemberToCollection, so both see it.

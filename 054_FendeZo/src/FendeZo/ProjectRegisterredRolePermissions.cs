@@ -224,7 +224,7 @@ namespace FendeZo {
                     Guid l_guid = System.Guid.NewGuid();
                     l_o = Root.Factory.CreateProjectRegisterredRolePermission(l_guid, this, IsReadOnly);
                     if (l_o != null) {
-                        l_o.InitStatus(EObjectStatus.ES_NEW, true);
+                        l_o.InitStatus(EObjectStatus.New, true);
                         // An exact type match on ProjectRolePermission is needed. Other parents
                         // leave the link unset. The link is set before PostInitialize and before
                         // the member joins the collection.

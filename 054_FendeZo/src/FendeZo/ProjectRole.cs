@@ -274,7 +274,7 @@ namespace FendeZo
 					ProjectRole member = Root.Factory.CreateProjectRole(ID, this, IsReadOnly);
 					if (member != null)
 					{
-						member.InitStatus(EObjectStatus.Inserted, true);
+						member.InitStatus(EObjectStatus.New, true);
 						// The Project link is set only when the parent is exactly a Project; for
 						// any other parent the new role is left without one.
 						if (m_Parent.GetType() == typeof(Project))
@@ -525,7 +525,7 @@ namespace FendeZo
 					ProjectRolePermission member = Root.Factory.CreateProjectRolePermission(ID, this, IsReadOnly);
 					if (member != null)
 					{
-						member.InitStatus(EObjectStatus.Inserted, true);
+						member.InitStatus(EObjectStatus.New, true);
 						// The role link is set only when the parent is exactly a ProjectRole.
 						if (m_Parent.GetType() == typeof(ProjectRole))
 						{

@@ -226,7 +226,7 @@ namespace FendeZo {
                     Guid l_guid = System.Guid.NewGuid();
                     l_o = Root.Factory.CreateProjectRoleAuthorizationObject(l_guid, this, IsReadOnly);
                     if (l_o != null) {
-                        l_o.InitStatus(EObjectStatus.ES_NEW, true);
+                        l_o.InitStatus(EObjectStatus.New, true);
                         // The exact-type comparison excludes subclasses of ProjectRole. In that
                         // case, or for another parent, the role link stays empty until set
                         // explicitly. The setter runs before PostInitialize and before the member

@@ -295,7 +295,7 @@ namespace FendeZo {
                     Guid l_guid = System.Guid.NewGuid();
                     l_o = Root.Factory.CreateRegisterredApplication(l_guid, this, IsReadOnly);
                     if (l_o != null) {
-                        l_o.InitStatus(EObjectStatus.ES_NEW, true);
+                        l_o.InitStatus(EObjectStatus.New, true);
                         l_o.PostInitialize();
                         AddMemberToCollection(l_o);
                         return l_o;

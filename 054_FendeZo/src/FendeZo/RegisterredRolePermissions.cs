@@ -234,7 +234,7 @@ namespace FendeZo
 					{
 						// Must be marked Added before PostInitialize and before it is added to the
 						// collection.
-						myObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Added,true);
+						myObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 						// Parent = RepositoryRolePermission, attribut RepositoryRolePermission will be set
 						if(m_Parent.GetType() == typeof(RepositoryRolePermission)) 
 						{

@@ -307,7 +307,7 @@ namespace FendeZo
 			      if (newOne != null)
 			      {
 			      	// paramter new = true
-                  	newOne.InitStatus(EObjectStatus.eObjectStatusChanged, true);
+                  	newOne.InitStatus(EObjectStatus.New, true);
                   	// Do the Post-Initialize
                   	newOne.PostInitialize();
 			      	// add the new object to the collection

@@ -230,7 +230,7 @@ namespace FendeZo
                 SsoCustomGroupManualGroup newGroup = this.Root.Factory.CreateSsoCustomGroupManualGroup(id, this, base.IsReadOnly);
                 if (newGroup != null)
                 {
-                    newGroup.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.os_New, true);
+                    newGroup.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     // The exact type is compared, so a subclass of the parent type does not set
                     // the link.
                     if (this.m_Parent.GetType() == typeof(SsoCustomGroup))

@@ -290,7 +290,7 @@ namespace FendeZo
 						// The object is marked local first so the IDCombAuthObj setter below can
 						// pass CanChange and SetChanged. The new value is tied to the owning
 						// authentication object by that object's identification.
-						tmp.InitStatus(EObjectStatus.eObjLocal, true);			//set local so that SetChanged works
+						tmp.InitStatus(EObjectStatus.New, true);			//set local so that SetChanged works
 						// m_Parent must be set. A parentless collection, such as a trash view, is
 						// read-only anyway, so it throws before reaching this line.
 						tmp.IDCombAuthObj = m_Parent.Identification();

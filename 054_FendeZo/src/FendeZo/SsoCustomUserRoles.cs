@@ -278,7 +278,7 @@ namespace FendeZo
                     SsoCustomUserRole Obj = Root.Factory.CreateSsoCustomUserRole(guid, this, IsReadOnly);
                     if (Obj != null)
                     {
-                        Obj.InitStatus(EObjectStatus.eOS_New,true);    // object will be inserted on checkin
+                        Obj.InitStatus(EObjectStatus.New,true);    // object will be inserted on checkin
                         // The parent link is set only when the parent has exactly one of these
                         // types; a derived type or any other parent leaves both links unset.
                         if (m_Parent.GetType() == typeof(SsoCustomUser))

@@ -346,7 +346,7 @@ namespace FendeZo
 						// The new object gets a fresh Guid and is marked local and changed before
 						// it joins the collection. Later setters call SetChanged, which relies on
 						// that status.
-						tmp.InitStatus(EObjectStatus.eObjLocal, true);			//set local so that SetChanged works
+						tmp.InitStatus(EObjectStatus.New, true);			//set local so that SetChanged works
 						tmp.PostInitialize();
 						AddMemberToCollection(tmp);
 						ret = tmp;

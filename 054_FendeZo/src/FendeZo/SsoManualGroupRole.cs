@@ -118,7 +118,7 @@ namespace FendeZo
 					if (item != null)
 					{
 						// ESTATUS_FORCEINSERT marks the item as a new row to insert.
-						item.InitStatus(EObjectStatus.ESTATUS_FORCEINSERT,true);
+						item.InitStatus(EObjectStatus.New,true);
 						// The exact parent type decides which link is filled in. A parent of any
 						// other type, including a subclass, sets neither link, and the matching
 						// getter later throws EmptyMemberPropertyException.

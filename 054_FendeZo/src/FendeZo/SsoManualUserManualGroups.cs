@@ -195,7 +195,7 @@ namespace FendeZo
 					obj = Root.Factory.CreateSsoManualUserManualGroup(newguid, this, IsReadOnly);
 					if (obj != null)
 					{
-						obj.InitStatus(EObjectStatus.Created, true);
+						obj.InitStatus(EObjectStatus.New, true);
 						
 						// The type test is an exact match, so the link is filled in only when the
 						// parent is exactly SsoManualUser or SsoManualGroup. The parent end is set

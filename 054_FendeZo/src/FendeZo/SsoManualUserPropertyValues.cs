@@ -269,7 +269,7 @@ namespace FendeZo
 
 					if(m!=null) 
 					{
-						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.eNew , true );
+						m.InitStatus( AlnoLix.ServerAPI.Database.EObjectStatus.New , true );
 						// The new value is linked to the parent's identification before
 						// PostInitialize; a collection without parent throws here and Add fails.
 						m.IDCombAuthObj = this.m_Parent.Identification();

@@ -288,7 +288,7 @@ namespace FendeZo
 
 
 
-						coll.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.CREATED, true);
+						coll.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 
 						// Objektbeziehung setzen
 

@@ -364,7 +364,7 @@ namespace FendeZo
 				    SsoCustomUser newObjCas = Root.Factory.CreateSsoCustomUser(key, this, IsReadOnly);
 					if (newObjCas != null)
 					{
-						newObjCas.InitStatus(EObjectStatus.OS_New, true);
+						newObjCas.InitStatus(EObjectStatus.New, true);
 						newObjCas.PostInitialize();
 						AddMemberToCollection(newObjCas);
 						o = newObjCas;

@@ -257,7 +257,7 @@ namespace FendeZo
 						// The Created status is set before PostInitialize and before the object is
 						// added, so the collection only ever holds a new member that is already
 						// marked as created.
-						obj.InitStatus(EObjectStatus.Created, true);
+						obj.InitStatus(EObjectStatus.New, true);
 						obj.PostInitialize();
 						AddMemberToCollection(obj);
 					}

@@ -588,7 +588,7 @@ namespace FendeZo
       {
         // This type has no StampStatus column to read, so every loaded member starts with status
         // none.
-        AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.none;
+        AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.New;
         member.InitStatus(status, false);
         member.PostInitialize();
       }
@@ -622,7 +622,7 @@ namespace FendeZo
           {
             // The new member is marked newly inserted before it is added, so a later update
             // inserts it instead of updating it.
-            newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.newlyInserted, true);
+            newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
             newObj.PostInitialize();
 
             AddMemberToCollection(newObj);
@@ -967,7 +967,7 @@ namespace FendeZo
 
           if (newObj != null)
           {
-            newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.newlyInserted, true);
+            newObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
             newObj.PostInitialize();
 
             AddMemberToCollection(newObj);

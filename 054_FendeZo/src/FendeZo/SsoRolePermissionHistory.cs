@@ -443,7 +443,7 @@ namespace FendeZo
                     SsoPropertyDefinition Obj = Root.Factory.CreateSsoPropertyDefinition(guid, this, IsReadOnly);
                     if(Obj!=null)
                     {
-                        Obj.InitStatus(EObjectStatus.eOS_New,true);    // object will be inserted on checkin
+                        Obj.InitStatus(EObjectStatus.New,true);    // object will be inserted on checkin
                         // Needs a non-null parent; the detached trashcan views are read-only and
                         // never reach this line.
                         Obj.IDSsoPropertyDefinitionSet = m_Parent.Identification(); // derive parent link here

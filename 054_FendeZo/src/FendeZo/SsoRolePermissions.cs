@@ -275,7 +275,7 @@ namespace FendeZo
 					SsoRolePermission obj = Root.Factory.CreateSsoRolePermission(Identification, this, IsReadOnly);
 					if (obj != null)
 					{
-						obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.NEW, true);
+						obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
 						
 						// These are exact type comparisons, so a subclass of either parent type is
 						// not linked.

@@ -285,7 +285,7 @@ namespace FendeZo
 					myObj = Root.Factory.CreateSsoRole(newidx, this, IsReadOnly);
 					if(myObj != null)
 					{
-						myObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.Added,true);
+						myObj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New,true);
 						// de-serialisation for added objects
 						myObj.PostInitialize();
 						AddMemberToCollection(myObj);

@@ -272,7 +272,7 @@ public class Projects : DataCollectionBase
 			  {
 				  // New projects start checked out as new; unlike manual groups, no parent link is
 				  // set.
-				  m.InitStatus(EObjectStatus.CHECKEDOUT_NEW, true);
+				  m.InitStatus(EObjectStatus.New, true);
 				  //call special postcreate
 				  m.PostInitialize();
 				  AddMemberToCollection(m);

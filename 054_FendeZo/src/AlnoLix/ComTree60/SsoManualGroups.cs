@@ -307,7 +307,7 @@ public class SsoManualGroups : DataCollectionBase
 			  {
 				  // New members start as checked-out new objects, so they can be edited before the
 				  // first save.
-				  m.InitStatus(EObjectStatus.CHECKEDOUT_NEW, true);
+				  m.InitStatus(EObjectStatus.New, true);
 				  // When this collection hangs under another manual group, the new group records
 				  // that group as its parent, forming a nested hierarchy.
 				  if(m_Parent != null && m.GetType() == m_Parent.GetType())

@@ -11,7 +11,6 @@ Partial Friend Class csEngineBase
     ''' Jet path is initialized first when still empty.
     ''' </summary>
     Public Function AlchemyDirectoryGet(ByVal MergeDirectory As Boolean, Optional ByVal ForceMasterDirectory As Boolean = False) As String
-        'LS-16929
 
         If ec.MasterSettingsDirOnlyMode = True Or ForceMasterDirectory Then
             'New MSR Code
@@ -30,7 +29,6 @@ Partial Friend Class csEngineBase
     ''' </summary>
     Public Function FileDirectorySearch(ByVal MainDirectory As String, ByVal SearchForFileName As String, ByRef FileList As String(), ByRef Count As Integer) As Integer
         'Notes:
-        'LS-13199
 
         'Locals
         Dim DirectoryObj As DirectoryInfo
@@ -104,7 +102,6 @@ Partial Friend Class csEngineBase
     Public Sub FileDeleteSuper(ByRef Filename As String)
 
         'History
-        'LS-2192
         'Attrib Changes Dir Filename etc LEA-130
 
         'Exit case
@@ -190,7 +187,7 @@ Continue_Renamed:
 
     Public Function FilePathGroom(ByVal FileName As String, Optional ByVal PlaceTrailingSep As Boolean = False) As String
 
-        'LS-5025 FilePathGroom
+        'FilePathGroom
 
         'Locals
         Dim ReturnValue As String
@@ -245,9 +242,8 @@ Continue_Renamed:
     Public Sub FileDirectoryFiles(ByRef DirectorySearch As String, ByRef FileList As String(), ByRef Count As Short, ByVal DirectoryMode As Boolean)
 
         'Mods
-        'LS-3485 Language fixes
-        'LS-6903 Support All Alchemy Panels
-        'LS-13274
+        'Language fixes
+        'Support All Alchemy Panels
 
         'Locals
         Dim DirectoryObj As DirectoryInfo
@@ -344,11 +340,11 @@ Continue_Renamed:
 
                 Else
 
-                    'LS-3485 Handle Filemasks
+                    'Handle Filemasks
                     SubDirectoryFileList = Directory.GetFiles(DirectoryPath, _
                                                                 Filemask)
 
-                    'LS-6903 filemasks
+                    'filemasks
                     For i As Integer = 0 To SubDirectoryFileList.Length - 1
 
                         'Set
@@ -376,7 +372,6 @@ Continue_Renamed:
     Public Function AlchemyDirectoryProductCodeGet(ByRef Directory As String) As String
 
         'Notes
-        'LS-1172
 
         'Locals
         Dim NewDirectory As String
@@ -459,12 +454,11 @@ Continue_Renamed:
             SourceProductAreaDir = SourceDirectory & ProductCode & "\"
         End If
 
-        'LS-13774 No source delete case
+        'No source delete case
         If UCase(Trim(SourceProductAreaDir)) = UCase(Trim(DestProductAreaDir)) Then
             ' Source and destination must differ, because the destination is deleted before
             ' copying and that would remove the source.
             LogMessage("ERROR", "Source and Destination directory is same" & SourceProductAreaDir)
-            'LS-13900
             If Not ec.SilentRunning Then
                 Beep()
                 MsgBox(TranslateMes("@INVALID_DIR") & vbLf & SourceProductAreaDir & vbLf & DestProductAreaDir & vbLf, MsgBoxStyle.Critical, TranslateMes("@FENTENO_UPGRAD"))
@@ -479,14 +473,12 @@ Continue_Renamed:
         'Dir Exists
         If Not DirExists(SourceProductAreaDir) Then
             LogMessage("ERROR", "Directory does not exist " & SourceProductAreaDir)
-            'LS-13900
             If Not ec.SilentRunning Then
                 Beep()
                 MsgBox(TranslateMes("@DOES_NOT_EXIST", SourceProductAreaDir), 16, TranslateMes("@FENTENO_UPGRAD"))
             Else
                 ec.SilentRunningErrorMessage = ec.SilentRunningErrorMessage & "Directory does not exist " & SourceProductAreaDir & vbLf
             End If
-            'LS-5900
             Return ReturnValue
         End If
 
@@ -499,7 +491,7 @@ Continue_Renamed:
         ' are skipped.
         If Not FileExistsCheck(DestLangFile) = LS_LIBRARY.FILE_EXISTS Then GoTo LangSkip
 
-        'LS-3485 Merge language files 
+        'Merge language files
         LangExists = True
 
         'Id
@@ -622,7 +614,6 @@ LangSkip:
         Dim Sourcedir As String
         Dim Destdir As String
 
-        'LS-14241
         Sourcedir = DestProductAreaDir & "Demo\"
         DirMake(ec.AppInstallDir & "Demo\")
         Destdir = ec.AppInstallDir & "Demo\" & FileNameGrooming(xif(Trim(ProductDescription) = "", ProductCode, ProductDescription))
@@ -640,7 +631,6 @@ LangSkip:
         Call DirAttrib(Destdir, FileAttributes.Normal)
         Call DirDelete(Sourcedir)
 
-        'LS-14523
         Sourcedir = DestProductAreaDir & "FentenoTools\"
         DirMake(ec.AppInstallDir & "FentenoTools\")
         ' The tools folder is named by product code, never by description.

@@ -153,7 +153,6 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
             End Try
         End If
 
-        'Bug 169 start
         Dim oUser As VbmUser = Connection.Filter.CurrentUser
         With rcsRecordIndex
             ' User-level bit 1 gates New and Save, and bit 4 gates Delete. Synchronise, called
@@ -163,7 +162,6 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
             .IsAllowCommandDelete = ((oUser.Permissions And SecuritySettings.VbmSecuritySettingsStyle.BudgetDelete) <> 0) And _Item.Count <> 0
             .Refresh()
         End With
-        'Bug 169 end
 
         oNeedle.WindowMetrics.LoadToForm(Me, _WindowMetrics)
 

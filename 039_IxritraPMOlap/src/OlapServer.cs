@@ -173,7 +173,7 @@ namespace Ixritra.PM.Olap
 						// Switching to master first keeps this connection from itself being a user
 						// of the database it is about to drop.
 						sb.AppendFormat("USE Master{0}", Environment.NewLine);
-						// fix bug 41276 - can't drop a database if another's connected to it
+						// can't drop a database if another's connected to it
 						sb.AppendFormat("ALTER DATABASE [{0}]{1}", quotedDatabaseName, Environment.NewLine);
 						// WITH ROLLBACK IMMEDIATE also rolls back the other sessions' open
 						// transactions instead of waiting for them, so the drop can run straight

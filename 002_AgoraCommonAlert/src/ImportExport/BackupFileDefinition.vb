@@ -64,6 +64,9 @@ Public Class BackupFileDefinition
                 ReDim Data.taskData(Data.taskCount - 1)
                 For iout = 0 To Data.taskCount - 1
                     Data.taskData(iout) = data101.taskData(iout)
+                    If Data.taskData(iout) IsNot Nothing Then
+                        Data.taskData(iout).taskData = Convert_Task_101_To_102(Data.taskData(iout).taskData)
+                    End If
                 Next iout
             Else
                 Info = loadInfo(br)

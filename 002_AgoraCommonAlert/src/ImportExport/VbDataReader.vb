@@ -242,8 +242,8 @@ Public Class VbDataReader
     'Writes the specified val parameter to a binary file as a VarType that is not an Array
     '2 bytes containing the VarType followed by the datatype in Visual Basic 6 format
     Public Shared Sub writeVariant(ByVal val As Object, ByVal bw As BinaryWriter)
-        ' Nothing writes code 0 with no payload. Types are matched by runtime type name. Any type
-        ' not listed, such as Int16 or Decimal, writes nothing at all, not even a type code.
+        ' Nothing writes code 0 with no payload. Types are matched by runtime type name. Int16 is
+        ' written as code 2. Any other type not listed, such as Decimal, writes code 0 with no payload.
         If (val Is Nothing) Then
             bw.Write(CShort(0))
         Else
@@ -274,6 +274,11 @@ Public Class VbDataReader
                 Case "Byte"
                     bw.Write(CShort(17))
                     bw.Write(CByte(val))
+                Case "Int16"
+                    bw.Write(CShort(2))
+                    bw.Write(CInt(val))
+                Case Else
+                    bw.Write(CShort(0))
             End Select
         End If
     End Sub

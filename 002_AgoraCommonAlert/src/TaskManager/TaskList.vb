@@ -38,7 +38,9 @@ Namespace TaskManager
             Dim lp As Agora.Engine.csScript
             Dim Asker As New AlertRequest(RequestTypes.Database)
             Asker.ComputerName = _computer
-            Asker.Port = _port
+            If _port <> 0 Then
+                Asker.Port = _port
+            End If
             request = ""
             ' Pads the user name with trailing spaces to 15 characters; longer names are sent in
             ' full, not truncated.

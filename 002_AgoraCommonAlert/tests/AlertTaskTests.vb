@@ -22,4 +22,17 @@ Public Class AlertTaskTests
         Assert.AreEqual("second", CType(task.Processes.GetProcess(3), Alert_Task_CommandLine).CommandData)
     End Sub
 
+    ''' <summary>The step number shown in the task details is the step's place after a move.</summary>
+    <Test>
+    Public Sub MovedSteps_AreNumberedByTheirNewPlace()
+        Dim task As New Alert_Task(1, "tester", "tester", "")
+        task.Processes.AddNew(New Alert_Task_CommandLine("first"))
+        task.Processes.AddNew(New Alert_Task_CommandLine("second"))
+
+        task.MoveProcess(2, True)
+
+        Assert.AreEqual(1, task.Processes.GetProcess(1).Index)
+        Assert.AreEqual(2, task.Processes.GetProcess(2).Index)
+    End Sub
+
 End Class

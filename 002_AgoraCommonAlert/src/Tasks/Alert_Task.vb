@@ -640,6 +640,8 @@ Namespace Tasks
                 oProc = Processes(SelIndex - 1)
                 Processes(SelIndex - 1) = Processes(SelIndex)
                 Processes(SelIndex) = oProc
+                Processes(SelIndex - 1).Index = SelIndex - 1
+                Processes(SelIndex).Index = SelIndex
 
             End Sub
 
@@ -653,6 +655,8 @@ Namespace Tasks
                 oProc = Processes(SelIndex + 1)
                 Processes(SelIndex + 1) = Processes(SelIndex)
                 Processes(SelIndex) = oProc
+                Processes(SelIndex + 1).Index = SelIndex + 1
+                Processes(SelIndex).Index = SelIndex
 
             End Sub
 

@@ -564,6 +564,8 @@ Public class GeneralLookup
 		Catch ex As Exception
 			_Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
 			Return False
+		Finally
+			If Not _WinGeneral Is Nothing Then _WinGeneral.Dispose()
 		End Try
 
 	End Function
@@ -600,6 +602,8 @@ Public class GeneralLookup
 		Catch ex As Exception
 			_Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, ex.Message)
 			Return False
+		Finally
+			If Not _WinHierarchy Is Nothing Then _WinHierarchy.Dispose()
 		End Try
 
 	End Function

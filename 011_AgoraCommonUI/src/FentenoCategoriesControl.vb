@@ -157,9 +157,11 @@ Public Class FentenoCategoriesControl
                         Node.ImageKey = "folder"
                         Node.SelectedImageKey = "folder"
                     End If
-                    For K As Integer = 0 To CategoryList.Item(Y).Item.Length - 1
-                        DisplayTreeSubNode(Node, CategoryList.Item(Y).Item(K))
-                    Next
+                    If CategoryList.Item(Y).Item IsNot Nothing Then
+                        For K As Integer = 0 To CategoryList.Item(Y).Item.Length - 1
+                            DisplayTreeSubNode(Node, CategoryList.Item(Y).Item(K))
+                        Next
+                    End If
                 Next
             Next
 
@@ -294,6 +296,8 @@ Public Class FentenoCategoriesControl
                     ' table and product are already shown, the text boxes are left alone and any
                     ' typed but unsaved SQL survives selecting another field of that table.
                     If QCategoryTemp.Alrivik.CurrentFentenoCode = FentenoCode AndAlso QCategoryTemp.Code = TableItem.Code Then
+                        _CurrentCategoryFentenoItemIndex = X
+                        txSQLstatement_TextChanged(Nothing, Nothing)
                         Exit Sub
                     End If
                 End If
@@ -301,8 +305,7 @@ Public Class FentenoCategoriesControl
 
                 txSQLstatement.Text = TableItem.Alrivik.Item(X).SeedSQL
                 txCombinationSQL.Text = TableItem.Alrivik.Item(X).CombinationSQL
-                ' Refreshes the Test and Save buttons for the loaded text, because this handler is
-                ' not wired to TextChanged.
+                ' Refreshes the Test and Save buttons for the loaded text.
                 txSQLstatement_TextChanged(Nothing, Nothing)
                 TableItem.Alrivik.CurrentFentenoCode = FentenoCode
                 txSQLstatement.Tag = TableItem
@@ -402,8 +405,8 @@ Public Class FentenoCategoriesControl
                 Exit Sub
             End If
 
-            DisplayResults(rs)
             cmSave.Enabled = True
+            DisplayResults(rs)
 
 
         Catch ex As Exception
@@ -456,7 +459,7 @@ Public Class FentenoCategoriesControl
                     ' Result column X is checked against field X of the table held in
                     ' txSQLstatement.Tag, so the query must return its columns in the same order
                     ' as the table's fields. An index with no matching field throws into the Catch
-                    ' below, which leaves Save enabled.
+                    ' below, which disables Save.
                     Select Case QItem.Fields.Item(X).DataType
 
                         Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_DATATYPE_ALFANUM
@@ -566,17 +569,17 @@ Public Class FentenoCategoriesControl
                         LVItem.BackColor = Color.LightSalmon
                 End Select
             Next
-            ' The page handle is closed once every row of the recordset has been shown.
-            If rs.Page.Active Then
-                _Agora.Fenteno.Query.PageHandleClose(rs.Page.Handle)
-            End If
-
             ' Save stays available only when no column failed the data type check.
             cmSave.Enabled = (Lerror = "")
 
         Catch ex As Exception
             _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message)
-            cmSave.Enabled = True
+            cmSave.Enabled = False
+        Finally
+            ' The page handle is closed once the recordset has been handled, with or without rows.
+            If rs.Page IsNot Nothing AndAlso rs.Page.Active Then
+                _Agora.Fenteno.Query.PageHandleClose(rs.Page.Handle)
+            End If
         End Try
 
     End Sub

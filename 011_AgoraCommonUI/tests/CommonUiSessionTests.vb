@@ -268,6 +268,29 @@ Public Class CommonUiSessionTests
     End Sub
 
     ''' <summary>
+    ''' Seed SQL typed for a table, then one of the table's fields selected, is still saved by Save.
+    ''' </summary>
+    <Test>
+    Public Sub TheCategoriesControlSavesSeedSqlTypedBeforeAFieldOfTheTableIsSelected()
+        CategoriesControlOnSs4("INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.CODE', 'CA', 'CODE', 1, 'STRING', 'Code');" &
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('SS4/CA', 'ss4', 'CA', 0, '<SeedSQL>SELECT CODE FROM CA</SeedSQL>')",
+            Sub(control)
+                S.Dismissing(Function()
+                                 Dim table = control.tvTables.Nodes(0).Nodes(0).Nodes(0)
+                                 control.tvTables.SelectedNode = table
+                                 control.txSQLstatement.Text = "SELECT CODE FROM CA ORDER BY CODE"
+                                 control.tvTables.SelectedNode = table.Nodes(0)
+                                 control.cmSave.PerformClick()
+                                 Return True
+                             End Function)
+            End Sub)
+
+        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
+        Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
+        Assert.That(seed.SeedSQL, [Is].EqualTo("SELECT CODE FROM CA ORDER BY CODE"), String.Join(" / ", S.Messages))
+    End Sub
+
+    ''' <summary>
     ''' The categories control on a form, joined to a session with the second product "ss4" whose
     ''' catalogue holds the category AR (Receivables) with its table CA (Accounts) and the rows of
     ''' MoreSql, its tree drawn; then handed to Work.

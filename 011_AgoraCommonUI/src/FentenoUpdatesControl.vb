@@ -78,6 +78,7 @@ Public Class FentenoUpdatesControl
             Next
 
         Catch generatedExceptionName As Exception
+            MsgBox(_Agora.Culture.TransMes("@ERROR%", generatedExceptionName.Message), MsgBoxStyle.Exclamation, _Agora.Culture.TransMes("@FENTENO_UPGRAD"))
         End Try
     End Sub
 
@@ -138,7 +139,7 @@ Public Class FentenoUpdatesControl
 
             ' ----------
             '  Get the components from an Update directory
-            If Updates(0).ToLower Like "http:*".ToLower Then
+            If Updates(0).ToLower Like "http:*".ToLower OrElse Updates(0).ToLower Like "https:*".ToLower Then
                 Dim Path() As String = {"Public"}
 
                 _UpdateList = _Agora.Fenteno.Product.DirectoryListGet(Path, Updates(0))
@@ -273,7 +274,7 @@ Public Class FentenoUpdatesControl
 
             '  -----------------------------
             '  Get all listview items that are checked
-            Dim IsCancelled As Boolean
+            Dim IsCancelled, HasFailed As Boolean
             Dim ItemsCheckedCnt, ItemsCompletedCnt As Integer
             Dim Source1() As String = {_UpdateSource}
             IsCancelled = False
@@ -339,11 +340,12 @@ Public Class FentenoUpdatesControl
                     Try
                         '  --------------
                         '   Web downloads come here an HTTP mechanism
-                        If Source1(0).ToLower Like "http:*".ToLower Then
+                        If Source1(0).ToLower Like "http:*".ToLower OrElse Source1(0).ToLower Like "https:*".ToLower Then
                             If _Agora.Fenteno.Product.DirectoryImageGet(_UpdateList.Item(ItemIndex), Source1(0)) = False Then
                                 '  --------
                                 '  Could not find the download, however have HTTP source
                                 li.BackColor = Color.LightSalmon            ' Hide Download Done Indication
+                                HasFailed = True
                                 Application.DoEvents()                          '   If windows refeshes then this will lock up
                                 Continue For
                             End If
@@ -366,6 +368,7 @@ Public Class FentenoUpdatesControl
                         '  Write the component to the fentenoore, fenteno
                         If (_Agora.Fenteno.Product.DirectoryImageSet(_UpdateList.Item(ItemIndex))) = False Then
                             li.BackColor = Color.LightSalmon  ' Hide Download Done Indication
+                            HasFailed = True
                         End If
                         ItemsCompletedCnt += 1
                         pbProgress.Value = ItemsCompletedCnt
@@ -377,6 +380,7 @@ Public Class FentenoUpdatesControl
 
                     Catch ex As Exception
                         li.ForeColor = Color.DarkRed
+                        HasFailed = True
                         Beep()
 
                         If MsgBox(_Agora.Culture.TransMes("@ERROR%", ex.Message) & vbLf & _
@@ -409,13 +413,14 @@ Public Class FentenoUpdatesControl
             ' Let the window refresh
             Application.DoEvents()
 
-            If IsCancelled = False Then
+            If IsCancelled = False AndAlso HasFailed = False Then
                 MsgBox(_Agora.Culture.TransMes("@INSTALL_OK"), MsgBoxStyle.Information, _Agora.Culture.TransMes("@FENTENO_UPGRAD"))
             End If
 
 
         Catch ex As Exception
             Cursor.Current = Cursors.Default
+            MsgBox(_Agora.Culture.TransMes("@ERROR%", ex.Message), MsgBoxStyle.Exclamation, _Agora.Culture.TransMes("@FENTENO_UPGRAD"))
         Finally
 
             Cursor.Current = Cursors.Default

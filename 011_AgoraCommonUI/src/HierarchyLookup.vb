@@ -28,6 +28,11 @@ Public Class HierarchyLookup
                   Return True
             Catch ex As Exception
                   _Agora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name(), ex.Message)
+            Finally
+                  If _Win IsNot Nothing Then
+                        _Win.Dispose()
+                        _Win = Nothing
+                  End If
             End Try
       End Function
 

@@ -197,6 +197,7 @@ Public Class HierarchyLookupForm
                   End If
 
             Catch ex As Exception
+                  MsgBox(ex.Message)
             End Try
             ' This sits outside the Try so expansion is re-enabled even if loading failed.
             trSelection.Tag = ""
@@ -256,6 +257,7 @@ Public Class HierarchyLookupForm
             End Try
       End Sub
       Private Sub trSelection_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trSelection.BeforeExpand
+            Dim OriginalTag As Object = e.Node.Tag
             Try
                   Dim Offset As Integer
                   Dim Child As String
@@ -291,6 +293,8 @@ Public Class HierarchyLookupForm
 
                   Dim i As Integer
                   e.Node.Nodes.Clear()
+                  ' A node without children is left as a leaf.
+                  If Details.Item Is Nothing Then Exit Sub
                   For i = 0 To Details.Item.Length - 1
                         With Details.Item(i)
                               ' "<ALL>" entries are never added as children of an expanded
@@ -308,6 +312,13 @@ NextLoop:
                   Next
                   e.Node.Expand()
             Catch ex As Exception
+                  If Not Object.Equals(e.Node.Tag, OriginalTag) Then
+                        e.Node.Tag = OriginalTag
+                        e.Node.Nodes.Clear()
+                        e.Node.Nodes.Add("...")
+                        e.Cancel = True
+                  End If
+                  MsgBox(ex.Message)
             End Try
       End Sub
       Private Sub cmCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmCancel.Click

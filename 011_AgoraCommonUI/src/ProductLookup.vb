@@ -91,6 +91,7 @@ Public Class ProductLookup
             ' GetDetails straight away.
             _Win.SetInterface(Me, Me)
             _Win.ShowDialog()
+            _Win.Dispose()
 
             '4
             If _Cancelled = False Then

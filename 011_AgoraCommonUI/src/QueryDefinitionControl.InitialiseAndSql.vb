@@ -46,7 +46,8 @@ Partial Public Class QueryDefinitionControl
                     _agora.Fenteno.Query.ConvertQueryToSQL(query, sqlText)
                     Return sqlText
                 End If
-            Catch
+            Catch ex As Exception
+                Me._agora.Debug.Warning(ex.Message)
             End Try
             Return ""
         End Get

@@ -265,12 +265,6 @@ Partial Public Class QueryDefinitionControl
                 item.IsSingleValue = superFields.Item(i).Rules.FilterMode = csDtoFieldItem.LS_FIELD_FILTER_MODE.LS_FIELD_FILTER_MODE_SINGLEVALUE
                 item.Comments = superFields.Item(i).Comments
                 item.Locked = False
-                If (query.FilterList IsNot Nothing) AndAlso (query.FilterList.Item IsNot Nothing) Then
-                    item.Action = query.FilterList.Item(filterListIndex).Action
-                    item.ApplyFunction = query.FilterList.Item(filterListIndex).ApplyFunction
-                    item.BracketOpening = query.FilterList.Item(filterListIndex).BracketOpening
-                    item.BracketClosing = query.FilterList.Item(filterListIndex).BracketClosing
-                End If
                 ' A super field missing from the query gets its default value. Otherwise it takes
                 ' the value already stored in the query.
                 filterListIndex = query.FindFilterItem(item.CodePath, 1)
@@ -278,6 +272,10 @@ Partial Public Class QueryDefinitionControl
                     item.Value = superFields.Item(i).DefaultValue.Clone
                 Else
                     item.Value = query.FilterList.Item(filterListIndex).Value.Clone
+                    item.Action = query.FilterList.Item(filterListIndex).Action
+                    item.ApplyFunction = query.FilterList.Item(filterListIndex).ApplyFunction
+                    item.BracketOpening = query.FilterList.Item(filterListIndex).BracketOpening
+                    item.BracketClosing = query.FilterList.Item(filterListIndex).BracketClosing
                 End If
                 FilterItemReferenceSet(item, 0, item.Value(0))
                 FilterItemReferenceSet(item, 1, item.Value(1))
@@ -427,7 +425,7 @@ Partial Public Class QueryDefinitionControl
                                 ' under it until the matching exit entry.
                                 nodeStackIdx = nodeStackIdx + 1
                                 If branchNode Is Nothing Then
-                                    nodeStack.Add(New TreeNode(.Description))
+                                    nodeStack.Add(Me.tvSelection.Nodes.Add(.Description))
                                 Else
                                     nodeStack.Add(branchNode.Nodes.Add(.Description))
                                 End If

@@ -362,7 +362,7 @@ Private Sub SelectionTreeClearAll()
             If Not (TypeOf sender Is CommonDragImage) Then Exit Sub
             DirectCast(sender, CommonDragImage).Hide()
             Dim mousePoint As New Point(e.X, e.Y)
-            Dim dgvRectangle As New Rectangle(Me.dgvOutput.PointToScreen(New Point(Me.dgvOutput.Location.X, Me.dgvOutput.Location.Y)), New Size(Me.dgvOutput.Size.Width, Me.dgvOutput.Size.Height))
+            Dim dgvRectangle As New Rectangle(Me.dgvOutput.PointToScreen(New Point(0, 0)), New Size(Me.dgvOutput.Size.Width, Me.dgvOutput.Size.Height))
             If dgvRectangle.Contains(mousePoint) Then
                 mousePoint = Me.dgvOutput.PointToClient(mousePoint)
                 Dim hti As DataGridView.HitTestInfo = dgvOutput.HitTest(mousePoint.X, mousePoint.Y)
@@ -490,10 +490,10 @@ Private Sub SelectionTreeClearAll()
             If fi.Category = FilterItemStyle.Normal Then
                 index = qdo.FindFilterItem(fi.CodePath, fi.MultipleNumber)
                 If index = -1 Then
-                    Exit Sub    'Disregard error message
+                    Exit For    'Disregard error message
                 End If
                 If CommonUIBase.CheckFeedback(_agora.Fenteno.Query.FilterItemDelete(qdo, index)) Then
-                    Exit Sub
+                    Exit For
                 End If
             End If
         Next

@@ -42,8 +42,6 @@ Partial Public Class QueryDefinitionControl
       ' InitialiseFilterContextMenu. The match holds only while both sides go through
       ' ConvertFilterActionToMenuItemName.
       Select Case menuItem.Name
-        Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.Equal)                              ' =
-          action = csDtoQuery.LS_QUERY_FILTER_ACTION.Equal
         Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.GreaterThan)                        ' >
           action = csDtoQuery.LS_QUERY_FILTER_ACTION.GreaterThan
         Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.GreaterThanOrEqual)                 ' >=
@@ -56,8 +54,8 @@ Partial Public Class QueryDefinitionControl
           action = csDtoQuery.LS_QUERY_FILTER_ACTION.Like
         Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.NotLike)                            ' NOT LIKE
           action = csDtoQuery.LS_QUERY_FILTER_ACTION.NotLike
-        Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.Equal)
-          action = csDtoQuery.LS_QUERY_FILTER_ACTION.Equal
+        Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL)
+          action = csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL
         Case ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.NotBetween)
           action = csDtoQuery.LS_QUERY_FILTER_ACTION.NotBetween
       End Select
@@ -70,7 +68,7 @@ Partial Public Class QueryDefinitionControl
       Next
 
     Catch ex As Exception
-
+      _agora.Debug.Warning(ex.Message)
     End Try
   End Sub
 
@@ -116,7 +114,7 @@ Partial Public Class QueryDefinitionControl
       End Select
 
     Catch ex As Exception
-
+      _agora.Debug.Warning(ex.Message)
     End Try
   End Sub
 
@@ -156,8 +154,8 @@ Partial Public Class QueryDefinitionControl
     mainMenuItemOptionsComparisonOperator.DropDownItems.Add(subMenuItem)
 
     subMenuItem = New ToolStripMenuItem
-    subMenuItem.Name = ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.Equal)
-    subMenuItem.Text = ConvertFilterActionToText(csDtoQuery.LS_QUERY_FILTER_ACTION.Equal)
+    subMenuItem.Name = ConvertFilterActionToMenuItemName(csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL)
+    subMenuItem.Text = ConvertFilterActionToText(csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL)
     AddHandler subMenuItem.Click, AddressOf ContextMenuItemComparisonOperatorClick
     mainMenuItemOptionsComparisonOperator.DropDownItems.Add(subMenuItem)
 
@@ -445,7 +443,7 @@ Partial Public Class QueryDefinitionControl
         ' Brackets aren't relevant for multiple filters, set comparison operator as none.
         Return "filterOptionsComparisonOperatorNone"
 
-      Case csDtoQuery.LS_QUERY_FILTER_ACTION.Equal
+      Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL
         Return "filterOptionsComparisonOperatorNotEqual"
 
       Case csDtoQuery.LS_QUERY_FILTER_ACTION.GreaterThan
@@ -483,7 +481,7 @@ Partial Public Class QueryDefinitionControl
            csDtoQuery.LS_QUERY_FILTER_ACTION.BracketClose,
            csDtoQuery.LS_QUERY_FILTER_ACTION.BracketOpen
         Return Translate("@DEFAULT")
-      Case csDtoQuery.LS_QUERY_FILTER_ACTION.Equal
+      Case csDtoQuery.LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL
         Return Translate("@BGT_OPNE")
       Case csDtoQuery.LS_QUERY_FILTER_ACTION.GreaterThan            ' >
         Return Translate("@BGT_OPGT")

@@ -167,6 +167,41 @@ Public Class CommonUiSessionTests
     End Sub
 
     ''' <summary>
+    ''' The designer's filter menu item shown as not equal, picked for a filter row, makes the
+    ''' designer's query compare that filter with not equal.
+    ''' </summary>
+    <Test>
+    Public Sub TheFilterMenusNotEqualItemMakesTheFilterCompareNotEqual()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        query.OutputList.Add("Vision.SA_CUSTOMER.CUST_NAME")
+        query.FilterList.Add("Vision.SA_CUSTOMER.REGION", "SOUTH", csDtoQuery.LS_QUERY_FILTER_ACTION.IS_EQUAL)
+        Dim sql As String = Nothing
+        Assert.That(S.Client.Fenteno.Query.ConvertQueryToSQL(query, sql).Item, [Is].Null)
+
+        Dim designer As New QueryDefinitionForm With {.SQL = sql}
+        Dim designed As String = "", label As String = ""
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f)
+                Dim c = f.ucQueryDefinition
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                Dim row = c.dgvFilter.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Tag.CodePath).EndsWith("REGION")).Index
+                GetType(QueryDefinitionControl).GetMethod("SynchroniseFilterContextMenu", flags).Invoke(c, {c.dgvFilter.GetCellRange(c.dgvFilter(2, row))})
+                Dim menu = CType(GetType(QueryDefinitionControl).GetField("_cmsFilter", flags).GetValue(c), ContextMenuStrip)
+                Dim item = CType(CType(menu.Items("filterOptionsComparisonOperator"), ToolStripMenuItem).DropDownItems("filterOptionsComparisonOperatorNotEqual"), ToolStripMenuItem)
+                label = item.Text
+                item.PerformClick()
+                designed = c.SQL
+                f.cmdCancel.PerformClick()
+            End Sub,
+            Function() designer.ShowDialog())
+
+        Assert.That(label, [Is].EqualTo(S.Client.Culture.TransMes("@BGT_OPNE")))
+        Assert.That(designed, Does.Contain("<> 'SOUTH'"), String.Join(" / ", S.Messages))
+    End Sub
+
+    ''' <summary>
     ''' A general lookup on a field through the gateway lists the values that its table holds, and
     ''' answers with the one picked.
     ''' </summary>

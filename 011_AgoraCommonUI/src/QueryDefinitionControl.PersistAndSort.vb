@@ -326,7 +326,10 @@ Partial Public Class QueryDefinitionControl
 
         f.ShowDialog()
         ' Cancelling leaves column visibility and the saved window metrics unchanged.
-        If f.Cancelled Then Exit Sub
+        If f.Cancelled Then
+            f.Dispose()
+            Exit Sub
+        End If
 
         For i As Int32 = 0 To f.lvItems.Items.Count - 1
             dgvOutput.Columns(CInt(f.lvItems.Items(i).Tag)).Visible = f.lvItems.Items(i).Checked
@@ -338,6 +341,7 @@ Partial Public Class QueryDefinitionControl
         Else
             _windowMetrics("showHideColumns") = f.WindowMetrics()
         End If
+        f.Dispose()
 
 
     End Sub
@@ -404,7 +408,7 @@ Partial Public Class QueryDefinitionControl
                     ' back as the dictionary key.
                     w.WriteStartElement(s)
                     w.WriteElementString("v0", _filterSuperFields(s).Value(0))
-                    w.WriteElementString("v1", _filterSuperFields(s).Value(0))
+                    w.WriteElementString("v1", _filterSuperFields(s).Value(1))
                     w.WriteEndElement()
                 Next
                 w.WriteEndElement()

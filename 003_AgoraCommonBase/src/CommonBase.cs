@@ -37,7 +37,10 @@ namespace Agora.Common.Base
             // Create a blank bitmap of the target size
             Bitmap result = new Bitmap(targetWidth, targetHeight);
             // Draw the bitmap into the result
-            Graphics.FromImage(result).DrawImage(source, 0, 0, targetWidth, targetHeight);
+            using (Graphics g = Graphics.FromImage(result))
+            {
+                g.DrawImage(source, 0, 0, targetWidth, targetHeight);
+            }
             // Return the result
             return result;
         }

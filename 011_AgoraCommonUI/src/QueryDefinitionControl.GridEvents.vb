@@ -811,7 +811,11 @@ Partial Public Class QueryDefinitionControl
                                     ' The branding icon bytes are decoded and scaled to 16 x
                                     ' 16 for the grid; a product without one gets the
                                     ' "database" icon.
-                                    filterItem.Icon = ConvertBitmapToIcon(ResizeBitmap(CType(Image.FromStream(New System.IO.MemoryStream(_productCurrent.Branding.IconSmall)), Bitmap), 16, 16))
+                                    Using iconStream As New System.IO.MemoryStream(_productCurrent.Branding.IconSmall)
+                                        Using iconSource As Bitmap = CType(Image.FromStream(iconStream), Bitmap)
+                                            filterItem.Icon = ConvertBitmapToIcon(ResizeBitmap(iconSource, 16, 16))
+                                        End Using
+                                    End Using
                                 End If
 
                                 filterItem.Comments = New CommonDataGridViewMain.CommonDataGridViewCellCommentValue(Translate("@VERSION"), _productList.Item(min).Version, ToolTipIcon.Info).ToString

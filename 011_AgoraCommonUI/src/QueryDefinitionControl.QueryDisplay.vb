@@ -78,7 +78,11 @@ Partial Public Class QueryDefinitionControl
                 If _productCurrent.Branding.IconSmall IsNot Nothing Then
                     ' The product icon is decoded from bytes and scaled to 16 by 16 for the grid
                     ' cell.
-                    filterItem.Icon = ConvertBitmapToIcon(ResizeBitmap(CType(System.Drawing.Image.FromStream(New IO.MemoryStream(_productCurrent.Branding.IconSmall)), Bitmap), 16, 16))
+                    Using iconStream As New IO.MemoryStream(_productCurrent.Branding.IconSmall)
+                        Using iconSource As Bitmap = CType(System.Drawing.Image.FromStream(iconStream), Bitmap)
+                            filterItem.Icon = ConvertBitmapToIcon(ResizeBitmap(iconSource, 16, 16))
+                        End Using
+                    End Using
                 End If
 
                 Dim comments As New CommonDataGridViewCellCommentValue(Translate("@BGT_VERSION"), _productCurrent.Version, ToolTipIcon.Info)

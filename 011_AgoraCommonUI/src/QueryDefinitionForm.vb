@@ -15,7 +15,7 @@ Public Class QueryDefinitionForm
   Private _sqlTabChange As String
   Private _controlQueryTabChange As Control
   Private _controlSqlTabChange As Control
-  Private _cancelled As Boolean
+  Private _cancelled As Boolean = True
   ''' <summary>
   ''' 0 means no key has been handled yet. Other values are Stopwatch timestamps.
   ''' </summary>
@@ -144,7 +144,8 @@ Public Class QueryDefinitionForm
       Me._cancelled = False
       Me.Close()
       Persist()
-    Catch
+    Catch ex As Exception
+      SafeMessage(ex.Message)
     End Try
 
   End Sub
@@ -445,7 +446,7 @@ Public Class QueryDefinitionForm
     w.WriteEndDocument()
     w.Flush()
     w.Close()
-    _settings = System.Text.Encoding.Unicode.GetString(ms.GetBuffer)
+    _settings = System.Text.Encoding.Unicode.GetString(ms.ToArray())
 
   End Sub
 

@@ -202,6 +202,46 @@ Public Class CommonUiSessionTests
     End Sub
 
     ''' <summary>
+    ''' The designer closed by its window's close box answers as cancelled, as Cancel does.
+    ''' </summary>
+    <Test>
+    Public Sub TheQueryDesignerClosedByItsCloseBoxIsCancelled()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim designer As New QueryDefinitionForm
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f) f.Close(),
+            Function() designer.ShowDialog())
+
+        Assert.That(designer.Cancelled, [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' The designer accepted with OK answers with its query's SQL, not cancelled, and with its
+    ''' settings as a whole XML document.
+    ''' </summary>
+    <Test>
+    Public Sub TheQueryDesignerAcceptedWithOkAnswersWithItsSqlAndSettings()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        query.OutputList.Add("Vision.SA_CUSTOMER.CUST_NAME")
+        Dim sql As String = Nothing
+        Assert.That(S.Client.Fenteno.Query.ConvertQueryToSQL(query, sql).Item, [Is].Null)
+
+        Dim designer As New QueryDefinitionForm With {.SQL = sql}
+        Dim before = S.Messages.Count
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f) f.BeginInvoke(New MethodInvoker(AddressOf f.cmdOK.PerformClick)),
+            Function() designer.ShowDialog())
+
+        Assert.That(designer.Cancelled, [Is].False, String.Join(" / ", S.Messages))
+        Assert.That(designer.SQL, Does.Contain("CUST_NAME"))
+        Assert.That(designer.Settings, Does.Contain("<QueryDefinitionForm>").And.Not.Contain(vbNullChar))
+        Assert.That(S.Messages.Skip(before), [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' A general lookup on a field through the gateway lists the values that its table holds, and
     ''' answers with the one picked.
     ''' </summary>

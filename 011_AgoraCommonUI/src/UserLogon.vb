@@ -133,6 +133,7 @@ Public Class UserLogon
             ' This blocks until the form is closed, either by the user or through CloseForm from
             ' the logon callbacks.
             _Win.ShowDialog()
+            _Win.Dispose()
             Return Not _Cancelled
 
         Catch ex As Exception

@@ -108,7 +108,7 @@ Public MustInherit Class Command
 
             ' 'Do Not' Translate it can be used in a Dynamic Sense, in conjunction with Translation Tables 
 
-            If _Text.Contains("Q&A") = True Then
+            If _Text IsNot Nothing AndAlso _Text.Contains("Q&A") = True Then
                 ' Menus treat a single & as a mnemonic marker, so "Q&A" becomes "Q&&A" to show a
                 ' literal ampersand. The stored field itself is rewritten, and "Q&&A" no longer
                 ' contains "Q&A", so repeated reads do not double it.
@@ -125,8 +125,8 @@ Public MustInherit Class Command
             ' VB compares Nothing as equal to "", so the first Text set on an unset ID copies into
             ' it; later Text changes leave an existing ID alone.
             If Me._Id = "" Then
-                ' Reads back through the getter, so the ID gets the escaped form. Value must not
-                ' be Nothing here, since the getter calls Contains on it.
+                ' Reads back through the getter, so the ID gets the escaped form. A Value of
+                ' Nothing leaves the ID as Nothing.
                 Me._Id = Me.Text
             End If
 

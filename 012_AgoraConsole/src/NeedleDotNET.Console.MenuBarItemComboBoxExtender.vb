@@ -198,6 +198,7 @@ Public Class ConsoleMenuBarItemComboBox
                 End If
             Catch ex As Exception
                 LsMain.oNeedle.Debug.Diagnostic("Error adding icon", ex.Message)
+                SynchroniseList()
                 Exit Sub
             End Try
 
@@ -266,8 +267,8 @@ Public Class ConsoleMenuBarItemComboBox
             .Text = ""
             If _List Is Nothing Then Exit Sub
             If _List.Count = 0 Then Exit Sub
-            .Text = List.Item(0)
             .Items.AddRange(List.ToArray())
+            .Refresh(0)
             ' This marks the box for resizing to fit the new items on the next Paint.
             .Repaint()
         End With

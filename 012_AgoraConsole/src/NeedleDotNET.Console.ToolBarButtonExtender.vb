@@ -103,7 +103,6 @@ Public Class ConsoleToolBarButton
                 End If
             Catch ex As Exception
                 LsMain.oNeedle.Debug.Diagnostic("Error adding icon", ex.Message)
-                Exit Sub
             End Try
 
         End With

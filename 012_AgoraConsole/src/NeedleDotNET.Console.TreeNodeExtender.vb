@@ -135,7 +135,7 @@ Public Class TreeNodeExtender
         'If text is to be translated, always use an appropriate translate routine.
         MyBase.Text = _ConsoleTreeItem.Text
 
-        MyBase.ContextMenuStrip = Me.ContextMenuStrip
+        MyBase.ContextMenuStrip = _ConsoleTreeItem.ContextMenuStrip
     End Sub
 
 End Class

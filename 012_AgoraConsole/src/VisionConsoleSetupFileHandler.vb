@@ -51,6 +51,7 @@ Public Class VisionConsoleSetupFileHandler
             Reader.Close()
         Catch
             'Any error just ignore file and return blank.
+            Reader.Close()
             Return New List(Of ConsoleApplicationDetail)
         End Try
 

@@ -93,6 +93,9 @@ Public Class ucPanelGroupedList
       Next
 
       'Clear the existing controls because they are no longer needed.
+      For i = Me.pnlMain.Controls.Count - 1 To 0 Step -1
+        Me.pnlMain.Controls(i).Dispose()
+      Next
       Me.pnlMain.Controls.Clear()
 
       ControlGroupName = ""

@@ -939,9 +939,10 @@ Public Class csTreeHierarchy
       EngineBase.ConnectExecuteIDbCommandPrimary(SQLcmd, True)
 
     Catch ex As Exception
-      ' A failed statement is only reported as a warning and is not rethrown, so the caller cannot
-      ' tell from this method whether the SQL ran.
+      ' A failed statement is reported as a warning and then rethrown, so the caller can tell from
+      ' this method whether the SQL ran.
       EngineBase.SystemWarning("CustomExecute", ex.Message)
+      Throw
 
     End Try
   End Sub

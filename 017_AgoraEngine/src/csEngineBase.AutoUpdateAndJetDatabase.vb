@@ -107,6 +107,7 @@ Partial Friend Class csEngineBase
                 FileGet(MergeFile, ConUpdateHeader)
                 If ConUpdateHeader.HeaderTag <> "RENVEREX ALCHEMY PRODUCT DEF" Then
                     Call SystemWarning("Invalid product definition file format", "FileName=" & dirToSearch(c))
+                    FileClose(MergeFile)
                     GoTo NextFile
                 End If
 
@@ -142,6 +143,7 @@ FoundInArrayNow:
                                 FileGet(MergeFile, ConUpdateScript(1))
                                 FileClose(MergeFile)
                             Catch ex As Exception
+                                FileClose(MergeFile)
                                 GoTo NextFile
                             End Try
                         End If
@@ -154,6 +156,7 @@ FoundInArrayNow:
                                 FileGet(MergeFile, ConUpdateScript(2))
                                 FileClose(MergeFile)
                             Catch ex As Exception
+                                FileClose(MergeFile)
                                 GoTo NextFile
                             End Try
                         End If
@@ -179,6 +182,7 @@ FoundInArrayNow:
                                 FileGet(MergeFile, ConUpdateMerge)
                                 If ConUpdateMerge.HeaderTag <> "RENVEREX ALCHEMY PRODUCT DEF" Then
                                     Call SystemWarning("Invalid product merge definition file format", "FileName=" & MergeFileName)
+                                    FileClose(MergeFile)
                                     GoTo NextFile
                                 End If
                                 FileGet(MergeFile, ConMergeUpdate)

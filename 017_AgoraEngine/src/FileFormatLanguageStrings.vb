@@ -86,14 +86,22 @@ Friend Class csAlchemyMemoryLS_ALCHEMY_FILE_LANG_STRUCT
 
     Public Sub WriteToFile(ByVal Filenum As Integer)
         FilePut(Filenum, Count)
-        ' The header always states bounds 1 to Count. The reader takes its loop bounds from
-        ' this header, not from the Count field before it.
-        _lib.WriteSingleDimensionArrayHeader(Filenum, 1, Count)
-        For c = Item.GetLowerBound(0) To Item.GetUpperBound(0)
-            If Item(c) IsNot Nothing Then
-                Item(c).WriteToFile(Filenum)
-            End If
-        Next c
+        ' The header states bounds 1 to the number of items actually written. The reader takes
+        ' its loop bounds from this header, not from the Count field before it.
+        Dim n As Integer = 0
+        If Item IsNot Nothing Then
+            For c = Item.GetLowerBound(0) To Item.GetUpperBound(0)
+                If Item(c) IsNot Nothing Then n += 1
+            Next c
+        End If
+        _lib.WriteSingleDimensionArrayHeader(Filenum, 1, n)
+        If Item IsNot Nothing Then
+            For c = Item.GetLowerBound(0) To Item.GetUpperBound(0)
+                If Item(c) IsNot Nothing Then
+                    Item(c).WriteToFile(Filenum)
+                End If
+            Next c
+        End If
         ' Empty slots get a blank setting, so exactly 16 settings are always written.
         ' GetFromFile reads 16 with no count.
         For c = 0 To 15

@@ -267,7 +267,8 @@ L1:
 		On Error GoTo ErrorHandler
 		If MsgBox(EngineBase.TranslateMes("@CONNECT_NEW", TxProduct.Text), MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, TxProduct.Text) <> MsgBoxResult.Yes Then Exit Sub
 L0: 
-		If DescriptionNew = "" Then GoTo L0
+		DescriptionNew = Trim(InputBox(EngineBase.TranslateMes("@CONNECT_NEW", TxProduct.Text), TxProduct.Text, DescriptionNew))
+		If DescriptionNew = "" Then Exit Sub
 		With EngineBase
 			ConnectionCount = 0
 			For NewEntry = 1 To 99

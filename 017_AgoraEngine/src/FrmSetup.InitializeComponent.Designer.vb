@@ -286,7 +286,7 @@ Partial Class FrmSetup
 		'
 		Me.CmHelp.BackColor = System.Drawing.SystemColors.Control
 		Me.CmHelp.Cursor = System.Windows.Forms.Cursors.Default
-		Me.CmHelp.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		Me.CmHelp.DialogResult = System.Windows.Forms.DialogResult.None
 		Me.CmHelp.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.CmHelp.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.CmHelp.Location = New System.Drawing.Point(7, 80)
@@ -1768,7 +1768,7 @@ Partial Class FrmSetup
 		'
 		Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
 		Me.BackColor = System.Drawing.SystemColors.Control
-		Me.CancelButton = Me.CmHelp
+		Me.CancelButton = Me.CmCancel
 		Me.ClientSize = New System.Drawing.Size(847, 539)
 		Me.Controls.Add(Me.FrButtons)
 		Me.Controls.Add(Me.CbWork)

@@ -8,6 +8,8 @@ Imports System.ComponentModel
 Partial Friend Class FrmSetup
 	Inherits System.Windows.Forms.Form
 
+    Private mTabsRemoved As Boolean = False
+
     Private Sub CmTest_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmTest.Click
         Dim rdo As System.Data.IDataReader = Nothing
         Dim SQLerror As String
@@ -217,6 +219,7 @@ FunctionError:
 		
 		Dim substitute As String = ""
         Dim ConnectionIndex As Short
+        Dim FailedShown As Boolean = False
 
 		' Activated fires whenever the form regains focus; mFormActiveDone limits this setup to
 		' one run until Load, the Ctrl+Alt right click or Closing clears it.
@@ -237,12 +240,15 @@ FunctionError:
 		
         TxAccessFile.Top = CbDSN.Top
         ' curcon is 1-based and also holds hidden connections, so the index is mapped to its list
-        ' position; the first visible failed connection gets selected.
+        ' position; the first visible failed connection gets selected in place of the first item,
+        ' which the list (multi-select) would otherwise keep selected and show.
         For ConnectionIndex = 1 To EngineBase.curcon.Count
             With EngineBase.curcon.Item(ConnectionIndex)
                 If .Status = csEngineConstants.LS_CONNECTION_STATUS.IS_FAILED And .Visible = True Then
+                    LvConnections.Items.Item(0).Selected = False
                     LvConnections.Items.Item(ConnectionIndexToListViewIndex(ConnectionIndex)).Selected = True
                     Call ConnectionsClickEvent()
+                    FailedShown = True
                     Exit For
                 End If
             End With
@@ -294,9 +300,10 @@ FunctionError:
 			End With
 		End If
 		
-        LvConnections.Items.Item(0).Selected = True
-		Call ConnectionsClickEvent()
-		
+		If Not FailedShown Then
+			LvConnections.Items.Item(0).Selected = True
+			Call ConnectionsClickEvent()
+		End If
 		
         ' Description is limited to 5 characters, alias to 100.
         TxProductSubDescription.MaxLength = 5
@@ -363,11 +370,14 @@ Form_Activate_Error:
             cmdTestEmail.Enabled = False
         End If
 
-        SSTab1.TabPages(0).ImageIndex = 0
-        SSTab1.TabPages(2).ImageIndex = 1 '1 = Favorites icon
-        'Remove TAB 1 (Security) on default Setup page
-        SSTab1.TabPages.Remove(SSTab1.TabPages(4))
-        SSTab1.TabPages.Remove(SSTab1.TabPages(1))
+        If Not mTabsRemoved Then
+            SSTab1.TabPages(0).ImageIndex = 0
+            SSTab1.TabPages(2).ImageIndex = 1 '1 = Favorites icon
+            'Remove TAB 1 (Security) on default Setup page
+            SSTab1.TabPages.Remove(SSTab1.TabPages(4))
+            SSTab1.TabPages.Remove(SSTab1.TabPages(1))
+            mTabsRemoved = True
+        End If
 
         CmLanguageSettings.Visible = False
         mFormLoading = False

@@ -451,11 +451,11 @@ End Class
                 If Query.OutputList.Item(OutputPos).CodePath = CodePath And Query.OutputList.Item(OutputPos).Index = Index Then
                     If Query.OutputList.Totals.Item Is Nothing Then
                         pTotals = 0
-                        ReDim Preserve Query.OutputList.Totals.Item(pTotals)
-                        Query.OutputList.Totals.Item(pTotals) = New csDtoQueryOutputSubTotals
                         ' When no groups exist yet, the first group is always slot 0, so only
                         ' -1 or 0 is accepted as TotalIndex.
                         If TotalIndex > 0 Then Throw New System.Exception(System.Reflection.MethodBase.GetCurrentMethod().Name & " TotalIndex is out of bounds should be zero")
+                        ReDim Preserve Query.OutputList.Totals.Item(pTotals)
+                        Query.OutputList.Totals.Item(pTotals) = New csDtoQueryOutputSubTotals
                         ReDim Query.OutputList.Totals.Item(pTotals).OutputIndex(0)
                         Query.OutputList.Totals.Item(pTotals).OutputIndex(0) = OutputPos
                     Else

@@ -95,7 +95,7 @@ Imports System.Diagnostics
                     If .LastActivity > mTimeOut Then Continue For
                 End With
                 'Timed out
-                If _Logoff(I, False, "", "") Then
+                If Not _Logoff(I, False, "", "") Then
                     LogoffInActiveUserSessions = False
                 End If
             Next
@@ -200,6 +200,11 @@ Imports System.Diagnostics
                 curUser = curUserSession.Item(SessionIndex).Product
                 If curUser.Count <> curAlchemyDef.ProductCount Then
                     Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, "The user session index mismatch with fenteno definition" & vbLf & curUser.Count & "<>" & curAlchemyDef.ProductCount & vbLf & "User=" & curUserSession.Item(SessionIndex).UserCode & " IsAdmin=" & curUserSession.Item(SessionIndex).IsAdmin & "SessionIndex=" & SessionIndex & " SessionID=" & curUserSession.Item(SessionIndex).SessionID)
+                    With curUserSession.Item(SessionIndex)
+                        If .SessionIdLogon <> 0 Then
+                            Engine.User.Logoff(.SessionIdLogon, .UserCode, .UserProfileCode, "", LS_APPLICATION.IS_NONE)
+                        End If
+                    End With
                     Try
 						SyncLock curUserSession.ThreadLockObject
 							curUserSession.Item(SessionIndex) = New csUserSessionItem
@@ -744,6 +749,9 @@ One:
                                     DeveloperMessage = Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbLf & ex.Message
                                     Message = DeveloperMessage
                                     Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message)
+                                    .Active = False
+                                    Logon = LS_USER_VALIDATE.INTERNAL_ERROR
+                                    Exit Function
                                 End Try
 
                             End If
@@ -869,6 +877,10 @@ One:
             End While
 
         Catch ex As Exception
+            If _UserCacheList IsNot Nothing Then
+                _UserCacheList.LastUpdated = Nothing
+            End If
+            Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message)
         End Try
     End Sub
     Private Function _ValidateHash(ValidateUserHash As String, ByRef UserCode As String, ByRef UserPassword As String, ByRef Message As String) As Boolean
@@ -999,7 +1011,7 @@ One:
                 GoTo 1
             Else
                 If mUserCodeGood.ToUpper = Engine.User.SuperUser.ToUpper Then
-                    If Mode <> LS_USER_VALIDATE_MODE.ADMIN_ONLY Then
+                    If Mode = LS_USER_VALIDATE_MODE.NORMAL Then
                         Message = Engine.Language.TransMes("@LOGON_USR_NG", mUserCodeGood)
                         Validate = LS_USER_VALIDATE.NAME_CAN_NOT_BE_SUPERUSER
                         GoTo 1
@@ -1116,6 +1128,7 @@ One:
             End While
 
         Catch ex As Exception
+            Engine.Debug.WarningWindow(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message)
         Finally
             If mUserCodeCur <> "" Then Engine.User.Find(mUserCodeCur)
         End Try

@@ -176,6 +176,15 @@ Public Class EngineQueryTests
         Assert.That(Result, [Is].Not.EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK))
     End Sub
 
+    <Test()>
+    Public Sub TheSuperUserLogsOnWhereAdminsAreAllowed()
+        Dim Client = StartedWithUser()
+        MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
+        Dim Message As String = "", Developer As String = ""
+        Dim Result = MessagesDismissed(Function() Client.DTO.User.Logon("system", "secret0", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer))
+        Assert.That(Result, [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer)
+    End Sub
+
     Private Function LoggedOn() As Agora.Engine.csAgora
         Dim Client = StartedWithUser()
         Dim Message As String = "", Developer As String = ""

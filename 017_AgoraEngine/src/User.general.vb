@@ -473,9 +473,11 @@ Public Class csUser
             EngineBase.SerialChangesMadeTo("SETUP", "")
             With EngineBase
                 .CurUser.PasswordForceChange = False
-                .UserCommit(True, .CurUser.Code, .CurUser.Description, _
+                If .UserCommit(True, .CurUser.Code, .CurUser.Description, _
                                 .CurUser.Password, .CurUser.ProfileCode, .CurUser.PasswordIsMandatory, _
-                                .CurUser.PasswordExpiresAfterDays, "<DONT_UPDATE>", .CurUser.PasswordMinLength, .CurUser.PasswordComplex, .CurUser.PasswordForceChange)
+                                .CurUser.PasswordExpiresAfterDays, "<DONT_UPDATE>", .CurUser.PasswordMinLength, .CurUser.PasswordComplex, .CurUser.PasswordForceChange) Then
+                    PasswordChange = False : Exit Function
+                End If
                 .UserSystemLoggingStateAdd("EDT", 0, UserCode, .CurUser.ProfileCode, "Password changed")
             End With
             ErrorMessage = EngineBase.TranslateMes("@PASSWORD_CHANG", Nothing, Nothing, Nothing, Nothing, Nothing)

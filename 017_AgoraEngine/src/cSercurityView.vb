@@ -345,10 +345,10 @@ Public Function BitMaskAccessGrantedSql(ByRef SqlColumnName As String, ByRef Use
             If mSqlString = "" Then
                 mSqlString = "("
             Else
-                mSqlString = mSqlString & " AND "
+                mSqlString = mSqlString & " OR "
             End If
-            ' With column "SV", words 1 = 5 and 3 = 2 give "((SV1 & 5)<>0 AND (SV3 & 2)<>0". Each
-            ' set word must share a bit with the record.
+            ' With column "SV", words 1 = 5 and 3 = 2 give "((SV1 & 5)<>0 OR (SV3 & 2)<>0". A
+            ' record matches when any set word shares a bit with it.
             mSqlString = mSqlString & "(" & SqlColumnName & mPos & " & " & UserBitMask(mPos) & ")<>0"
             mAnyBits = True
         End If

@@ -367,11 +367,12 @@ Errs:
             End If
         End If
 
-        ' Only the position and options mode are reset here. _IsUserLocal is set to True only
-        ' when the user session search hits.
+        ' The position, options mode and user-local flag are reset here. _IsUserLocal is set
+        ' to True only when the user session search hits.
         _Current = 0
         _CurrentSubIndex = 0
         _UserOptionsMode = False
+        _IsUserLocal = False
 
         Try
             If AlchemyBase.gUserSessionCurrent <> 0 Then
@@ -386,6 +387,7 @@ Errs:
                                 If CodeHold2 = .Item(Index1).Code Then
                                     If CodeHold1 = "" Then
                                         _Current = Index1
+                                        _CurrentSubIndex = 1
                                         _IsUserLocal = True
                                         GoTo UserSearchDone
                                     Else
@@ -654,8 +656,8 @@ ExitPoint:
     ''' <summary>
     ''' Positions the cursor for user-option iteration. An index above 0 matches exactly
     ''' ("USEROPTION05", or "USEROPTIONGROUP05" when Groups is set). An index of 0 or less takes
-    ''' the first tag whose code starts with the key. Returns False when found and True when not
-    ''' found, with _Current at Count + 1.
+    ''' the first tag whose code is the key followed by two digits. Returns False when found and
+    ''' True when not found, with _Current at Count + 1.
     ''' </summary>
     Public Function FindUserOptions(ByVal index As Short, Optional ByVal Groups As Boolean = False) As Boolean
         Dim Count1 As Integer
@@ -679,9 +681,9 @@ ExitPoint:
                 FindUserOptions = True
             Else
                 For Count1 = 1 To .ControlTags.Count
-                    ' A plain prefix match, so with the key "USEROPTION" a "USEROPTIONGROUP.."
-                    ' tag can be the first hit here.
-                    If Left(.ControlTags.Item(Count1).Code, Len(_UserOptionsKey)) = _UserOptionsKey Then
+                    ' Same match as MoveNext: the key followed by exactly two digits, so with
+                    ' the key "USEROPTION" a "USEROPTIONGROUP.." tag is not a hit here.
+                    If .ControlTags.Item(Count1).Code Like _UserOptionsKey & "##" Then
                         _Current = Count1
                         FindUserOptions = False
                         Exit Function

@@ -379,7 +379,6 @@ Public Class csAlchemyField
     '''      ( /PriceRecommended - /PriceDiscount ) /PriceRecommended
     ''' </summary>
     Public Function IsSuper(ByVal CodePath As String) As Boolean
-        If Left(CodePath, 1) = "/" Then Exit Function
         IsSuper = AlchemyBase.AlchemyFieldIsSuper(CodePath)
     End Function
 

@@ -58,7 +58,7 @@ Public Class csAlchemyFilter
             Case Else
                 ConvOutputValueToFilter = Value
                 If VarType(ConvOutputValueToFilter) = VariantType.Date Then
-                    If ConvOutputValueToFilter = 0 Then
+                    If CDate(ConvOutputValueToFilter).ToOADate() = 0 Then
                         ConvOutputValueToFilter = ""
                     End If
                 End If

@@ -79,7 +79,7 @@ ErrorHandler:
         ' Outputs are cleared first so every early exit leaves both selections empty.
         PeriodSelection1 = ""
         PeriodSelection2 = ""
-        InfoText = Trim$(InfoText)
+        InfoText = Trim$(ReportingCode)
 
         If Left$(InfoText, 1) = "*" Then
             InfoText = Trim$(Mid$(InfoText, 2))

@@ -32,6 +32,7 @@ Public Class csAlchemyLookupDetails
     ''' </summary>
     Public Function FindColumnCount(ByRef CodePath As String) As Short
         mLookupCode = AlchemyBase.AlchemyLookupCode(CodePath)
+        mLookupCategory = csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_NONE
 
         If mLookupCode = "" Then
             FindColumnCount = 0
@@ -110,6 +111,7 @@ Public Class csAlchemyLookupDetails
                     AlchemyBase.AlchemyGuiMessage(AlchemyBase.Engine.Language.TransMes("@DOES_NOT_EXIST", curAlchemyDef.Product(LookupIndex).Lookup.Table(RowIndex).Description.ToString) & vbLf & AlchemyBase.Engine.Language.TransMes("@TABLE") & " " & AlchemyBase.AlchemySqlTableGetName(Sql), MsgBoxStyle.Exclamation, AlchemyBase.Engine.Language.TransMes("@LOOKUP"), False)
                     If AlchemyBase.Engine.Debug.Logging Then AlchemyBase.Engine.Debug.Log("oAlchemyLookupDetails.Find", "Table does not exist " & AlchemyBase.AlchemySqlTableGetName(Sql) & vbLf & "SQL=" & Sql)
                     mLookupForceEof = True
+                    mLookupCategory = csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_NONE
                     Return True
                 End If
                 ' Opens the query in the shared custom lookup. For SQL lookups, RowValue, Eof and
@@ -122,6 +124,8 @@ Public Class csAlchemyLookupDetails
 
 ErrorHandler:
         AlchemyBase.Engine.Debug.WarningWindow("oAlchemyLookupDetails.Find " & CodePath, "Error " & CStr(Err.Number) & " " & ErrorToString())
+        mLookupCategory = csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_NONE
+        Find = True
 
     End Function
 
@@ -343,7 +347,7 @@ ErrorHandler:
 
         Select Case mLookupCategory
             Case csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_NONE
-                Exit Function
+                Eof = True
 
             Case csAlchemyConstants.LS_ALCHEMY_LOOKUP.IS_FIXED
                 LookupIndex = AlchemyBase.gProductCurrent

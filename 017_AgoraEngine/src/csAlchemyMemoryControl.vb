@@ -30,12 +30,13 @@ Friend Class csAlchemyMemoryLS_ALCHEMY_PRODUCT_STRUCT
     Public BaseVersion As String ''  As String
     Public Reserve3 As Date ''  As Date
     Public Reserve4 As Integer ''  As Long
-    Public Reserve5 As New csAlchemyMemoryLS_ALCHEMY_PRODUCT_RESERVE_STRUCT(_lib) ''  As LS_ALCHEMY_PRODUCT_RESERVE_STRUCT
+    Public Reserve5 As csAlchemyMemoryLS_ALCHEMY_PRODUCT_RESERVE_STRUCT ''  As LS_ALCHEMY_PRODUCT_RESERVE_STRUCT
     Public Reserve6(20) As Object '' (20)
     Dim _lib As csAlchemyMemoryFileLib
 
     Public Sub New(ByRef xLib As csAlchemyMemoryFileLib)
         _lib = xLib
+        Reserve5 = New csAlchemyMemoryLS_ALCHEMY_PRODUCT_RESERVE_STRUCT(_lib)
     End Sub
 
     ''' <summary>
@@ -197,9 +198,9 @@ Friend Class csAlchemyMemoryFileLib
                 Return dateVal
             Case 8 ' String
                 Return GetStringFromBinaryOpenedFile(FileNum)
-            Case 11
-                FileGet(FileNum, dateVal, -1)
-                Return dateVal
+            Case 11 ' Boolean
+                FileGet(FileNum, varType, -1)
+                Return varType <> 0
             Case 17 ' Byte
                 FileGet(FileNum, byteVal, -1)
                 Return byteVal

@@ -42,7 +42,7 @@ Public Class csAlchemyOutput
             With AlchemyBase
 
                 ' A CodePath ending in "~" marks a hierarchy value. An empty CodePath gives False.
-                ValueHierarchyAgora = Right$(.curAlchemy.Output.Item(no).CodePath, 1) = "~"
+                ValueHierarchyAgora = Right$(.curAlchemy.Output.Item(.curAlchemy.Output.Map.Item(no).ValueIndex).CodePath, 1) = "~"
             End With
 
 

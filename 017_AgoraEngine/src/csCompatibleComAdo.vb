@@ -126,8 +126,8 @@ Public Class csCompatibleComAdoDbConnection
   End Function
   ''' <summary>
   ''' Any failure, not only a dropped connection, triggers one retry on a freshly opened clone.
-  ''' The clone is not stored back, so _ConDetails keeps its old objects and the next failing call
-  ''' reopens again.
+  ''' The reopened clone is stored back in _ConDetails, so later calls use its objects and Close
+  ''' closes its connection.
   ''' </summary>
   Private Function _Execute(ByVal SQLcmd As String) As csCompatibleComAdoDbRecordSet
     Try
@@ -147,6 +147,7 @@ Public Class csCompatibleComAdoDbConnection
         '
         Dim conLib As New csConnectionLibrary
         conLib.sql_IDbConnectionOpen(conDetailsClone)
+        _ConDetails = conDetailsClone
         '
         ' RE-EXECUTE using the connection clone
         '

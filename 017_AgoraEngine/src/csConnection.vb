@@ -403,7 +403,7 @@ Public Class csConnection
 
     ReadOnly Property ListCompiledMerge() As Date
         Get
-            Return EngineBase.curcon.Item(mConnectionCurrentIndex).Compiled
+            Return EngineBase.curcon.Item(mConnectionCurrentIndex).CompiledMerge
         End Get
     End Property
 

@@ -62,6 +62,7 @@ Imports System.Runtime.InteropServices
                 On Error Resume Next
                 FileClose(EngineBase.ec.LoggingFileNo)
                 EngineBase.ec.LoggingFileNo = 0
+                On Error GoTo 0
             End If
             ' The name is trimmed, so a blank or whitespace-only value falls back to the default
             ' file name.

@@ -94,7 +94,7 @@ Partial Class csDtoQuery
             End If
 
             'get the product code
-            pQueryItem.ProductCode = Trim(TagOutputTag)
+            pQueryItem.ProductCode = ""
 
 
             'get the product code
@@ -215,8 +215,6 @@ Partial Class csDtoQuery
                             ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_COUNT
                         Case "DISTINCT SUM"
                             ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_DISTINCT_SUM
-                        Case 10000 To 19999 'SEGMENT RANGE
-                            ExtractType = "SEGMENT"
                         Case "LOOKUP CODE"
                             ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_LOOKUP_CODE
                         Case "LOOKUP DESCRIPTION"
@@ -246,8 +244,12 @@ Partial Class csDtoQuery
                         Case "HIERARCHY LEVEL X"
                             ExtractType = LS_QUERY_OUTPUT_EXTRACT_TYPE.IS_HIERARCHY_LEVEL_X
                         Case Else
-                            _Feeds.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_OUTPUT_CODEPATH, "Invalid Query Buffer unknown value in <Function> in <OutputList>" & vbLf & TagOutputTag, "Invalid Query Buffer unknown value in <Function> in <OutputList>" & vbLf & TagOutputTag & vbLf & Buffer, "")
-                            Return _Feeds
+                            If IsNumeric(Trim(TagOutputTag)) AndAlso Val(Trim(TagOutputTag)) >= 10000 AndAlso Val(Trim(TagOutputTag)) <= 19999 Then 'SEGMENT RANGE
+                                ExtractType = CType(CInt(Val(Trim(TagOutputTag))), LS_QUERY_OUTPUT_EXTRACT_TYPE)
+                            Else
+                                _Feeds.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_OUTPUT_CODEPATH, "Invalid Query Buffer unknown value in <Function> in <OutputList>" & vbLf & TagOutputTag, "Invalid Query Buffer unknown value in <Function> in <OutputList>" & vbLf & TagOutputTag & vbLf & Buffer, "")
+                                Return _Feeds
+                            End If
                     End Select
                 End If
 

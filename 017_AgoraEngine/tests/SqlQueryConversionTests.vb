@@ -110,4 +110,15 @@ Public Class SqlQueryConversionTests
         Assert.That(Queries.Skip(1), [Is].All.Null)
     End Sub
 
+    <Test()>
+    Public Sub AStoredBufferWithASegmentOutputIsRead()
+        ' BufferGet writes a segment's function as its number (10000 to 19999).
+        Dim Query As csDtoQueryItem = Nothing
+        Dim Feedback = New csAgora().DTO.Query.BufferSet("<FentenoQuery><Mode>DETAIL REPORT</Mode><Product>SALES</Product><Table>ORDERS</Table><FilterList></FilterList><OutputList>" &
+                                                         "<Item><CodePath>SALES.ORDERS.ACCOUNT</CodePath><Index>1</Index><Function>10000</Function></Item>" &
+                                                         "</OutputList></FentenoQuery>", Query)
+        Assert.That(Feedback.Item, [Is].Null, If(Feedback.Item Is Nothing, "", Feedback.Item(0).UserMessage))
+        Assert.That(Query.OutputList.Item.Select(Function(O) O.CodePath & "|" & EnumName(O.ExtractType)), [Is].EqualTo({"SALES.ORDERS.ACCOUNT|IS_SEGMENT"}))
+    End Sub
+
 End Class

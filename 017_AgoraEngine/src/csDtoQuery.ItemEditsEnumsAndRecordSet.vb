@@ -15,8 +15,9 @@ Partial Public Class csDtoQuery
             If isNormalFilter Then
 
                 Dim sf As csDtoFieldItem = Nothing
-                ' A field that cannot be found returns empty feedback and adds nothing.
-                If CheckFeedback(FieldDetailsGet(query, codepath, sf)) Then Return feedback
+                ' A field lookup that fails returns its feedback and adds nothing.
+                Dim feedbackTmp As csDtoQueryFeedBackList = FieldDetailsGet(query, codepath, sf)
+                If CheckFeedback(feedbackTmp) Then Return feedbackTmp
 
                 If sf Is Nothing Then Return feedback
 

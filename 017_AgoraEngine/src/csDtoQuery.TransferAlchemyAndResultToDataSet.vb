@@ -43,12 +43,12 @@ Partial Public Class csDtoQuery
 
                     Case InStr(Alchemy.System.Top, "%") <> 0
 
-                        .Top = Val(.Top)
+                        .Top = Val(Alchemy.System.Top)
                         .TopMode = LS_QUERY_TOP.IS_PERCENT
 
                     Case Len(Alchemy.System.Top) <> 0
 
-                        .Top = Val(.Top)
+                        .Top = Val(Alchemy.System.Top)
                         .TopMode = LS_QUERY_TOP.IS_ROWS
 
                     Case Else

@@ -267,6 +267,21 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub TheQuerysRowLimitComesBackFromTheEngine()
+        Dim Client = LoggedOn()
+        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Query.OutputList.Add("Vision.SA_CUSTOMER.CUST_CODE")
+        Query.FilterList.TopMode = Agora.Engine.csDtoQuery.LS_QUERY_TOP.IS_ROWS
+        Query.FilterList.Top = 2
+        Dim Sql As String = Nothing
+        Assert.That(Client.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
+        Dim Back As Agora.Engine.csDtoQueryItem = Nothing
+        Dim Result = Client.DTO.Query.ConvertSQLToQuery(Sql, Back)
+        Assert.That(Result.Item, [Is].Null, Feedback(Result) & " / " & Sql)
+        Assert.That({CObj(Back.FilterList.TopMode), Back.FilterList.Top}, [Is].EqualTo({CObj(Agora.Engine.csDtoQuery.LS_QUERY_TOP.IS_ROWS), 2}), Sql)
+    End Sub
+
+    <Test()>
     Public Sub APagedQueryHandsOnItsFurtherPagesByHandle()
         Dim Client = LoggedOn()
         Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")

@@ -235,7 +235,7 @@ Partial Public Class csDtoQuery
                                     strInsertFields = strInsertFields & " '{fv" & iI + 1 & "}'"
 
                                 Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_CURRENCY, csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE, csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE, csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_PERCENT
-                                    strCreateLine = strCreateLine & " decimal" & vbLf
+                                    strCreateLine = strCreateLine & " double precision" & vbLf
                                     strInsertFields = strInsertFields & " {fv" & iI + 1 & "}"
 
                                 Case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_LONG, csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_INTEGER

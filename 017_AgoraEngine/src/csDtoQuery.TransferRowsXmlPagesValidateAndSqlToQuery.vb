@@ -18,8 +18,11 @@ Partial Public Class csDtoQuery
         ' FileMode.Create replaces an existing file of that name, and FileShare.None blocks other
         ' access until Close.
         Dim writer As New System.IO.FileStream(.curAlchemy.QuerySqlBuffer.BulkTransfer.OutputFilename, FileMode.Create, FileAccess.Write, FileShare.None)
-        x.Serialize(writer, xRs)
-        writer.Close()
+        Try
+          x.Serialize(writer, xRs)
+        Finally
+          writer.Close()
+        End Try
         ' The rows now live in the XML file, so xRs is emptied and returns no data to the caller.
         xRs._Count = 0
         xRs.Item = Nothing
@@ -399,8 +402,11 @@ Partial Public Class csDtoQuery
       fn = PageControlQuery_FileNameBase & Format(PageNo, "000000000") & "D.dat"
       Dim fs As New FileStream(fn, FileMode.Open)
       Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-      rs = formatter.Deserialize(fs)
-      fs.Close()
+      Try
+        rs = formatter.Deserialize(fs)
+      Finally
+        fs.Close()
+      End Try
       PageWasReady = True
 
       ' Release page control if this was the Last Page
@@ -578,8 +584,11 @@ Partial Public Class csDtoQuery
     Dim fs As New FileStream(fn, FileMode.Create)
     Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-    formatter.Serialize(fs, xRs)
-    fs.Close()
+    Try
+      formatter.Serialize(fs, xRs)
+    Finally
+      fs.Close()
+    End Try
 
   End Sub
 
@@ -654,6 +663,8 @@ Partial Public Class csDtoQuery
       Next
     Catch ex As Exception
       FeedBackList.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "SQL internal Error " & ex.Message)
+    Finally
+      Alchemy.AlchemyBase.curAlchemy.SuppressSQLExecution = False
     End Try
     Return FeedBackList
   End Function

@@ -57,9 +57,9 @@ Partial Public Class csDtoQuery
 
                             'FOUND MATCHING TARGET TAG (Display Tags, or filter Tags)
                             TagName = TagIsolate
-                            ' Every occurrence of TargetParmTag is removed. For example, TagText
+                            ' The leading TargetParmTag is removed. For example, TagText
                             ' "TX1" with TargetParmTag "T" gives "X1".
-                            RetColletion.Item(i).Tag(0) = TagText.Replace(TargetParmTag, "")
+                            RetColletion.Item(i).Tag(0) = Mid(TagText, Len(TargetParmTag) + 1)
 
                         End If
                         ' Removing the tag just read is what moves the loop on to the next tag.
@@ -68,6 +68,7 @@ Partial Public Class csDtoQuery
                         ' delimited tags stripped.
                         sqlText = sqlText.Replace(TagIsolate, "")
                     Catch
+                        sqlText = sqlText.Replace(TagIsolate, "")
                     End Try
 
                 Loop 'Do ... Until no more "[....['...]']"
@@ -110,7 +111,7 @@ Partial Public Class csDtoQuery
                             If flgError Then GoTo END_TAG_ENUMERATION
                             condition = Mid(condition, InStr(condition, tagValue1) + Len(tagValue1))
                             Dim hypen As Integer = InStr(condition, "'")
-                            If hypen <> 0 And hypen > InStr(condition, "[") Then
+                            If hypen <> 0 And InStr(condition, "[") <> 0 And hypen > InStr(condition, "[") Then
                                 RetColletion.ErrorsDetected = True
                                 RetColletion.Item(i).ErrorMessage = ErrBuffer
                                 RetColletion.Item(i).ErrorOccured = True
@@ -125,7 +126,7 @@ Partial Public Class csDtoQuery
                             ' search land on the following literal, such as the second value of a
                             ' BETWEEN.
                             condition = Replace(condition, tagValue1, Replace(tagValue1, "'", "_"))
-                            If InStr(condition, "BETWEEN") < hypen Then
+                            If InStr(condition, "BETWEEN") <> 0 And InStr(condition, "BETWEEN") < hypen Then
                                 flgError = Alchemy.AlchemyBase.AlchemyControlTagsGetBetween(condition, "'", "'", tagValue1, tagValue2b)
                                 If flgError Then GoTo END_TAG_ENUMERATION
                                 RetColletion.Item(i).FilterValue(1) = tagValue2b
@@ -237,15 +238,15 @@ NEXT_QUERY:
             'Eg {Field contribution Detail Query , Field Contribution Aggregate Query} will be in the same group
             'but the following will each be in their own groups:
             '   Fund Perfomance Query, Customer Select Query, Form Header Query.
-            RetColletion.NumberOfGroups = 1
+            RetColletion.NumberOfGroups = 0
             For i = 0 To QueryList.Item.Length - 1
 
                 Dim q0 As csDtoQueryItem = QueryList.Item(i)
 
                 'Ensure a group Number is assigned
                 If RetColletion.Item(i).GroupID = 0 Then
-                    RetColletion.Item(i).GroupID = RetColletion.NumberOfGroups
                     RetColletion.NumberOfGroups += 1
+                    RetColletion.Item(i).GroupID = RetColletion.NumberOfGroups
                 End If
 
                 ' A query that is not yet grouped and matches joins i's group, so it gets no new
@@ -318,9 +319,7 @@ NEXT_QUERY:
                         PageHandleClose(retList.Item(i).Page.Handle)
 
                         If feedback IsNot Nothing Then
-                            If feedback.Item IsNot Nothing Then
-                                feedback.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PAGE, "Batched Queries do not support paging. query index=" & i)
-                            End If
+                            feedback.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PAGE, "Batched Queries do not support paging. query index=" & i)
                         End If
 
                     End If

@@ -121,4 +121,20 @@ Public Class SqlQueryConversionTests
         Assert.That(Query.OutputList.Item.Select(Function(O) O.CodePath & "|" & EnumName(O.ExtractType)), [Is].EqualTo({"SALES.ORDERS.ACCOUNT|IS_SEGMENT"}))
     End Sub
 
+    ''' <summary>
+    ''' A lookup parameter that no bracketed field precedes (here the row count of TOP) ends the
+    ''' grouping with its result; it does not hold it in a loop.
+    ''' </summary>
+    <Test()>
+    Public Sub LookupGroupingEndsOnAParameterOutsideAFilter()
+        Dim List As New csDtoQuerySqlList()
+        List.Add("SELECT TOP |::|@PARAM|ROWS|::| [P.T.A] FROM [P.T]")
+        Dim Grouping As csDtoQueryLookupSQLGroupingList = Nothing
+        Dim Work As New Threading.Thread(Sub() Grouping = New csAgora().DTO.Query.LookupSQLGrouping(List, "@PARAM|", "|::|"))
+        Work.IsBackground = True
+        Work.Start()
+        Assert.That(Work.Join(60000), [Is].True, "the grouping did not end")
+        Assert.That(Grouping.Item.Length, [Is].EqualTo(1))
+    End Sub
+
 End Class

@@ -7,6 +7,10 @@ Imports Agora.Engine.csAlchemyConstants
 Partial Public Class csDtoQuery
 
 #Region " Execute Union "
+    ' Set while a UNION ALL part or a DataSet conversion runs: ExecuteSQL then fetches all rows
+    ' at once, because neither hands a page handle on to its caller.
+    Private _ExecuteAllRows As Boolean
+
     Private Function _ExecuteUnionSQL(ByVal SQLstatement As String, ByRef rs As csDtoRecordSet) As csDtoQueryFeedBackList
         Dim bIsOK As Boolean
         Dim FeedBack As New csDtoQueryFeedBackList
@@ -24,6 +28,7 @@ Partial Public Class csDtoQuery
         NoOfRows = 0
         Try
             rs = Nothing
+            _ExecuteAllRows = True
             ' A query can have at most 1000 parts joined by UNION ALL.
             For UnionNo As Integer = 1 To 1000
 
@@ -94,6 +99,8 @@ Partial Public Class csDtoQuery
         Catch ex As Exception
             FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "SQL UNION ALL internal Error " & ex.Message)
             Return FeedBack
+        Finally
+            _ExecuteAllRows = False
         End Try
 
     End Function
@@ -118,7 +125,7 @@ Partial Public Class csDtoQuery
                     If RsList.Item(L1).Page.Active Then
                         PageHandleClose(RsList.Item(L1).Page.Handle)
                         If FeedBack IsNot Nothing Then
-                            If FeedBack.Item IsNot Nothing Then FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PAGE, "Batched Queries do not support paging. query index=" & L1)
+                            If FeedBack.Item Is Nothing Then FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PAGE, "Batched Queries do not support paging. query index=" & L1)
                         End If
                     End If
                 End If
@@ -307,6 +314,7 @@ Partial Public Class csDtoQuery
                         End If
 
                     End If
+                    If _ExecuteAllRows Then RowsPerPageNo = 0
                     If RowsPerPageNo > 0 Then
                         'We will run the first page of the query then run all others optionally.
                         bPageCloseManual = Alchemy.AlchemyBase.curAlchemy.Filter.PageManualClose
@@ -391,7 +399,12 @@ Partial Public Class csDtoQuery
             ' The caller gets an empty DataSet, not Nothing, when the query fails.
             rs = New DataSet()
 
-            FeedBack = ExecuteSQL(SQLstatement, rsDto)
+            _ExecuteAllRows = True
+            Try
+                FeedBack = ExecuteSQL(SQLstatement, rsDto)
+            Finally
+                _ExecuteAllRows = False
+            End Try
             If FeedBack.Item IsNot Nothing Then
                 Return FeedBack
             End If
@@ -660,7 +673,7 @@ Partial Public Class csDtoQuery
                 pQueryItem = TransferAlchemyToQuery()
             End If
         Catch ex As Exception
-            FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Internal Error " & ex.Message, "", pQueryItem.ProductCode)
+            FeedBack.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Internal Error " & ex.Message, "", If(pQueryItem Is Nothing, "", pQueryItem.ProductCode))
         End Try
         Return FeedBack
 

@@ -111,11 +111,11 @@ Partial Public Class csDtoQuery
             ' Unlike the other entries, the message here goes in the second argument and the third
             ' is left blank.
             xFeedBackList.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_INTERNAL, "Can't display Field Lookup for CodePath " & pCodePath & vbLf & ex.Message, "", pQueryItem.ProductCode)
+            xcLookup = Nothing
 
         End Try
 
-        ' After an exception this hands back whatever xcLookup held at that point, which may be
-        ' the empty object created at declaration.
+        ' After an exception xcLookup is Nothing, so no partial lookup is handed back.
         pLookup = xcLookup
 
         If Not pLookup Is Nothing Then

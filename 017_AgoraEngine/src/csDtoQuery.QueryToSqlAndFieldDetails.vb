@@ -59,9 +59,9 @@ Partial Public Class csDtoQuery
 
                             If .SortIndex > 0 Then
                                 If (.SortMode = csDtoQuery.LS_QUERY_OUTPUT_SORT.IS_DESCENDING) Then
-                                    SortList.Add(.SortIndex.ToString + " DESC", I + 1)
+                                    SortList.Add(.SortIndex.ToString("D10") + I.ToString("D10") + " DESC", I + 1)
                                 Else
-                                    SortList.Add(.SortIndex.ToString, I + 1)
+                                    SortList.Add(.SortIndex.ToString("D10") + I.ToString("D10"), I + 1)
                                 End If
                             End If
 
@@ -217,33 +217,33 @@ Partial Public Class csDtoQuery
 
                         Select Case .Action
                             Case LS_QUERY_FILTER_ACTION.IS_EQUAL
-                                SqlItem = SqlItem + " = '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " = " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_NOT_EQUAL
-                                SqlItem = SqlItem + " <> '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " <> " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_GREATER_THAN
-                                SqlItem = SqlItem + " > '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " > " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_GREATER_THAN_EQUAL_TO
-                                SqlItem = SqlItem + " >= '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " >= " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_LESS_THAN
-                                SqlItem = SqlItem + " < '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " < " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_LESS_THAN_OR_EQUAL_TO
-                                SqlItem = SqlItem + " <= '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " <= " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_LIKE
-                                SqlItem = SqlItem + " LIKE '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " LIKE " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_NOT_LIKE
-                                SqlItem = SqlItem + " NOT LIKE '" + .Value(0) + "'"
+                                SqlItem = SqlItem + " NOT LIKE " + SqlQuoteValue(.Value(0))
                             Case LS_QUERY_FILTER_ACTION.IS_NOT_BETWEEN
-                                SqlItem = SqlItem + " NOT BETWEEN '" + .Value(0) + "' AND '" + .Value(1) + "'"
+                                SqlItem = SqlItem + " NOT BETWEEN " + SqlQuoteValue(.Value(0)) + " AND " + SqlQuoteValue(.Value(1))
                             Case Else
 
                                 'default to equals
                                 Select Case True
                                     Case (.Value(0) = .Value(1))
-                                        SqlItem = SqlItem + " = '" + .Value(0) + "'"
+                                        SqlItem = SqlItem + " = " + SqlQuoteValue(.Value(0))
                                     Case .Value(0) <> "" And .Value(1) = ""
-                                        SqlItem = SqlItem + " = '" + .Value(0) + "'"
+                                        SqlItem = SqlItem + " = " + SqlQuoteValue(.Value(0))
                                     Case Else
-                                        SqlItem = SqlItem + " BETWEEN '" + .Value(0) + "' AND '" + .Value(1) + "'"
+                                        SqlItem = SqlItem + " BETWEEN " + SqlQuoteValue(.Value(0)) + " AND " + SqlQuoteValue(.Value(1))
                                 End Select
 
                         End Select
@@ -325,6 +325,14 @@ Partial Public Class csDtoQuery
 
         Return FeedBackList
 
+    End Function
+
+    ' A value as a literal of the engine's SQL. Its grammar (FENTENO-SQL.cgt) takes a literal
+    ' between single or double quotes and knows no escape, so a value that holds a single quote
+    ' goes between double quotes.
+    Private Shared Function SqlQuoteValue(ByVal pValue As String) As String
+        If InStr(pValue, "'") <> 0 Then Return """" & pValue & """"
+        Return "'" & pValue & "'"
     End Function
 
 #End Region
@@ -473,6 +481,7 @@ Partial Public Class csDtoQuery
             End If
 
             Description = "??"
+            Return True
 
         Catch
 

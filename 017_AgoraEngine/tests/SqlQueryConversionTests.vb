@@ -72,6 +72,17 @@ Public Class SqlQueryConversionTests
                                   "SALES.ORDERS.AMOUNT|IS_NOT_EQUAL|0|"}))
     End Sub
 
+    <Test()>
+    Public Sub AFilterValueWithAQuoteConvertsToSqlAndBack()
+        Dim Agora As New csAgora()
+        Dim Query As New csDtoQueryItem(LS_QUERY_MODE.IS_DETAIL_REPORT, "SALES", "ORDERS")
+        Query.OutputList.Item = {Output("SALES.ORDERS.CUSTOMER")}
+        Query.FilterList.Item = {Filter("SALES.ORDERS.CUSTOMER", LS_QUERY_FILTER_ACTION.IS_EQUAL, "O'Brien")}
+        Dim Sql As String = Nothing
+        Assert.That(Agora.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
+        Assert.That(Read(Sql).FilterList.Item(0).Value(0), [Is].EqualTo("O'Brien"))
+    End Sub
+
     <TestCase("SELECT [S.O.A] FROM WHERE [S.O.A] = '1'", "Internal error Expecting one of the following tokens: Id, " & vbLf)>
     <TestCase("SELECT [S.O.A] FROM [S.O] WHERE [S.O.A] = '1';", "Internal error Cannot Recognize Token ';'" & vbLf)>
     <TestCase("SELECT [S.O.A] /*FORMAT=0 FROM [S.O]", "Internal error Unexpected End of file" & vbLf)>

@@ -371,7 +371,6 @@ OUT:
 
                         End Select
 
-                        .Attributes.LookupCategory = csDtoLookup.LS_LOOKUP_CATEGORY.IS_NUMBER
                         ErrorDescrip = ""
                         FieldTranferDetailsJoinLookupGetDesc(.CodePath, ErrorDescrip)
                         ' The text from FieldTranferDetailsJoinLookupGetDesc is appended after " /

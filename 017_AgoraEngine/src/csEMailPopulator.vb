@@ -343,6 +343,9 @@ Public Class csEMailPopulator
 				'ProfileName property
 				EngineBase.ClientSetData("LS_MAL", "ProfileName", .ProfileName)
 
+				'TimeOut property
+				EngineBase.ClientSetData("LS_MAL", "Timeout", .TimeOut)
+
 			End If
 
 			If .MailSystem = LS_EMAIL_TYPE.IS_SMTP Then

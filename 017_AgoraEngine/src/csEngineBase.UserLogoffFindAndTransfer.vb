@@ -52,9 +52,10 @@ Partial Friend Class csEngineBase
 			If Me.ServerRegisterFind(UserServerRegLogonKey(Application, 0), False, "", False, drMove, True) = False Then
 				Do Until Me.ServerRegisterEof(drMove)
 					Try
+						Dim decSessionID As Decimal = Me.UserServerRegLogonKeyGetSessionID(curServerReg.KeyID)
 						Count += 1
 						ReDim Preserve LogonSessionID(Count)
-						LogonSessionID(Count) = Me.UserServerRegLogonKeyGetSessionID(curServerReg.KeyID)
+						LogonSessionID(Count) = decSessionID
 					Catch
 					End Try
 					Me.ServerRegisterMoveNext(drMove)
@@ -101,12 +102,14 @@ Partial Friend Class csEngineBase
 		Dim _Expiry As Date
 		Dim lngExpiry As Integer
 		Dim strKeyID As String
+		Dim intCRCStart, intCRCEnd As Integer
 		If CurUser.CurrentSet = LE_CURRENT_RECORD.IS_NOT_SET Then
 			Me.SystemError("UserPasswordUpdate", "No current user set")
 		Else
 			CurUser.Password = NewPassword
 			If Me.ServerRegisterFind(UserServerRegDefine(CurUser.Code), False, "", False, Nothing, False) = True Then
 				If ec.SilentRunning = False And ShowError = True Then MsgBox(Me.TranslateMes("@LOGON_NO_USR", Nothing, Nothing, Nothing, Nothing, Nothing), MsgBoxStyle.Information, CurUser.Code)
+				Return True
 			Else
 				strKeyID = curServerReg.KeyID
 				If CurUser.PasswordExpiresAfterDays > 0 Then
@@ -120,6 +123,11 @@ Partial Friend Class csEngineBase
 				strAdd3 = RTrim(curServerReg.Dtext3)
 				strAdd4 = RTrim(curServerReg.Dtext4)
 				If ResetForceChange Then strAdd4 = Replace(strAdd4, LE_USER_PASSWORD_FORCE_CHANGE_TAG, "")
+				intCRCStart = InStr(strAdd4, LE_USER_CRC_TAG)
+				If intCRCStart > 0 Then
+					intCRCEnd = InStr(intCRCStart, strAdd4, "}")
+					If intCRCEnd > 0 Then strAdd4 = Left(strAdd4, intCRCStart - 1) & LE_USER_CRC_TAG & Me.UserDetailsCRC(CurUser.Code, NewPassword, CurUser.ProfileCode) & Mid(strAdd4, intCRCEnd)
+				End If
 				Me.ServerRegisterCommit(strKeyID, lngExpiry, strCode, strPassword, strAdd3, strAdd4, False, LS_SERVER_REG_COMMIT.IS_AUTO, False)
 			End If
 			Return False

@@ -99,6 +99,7 @@ Partial Friend Class csEngineBase
 
                 Catch aErr As Exception
                     SystemWarning(cProcName, "Invalid product definition file format" & vbLf & aErr.Message & vbLf & "FileName=" & ConnectionProductCodes(ChkI))
+                    Continue For
                 Finally
                     Try
                         If PE IsNot Nothing Then

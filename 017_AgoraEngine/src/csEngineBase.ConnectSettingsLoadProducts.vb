@@ -57,7 +57,7 @@ Partial Friend Class csEngineBase
                 curcon.Item(i).ProductDesc = curcon.Item(intPos).ProductDesc
                 curcon.Item(i).Directory = curcon.Item(intPos).Directory
                 curcon.Item(i).ConnectionDataDirectory = curcon.Item(intPos).ConnectionDataDirectory
-                curcon.Item(i).GraphicsIconFileName = curcon.Item(intPos).GraphicsIconFileName
+                curcon.Item(i).GraphicsIconFileName = CType(curcon.Item(intPos).GraphicsIconFileName.Clone(), String())
                 curcon.Item(i).GraphicsLogoFileName = curcon.Item(intPos).GraphicsLogoFileName
 
                 'copy parent elements as these rarely change

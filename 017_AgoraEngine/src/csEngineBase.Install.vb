@@ -358,12 +358,12 @@ Partial Friend Class csEngineBase
                 PrintLine(OuF, sBuf)
                 bCopyTop = False
             Else
+                KeyId = Left(sBuf, iPos - 1)
+
                 If Group = "" Then
                     Call SystemWarning("LsInstall", "No Group defined for KeyID [" & KeyId & "] in ImportToClientRegister" & vbNewLine & "File " & Filename) 'WARNING_ERR
                     Continue Do
                 End If
-
-                KeyId = Left(sBuf, iPos - 1)
 
                 ' Passwords in LS_ groups pass through SecretCode before being stored.
                 If Left(Group, 3) = "LS_" And UCase(KeyId) = "PASSWORD" Then
@@ -387,6 +387,10 @@ ErrorTrap:
         Call SystemWarning("LsInstall", "Can't import file to Client Register" & vbNewLine & _
                                         "File " & Filename & vbNewLine & _
                                         "Error" & CStr(Err.Number) & " " & Err.Description) 'WARNING_ERR
+        ' A file number of 0 would close every open file, so only numbers that were handed out
+        ' are closed.
+        If InF <> 0 Then FileClose(InF)
+        If OuF <> 0 Then FileClose(OuF)
         ' Returns True on failure and False after a full import.
         ImportToClientRegister = True
     End Function

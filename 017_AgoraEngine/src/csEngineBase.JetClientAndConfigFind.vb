@@ -90,12 +90,13 @@ skippedJETFix:
             Dim RetryCount As Integer = 0
             ' This allows at most four attempts, with RetryCount going from 1 to 4.
             ' JetEngineDatabaseOpenOnly returning False means the open worked. After a failed
-            ' attempt, a True result from the folder browse abandons the open.
+            ' attempt, a True result from the folder browse abandons the open, and so does a
+            ' fourth failed attempt.
             While RetryCount <= 3
                 RetryCount += 1
                 If Not JetEngineDatabaseOpenOnly() Then
                     Exit While
-                ElseIf EngineDatabaseBrowseForDir(False) Then
+                ElseIf EngineDatabaseBrowseForDir(False) OrElse RetryCount > 3 Then
                     Return True
                 End If
             End While
@@ -152,7 +153,7 @@ skippedJETFix:
                     ' Choosing Cancel sets LanguageDebugShutup, which stops this prompt for the
                     ' rest of the run.
                     If MsgBox("Translation key not found" & vbLf & _
-                               "Key='" & Code & "'", MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical, "Language Check") _
+                               "Key='" & Code & "'", MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, "Language Check") _
                            = MsgBoxResult.Cancel Then ec.LanguageDebugShutup = True
                 End If
                 If ec.Logging Then LogMessage("*LANGUAGE", "Key not found " & Code)
@@ -162,14 +163,14 @@ skippedJETFix:
             ' Indexes up to 15 pick a column offset by two. For example, translation 3 reads
             ' column 5. Any higher index falls back to column 2.
             If ec.Translation <= 15 Then
-                Text = _JetLangDictDR.Item(ec.Translation + 2)
+                Text = _JetLangDictDR.Item(ec.Translation + 2).ToString
             Else
-                Text = _JetLangDictDR.Item(2)
+                Text = _JetLangDictDR.Item(2).ToString
             End If
-            ' An empty translation falls back to column 2 and returns True. In debug mode the text
-            ' becomes "??" followed by the trimmed code.
+            ' An empty or null translation falls back to column 2 and returns True. In debug
+            ' mode the text becomes "??" followed by the trimmed code.
             If Text = "" And Not ec.Translation = LS_LANGUAGE.ENGLISH Then
-                Text = _JetLangDictDR.Item(2)
+                Text = _JetLangDictDR.Item(2).ToString
                 If ec.LanguageDebug Then Text = "??" & Code.Trim
                 If ec.Logging Then LogMessage("*LANGUAGE", "Translation not found for [" & Code & "]")
                 JetTranslateGetRecord = True
@@ -264,6 +265,7 @@ DoneBrandingQA:
 
             sql_IDataReaderClose(_JetLangDictDR)
             SystemWarning(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Message)
+            Return True
         End Try
     End Function
 
@@ -303,6 +305,8 @@ DoneBrandingQA:
         Catch Err
             sql_IDataReaderClose(_JetClientDR)
             SystemWarning(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Message)
+            Value = ""
+            Return True
         End Try
     End Function
 
@@ -410,14 +414,14 @@ DoneBrandingQA:
                 ' The limits apply to the trimmed text: 20 characters for Group and 42 for KeyID.
                 ' A rejected call only logs a warning and writes nothing.
                 SystemWarning("LsJet", "Group name is too long in ClientSetData [" & Group & "]")
-                Exit Function
+                Return True
             ElseIf Len(KeyID.Trim) > 42 Then
                 SystemWarning("LsJet", "KeyID name is too long in ClientSetData [" & KeyID & "]")
-                Exit Function
+                Return True
             End If
             If Group.Trim = "" Or KeyID.Trim = "" Then
                 SystemWarning("LsJet", "Group or KeyID are blank!! ClientSetData" & vbLf & "Group[" & Group & "] KeyID [" & KeyID & "]")
-                Exit Function
+                Return True
             End If
             wherestr = "WHERE [##Group##]='" & sql_Quote(Group.Trim) & "' AND [##KeyID##] ='" & sql_Quote(KeyID.Trim) & "'"
 
@@ -561,7 +565,8 @@ DoneBrandingQA:
     End Function
 
     ''' <summary>
-    ''' The outputs are cleared first, so callers get empty strings on any early return.
+    ''' The outputs are cleared first, so callers get empty strings on any early return. A null
+    ''' column gives "".
     ''' </summary>
     Function JetConfigFind(ByVal Group As String, ByVal xType As String, ByVal Code As String, ByRef Description As String, ByRef DataText As String, ByRef RemoveComments As Boolean) As Boolean
         ' true = error
@@ -585,10 +590,10 @@ DoneBrandingQA:
                 ' DataText comes from column 3 and Description from column 4 of SELECT *, so the
                 ' column order of the Config table matters. Only DataText has its comments
                 ' removed.
-                DataText = RTrim(_JetConfigDR.Item(3))
+                DataText = RTrim(_JetConfigDR.Item(3).ToString)
                 ' this is where we remove comments
                 sql_RemoveComments(DataText)
-                Description = RTrim(_JetConfigDR.Item(4))
+                Description = RTrim(_JetConfigDR.Item(4).ToString)
                 sql_IDataReaderClose(_JetConfigDR)
                 Return False
             End If
@@ -598,6 +603,7 @@ DoneBrandingQA:
         Catch Err
             sql_IDataReaderClose(_JetConfigDR)
             SystemWarning(Me.GetType().FullName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Message & vbLf & SQL)
+            Return True
 
         End Try
 

@@ -125,7 +125,7 @@ Partial Friend Class csEngineBase
         Select Case InfoFlag
             Case LS_LOCALE.SDECIMAL : LangLocalInfo = _LangLocalInfoNumber.NumberDecimalSeparator
             Case LS_LOCALE.SCURRENCY : LangLocalInfo = _LangLocalInfoNumber.CurrencySymbol
-            Case LS_LOCALE.ICURRDIGITS : LangLocalInfo = CStr(_LangLocalInfoNumber.NumberDecimalDigits)
+            Case LS_LOCALE.ICURRDIGITS : LangLocalInfo = CStr(_LangLocalInfoNumber.CurrencyDecimalDigits)
             Case LS_LOCALE.SMONDECIMALSEP : LangLocalInfo = _LangLocalInfoNumber.CurrencyDecimalSeparator
             Case LS_LOCALE.SMONTHOUSANDSEP : LangLocalInfo = _LangLocalInfoNumber.CurrencyGroupSeparator
             Case Else : LangLocalInfo = "??"

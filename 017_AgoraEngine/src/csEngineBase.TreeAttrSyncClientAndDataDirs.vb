@@ -23,6 +23,7 @@ Partial Friend Class csEngineBase
             ' Oracle uses (+) outer-join syntax, so a WHERE always exists and the filters below
             ' are added with AND.
             SqlWhere = " WHERE A.AttrID = B.AttrID (+) "
+            SqlWhere = SqlWhere & " AND A.Category = " & CStr(Category)
 
 
             If Not IsNothing(AttrID) And AttrID <> 0 Then
@@ -41,12 +42,13 @@ Partial Friend Class csEngineBase
 
             SqlCommand = "SELECT A.Category, A.AttrID, A.Code, A.AttributeType , A.Description, Count(B.AttrID) AS ChildCount "
             SqlCommand = SqlCommand & " from lasAG_HTREEATTR AS A left join lasAG_HTREEATTRVALUE As B ON A.AttrID= B.AttrID "
+            SqlWhere = " Where A.Category = " & CStr(Category)
 
             If Not IsNothing(AttrID) And AttrID <> 0 Then
-                SqlWhere = " Where A.AttrID = " & CStr(AttrID)
+                SqlWhere = SqlWhere & " AND A.AttrID = " & CStr(AttrID)
             End If
-            ' No WHERE exists unless a filter applies, so the code filter must choose between
-            ' WHERE and AND.
+            ' The category filter always starts the WHERE, and the code filter still chooses
+            ' between WHERE and AND.
             If IsNothing(Code) Or Code = "" Then
 
             Else
@@ -114,7 +116,7 @@ err_Renamed:
             FileName = Me.EngineDatabaseDirGet(True) & LS_AGORA_CLIENT_SYNC_PRODUCT_LIST_FILE
             FileNumber = FreeFile()
             FileOpen(FileNumber, FileName, OpenMode.Input, VB.OpenAccess.Default, OpenShare.Shared)
-            ListString = LineInput(FileNumber)
+            If Not EOF(FileNumber) Then ListString = LineInput(FileNumber)
             FileClose(FileNumber)
             ListString = Trim(UCase(ListString))
             SplitList = Split(ListString, "|")
@@ -337,7 +339,7 @@ err_Renamed:
             Dim FileNumber As Short
             FileNumber = FreeFile()
             FileOpen(FileNumber, Filename, OpenMode.Input, VB.OpenAccess.Default, OpenShare.Shared)
-            FileDir = LineInput(FileNumber)
+            If Not EOF(FileNumber) Then FileDir = LineInput(FileNumber)
             FileDir = Trim(Replace(Replace(FileDir, vbCr, ""), vbLf, ""))
             FileClose(FileNumber)
             If FileDir = "" Then

@@ -165,12 +165,11 @@ EndRun:
 
         For x = 1 To Len(PossibleTerminators)
             InStr_return = InStr(StartPosition, SQLcmd.ToUpper, SqlKeyWord.ToUpper & Mid$(PossibleTerminators, x, 1))
-            If InStr_return > 1 Then
+            Do While InStr_return > 1
                 '   ensure the character before it is a possible terminator
-                If InStr(PossibleTerminators, Mid$(SQLcmd, InStr_return - 1, 1)) = 0 Then
-                    InStr_return = 0
-                End If
-            End If
+                If InStr(PossibleTerminators, Mid$(SQLcmd, InStr_return - 1, 1)) <> 0 Then Exit Do
+                InStr_return = InStr(InStr_return + 1, SQLcmd.ToUpper, SqlKeyWord.ToUpper & Mid$(PossibleTerminators, x, 1))
+            Loop
             If InStr_return > 1 Then
                 sql_KeywordFindNext = False
                 FoundAtPos = InStr_return
@@ -235,7 +234,7 @@ NextStep:
 
         If PassDate = #12:00:00 AM# Then
             Try
-                PassDate = CDate("#1900-01-01#")
+                PassDate = #1/1/1900#
             Catch
             End Try
         End If
@@ -244,7 +243,7 @@ NextStep:
             Case LS_CONNECTION.IS_MSSQL, LS_CONNECTION.IS_MSOLAP
                 sql_DatePrimary = "'" & Format$(PassDate, "yyyyMMdd") & "'"
             Case LS_CONNECTION.IS_ORACLE
-                sql_DatePrimary = " TO_DATE('" & Format$(PassDate, "dd-MM-yy") & "','DD/MM/YY') "
+                sql_DatePrimary = " TO_DATE('" & Format$(PassDate, "dd-MM-yyyy") & "','DD/MM/YYYY') "
             Case LS_CONNECTION.IS_ACCESS
                 sql_DatePrimary = "#" & Format$(PassDate, "yyyy-MM-dd") & "#"
             Case LS_CONNECTION.IS_DB2
@@ -269,7 +268,7 @@ NextStep:
 
         If PassDate = #12:00:00 AM# Then
             Try
-                PassDate = CDate("#1900-01-01#")
+                PassDate = #1/1/1900#
             Catch
             End Try
         End If
@@ -278,7 +277,7 @@ NextStep:
             Case LS_CONNECTION.IS_MSSQL, LS_CONNECTION.IS_MSOLAP
                 sql_Date = "'" & Format$(PassDate, "yyyyMMdd") & "'"
             Case LS_CONNECTION.IS_ORACLE
-                sql_Date = " TO_DATE('" & Format$(PassDate, "dd-MM-yy") & "','DD/MM/YY') "
+                sql_Date = " TO_DATE('" & Format$(PassDate, "dd-MM-yyyy") & "','DD/MM/YYYY') "
             Case LS_CONNECTION.IS_ACCESS
                 sql_Date = "#" & Format$(PassDate, "yyyy-MM-dd") & "#"
             Case Else
@@ -429,7 +428,7 @@ NextStep:
             Exit Function
         End If
 
-        OdbcTextNumberDecimalAdjust = Left(TextNumber, L - DecPlaces) & "." & Right(TextNumber, DecPlaces)
+        OdbcTextNumberDecimalAdjust = Left(Trim(TextNumber), L - DecPlaces) & "." & Right(Trim(TextNumber), DecPlaces)
 
     End Function
     Public Function OdbcCurrency(ByVal Number As Object) As Decimal

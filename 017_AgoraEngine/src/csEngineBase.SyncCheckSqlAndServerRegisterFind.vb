@@ -343,7 +343,7 @@ ErrorTrap:
             curServerReg.ErrorOccured = False
             Select Case True
                 Case KeyID = "<ALL>"
-                    SqlCmd = "SELECT * FROM lasAG_SYSTEM"
+                    SqlCmd = "SELECT * FROM lasAG_SYSTEM WHERE 1=1"
                 Case Right$(KeyID, 1) = "*"
                     SqlCmd = "SELECT * FROM lasAG_SYSTEM WHERE KEY_ID LIKE ( '" & Scp(Left$(KeyID.Trim, Len(KeyID.Trim) - 1)) & "%' )"
                 ' This is checked after the trailing "*" case but before "(*)". With the flag

@@ -65,10 +65,10 @@ Partial Friend Class csEngineBase
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_REPORT_DESK, "ReportDesk")
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_CUBE_ANALYSIS, "CubeAnalysis")
             ' DataWarehouse, DataWarehousePump and ReportWriter were already read above. These
-            ' later calls use the default True, and because they run last, their results are the
-            ' ones kept.
-            Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_DATA_WAREHOUSE, "DataWarehouse")
-            Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_DATA_WAREHOUSE_PUMP, "DataWarehousePump")
+            ' later calls use the same defaults as above, and because they run last, their results
+            ' are the ones kept.
+            Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_DATA_WAREHOUSE, "DataWarehouse", False)
+            Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_DATA_WAREHOUSE_PUMP, "DataWarehousePump", False)
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_APP_REPORT_WRITER, "ReportWriter")
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_XL_REPORT_DESIGNER, "XLReportDesigner")
             Call SystemAppModulesFind(csEngineConstants.LS_APP_MODULE_VISIBLE.IS_XL_ANALYSIS, "XLAnalysis")

@@ -381,12 +381,9 @@ ErrorHandler:
         Dim Txt As String
 
         For Each mi In ParentMenu.MenuItems
-            ' An item with no Tag is skipped whole. Its Text is not translated, even if it
-            ' starts with "@", and its submenus are not visited.
-            If mi.Tag Is Nothing Then GoTo LabelNext
-
+            ' An item with no Tag falls back to its Text, and its submenus are still visited.
             ' if the tag has the @ symbol then the string is stored and retrieved with Tag in this language
-            If mi.Tag.ToString() Like "@*" Then
+            If mi.Tag IsNot Nothing AndAlso mi.Tag.ToString() Like "@*" Then
                 Txt = TranslateGetText(mi.Tag.ToString())
                 If Txt <> "" Then mi.Text = Txt
             ElseIf mi.Text Like "@*" Then
@@ -397,7 +394,6 @@ ErrorHandler:
             ' Recurses so nested submenus of any depth are translated.
             If mi.MenuItems.Count > 0 Then TranslateFormNETSubMenuSet(mi)
 
-LabelNext:
         Next mi
 
 

@@ -223,6 +223,7 @@ LocalError:
 Exit_DictMainFind:
         Catch Ex As Exception
 
+            DictMainFind = True
             Call DictClose()
 
         End Try
@@ -278,6 +279,7 @@ Exit_DictMainFind:
                 Call ConnectOpenIDataReaderPrimary(_DictionaryDr, SqlString)
 
                 If DictItemFindSmartNothingFound() Then
+                    Call DictClose()
                     Exit Function
 
                 Else
@@ -456,7 +458,7 @@ LocalError:
 
         Dim i As Short
 
-        For i = 1 To DictParm.Count
+        For i = DictParm.Count To 1 Step -1
             ' A parameter wrapped in << >> is itself a code and is replaced by its text; "<<>>" is
             ' kept as is.
             If (Left(DictParm.Item(i), 2) = "<<" And Right(DictParm.Item(i), 2) = ">>" And DictParm.Item(i) <> "<<>>") Then
@@ -469,7 +471,7 @@ LocalError:
         If InStr(Description, "%%") = 0 Then Exit Sub
 
         ' Leftover placeholders %%1 to %%30 are removed so they never show in the text.
-        For i = 1 To 30
+        For i = 30 To 1 Step -1
             Description = Replace(Description, "%%" & i, "")
             If InStr(Description, "%%") = 0 Then Exit Sub
         Next

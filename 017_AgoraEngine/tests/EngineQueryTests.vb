@@ -317,6 +317,13 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub ADictionaryTextTakesTenParameters()
+        Dim Client = LoggedOn()
+        Assert.That(Client.DTO.Dictionary.Update(New Agora.Engine.csDtoDictionaryItem With {.Code = "AGTEST_TEN", .Description = {"From %%1 to %%10"}}), [Is].True)
+        Assert.That(Client.DTO.Dictionary.FindDescription("<<AGTEST_TEN|a|b|c|d|e|f|g|h|i|j>>"), [Is].EqualTo("From a to j"))
+    End Sub
+
+    <Test()>
     Public Sub ASecurityViewIsCreatedFoundAndDeleted()
         Dim Client = LoggedOn()
         Dim View As New Agora.Engine.csDtoSecurityViewItem With {.Code = "North region"}

@@ -121,9 +121,9 @@ Partial Class csEngineBase
 
         Dim sTranslate As String
 
-        ' A top-level item that is not a ToolStripDropDownItem throws InvalidCastException, and
-        ' the outer Catch ends the walk over the remaining items.
-        Dim itmx As ToolStripDropDownItem
+        ' itmx is Object, so any top-level item type is walked; DropDownItems is late-bound and
+        ' an item without it is skipped by the inner Try.
+        Dim itmx As Object
         Try
             For Each itmx In mn.Items
                 If Not (itmx.Tag Is Nothing) Then
@@ -210,7 +210,8 @@ Partial Class csEngineBase
                     ' Here the column Text itself is the key; TranslateFormNETListView uses the
                     ' column Tag instead, and TranslateFormNETNest calls both for a ListView.
                     If olv.Columns(ii).Text Like "@*" Then
-                        olv.Columns(ii).Text = TranslateGetText(olv.Columns(ii).Text)
+                        sTranslate = TranslateGetText(olv.Columns(ii).Text)
+                        If sTranslate <> "" Then olv.Columns(ii).Text = sTranslate
                     End If
                 Next
 
@@ -219,7 +220,8 @@ Partial Class csEngineBase
                     For i2 = 0 To olv.Items.Count - 1
                         If TypeName(olv.Items(i2).Tag) = "String" Then
                             If olv.Items(i2).Tag Like "@*" Then
-                                olv.Items(i2).Text = TranslateGetText(olv.Items(i2).Tag)
+                                sTranslate = TranslateGetText(olv.Items(i2).Tag)
+                                If sTranslate <> "" Then olv.Items(i2).Text = sTranslate
                             End If
                         End If
                     Next

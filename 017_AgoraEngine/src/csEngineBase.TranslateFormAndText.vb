@@ -482,7 +482,7 @@ FormulaOneCharSetCheckForErrorsExit:
 			KeyArray = Split(LanguageKeys, ",")
 			For p = 0 To UBound(KeyArray)
 				If Trim(KeyArray(p)) Like "##[=][A-Z,a-z]" Then
-					If Val(Left(KeyArray(p), 2)) = ec.Translation Then
+					If Val(Left(Trim(KeyArray(p)), 2)) = ec.Translation Then
 						ShortCutLettersFound = Right(Trim(KeyArray(p)), 1)
 						Exit For
 					End If

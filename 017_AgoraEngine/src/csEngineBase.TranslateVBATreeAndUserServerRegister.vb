@@ -548,7 +548,7 @@ error_handler:
       End If
 
       ' One pass halves runs of spaces, so four spaces become two, not one.
-      Description1 = Replace(Replace(Replace(Replace(Description, vbLf, " "), vbLf, " "), vbTab, " "), Space(2), Space(1))
+      Description1 = Replace(Replace(Replace(Replace(Description, vbCr, " "), vbLf, " "), vbTab, " "), Space(2), Space(1))
 
       LogKey = LE_USER_REG_LOG_FILE_TAG & UserSessionIDInStringFormat(SessionID) & ":" & Action
       If ServerRegisterCommit(LogKey, CInt(ec.Application), UniCodeStringLimitLength(Description1, 100), UniCodeStringLimitLength(UserCode & xif(ProfileCode <> "", " / " & ProfileCode, ""), 40), Format(Now, "yyyy-MM-dd HH\:mm\:ss"), UniCodeStringLimitLength(GetComputerName, 40), True, LS_SERVER_REG_COMMIT.IS_INSERT, True) Then

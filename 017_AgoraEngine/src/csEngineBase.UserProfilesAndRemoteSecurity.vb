@@ -291,8 +291,8 @@ Catch_:
             Else
                 AdditionalPassword = ""
             End If
-            ' A Dtext3 of forty "Y" skips the CRC check, and a value with no ":->" marker counts
-            ' as invalid.
+            ' A Dtext3 of forty "Y" holds no CRC and counts as invalid, as does a value with no
+            ' ":->" marker.
             If RTrim(curServerReg.Dtext3) <> New String("Y", 40) Then
                 lcV = RTrim(curServerReg.Dtext3)
                 cPos = InStr(lcV, ":->", CompareMethod.Binary)
@@ -304,6 +304,8 @@ Catch_:
                     ' used when writing, so a change to any of them marks the mapping invalid.
                     InvalidCRC = Not (lcV = UserProfileFentenoMappingCRC(ProfileCode, ProductCode, SecurityEnabled, UserCode, UserName, AdditionalOther, AdditionalPassword))
                 End If
+            Else
+                InvalidCRC = True
             End If
             If InvalidCRC Then
                 LogMessage("UserProfileMappingGet", "The profile " & ProfileCode & " product " & ProductCode & " is invalid or has been tampered with and should be deleted.")

@@ -212,6 +212,7 @@ Continue_Renamed:
         Else
 
             'Set
+            Dim WasUnc As Boolean = Replace(ReturnValue, "/", "\").StartsWith("\\")
             ReturnValue = Replace(Replace(ReturnValue, "/", "\"), "\\", "\")
 
             'Trailing sep
@@ -220,10 +221,10 @@ Continue_Renamed:
             End If
 
             If ReturnValue.StartsWith("\") Then
-                If Not ReturnValue.StartsWith("\\") Then
-                    ' The "\\" collapse above also turns a UNC prefix into one backslash, so a
-                    ' single leading backslash is doubled again. Example: "//srv/share" becomes
-                    ' "\srv\share", then "\\srv\share". A rooted "\dir" also becomes "\\dir".
+                If WasUnc And Not ReturnValue.StartsWith("\\") Then
+                    ' The "\\" collapse above also turns a UNC prefix into one backslash, so that
+                    ' leading backslash is doubled again. Example: "//srv/share" becomes
+                    ' "\srv\share", then "\\srv\share". A rooted "\dir" is kept as is.
                     ReturnValue = "\" & ReturnValue
                 End If
             End If
@@ -544,13 +545,13 @@ LangSkip:
         'Copy the dir
         If DirCopy(SourceProductAreaDir, DestProductAreaDir, True) Then
             'Flag
-            ReturnValue = True
+            ReturnValue = False
 
             'output
             LogMessage("ERROR", "DirCopy " & Err.Number & " " & Err.Description)
 
-            ' ReturnValue is set True only in this branch. So the function returns True only when
-            ' DirCopy returns True, the case reported here as a write-permission problem.
+            ' ReturnValue is set True only when DirCopy returns False. So the function returns
+            ' False when DirCopy returns True, the case reported here as a write-permission problem.
             If Not ec.SilentRunning Then
 
                 Beep()
@@ -561,6 +562,8 @@ LangSkip:
 
             'Clear
             Err.Clear()
+        Else
+            ReturnValue = True
         End If
 
         'Remove read only

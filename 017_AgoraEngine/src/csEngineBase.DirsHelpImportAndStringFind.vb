@@ -29,6 +29,7 @@ Partial Friend Class csEngineBase
         FileClose(FileNo)
         If Err.Number Then
             LogMessage("", "Source Language Err " & Err.Number & " " & Err.Description)
+            Exit Function
         ElseIf Lang(1).Count = 0 Then
             LogMessage("", "Source Language is blank")
         End If
@@ -76,6 +77,8 @@ Partial Friend Class csEngineBase
         FileClose(FileNo)
         If Err.Number Then
             SystemWarning("AlchemyLanguagesLoad", "Error " & Err.Number & " " & Err.Description & vbLf & "SourceFile=" & SourceFile & " DestFile=" & DestFile)
+        Else
+            AlchemyLanguagesLoad = True
         End If
 
 
@@ -399,8 +402,8 @@ ErrorHandler:
     End Function
 
     Public Sub StringFindTransfer()
-        Dim i, j As Short
-        Dim n As Short
+        Dim i, j As Integer
+        Dim n As Integer
 
         ' Works on whichever slot StringFindStart chose last. After a nested search the caller
         ' must start its own slot again before MoveNext or EOF.
@@ -418,14 +421,14 @@ ErrorHandler:
             If j = 0 And i <> 0 Then n = i
             ' For a CRLF pair the later index is the LF, so the next line starts after the whole
             ' pair.
-            If i <> 0 And j <> 0 Then n = xif(i > j, i, j)
-            If n = 0 And .Position >= Len(.Buffer) Then
+            If i <> 0 And j <> 0 Then n = xif(j + 1 = i Or i < j, i, j)
+            If n = 0 And .Position > Len(.Buffer) Then
                 .Eof = True
                 .Position = 1
                 Exit Sub
             ElseIf n = 0 Then
                 .Text = Mid(.Buffer, .Position)
-                .Position = Len(.Buffer)
+                .Position = Len(.Buffer) + 1
             Else
                 .Text = Mid(.Buffer, .Position)
                 .Position = n + 1
@@ -459,7 +462,7 @@ ErrorHandler:
                         n = InStr(.Position, .Buffer, vbCrLf & "@END" & vbCrLf)
                         If n = 0 Then
                             'Missing closure
-                            .Position = Len(.Buffer)
+                            .Position = Len(.Buffer) + 1
                             Exit Sub
                         End If
                         .Data = Mid(.Buffer, .Position, n - .Position)

@@ -886,7 +886,7 @@ Public Class csEngineBaseGlobals
 
         Dim Buffer As String
         Dim Eof As Short
-        Dim Position As Short
+        Dim Position As Integer
 
         Dim Text As String
         Dim Code As String

@@ -391,9 +391,9 @@ Partial Friend Class csEngineBase 'BIN.CLS
                 End If
             Next i
 
-            ' The root is removed only when at least one slot was still active. Count and
+            ' The root is removed whenever it was created. Count and
             ' RootDirectory are not reset.
-            If anyopen Then
+            If anyopen Or .SessionDir.RootDirectory <> "" Then
                 FileDeleteSuper(.SessionDir.RootDirectory)
             End If
 

@@ -83,6 +83,7 @@ Partial Friend Class csEngineBase
 fail:
 
         LogMessage("ConnectionProductDescriptionGet", "Error " & Err.Number & " " & Err.Description & vbLf & "FileName=" & Filename)
+        If File <> -1 Then FileClose(File)
         Return result
     End Function
     Public Sub ConnectRefesh()

@@ -575,10 +575,13 @@ ErrorHandler:
         ' created; False means success.
         If RKey Is Nothing Then Return True
         Try
-            RKey.CreateSubKey(KeyName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+            Using SubKey As RegistryKey = RKey.CreateSubKey(KeyName, RegistryKeyPermissionCheck.ReadWriteSubTree)
+            End Using
             Return False
         Catch
             Return True
+        Finally
+            RKey.Close()
         End Try
 
     End Function
@@ -597,6 +600,8 @@ ErrorHandler:
             Return False
         Catch
             Return True
+        Finally
+            RKey.Close()
         End Try
     End Function
 

@@ -388,6 +388,12 @@ LocalError:
             End If
         Next
 
+        If Index > 10 Then
+            UserLogon = 0
+            SystemWarning("UserLogon", "Unable to create logon key " & LogKey)
+            Exit Function
+        End If
+
         DatabaseKey = LogKey
         UserSystemLoggingStateAdd("IN", UserLogon, CurUser.Code & xif(UserTakesOneCountPerAppSession(), " *", ""), CurUser.ProfileCode, "")
 

@@ -83,7 +83,8 @@ Partial Friend Class csEngineBase
 			If InStr(IncludeFileName, "{") <> 0 Then
 				'Ignore if parm contains a { control character
 				LogMessage("", "Filename was control tag which is not allowed")
-				' This skips the Replace below, so the tag text stays in NewBuf.
+				' The tag is removed from NewBuf without loading any file.
+				NewBuf = Replace(NewBuf, ControlCommand, "", 1, -1, vbBinaryCompare)
 				GoTo include_loop_end
 			End If
 
@@ -222,7 +223,7 @@ MainError:
 
 		TerminalServerActive = (Value <> 0)
 
-		Return False
+		Exit Function
 MainError:
 		Const LOG_NAME As String = "TerminalServerActive"
 
@@ -531,9 +532,9 @@ Start:
 			End If
 		Else
 			_UniqueIDCurrency_Counter += 0.0001
-			'Reset to 0 when the counter has run out and try again
+			'Hold above the limit when the counter has run out and try again until the time changes
 			If _UniqueIDCurrency_Counter > 0.9999 Then
-				_UniqueIDCurrency_Counter = 0
+				_UniqueIDCurrency_Counter = 1
 				GoTo Start
 			End If
 		End If

@@ -89,7 +89,7 @@ Imports Microsoft
 
             EngineBase.LogEvent(Title, Message, IIf(WarningIcon, LS_LOG_CATEGORY.IS_WARNING, LS_LOG_CATEGORY.IS_INFO))
             If EngineBase.ec.SilentRunning Then Exit Sub
-            If WarningIcon AndAlso (Not EngineBase.ec.SilentRunning) Then Call Beep()
+            If DoBeep AndAlso (Not EngineBase.ec.SilentRunning) Then Call Beep()
             EngineBase.PassWin.MessageWindowCount += 1
             EngineBase.PassWin.MessageWindowDone = True
             Dim oForm As fmSystemDialog, oBox As New csEngineFormSystemWarning
@@ -818,7 +818,7 @@ L0:
                 If RemoveSection Then
                     section = Mid(Buffer, x, x2 + Len(EndTag) - x)
                     'remove section
-                    Buffer = Buffer.Replace(section, "")
+                    Buffer = Buffer.Remove(x - 1, Len(section))
                 End If
 
             End If

@@ -1059,6 +1059,7 @@ TransferCrLfTrim:
         If k <> 0 And k < j Or j = 0 Then j = k
         If j = 0 Or j = Len(curparm.Item(ss).BlockBuffer) Then
             curparm.Item(ss).BlockData = Mid$(curparm.Item(ss).BlockBuffer, i)
+            If j <> 0 Then curparm.Item(ss).BlockData = Trim$(Mid$(curparm.Item(ss).BlockBuffer, i, j - i))
             curparm.Item(ss).BlockPos = Len(curparm.Item(ss).BlockBuffer)
             Exit Sub
         End If
@@ -1164,12 +1165,19 @@ BlockTransDataTrim:
         Else
             j = InStr(i + 1, curparm.Item(ss).BufferLine, curparm.Item(ss).Delimter)
             If j = 0 Then
-                curparm.Item(ss).FieldData = Trim$(Mid$(curparm.Item(ss).BufferLine, i + 1))
+                If i = 1 And Left$(curparm.Item(ss).BufferLine, Len(curparm.Item(ss).Delimter)) <> curparm.Item(ss).Delimter Then
+                    curparm.Item(ss).FieldData = Trim$(curparm.Item(ss).BufferLine)
+                Else
+                    curparm.Item(ss).FieldData = Trim$(Mid$(curparm.Item(ss).BufferLine, i + 1))
+                End If
                 Do While Right$(curparm.Item(ss).FieldData, 1) < " " And curparm.Item(ss).FieldData <> vbNullString
                     If Right$(curparm.Item(ss).FieldData, 1) = vbLf Then
                         curparm.Item(ss).FieldData = Left$(curparm.Item(ss).FieldData, Len(curparm.Item(ss).FieldData) - 1)
                     End If
                     If Right$(curparm.Item(ss).FieldData, 1) = vbCr Then
+                        curparm.Item(ss).FieldData = Left$(curparm.Item(ss).FieldData, Len(curparm.Item(ss).FieldData) - 1)
+                    End If
+                    If Right$(curparm.Item(ss).FieldData, 1) < " " And curparm.Item(ss).FieldData <> vbNullString Then
                         curparm.Item(ss).FieldData = Left$(curparm.Item(ss).FieldData, Len(curparm.Item(ss).FieldData) - 1)
                     End If
                 Loop

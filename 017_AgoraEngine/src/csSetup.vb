@@ -163,8 +163,8 @@ Imports Microsoft.VisualBasic.Compatibility
 		If _ValDouble_DecSep <> "." Then
 			ValDouble = CDbl(Replace(Value, ".", _ValDouble_DecSep))
 			If Err.Number <> 0 Then
-				ValDouble = CDbl(Value)
 				Err.Clear()
+				ValDouble = CDbl(Value)
 				If Err.Number <> 0 Then
 					ValDouble = Val(Replace(Value, _ValDouble_DecSep, "."))
 					Exit Function
@@ -198,8 +198,8 @@ Imports Microsoft.VisualBasic.Compatibility
 		If _ValCurrency_DecSep <> "." Then
 			ValCurrency = CDec(Replace(Value, ".", _ValCurrency_DecSep))
 			If Err.Number <> 0 Then
-				ValCurrency = CDec(Value)
 				Err.Clear()
+				ValCurrency = CDec(Value)
 				If Err.Number <> 0 Then
 					ValCurrency = Val(Replace(Value, _ValCurrency_DecSep, "."))
 					Exit Function
@@ -342,9 +342,9 @@ Imports Microsoft.VisualBasic.Compatibility
 
 			Do Until FileSystem.EOF(File)
 				Buffer = LineInput(File)
-				' Blank lines are dropped, including the one Save writes from the body's leading
-				' CRLF.
-				If Trim(Buffer) <> "" Then
+				' Blank lines outside a block are dropped, including the one Save writes from the
+				' body's leading CRLF.
+				If Trim(Buffer) <> "" OrElse InStrRev(SetupWork, "@STARTBLOCK") > InStrRev(SetupWork, "@ENDBLOCK" & vbCrLf) Then
 					SetupWork = SetupWork & Buffer & vbCrLf
 				End If
 			Loop
@@ -363,10 +363,12 @@ ErrorHandler:
 
 	Public Function Save(ByVal Filename As String, ByVal FileType As String, ByVal Version As String) As Integer
 		Dim File As Short
+		Dim FileIsOpen As Boolean
 		On Error GoTo ErrorHandler
 
 		File = CShort(FreeFile())
 		FileOpen(File, Filename, OpenMode.Output)
+		FileIsOpen = True
 
 		' Write Start fo setup
 		PrintLine(File, SETUP_ID_TAG)
@@ -381,6 +383,9 @@ ErrorHandler:
 
 ErrorHandler:
 		Save = Err.Number
+
+		On Error Resume Next
+		If FileIsOpen Then FileClose(File)
 	End Function
 
 	Public Function SaveToMyOwnBuffer(ByVal FileType As String, ByVal Version As String) As String
@@ -632,6 +637,7 @@ ErrorHandler:
 		End Select
 
 		DoReplace = ((Code = "") Or (DataStr = ""))
+		If DoReplace Then Exit Sub
 		CodeStr = CodeSafeFunc(Code)
 
 		DataStr = "@" & CodeStr & ":" & DataStr
@@ -644,8 +650,12 @@ ErrorHandler:
 			PosTo = InStr(PosFrom + 1, SetupWork, vbCrLf)
 			' If no CRLF follows the old entry, the value is left unchanged.
 			If PosTo <= PosFrom + 1 Then Exit Sub
+			If Mid(SetupWork, PosFrom, PosTo - PosFrom) = vbCrLf & "@" & CodeStr & ":Str=@STARTBLOCK" Then
+				Dim PosEnd As Integer = InStr(PosTo, SetupWork, vbCrLf & "@ENDBLOCK" & vbCrLf)
+				If PosEnd <> 0 Then PosTo = PosEnd + Len(vbCrLf & "@ENDBLOCK")
+			End If
 			' PosFrom is the CR of the old entry. Keeping PosFrom+1 characters keeps that CRLF,
-			' and only the first line of the old entry up to its next CRLF is swapped.
+			' and the old entry up to its next CRLF, or to the end of its block, is swapped.
 			SetupWork = Left(SetupWork, PosFrom + 1) & DataStr & Mid(SetupWork, PosTo)
 		Else
 			SetupWork = SetupWork & DataStr & vbCrLf

@@ -42,4 +42,22 @@ Partial Public Class EngineJobsTests
         Assert.That(Mail.PassedTest, [Is].False)
     End Sub
 
+    ''' <summary>
+    ''' A setup file (csSetup, as 002's alert tasks make one) with a multi-line value, saved and
+    ''' loaded back.
+    ''' </summary>
+    <Test()>
+    Public Sub ASetupFileKeepsTheBlankLinesOfAMultiLineValue()
+        Dim Setup As New Agora.Engine.csSetup()
+        Dim FileName = IO.Path.Combine(mDir, "task.set")
+        Setup.Clear()
+        Setup.Commit("Notes", "first" & vbCrLf & vbCrLf & "third")
+        Assert.That(Setup.Save(FileName, "TEST", "1"), [Is].EqualTo(0))
+
+        Setup.Clear()
+        Assert.That(Setup.Load(FileName), [Is].EqualTo(0))
+
+        Assert.That(Setup.Read("Notes"), [Is].EqualTo("first" & vbCrLf & vbCrLf & "third"))
+    End Sub
+
 End Class

@@ -1279,8 +1279,8 @@ TransferExit:
             ValDouble = Replace(Value, ".", DecimalSeparator, , , CompareMethod.Binary)
             'Windows binary translate number to string " uses windows localisation value " 
             If Not Err.Number = 0 Then
-                ValDouble = CDbl(Value)
                 Err.Clear()
+                ValDouble = CDbl(Value)
                 If Not Err.Number = 0 Then
 
                     ValDouble = Val(Replace(Value, DecimalSeparator, ".", , , CompareMethod.Binary))

@@ -46,6 +46,8 @@ Friend Class csVbScriptParser
         ' BracketizeSubCalls, called from Groom, looks words up in this table, so it must be
         ' filled before grooming.
         LoadReservedWords()
+        ' Procedures kept from an earlier call on this instance are dropped.
+        _FunctionsAndProcedures.Clear()
 
         'Groom the raw VbScript
         buffer = Groom(VbScriptBuffer)
@@ -122,8 +124,8 @@ Leave_Convert2DotNet:
         Do
             CurrentWord = tr.ReadLine
             If CurrentWord Is Nothing Then Exit Do
-            ' Hashtable.Add throws if a trimmed, lower-cased word appears twice.
-            _ReservedWords.Add(CurrentWord.Trim, CurrentWord.Trim)
+            ' Assigning through the indexer keeps a single entry for a word that is loaded again.
+            _ReservedWords(CurrentWord.Trim) = CurrentWord.Trim
         Loop
         st.Close()
         tr.Close()
@@ -135,9 +137,9 @@ Leave_Convert2DotNet:
     ''' <param name="code">The code to be modified</param>
     ''' <returns>Code with subs and functions removed</returns>
     Private Function ExtractFunctionsAndSubs(ByVal code As String) As String
-        ' The pattern is greedy and Singleline, so one match runs from the first "function" or
-        ' "sub" to the last "end function" or "end sub", taking any agent code between them along.
-        Dim SubOrFuncPattern As String = "(function|sub)\s(.*)end (function|sub)" 'Makes match PatternOptions.Singleline critical
+        ' The pattern is lazy and Singleline, so each match runs from a "function" or "sub" to the
+        ' nearest "end function" or "end sub", leaving agent code between procedures in place.
+        Dim SubOrFuncPattern As String = "(function|sub)\s(.*?)end (function|sub)" 'Makes match PatternOptions.Singleline critical
         Dim FuncOrSub As Match
         Dim buffer As String = code
 
@@ -242,7 +244,7 @@ Exit_TokenizeStringConstants:
         Dim p As New MatchEvaluator(AddressOf ADOFieldGroomDelegate)
 
         'Groom out the SET keyword
-        pattern = "^\s*set"
+        pattern = "^\s*set(?=\s)"
         ' Without the leading Set, an object assignment reads as a plain assignment in the output.
         buffer = Regex.Replace(buffer, pattern, "", RegexOptions.IgnoreCase)
 
@@ -287,7 +289,7 @@ Exit_TokenizeStringConstants:
         Else
             'Make sure that the result buffer isn't already 'bracketized', add brackets to the end of the first word,
             'and replace it in the result buffer.
-            If Words(0).EndsWith("(") = False Then ResultBuffer = ResultBuffer.Replace(Words(0), Words(0) & "(") & ")"
+            If Words(0).Contains("(") = False Then ResultBuffer = Words(0) & "(" & ResultBuffer.Substring(Words(0).Length) & ")"
         End If
 
 Exit_Bracketize_Subcalls:
@@ -314,6 +316,10 @@ Exit_Bracketize_Subcalls:
         buffer = TokenizeStringConstants(code)
 
         buffer = EliminateComments(buffer)
+        ' Continued lines are joined and single-line Ifs expanded first, so that statements after
+        ' a colon in the Then part stay inside the block.
+        buffer = buffer.Replace("_" & vbCrLf, "")
+        buffer = ReplaceUnaryIfStatements(buffer)
         'Put statements separated by colons on lines of their own.
         buffer = buffer.Replace(":", vbCrLf)
         buffer = buffer.Replace("=", " = ")
@@ -366,7 +372,12 @@ Exit_Bracketize_Subcalls:
             If ifStatement.Success Then
                 wr.WriteLine("If " & ifStatement.Groups("EXP1").Value & " Then" _
                     )
-                wr.WriteLine(ifStatement.Groups("EXP2").Value)
+                Dim Branches As String() = New Regex("\s+Else\s+", RegexOptions.IgnoreCase).Split(ifStatement.Groups("EXP2").Value, 2)
+                wr.WriteLine(Branches(0))
+                If Branches.Length > 1 Then
+                    wr.WriteLine("Else")
+                    wr.WriteLine(Branches(1))
+                End If
 
                 wr.WriteLine("End If")
             Else

@@ -394,7 +394,7 @@ Public Class csEngineConstants
         IS_PRINTHOOD = 27
         IS_LOCAL_APPDATA = 28
         IS_ALTSTARTUP = 29
-        IS_COMMON_ALTSTARTUP = 29
+        IS_COMMON_ALTSTARTUP = 30
         IS_COMMON_FAVORITES = 31
         IS_INTERNET_CACHE = 32
         IS_COOKIES = 33

@@ -144,7 +144,7 @@ Partial Friend Class fmSystemDialog
                         Case 0
                             Return "Windows 95"
                         Case 10
-                            If .Version.Revision.ToString = "2222A" Then
+                            If (.Version.Build And &HFFFF) = 2222 Then
                                 Return "Windows 98 Second Edition"
                             Else
                                 Return "Windows 98"

@@ -325,14 +325,24 @@ ConnectionsClickevent_err:
 			sDSN = CStr(RegistryKey.GetValue(ValueNames(i)))
 			' The filters are upper case to match. For example, the driver "SQL Server" becomes
 			' "SQL SERVER", which contains "SQL".
-			If UCase(sDSN).IndexOf(cDriverFilter) >= 0 Then
+			If DriverMatchesFilter(sDSN, cDriverFilter) Then
 				cboDSNList.Items.Add(ValueNames(i))
 			End If
 		Next 
+		RegistryKey.Close()
 		Exit Sub
 		
 DSNandDriverCombosLoad_err: 
+		If Not RegistryKey Is Nothing Then RegistryKey.Close()
 	End Sub
+	
+	Private Function DriverMatchesFilter(ByVal sDriver As String, ByVal cFilter As String) As Boolean
+		Dim sPart As String
+		For Each sPart In cFilter.Split(CChar(vbTab))
+			If UCase(sDriver).IndexOf(UCase(sPart)) >= 0 Then Return True
+		Next
+		Return False
+	End Function
 	
 	Private Sub MenuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSave.Click
 	CmOK_Click(sender, e)

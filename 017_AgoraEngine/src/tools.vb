@@ -77,10 +77,12 @@ Friend Class csAlchemyDataLinkBinaryFile_LANG_STRUCT
         _lib.WriteSingleDimensionArrayHeader(binrd, 1, Count)
         Dim cwrite As Integer
 
-        For cwrite = Item.GetLowerBound(0) To Item.GetUpperBound(0)
-            If (Item(cwrite) Is Nothing) Then Continue For
-            Item(cwrite).WriteToFile(binrd)
-        Next
+        If Item IsNot Nothing Then
+            For cwrite = Item.GetLowerBound(0) To Item.GetUpperBound(0)
+                If (Item(cwrite) Is Nothing) Then Continue For
+                Item(cwrite).WriteToFile(binrd)
+            Next
+        End If
         Dim cc As Integer
 
         ' Missing settings are created so that all 16 slots are filled, matching the fixed count
@@ -203,6 +205,7 @@ Friend Class csAlchemyDataLinkBinaryFile_MODULE_STRUCT
         ' The array is sized from the upper bound only. Indices below the lower bound stay
         ' Nothing.
         ReDim Item(ub)
+        If ub < 0 Then lb = 0
         For c = lb To ub
 
             Item(c) = New csAlchemyDataLinkBinaryFile_MODULE_ITEM_STRUCT
@@ -270,8 +273,8 @@ Friend Class csAlchemyDataLinkBinaryFile_PRODUCT_RESERVE_ITEM_STRUCT
         Code = _lib.ReadString(binrd)
         Description = _lib.ReadString(binrd)
         Buffer = _lib.ReadString(binrd)
-        Reserve1 = binrd.ReadBoolean
-        Reserve2 = binrd.ReadBoolean
+        Reserve1 = (binrd.ReadInt16 <> 0)
+        Reserve2 = (binrd.ReadInt16 <> 0)
         Reserve3 = _lib.ReadDate(binrd)
         Dim c As Integer
         ' Reserve4 has 11 slots (0 to 10), but only 1 to 10 are read, so slot 0 stays Nothing.
@@ -528,8 +531,9 @@ Friend Class csAlchemyDataLinkBinaryFile
                 ReadVariant = binrd.ReadSingle
             Case 5
                 ReadVariant = binrd.ReadDouble
-            ' Tags 6, 9, 10, 12 to 14 and 8192 read nothing after the tag and return Nothing.
+            ' Tags 9, 10, 12 to 14 and 8192 read nothing after the tag and return Nothing.
             Case 6
+                ReadVariant = Decimal.FromOACurrency(binrd.ReadInt64)
 
             Case 7
                 ReadVariant = ReadDate(binrd)
@@ -538,8 +542,8 @@ Friend Class csAlchemyDataLinkBinaryFile
                 ReadVariant = ReadString(binrd)
             Case 9, 10
             Case 11
-                ' BinaryReader.ReadBoolean consumes a single byte.
-                ReadVariant = binrd.ReadBoolean
+                ' The legacy Boolean is stored as a two-byte Int16; any non-zero value is True.
+                ReadVariant = (binrd.ReadInt16 <> 0)
 
             Case 12, 13, 14
 
@@ -573,6 +577,7 @@ Friend Class csAlchemyDataLinkBinaryFile
         If count = -1 Then
             l = binrd.ReadInt32
             If l = -1 Then
+                l = 0
             Else
                 ' A negative Int32 length other than -1 becomes Int32.MaxValue here, which the
                 ' clamp below then cuts to the bytes left in the stream.

@@ -9,7 +9,7 @@ Public Class csCultureTranslateWinForm
     Dim _LangKeyList() As String
     Dim _LangDescList() As String
     ''' <summary>
-    ''' Only the top-level items of the main menu are visited here. The form Tag lookup is outside
+    ''' The main menu and the form context menu are visited to any depth here. The form Tag lookup is outside
     ''' any Try, so an exception from FindKeyDescr reaches the caller.
     ''' </summary>
     Public Function WinFormSetDescriptions(ByRef pForm As Form, ByRef LangKeyList() As String, ByRef LangDescList() As String) As Boolean
@@ -35,14 +35,39 @@ Public Class csCultureTranslateWinForm
                 ElseIf mn.Text Like "@*" Then
                     mn.Text = FindKeyDescr(mn.Text)
                 End If
+                If mn.MenuItems.Count > 0 Then
+                    TranslateFormNETMenuItemsSet(mn.MenuItems)
+                End If
             Next
         End If
+        If pForm.ContextMenu IsNot Nothing Then
+            TranslateFormNETMenuItemsSet(pForm.ContextMenu.MenuItems)
+        End If
         WinControlsSetDescriptions(pForm.Controls, LangKeyList, LangDescList)
+        Return True
     End Function
+
+    Private Sub TranslateFormNETMenuItemsSet(ByVal items As Menu.MenuItemCollection)
+        Dim strTag As String
+        For Each mi As MenuItem In items
+            strTag = ""
+            If mi.Tag IsNot Nothing Then
+                strTag = mi.Tag.ToString
+            End If
+            If strTag Like "@*" Then
+                mi.Text = FindKeyDescr(strTag)
+            ElseIf mi.Text Like "@*" Then
+                mi.Text = FindKeyDescr(mi.Text)
+            End If
+            If mi.MenuItems.Count > 0 Then
+                TranslateFormNETMenuItemsSet(mi.MenuItems)
+            End If
+        Next
+    End Sub
 
     ''' <summary>
     ''' Here a Tag of any type is accepted through ToString, while SetSubControls requires a String
-    ''' Tag. Context menu strips are translated only for nested controls.
+    ''' Tag. Context menu strips are translated for these controls and for nested controls.
     ''' </summary>
     Public Function WinControlsSetDescriptions(ByRef pControls As Control.ControlCollection, ByRef LangKeyList() As String, ByRef LangDescList() As String) As Boolean
         Dim ctr As Control
@@ -75,10 +100,17 @@ Public Class csCultureTranslateWinForm
                 End Select
             Catch
             End Try
+            Try
+                If ctr.ContextMenuStrip.Name IsNot Nothing Then
+                    TranslateFormNETContextMenuStripSet(ctr.ContextMenuStrip)
+                End If
+            Catch
+            End Try
             If ctr.Controls.Count > 0 Then
                 SetSubControls(ctr)
             End If
         Next
+        Return True
     End Function
     Private Sub TranslateFormNETToolStripSet(ByRef mn As ToolStrip)
         Dim strDescr As String
@@ -222,10 +254,9 @@ Public Class csCultureTranslateWinForm
     End Sub
     Private Sub TranslateFormNETMenuStripSet(ByRef mn As MenuStrip)
         Dim strDescr As String
-        ' For Each casts every item to ToolStripDropDownItem. A separator or text box in the strip
-        ' throws InvalidCastException, the outer Try catches it, and all later items stay
-        ' untranslated.
-        Dim ddm As ToolStripDropDownItem
+        ' Items are late-bound Objects, so separators, text boxes and combo boxes are accepted. For
+        ' an item with no DropDownItems, the inner Try skips only the recursion for that item.
+        Dim ddm As Object
         Try
             For Each ddm In mn.Items
                 If ddm.Tag IsNot Nothing Then
@@ -252,7 +283,7 @@ Public Class csCultureTranslateWinForm
         End Try
     End Sub
     Private Sub TranslateFormNETMenuStripGet(ByRef mn As MenuStrip, ByRef LangKeyList As String)
-        Dim ddm As ToolStripDropDownItem
+        Dim ddm As Object
         Try
             For Each ddm In mn.Items
                 If ddm.Tag IsNot Nothing Then
@@ -490,11 +521,10 @@ Public Class csCultureTranslateWinForm
                 End If
             Catch
             End Try
-            ' TextBox and ListView return before the Tag check at the end, so their own Tag key is
-            ' never collected. ComboBox, MenuStrip and ToolStrip fall through to it.
+            ' Every case, TextBox and ListView included, falls through to the Tag check at the end.
             Select Case TypeName(oc)
                 Case "TextBox"
-                    Return strRet
+                    Exit Select
                 Case "ListView"
                     Try
                         Dim LV As ListView = oc
@@ -520,7 +550,7 @@ Public Class csCultureTranslateWinForm
                         End If
                     Catch
                     End Try
-                    Return strRet
+                    Exit Select
                 Case "ComboBox"
                     Try
                         Dim cb As ComboBox = oc

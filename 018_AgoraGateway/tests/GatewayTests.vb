@@ -146,4 +146,21 @@ Public Class GatewayTests
         Assert.That(cl.Item(1).Category, [Is].EqualTo(csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_GRAND_TOTAL))
     End Sub
 
+    <Test>
+    Public Sub FormMenuItemsAfterASeparatorAreCollectedAndTranslated()
+        Dim a = NewSilentAgora()
+        Using F As New Form
+            Dim Menu As New MenuStrip
+            Menu.Items.Add(New ToolStripSeparator)
+            Menu.Items.Add(New ToolStripMenuItem("@FILE") With {.Tag = "@FILE"})
+            F.Controls.Add(Menu)
+
+            Dim Keys As String() = a.Culture.WindowsForms.WinFormGetKeys(F)
+            Assert.That(Keys, Does.Contain("@FILE"))
+            Dim Texts As String() = Keys.Select(Function(k) If(k = "@FILE", "File", k)).ToArray()
+            Assert.That(a.Culture.WindowsForms.WinFormSetDescriptions(F, Keys, Texts), [Is].True)
+            Assert.That(Menu.Items(1).Text, [Is].EqualTo("File"))
+        End Using
+    End Sub
+
 End Class

@@ -196,8 +196,12 @@ Public Class csFentenoProduct
       _Agora.Library.CloneObject(Item, oDtoItem, Nothing)
       ' The service fills in the stub item. It is copied back after the session ends so the
       ' caller's ByRef item receives the image.
-      Dim Result As Boolean = oWebService.ProductDirectoryImageGet(SessionID, oDtoItem)
-      oWebService.SessionTerminate(SessionID)
+      Dim Result As Boolean
+      Try
+        Result = oWebService.ProductDirectoryImageGet(SessionID, oDtoItem)
+      Finally
+        oWebService.SessionTerminate(SessionID)
+      End Try
       _Agora.Library.CloneObject(oDtoItem, Item, Nothing)
       Return Result
     Catch ex As Exception
@@ -303,8 +307,12 @@ Public Class csFentenoProduct
       ' The session is opened only for this call and is ended once the list is fetched.
       Dim oWebService As WS.Stubs.Alrivik.Alrivik = _WebServiceCreateObject(WebServiceURL, MethodInfo.GetCurrentMethod.Name, SessionID)
       If oWebService Is Nothing Then Return Nothing
-      Dim oDtoList As WS.Stubs.Alrivik.csDtoProductDirectoryList = oWebService.ProductDirectoryListGet(SessionID, SearchDirectories)
-      oWebService.SessionTerminate(SessionID)
+      Dim oDtoList As WS.Stubs.Alrivik.csDtoProductDirectoryList = Nothing
+      Try
+        oDtoList = oWebService.ProductDirectoryListGet(SessionID, SearchDirectories)
+      Finally
+        oWebService.SessionTerminate(SessionID)
+      End Try
       Dim pList = New Engine.csDtoProductDirectoryList
       _Agora.Library.CloneObject(oDtoList, pList, Nothing)
       Return pList

@@ -158,6 +158,7 @@ Public Class csLibrary
 
         Catch ex As Exception
             Me._Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, ex.Message)
+            Throw
         End Try
     End Sub
 
@@ -268,7 +269,7 @@ Public Class csLibrary
                             Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_4 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_4
                             Case LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_5 : .Item(idxColumn).Category = Engine.csDtoRecordSetItem.LS_RECORDSET_ROW_CATAGORY.IS_SUB_TOTAL_5
                             Case Else : _Agora.Debug.ShowError(Me.GetType.FullName & "." & MethodBase.GetCurrentMethod.Name, "unhandled enum " & wsRecordSet.Item(idxColumn).Category.ToString)
-                                GoTo ReturnNull
+                                Return Nothing
                         End Select
                         sz = UBound(wsRecordSet.Item(idxColumn).Value)
                         ReDim .Item(idxColumn).Value(sz)
@@ -278,7 +279,6 @@ Public Class csLibrary
                     Next
 
                 End If
-ReturnNull:
 
                 If Not wsRecordSet.Debug Is Nothing Then
                     .Debug = New Engine.csDtoRecordDebug

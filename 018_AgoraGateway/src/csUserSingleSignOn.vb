@@ -110,6 +110,7 @@ Public Class csUserSingleSignOn
 				RegFind = False
 				RValue = CStr(Regkey.GetValue(KeyName))
 			End If
+			Regkey.Close()
 		End If
 
 	End Function
@@ -124,11 +125,12 @@ Public Class csUserSingleSignOn
 		Dim KeyResult As Integer
 		Dim Value_ As Integer
 		
-		If RegOpenKeyEx(HKEY_CONST, Directory, 0, -1, RegKey_) <> 0 Then
+		If RegOpenKeyEx(HKEY_CONST, Directory, 0, LS_WIN_REG_KEY_CREATE_SUB_KEY, RegKey_) <> 0 Then
 			RegCreate = -1
 		Else
 			Value_ = 1
 			RegCreate = RegCreateKey(RegKey_, KeyName, KeyResult)
+			If RegCreate = 0 Then Ret_ = RegCloseKey(KeyResult)
 		End If
 		
 		' Close the register
@@ -144,7 +146,7 @@ Public Class csUserSingleSignOn
 		Dim Ret_ As Integer
 		Dim Value_ As Integer
 		
-		If RegOpenKeyEx(HKEY_CONST, Directory, 0, -1, RegKey_) <> 0 Then
+		If RegOpenKeyEx(HKEY_CONST, Directory, 0, LS_WIN_REG_KEY_SET_VALUE, RegKey_) <> 0 Then
 			RegCommit = True
 		Else
 			' A value of 1 is REG_SZ, so the value is stored as a string.
@@ -212,7 +214,9 @@ Public Class csUserSingleSignOn
 		
 		' The value is written as "Yes" or "No", which matches the first-letter test in
 		' UserLansaRioGlobalSecurityEnabled.
-		RegCommit(hkey, app_name, "LansaRioGlobalSecurityEnabled", IIf(Value, "Yes", "No"))
+		If RegCommit(hkey, app_name, "LansaRioGlobalSecurityEnabled", IIf(Value, "Yes", "No")) Then
+			Throw New InvalidOperationException("Unable to write the LansaRioGlobalSecurityEnabled registry value.")
+		End If
 		
 	End Sub
 

@@ -655,7 +655,7 @@ Public Class csUsers
       End If
 
       'Decrypt those Users Password which are double encrypted
-      If Not UserAdminList Is Nothing Then
+      If Not UserAdminList Is Nothing AndAlso Not UserAdminList.Item Is Nothing Then
         For Idx As Integer = 0 To UserAdminList.Item.Length - 1
           DecryptedPassword = _DataUnProtect(UserAdminList.Item(Idx).Code, _LogonUserPassword, _
                                              UserAdminList.Item(Idx).Password.Password)

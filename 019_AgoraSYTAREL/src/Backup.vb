@@ -404,6 +404,9 @@ NoDefault:
             Catch IOex As IO.IOException
                 ErrorMessage = IOex.Message
                 GoTo HandlerError
+            Catch ex As Exception
+                ErrorMessage = ex.Message
+                GoTo HandlerError
             End Try
             ' Throws if any file is still left in the folder.
             IO.Directory.Delete(sWorkingFolder)
@@ -427,7 +430,7 @@ HandlerError:
             Catch ex As Exception
             End Try
             Try
-                IO.File.Delete(TempName)
+                IO.Directory.Delete(sWorkingFolder, True)
             Catch ex As Exception
             End Try
 

@@ -95,6 +95,33 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' Backup to an archive name that can't be written (access to it is denied): the backup fails
+    ''' with its message and leaves the user's file of the same name with .xml beside it alone.
+    ''' </summary>
+    <Test()>
+    Public Sub BackupThatCantWriteItsArchiveLeavesTheFileBesideIt()
+        Dim Connection = Start(New VbmApplication, New Agora.Console.ConsoleDetail, Function() Nothing)
+        Dim User = Connection.Database.TableHandlers.User.EnsureUserExists("ANNA", "")
+        User.Permissions = 67108863
+        Assert.That(Connection.Database.TableHandlers.User.Update(User), [Is].True)
+        SytarelMain.User = User
+        Expand(Connection)
+        Dim Folder = Path.Combine(Path.GetTempPath, "Renverex", "SYTAREL", "Denied")
+        ' A folder that stands where the archive would go.
+        Directory.CreateDirectory(Path.Combine(Folder, "Budgets.gbf"))
+        File.WriteAllText(Path.Combine(Folder, "Budgets.xml"), "mine")
+
+        Assert.That(New CommandBackup(Agora.Console.CommandScope.MenuSystem, 0).Execute, [Is].True)
+        Dim Form = Connection.FormControllers.Backup.Form
+        Dim Control = Function(Name As String) CType(GetType(Backup).GetProperty(Name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Form), Control)
+        Control("txtFileName").Text = Path.Combine(Folder, "Budgets.gbf")
+        CType(Control("cmdOk"), Button).PerformClick()
+
+        Assert.That(File.ReadAllText(Path.Combine(Folder, "Budgets.xml")), [Is].EqualTo("mine"))
+        CType(Control("cmdCancel"), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' Automation task Validate with the Vision add-in (its stand-in) logged on: the budget is
     ''' found and Excel is ready, and the generic extension module's rule (no data-send definition
     ''' allowed) refuses the validation, with no other message.

@@ -450,6 +450,7 @@ Public Class BudgetGroupManager
 			dtpDateDue.Value = EditItem.DateDue
 
 		Catch Ex As Exception
+			SYTAREL.SafeMessage(Ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Error, Nothing)
 		End Try
 
 		' This line is reached even when the Try fails, so events are always re-enabled.
@@ -652,17 +653,18 @@ Public Class BudgetGroupManager
 		LookupData.WindowMetrics.Group = "SYTAREL"
 		LookupData.WindowMetrics.KeyId = "wmProfileLookup"
 
-		Dim Form As New Needle.LookupBasic(LookupData)
-		Form.ShowDialog()
+		Using Form As New Needle.LookupBasic(LookupData)
+			Form.ShowDialog()
 
-		If Not Form.IsResultValid Then
+			If Not Form.IsResultValid Then
 
-			Exit Sub
+				Exit Sub
 
-		End If
+			End If
 
-		' The selected row's Tag is a 0-based list index, so it becomes a 1-based record number.
-		RecordCurrentChange(CInt(Form.lvItem.SelectedItems(0).Tag) + 1)
+			' The selected row's Tag is a 0-based list index, so it becomes a 1-based record number.
+			RecordCurrentChange(CInt(Form.lvItem.SelectedItems(0).Tag) + 1)
+		End Using
 		Synchronise()
 		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 

@@ -899,10 +899,10 @@ Public Class BudgetGroupManager
 
 			SynchroniseItems()
 
-			' This applies when the first group is created from an empty list.
+			' This applies when a group is created from record 0, e.g. from an empty list.
 			If (_RecordCurrent = 0) Then
 
-				RecordCurrentChange(1)
+				RecordCurrentChange(_Item.Count)
 				Synchronise()
 
 			End If

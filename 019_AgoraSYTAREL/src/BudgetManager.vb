@@ -405,6 +405,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
         If e.Cancel = True Then Exit Sub
         If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
             _RecordCurrent = _Item.Count
+            CurrentVersion = EditItem.Version
             _IsSaveInProgressNewRecord = True
             Synchronise()
             _IsSaveInProgressNewRecord = False
@@ -420,11 +421,12 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
         If _RecordCurrent <> 0 Then LookupData.Item(_RecordCurrent - 1).IsSelected = True
         LookupData.WindowMetrics.Group = "SYTAREL"
         LookupData.WindowMetrics.KeyId = "wmProfileLookup"
-        Dim oLookup As New LookupBasic(LookupData)
-        oLookup.ShowDialog()
-        If oLookup.IsResultValid = False Then Exit Sub
-        ' The row Tag is a 0-based index, so +1 gives the record number.
-        RecordCurrentChange(CInt(oLookup.lvItem.SelectedItems(0).Tag) + 1)
+        Using oLookup As New LookupBasic(LookupData)
+            oLookup.ShowDialog()
+            If oLookup.IsResultValid = False Then Exit Sub
+            ' The row Tag is a 0-based index, so +1 gives the record number.
+            RecordCurrentChange(CInt(oLookup.lvItem.SelectedItems(0).Tag) + 1)
+        End Using
         Synchronise()
         rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsBrowse
     End Sub
@@ -560,7 +562,7 @@ Public Class BudgetManager : Inherits System.Windows.Forms.Form
 
             SynchroniseItems()
             If _RecordCurrent = 0 Then
-                RecordCurrentChange(1)
+                RecordCurrentChange(_Item.Count)
                 Synchronise()
             End If
             udfValues.Object = New SytarelBudgetObject(EditItem)

@@ -636,12 +636,11 @@ Public Class ContactManager
       '-- Update the dynamic list
       SynchroniseItems()
 
-      ' When this is the first contact, record 0 moves to 1 so the new contact is loaded from the
-      ' list.
+      ' From record 0, the new contact, the last in the list, is loaded.
       If (_RecordCurrent = 0) Then
 
         '-- Set new current record
-        RecordCurrentChange(1)
+        RecordCurrentChange(_Item.Count)
         Synchronise()
 
       End If

@@ -353,14 +353,15 @@ DatabaseUpdateError:
             Me.GetLookupData(lu, IsApplySecurity, SelectedGuid)
             lu.Text = oAgora.Translate("@BGT_BUDGET")
             lu.ColumnHeader(0).Text = oAgora.Translate("@NAME")
-            Dim frm As New LookupBasic(lu)
-            frm.ShowDialog()
-            If frm.IsResultValid = False Then
-                Return ""
-            End If
+            Using frm As New LookupBasic(lu)
+                frm.ShowDialog()
+                If frm.IsResultValid = False Then
+                    Return ""
+                End If
 
-            ' The selected row's Tag indexes into lu.Item, and that entry's Tag is returned.
-            Return lu.Item(frm.lvItem.SelectedItems(0).Tag).Tag
+                ' The selected row's Tag indexes into lu.Item, and that entry's Tag is returned.
+                Return lu.Item(frm.lvItem.SelectedItems(0).Tag).Tag
+            End Using
 
         Catch
         End Try

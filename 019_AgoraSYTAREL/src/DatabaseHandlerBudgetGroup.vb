@@ -570,14 +570,15 @@ AbortAndExit:
       Detail.ColumnHeader(0).Text = oAgora.Translate("@NAME")
 
       'Display the lookup form
-      Dim LS As New LookupBasic(Detail)
-      LS.ShowDialog()
+      Using LS As New LookupBasic(Detail)
+        LS.ShowDialog()
 
-      'Get out if the selection is invalid.
-      If Not LS.IsResultValid Then Return ""
+        'Get out if the selection is invalid.
+        If Not LS.IsResultValid Then Return ""
 
-      'Now get the selected item from the value collection in the lookup structure
-      Return CStr(Detail.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
+        'Now get the selected item from the value collection in the lookup structure
+        Return CStr(Detail.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
+      End Using
     Catch ex As Exception
     End Try
 

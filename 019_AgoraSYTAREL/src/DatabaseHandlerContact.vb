@@ -222,12 +222,13 @@ RollbackTransaction:
             GetLookupData(Detail, SelectedGuid)
             Detail.Text = oAgora.Translate("@CONTACT")
             Detail.ColumnHeader(0).Text = oAgora.Translate("@NAME")
-            Dim LB As New LookupBasic(Detail)
-            LB.ShowDialog()
-            If Not LB.IsResultValid Then Return ""
-            ' The selected row's Tag holds an index into Detail.Item, whose Tag holds the
-            ' Guid. A cancelled dialog or any exception yields "".
-            Return CStr(Detail.Item(CInt(LB.lvItem.SelectedItems(0).Tag)).Tag)
+            Using LB As New LookupBasic(Detail)
+                LB.ShowDialog()
+                If Not LB.IsResultValid Then Return ""
+                ' The selected row's Tag holds an index into Detail.Item, whose Tag holds the
+                ' Guid. A cancelled dialog or any exception yields "".
+                Return CStr(Detail.Item(CInt(LB.lvItem.SelectedItems(0).Tag)).Tag)
+            End Using
         Catch ex As Exception
         End Try
         Return ""

@@ -209,14 +209,15 @@ RollbackTransaction:
             oDetail.Text = oAgora.Translate("@PROFILE")
             oDetail.ColumnHeader(0).Text = oAgora.Translate("@NAME")
 
-            Dim oLookup As New LookupBasic(oDetail)
+            Using oLookup As New LookupBasic(oDetail)
 
-            oLookup.ShowDialog()
-            If Not oLookup.IsResultValid Then Return ""
+                oLookup.ShowDialog()
+                If Not oLookup.IsResultValid Then Return ""
 
-            ' The selected row's Tag is the index into oDetail, and that entry's Tag is the value
-            ' returned.
-            Return oDetail.Item(oLookup.lvItem.SelectedItems.Item(0).Tag).Tag
+                ' The selected row's Tag is the index into oDetail, and that entry's Tag is the value
+                ' returned.
+                Return oDetail.Item(oLookup.lvItem.SelectedItems.Item(0).Tag).Tag
+            End Using
         Catch
         End Try
 

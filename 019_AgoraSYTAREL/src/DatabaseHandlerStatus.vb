@@ -315,6 +315,8 @@ ExitSub:
             Return CStr(_LookupForm.Data.Item(CType(_LookupForm.lvItem.SelectedItems(0).Tag, Integer)).Tag)
         Catch
             Return ""
+        Finally
+            If _LookupForm IsNot Nothing Then _LookupForm.Dispose()
         End Try
     End Function
 

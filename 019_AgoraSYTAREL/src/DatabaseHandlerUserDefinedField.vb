@@ -241,6 +241,8 @@ Failed:
         Catch e As Exception
             ' Cancelling the dialog or any error gives an empty string.
             Return ""
+        Finally
+            If Frm IsNot Nothing Then Frm.Dispose()
         End Try
     End Function
 #End Region
@@ -412,6 +414,8 @@ Failed:
         Catch e As Exception
             ' Cancelling the dialog or any error gives Nothing.
             Return Nothing
+        Finally
+            If Frm IsNot Nothing Then Frm.Dispose()
         End Try
     End Function
 #End Region

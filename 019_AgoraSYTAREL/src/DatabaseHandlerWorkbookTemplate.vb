@@ -349,13 +349,14 @@ RollbackAndFail:
       GetLookupData(Detail, SelectedGuid, IsInsertNone)
       Detail.Text = SytarelMain.oAgora.Translate("@WB_TMPLTS")
 
-      Dim frm As New Needle.LookupBasic(Detail)
-      frm.ShowDialog()
-      If frm.IsResultValid = False Then Return ""
+      Using frm As New Needle.LookupBasic(Detail)
+        frm.ShowDialog()
+        If frm.IsResultValid = False Then Return ""
 
-      ' The list row's Tag is an index into Detail's items, and that item's Tag holds the returned
-      ' string.
-      Return CType(Detail.Item(CType(frm.lvItem.SelectedItems.Item(0).Tag, Integer)).Tag, String)
+        ' The list row's Tag is an index into Detail's items, and that item's Tag holds the returned
+        ' string.
+        Return CType(Detail.Item(CType(frm.lvItem.SelectedItems.Item(0).Tag, Integer)).Tag, String)
+      End Using
 
     Catch
     End Try

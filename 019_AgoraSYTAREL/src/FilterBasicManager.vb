@@ -244,12 +244,13 @@ Public Class FilterBasicManager
         If e.Cancel Then Exit Sub
         Me.Connection.Filter.GetLookupData(LookupData)
         LookupData.Item(Me._RecordCurrent - 1).IsSelected = True
-        Dim Lookup As New Agora.Needle.LookupBasic(LookupData)
-        Lookup.ShowDialog()
-        If Not Lookup.IsResultValid Then Exit Sub
-        ' The lookup tag holds the 0-based filter index, so 1 is added to get the record.
-        Me.RecordCurrentChange( _
-                CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
+        Using Lookup As New Agora.Needle.LookupBasic(LookupData)
+            Lookup.ShowDialog()
+            If Not Lookup.IsResultValid Then Exit Sub
+            ' The lookup tag holds the 0-based filter index, so 1 is added to get the record.
+            Me.RecordCurrentChange( _
+                    CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
+        End Using
         Me.Synchronise()
         Me.rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
     End Sub
@@ -344,7 +345,7 @@ Public Class FilterBasicManager
 
             Me.rcsRecordIndex.RecordCount = Me.Connection.Filter.Filters.Count
             If Me._RecordCurrent = 0 Then
-                Me.RecordCurrentChange(1)
+                Me.RecordCurrentChange(Me.Connection.Filter.Filters.Count)
                 Me.Synchronise()
             End If
             ' Prompting is switched off only around the resync and refresh, and switched back on

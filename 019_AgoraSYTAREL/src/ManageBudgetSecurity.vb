@@ -662,9 +662,9 @@ Public Class ManageBudgetSecurity
     End Function
     Private Sub AddUserLookup()
         ' Any exception ends the method quietly, and rows already added stay in the list.
+        Dim oLookup As Needle.LookupBasic = Nothing
         Try
             Dim lstItem As ListViewItem
-            Dim oLookup As Needle.LookupBasic
             Dim oLookupDetail As Needle.Lookup.DetailBasic
             Dim uiDetail As UserDetail
 
@@ -708,6 +708,8 @@ Public Class ManageBudgetSecurity
             Next
 
         Catch
+        Finally
+            If oLookup IsNot Nothing Then oLookup.Dispose()
         End Try
     End Sub
 

@@ -594,13 +594,14 @@ ReturnFalse:
 		If _RecordCurrent <> 0 Then
 			LookupData.Item(_RecordCurrent - 1).IsSelected = True
 		End If
-		Dim LookupForm As New LookupBasic(LookupData)
-		LookupForm.ShowDialog()
+		Using LookupForm As New LookupBasic(LookupData)
+			LookupForm.ShowDialog()
 
-		If LookupForm.IsResultValid = False Then Exit Sub
+			If LookupForm.IsResultValid = False Then Exit Sub
 
-		' The lookup Tag is a 0-based index, and record numbers are 1-based.
-		RecordCurrentChange(CType(LookupForm.lvItem.SelectedItems.Item(0).Tag, Integer) + 1)
+			' The lookup Tag is a 0-based index, and record numbers are 1-based.
+			RecordCurrentChange(CType(LookupForm.lvItem.SelectedItems.Item(0).Tag, Integer) + 1)
+		End Using
 		Synchronise()
 		rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 	End Sub
@@ -718,7 +719,7 @@ ReturnFalse:
 
 			SynchroniseItems()
 			If _RecordCurrent = 0 Then
-				RecordCurrentChange(1)
+				RecordCurrentChange(_Item.Count)
 				Synchronise()
 			End If
 		Else

@@ -318,14 +318,15 @@ Public Class StatusCodeManager
             ' Lookup items are 0-based. This pre-selects the current record.
             LookupData.Item(_RecordCurrent - 1).IsSelected = True
         End If
-        Dim l As New Needle.LookupBasic(LookupData)
-        l.ShowDialog()
-        If Not l.IsResultValid Then
-            Exit Sub
-        End If
+        Using l As New Needle.LookupBasic(LookupData)
+            l.ShowDialog()
+            If Not l.IsResultValid Then
+                Exit Sub
+            End If
 
-        ' The tag holds the 0-based list index.
-        RecordCurrentChange(CType(l.lvItem.SelectedItems(0).Tag, Integer) + 1)
+            ' The tag holds the 0-based list index.
+            RecordCurrentChange(CType(l.lvItem.SelectedItems(0).Tag, Integer) + 1)
+        End Using
         Synchronise()
 
         rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
@@ -455,10 +456,9 @@ Public Class StatusCodeManager
                 Return False
             End If
             SynchroniseItems()
-            ' The list was empty before this add, so move from the blank record 0 to the new first
-            ' record.
+            ' From the blank record 0, move to the new code, the last record.
             If _RecordCurrent = 0 Then
-                RecordCurrentChange(1)
+                RecordCurrentChange(_Item.Count)
                 Synchronise()
             End If
         Else

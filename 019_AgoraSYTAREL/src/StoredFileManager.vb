@@ -374,12 +374,13 @@ Public Class StoredFileManager
         LookupData.WindowMetrics.KeyId = "wmStoredFileLookup"
 
         ' Display Lookup
-        Dim Lookup As New Agora.Needle.LookupBasic(LookupData)
-        Lookup.ShowDialog()
-        If Lookup.IsResultValid = False Then Exit Sub
+        Using Lookup As New Agora.Needle.LookupBasic(LookupData)
+            Lookup.ShowDialog()
+            If Lookup.IsResultValid = False Then Exit Sub
 
-        ' Goto Index and Synchronise Form
-        RecordCurrentChange(CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
+            ' Goto Index and Synchronise Form
+            RecordCurrentChange(CType(Lookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
+        End Using
         Synchronise()
         rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
 
@@ -527,7 +528,7 @@ Public Class StoredFileManager
             SynchroniseItems()
 
             If _RecordCurrent = 0 Then
-                RecordCurrentChange(1)
+                RecordCurrentChange(_Item.Count)
                 Synchronise()
             End If
 

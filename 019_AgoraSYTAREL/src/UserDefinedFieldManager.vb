@@ -320,11 +320,12 @@ Public Class UserDefinedFieldManager
 
         LookupData.WindowMetrics.Group = "SYTAREL"
         LookupData.WindowMetrics.KeyId = "wmUdfLookup"
-        Dim Lookup As New LookupBasic(LookupData)
-        Lookup.ShowDialog()
-        If Not Lookup.IsResultValid Then Exit Sub
-        ' The row Tag is a 0-based index, hence the +1.
-        Me.RecordCurrentChange(CInt(Lookup.lvItem.SelectedItems.Item(0).Tag) + 1)
+        Using Lookup As New LookupBasic(LookupData)
+            Lookup.ShowDialog()
+            If Not Lookup.IsResultValid Then Exit Sub
+            ' The row Tag is a 0-based index, hence the +1.
+            Me.RecordCurrentChange(CInt(Lookup.lvItem.SelectedItems.Item(0).Tag) + 1)
+        End Using
         Me.Synchronise()
         rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsBrowse
 
@@ -454,10 +455,9 @@ Public Class UserDefinedFieldManager
             SytarelMain.oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
 
             SynchroniseItems()
-            ' The first record inserted into an empty list moves the form from position 0 to
-            ' record 1.
+            ' A record inserted from position 0 moves the form to the new record, the last one.
             If _RecordCurrent = 0 Then
-                RecordCurrentChange(1)
+                RecordCurrentChange(_Item.Count)
                 Synchronise()
             End If
 

@@ -356,6 +356,8 @@ Partial Public Class VbmBudgetWorkbook
       'return the CodeName
       Return CType(oLookupDetail.Item(CInt(oLookup.lvItem.SelectedItems(0).Tag)).Tag, String)
     Catch ex As Exception
+    Finally
+      If oLookup IsNot Nothing Then oLookup.Dispose()
     End Try
 
     Return ""

@@ -750,13 +750,14 @@ Partial Public Class WorkbookManager
         LookupData.WindowMetrics.Group = "SYTAREL"
         LookupData.WindowMetrics.KeyId = "wmWorkbookLookup"
 
-        Dim pSearchData As New LookupBasic(LookupData)
-        pSearchData.ShowDialog()
-        If Not pSearchData.IsResultValid Then
-            Return
-        End If
-        ' Record Got
-        RecordCurrentChange(CInt(pSearchData.lvItem.SelectedItems(0).Tag) + 1)
+        Using pSearchData As New LookupBasic(LookupData)
+            pSearchData.ShowDialog()
+            If Not pSearchData.IsResultValid Then
+                Return
+            End If
+            ' Record Got
+            RecordCurrentChange(CInt(pSearchData.lvItem.SelectedItems(0).Tag) + 1)
+        End Using
         Synchronise()
         rcsRecordIndex.DisplayMode = DisplayModes.IsBrowse
 
@@ -957,7 +958,7 @@ Partial Public Class WorkbookManager
 
             ' Connect with RecordSelector stuff
             If _RecordCurrent = 0 Then
-                RecordCurrentChange(1)
+                RecordCurrentChange(_Item.Count)
                 Synchronise()
             End If
 
@@ -2354,12 +2355,13 @@ FunctionExit:
             pLookupData.Text = oAgora.Translate("@BGT_NOTESHEET")
             pLookupData.ColumnHeader(0).Text = oAgora.Translate("@NAME")
 
-            Dim pLookup As New LookupBasic(pLookupData)
-            pLookup.ShowDialog()
-            If Not pLookup.IsResultValid Then
-                Return Nothing
-            End If
-            Return WorksheetsAll(CInt(pLookup.lvItem.SelectedItems(0).Tag))
+            Using pLookup As New LookupBasic(pLookupData)
+                pLookup.ShowDialog()
+                If Not pLookup.IsResultValid Then
+                    Return Nothing
+                End If
+                Return WorksheetsAll(CInt(pLookup.lvItem.SelectedItems(0).Tag))
+            End Using
 
         Catch
 

@@ -265,14 +265,14 @@ Partial Public Class WorkbookTemplateManager
         ' The lookup list is zero-based, while record numbers start at 1.
         If _RecordCurrent <> 0 Then LookupData.Item(_RecordCurrent - 1).IsSelected = True
 
-        With New LookupBasic(LookupData)
-            .ShowDialog()
-            If Not .IsResultValid Then Exit Sub
+        Using oLookup As New LookupBasic(LookupData)
+            oLookup.ShowDialog()
+            If Not oLookup.IsResultValid Then Exit Sub
             ' The Tag holds the zero-based list index, so 1 is added to get the record number.
-            Call RecordCurrentChange(CType(.lvItem.SelectedItems(0).Tag, Integer) + 1)
+            Call RecordCurrentChange(CType(oLookup.lvItem.SelectedItems(0).Tag, Integer) + 1)
             Call Synchronise()
             rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsBrowse
-        End With
+        End Using
     End Sub
 
     Private Function IsEmpty() As Boolean
@@ -374,8 +374,8 @@ Partial Public Class WorkbookTemplateManager
             ' A failed insert returns False, which makes the caller cancel.
             If Not Connection.Database.TableHandlers.Templates.Add(EditItem) Then Exit Function
             Call SynchroniseItems()
-            ' The first template added to an empty list becomes record 1.
-            If _RecordCurrent = 0 Then Call RecordCurrentChange(1) : Call Synchronise()
+            ' A template added from record 0 becomes the last record.
+            If _RecordCurrent = 0 Then Call RecordCurrentChange(_Item.Count) : Call Synchronise()
         Else
             Connection.Database.TableHandlers.Templates.Update(EditItem)
         End If

@@ -153,7 +153,7 @@ Public Class BudgetReport
             SynchronisePrintDocument()
 
             dlgPrint.Document = _PrintDocument
-            If dlgPrint.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If _PrintDocument IsNot Nothing AndAlso dlgPrint.ShowDialog = Windows.Forms.DialogResult.OK Then
 
                 _PrintDocument.Print()
                 ' Only a confirmed print saves the metrics and closes the form. Cancelling or
@@ -187,6 +187,7 @@ Public Class BudgetReport
                 RemoveHandler _PrintPreviewDialog.Shown, AddressOf PrintPreviewDialog_Shown
                 RemoveHandler _PrintPreviewDialog.Resize, AddressOf PrintPreviewDialog_Resize
 
+                _PrintPreviewDialog.Dispose()
                 _PrintPreviewDialog = Nothing
             End Try
         Catch ex As System.Exception
@@ -251,6 +252,7 @@ Public Class BudgetReport
 
     Private Sub SynchronisePrintDocument()
         _LineQueue = New Queue(Of BudgetReportPrintCommand)
+        _PrintDocument = Nothing
 
         Try
             With _LineQueue
@@ -273,8 +275,8 @@ Public Class BudgetReport
                                 CType(_SelectedNode, IBudgetReportDocumentPrintable).UpdateQueue(_LineQueue, optSelectedNodeAndDescendants.Checked, chkIncludeHistory.Checked, chkIncludeNotes.Checked)
                             Case Else
                                 oAgora.Debug.Warning("Unhandled selected node style", _SelectedNode.Style.ToString)
-                                ' Leaves without building a new document, so _PrintDocument keeps
-                                ' its earlier value.
+                                ' Leaves without building a new document, so _PrintDocument stays
+                                ' Nothing.
                                 Return
                         End Select
 
@@ -298,7 +300,7 @@ Public Class BudgetReport
             _PrintDocument = New BudgetReportPrintDocument(_LineQueue)
 
         Catch ex As System.Exception
-            ' Exceptions are logged and not rethrown; _PrintDocument then keeps its earlier value.
+            ' Exceptions are logged and not rethrown; _PrintDocument then stays Nothing.
             oAgora.Debug.Warning(ex.Message)
         End Try
     End Sub

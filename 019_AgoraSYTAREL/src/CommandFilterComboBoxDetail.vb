@@ -31,11 +31,13 @@ Public Class CommandFilterComboBoxDetail
 
     Public Overrides Function Execute() As Boolean
 
-        ' Tag is passed to the filter as text. Any exception from the filter click is swallowed,
-        ' and the command still returns True.
+        ' Tag is passed to the filter as text. Any exception from the filter click is logged,
+        ' and the command then returns False.
         Try
             Connection.Filter.Click(CStr(Me.Tag))
-        Catch
+        Catch ex As Exception
+            oAgora.Debug.Warning(ex.Message)
+            Return False
         End Try
 
         Return True

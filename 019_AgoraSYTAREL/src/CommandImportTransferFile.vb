@@ -54,19 +54,20 @@ Public Class CommandImportTransferFile
 
         If Not Connection.EnsureDisplayIsUpToDate Then Return False
 
-        Dim oDialog As New OpenFileDialog
-        With oDialog
-            .Filter = oAgora.Translate("@FILE_FILTER1", New String() {"@TRANSFER_FILE", "lsd"})
-            .Multiselect = False
-            .RestoreDirectory = True
-            ' Only one file can be picked. Cancelling returns True without inserting anything.
-            If .ShowDialog = DialogResult.OK Then
-                Dim bFile() As Byte = oNeedle.FileToByteArray(.FileName)
-                If DatabaseInsert(Path.GetFileName(.FileName), bFile) Then
-                    SafeMessage("Inserted!", , , MessageBoxIcon.Information)
+        Using oDialog As New OpenFileDialog
+            With oDialog
+                .Filter = oAgora.Translate("@FILE_FILTER1", New String() {"@TRANSFER_FILE", "lsd"})
+                .Multiselect = False
+                .RestoreDirectory = True
+                ' Only one file can be picked. Cancelling returns True without inserting anything.
+                If .ShowDialog = DialogResult.OK Then
+                    Dim bFile() As Byte = oNeedle.FileToByteArray(.FileName)
+                    If DatabaseInsert(Path.GetFileName(.FileName), bFile) Then
+                        SafeMessage("Inserted!", , , MessageBoxIcon.Information)
+                    End If
                 End If
-            End If
-        End With
+            End With
+        End Using
 
         Return True
 

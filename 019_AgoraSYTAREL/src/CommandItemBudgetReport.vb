@@ -53,8 +53,9 @@ Public Class CommandItemBudgetReport
         ' alone. The selected item is not passed to it.
         If oItem Is Nothing Then Return False
 
-        Dim Report As New BudgetReport(Connection.ConnectionIndex, Nothing, "@BUDGET_REPT")
-        Report.ShowDialog()
+        Using Report As New BudgetReport(Connection.ConnectionIndex, Nothing, "@BUDGET_REPT")
+            Report.ShowDialog()
+        End Using
 
         Return True
 

@@ -94,6 +94,8 @@ Public Class CommandReportSecurity
 		MyText.FormIcon = oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Security Report", IconManager.IconStyle.Tree)
 
 		MyText.ShowDialog()
+		MyText.Dispose()
+		MyText.txtMessage.Font.Dispose()
 
 		Execute = True
 

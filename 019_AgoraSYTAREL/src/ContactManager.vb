@@ -130,7 +130,8 @@ Public Class ContactManager
     ' Purpose : --
     ' ------------------------------------------------------------------------------
 
-    IsIgnoreEvents = True
+    Dim wasIgnoringEvents As Boolean = _IsIgnoreEvents
+    _IsIgnoreEvents = True
     ' Delete is offered only while at least one contact exists.
     rcsRecordIndex.IsAllowCommandDelete = Not (_Item.Count = 0)
 
@@ -149,7 +150,7 @@ Public Class ContactManager
     txtFacsimile.Enabled = Enabled
     txtFacsimile.Text = EditItem.Facsimile
 
-    IsIgnoreEvents = False
+    _IsIgnoreEvents = wasIgnoringEvents
 
   End Sub
 
@@ -439,14 +440,18 @@ Public Class ContactManager
     ' LookupData rows are addressed by the same zero based position as _Item, both for
     ' preselecting the current record and for reading the result back.
     selData = New Agora.Needle.LookupBasic(LookupData)
-    selData.ShowDialog()
+    Try
+      selData.ShowDialog()
 
-    ' The selected item's Tag is read as a zero based index into the contact list, hence the +1
-    ' below. For example, Tag 0 opens record 1.
-    If Not selData.IsResultValid Then Exit Sub
+      ' The selected item's Tag is read as a zero based index into the contact list, hence the +1
+      ' below. For example, Tag 0 opens record 1.
+      If Not selData.IsResultValid Then Exit Sub
 
-    '-- Update the records fields
-    RecordCurrentChange(CInt(selData.lvItem.SelectedItems(0).Tag) + 1)
+      '-- Update the records fields
+      RecordCurrentChange(CInt(selData.lvItem.SelectedItems(0).Tag) + 1)
+    Finally
+      selData.Dispose()
+    End Try
     Synchronise()
     ' The mode is set explicitly because Synchronise can set add new but never clears it.
     rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsBrowse
@@ -864,13 +869,11 @@ Public Class ContactManager
 
     Activate()
 
-    ' The menu opens near the right edge of the button, just below its centre. For the 88 by 32
-    ' button that is point (76, 20).
-    _ParentBarContextMenu.Show(cmdAction, New System.Drawing.Point(cmdAction.Width - 12, cmdAction.Height \ 2 + 4))
-
     SynchroniseRecordIndex()
     Activate()
 
+    ' The menu opens near the right edge of the button, just below its centre. For the 88 by 32
+    ' button that is point (76, 20).
     _ParentBarContextMenu.Show(cmdAction, New System.Drawing.Point(cmdAction.Width - 12, cmdAction.Height \ 2 + 4))
 
   End Sub

@@ -80,6 +80,7 @@ Public Class DatabaseHandlerProfileExtend
         ' Doubling single quotes keeps a quote inside ProfileGuid or ProductCode from ending
         ' the SQL string literal.
         ResultList = GetResultList("SELECT * FROM " & Me.TableName & " WHERE ProfileGuid='" & ProfileGuid.Replace("'", "''") & "' AND ProductCode='" & ProductCode.Replace("'", "''") & "' ORDER BY ItemIndex")
+        If ResultList Is Nothing Then Return Nothing
         ' The array bound in VB is the upper index, so this holds Count + 1 slots, indexed by
         ' the stored ItemIndex, not by row position.
         Dim ResultArray(ResultList.Count) As SytarelExtensionModuleProfileItem
@@ -265,7 +266,7 @@ ErrorExit:
             Item.Restore(Reader, BackupVersion, WorkingFolder)
             ' Batch mode means each row skips its own system update and synchronisation
             ' writes; these are done once after the loop.
-            DatabaseInsert(Item.ToSytarelExtensionModuleProfileItem, Item.ItemIndex, Item.Version, Item.ProfileGuid, Item.ProductCode, True)
+            If Not DatabaseInsert(Item.ToSytarelExtensionModuleProfileItem, Item.ItemIndex, Item.Version, Item.ProfileGuid, Item.ProductCode, True) Then GoTo ErrorExit
             Reader.ReadEndElement()
         Next
         If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.ProfileExtend) Then GoTo ErrorExit

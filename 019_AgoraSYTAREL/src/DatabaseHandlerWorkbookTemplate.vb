@@ -284,7 +284,7 @@ RollbackAndFail:
       Item = New VbmWorkbookTemplateItem
       Item.Restore(Reader, BackupVersion, WorkingFolder)
 
-      DatabaseInsert(Item, True)
+      If Not DatabaseInsert(Item, True) Then Return False
       Reader.ReadEndElement()
     Next RecordsModified
 

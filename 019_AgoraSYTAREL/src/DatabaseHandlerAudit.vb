@@ -1275,7 +1275,7 @@ _Failed:
             oAuditItem.MessageValue1 = "@CREATED"
 
             ' Insert Site.
-            oAuditItem.MessageValue1 = ItemNew.SiteId
+            oAuditItem.MessageValue2 = ItemNew.SiteId
 
             If Not Me.DatabaseInsert(oAuditItem, True) Then
                 GoTo _Failed

@@ -88,6 +88,22 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' Manage users' add: the user's audit entry says the user was created, as the audit report
+    ''' shows it.
+    ''' </summary>
+    <Test()>
+    Public Sub UserAddedIsAuditedAsCreated()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim User As New VbmUser With {.UserName = "CARLA", .SiteId = "NORTH"}
+        Assert.That(Handlers.User.Add(User), [Is].True)
+
+        Dim Report As New ListView
+        Handlers.Auditing.BuildAuditReport(User.UserId.ToString, Report)
+        Assert.That(Report.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text), [Is].EqualTo({SytarelMain.oAgora.Translate("@CREATED")}))
+    End Sub
+
+    ''' <summary>
     ''' Manage budget groups and workbooks: a group under a budget and a workbook in the group
     ''' are written through the table handlers and read back as the tree reads them.
     ''' </summary>

@@ -303,6 +303,7 @@ DatabaseUpdateError:
                          "WHERE b.ProfileGuid='" & Replace(ProfileGuid, "'", "''") & "' AND b.Guid=bu.ObjectGuid AND bu.UserId=" & Me.Connection.Filter.CurrentUser.UserId
         End If
         TempBudget = GetResultList(sqlCommand)
+        If TempBudget Is Nothing Then Return False
         For i As Integer = 0 To TempBudget.Count - 1
             TempBudget(i).ProfileGuid = ""
             If DatabaseUpdate(TempBudget(i)) = False Then
@@ -328,6 +329,7 @@ DatabaseUpdateError:
                          "WHERE b.ContactGuid='" & Replace(ContactGuid, "'", "''") & "' AND b.Guid=bu.ObjectGuid AND bu.UserId=" & Me.Connection.Filter.CurrentUser.UserId
         End If
         TempBudget = GetResultList(sqlCommand)
+        If TempBudget Is Nothing Then Return False
         For i As Integer = 0 To TempBudget.Count - 1
             TempBudget(i).ContactGuid = ""
             If DatabaseUpdate(TempBudget(i)) = False Then
@@ -421,7 +423,7 @@ DatabaseUpdateError:
             Reader.ReadStartElement("Item")  ' <Item> 
             Item = New VbmBudgetItem
             Item.Restore(Reader, BackupVersion, WorkingFolder)
-            Me.DatabaseInsert(Item, True)
+            If Me.DatabaseInsert(Item, True) = False Then Return False
             Reader.ReadEndElement()          ' </Item> 
         Next
         If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) = False Then GoTo DatabaseRestoreError
@@ -470,11 +472,14 @@ DatabaseRestoreError:
 
         Catch ex As Exception
             oAgora.Debug.Warning("Failed to read records " & Me.TableName, ex.Message)
+            Return -1
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)
         End Try
     End Function
 
     ''' <summary>
-    ''' Returns 0 when DisplayIndex is NULL and -1 when the recordset cannot be opened.
+    ''' Returns 0 when DisplayIndex is NULL and -1 when the recordset cannot be opened or no row matches.
     ''' </summary>
     Public Function GetDisplayIndexByGuid(ByVal Guid As String) As Integer
         Dim rs As ADODB.Recordset
@@ -487,6 +492,9 @@ DatabaseRestoreError:
                 oAgora.Debug.Warning("Connection error", sqlCommand)
                 Return -1
             End If
+            If rs.EOF Then
+                Return -1
+            End If
             If IsDBNull(rs.Fields(0).Value) = True Then
                 Return 0
             End If
@@ -495,6 +503,8 @@ DatabaseRestoreError:
 
         Catch ex As Exception
             oAgora.Debug.Warning("Failed to read records " & Me.TableName, ex.Message)
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)
         End Try
     End Function
 
@@ -529,7 +539,7 @@ DatabaseRestoreError:
             Return False
         End Try
 
-        If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetGroup) = False Then Return False
+        If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) = False Then Return False
         Return True
     End Function
 

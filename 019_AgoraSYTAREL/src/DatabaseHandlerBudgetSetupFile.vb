@@ -292,7 +292,7 @@ aborted:
             Item.Restore(Reader, BackupVersion, WorkingFolder)
 
             'Insert the record.. Pass the batch flag as true so that the update is not written ..
-            DatabaseInsert(Item, True)
+            If Not DatabaseInsert(Item, True) Then Return False
 
             'Go to next row..
             Reader.ReadEndElement()
@@ -346,12 +346,13 @@ aborted:
                 Return ""
             End If
 
-            Dim lookupForm As New LookupBasic(Data)
-            lookupForm.ShowDialog()
-            ' A cancelled dialog returns "". Any exception in the lookup also ends in "".
-            If Not lookupForm.IsResultValid Then Return ""
-            ' The first column of the selected row holds the name.
-            Return lookupForm.lvItem.SelectedItems(0).Text
+            Using lookupForm As New LookupBasic(Data)
+                lookupForm.ShowDialog()
+                ' A cancelled dialog returns "". Any exception in the lookup also ends in "".
+                If Not lookupForm.IsResultValid Then Return ""
+                ' The first column of the selected row holds the name.
+                Return lookupForm.lvItem.SelectedItems(0).Text
+            End Using
 
         Catch
         End Try

@@ -216,6 +216,7 @@ Public Class DatabaseHandlerBudgetTable
 
     Public Function Restore(ByVal Reader As System.Xml.XmlTextReader, ByVal BackupVersion As Integer, ByVal WorkingFolder As String) As Boolean Implements IBackupAndRestoreable.Restore
         Dim oItem As VbmBudgetTableItem
+        Dim bSuccess As Boolean = True
         ' The count is read by position, so it relies on Persist writing Count as the first and
         ' only attribute of the table element. A count of zero returns without moving the reader
         ' off that element.
@@ -230,12 +231,11 @@ Public Class DatabaseHandlerBudgetTable
             Reader.ReadStartElement("Item")
             oItem = New VbmBudgetTableItem
             oItem.Restore(Reader, BackupVersion, WorkingFolder)
-            ' The insert result is not checked, so the loop goes on after a failed row and the
-            ' method still returns True.
-            Me.DatabaseInsert(oItem)
+            ' The loop goes on after a failed row, but the method then returns False.
+            If Not Me.DatabaseInsert(oItem) Then bSuccess = False
             Reader.ReadEndElement()
         Next
-        Return True
+        Return bSuccess
     End Function
 
 #End Region

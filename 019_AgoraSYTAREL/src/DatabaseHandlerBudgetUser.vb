@@ -440,7 +440,9 @@ Public Class DatabaseHandlerBudgetUser
 
                     ' Each insert or update commits in its own transaction, so rows already
                     ' written stay when a later object fails.
-                    DatabaseInsert(BudgetUser, False)
+                    If Not DatabaseInsert(BudgetUser, False) Then
+                        Throw New Exception(msg)
+                    End If
 
                 Else
 
@@ -448,7 +450,9 @@ Public Class DatabaseHandlerBudgetUser
                     ' We want to update the user based on our Mask
                     '
                     BudgetUser.Permissions = SecuritySettings.PermissionsApply(MaskNormal, MaskGrey, Permissions)
-                    DatabaseUpdate(BudgetUser)
+                    If Not DatabaseUpdate(BudgetUser) Then
+                        Throw New Exception(msg)
+                    End If
 
                 End If
 
@@ -792,7 +796,7 @@ Public Class DatabaseHandlerBudgetUser
                     PrevObjectGuid = Item.ObjectGuid
                     PrevObjectName = GetObjectName(PrevObjectGuid)
                     PrevObjectFullPath = Connection.BudgetObjectFullPathGet(Item.ObjectGuid)
-                    b.Append(PrevObjectFullPath & vbCrLf & New String("-"c, PrevObjectName.Length))
+                    b.Append(PrevObjectFullPath & vbCrLf & New String("-"c, PrevObjectFullPath.Length))
                     b.Append(vbCrLf)
                 End If
 

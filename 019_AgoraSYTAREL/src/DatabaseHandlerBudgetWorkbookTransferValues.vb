@@ -23,18 +23,22 @@ Public Class DatabaseHandlerBudgetWorkbookTransferValues
         ZeroRowCount = 0
         NonZeroRowCount = 0
 
-        Do Until oStreamReader.EndOfStream
-            Dim sLine As String = oStreamReader.ReadLine
-            Dim asData As String() = sLine.Split("="c)
-            Select Case asData(0)
-                Case "ZeroRowCount"
-                    ZeroRowCount += CInt(asData(1))
-                Case "NonZeroRowCount"
-                    NonZeroRowCount += CInt(asData(1))
-            End Select
-        Loop
+        Try
 
-        oStreamReader.Close()
+            Do Until oStreamReader.EndOfStream
+                Dim sLine As String = oStreamReader.ReadLine
+                Dim asData As String() = sLine.Split("="c)
+                Select Case asData(0)
+                    Case "ZeroRowCount"
+                        ZeroRowCount += CInt(asData(1))
+                    Case "NonZeroRowCount"
+                        NonZeroRowCount += CInt(asData(1))
+                End Select
+            Loop
+
+        Finally
+            oStreamReader.Close()
+        End Try
 
     End Sub
 
@@ -110,15 +114,19 @@ Public Class DatabaseHandlerBudgetWorkbookTransferValues
             oItem.FileGuid = WorkbookFileGuid
             oItem.FileImage = abImage
 
-            ' The four working files are deleted before the row is written, so they are gone
-            ' whatever SafeUpdate returns. File.Delete does not throw when the balances file
+            ' The four working files are deleted only after the row is written, so they are
+            ' kept when SafeUpdate fails. File.Delete does not throw when the balances file
             ' does not exist.
+            If Not SafeUpdate(oItem) Then
+                Return False
+            End If
+
             IO.File.Delete(ValuesFilePath)
             IO.File.Delete(sBalancesFilePath)
             IO.File.Delete(sInformationFilePath)
             IO.File.Delete(sNewValuesFilePath)
 
-            Return SafeUpdate(oItem)
+            Return True
 
         Catch
 
@@ -139,13 +147,15 @@ Public Class DatabaseHandlerBudgetWorkbookTransferValues
         Dim oItem As VbmBudgetWorkbookTransferValuesFile = Read(WorkbookFileGuid)
 
         If Not oItem.FileImage Is Nothing Then
-            Dim sValuesFilePath As String = IO.Path.GetTempFileName
+            Dim sTempFilePath As String = IO.Path.GetTempFileName
+            Dim sValuesFilePath As String = sTempFilePath
             sValuesFilePath += ".gvvf"
             If oNeedle.ByteArrayToFile(Xceed.Compression.QuickCompression.Decompress(oItem.FileImage), sValuesFilePath) Then
                 oReturnValue = ValuesFileGet(sValuesFilePath)
             End If
             ' The temp copy is removed whether or not it was written.
             IO.File.Delete(sValuesFilePath)
+            IO.File.Delete(sTempFilePath)
         End If
 
         Return oReturnValue
@@ -218,9 +228,14 @@ Public Class DatabaseHandlerBudgetWorkbookTransferValues
 
         ' The delete result is ignored so that a first save, with no row to remove, still
         ' inserts. The delete and the insert run in separate transactions.
+        Dim oOldItem As VbmBudgetWorkbookTransferValuesFile = Read(Item.FileGuid)
+
         Call Delete(Item.FileGuid)
 
         If Not Insert(Item) Then
+            If oOldItem.FileGuid IsNot Nothing Then
+                Call Insert(oOldItem)
+            End If
             Return False
         End If
 
@@ -279,7 +294,7 @@ ErrorExit:
             Catch ex As System.Exception
                 oAgora.Fenteno.RecordSetWrapup(oRecordSet)
                 oAgora.Debug.Warning("Unable to update record", TableName, ex.Message)
-                Return False
+                GoTo ErrorExit
             End Try
 
             ' One commit covers both the insert and the image write.
@@ -347,12 +362,14 @@ ErrorExit:
             ' Restore reads this as attribute 0 to learn how many Item elements follow.
             Writer.WriteAttributeString("Count", oRecordSet.RecordCount.ToString)
             While oRecordSet.EOF = False
+                oRecord = New VbmBudgetWorkbookTransferValuesFile
                 oRecord.FileGuid = CStr(oRecordSet.Fields("FileGuid").Value).TrimEnd()
                 If Not oRecordSet.Fields("FileImage").Value Is System.DBNull.Value Then
                     oRecord.FileImage = CType(oRecordSet.Fields("FileImage").Value, Byte())
                 End If
                 Writer.WriteStartElement("Item")
                 If Not oRecord.Persist(Writer, WorkingFolder) Then
+                    oAgora.Fenteno.RecordSetWrapup(oRecordSet)
                     Return False
                 End If
                 Writer.WriteEndElement()
@@ -402,7 +419,9 @@ ErrorExit:
                 oItem = New VbmBudgetWorkbookTransferValuesFile
                 Call oItem.Restore(Reader, BackupVersion, WorkingFolder)
                 Call oArrayList.Add(oItem)
-                Call Insert(oItem)
+                If Not Insert(oItem) Then
+                    Return False
+                End If
                 Reader.ReadEndElement()
             Next
         End If

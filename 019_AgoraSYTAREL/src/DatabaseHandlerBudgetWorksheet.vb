@@ -86,7 +86,7 @@ Public Class DatabaseHandlerBudgetWorksheet
             oInsert.AddValue(Item.TransferFileName)
 
             If Not oInsert.Execute(Connection.Object, Connection.FentenoProductCode) Then
-                Return False
+                GoTo ErrorExit
             End If
 
             ' Batch mode changes only the rows and leaves the BudgetWorksheet last-update

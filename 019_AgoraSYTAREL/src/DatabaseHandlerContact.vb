@@ -200,7 +200,6 @@ RollbackTransaction:
             If Not Handler.Execute(Connection.Object, Connection.FentenoProductCode) Then GoTo RollbackTransaction
             If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Contact) Then GoTo RollbackTransaction
             If Not Connection.WriteSynchronisationRecord Then GoTo RollbackTransaction
-            If Not Connection.WriteSynchronisationRecord Then GoTo RollbackTransaction
             oAgora.Fenteno.ConnectionCommit(Connection.Object)
             Return True
         Catch ex As Exception
@@ -322,12 +321,14 @@ RollbackTransaction:
                 Item.Restore(Reader, BackupVersion, WorkingFolder)
                 ' Batch mode skips the per-record last-update and synchronisation writes; they
                 ' are written once after the loop instead.
-                DatabaseInsert(Item, True)
+                If Not DatabaseInsert(Item, True) Then Return False
                 Reader.ReadEndElement()
             Next
             ' One last-update and one synchronisation record cover the whole restore.
+            oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
             If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Contact) Then GoTo PROC_RollbackTransaction
             If Not Connection.WriteSynchronisationRecord Then GoTo PROC_RollbackTransaction
+            oAgora.Fenteno.ConnectionCommit(Connection.Object)
         End If
         Return True
 PROC_RollbackTransaction:

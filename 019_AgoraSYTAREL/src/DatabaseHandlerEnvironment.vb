@@ -496,7 +496,7 @@ CriticalError:
 
     If Not LoadConfigTableScript() Then Return False
 
-    Const BudgetTable As String = "lasAG_GvbmSystem"
+    Const BudgetTable As String = "lasAG_GvbmBudget"
 
     For i As Integer = 0 To ConfigTableScript.Length - 1
       Dim line As String = ConfigTableScript(i)
@@ -527,10 +527,10 @@ CriticalError:
         End If
 
         ' The compare uses the unmodified copy in line, so offset 13 still points at the table
-        ' name after the Alchemy rewrite above. It is a prefix match, so any table whose name
-        ' starts with lasAG_GvbmSystem matches, and the last such CREATE in the script sets
-        ' _BudgetTableIndex.
-        If line.Substring(13, BudgetTable.Length).ToUpper = BudgetTable.ToUpper Then
+        ' name after the Alchemy rewrite above. The name must be followed by "(", so only the
+        ' budget table itself matches, not a longer name that starts with it.
+        If line.Substring(13, BudgetTable.Length).ToUpper = BudgetTable.ToUpper AndAlso _
+          line.Substring(13 + BudgetTable.Length).Trim.StartsWith("(") Then
           _BudgetTableIndex = i
         End If
 

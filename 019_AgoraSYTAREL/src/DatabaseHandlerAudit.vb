@@ -1554,7 +1554,7 @@ _Failed:
 
             ' False keeps the Id read from the backup. Because a restore is in progress,
             ' DatabaseInsert also takes DateLogged, user and site from the item.
-            Me.DatabaseInsert(oItem, False)
+            If Not Me.DatabaseInsert(oItem, False) Then Return False
 
             Reader.ReadEndElement()
         Next

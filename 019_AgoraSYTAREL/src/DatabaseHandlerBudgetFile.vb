@@ -582,7 +582,7 @@ ErrExit:
             Item.Restore(Reader, BackupVersion, WorkingFolder)
             ' Batch mode skips the per-row last-update and synchronisation writes; they are done
             ' once after the loop.
-            DatabaseInsert(Item, True)
+            If Not DatabaseInsert(Item, True) Then Return False
             Reader.ReadEndElement()
         Next
         If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetFile) = False Then

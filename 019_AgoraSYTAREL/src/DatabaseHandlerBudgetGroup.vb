@@ -665,7 +665,7 @@ AbortAndExit:
       Item.Restore(Reader, BackupVersion, WorkingFolder)
       ' Inserts in batch mode, so the system table record and synchronisation record are written
       ' once after the loop instead of once per item.
-      DatabaseInsert(Item, True)
+      If Not DatabaseInsert(Item, True) Then Return False
 
       'Advance past close tag
       Reader.ReadEndElement()

@@ -349,9 +349,9 @@ Public Class DatabaseHandlerBudgetUser
             Item = New VbmBudgetUser
             Item.Restore(Reader, BackupVersion, WorkingFolder)
             ' Rows are inserted in batch mode, so the last-update mark and synchronisation record
-            ' are written once after the loop. A row whose insert fails is skipped, and the
-            ' restore goes on.
-            DatabaseInsert(Item, True)
+            ' are written once after the loop. A row whose insert fails ends the restore with a
+            ' failure result.
+            If Not DatabaseInsert(Item, True) Then Return False
             Reader.ReadEndElement()
 
         Next Idx

@@ -434,7 +434,7 @@ badreturn:  SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
                 pItem.Restore(Reader, BackupVersion, WorkingFolder)
                 ' Each item commits in its own transaction without change markers. The markers
                 ' are written once after the loop.
-                Me.DatabaseInsert(pItem, True)
+                If Not Me.DatabaseInsert(pItem, True) Then Return False
                 Reader.ReadEndElement()
             Next
 

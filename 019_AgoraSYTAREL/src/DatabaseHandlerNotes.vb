@@ -402,9 +402,11 @@ LBL_ERROR:
             Item = New VbmNoteItem
             Item.Restore(Reader, BackupVersion, WorkingFolder)
 
-            ' Each item commits or rolls back in its own transaction. The return value is not
-            ' checked, so the loop goes on past an item that failed.
-            DatabaseInsert(Item, True)
+            ' Each item commits or rolls back in its own transaction. An item that fails ends the
+            ' restore with a failure result.
+            If Not DatabaseInsert(Item, True) Then
+                Return False
+            End If
 
             ' Skate over the EndElement: TABLE.TableNameBase.ITEM
             Reader.ReadEndElement()
@@ -412,7 +414,7 @@ LBL_ERROR:
         ' We cannot move to the top EndElement - caller handles that
 
         ' Write system data
-        If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) Then
+        If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Notes) Then
             GoTo LBL_ERROR
         End If
         If Not Connection.WriteSynchronisationRecord() Then

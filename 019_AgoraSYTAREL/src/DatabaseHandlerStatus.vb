@@ -481,11 +481,11 @@ ExitSub:
                 ' The item keeps its saved Guid, so codes keep their identity across a
                 ' restore. Batch mode skips the per-row system and synchronisation writes, and
                 ' the single system write after the loop covers them. A row whose insert fails
-                ' is rolled back on its own and the loop goes on.
+                ' ends the restore with a failure result.
                 Item.Restore(Reader, BackupVersion, WorkingFolder)
 
                 ' Save the item
-                DatabaseInsert(Item, True)
+                If Not DatabaseInsert(Item, True) Then Return False
 
                 ' Move off the last child of this "virtual item"
                 Reader.ReadEndElement()

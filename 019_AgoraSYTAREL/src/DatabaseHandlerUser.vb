@@ -243,7 +243,7 @@ Exit_Try:
       ' Batch mode skips the system table and synchronisation writes for each row, so they are
       ' written once after the loop. Each insert still gets its own transaction, and restored
       ' UserIds are kept unless they are zero.
-      DatabaseInsert(oItem, True)
+      If Not DatabaseInsert(oItem, True) Then Return False
       Reader.ReadEndElement()
     Next
     'Update system table

@@ -170,13 +170,13 @@ RollbackTransaction:
         Try
             Dim oSql As New SqlHandlerUpdate(TableName)
             ' Name, the super fields, TemplateGuid and TransferName are written, and the row is
-            ' matched by Guid. SuperFieldValue must hold at least three entries.
+            ' matched by Guid. The number of super fields follows the database model.
             With Item
                 oSql.AddUpdateValue("Name", .Name)
 
-                oSql.AddUpdateValue("SuperfieldValue1", .SuperFieldValue(0))
-                oSql.AddUpdateValue("SuperfieldValue2", .SuperFieldValue(1))
-                oSql.AddUpdateValue("SuperfieldValue3", .SuperFieldValue(2))
+                For i = 0 To Connection.Database.DatabaseModelSuperFieldCount - 1
+                    oSql.AddUpdateValue("SuperfieldValue" & (i + 1).ToString, .SuperFieldValue(i))
+                Next
                 oSql.AddUpdateValue("TemplateGuid", .TemplateGuid)
                 oSql.AddUpdateValue("TransferName", .TransferName)
 
@@ -300,7 +300,7 @@ RollbackTransaction:
                 oItem.Restore(Reader, BackupVersion, WorkingFolder)
                 ' Batch mode here, so the system update record and the synchronisation record are
                 ' written once after the loop.
-                DatabaseInsert(oItem, True)
+                If Not DatabaseInsert(oItem, True) Then Return False
                 Reader.ReadEndElement() 'end of item element
             Next
             If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Profile) Then GoTo RollbackTransaction

@@ -28,7 +28,7 @@ Public Class DatabaseHandlerStatus
 
         ' The three built-in codes are created only when the table has no rows at all. Their
         ' Guids 1 to 3 are also the keys that UpgradeSchemaFrom1To2ForData updates.
-        If rsCheck.Count = 0 Then
+        If rsCheck IsNot Nothing AndAlso rsCheck.Count = 0 Then
             oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
 
             Dim Item As VbmStatusCodeItem
@@ -142,6 +142,7 @@ SetupFailed:
                 " WHERE {fn LENGTH(Guid)}=12" & _
                 " ORDER BY Guid")
 
+        If listBuiltIn Is Nothing OrElse listUserDefined Is Nothing Then Return Nothing
         listUserDefined.InsertRange(0, listBuiltIn)
         Return listUserDefined
     End Function
@@ -351,7 +352,7 @@ ExitSub:
 #Region " Legacy: Replace "
 
     Public Function FindListForManager() As List(Of VbmStatusCodeItem)
-        Return GetResultOrderedList()
+        Return If(GetResultOrderedList(), New List(Of VbmStatusCodeItem))
     End Function
 
     Public Function FindByName(ByVal Name As String) As VbmStatusCodeItem
@@ -359,6 +360,7 @@ ExitSub:
 
         ListItem = GetResultList("SELECT * FROM " & TableName & _
                 " ORDER BY Guid")
+        If ListItem Is Nothing Then Return Nothing
 
         For Index As Integer = 0 To ListItem.Count - 1
             ' Matches either the stored key, such as "@BGT_COMP", or its translated text. The

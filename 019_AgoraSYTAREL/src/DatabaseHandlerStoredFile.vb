@@ -150,7 +150,7 @@ Public Class DatabaseHandlerStoredFile
             Catch ex2 As Exception
                 SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                 SytarelMain.oAgora.Debug.Warning("Unable to update record", Me.TableName, ex2.Message)
-                Return False
+                GoTo AbortTransaction
 
             End Try
 
@@ -299,7 +299,7 @@ AbortTransaction:
             Catch ex2 As Exception
                 SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                 SytarelMain.oAgora.Debug.Warning("Unable to update record", Me.TableName, ex2.Message)
-                Return False
+                GoTo AbortTransaction
 
             End Try
 
@@ -357,7 +357,7 @@ AbortTransaction:
             Catch ex2 As Exception
                 SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                 SytarelMain.oAgora.Debug.Warning("Unable to update record", Me.TableName, ex2.Message)
-                Return False
+                GoTo AbortTransaction
 
             End Try
 
@@ -465,16 +465,18 @@ AbortTransaction:
             item.Restore(Reader, BackupVersion, WorkingFolder)
             ' Batch mode keeps each insert from writing the last-update and synchronisation
             ' records. They are written once after the loop.
-            DatabaseInsert(item, True)
+            If Not DatabaseInsert(item, True) Then Return False
             Reader.ReadEndElement()
 
 
         Next
 
         ' SET LAST UPDATE TABLE SO BACKUP WILL RUN
+        SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
         If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.StoredFile) Then GoTo AbortTransaction
         If Not Connection.WriteSynchronisationRecord() Then GoTo AbortTransaction
 
+        SytarelMain.oAgora.Fenteno.ConnectionCommit(Connection.Object)
         Return True
 
 AbortTransaction:

@@ -48,6 +48,7 @@ Public Class DatabaseHandlerSystem
         If Not SytarelMain.oAgora.Fenteno.ProductFind(Connection.FentenoProductCode) Then Exit Sub
 
         Dim List As List(Of VbmSystemItem) = GetResultList("SELECT * FROM " & TableName & " ORDER BY Name")
+        If List Is Nothing Then Exit Sub
 
         If List.Count = 0 Then
             'initialize system data
@@ -557,11 +558,13 @@ PartFail:
 
         SdlgBox = New SystemMessage(ConnectionIndex)
         SdlgBox.ShowDialog()
+        Dim Cancelled As Boolean = SdlgBox.IsCancelled
+        SdlgBox.Dispose()
         GC.Collect()
 
         ' Cancel returns the other user's style so the caller can stop. Continuing returns
         ' None, and the message stays in the table.
-        If SdlgBox.IsCancelled Then Return Item.Style  'cancel the processing
+        If Cancelled Then Return Item.Style  'cancel the processing
         Return VbmSystemMessageStyle.None
     End Function
 

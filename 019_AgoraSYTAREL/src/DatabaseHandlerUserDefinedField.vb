@@ -122,7 +122,7 @@ Partial Public Class DatabaseHandlerUserDefinedField
 
             'Update the system last write
             If Not IsBatchMode Then
-                If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) Then GoTo Failed
+                If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.UserDefinedField) Then GoTo Failed
                 If Not Connection.WriteSynchronisationRecord Then GoTo Failed
             End If
 
@@ -333,7 +333,7 @@ Failed:
                 ' Restore inserts in batch mode, so each insert skips the per-record
                 ' last-write and synchronisation updates. Those run once after the loop
                 ' instead.
-                Me.DatabaseInsert(Udf, True)
+                If Not Me.DatabaseInsert(Udf, True) Then Return False
                 Reader.ReadEndElement()
             Next
 

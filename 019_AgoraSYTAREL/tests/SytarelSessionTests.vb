@@ -128,6 +128,20 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' Manage user defined fields (the add): the field is stored and the system table's
+    ''' last-update record of the user defined fields is written.
+    ''' </summary>
+    <Test()>
+    Public Sub UserDefinedFieldIsAddedUnderItsOwnLastUpdateRecord()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Field As New VbmUserDefinedField With {.UdfName = "Region", .UdfType = VbmUdfStyle.String}
+        Assert.That(Handlers.UserDefinedFields.Add(Field), [Is].True)
+        Assert.That(Handlers.UserDefinedFields.FindByGuid(Field.Guid).UdfName, [Is].EqualTo("Region"))
+        Assert.That(Handlers.System.Find("LastUpdateUserDefinedField"), [Is].Not.Null)
+    End Sub
+
+    ''' <summary>
     ''' A product connection's extension modules (SytarelExtensionModuleFacade): the generic module
     ''' is loaded by its file name from SYTAREL's folder and made ready for the connection.
     ''' </summary>

@@ -163,7 +163,7 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemMap
                 Reader.ReadStartElement("Item")
                 Item = New VbmUserDefinedFieldBudgetItemMap
                 Item.Restore(Reader, BackupVersion, WorkingFolder)
-                DatabaseInsert(Item)
+                If Not DatabaseInsert(Item) Then Return False
                 Reader.ReadEndElement()
             Next
         End If
@@ -195,6 +195,9 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemMap
             Return 0
         Catch ex As System.Exception
             oAgora.Debug.Warning("Failed to read records " & TableName, ex.Message)
+            Return -1
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)
         End Try
     End Function
 

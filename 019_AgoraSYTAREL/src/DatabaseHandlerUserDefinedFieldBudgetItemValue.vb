@@ -271,7 +271,7 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemValue
                 Item.Restore(Reader, BackupVersion, WorkingFolder)
                 ' The backup holds database-format values, so they are written verbatim with no
                 ' type conversion.
-                DatabaseInsertDatabaseFormat(Item)
+                If DatabaseInsertDatabaseFormat(Item) = False Then Return False
                 Reader.ReadEndElement()
             Next
         End If
@@ -401,8 +401,8 @@ Failure:
                     BudgetItemValue.UdfValue = CStr(VbmUserDefinedField.ConvertValueDateToUserFormat(BudgetItemValue.UdfValue))
                 End If
 
-                ' The insert result is not checked, and the loop continues with the next map.
-                Me.DatabaseInsert(Udf, BudgetItemValue)
+                ' A failed insert stops the loop and rolls back every map.
+                If Me.DatabaseInsert(Udf, BudgetItemValue) = False Then GoTo Failure
             Next
             oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
         Catch ex As Exception
@@ -436,7 +436,7 @@ Failure:
                         BudgetItemValue.UdfValue = CStr(VbmUserDefinedField.ConvertValueDateToUserFormat(BudgetItemValue.UdfValue))
                     End If
 
-                    Me.DatabaseInsert(Udf, BudgetItemValue)
+                    If Me.DatabaseInsert(Udf, BudgetItemValue) = False Then GoTo Failure
                 Next
             Next
             oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
@@ -513,9 +513,14 @@ ErrHandle:
     ''' budget's defaults.
     ''' </summary>
     Private Function MoveWorkbookToNewBudget(ByVal CutItem As SytarelBudgetObject, ByVal NewBudgetGuid As String) As Boolean
-        If DeleteObject(CutItem.Guid) = False Then Return False
-        If AddFromMap(CutItem, NewBudgetGuid) = False Then Return False
+        oAgora.Fenteno.ConnectionBeginTransaction(Me.Connection.Object)
+        If DeleteObject(CutItem.Guid) = False Then GoTo Failure
+        If AddFromMap(CutItem, NewBudgetGuid) = False Then GoTo Failure
+        oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
         Return True
+Failure:
+        oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
+        Return False
     End Function
 
     Private Function MoveGroupToNewBudget(ByVal CutItem As SytarelBudgetObject, ByVal NewBudgetGuid As String) As Boolean
@@ -529,10 +534,10 @@ ErrHandle:
             oAgora.Fenteno.ConnectionBeginTransaction(Me.Connection.Object)
             ' Both delete calls run before either add, so every object under the group loses its
             ' old values before any new defaults are written.
-            If DeleteObject(GuidListGroup) = False Then Return False
-            If DeleteObject(GuidListBooks) = False Then Return False
-            If AddFromMap(GuidListGroup, VbmBudgetObjectStyle.Group, NewBudgetGuid) = False Then Return False
-            If AddFromMap(GuidListBooks, VbmBudgetObjectStyle.Workbook, NewBudgetGuid) = False Then Return False
+            If DeleteObject(GuidListGroup) = False Then GoTo Failure
+            If DeleteObject(GuidListBooks) = False Then GoTo Failure
+            If AddFromMap(GuidListGroup, VbmBudgetObjectStyle.Group, NewBudgetGuid) = False Then GoTo Failure
+            If AddFromMap(GuidListBooks, VbmBudgetObjectStyle.Workbook, NewBudgetGuid) = False Then GoTo Failure
 
             oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
         Catch ex As Exception

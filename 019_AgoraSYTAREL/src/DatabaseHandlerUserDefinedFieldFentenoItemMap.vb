@@ -102,7 +102,7 @@ ouch:   oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
             Reader.ReadStartElement("Item")
             Dim item As New VbmUserDefinedFieldFentenoItemMap
             item.Restore(Reader, BackupVersion, WorkingFolder)
-            DatabaseInsert(item)
+            If DatabaseInsert(item) = False Then Return False
             Reader.ReadEndElement()
         Next
 
@@ -258,7 +258,7 @@ ouch:   oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
 
             If oAgora.Fenteno.ConnectionOpenRecordSet(Me.Connection.Object, rs, SqlCommand.ToString, Reason, False, ADODB.CursorTypeEnum.adOpenKeyset, 0, ADODB.LockTypeEnum.adLockOptimistic, ADODB.CursorLocationEnum.adUseClient, True) = False Then
                 oAgora.Debug.Warning("Can't get T Code Values", Reason.Message, SqlCommand.ToString)
-                Return Items
+                GoTo ouch
             End If
 
             While rs.EOF = False
@@ -277,6 +277,8 @@ ouch:   oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
         Catch ex As Exception
             oAgora.Debug.Warning(ex.Message)
             GoTo ouch
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)     ' Safety check
         End Try
 
         Return Items

@@ -127,7 +127,7 @@ ouch:   oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
             item.Restore(Reader, BackupVersion, WorkingFolder)
             ' Backup values are already in database format, so they bypass the type conversion in
             ' DatabaseInsert.
-            DatabaseInsertDatabaseFormat(item)
+            If DatabaseInsertDatabaseFormat(item) = False Then Return False
             Reader.ReadEndElement()
         Next
 

@@ -434,7 +434,7 @@ Public Class DispatchToFileSystem
         ' Set before every run. DataProcessNode reads them for each adjustment workbook, and the
         ' Cancel flag stops both tree walks.
         IsAdjustmentWorkbooksOptionYesToAll = False
-        IsAdjustmentWorkbooksOptionNoToAll = True
+        IsAdjustmentWorkbooksOptionNoToAll = False
         IsAdjustmentWorkbooksOptionCancelled = False
 
         StatusBarData = New GenericStatusBarData(SytarelMain.oAgora.Translate("@DISPATCH_INPRO"))
@@ -1366,8 +1366,10 @@ Public Class DispatchToFileSystem
             Else
                 _PassedGuids = value
                 _Style = FormStyle.PassedGuidMode
-                SynchronisePassedGuids(tvDispatchItem.Nodes(0))
-                SynchroniseDispatch()
+                If tvDispatchItem.Nodes.Count > 0 Then
+                    SynchronisePassedGuids(tvDispatchItem.Nodes(0))
+                    SynchroniseDispatch()
+                End If
             End If
         End Set
     End Property

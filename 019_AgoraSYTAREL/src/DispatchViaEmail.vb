@@ -1383,8 +1383,10 @@ Public Class DispatchViaEmail
             Else
                 _PassedGuids = value
                 _Style = FormStyle.PassedGuidMode
-                SynchronisePassedGuids(tvDispatchItem.Nodes(0))
-                ValidateDispatch()
+                If tvDispatchItem.Nodes.Count > 0 Then
+                    SynchronisePassedGuids(tvDispatchItem.Nodes(0))
+                    ValidateDispatch()
+                End If
             End If
         End Set
     End Property

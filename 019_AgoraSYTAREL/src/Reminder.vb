@@ -1316,8 +1316,10 @@ CancelFinished:
         _Style = FormStyle.PassedGuidMode
         ' Only the first contact is marked here. Form_Load marks every contact again through
         ' SynchroniseNodes.
-        SynchronisePassedGuids(tvDispatchItem.Nodes(0))
-        ValidateDispatch()
+        If tvDispatchItem.Nodes.Count > 0 Then
+          SynchronisePassedGuids(tvDispatchItem.Nodes(0))
+          ValidateDispatch()
+        End If
       End If
     End Set
   End Property

@@ -404,7 +404,7 @@ Public Class DispatchViaEmail
         ' These three flags are shared by both dispatch modes and span every contact in a run,
         ' so they are reset here before each run.
         IsAdjustmentWorkbooksOptionYesToAll = False
-        IsAdjustmentWorkbooksOptionNoToAll = True
+        IsAdjustmentWorkbooksOptionNoToAll = False
         IsAdjustmentWorkbooksOptionCancelled = False
         ' Zipped mode first builds one archive of the other attachments, then gives each
         ' contact a copy with their own workbooks added.
@@ -470,6 +470,7 @@ Public Class DispatchViaEmail
             SZAttachmentFile = SZAttachmentFolder & System.IO.Path.GetFileNameWithoutExtension(SZAttachmentFolder) & ".zip"
 
             'Make sure any previously created zip attachment file is deleted
+            System.IO.Directory.CreateDirectory(SZAttachmentFolder)
             System.IO.File.Delete(SZAttachmentFile)
 
             'Grab a disk file reference to the location where we are going to store the attachment zip file...
@@ -734,7 +735,13 @@ Public Class DispatchViaEmail
                     ' Mail goes out only when at least one workbook was added for this
                     ' contact; the other attachments on their own are never sent.
                     If CountOfWorkbooksProcessedForContact > 0 Then
-                        If DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag), ListOfWorkbookFileName) Then
+                        Dim bIsSent As Boolean = False
+                        Try
+                            bIsSent = DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag), ListOfWorkbookFileName)
+                        Catch ex As System.Exception
+                            oNeedle.Debug.Diagnostic(ex.Message)
+                        End Try
+                        If bIsSent Then
                             SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailSuccess").Value += 1
                         Else
@@ -753,9 +760,9 @@ Public Class DispatchViaEmail
                 End If
             Next iContact
         Catch caught As System.Exception
-            ' Send failures end up here too, because DataProcessSendEmail reports them by
-            ' throwing. The remaining contacts are then not processed and only the message
-            ' text is logged. The report still shows the counters reached so far.
+            ' Any other error ends the run here. The remaining contacts are then not
+            ' processed and only the message text is logged. The report still shows the
+            ' counters reached so far.
             oNeedle.Debug.Diagnostic(caught.Message)
         End Try
         frmStatus.Close()
@@ -916,7 +923,13 @@ Public Class DispatchViaEmail
                         End If
                     Next
                     If (CountOfWorkbooksProcessedForContact > 0) Then
-                        If DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag), ListOfWorkbookFileName) = True Then
+                        Dim bIsSent As Boolean = False
+                        Try
+                            bIsSent = DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag), ListOfWorkbookFileName)
+                        Catch ex As System.Exception
+                            oNeedle.Debug.Diagnostic(ex.Message)
+                        End Try
+                        If bIsSent = True Then
                             SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailSuccess").Value += 1
                         Else
@@ -1032,6 +1045,8 @@ Public Class DispatchViaEmail
                     Loop
                     i_.Append(New String("-"c, 40))
                     Throw New Exception(i_.ToString)
+                Finally
+                    oEmailMessage.Dispose()
                 End Try
                 Return True
 

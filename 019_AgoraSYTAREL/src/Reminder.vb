@@ -384,10 +384,9 @@ Public Class Reminder
       Return False
     End If
 
-    ' These flags are reset for every run. Because NoToAll starts set, workbooks in an adjustment
-    ' group are skipped and counted as ignored without a prompt unless YesToAll is set.
+    ' These flags are reset for every run, so the first workbook in an adjustment group asks.
     IsAdjustmentWorkbooksOptionYesToAll = False
-    IsAdjustmentWorkbooksOptionNoToAll = True
+    IsAdjustmentWorkbooksOptionNoToAll = False
     IsAdjustmentWorkbooksOptionCancelled = False
 
     ' The zip path builds the shared attachments archive first, because each contact's archive is
@@ -444,6 +443,7 @@ Public Class Reminder
       AttachmentPathFile = AttachmentPathFolder & IO.Path.GetFileNameWithoutExtension(AttachmentPathFolder) & ".zip"
       ' Clears an archive left by an earlier run so each run starts empty. File.Delete does
       ' nothing when the file is absent.
+      IO.Directory.CreateDirectory(AttachmentPathFolder)
       IO.File.Delete(AttachmentPathFile)
       _ZipFileAttachments = New Xceed.FileSystem.DiskFile(AttachmentPathFile)
       _ZipArchiveAttachments = New Xceed.Zip.ZipArchive(_ZipFileAttachments)
@@ -663,7 +663,13 @@ Public Class Reminder
 Cancelled:    'Just fall through here
           If AttachmentCount > 0 Then
             'send the email with popular attachment
-            If DataProcessSendEmail(CStr(tvDispatchItem.Nodes(j).Tag), AttachmentFilePaths) Then
+            Dim IsSent As Boolean = False
+            Try
+              IsSent = DataProcessSendEmail(CStr(tvDispatchItem.Nodes(j).Tag), AttachmentFilePaths)
+            Catch ex As Exception
+              oNeedle.Debug.Diagnostic(ex.Message)
+            End Try
+            If IsSent Then
               MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(tvDispatchItem.Nodes(j).Tag) & ")")
               MessageCollector.FindCounter("EmailSuccess").Value += 1
             Else
@@ -824,7 +830,13 @@ CancelFinished:
 Cancelled:    'Just fall through here
           If AttachmentCount > 0 Then
             'send the email with popular attachment
-            If DataProcessSendEmail(CStr(tvDispatchItem.Nodes(j).Tag), AttachmentFilePaths) Then
+            Dim IsSent As Boolean = False
+            Try
+              IsSent = DataProcessSendEmail(CStr(tvDispatchItem.Nodes(j).Tag), AttachmentFilePaths)
+            Catch ex As Exception
+              oNeedle.Debug.Diagnostic(ex.Message)
+            End Try
+            If IsSent Then
               MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(tvDispatchItem.Nodes(j).Tag) & ")")
               MessageCollector.FindCounter("EmailSuccess").Value += 1
             Else
@@ -940,9 +952,10 @@ CancelFinished:
           End While
           ErrText.Append(New String("-"c, 40))
           ' The rethrown message holds the send error and every inner exception. The dispatch
-          ' loops do not catch it per contact, so it lands in their outer Catch and ends the loop
-          ' for all remaining contacts.
+          ' loops catch it per contact, count that mail as not sent and go on with the next.
           Throw New Exception(ErrText.ToString)
+        Finally
+          MailMessage.Dispose()
         End Try
 
       Case csDtoSystemEmail.LS_EMAIL_SYSTEM.IS_MAPI

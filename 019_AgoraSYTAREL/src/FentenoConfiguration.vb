@@ -413,12 +413,13 @@ Public Class FentenoConfiguration
         Catch ex As Exception
             SytarelMain.oAgora.Debug.Warning(ex.Message)
             Me.Data = New SystemConfigurationData
+            NewFentenoConfiguration = Nothing
         End Try
         ' The reader is closed before the delete because an open reader holds the file.
         Reader.Close()
         IO.File.Delete(ConfigurationFileNew)
 
-        Me.Data = NewFentenoConfiguration.Data
+        If NewFentenoConfiguration IsNot Nothing Then Me.Data = NewFentenoConfiguration.Data
 
     End Sub
 
@@ -429,6 +430,7 @@ Public Class FentenoConfiguration
     Public Function Save() As Boolean
 
         Dim Writer As System.Xml.XmlTextWriter = Nothing
+        Dim IsXmlWritten As Boolean = False
 
         ' CreateDirectory does nothing when the folder already exists.
         IO.Directory.CreateDirectory(Data.PathConfigurationFolder)
@@ -459,6 +461,7 @@ Public Class FentenoConfiguration
 
             Writer.WriteEndDocument()
             Writer.Close()
+            IsXmlWritten = True
 
             ' File.Delete raises no error when the archive is absent, so the first save works
             ' the same way.
@@ -481,7 +484,8 @@ Public Class FentenoConfiguration
             Catch
             End Try
 
-            IO.File.Delete(Data.PathConfigurationFile)
+            IO.File.Delete(ConfigurationFileNew)
+            If IsXmlWritten Then IO.File.Delete(Data.PathConfigurationFile)
 
             Return True
 

@@ -41,7 +41,9 @@ Public Class FileMonitor
         NewItem.DateLastModified = System.IO.File.GetLastWriteTime(FilePath)
         NewItem.Guid = Guid
 
-        _MonitoredFiles.Add(NewItem)
+        SyncLock _MonitoredFiles
+            _MonitoredFiles.Add(NewItem)
+        End SyncLock
 
         Return True
 
@@ -49,11 +51,13 @@ Public Class FileMonitor
 
     Public Function FindItemIndexByFilePath(ByVal FilePath As String) As Integer
 
-        For i As Integer = 0 To _MonitoredFiles.Count - 1
-            If _MonitoredFiles.Item(i).FilePath = FilePath Then
-                Return i
-            End If
-        Next i
+        SyncLock _MonitoredFiles
+            For i As Integer = 0 To _MonitoredFiles.Count - 1
+                If _MonitoredFiles.Item(i).FilePath = FilePath Then
+                    Return i
+                End If
+            Next i
+        End SyncLock
 
         Return -1
 
@@ -119,6 +123,7 @@ Public Class FileMonitor
         Do While _BackgroundWorkerIsMonitoring = True
 
             'This list is built from both controls and connections.  These can update, but we need to update the existing list, not add additional items.
+            SyncLock _MonitoredFiles
             For i As Integer = _MonitoredFiles.Count - 1 To 0 Step -1
 
                 CloseDetected = False
@@ -155,6 +160,7 @@ Public Class FileMonitor
                 End If
 
             Next i
+            End SyncLock
 
             If ChangedList.Count <> 0 Then
                 RaiseEvent FileUpdateDetected(ChangedList)

@@ -534,6 +534,7 @@ Public Class FilterBasicManager
 
     Private Sub BarItemClickCopy(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The copy is held on this form in FilterCopy.
+        If Me.EditItem.Expression Is Nothing Then Exit Sub
         Me.FilterCopy = Me.EditItem.Expression.Clone()
         Me.EnablePopupItems()
     End Sub

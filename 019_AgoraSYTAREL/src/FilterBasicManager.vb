@@ -588,6 +588,7 @@ Public Class FilterBasicManager
 
         ' The builder can copy expressions too, so its copy is taken back for Paste.
         Me.FilterCopy = ExpressionBuilder.FilterCopy
+        ExpressionBuilder.Dispose()
 
         Me.Synchronise()
     End Sub

@@ -376,6 +376,7 @@ Public Class FilterExpressionBuilder
         ' FilterCopy is taken back whether the nested dialog was confirmed or cancelled, so a copy
         ' made there can be pasted here.
         FilterCopy = _Builder.FilterCopy
+        _Builder.Dispose()
     End Sub
 
     ''' <summary>

@@ -64,13 +64,14 @@ Public Class FilterExpressionFilter
 
   Public Function DisplayTextRtf(ByVal Colours As FilterExpressionColours) As String
 
-    Dim o As New RichTextBox
-    Me.Connection.Filter.AppendText(o, "[", Colours.Brace, True)
-    Me.Connection.Filter.AppendText(o, Style.DisplayText(Connection) & " ", Colours.LeftExpression, False)
-    Me.Connection.Filter.AppendText(o, Me.Operator.DisplayText & " ", Colours.Operator, True)
-    Me.Connection.Filter.AppendText(o, GetValueText, Colours.RightExpression, False)
-    Me.Connection.Filter.AppendText(o, "]", Colours.Brace, True)
-    Return o.Rtf
+    Using o As New RichTextBox
+      Me.Connection.Filter.AppendText(o, "[", Colours.Brace, True)
+      Me.Connection.Filter.AppendText(o, Style.DisplayText(Connection) & " ", Colours.LeftExpression, False)
+      Me.Connection.Filter.AppendText(o, Me.Operator.DisplayText & " ", Colours.Operator, True)
+      Me.Connection.Filter.AppendText(o, GetValueText, Colours.RightExpression, False)
+      Me.Connection.Filter.AppendText(o, "]", Colours.Brace, True)
+      Return o.Rtf
+    End Using
 
   End Function
 
@@ -216,10 +217,10 @@ Public Class FilterExpressionFilter
       Case FilterExpressionFilterStyleValue.ContactName, FilterExpressionFilterStyleValue.ContactEmail, FilterExpressionFilterStyleValue.ContactDescription, FilterExpressionFilterStyleValue.ContactTelephone, FilterExpressionFilterStyleValue.ContactFacsimile
         Return EvaluateHelperContact(Item.File.ContactGuid)
       Case FilterExpressionFilterStyleValue.DataSendFileName, FilterExpressionFilterStyleValue.WorksheetTransferFileName
-        ' Resolve is only reached for a worksheet whose transfer file name equals Value exactly.
-        ' The first such worksheet decides. If none matches, the file fails.
+        ' The file passes when any worksheet's transfer file name satisfies the operator.
+        ' If none does, the file fails.
         For i = 0 To Item.Workbook.Worksheets.Count - 1
-          If Item.Workbook.Worksheets(i).TransferFileName = Value.ToString() Then Return Resolve(Item.Workbook.Worksheets(i).TransferFileName, Value.ToString, Me.Operator)
+          If Resolve(Item.Workbook.Worksheets(i).TransferFileName, Value.ToString, Me.Operator) Then Return True
         Next
         Return False
       Case FilterExpressionFilterStyleValue.DateDue
@@ -812,14 +813,15 @@ Public Class FilterExpressionFilter
   Public Function PromptForValues() As Boolean
 
     If IsPromptUser Then
-      Dim f As FilterPrompt = New FilterPrompt(Me.Connection.ConnectionIndex, Me)
-      f.ShowDialog()
-      If f.IsOkClicked Then
-        Value = f.Result
-        Return True
-      Else
-        Return False
-      End If
+      Using f As FilterPrompt = New FilterPrompt(Me.Connection.ConnectionIndex, Me)
+        f.ShowDialog()
+        If f.IsOkClicked Then
+          Value = f.Result
+          Return True
+        Else
+          Return False
+        End If
+      End Using
     Else
       Return True
     End If

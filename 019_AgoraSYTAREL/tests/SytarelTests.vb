@@ -86,4 +86,18 @@ Public Class SytarelTests
         Assert.That(Visible(Condition(FilterExpressionFilterStyleValue.DateDue, FilterExpressionFilterOperatorValue.LessThan, New Date(2024, 3, 5, 12, 0, 0)), Late, Next_), [Is].Empty)
     End Sub
 
+    ''' <summary>
+    ''' A workbook passes a transfer file name condition when one of its worksheets' names meets
+    ''' the operator, not only a name equal to the value.
+    ''' </summary>
+    <Test()>
+    Public Sub FilterTransferFileNameAppliesTheOperatorToEachWorksheet()
+        Dim Workbook As New VbmBudgetFileItemHelperWorkbook
+        Workbook.Workbook.Worksheets.Add(New VbmBudgetWorksheet With {.TransferFileName = "NORTH.TXT"})
+        Workbook.Workbook.Worksheets.Add(New VbmBudgetWorksheet With {.TransferFileName = "SOUTH.TXT"})
+        Dim Matches = Function(Value As String) Condition(FilterExpressionFilterStyleValue.WorksheetTransferFileName, FilterExpressionFilterOperatorValue.Contains, Value).ExpressionFilter.EvaluateFileWorkbook(Workbook)
+        Assert.That(Matches("SOUTH"), [Is].True)
+        Assert.That(Matches("WEST"), [Is].False)
+    End Sub
+
 End Class

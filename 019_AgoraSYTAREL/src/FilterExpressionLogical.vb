@@ -44,15 +44,16 @@ Public Class FilterExpressionLogical
     End Function
 
     Public Function DisplayTextRtf(ByVal Colours As FilterExpressionColours) As String
-        Dim Rich As New RichTextBox
-        Connection.Filter.AppendText(Rich, "(", Colours.Brace, True)
-        ' The left side and the operator end with a line break, so each part shows on its own line
-        ' inside the braces.
-        Connection.Filter.AppendText(Rich, ExpressionLeft.DisplayText & vbNewLine, Colours.LeftExpression, False)
-        Connection.Filter.AppendText(Rich, [Operator].DisplayText & vbNewLine, Colours.Operator, True)
-        Connection.Filter.AppendText(Rich, ExpressionRight.DisplayText, Colours.RightExpression, False)
-        Connection.Filter.AppendText(Rich, ")", Colours.Brace, True)
-        Return Rich.Rtf
+        Using Rich As New RichTextBox
+            Connection.Filter.AppendText(Rich, "(", Colours.Brace, True)
+            ' The left side and the operator end with a line break, so each part shows on its own line
+            ' inside the braces.
+            Connection.Filter.AppendText(Rich, ExpressionLeft.DisplayText & vbNewLine, Colours.LeftExpression, False)
+            Connection.Filter.AppendText(Rich, [Operator].DisplayText & vbNewLine, Colours.Operator, True)
+            Connection.Filter.AppendText(Rich, ExpressionRight.DisplayText, Colours.RightExpression, False)
+            Connection.Filter.AppendText(Rich, ")", Colours.Brace, True)
+            Return Rich.Rtf
+        End Using
     End Function
 
     ''' <summary>

@@ -154,7 +154,9 @@ Public Class FilterExpression
 
         End Select
 
-        Return DispRtf.Rtf
+        Dim Rtf As String = DispRtf.Rtf
+        DispRtf.Dispose()
+        Return Rtf
     End Function
 
     ''' <summary>
@@ -214,7 +216,9 @@ Public Class FilterExpression
                 End Select
         End Select
 
-        Return DispRtf.Rtf
+        Dim Rtf As String = DispRtf.Rtf
+        DispRtf.Dispose()
+        Return Rtf
     End Function
 
     ''' <summary>
@@ -273,7 +277,9 @@ Public Class FilterExpression
                 End Select
         End Select
 
-        Return DispRtf.Rtf
+        Dim Rtf As String = DispRtf.Rtf
+        DispRtf.Dispose()
+        Return Rtf
     End Function
 #End Region
 

@@ -70,6 +70,12 @@ Partial Class FilterExpressionTransformLookup
         rtbExpressionLeft.Width = pnlLeft.Width - 15
         rtbExpressionRight.Width = pnlRight.Width - 15
         rtbExpressionCurrent.BackColor = SystemColors.Window
+        ' When rotating, the current expression is shown with the bracketing of the previews.
+        If _IsRotate Then
+            rtbExpressionCurrent.Rtf = _ExpressionCurrent.DisplayTextRtfRotateCurrent()
+        Else
+            rtbExpressionCurrent.Rtf = _ExpressionCurrent.DisplayTextRtf(_ColoursCurrent)
+        End If
 
         ' A missing left transform forces the selection to the right. The right block runs after
         ' this one, so if both are missing the selection ends up on the left. If both are present,

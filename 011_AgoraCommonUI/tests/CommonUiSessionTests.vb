@@ -167,6 +167,81 @@ Public Class CommonUiSessionTests
     End Sub
 
     ''' <summary>
+    ''' The designer's filter menu item shown as not equal, picked for a filter row, makes the
+    ''' designer's query compare that filter with not equal.
+    ''' </summary>
+    <Test>
+    Public Sub TheFilterMenusNotEqualItemMakesTheFilterCompareNotEqual()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        query.OutputList.Add("Vision.SA_CUSTOMER.CUST_NAME")
+        query.FilterList.Add("Vision.SA_CUSTOMER.REGION", "SOUTH", csDtoQuery.LS_QUERY_FILTER_ACTION.IS_EQUAL)
+        Dim sql As String = Nothing
+        Assert.That(S.Client.Fenteno.Query.ConvertQueryToSQL(query, sql).Item, [Is].Null)
+
+        Dim designer As New QueryDefinitionForm With {.SQL = sql}
+        Dim designed As String = "", label As String = ""
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f)
+                Dim c = f.ucQueryDefinition
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                Dim row = c.dgvFilter.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Tag.CodePath).EndsWith("REGION")).Index
+                GetType(QueryDefinitionControl).GetMethod("SynchroniseFilterContextMenu", flags).Invoke(c, {c.dgvFilter.GetCellRange(c.dgvFilter(2, row))})
+                Dim menu = CType(GetType(QueryDefinitionControl).GetField("_cmsFilter", flags).GetValue(c), ContextMenuStrip)
+                Dim item = CType(CType(menu.Items("filterOptionsComparisonOperator"), ToolStripMenuItem).DropDownItems("filterOptionsComparisonOperatorNotEqual"), ToolStripMenuItem)
+                label = item.Text
+                item.PerformClick()
+                designed = c.SQL
+                f.cmdCancel.PerformClick()
+            End Sub,
+            Function() designer.ShowDialog())
+
+        Assert.That(label, [Is].EqualTo(S.Client.Culture.TransMes("@BGT_OPNE")))
+        Assert.That(designed, Does.Contain("<> 'SOUTH'"), String.Join(" / ", S.Messages))
+    End Sub
+
+    ''' <summary>
+    ''' The designer closed by its window's close box answers as cancelled, as Cancel does.
+    ''' </summary>
+    <Test>
+    Public Sub TheQueryDesignerClosedByItsCloseBoxIsCancelled()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim designer As New QueryDefinitionForm
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f) f.Close(),
+            Function() designer.ShowDialog())
+
+        Assert.That(designer.Cancelled, [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' The designer accepted with OK answers with its query's SQL, not cancelled, and with its
+    ''' settings as a whole XML document.
+    ''' </summary>
+    <Test>
+    Public Sub TheQueryDesignerAcceptedWithOkAnswersWithItsSqlAndSettings()
+        S = LocalSession.LoggedOn()
+        CommonUIBase.Initialise(S.Client)
+        Dim query As New csDtoQueryItem(csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        query.OutputList.Add("Vision.SA_CUSTOMER.CUST_NAME")
+        Dim sql As String = Nothing
+        Assert.That(S.Client.Fenteno.Query.ConvertQueryToSQL(query, sql).Item, [Is].Null)
+
+        Dim designer As New QueryDefinitionForm With {.SQL = sql}
+        Dim before = S.Messages.Count
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f) f.BeginInvoke(New MethodInvoker(AddressOf f.cmdOK.PerformClick)),
+            Function() designer.ShowDialog())
+
+        Assert.That(designer.Cancelled, [Is].False, String.Join(" / ", S.Messages))
+        Assert.That(designer.SQL, Does.Contain("CUST_NAME"))
+        Assert.That(designer.Settings, Does.Contain("<QueryDefinitionForm>").And.Not.Contain(vbNullChar))
+        Assert.That(S.Messages.Skip(before), [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' A general lookup on a field through the gateway lists the values that its table holds, and
     ''' answers with the one picked.
     ''' </summary>
@@ -265,6 +340,29 @@ Public Class CommonUiSessionTests
         Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
         Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
         Assert.That({seed.SeedSQL, CStr(seed.Customised)}, [Is].EqualTo({"SELECT CODE, NAME FROM CA ORDER BY NAME", "True"}), String.Join(" / ", S.Messages))
+    End Sub
+
+    ''' <summary>
+    ''' Seed SQL typed for a table, then one of the table's fields selected, is still saved by Save.
+    ''' </summary>
+    <Test>
+    Public Sub TheCategoriesControlSavesSeedSqlTypedBeforeAFieldOfTheTableIsSelected()
+        CategoriesControlOnSs4("INSERT INTO lasAG_CatFields (CodePath, TableCode, FieldCode, DisplayOrder, DataType, Description) VALUES ('CA.CODE', 'CA', 'CODE', 1, 'STRING', 'Code');" &
+            "INSERT INTO lasAG_CatSQL (UniqueCode, ProductCode, TableCode, Customized, SeedSQL) VALUES ('SS4/CA', 'ss4', 'CA', 0, '<SeedSQL>SELECT CODE FROM CA</SeedSQL>')",
+            Sub(control)
+                S.Dismissing(Function()
+                                 Dim table = control.tvTables.Nodes(0).Nodes(0).Nodes(0)
+                                 control.tvTables.SelectedNode = table
+                                 control.txSQLstatement.Text = "SELECT CODE FROM CA ORDER BY CODE"
+                                 control.tvTables.SelectedNode = table.Nodes(0)
+                                 control.cmSave.PerformClick()
+                                 Return True
+                             End Function)
+            End Sub)
+
+        Dim list = S.Dismissing(Function() S.Client.Fenteno.Category.ListGet("ss4", False))
+        Dim seed = list.Item.Single().Item.Single().Alrivik.Item.Single()
+        Assert.That(seed.SeedSQL, [Is].EqualTo("SELECT CODE FROM CA ORDER BY CODE"), String.Join(" / ", S.Messages))
     End Sub
 
     ''' <summary>

@@ -176,6 +176,15 @@ Public Class EngineQueryTests
         Assert.That(Result, [Is].Not.EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK))
     End Sub
 
+    <Test()>
+    Public Sub TheSuperUserLogsOnWhereAdminsAreAllowed()
+        Dim Client = StartedWithUser()
+        MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
+        Dim Message As String = "", Developer As String = ""
+        Dim Result = MessagesDismissed(Function() Client.DTO.User.Logon("system", "secret0", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer))
+        Assert.That(Result, [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer)
+    End Sub
+
     Private Function LoggedOn() As Agora.Engine.csAgora
         Dim Client = StartedWithUser()
         Dim Message As String = "", Developer As String = ""
@@ -258,6 +267,21 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub TheQuerysRowLimitComesBackFromTheEngine()
+        Dim Client = LoggedOn()
+        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Query.OutputList.Add("Vision.SA_CUSTOMER.CUST_CODE")
+        Query.FilterList.TopMode = Agora.Engine.csDtoQuery.LS_QUERY_TOP.IS_ROWS
+        Query.FilterList.Top = 2
+        Dim Sql As String = Nothing
+        Assert.That(Client.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
+        Dim Back As Agora.Engine.csDtoQueryItem = Nothing
+        Dim Result = Client.DTO.Query.ConvertSQLToQuery(Sql, Back)
+        Assert.That(Result.Item, [Is].Null, Feedback(Result) & " / " & Sql)
+        Assert.That({CObj(Back.FilterList.TopMode), Back.FilterList.Top}, [Is].EqualTo({CObj(Agora.Engine.csDtoQuery.LS_QUERY_TOP.IS_ROWS), 2}), Sql)
+    End Sub
+
+    <Test()>
     Public Sub APagedQueryHandsOnItsFurtherPagesByHandle()
         Dim Client = LoggedOn()
         Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
@@ -290,6 +314,13 @@ Public Class EngineQueryTests
         End Using
         Assert.That(Client.DTO.Store.Server.Delete("AGTEST", "Colour"), [Is].True)
         Assert.That(Client.DTO.Store.Server.RecordGet("AGTEST", "Colour"), [Is].Null)
+    End Sub
+
+    <Test()>
+    Public Sub ADictionaryTextTakesTenParameters()
+        Dim Client = LoggedOn()
+        Assert.That(Client.DTO.Dictionary.Update(New Agora.Engine.csDtoDictionaryItem With {.Code = "AGTEST_TEN", .Description = {"From %%1 to %%10"}}), [Is].True)
+        Assert.That(Client.DTO.Dictionary.FindDescription("<<AGTEST_TEN|a|b|c|d|e|f|g|h|i|j>>"), [Is].EqualTo("From a to j"))
     End Sub
 
     <Test()>

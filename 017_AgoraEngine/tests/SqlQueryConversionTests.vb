@@ -72,6 +72,17 @@ Public Class SqlQueryConversionTests
                                   "SALES.ORDERS.AMOUNT|IS_NOT_EQUAL|0|"}))
     End Sub
 
+    <Test()>
+    Public Sub AFilterValueWithAQuoteConvertsToSqlAndBack()
+        Dim Agora As New csAgora()
+        Dim Query As New csDtoQueryItem(LS_QUERY_MODE.IS_DETAIL_REPORT, "SALES", "ORDERS")
+        Query.OutputList.Item = {Output("SALES.ORDERS.CUSTOMER")}
+        Query.FilterList.Item = {Filter("SALES.ORDERS.CUSTOMER", LS_QUERY_FILTER_ACTION.IS_EQUAL, "O'Brien")}
+        Dim Sql As String = Nothing
+        Assert.That(Agora.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
+        Assert.That(Read(Sql).FilterList.Item(0).Value(0), [Is].EqualTo("O'Brien"))
+    End Sub
+
     <TestCase("SELECT [S.O.A] FROM WHERE [S.O.A] = '1'", "Internal error Expecting one of the following tokens: Id, " & vbLf)>
     <TestCase("SELECT [S.O.A] FROM [S.O] WHERE [S.O.A] = '1';", "Internal error Cannot Recognize Token ';'" & vbLf)>
     <TestCase("SELECT [S.O.A] /*FORMAT=0 FROM [S.O]", "Internal error Unexpected End of file" & vbLf)>
@@ -108,6 +119,33 @@ Public Class SqlQueryConversionTests
         Assert.That(Feedback.Item.Length, [Is].EqualTo(1))
         Assert.That(Queries(0).TableCode, [Is].EqualTo("T"))
         Assert.That(Queries.Skip(1), [Is].All.Null)
+    End Sub
+
+    <Test()>
+    Public Sub AStoredBufferWithASegmentOutputIsRead()
+        ' BufferGet writes a segment's function as its number (10000 to 19999).
+        Dim Query As csDtoQueryItem = Nothing
+        Dim Feedback = New csAgora().DTO.Query.BufferSet("<FentenoQuery><Mode>DETAIL REPORT</Mode><Product>SALES</Product><Table>ORDERS</Table><FilterList></FilterList><OutputList>" &
+                                                         "<Item><CodePath>SALES.ORDERS.ACCOUNT</CodePath><Index>1</Index><Function>10000</Function></Item>" &
+                                                         "</OutputList></FentenoQuery>", Query)
+        Assert.That(Feedback.Item, [Is].Null, If(Feedback.Item Is Nothing, "", Feedback.Item(0).UserMessage))
+        Assert.That(Query.OutputList.Item.Select(Function(O) O.CodePath & "|" & EnumName(O.ExtractType)), [Is].EqualTo({"SALES.ORDERS.ACCOUNT|IS_SEGMENT"}))
+    End Sub
+
+    ''' <summary>
+    ''' A lookup parameter that no bracketed field precedes (here the row count of TOP) ends the
+    ''' grouping with its result; it does not hold it in a loop.
+    ''' </summary>
+    <Test()>
+    Public Sub LookupGroupingEndsOnAParameterOutsideAFilter()
+        Dim List As New csDtoQuerySqlList()
+        List.Add("SELECT TOP |::|@PARAM|ROWS|::| [P.T.A] FROM [P.T]")
+        Dim Grouping As csDtoQueryLookupSQLGroupingList = Nothing
+        Dim Work As New Threading.Thread(Sub() Grouping = New csAgora().DTO.Query.LookupSQLGrouping(List, "@PARAM|", "|::|"))
+        Work.IsBackground = True
+        Work.Start()
+        Assert.That(Work.Join(60000), [Is].True, "the grouping did not end")
+        Assert.That(Grouping.Item.Length, [Is].EqualTo(1))
     End Sub
 
 End Class

@@ -570,14 +570,15 @@ AbortAndExit:
       Detail.ColumnHeader(0).Text = oAgora.Translate("@NAME")
 
       'Display the lookup form
-      Dim LS As New LookupBasic(Detail)
-      LS.ShowDialog()
+      Using LS As New LookupBasic(Detail)
+        LS.ShowDialog()
 
-      'Get out if the selection is invalid.
-      If Not LS.IsResultValid Then Return ""
+        'Get out if the selection is invalid.
+        If Not LS.IsResultValid Then Return ""
 
-      'Now get the selected item from the value collection in the lookup structure
-      Return CStr(Detail.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
+        'Now get the selected item from the value collection in the lookup structure
+        Return CStr(Detail.Item(CInt(LS.lvItem.SelectedItems(0).Tag)).Tag)
+      End Using
     Catch ex As Exception
     End Try
 
@@ -664,7 +665,7 @@ AbortAndExit:
       Item.Restore(Reader, BackupVersion, WorkingFolder)
       ' Inserts in batch mode, so the system table record and synchronisation record are written
       ' once after the loop instead of once per item.
-      DatabaseInsert(Item, True)
+      If Not DatabaseInsert(Item, True) Then Return False
 
       'Advance past close tag
       Reader.ReadEndElement()

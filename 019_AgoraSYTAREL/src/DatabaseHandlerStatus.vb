@@ -28,7 +28,7 @@ Public Class DatabaseHandlerStatus
 
         ' The three built-in codes are created only when the table has no rows at all. Their
         ' Guids 1 to 3 are also the keys that UpgradeSchemaFrom1To2ForData updates.
-        If rsCheck.Count = 0 Then
+        If rsCheck IsNot Nothing AndAlso rsCheck.Count = 0 Then
             oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
 
             Dim Item As VbmStatusCodeItem
@@ -142,6 +142,7 @@ SetupFailed:
                 " WHERE {fn LENGTH(Guid)}=12" & _
                 " ORDER BY Guid")
 
+        If listBuiltIn Is Nothing OrElse listUserDefined Is Nothing Then Return Nothing
         listUserDefined.InsertRange(0, listBuiltIn)
         Return listUserDefined
     End Function
@@ -315,6 +316,8 @@ ExitSub:
             Return CStr(_LookupForm.Data.Item(CType(_LookupForm.lvItem.SelectedItems(0).Tag, Integer)).Tag)
         Catch
             Return ""
+        Finally
+            If _LookupForm IsNot Nothing Then _LookupForm.Dispose()
         End Try
     End Function
 
@@ -349,7 +352,7 @@ ExitSub:
 #Region " Legacy: Replace "
 
     Public Function FindListForManager() As List(Of VbmStatusCodeItem)
-        Return GetResultOrderedList()
+        Return If(GetResultOrderedList(), New List(Of VbmStatusCodeItem))
     End Function
 
     Public Function FindByName(ByVal Name As String) As VbmStatusCodeItem
@@ -357,6 +360,7 @@ ExitSub:
 
         ListItem = GetResultList("SELECT * FROM " & TableName & _
                 " ORDER BY Guid")
+        If ListItem Is Nothing Then Return Nothing
 
         For Index As Integer = 0 To ListItem.Count - 1
             ' Matches either the stored key, such as "@BGT_COMP", or its translated text. The
@@ -479,11 +483,11 @@ ExitSub:
                 ' The item keeps its saved Guid, so codes keep their identity across a
                 ' restore. Batch mode skips the per-row system and synchronisation writes, and
                 ' the single system write after the loop covers them. A row whose insert fails
-                ' is rolled back on its own and the loop goes on.
+                ' ends the restore with a failure result.
                 Item.Restore(Reader, BackupVersion, WorkingFolder)
 
                 ' Save the item
-                DatabaseInsert(Item, True)
+                If Not DatabaseInsert(Item, True) Then Return False
 
                 ' Move off the last child of this "virtual item"
                 Reader.ReadEndElement()

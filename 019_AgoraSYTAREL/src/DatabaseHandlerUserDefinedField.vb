@@ -122,7 +122,7 @@ Partial Public Class DatabaseHandlerUserDefinedField
 
             'Update the system last write
             If Not IsBatchMode Then
-                If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) Then GoTo Failed
+                If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.UserDefinedField) Then GoTo Failed
                 If Not Connection.WriteSynchronisationRecord Then GoTo Failed
             End If
 
@@ -241,6 +241,8 @@ Failed:
         Catch e As Exception
             ' Cancelling the dialog or any error gives an empty string.
             Return ""
+        Finally
+            If Frm IsNot Nothing Then Frm.Dispose()
         End Try
     End Function
 #End Region
@@ -331,7 +333,7 @@ Failed:
                 ' Restore inserts in batch mode, so each insert skips the per-record
                 ' last-write and synchronisation updates. Those run once after the loop
                 ' instead.
-                Me.DatabaseInsert(Udf, True)
+                If Not Me.DatabaseInsert(Udf, True) Then Return False
                 Reader.ReadEndElement()
             Next
 
@@ -412,6 +414,8 @@ Failed:
         Catch e As Exception
             ' Cancelling the dialog or any error gives Nothing.
             Return Nothing
+        Finally
+            If Frm IsNot Nothing Then Frm.Dispose()
         End Try
     End Function
 #End Region

@@ -88,6 +88,22 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' Manage users' add: the user's audit entry says the user was created, as the audit report
+    ''' shows it.
+    ''' </summary>
+    <Test()>
+    Public Sub UserAddedIsAuditedAsCreated()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim User As New VbmUser With {.UserName = "CARLA", .SiteId = "NORTH"}
+        Assert.That(Handlers.User.Add(User), [Is].True)
+
+        Dim Report As New ListView
+        Handlers.Auditing.BuildAuditReport(User.UserId.ToString, Report)
+        Assert.That(Report.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text), [Is].EqualTo({SytarelMain.oAgora.Translate("@CREATED")}))
+    End Sub
+
+    ''' <summary>
     ''' Manage budget groups and workbooks: a group under a budget and a workbook in the group
     ''' are written through the table handlers and read back as the tree reads them.
     ''' </summary>
@@ -109,6 +125,20 @@ Partial Public Class SytarelSessionTests
         Dim Stored = Handlers.BudgetFileWorkbookFile.FindListByParentGuid(Group.Guid)
         Assert.That(Stored.Select(Function(w) w.File.Name), [Is].EqualTo({"North"}))
         Assert.That(Stored(0).Workbook.Guid, [Is].EqualTo(Stored(0).File.FileGuid))
+    End Sub
+
+    ''' <summary>
+    ''' Manage user defined fields (the add): the field is stored and the system table's
+    ''' last-update record of the user defined fields is written.
+    ''' </summary>
+    <Test()>
+    Public Sub UserDefinedFieldIsAddedUnderItsOwnLastUpdateRecord()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Field As New VbmUserDefinedField With {.UdfName = "Region", .UdfType = VbmUdfStyle.String}
+        Assert.That(Handlers.UserDefinedFields.Add(Field), [Is].True)
+        Assert.That(Handlers.UserDefinedFields.FindByGuid(Field.Guid).UdfName, [Is].EqualTo("Region"))
+        Assert.That(Handlers.System.Find("LastUpdateUserDefinedField"), [Is].Not.Null)
     End Sub
 
     ''' <summary>

@@ -176,9 +176,8 @@ Partial Public Class GridView
     End Sub
 
     Private Sub Form_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' There is nothing to release when no connection exists at _ConnectionIndex any more.
-        If Connection Is Nothing Then Exit Sub
-        Connection.FormControllers.GridView.FormClosed()
+        ' The controller is told only when a connection still exists at _ConnectionIndex.
+        If Not Connection Is Nothing Then Connection.FormControllers.GridView.FormClosed()
         _Instance = Nothing
         Me.Dispose()
     End Sub
@@ -318,6 +317,11 @@ Partial Public Class GridView
                         End If
                     Next
                 End If
+            Else
+                Me.Hide()
+                SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@NO_DATA_FOUND"), "", MessageBoxButtons.OK, MessageBoxIcon.Warning, Nothing)
+                Abort()
+                Exit Sub
             End If
 
             SynchroniseGrid()
@@ -431,6 +435,7 @@ Partial Public Class GridView
                 ' Before any sort, the grid row and the workbook index are equal; this Tag keeps
                 ' the mapping once rows are sorted.
                 .Cells(ii, 0).Tag = ii
+                Permissions = 0
 
                 With Connection.Filter.CurrentUser
                     If SytarelMain.oAgora.User.ProfileGrantsAccessTo(.UserName, csEngineConstants.LS_USER_PROFILE.VBM_GENERIC_SUPER_USER) Then
@@ -1356,8 +1361,8 @@ Partial Public Class GridView
 
         'Find first non-empty value
         For ii = 0 To Workbooks.Count - 1
-            If Not (_WorkbookUdfValues(DataIndex)(UdfIndex).UdfValue = "") Then
-                CellValue = _WorkbookUdfValues(DataIndex)(UdfIndex).UdfValue
+            If Not (_WorkbookUdfValues(CType(Workbooks(ii).Tag, WorkbookTagData).DataIndex)(UdfIndex).UdfValue = "") Then
+                CellValue = _WorkbookUdfValues(CType(Workbooks(ii).Tag, WorkbookTagData).DataIndex)(UdfIndex).UdfValue
                 Exit For
             End If
         Next
@@ -1548,7 +1553,7 @@ Partial Public Class GridView
                     If CBool(wseResult And WriteSafeResult.UpdatedSuccessfully) Then
                         For jj = 0 To _Udfs.Count - 1
                             Dim udfValue As VbmUserDefinedFieldBudgetItemValue = _WorkbookUdfValues(CType(Workbooks(ii).Tag, WorkbookTagData).DataIndex)(jj)
-                            If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.Update(_Udfs(jj), udfValue) Then Return Nothing
+                            If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.Update(_Udfs(jj), udfValue) Then GoTo Rollback
                         Next
                     End If
                 Next

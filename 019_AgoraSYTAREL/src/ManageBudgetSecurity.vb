@@ -449,6 +449,10 @@ Public Class ManageBudgetSecurity
                 SecurityProblemReportForm.chkWrapText.Checked = True
                 SecurityProblemReportForm.FormIcon = SytarelMain.oNeedle.ResourceManager.IconGet(SytarelMain.IconHashTable, "Users", Agora.Needle.IconManager.IconStyle.Small)
                 SecurityProblemReportForm.ShowDialog()
+                RemoveHandler SecurityProblemReportForm.cmdHelp.Click, AddressOf HelpClick
+                Dim ReportFont As System.Drawing.Font = SecurityProblemReportForm.txtMessage.Font
+                SecurityProblemReportForm.Dispose()
+                ReportFont.Dispose()
                 If SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@CONTINUE_RUSUR"), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                     SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@OPERATION_ABRT"), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return
@@ -585,7 +589,7 @@ Public Class ManageBudgetSecurity
                 lstItem.SubItems.Add(CStr(SavedRow(1)))
                 lstItem.SubItems.Add(CStr(SavedRow(2)))
                 lstItem.SubItems.Add(CStr(SavedRow(3)))
-                uiRecordData = New UserDetail(VbmUser.UserId, uiRecordData.Permissions, Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidHeirarchy), Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidSiblings))
+                uiRecordData = New UserDetail(uiRecordData.UserId, uiRecordData.Permissions, Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidHeirarchy), Me.Connection.Database.TableHandlers.BudgetUser.IsUserPermissionsConflict(uiRecordData.UserId, uiRecordData.Permissions, Me._SelectedGuidSiblings))
                 ' UserDetail is a Structure, so the rebuilt value has to be stored back into Tag.
                 lstItem.Tag = uiRecordData
             End If

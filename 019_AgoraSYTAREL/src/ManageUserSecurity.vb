@@ -81,7 +81,7 @@ Partial Public Class ManageUserSecurity
     End Sub
 
     Private Sub ManageUserSecurity_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
-        Me.SaveChangesCheck()
+        If Not Me._IsAborting Then Me.SaveChangesCheck()
     End Sub
 
     Private Sub ManageUserSecurity_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -384,6 +384,9 @@ Partial Public Class ManageUserSecurity
                 TextViewer.chkWrapText.Checked = True
                 TextViewer.FormIcon = oNeedle.ResourceManager.IconGet(IconHashTable, "Users")
                 TextViewer.ShowDialog()
+                Dim ReportFont As System.Drawing.Font = TextViewer.txtMessage.Font
+                TextViewer.Dispose()
+                ReportFont.Dispose()
                 If SafeMessage(oAgora.Translate("@CONTINUE_RUSUR"), "", MessageBoxButtons.YesNo, MessageBoxIcon.Question, Nothing) = DialogResult.No Then
                     SafeMessage(oAgora.Translate("@OPERATION_ABRT"), "", MessageBoxButtons.OK, MessageBoxIcon.Warning, Nothing)
                     Exit Sub

@@ -13,11 +13,14 @@ Public Class MapiHandler
         Try
 
             mNewMessage.Send()
-            mSession.Logoff()
 
         Catch ex As Exception
 
             Throw New System.Exception(ex.Message)
+
+        Finally
+
+            mSession.Logoff()
 
         End Try
 
@@ -73,6 +76,9 @@ Public Class MapiHandler
 
         Catch ex As Exception
 
+            If Not mSession Is Nothing Then
+                mSession.Logoff()
+            End If
             Throw New System.Exception(ex.Message)
 
         End Try

@@ -576,7 +576,7 @@ ReturnFalse:
 		If rcsRecordIndex.DisplayMode = RecordSelector.DisplayModes.IsNew Then
 			' After a save in add mode, the selector moves to the last position in the
 			' reloaded list.
-			_RecordCurrent = _Item.Count
+			RecordCurrentChange(_Item.Count)
 			Synchronise()
 		End If
 	End Sub
@@ -754,15 +754,15 @@ ReturnFalse:
 						Case Windows.Forms.DialogResult.No
 
 						Case Windows.Forms.DialogResult.Cancel
-							Me.EditItem = CheckItemBeforeSave
-							Me.FentenoProfileDetailEditItem = Me.FentenoProfileDetailOriginal
+							Me.EditItem = CheckItemBeforeSave.Clone
+							Me.FentenoProfileDetailEditItem = CType(Me.FentenoProfileDetailOriginal.Clone, SytarelExtensionModuleProfileDetail)
 							Me.Synchronise()
 							GoTo ReturnFalse
 					End Select
 				End If
 			End If
-			Connection.Database.TableHandlers.Profile.Update(EditItem)
-			Connection.Database.TableHandlers.ProfileExtend.Update(FentenoProfileDetailEditItem, EditItem.Guid, Connection.FentenoProductCode)
+			If Not Connection.Database.TableHandlers.Profile.Update(EditItem) Then GoTo ReturnFalse
+			If Not Connection.Database.TableHandlers.ProfileExtend.Update(FentenoProfileDetailEditItem, EditItem.Guid, Connection.FentenoProductCode) Then GoTo ReturnFalse
 		End If
 
 		' The baseline moves to the saved detail before the commit, so later edit checks
@@ -789,7 +789,7 @@ ReturnFalse:
 	Private Function IsLedgerChanged() As Boolean
 
 		'Check if Superfields are changed
-		For sfIndex As Integer = 0 To CInt(Connection.Database.DatabaseModelSuperFieldCount = 1)
+		For sfIndex As Integer = 0 To Connection.Database.DatabaseModelSuperFieldCount - 1
 			If Me.CheckItemBeforeSave.SuperFieldValue(sfIndex) <> Me.EditItem.SuperFieldValue(sfIndex) Then Return True
 		Next
 
@@ -1112,9 +1112,9 @@ ReturnFalse:
 			gemCmd.Tag = args
 
 			Dim result As Boolean = gemCmd.Execute()
+			SytarelMain.oAgora.Fenteno.ConnectionPrimarySet()
 			' When Execute returns False, no status is read and no message is shown.
 			If result = False Then Exit Sub
-			SytarelMain.oAgora.Fenteno.ConnectionPrimarySet()
 
 			Dim returnStatus As SytarelReturnStatus = CInt(gemCmd.Tag)
 			Select Case returnStatus

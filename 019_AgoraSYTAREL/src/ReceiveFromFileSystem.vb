@@ -120,7 +120,7 @@ Public Class ReceiveFromFileSystem
         If ExtractExcelFileNamesFromData(e.Data) Is Nothing Then
             e.Effect = DragDropEffects.None
         Else
-            e.Effect = DragDropEffects.Move
+            e.Effect = DragDropEffects.Copy
         End If
         _IsDragDataAnalysed = True
     End Sub

@@ -621,7 +621,7 @@ Module SytarelMain
             If ReceiveHelper.ExtractExcelFileNamesFromData(e.Data) Is Nothing Then
                 e.Effect = DragDropEffects.None
             Else
-                e.Effect = DragDropEffects.Move
+                e.Effect = DragDropEffects.Copy
             End If
         End If
         _IsDragDataAnalysed = True

@@ -416,10 +416,14 @@ Partial Public Class Restore
       Dim objMessage As New VbmSystemMessageItem(VbmSystemMessageStyle.RestoreInProgress)
       Connection.Database.TableHandlers.SystemMessage.Add(objMessage)
 
-      ' A failed wipe returns before the transaction below is begun. The Finally block still
-      ' clears the progress flag and the system messages.
+      ' The wipe runs inside the transaction, so a failed wipe is rolled back before returning.
+      ' The Finally block still clears the progress flag and the system messages.
+      SytarelMain.oAgora.Fenteno.ConnectionPrimarySet()
+      SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
+
       If Not Connection.Database.WipeTables(True) Then
 
+        SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
         Return False
 
       End If
@@ -442,7 +446,6 @@ Partial Public Class Restore
 
         Connection.GEM.InitialiseRestore()
         SytarelMain.oAgora.Fenteno.ConnectionPrimarySet()
-        SytarelMain.oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
 
         With objStatusItemProgress
 

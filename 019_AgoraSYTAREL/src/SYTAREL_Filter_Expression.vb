@@ -408,7 +408,9 @@ Public Class FilterExpression
 
 
         ' The caller receives whatever the dialog set as its result.
-        Return TransformLookup.Result
+        Dim InsertResult As FilterExpression = TransformLookup.Result
+        TransformLookup.Dispose()
+        Return InsertResult
 
     End Function
 
@@ -460,6 +462,7 @@ Public Class FilterExpression
         TransformLookup.ShowDialog()
 
         Dim ReturnExpression As FilterExpression = TransformLookup.Result
+        TransformLookup.Dispose()
         ' The chosen expression's logical part is re-initialised whichever style the result
         ' has. The insert path does not do this step.
         ReturnExpression.ExpressionLogical.InitialiseExpressions()
@@ -550,6 +553,7 @@ Public Class FilterExpression
         Dim ReturnExpression As FilterExpression
 
         ReturnExpression = TransformLookup.Result
+        TransformLookup.Dispose()
         ' The chosen expression's logical part is re-initialised before it is handed back,
         ' whichever rotation was picked.
         ReturnExpression.ExpressionLogical.InitialiseExpressions()

@@ -15,8 +15,8 @@ Public Structure SytarelBudgetObject
         ' With Nothing, or with a type not matched below, Style, Guid, Name and the parent fields
         ' stay at their defaults.
         If [Object] Is Nothing = True Then Exit Sub
-        ' Any exception while reading the item is swallowed, and fields already set keep their
-        ' values.
+        ' Any exception while reading the item is swallowed, and the style is then reset to
+        ' Invalid.
         Try
             ' Each tree item is replaced by its Item, so the checks below see the database object.
             If TypeOf [Object] Is TreeItemBudget Then
@@ -72,7 +72,7 @@ Public Structure SytarelBudgetObject
                 Exit Sub
             End If
         Catch
-            'nop
+            _Style = VbmBudgetObjectStyle.Invalid
         End Try
     End Sub
     Private _Style As VbmBudgetObjectStyle

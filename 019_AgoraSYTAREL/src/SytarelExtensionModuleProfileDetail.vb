@@ -24,13 +24,14 @@ Public Class SytarelExtensionModuleProfileDetail
     End Function
 
     ''' <summary>
-    ''' Compares items by index over this instance's count. o must have at least as many items
-    ''' or the lookup fails, and any extra items in o are not compared.
+    ''' Compares items by index over this instance's count. Details whose item counts differ
+    ''' are not equal.
     ''' </summary>
     Public Overloads Function Equals(ByVal o As SytarelExtensionModuleProfileDetail) As Boolean
 
         If (Me.IsInitialised <> o.IsInitialised) Then Return False
         If (Me.Version <> o.Version) Then Return False
+        If (Me.Item.Count <> o.Item.Count) Then Return False
         For ItemIndex As Integer = 0 To Me.Item.Count - 1
             If Me.Item(ItemIndex).Equals(o.Item(ItemIndex)) = False Then Return False
         Next

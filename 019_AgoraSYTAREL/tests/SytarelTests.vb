@@ -29,6 +29,19 @@ Public Class SytarelTests
         Assert.That(Application.Data.NameInternal, [Is].EqualTo(Detail.NameInternal))
     End Sub
 
+    ''' <summary>
+    ''' A profile's extension module settings with an item more or fewer are a change to save.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileDetailsWithAnotherItemCountDiffer()
+        Dim One As New SytarelExtensionModuleProfileDetail, Two As New SytarelExtensionModuleProfileDetail
+        One.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Ledger"})
+        Two.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Ledger"})
+        Two.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Year"})
+        Assert.That(One.Equals(Two), [Is].False)
+        Assert.That(Two.Equals(One), [Is].False)
+    End Sub
+
     Private Shared Function Budget(ByVal Guid As String, ByVal Version As Integer, ByVal IsAudit As Boolean, ByVal DateDue As Date) As VbmBudgetItem
         Return New VbmBudgetItem With {.Guid = Guid, .Name = Guid, .Version = Version, .IsAudit = IsAudit, .DateDue = DateDue}
     End Function

@@ -258,6 +258,7 @@ Module SytarelMain
     Public Function FindConnectionDataByFentenoProductCode(ByVal FentenoProductCode As String) As TreeItemConnection
         ' Returns the first initialised connection whose product code matches. Empty and
         ' uninitialised slots are skipped, and Nothing is returned when none matches.
+        If _ConnectionData Is Nothing Then Return Nothing
         For i As Integer = 0 To _ConnectionData.Length - 1
             If Not (ConnectionData(i) Is Nothing) Then
                 If ConnectionData(i).IsInitialised Then

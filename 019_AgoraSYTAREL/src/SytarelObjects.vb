@@ -281,8 +281,8 @@ Public Class VbmSystemMessageItem
     '   --------------
     Public Id As Int32
     ''' <summary>
-    ''' This starts at DateTimeDefault, and InitialiseNew sets only the user name and site.
-    ''' Callers must set DateLogged themselves.
+    ''' This starts at DateTimeDefault, and InitialiseNew sets it to the current date along
+    ''' with the user name and site.
     ''' </summary>
     Public DateLogged As Date = SytarelMain.DateTimeDefault
     Public Style As VbmSystemMessageStyle = VbmSystemMessageStyle.None
@@ -303,6 +303,7 @@ Public Class VbmSystemMessageItem
         '   so that a new record gets the
         '   correct user-specific information
         '   -------------------------------------
+        DateLogged = Now
         UserName = SytarelMain.User.UserName
         UserSiteId = SytarelMain.User.SiteId
 

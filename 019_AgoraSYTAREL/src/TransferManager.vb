@@ -469,13 +469,17 @@ Partial Public Class TransferManager
                                             If IsTransferAllowed Then
                                                 If Not Connection.Database.TableHandlers.WorkbookTransferValues.ValuesFileSafeUpdate(wb.File.Guid, temporarybackupfilename) Then
                                                     EnumeratorStatus = VbmBudgetFileProcessingStatus.Failed
-                                                    SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@VALIDATE_FAIL") & " (" & SytarelMain.oAgora.Translate("@FILE_VALREADFL") & ")")
-                                                    SytarelMain.MessageCollector.FindCounter("TransferFailure").Value += 1
+                                                    SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@ERROR") & " (" & SytarelMain.oAgora.Translate("@FILE_VALREADFL") & ")")
                                                     IsTransferAllowed = False
                                                 Else
                                                     Values = Connection.Database.TableHandlers.WorkbookTransferValues.RestoreValuesFile(wb.File.Guid)
                                                 End If
                                             End If
+                                            Try
+                                                IO.File.Delete(temporarybackupfilename)
+                                                IO.File.Delete(IO.Path.ChangeExtension(temporarybackupfilename, Nothing))
+                                            Catch
+                                            End Try
                                             ' Set after every Excel transfer attempt, whether or
                                             ' not it succeeded.
                                             wb.File.DateValidated = Connection.GetDateTime
@@ -517,7 +521,6 @@ Partial Public Class TransferManager
                                         If Not IsTemporaryTableDropped Then
                                             SytarelMain.MessageCollector.AddMessage(n.FullPath & " " & SytarelMain.oAgora.Translate("@WARNING") & " (" & SytarelMain.oAgora.Translate("@TEMP_TABLEDRER") & ")")
                                             SytarelMain.MessageCollector.FindCounter("TransferWarning").Value += 1
-                                            IsTransferAllowed = True
                                             SytarelMain.oAgora.Debug.Log("Can't remove temporary tables", ErrorList.ToArray)
                                         End If
                                     End If
@@ -556,9 +559,9 @@ Partial Public Class TransferManager
                                     If Not IsTransferCancelled Then
                                         ' These fields were set earlier in this pass. Being
                                         ' fields, they keep their value from one workbook to the
-                                        ' next.
+                                        ' next, so a failed workbook keeps its own transferred date.
                                         wb.File.ProcessingStatus = EnumeratorStatus
-                                        wb.File.DateTransferred = EnumeratorDateTransferred
+                                        If IsTransferAllowed Then wb.File.DateTransferred = EnumeratorDateTransferred
                                         Dim IsTransferMessageAction As VbmAuditMessageStyle
                                         If IsTransferAllowed Then
                                             IsTransferMessageAction = VbmAuditMessageStyle.Transferred

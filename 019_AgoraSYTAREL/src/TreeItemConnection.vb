@@ -1083,7 +1083,8 @@ Public Class TreeItemConnection
                 myWorkbookGroup = Me.Database.TableHandlers.BudgetGroup.FindByGuid(myBudget.ParentGuid)
                 If myWorkbookGroup.IsAdjustmentGroup Then myIsVisible = True
             End If
-            CType(myContextMenuStripItemRegister.Item("SytarelAdjustmentWorkbook.Popup"), System.Windows.Forms.ToolStripMenuItem).Visible = myIsVisible
+            Dim myAdjustmentMenu As System.Windows.Forms.ToolStripMenuItem = CType(myContextMenuStripItemRegister.Item("SytarelAdjustmentWorkbook.Popup"), System.Windows.Forms.ToolStripMenuItem)
+            If myAdjustmentMenu IsNot Nothing Then myAdjustmentMenu.Visible = myIsVisible
 
 
             ' Each object style needs its own delete flag: BudgetDelete, GroupDelete or
@@ -1302,7 +1303,7 @@ Public Class TreeItemConnection
             .Name = "SytarelUtilitiesMenu." & strMenuPrefix
             .Text = oAgora.Translate("@BGT_UTILITIES")
         End With
-        ContextMenuStripItemRegister.Add(myUtilityMenu.Name, myNewMenu)
+        ContextMenuStripItemRegister.Add(myUtilityMenu.Name, myUtilityMenu)
         myUtilityMenu.DropDownItems.Add(CType(ContextMenuStripItemRegister("SytarelCopyStructure.Popup"), ConsoleMenuBarItem).Extender)
         myUtilityMenu.DropDownItems.Add(New ToolStripSeparator)
         myUtilityMenu.DropDownItems.Add(CType(ContextMenuStripItemRegister("SytarelCut.Popup"), ConsoleMenuBarItem).Extender)
@@ -1652,6 +1653,12 @@ Public Class TreeItemConnection
 
                 RemoveHandler myPanel.lvInformation.ColumnWidthChanged, AddressOf myInformationColumnWidthChanged
                 RemoveHandler myPanel.lvAudit.ColumnWidthChanged, AddressOf myAuditingColumnWidthChanged
+
+                AddHandler myPanel.spcMain.SplitterMoved, AddressOf myAdmin.myMainSplitterMoved
+                AddHandler myPanel.spcBottomLeft.SplitterMoved, AddressOf myAdmin.myLeftSplitterMoved
+                AddHandler myPanel.spcBottomRight.SplitterMoved, AddressOf myAdmin.myRightSplitterMoved
+                AddHandler myPanel.lvInformation.ColumnWidthChanged, AddressOf myAdmin.myInformationColumnWidthChanged
+                AddHandler myPanel.lvAudit.ColumnWidthChanged, AddressOf myAdmin.myAuditingColumnWidthChanged
 
             Catch
 

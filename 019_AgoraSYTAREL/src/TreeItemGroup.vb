@@ -42,7 +42,7 @@ Public Class TreeItemGroup
         Me.Icon.IconIndexNoChildren = -1
         Me.Icon.IconIndexExpanded = -1
         Me.Icon.IconIndexExpandedNot = -1
-        If Guid <> "" Then
+        If Guid <> "" AndAlso Item IsNot Nothing Then
             If Item.IsAdjustmentGroup Then
                 Me.Icon.IconIndexLeft = {ConsoleTreeItemIconIndex.BudgetGroupAdjustment}
             Else
@@ -203,12 +203,12 @@ Public Class TreeItemGroup
     End Property
 
     Public Sub UpdateInformation(ByRef lv As System.Windows.Forms.ListView) Implements IConsoleUpdateable.UpdateInformation
-        ' This assumes the group still exists. A missing group makes the first Name access
-        ' throw.
+        ' A missing group leaves the list empty.
         Dim oneGroup As VbmBudgetGroupItem = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(Guid)
         Dim oLvi As New System.Windows.Forms.ListViewItem
 
         lv.Items.Clear()
+        If oneGroup Is Nothing Then Return
 
         oLvi = lv.Items.Add(oAgora.Translate("@BGT_CCNAME"))
         oLvi.SubItems.Add(oneGroup.Name)

@@ -128,6 +128,20 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' A group node for a group no longer in the database (shown as "??") is still built, and
+    ''' its information pane stays empty.
+    ''' </summary>
+    <Test()>
+    Public Sub GroupGoneFromTheDatabaseStillGetsItsTreeNode()
+        Connect()
+        Dim Node As New TreeItemGroup("GONE", 0)
+        Assert.That(Node.Text, [Is].EqualTo("??"))
+        Dim Information As New ListView
+        Node.UpdateInformation(Information)
+        Assert.That(Information.Items, [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' Manage user defined fields (the add): the field is stored and the system table's
     ''' last-update record of the user defined fields is written.
     ''' </summary>

@@ -536,7 +536,7 @@ Err:
             If Not SytarelMain.oNeedle.FormValidation.ValidateMandatory(txtName, lblName.Text, ErrorProvider1) Then Exit Sub
             ' The duplicate-name check runs only for new records.
             If Me.rcsRecordIndex.DisplayMode = Needle.RecordSelector.DisplayModes.IsNew Then
-                If Connection.Database.TableHandlers.Contact.FindByName(Me.txtName.Text) IsNot Nothing Then
+                If Connection.Database.TableHandlers.UserDefinedFields.FindByName(Me.txtName.Text) IsNot Nothing Then
                     Me.ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@EXISTS_NAM_AL%", "@BGT_UDF& &-", txtName.Text))
                     Exit Sub
                 End If

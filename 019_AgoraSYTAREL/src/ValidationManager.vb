@@ -515,6 +515,7 @@ Partial Public Class ValidationManager
                                     SytarelMain.MessageCollector.AddMessage(n.FullPath + " " +
                                     SytarelMain.oAgora.Translate("@ERROR") + " (" +
                                     SytarelMain.oAgora.Translate("@INIT_FAIL") + ")")
+                                    SytarelMain.MessageCollector.FindCounter("ValidateFailure").Value += 1
                                     Valid = False
                                 End If
 
@@ -539,6 +540,7 @@ Partial Public Class ValidationManager
                                     FileName, _
                                     DateTransferred, _
                                     ResultsFilename)
+                                EnumeratorDateValidated = Item.File.DateValidated
                                 If bResult Then
                                     ' The results file is stored in the database here, so the
                                     ' deletion below must stay after this call.
@@ -562,11 +564,14 @@ Partial Public Class ValidationManager
                                     SytarelMain.MessageCollector.FindCounter("ValidateFailure").Value += 1
                                 End If
 
-                                ' The results file is deleted on both success and failure.
+                                ' The results file and the empty file GetTempFileName made are
+                                ' deleted on both success and failure.
                                 File.Delete(ResultsFilename)
+                                File.Delete(Path.ChangeExtension(ResultsFilename, Nothing))
 
                                 SytarelMain.oAgora.Debug.Log("Validation ProcessNode", "After transfer")
                             End If
+                            If Not Valid Then GoTo CleanUp
 
                             SytarelMain.oAgora.Debug.Log("Validation ProcessNode", "Before wait")
 

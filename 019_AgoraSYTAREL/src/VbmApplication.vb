@@ -263,6 +263,7 @@ Public Class VbmApplication
                         For j As Integer = 0 To .DropDownItems.Count - 1
                             Select Case .DropDownItems(j).Name
                                 Case "ConsoleManagerMenuItemAbout"
+                                    .DropDownItems.RemoveAt(j)
                                     Dim NewAboutBarItem As New ConsoleMenuBarItem(New CommandAboutConsoleApplication(Me, False))
                                     .DropDownItems.Insert(j, NewAboutBarItem.Extender)
 
@@ -592,7 +593,7 @@ Public Class VbmApplication
         Catch ex As Exception
             ErrorMessageList.Add("Can't read Task details")
             ErrorMessageList.Add(ex.Message)
-            Return True
+            Return False
         Finally
             If ErrorMessageList.Count <> 0 Then
                 ErrorMessageList.Insert(0, "Failed")

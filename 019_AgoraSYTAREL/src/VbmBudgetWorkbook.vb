@@ -261,6 +261,12 @@ Partial Public Class VbmBudgetWorkbook
     Catch ex As Exception
       ' No Return follows, so the function yields False.
       oAgora.Debug.Warning(ex.Message)
+    Finally
+      ' The temp file goes on every path; one that Excel still holds is left.
+      Try
+        File.Delete(sTempFile)
+      Catch
+      End Try
     End Try
   End Function
 
@@ -316,6 +322,7 @@ Partial Public Class VbmBudgetWorkbook
       _XlSharpWorkbook = XlSharp.FindWorkbook(xlsFilename)
     Finally
       File.Delete(tmpFilename)
+      File.Delete(xlsFilename)
     End Try
 
     ' False when XlSharp.FindWorkbook could not open the file.

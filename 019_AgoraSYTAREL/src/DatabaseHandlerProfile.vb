@@ -101,12 +101,13 @@ Partial Public Class DatabaseHandlerProfile
 
             Dim oSql As New SqlHandlerInsert(TableName)
             ' The values carry no column names, so their order must follow the table's columns:
-            ' Guid, Name, the super field values, TemplateGuid, TransferName.
+            ' Guid, Name, the super field values (blank past those a restored item holds),
+            ' TemplateGuid, TransferName.
             With Item
                 oSql.AddValue(.Guid)
                 oSql.AddValue(.Name)
                 For i = 0 To Connection.Database.DatabaseModelSuperFieldCount - 1
-                    oSql.AddValue(.SuperFieldValue(i))
+                    oSql.AddValue(If(i < .SuperFieldValue.Length, .SuperFieldValue(i), ""))
                 Next
                 oSql.AddValue(.TemplateGuid)
                 oSql.AddValue(.TransferName)

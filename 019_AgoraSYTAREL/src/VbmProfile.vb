@@ -169,9 +169,9 @@ Public Class VbmProfileItem
         If Me.Guid <> o.Guid Then Return False
         If Me.Name <> o.Name Then Return False
 
-        ' Both loops here and in Persist use the count given to the constructor, not the array
-        ' length. Restore can resize the array without changing that count, so the other item must
-        ' hold at least that many values.
+        ' Both loops here and in Persist use the stored count, which Restore keeps equal to the
+        ' array length. Items holding a different number of values are not the same.
+        If Me.SuperFieldValue.Length <> o.SuperFieldValue.Length Then Return False
         For i As Integer = 0 To _ConnectionSuperFieldCount - 1
             If Me.SuperFieldValue(i) <> o.SuperFieldValue(i) Then Return False
         Next
@@ -205,8 +205,9 @@ Public Class VbmProfileItem
         Me.Name = Reader.ReadElementString("Name")
         Dim SuperFieldCount As Integer = CInt(Reader.ReadElementString("SuperFieldCount"))
         ' The array is resized to the stored count, which may differ from the connection count set
-        ' in the constructor.
+        ' in the constructor, so the count is taken from the backup as well.
         ReDim Me.SuperFieldValue(SuperFieldCount - 1)
+        _ConnectionSuperFieldCount = SuperFieldCount
         For i As Integer = 0 To SuperFieldCount - 1
             Me.SuperFieldValue(i) = Reader.ReadElementString("SuperFieldValue")
         Next

@@ -317,6 +317,37 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' A profile from a backup that holds two super field values (the model has three) is
+    ''' restored as Restore does it, with the third value blank.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileFromABackupWithFewerSuperFieldsIsRestored()
+        Dim Connection = Connect()
+        Dim Reader As New System.Xml.XmlTextReader(New IO.StringReader("<Item><Guid /><Name>North</Name><SuperFieldCount>2</SuperFieldCount><SuperFieldValue>A</SuperFieldValue><SuperFieldValue>B</SuperFieldValue><TemplateGuid /><TransferName /></Item>"))
+        Reader.ReadStartElement("Item")
+        Dim Profile As New VbmProfileItem(Connection.Database.DatabaseModelSuperFieldCount)
+        Profile.Restore(Reader, 2, "")
+        Assert.That(Connection.Database.TableHandlers.Profile.Add(Profile), [Is].True)
+        Assert.That(Connection.Database.TableHandlers.Profile.FindByGuid(Profile.Guid).SuperFieldValue, [Is].EqualTo({"A", "B", ""}))
+    End Sub
+
+    ''' <summary>
+    ''' A stored-file and a workbook node for a guid with no budget file (one deleted meanwhile)
+    ''' are built as "??", and their information pane stays empty.
+    ''' </summary>
+    <Test()>
+    Public Sub NodesOfAMissingFileShowAsUnknown()
+        Connect()
+        Dim Pane As New ListView
+        Dim StoredFile As New TreeItemFileStoredFile("NOSUCHFILE", 0)
+        StoredFile.UpdateInformation(Pane)
+        Dim Workbook As New TreeItemFileWorkbook("NOSUCHFILE", 0)
+        Workbook.UpdateInformation(Pane)
+        Assert.That({StoredFile.Text, Workbook.Text}, [Is].EqualTo({"??", "??"}))
+        Assert.That(Pane.Items, [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' The report's pages as a print controller asks for them, drawn on a page-sized bitmap (there
     ''' is no printer here).
     ''' </summary>

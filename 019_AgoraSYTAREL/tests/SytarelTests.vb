@@ -128,22 +128,4 @@ Public Class SytarelTests
         Assert.That(Written.Take(2), [Is].EqualTo({"Failed", "Can't read Task details"}))
     End Sub
 
-    ''' <summary>
-    ''' A profile from a backup that holds two super field values (the connection has three) is
-    ''' backed up again with those two.
-    ''' </summary>
-    <Test()>
-    Public Sub ProfileRestoredWithFewerSuperFieldsIsBackedUpAgain()
-        Dim Stored = "<SuperFieldCount>2</SuperFieldCount><SuperFieldValue>A</SuperFieldValue><SuperFieldValue>B</SuperFieldValue>"
-        Dim Reader As New System.Xml.XmlTextReader(New StringReader("<Item><Guid>P1</Guid><Name>North</Name>" & Stored & "<TemplateGuid /><TransferName /></Item>"))
-        Reader.ReadStartElement("Item")
-        Dim Profile As New VbmProfileItem(3)
-        Assert.That(Profile.Restore(Reader, 2, ""), [Is].True)
-        Dim Text As New StringWriter, Writer As New System.Xml.XmlTextWriter(Text)
-        Writer.WriteStartElement("Item")
-        Assert.That(Profile.Persist(Writer, ""), [Is].True)
-        Writer.WriteEndElement()
-        Assert.That(Text.ToString, Does.Contain("<Name>North</Name>" & Stored & "<TemplateGuid"))
-    End Sub
-
 End Class

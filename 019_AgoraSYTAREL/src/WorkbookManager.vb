@@ -1716,6 +1716,13 @@ FunctionExit:
 
                 If pWorkbook.HasPassword Then
                     SafeMessage("@WB_PWD_NOSUPP", "", MessageBoxButtons.OK, MessageBoxIcon.Hand, Nothing)
+                    pWorkbook.Close(False)
+                    pWorkbook = Nothing
+                    GC.Collect()
+                    Try
+                        System.IO.File.Delete(pTempFileName)
+                    Catch ex As Exception
+                    End Try
                     Return
                 End If
 
@@ -2303,6 +2310,7 @@ FunctionExit:
             Try
                 pFileGuid = Connection.Database.TableHandlers.BudgetFileWorkbookFile.FindByGuid(_DefaultWorkbookGuid).File.FileGuid
                 i = Connection.Database.TableHandlers.BudgetFileWorkbookFile.FindIndexByFileGuid(_Item, pFileGuid)
+                If i = -1 Then i = 0
                 RecordCurrentChange(i + 1)
             Catch
                 ' No record found

@@ -48,8 +48,8 @@ Public Class WorkbookTimer
 
     Private Sub _Timer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _Timer.Elapsed
 
-        ' Only the first tick waits on the shared mutex. Later ticks skip WaitOne because
-        ' _IsGotMutex stays True.
+        ' Each tick waits on the shared mutex. The Finally block releases it and clears
+        ' _IsGotMutex.
         If Not _IsGotMutex Then
             SytarelMain.MutexSytarelApplication.WaitOne()
         End If
@@ -85,6 +85,7 @@ Public Class WorkbookTimer
                 SytarelMain.MutexSytarelApplication.ReleaseMutex()
             Catch
             End Try
+            _IsGotMutex = False
         End Try
 
     End Sub

@@ -165,7 +165,7 @@ Public Class frmBalanceMethodManager
 
             ' On success, all form controllers are closed and the connection reset before this
             ' form closes.
-            Case Else
+            Case Windows.Forms.DialogResult.Yes
                 SafeMessage(oAgora.Translate("@BGT_FINISHED"), , MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Connection.FormControllers.CloseAll(Nothing)
                 Connection.Reset()
@@ -455,11 +455,11 @@ Public Class frmBalanceMethodManager
             'Write synch. record
             Connection.WriteSynchronisationRecord()
 
-            'Record new text
-            Connection.FentenoConfiguration.PostTransferMethodCurrentIndex = BalanceMethodIndex
-
             'Commit Transaction
             oAgora.Fenteno.ConnectionCommit(Connection.Object)
+
+            'Record new text
+            Connection.FentenoConfiguration.PostTransferMethodCurrentIndex = BalanceMethodIndex
 
             'Return
             Return Windows.Forms.DialogResult.Yes

@@ -215,7 +215,13 @@ Public Class frmDuplicateBudgetStructure
             oAgora.Fenteno.ConnectionCommit(Connection.Object)
 
             'Ensure that the display is up to date otherwise exit with fail
-            If Not Connection.EnsureDisplayIsUpToDate Then Return False
+            If Not Connection.EnsureDisplayIsUpToDate Then
+                If chkIsDuplicateWorkbooks.Checked Then
+                    frmStatus.Close()
+                    StatusBarData = Nothing
+                End If
+                Return False
+            End If
 
             'Set the form to be active so that the user sees the new item on the console
             Me.Activate()
@@ -371,7 +377,13 @@ Fail:
         If Not oNeedle.ByteArrayToFile(Xceed.Compression.QuickCompression.Decompress(myTargetWorkbook.Workbook.FileImage), sDirectory) Then GoTo Fail
 
         'Open the new workbook so it can be modified
-        If Not oExcel.WorkbookOpen(sDirectory, False) Then GoTo Fail
+        If Not oExcel.WorkbookOpen(sDirectory, False) Then
+            Try
+                File.Delete(sDirectory)
+            Catch ex As Exception
+            End Try
+            GoTo Fail
+        End If
 
         'Update the workbook guid property
         oExcel.WorkbookPropertiesSetValue(myTargetWorkbook.File.Name, "GvbmBookGuid", myTargetWorkbook.Workbook.Guid)

@@ -93,6 +93,8 @@ Public Class TreeItemFileStoredFile
 
         Dim oItem As VbmBudgetFileItemHelperStoredFile = Connection.Database.TableHandlers.BudgetFileStoredFile.FindByGuid(Guid)
 
+        If oItem Is Nothing Then Exit Sub
+
         If oItem.File.Name = "..." Then Exit Sub
 
         ' All three indexes are cleared first, so a file type not matched below shows no type
@@ -117,6 +119,8 @@ Public Class TreeItemFileStoredFile
         Dim oLvi As New System.Windows.Forms.ListViewItem
 
         lv.Items.Clear()
+
+        If oFile Is Nothing Then Exit Sub
 
         ' The information pane is rebuilt from scratch, with name first and cost centre only
         ' when the group is found.

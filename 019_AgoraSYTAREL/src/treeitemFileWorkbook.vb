@@ -152,6 +152,8 @@ Public Class TreeItemFileWorkbook
         ' rather than shown blank.
         lv.Items.Clear()
 
+        If oFile Is Nothing Then Exit Sub
+
         oLvi = lv.Items.Add(SytarelMain.oAgora.Translate("@XLBM_BOOK_NAME"))
         oLvi.SubItems.Add(oFile.File.Name)
 

@@ -108,7 +108,7 @@ Public Class TreeItemFileWorkbook
 
         Dim oFileItem As VbmBudgetFileItem = Connection.Database.TableHandlers.BudgetFile.FindByGuid(Guid)
         ' A file named "..." keeps whatever icons it already had.
-        If oFileItem.Name = "..." Then Exit Sub
+        If oFileItem Is Nothing OrElse oFileItem.Name = "..." Then Exit Sub
 
         ' Indexes are reset first, so a processing status not listed below shows no status
         ' icon.

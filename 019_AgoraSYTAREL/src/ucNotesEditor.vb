@@ -134,6 +134,8 @@ Public Class ucNotesEditor
 
         ' Update the detail
         If Not Connection.Database.TableHandlers.Notes.Update(Item) Then
+            _Items(fpsSheet1.ActiveRowIndex) = EditItem
+            fpsSheet1.ActiveCell.Text = EditItem.NoteText
             Return
         End If
 
@@ -220,6 +222,9 @@ Public Class ucNotesEditor
             .ActiveRowIndex = _Items.Count - 1
         End With
         fps.EditMode = True
+
+        ' Synchronise the visibility
+        SynchroniseVisibility()
 
         Return True
     End Function

@@ -258,7 +258,7 @@ Public Class ucUserDefinedFieldValueListEditor
 		' Edit mode opens on the appended item, which is the last row.
 		With fpsSheet1
 
-			.ActiveColumnIndex = 1
+			.ActiveColumnIndex = 0
 			.ActiveRowIndex = _Items.Count - 1
 
 			fps.EditMode = True

@@ -538,7 +538,7 @@ Public Class csSystem
             Dim varCookieContainer As New System.Net.CookieContainer
 
             varCookie = New System.Net.Cookie
-            varCookie.Domain = "http://localhost/Agora.WS/Alrivik.asmx"
+            varCookie.Domain = New System.Uri("http://localhost/Agora.WS/Alrivik.asmx").Host
             varCookie.Name = "Agora.WS"
             ' The expiry is five hours after the local clock at the time of the call.
             varCookie.Expires = DateAdd(DateInterval.Hour, 5, Now)

@@ -8,7 +8,7 @@ Module Common
         Dim objCookie As System.Net.Cookie
 
         objCookie = New System.Net.Cookie
-        objCookie.Domain = "http://localhost/Agora.WS/Alrivik.asmx"
+        objCookie.Domain = New System.Uri("http://localhost/Agora.WS/Alrivik.asmx").Host
         objCookie.Name = "AgoraWS"
         objCookie.Expires = DateAdd(DateInterval.Hour, 5, Now)
         objCookie.Discard = True

@@ -17,7 +17,7 @@ Namespace Sample1
         Public Sub CreateCookieContainer()
             Dim alrivikCookies As System.Net.CookieContainer = New System.Net.CookieContainer()
             Dim Cookie As System.Net.Cookie = New System.Net.Cookie()
-            Cookie.Domain = "http://localhost/Agora.WS/Alrivik.asmx"
+            Cookie.Domain = New System.Uri("http://localhost/Agora.WS/Alrivik.asmx").Host
             Cookie.Name = "Agora.WS"
             ' The cookie expires five hours after this call, and Discard marks it as a
             ' session-only cookie.

@@ -132,7 +132,7 @@ Public Class wnStandard
                             il.SubItems.Add(.Access.DataFieldCount)
 
                             ' Only Queries(1) to Queries(4) are read, in column order. If one
-                            ' fails, the later query cells of that row are not added.
+                            ' fails, the later query cells of that row are left blank.
                             If Not .Access.Queries Is Nothing Then
                                 Try
                                     'select
@@ -161,7 +161,9 @@ Public Class wnStandard
                                         il.SubItems.Add(.TransactionCount)
                                     End With
                                 Catch ex As Exception
-
+                                    Do While il.SubItems.Count < lvSessions.Columns.Count - 1
+                                        il.SubItems.Add("")
+                                    Loop
                                 End Try
                             End If
                             il.SubItems.Add(.Access.TimeoutMinutes.ToString)
@@ -253,7 +255,8 @@ Public Class wnStandard
             End If
 
         Catch ex As Exception
-
+            Cursor.Current = Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -303,6 +306,7 @@ Public Class wnStandard
             'initiate common stuff
             If Not Common.oAgora.Fenteno.System.Start(sError) Then
                 MessageBox.Show(sError, "Error User Logon", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Call Common.oAgora.System.SessionShutdown(sError)
                 Return
             End If
 

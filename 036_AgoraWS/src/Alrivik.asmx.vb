@@ -180,7 +180,8 @@ Public Class Alrivik
         WorkerIndex = _SessionAllocate(SessionID, "SystemDataLinkSettingsSet", SesssionIndex, "")
         Try
             SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.System.DataLinkUpdateSettingsSet(Settings)
-        Catch
+        Catch ex As Exception
+            Throw New System.Web.Services.Protocols.SoapException("Web Service Error " & ex.Message, SoapException.ServerFaultCode, "XXX")
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -194,7 +195,10 @@ Public Class Alrivik
         Try
             pResult = SharedState.Manager.UserLogon(CInt(WorkerIndex), SessionIndex, UserCode, UserPassword, Mode, TimeoutMinutes, Message, DeveloperMessage)
             SharedState.Manager.SessionStatsUpdate(SessionIndex, 1, 10)
-        Catch
+        Catch ex As Exception
+            Message = "Web Service Error " & ex.Message
+            DeveloperMessage = Message
+            pResult = Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
         Finally
             _SessionRelease(SessionIndex)
         End Try
@@ -236,7 +240,9 @@ Public Class Alrivik
         Try
             pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.User.Validate(UserCode, UserPassword, Mode, LastAttempt, Message)
             SharedState.Manager.SessionStatsUpdate(SesssionIndex, 1, 10)
-        Catch
+        Catch ex As Exception
+            Message = "Web Service Error " & ex.Message
+            pResult = Agora.Engine.csDtoUser.LS_USER_VALIDATE.INTERNAL_ERROR
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -714,7 +720,8 @@ Public Class Alrivik
         Try
             pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Dictionary.Update(pDictionaryItem)
             SharedState.Manager.SessionStatsUpdate(SesssionIndex, 1, 20)
-        Catch
+        Catch ex As Exception
+            Throw New System.Web.Services.Protocols.SoapException("Web Service Error " & ex.Message, SoapException.ServerFaultCode, "XXX")
         Finally
             _SessionRelease(SesssionIndex)
         End Try
@@ -893,10 +900,14 @@ Public Class Alrivik
         WorkerIndex = _SessionAllocate(SessionID, "QueryExecuteBatch", SesssionIndex, "")
         Try
             If SharedState.Manager.UserKilled(CInt(WorkerIndex), SesssionIndex) Then
+                pResult = New csDtoRecordSetList
+                pResult.ErrorsDetected = True
             Else
                 pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.ExecuteBatch(QueryList)
             End If
         Catch ex As Exception
+            pResult = New csDtoRecordSetList
+            pResult.ErrorsDetected = True
 
         Finally
             _SessionRelease(SesssionIndex)
@@ -946,6 +957,8 @@ Public Class Alrivik
                 pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Query.ExecuteSQLBatch(QuerySqlList)
             End If
         Catch ex As Exception
+            pResult = New csDtoRecordSetList
+            pResult.ErrorsDetected = True
 
         Finally
             _SessionRelease(SesssionIndex)

@@ -96,9 +96,9 @@ Public Module AutomationHandler
                                                                     Case "Version"
                                                                         ' A non-numeric Version throws here, and the Catch
                                                                         ' below records it.
-                                                                        ConsoleDetail.Application.Version = CInt(reader.ReadElementString())
+                                                                        ConsoleDetail.Application.Version = CInt(reader.ReadString())
                                                                     Case "ApplicationName"
-                                                                        ConsoleDetail.Application.ApplicationName = reader.ReadElementString()
+                                                                        ConsoleDetail.Application.ApplicationName = reader.ReadString()
 
                                                                 End Select
                                                             Case XmlNodeType.EndElement
@@ -114,9 +114,9 @@ Public Module AutomationHandler
                                                             Case XmlNodeType.Element
                                                                 ' Each child is stored as "Name|value", so
                                                                 ' <Path>C:\x</Path> becomes "Path|C:\x".
-                                                                ' ReadElementString throws if a child has nested
-                                                                ' elements.
-                                                                ApplicationDetail.Add(reader.Name & "|" & reader.ReadElementString())
+                                                                ' ReadString stops at the first nested element
+                                                                ' tag.
+                                                                ApplicationDetail.Add(reader.Name & "|" & reader.ReadString())
                                                             Case XmlNodeType.EndElement
                                                                 If reader.Name = "ApplicationDetail" Then
                                                                     ConsoleDetail.ApplicationDetail = ApplicationDetail
@@ -137,7 +137,7 @@ Public Module AutomationHandler
                                                                                 Case XmlNodeType.Element
                                                                                     ' Task children use the same "Name|value" form, and
                                                                                     ' tasks are kept in file order.
-                                                                                    TaskDetail.Add(reader.Name & "|" & reader.ReadElementString())
+                                                                                    TaskDetail.Add(reader.Name & "|" & reader.ReadString())
                                                                                 Case XmlNodeType.EndElement
                                                                                     If reader.Name = "Task" Then
                                                                                         ConsoleDetail.TaskList.Add(TaskDetail)
@@ -192,8 +192,11 @@ Public Module AutomationHandler
         ' once.
         File.Delete(_FilePathRunningFile)
 
-        ' A version of 0 fails without adding any message.
-        If _ConsoleDetailForApplication.Application.Version = 0 Then Return False
+        ' A version of 0 means no Version was read; an unreadable file has its messages already.
+        If _ConsoleDetailForApplication.Application.Version = 0 Then
+            If _ErrorsForRunningFile.Count = 0 Then _ErrorsForRunningFile.Add("Missing ConsoleDetail Version")
+            Return False
+        End If
         If _ConsoleDetailForApplication.Application.Version <> 1 Then
             _ErrorsForRunningFile.Add("Unhandled ConsoleDetail Version of " & _ConsoleDetailForApplication.Application.Version.ToString)
             Return False
@@ -244,7 +247,7 @@ Public Module AutomationHandler
             File.WriteAllLines(Filename, Buffer.ToArray)
             Return True
         Catch ex As Exception
-            LsSystem.oAgora.Debug.Warning("Error writing automation result file", Filename, Buffer.ToArray.ToString)
+            LsSystem.oAgora.Debug.Warning("Error writing automation result file", Filename, String.Join(Environment.NewLine, Buffer.ToArray))
             Return False
         End Try
 

@@ -17,6 +17,8 @@ Public Class AutomationTests
     Private SetupFile As String
     ''' <summary>The message boxes of the last run ("title: text", lines joined by " / ").</summary>
     Private Windows As New List(Of String)
+    ''' <summary>How the next task file is written (DisableFormatting: no whitespace between elements).</summary>
+    Private Layout As SaveOptions = SaveOptions.None
 
     <OneTimeSetUp()>
     Public Sub InstallPrepare()
@@ -44,7 +46,7 @@ Public Class AutomationTests
         Dim Task = Path.Combine(Path.GetTempPath(), "agora_console_automation_" & Guid.NewGuid.ToString("N") & ".vcas")
         Dim Result = Path.ChangeExtension(Task, ".vcar")
         Call New XElement("AutomationCommand", New XElement("Application", New XElement("Version", 1), New XElement("ApplicationName", Name)),
-                          Detail, New XElement("TaskList", Tasks)).Save(Task)
+                          Detail, New XElement("TaskList", Tasks)).Save(Task, Layout)
         Dim Launcher = Path.Combine(Root, "042_AgoraConsole", "tests", "Launcher", "bin", "Debug", "AgoraConsole.Launcher.exe")
         Dim Start As New ProcessStartInfo("mono", """" & Launcher & """ """ & SetupFile & """ """ & Task & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = Root}
         Start.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -115,6 +117,17 @@ Public Class AutomationTests
     <Test()>
     Public Sub TaskForAnApplicationNotInTheSetupFails()
         Assert.That(Automate("Missing", New XElement("ApplicationDetail", New XElement("Version", 1))), [Is].EqualTo({"1", "Failed", "Can't find application Missing"}))
+    End Sub
+
+    ''' <summary>A task file without whitespace between its elements is read whole: the name after Version counts.</summary>
+    <Test()>
+    Public Sub TaskFileWithoutWhitespaceIsReadWhole()
+        Layout = SaveOptions.DisableFormatting
+        Try
+            Assert.That(Automate("Missing", New XElement("ApplicationDetail", New XElement("Version", 1))), [Is].EqualTo({"1", "Failed", "Can't find application Missing"}))
+        Finally
+            Layout = SaveOptions.None
+        End Try
     End Sub
 
 End Class

@@ -21,12 +21,14 @@ Public Class CommandAboutConsole : Inherits Command
 #Region "Methods"
 
     Public Overrides Function Execute() As Boolean
-        ' Any failure showing the About box is swallowed. Execute never assigns a result, so it
-        ' returns False.
+        ' Any failure showing the About box is swallowed and reported by
+        ' returning False.
         Try
             LsSystem.oNeedle.ShowAbout(LsSystem.ProjectDisplayName, LsSystem.oNeedle.ResourceManager.IconGet(LsSystem.IconHashTable, "console", Agora.Needle.IconManager.IconStyle.Standard), True)
+            Return True
         Catch ex As Exception
             ' Couldn't show help
+            Return False
         End Try
     End Function
 

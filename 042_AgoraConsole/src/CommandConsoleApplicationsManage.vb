@@ -36,29 +36,30 @@ Public Class CommandConsoleApplicationsManage : Inherits Command
                 Data = File.ReadAllLines(SetupDetailFileIncluded)
             End If
 
-            Dim mca As New ManageConsoleApplications
-            mca.Initialise(LsSystem.oNeedle.String.ConvertStringArrayToGenericList(Data))
-            mca.ShowDialog()
-            ' Only a valid dialog result replaces the current setup. Cancelling leaves it
-            ' unchanged.
-            If mca.IsResultValid Then
-                ' Load each application found
-                Dim Res As List(Of IVisionConsoleSetupFileDetail) = mca.Result
+            Using mca As New ManageConsoleApplications
+                mca.Initialise(LsSystem.oNeedle.String.ConvertStringArrayToGenericList(Data))
+                mca.ShowDialog()
+                ' Only a valid dialog result replaces the current setup. Cancelling leaves it
+                ' unchanged.
+                If mca.IsResultValid Then
+                    ' Load each application found
+                    Dim Res As List(Of IVisionConsoleSetupFileDetail) = mca.Result
 
-                Dim ConsoleApplications As New List(Of ConsoleApplicationDetail)
-                Dim VisionConsoleSetupFileHandler As New VisionConsoleSetupFileHandler
+                    Dim ConsoleApplications As New List(Of ConsoleApplicationDetail)
+                    Dim VisionConsoleSetupFileHandler As New VisionConsoleSetupFileHandler
 
-                For i = 0 To Res.Count - 1
-                    Dim SetupDetailFile As IVisionConsoleSetupFileDetail
-                    ' Environment variables in stored paths, such as %ProgramFiles%, are expanded
-                    ' before the DLL is read.
-                    SetupDetailFile = VisionConsoleSetupFileHandler.ExtractVisionConsoleSetupFileDetailFromDll(Environment.ExpandEnvironmentVariables(Res(i).AssemblyFile))
-                    ConsoleApplications.Add(New ConsoleApplicationDetail(SetupDetailFile))
-                Next
+                    For i = 0 To Res.Count - 1
+                        Dim SetupDetailFile As IVisionConsoleSetupFileDetail
+                        ' Environment variables in stored paths, such as %ProgramFiles%, are expanded
+                        ' before the DLL is read.
+                        SetupDetailFile = VisionConsoleSetupFileHandler.ExtractVisionConsoleSetupFileDetailFromDll(Environment.ExpandEnvironmentVariables(Res(i).AssemblyFile))
+                        ConsoleApplications.Add(New ConsoleApplicationDetail(SetupDetailFile))
+                    Next
 
-                LsSystem.SetupFileOpen(ConsoleApplications)
+                    LsSystem.SetupFileOpen(ConsoleApplications)
 
-            End If
+                End If
+            End Using
             ' True even when the dialog was cancelled. Only an exception gives False.
             OKPressed = True
         Catch

@@ -57,7 +57,9 @@ Public Class CommandConsoleApplicationsOpen : Inherits Command
                 End If
                 OKPressed = True
             End If
-        Catch
+        Catch ex As Exception
+            OKPressed = False
+            MessageBox.Show(ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Return (OKPressed)

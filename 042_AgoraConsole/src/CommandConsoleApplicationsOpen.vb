@@ -45,12 +45,8 @@ Public Class CommandConsoleApplicationsOpen : Inherits Command
                 If Not Path.HasExtension(Ofd.FileName) Then Exit Function
                 If Not Path.GetExtension(Ofd.FileName).ToUpper = ".VCSF" Then Exit Function
 
-                ' Save the current config
-                If Not LsSystem.FinishConsoleApplications() Then
-                    OKPressed = False
-                    Exit Function
-                End If
-
+                ' SetupFileOpen finishes the running applications only once the file has been
+                ' read, so a file that can't be read leaves them running.
                 If Not LsSystem.SetupFileOpen(Ofd.FileName) Then
                     OKPressed = False
                     Exit Function

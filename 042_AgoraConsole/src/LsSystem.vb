@@ -157,11 +157,11 @@ Friend Module LsSystem
     ''' <summary>
     ''' The file is parsed twice, so the initial list is a separate instance from the one loaded
     ''' into the console. SetupFilePath and the initial list change only when opening succeeds. If
-    ''' parsing fails, the Nothing result reaches LoadConsoleApplication, which ends the process
-    ''' after the running applications have already been finished.
+    ''' parsing fails, False is returned and the running applications are left as they are.
     ''' </summary>
     Public Function SetupFileOpen(ByVal filename As String) As Boolean
-        If Not (SetupFileOpen(SetupFileParse(filename))) Then
+        Dim newConsoleApplications As List(Of ConsoleApplicationDetail) = SetupFileParse(filename)
+        If newConsoleApplications Is Nothing OrElse Not (SetupFileOpen(newConsoleApplications)) Then
             Return False
         Else
             _ConsoleApplicationDetailsInitial = SetupFileParse(filename)
@@ -196,12 +196,13 @@ Friend Module LsSystem
         End Try
     End Function
     ''' <summary>
-    ''' Returns Nothing after showing an error box on any failure, and every caller treats Nothing
-    ''' as fatal. Only ConsoleApplicationDetail elements produce entries, kept in file order.
+    ''' Returns Nothing after showing an error box on any failure: the start treats Nothing as
+    ''' fatal, SetupFileOpen returns False. Only ConsoleApplicationDetail elements produce entries,
+    ''' kept in file order. The reader is closed on every path.
     ''' </summary>
     Private Function SetupFileParse(ByVal fileName As String) As List(Of ConsoleApplicationDetail)
         Dim consoleApplicationDetailCurrent As New List(Of ConsoleApplicationDetail)
-        Dim setupReader As XmlTextReader
+        Dim setupReader As XmlTextReader = Nothing
         Try
             setupReader = New XmlTextReader(fileName)
             ' With no resolver, no external DTDs or entities are fetched while reading.
@@ -232,6 +233,10 @@ Friend Module LsSystem
             End If
             MessageBox.Show(updatedMessage.ToString, AssemblyName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
+        Finally
+            If setupReader IsNot Nothing Then
+                setupReader.Close()
+            End If
         End Try
         Return consoleApplicationDetailCurrent
     End Function
@@ -367,6 +372,7 @@ Friend Module LsSystem
         GenerateDefaultMenuStrip(_DefaultMenuStrip)
         GenerateDefaultToolStrip(_DefaultToolStrip)
         GenerateDefaultContextMenuStrip(_DefaultContextMenuStrip)
+        oConsole__GenerateDefaultStatusStrip(_DefaultStatusStrip)
         InitialiseConsoleApplication()
     End Sub
     ''' <summary>

@@ -69,6 +69,21 @@ Public Class ConsoleTests
         End Try
     End Sub
 
+    ''' <summary>File Open of a file that is no setup file shows the error; the console and its applications go on.</summary>
+    <Test()>
+    Public Sub OpenOfABrokenSetupFileKeepsTheApplications()
+        Dim Broken = Path.Combine(Path.GetTempPath(), "agora_console_" & Guid.NewGuid.ToString("N") & ".vcsf")
+        File.WriteAllText(Broken, "no setup file")
+        Try
+            Dim Before = ConsoleHost.Applications()
+            ConsoleHost.OnUi(Sub() Assert.That(CBool(ConsoleHost.Run("SetupFileOpen", Broken)), [Is].False))
+            Assert.That(ConsoleHost.Applications(), [Is].EqualTo(Before))
+            Assert.That(ConsoleHost.Messages, Has.Some.Contains("Invalid File"))
+        Finally
+            File.Delete(Broken)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The manager lists the applications of Installed.vcal (beside the console) from their DLLs;
     ''' the one picked is what the console then runs.

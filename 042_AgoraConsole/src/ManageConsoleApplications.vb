@@ -129,7 +129,8 @@ Public Class ManageConsoleApplications
         For index1 As Integer = 0 To LsSystem.ConsoleApplicationDetailsCurrent.Count - 1
             ' Builds the current list in the saved order of ConsoleApplicationDetailsCurrent, not
             ' the order the DLLs were found.
-            _DetailApplicationCurrent.Add(detailCurrent(FindByInternalName(detailCurrent, LsSystem.ConsoleApplicationDetailsCurrent(index1).NameInternal)))
+            Dim foundIndex As Integer = FindByInternalName(detailCurrent, LsSystem.ConsoleApplicationDetailsCurrent(index1).NameInternal)
+            If foundIndex <> -1 Then _DetailApplicationCurrent.Add(detailCurrent(foundIndex))
         Next
         _DetailApplicationSelection = detailSelection
     End Sub

@@ -64,7 +64,7 @@ Public Class CommandLogOnLogOff
 
                 ' Log On
             Else
-                oCTI.Logon(False, False)
+                bIsLoggedOn = (oCTI.Logon(False, False) = ConsoleApplicationLogonResult.Succeeded)
 
                 _ConsoleTreeItem.Expand(bIsLoggedOn, Nothing)
 
@@ -101,7 +101,7 @@ Public Class CommandLogOnLogOff
         _TextLogOn = oAgora.Direct.Culture.TransMes("@LOGON")
         _TextLogOff = oAgora.Direct.Culture.TransMes("@LOGOFF& &-")
 
-        Me.Text = oNeedle.String.AccessKeyApply(_TextLogOff, _AccessKey)
+        Refresh()
     End Sub
 
 End Class

@@ -59,6 +59,7 @@ Public Class MainMenu
         Dim ErrMessage As String = ""
         Dim LogonMessage = ""
         Dim LogonDetails = ""
+        Dim SessionStarted As Boolean = False
 
         Try
             ' Both are disabled while the service calls run so a second click cannot start another
@@ -107,6 +108,7 @@ Public Class MainMenu
             End If
 
             txSessionID.Text = mdSample.SessionID
+            SessionStarted = True
 
             ' Setup as Default Sessio ID
             mdSample.SessionID = mdSample.SessionID
@@ -160,6 +162,9 @@ Public Class MainMenu
             gbSamples.Enabled = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
+            If SessionStarted Then
+                cmSessionEnd_Click(Nothing, Nothing)
+            End If
             cmSessionStart.Enabled = True
         End Try
     End Sub
@@ -198,7 +203,11 @@ Public Class MainMenu
 
     Private Sub MainMenu_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' Terminate Session
-        mdSample.Fenteno.SessionTerminate(mdSample.SessionID)
+        Try
+            mdSample.Fenteno.SessionTerminate(mdSample.SessionID)
+        Catch ex As Exception
+            ' The form is closing, so a service that cannot be reached is ignored.
+        End Try
         ' Note Web Service Aborts are automatically Logged off
     End Sub
 

@@ -49,6 +49,27 @@ Public Class MainMenuTests
     End Sub
 
     ''' <summary>
+    ''' Closing the menu, with no session started, while the service can't be reached: an error in
+    ''' the form's event handlers reaches the window's thread exception handler.
+    ''' </summary>
+    <Test>
+    Public Sub ClosingWithoutASessionWhileTheServiceIsUnreachable()
+        Dim Errors As New List(Of Exception)
+        Dim Handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Errors.Add(e.Exception)
+        AddHandler Application.ThreadException, Handler
+        Try
+            Using fm As New MainMenu
+                fm.Show()
+                mdSample.Fenteno.Url = "http://127.0.0.1:9/Agora.WS/Alrivik.asmx"
+                Assert.That(CloseMessages(Sub() fm.Close()), [Is].Empty)
+            End Using
+        Finally
+            RemoveHandler Application.ThreadException, Handler
+        End Try
+        Assert.That(Errors, [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' The web service (036) served here behind the licence gate, as 036's own tests serve it: the
     ''' sample database with its user ANNA, and the served copy's workers prepared by PassedGate.
     ''' </summary>

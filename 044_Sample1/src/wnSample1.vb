@@ -457,7 +457,7 @@ Partial Public Class wnSample1
             End If
 
             ' Page numbers move only through DisplayResults, which takes _PageNo from rs.Page.No.
-            ' This button stays disabled until that runs.
+            ' This button stays disabled until that runs, or until the page is reported not ready.
             cmPageNext.Enabled = False
 
             'Get next Page
@@ -476,7 +476,8 @@ Partial Public Class wnSample1
             If Not blnPageReady Then
                 ' _PageNo is still the page on screen here, since it changes only when
                 ' DisplayResults runs.
-                MsgBox("Page " + CStr(_PageNo) + " is not ready yet", MsgBoxStyle.Information)
+                MsgBox("Page " + CStr(_PageNo + 1) + " is not ready yet", MsgBoxStyle.Information)
+                cmPageNext.Enabled = True
                 Exit Sub
             End If
 

@@ -162,10 +162,10 @@ Public Class wnSample3
                         If TreeNodeList.Count > GroupLevel Then
                             TreeNodeList.RemoveRange(GroupLevel, TreeNodeList.Count - GroupLevel)
                         End If
-                        If BranchNode Is Nothing Then
+                        If TreeNodeList(GroupLevel - 1) Is Nothing Then
                             TreeNodeList.Add(trSelection.Nodes.Add(Item.Description))
                         Else
-                            TreeNodeList.Add(BranchNode.Nodes.Add(Item.Description))
+                            TreeNodeList.Add(TreeNodeList(GroupLevel - 1).Nodes.Add(Item.Description))
                         End If
 
                         TreeNodeList(GroupLevel).Tag = Item.CodePath
@@ -380,6 +380,12 @@ Public Class wnSample3
             'Get the whole tree for the know table
             '---------------------------------------------------------------------------------------------
             FeedBack = Fenteno.TreeRecursiveGet(SessionID, Query, TreeList, 0)
+            If FeedBack.Item Is Nothing = False Then
+                For i = 0 To FeedBack.Item.Length - 1
+                    MsgBox(FeedBack.Item(i).UserMessage & vbLf & FeedBack.Item(i).DeveloperMessage)
+                Next
+                Exit Sub
+            End If
             MsgBox("Node Count =" & TreeList.NodeCount)
             '---------------------------------------------------------------------------------------------
             'Iterate through the tree collection and populate the node branches bases on the fields 

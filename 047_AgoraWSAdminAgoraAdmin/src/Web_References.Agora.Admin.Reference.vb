@@ -14,7 +14,7 @@ Partial Public Class QueryDataTableWithConnectionResponseQueryDataTableWithConne
   <System.Xml.Serialization.XmlAnyElementAttribute()>  _
   Public Any() As System.Xml.XmlElement
 
-  <System.Xml.Serialization.XmlAnyElementAttribute()>  _
+  <System.Xml.Serialization.XmlAnyElementAttribute(Namespace:="urn:schemas-microsoft-com:xml-diffgram-v1")>  _
   Public Any1 As System.Xml.XmlElement
 End Class
 

@@ -288,8 +288,8 @@ Module NeedleMain
   ''' </summary>
   Public Function FileToByteArray(ByVal FileName As String) As Byte()
     'Objects
-    Dim fs As System.IO.FileStream
-    Dim br As System.IO.BinaryReader
+    Dim fs As System.IO.FileStream = Nothing
+    Dim br As System.IO.BinaryReader = Nothing
     'Begin
     Try
       fs = New System.IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
@@ -302,6 +302,9 @@ Module NeedleMain
     Catch ex As Exception
       oAgora.Debug.Warning("Error reading file", FileName, ex.Message)
       FileToByteArray = Nothing
+    Finally
+      If br IsNot Nothing Then br.Close()
+      If fs IsNot Nothing Then fs.Close()
     End Try
   End Function
 
@@ -340,8 +343,8 @@ Module NeedleMain
   ''' </summary>
   Public Function ByteArrayToFile(ByVal File() As Byte, ByVal FileName As String) As Boolean
     'Objects
-    Dim fs As System.IO.FileStream
-    Dim bw As System.IO.BinaryWriter
+    Dim fs As System.IO.FileStream = Nothing
+    Dim bw As System.IO.BinaryWriter = Nothing
     Dim intCount As Integer
     'Begin
     Try
@@ -358,6 +361,9 @@ Module NeedleMain
     Catch ex As Exception
       oAgora.Debug.Warning("Error writing file", FileName, ex.Message)
       Return False
+    Finally
+      If bw IsNot Nothing Then bw.Close()
+      If fs IsNot Nothing Then fs.Close()
     End Try
   End Function
 
@@ -367,9 +373,9 @@ Module NeedleMain
   ''' </summary>
   Public Function StringToFile(ByVal s As String, ByVal FileName As String) As Boolean
     Try
-      Dim swOut As New System.IO.StreamWriter(FileName)
-      swOut.Write(s)
-      swOut.Close()
+      Using swOut As New System.IO.StreamWriter(FileName)
+        swOut.Write(s)
+      End Using
       StringToFile = True
     Catch ex As Exception
       oAgora.Debug.Warning("Error writing file", FileName, ex.Message)

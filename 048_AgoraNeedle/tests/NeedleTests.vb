@@ -135,6 +135,32 @@ Public Class NeedleTests
         Assert.That(Clicked, [Is].EqualTo(1))
     End Sub
 
+    ''' <summary>
+    ''' A record number typed below the first is brought up to it before it becomes current, and
+    ''' the box shows 0 once no record is left.
+    ''' </summary>
+    <Test()>
+    Public Sub RecordSelectorKeepsTheTypedRecordInRange()
+        Using Selector As New Agora.Needle.RecordSelector
+            Selector.RecordCount = 5
+            Selector.tbnRecordCurrent.Text = "0"
+            GetType(Agora.Needle.RecordSelector).GetMethod("tbnRecordCurrent_Leave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Selector, {Nothing, Nothing})
+            Assert.That(Selector.RecordCurrent, [Is].EqualTo(1))
+            Selector.RecordCount = 0
+            Assert.That(Selector.tbnRecordCurrent.Text, [Is].EqualTo("0"))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A write that fails once the file is made still closes it, so the next write succeeds.
+    ''' </summary>
+    <Test()>
+    Public Sub AFailedWriteLeavesTheFileClosed()
+        Dim FileName = Path.Combine(mDir, "image.dat")
+        Assert.That(Needle.ByteArrayToFile(Nothing, FileName), [Is].False)
+        Assert.That(Needle.ByteArrayToFile({1, 2}, FileName), [Is].True)
+    End Sub
+
     <Test()>
     Public Sub TheSystemFormHoldsTheSystemIcons()
         Assert.That(Needle.SystemIcons.ImageList.Images.Count, [Is].EqualTo(1))

@@ -119,13 +119,14 @@ Public Class NeedleTreeNode
       End If
       ' While IsIgnoreEvents is set the state is stored here directly; otherwise
       ' NeedleTreeView.SetCheckState handles it. Outside a NeedleTreeView the error is swallowed
-      ' and the new state is dropped.
+      ' and the new state is stored here directly.
       If _IsIgnoreEvents Then
         _CheckState = myCheckState
       Else
         Try
           CType(TreeView, NeedleTreeView).SetCheckState(Me, myCheckState)
         Catch      'not important
+          _CheckState = myCheckState
         End Try
       End If
     End Set
@@ -136,13 +137,14 @@ Public Class NeedleTreeNode
       Return _CheckState
     End Get
     Set(ByVal value As Windows.Forms.CheckState)
-      ' Same rule as Checked: the value is stored here only while IsIgnoreEvents is set.
+      ' Same rule as Checked: the value is stored here while IsIgnoreEvents is set or outside a NeedleTreeView.
       If _IsIgnoreEvents Then
         _CheckState = value
       Else
         Try
           CType(TreeView, NeedleTreeView).SetCheckState(Me, value)
         Catch      'not important
+          _CheckState = value
         End Try
       End If
     End Set

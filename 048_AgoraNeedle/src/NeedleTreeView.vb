@@ -215,7 +215,7 @@ Public Class NeedleTreeView
         Dim Invalidate As Boolean = (nNode.Nodes.Count <> 0) Or Not (nNode.Parent Is Nothing)
         Dim tnaParents() As TreeNode
         Dim i As Integer
-        For i = 0 To nNode.Nodes.Count
+        For i = 0 To nNode.Nodes.Count - 1
             Try
                 n = CType(nNode.Nodes(i), NeedleTreeNode)
                 SetCheckedStateRecursive(n, CheckStateValue)

@@ -20,11 +20,12 @@ Public Class ObjectTool
             ByVal FileName As String, _
             ByVal o As Object)
 
-        Dim fs As FileStream = New FileStream(FileName, FileMode.Create)
-        Dim sc As StreamingContext = New StreamingContext(StreamingContextStates.File)
-        Dim sf As SoapFormatter = New SoapFormatter(Nothing, sc)
-        sf.Serialize(fs, o)
-        fs.Close()
+        Using fs As FileStream = New FileStream(FileName, FileMode.Create)
+            Dim sc As StreamingContext = New StreamingContext(StreamingContextStates.File)
+            Dim sf As SoapFormatter = New SoapFormatter(Nothing, sc)
+            sf.Serialize(fs, o)
+            fs.Close()
+        End Using
 
     End Sub
 
@@ -180,7 +181,7 @@ Public Class ObjectTool
 
         For i As Integer = 0 To Source.Images.Count - 1
             Destination.Images.Add( _
-                DirectCast(Source.Images.Item(i).Clone, Drawing.Image))
+                Source.Images.Item(i))
         Next i
 
     End Sub

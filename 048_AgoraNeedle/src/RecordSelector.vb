@@ -60,9 +60,8 @@ Public Class RecordSelector
 
         Dim width_available As Integer = Me.Width - x
         ' Space left for the record box after the right-hand controls. Each is counted as its
-        ' width plus a 1-pixel gap. With default flags and Width 464: 464 - 50 - 25 - 25 - 25 - 25
-        ' = 314.
-        width_available -= (cmdAssistGoto.Width + 1)
+        ' width plus a 1-pixel gap. With default flags and Width 464: 464 - 50 - 25 - 25 - 25
+        ' = 339.
         If _IsAllowCommandGoto Then width_available -= (cmdAssistGoto.Width + 1)
         If _IsAllowCommandNext Then width_available -= (cmdAssistNext.Width + 1)
         If _IsAllowCommandLast Then width_available -= (cmdAssistLast.Width + 1)
@@ -73,7 +72,7 @@ Public Class RecordSelector
 
         ' If the control is too narrow for the record box, it is widened and this pass stops. The
         ' Width change raises Resize, which runs Synchronise again with the new width. Example
-        ' with default flags: Width 120 gives 120 - 50 - 100 = -30, so Width grows by 60 to 180
+        ' with default flags: Width 120 gives 120 - 50 - 75 = -5, so Width grows by 35 to 155
         ' and the next pass gets exactly 30.
         If width_available < txtWidthMin Then
             Me.Width += txtWidthMin - width_available
@@ -289,6 +288,8 @@ Public Class RecordSelector
         EnsureRecordIndexValid()
 
         If tbnRecordCurrent.Text.Trim = "" Then Exit Sub 'invalid entry
+        ' A number below the first record is brought up to it when taken, not while it is typed.
+        If CInt(tbnRecordCurrent.Text) < tbnRecordCurrentMinimum Then tbnRecordCurrent.Text = tbnRecordCurrentMinimum.ToString
 
         ' Compared as text, so an entry such as "05" with RecordCurrent 5 counts as a change and
         ' raises BeforeCurrentRecordChange.

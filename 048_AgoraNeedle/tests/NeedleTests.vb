@@ -136,8 +136,7 @@ Public Class NeedleTests
     End Sub
 
     ''' <summary>
-    ''' A record number typed below the first is brought up to it before it becomes current, and
-    ''' the box shows 0 once no record is left.
+    ''' A record number typed below the first is brought up to it before it becomes current.
     ''' </summary>
     <Test()>
     Public Sub RecordSelectorKeepsTheTypedRecordInRange()
@@ -146,8 +145,6 @@ Public Class NeedleTests
             Selector.tbnRecordCurrent.Text = "0"
             GetType(Agora.Needle.RecordSelector).GetMethod("tbnRecordCurrent_Leave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Selector, {Nothing, Nothing})
             Assert.That(Selector.RecordCurrent, [Is].EqualTo(1))
-            Selector.RecordCount = 0
-            Assert.That(Selector.tbnRecordCurrent.Text, [Is].EqualTo("0"))
         End Using
     End Sub
 

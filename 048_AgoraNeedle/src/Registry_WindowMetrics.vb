@@ -43,8 +43,8 @@ Public Class WindowMetrics
     Dim oScreen As Screen
 
     Try
-      ' Any failure to fetch the stored value or build the reader falls back to a zero-sized,
-      ' Normal window.
+      ' Any failure to fetch the stored value or build the reader falls back to zeroed, Normal
+      ' metrics, which leave the form at its designed size.
       Restore(New Xml.XmlTextReader(New System.IO.StringReader(oAgora.Client.GetValue(Group, KeyId))), 0)
     Catch
       With _Data
@@ -56,8 +56,8 @@ Public Class WindowMetrics
       End With
     End Try
 
-    ' The form is moved and resized from _Data here. A zero Width or Height from a failed load is
-    ' also applied.
+    ' The form is moved and resized from _Data here. A zero Width or Height from a failed load
+    ' leaves the form as designed.
     SynchroniseDataToForm(f)
 
     oScreen = Screen.FromControl(f)
@@ -71,9 +71,11 @@ Public Class WindowMetrics
         .Left = 0
       End If
     End With
+    SynchroniseDataToForm(f)
   End Sub
 
   Private Sub SynchroniseDataToForm(ByVal f As System.Windows.Forms.Form)
+    If _Data.Width <= 0 Or _Data.Height <= 0 Then Exit Sub
     ' Without Manual, Windows Forms would ignore Location and pick its own start position.
     f.StartPosition = System.Windows.Forms.FormStartPosition.Manual
     f.Location = New Point(_Data.Left, _Data.Top)

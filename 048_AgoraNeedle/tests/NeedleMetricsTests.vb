@@ -30,6 +30,26 @@ Partial Public Class NeedleTests
         Assert.That(Restored(), [Is].EqualTo("Maximized {X=60,Y=70,Width=380,Height=240}"))
     End Sub
 
+    ''' <summary>
+    ''' A form with no stored metrics keeps its designed size, and one stored off the screen comes
+    ''' back onto it.
+    ''' </summary>
+    <Test()>
+    Public Sub WindowMetricsKeepTheDesignedSizeAndTheScreen()
+        Using f As New Form With {.Size = New Drawing.Size(300, 200)}
+            Needle.WindowMetrics.LoadToForm(f, New Agora.Needle.WindowMetricDetail("NeedleTests", "wmNeverSaved"))
+            Assert.That(f.Size, [Is].EqualTo(New Drawing.Size(300, 200)))
+        End Using
+        Dim Detail As New Agora.Needle.WindowMetricDetail("NeedleTests", "wmOffScreen")
+        Using Saved As New Form With {.StartPosition = FormStartPosition.Manual, .Bounds = New Drawing.Rectangle(5000, 4000, 300, 200)}
+            Needle.WindowMetrics.SaveFromForm(Saved, Detail)
+        End Using
+        Using f As New Form
+            Needle.WindowMetrics.LoadToForm(f, Detail)
+            Assert.That(f.Location, [Is].EqualTo(New Drawing.Point(0, 0)))
+        End Using
+    End Sub
+
     <Test()>
     Public Sub OpenRecordSetAnswersFalseForARefusedStatement()
         Dim Connection As New ADODB.Connection

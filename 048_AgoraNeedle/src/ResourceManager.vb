@@ -131,6 +131,13 @@ Public Class ResourceManager
                 Icon = New IconManager( _
                     CallingAssembly.GetManifestResourceStream( _
                         ResourceNames(i)))
+                If Icon Is Nothing Then
+                    NeedleMain.Debug.Diagnostic( _
+                        NeedleMain.String.DebugMessageBuild( _
+                            "Can't load icon resource", _
+                            ResourceNames(i), _
+                            Err.Description))
+                End If
                 Return Icon
             End If
         Next

@@ -49,6 +49,10 @@ Public Class SystemIcons
     ByVal uFlags As Integer) As IntPtr
     End Function
 
+    <DllImport("user32.dll", SetLastError:=True)> _
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
 
     Public ReadOnly Property ImageList() As ImageList
         Get
@@ -64,12 +68,14 @@ Public Class SystemIcons
     Public Function GetIconAssociatedWithFileExtension(ByVal FileExtension As String) As Icon
 
         Dim TempFilePath As String = ""
+        Dim BaseTempPath As String = ""
         Dim fs As System.IO.FileStream
         Dim AssociatedExec As String
 
         Try
             'First create a temp file of the extension assigned to it
-            TempFilePath = IO.Path.GetTempFileName & "." & FileExtension
+            BaseTempPath = IO.Path.GetTempFileName
+            TempFilePath = BaseTempPath & "." & FileExtension
             ' The file must exist on disk for FindExecutable. It is closed so the delete in
             ' Finally can succeed.
             fs = System.IO.File.Create(TempFilePath)
@@ -88,7 +94,8 @@ Public Class SystemIcons
             'get the Icon associated with it
             GetIconAssociatedWithFileExtension = GetIconAssociatedWithFile(GetExecutableFilePathAssociatedWithFile(TempFilePath))
         Finally
-            'Make sure the temporary file has been deleted
+            'Make sure the temporary files have been deleted
+            If BaseTempPath <> "" Then System.IO.File.Delete(BaseTempPath)
             System.IO.File.Delete(TempFilePath)
         End Try
 
@@ -115,7 +122,9 @@ Public Class SystemIcons
         ' Get the file information.
         ImageHandle = SHGetFileInfo(FilePath, 0, fi, Marshal.SizeOf(fi), uFlags)
 
-        Return (Icon.FromHandle(fi.hIcon))
+        Dim Result As Icon = CType(Icon.FromHandle(fi.hIcon).Clone(), Icon)
+        DestroyIcon(fi.hIcon)
+        Return (Result)
 
     End Function
 
@@ -146,7 +155,7 @@ Public Class SystemIcons
         End If
 
         ' Return the absolute path to the associated application.
-        If Result >= ERROR_FILE_SUCCESS Then
+        If Result > ERROR_FILE_SUCCESS Then
             Return (sb.ToString)
         End If
 

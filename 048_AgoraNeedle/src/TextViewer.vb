@@ -41,7 +41,7 @@ Public Class TextViewer
 
     Private Sub cmdPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
         Try
-            PrintData = txtMessage.Text.Split(ControlChars.Cr)
+            PrintData = txtMessage.Text.Replace(ControlChars.CrLf, ControlChars.Cr).Split(ControlChars.Cr)
             PrintDataLineIndex = 0
             PrintFont = txtMessage.Font
             IsPrintClicked = True

@@ -283,6 +283,10 @@ Public Class _String
         Dim strDecimalPart As String = "0"
 
         Call DecimalSplit(Number, WholePart, strDecimalPart)
+        'keep only as many leading fraction digits as an Integer can hold
+        Do While CDec(strDecimalPart) > Integer.MaxValue
+            strDecimalPart = strDecimalPart.Substring(0, strDecimalPart.Length - 1).TrimEnd("0"c)
+        Loop
         DecimalPart = CInt(strDecimalPart)
 
     End Sub

@@ -27,6 +27,7 @@ Public Class Sentry
         Dim fil As MyFile
         Dim found
 
+        SyncLock watchlist
         For Each fil In watchlist
             found = LCase(fil.FileName) = LCase(fname)
             If found Then
@@ -38,6 +39,7 @@ Public Class Sentry
         If found Then
             watchlist.Remove(fil)
         End If
+        End SyncLock
 
 
     End Sub
@@ -48,6 +50,7 @@ Public Class Sentry
 
 
             ' A name already registered is ignored, so its first key stays.
+            SyncLock watchlist
             For Each existing As MyFile In watchlist
                 If LCase(existing.FileName) = LCase(fname) Then
                     Exit Sub
@@ -60,6 +63,7 @@ Public Class Sentry
             fil.Key = Key
 
             watchlist.Add(fil)
+            End SyncLock
 
         Catch ex As Exception
 
@@ -81,6 +85,10 @@ Public Class Sentry
         watchfolder.NotifyFilter = (NotifyFilters.FileName Or NotifyFilters.LastWrite)
         watchfolder.NotifyFilter = (watchfolder.NotifyFilter Or NotifyFilters.DirectoryName)
         watchfolder.NotifyFilter = (watchfolder.NotifyFilter Or NotifyFilters.LastAccess)
+        RemoveHandler watchfolder.Changed, AddressOf Me.logchange
+        RemoveHandler watchfolder.Created, AddressOf Me.logchange
+        RemoveHandler watchfolder.Deleted, AddressOf Me.logchange
+        RemoveHandler watchfolder.Renamed, AddressOf Me.logrename
         AddHandler watchfolder.Changed, AddressOf Me.logchange
         AddHandler watchfolder.Created, AddressOf Me.logchange
         AddHandler watchfolder.Deleted, AddressOf Me.logchange
@@ -98,6 +106,7 @@ Public Class Sentry
 
         Dim fil As MyFile
         Dim found As Boolean
+        SyncLock watchlist
         For Each fil In watchlist
             ' e.Name is relative to Path, so registered names must be too; case is ignored.
             found = LCase(fil.FileName) = LCase(e.Name)
@@ -105,6 +114,7 @@ Public Class Sentry
                 Exit For
             End If
         Next
+        End SyncLock
 
         ' When no entry matches, fil still holds the last entry, so this check keeps that entry's
         ' key from being raised.
@@ -129,12 +139,14 @@ Public Class Sentry
         Dim fil As MyFile
         Dim found As Boolean
 
+        SyncLock watchlist
         For Each fil In watchlist
             found = LCase(fil.FileName) = LCase(e.OldName)
             If found = True Then
                 Exit For
             End If
         Next
+        End SyncLock
 
         If found = False Then
             Exit Sub

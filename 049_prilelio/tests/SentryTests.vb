@@ -32,4 +32,23 @@ Public Class SentryTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub APathSetAgainRaisesEachEventOnce()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder)
+        Try
+            Dim created As Integer = 0
+            Dim s As New prilelio.Sentry()
+            AddHandler s.FileCreated, Sub(name, key) Interlocked.Increment(created)
+            s.Path = folder
+            s.Path = folder
+            s.AddFileWatch("a.txt", 1)
+            File.WriteAllText(Path.Combine(folder, "a.txt"), "x")
+            Thread.Sleep(3000)
+            Assert.AreEqual(1, created)
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
 End Class

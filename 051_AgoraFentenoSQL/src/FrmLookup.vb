@@ -27,6 +27,7 @@ Public Class frmLookup
         Me.selectedTNode = CType(TnodeObj, TreeNode)
         If Me.selectedTNode Is Nothing Then
             Dispose()
+            Exit Sub
         End If
         Me.SelectedFieldItem = CType(Me.selectedTNode.Tag, clsNodeProperties)
 
@@ -331,6 +332,8 @@ Public Class frmLookup
 
         Catch ex As Exception
             Me.clsCommon.poAgora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name, ex.Message)
+            System.Windows.Forms.Application.UseWaitCursor = False
+            System.Windows.Forms.Application.DoEvents()
 
         End Try
     End Sub
@@ -407,6 +410,7 @@ Public Class frmLookup
                 ElseIf FieldDef.Rules.FilterMode = csDtoFieldItem.LS_FIELD_FILTER_MODE.LS_FIELD_FILTER_MODE_NOFILTER Then
                     ' A field that takes no filter has no lookup, so the dialog closes.
                     Me.Dispose()
+                    Exit Sub
                 End If
 
                 Me.lblFilterCode.Text = ""
@@ -503,7 +507,7 @@ Public Class frmLookup
                 If SelectedMode = SelectedMode.MODE_SINGLE Then
                     ' For one row the result is [CodePath]='tag'.
                     FilterCode = _
-                      FilterCode & "[" & SelectedFieldItem.CodePath & "]" & "='" & Me.lvLookupList.SelectedItems(0).Tag & "'"
+                      FilterCode & "[" & SelectedFieldItem.CodePath & "]" & "=" & SqlLiteral(CStr(Me.lvLookupList.SelectedItems(0).Tag))
 
                     Me.clsCommon.pUserCtrlSQLEditor.EditCtrlSetText(FilterCode)
                     Dispose()
@@ -512,7 +516,7 @@ Public Class frmLookup
                     ' with every selected tag included.
                     FilterCode = "[" & SelectedFieldItem.CodePath & "]" & " " & "IN ("
                     For i = 0 To Me.lvLookupList.SelectedItems.Count - 1
-                        FilterCodeIN = FilterCodeIN & "'" & Me.lvLookupList.SelectedItems(i).Tag & "', "
+                        FilterCodeIN = FilterCodeIN & SqlLiteral(CStr(Me.lvLookupList.SelectedItems(i).Tag)) & ", "
                     Next
                     ' Trim drops the trailing space and Mid drops the trailing comma, so "'A',
                     ' 'B', " becomes "'A', 'B'".
@@ -526,9 +530,9 @@ Public Class frmLookup
 
                     ' The BETWEEN bounds are the tags of the first and last selected rows. The
                     ' rows in between are not read.
-                    FilterCodeBETWEEN = "'" & Me.lvLookupList.SelectedItems(0).Tag & "'"
+                    FilterCodeBETWEEN = SqlLiteral(CStr(Me.lvLookupList.SelectedItems(0).Tag))
 
-                    FilterCodeIN = "'" & Me.lvLookupList.SelectedItems(Me.lvLookupList.SelectedItems.Count - 1).Tag & "'"
+                    FilterCodeIN = SqlLiteral(CStr(Me.lvLookupList.SelectedItems(Me.lvLookupList.SelectedItems.Count - 1).Tag))
 
                     FilterCode = FilterCode & FilterCodeBETWEEN & " " & "AND" & " " & FilterCodeIN
 
@@ -547,7 +551,7 @@ Public Class frmLookup
                 ' A tree selection always produces an equals filter on the node's FilterCode,
                 ' even when the node has children.
                 FilterCode = _
-                  "[" & SelectedFieldItem.CodePath & "]" & " = '" & hp.FilterCode & "'"
+                  "[" & SelectedFieldItem.CodePath & "]" & " = " & SqlLiteral(hp.FilterCode)
 
                 Me.clsCommon.pUserCtrlSQLEditor.EditCtrlSetText(FilterCode)
                 hp = Nothing
@@ -558,5 +562,14 @@ Public Class frmLookup
             MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Datalink SQL")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A code as a literal of the engine's SQL, whose grammar (FENTENO-SQL.cgt) knows no escape:
+    ''' a code that holds a single quote goes between double quotes, O'Neil as "O'Neil".
+    ''' </summary>
+    Friend Shared Function SqlLiteral(ByVal Code As String) As String
+        If InStr(Code, "'") <> 0 Then Return """" & Code & """"
+        Return "'" & Code & "'"
+    End Function
 
 End Class

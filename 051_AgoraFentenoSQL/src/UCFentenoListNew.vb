@@ -300,6 +300,8 @@ Partial Public Class UCFentenoListNew
 
 		Catch e1 As Exception
 			MsgBox(Err.Description, MsgBoxStyle.Exclamation, "Datalink SQL")
+			Me.tvFentenoListNew.Enabled = True
+			Application.UseWaitCursor = False
 			Exit Sub
 		End Try
 
@@ -442,9 +444,9 @@ Partial Public Class UCFentenoListNew
 				End If
 			End If
 
-			' Without a current query, this control disposes itself and no lookup is shown.
+			' Without a current query, no lookup is shown.
 			If Me.clsCommon.pQuery Is Nothing Then
-				Me.Dispose()
+				MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@LOOKUP_NO_AVAL"), MsgBoxStyle.Exclamation, "Datalink SQL")
 				Exit Sub
 			End If
 
@@ -520,16 +522,17 @@ Partial Public Class UCFentenoListNew
 
 						' if not added to list clause, then add to Between clause
 						If objLookup.SelectionList.Item(i).Value(0) = objLookup.SelectionList.Item(i).Value(1) Then
-							' Single quotes are doubled to keep the literal valid SQL. For
-							' example, it's becomes 'it''s'.
-							InClause = InClause & "'" & Replace(objLookup.SelectionList.Item(i).Value(0), "'", "''") & "',"
+							' A value that holds a single quote goes between double quotes, as
+							' the engine's SQL has no escape. For example, it's becomes "it's".
+							InClause = InClause & frmLookup.SqlLiteral(objLookup.SelectionList.Item(i).Value(0)) & ","
 						Else
 							' Create Between Clause
 							' not good if range is included and normal items are joined
 							' need to use lookup.BetweenClause
-							BetClause = BetClause & "[" & tmpNodeProperties.CodePath & "] BETWEEN '" & _
-							Replace(objLookup.SelectionList.Item(i).Value(0), "'", "''") & "' AND '" & _
-							Replace(objLookup.SelectionList.Item(i).Value(1), "'", "''") & "',"
+							If Not BetClause = "" Then BetClause = BetClause & " OR "
+							BetClause = BetClause & "[" & tmpNodeProperties.CodePath & "] BETWEEN " & _
+							frmLookup.SqlLiteral(objLookup.SelectionList.Item(i).Value(0)) & " AND " & _
+							frmLookup.SqlLiteral(objLookup.SelectionList.Item(i).Value(1))
 						End If
 
 					Next
@@ -537,10 +540,10 @@ Partial Public Class UCFentenoListNew
 					' Between Value
 					If objLookup.Value(0) = objLookup.Value(1) Then
 						' A range whose two ends are equal is treated as a single value.
-						InClause = "'" & Replace(objLookup.Value(0), "'", "''") & "'"
+						InClause = frmLookup.SqlLiteral(objLookup.Value(0))
 					Else
-						BetClause = "[" & tmpNodeProperties.CodePath & "] BETWEEN '" & _
-						Replace(objLookup.Value(0), "'", "''") & "' AND '" & Replace(objLookup.Value(1), "'", "''") & "'"
+						BetClause = "[" & tmpNodeProperties.CodePath & "] BETWEEN " & _
+						frmLookup.SqlLiteral(objLookup.Value(0)) & " AND " & frmLookup.SqlLiteral(objLookup.Value(1))
 					End If
 				End If
 
@@ -554,8 +557,8 @@ Partial Public Class UCFentenoListNew
 				End If
 
 				If Not BetClause = "" Then
-					' Only the final comma is removed, so several ranges stay comma-separated,
-					' e.g. "[C] BETWEEN '1' AND '5',[C] BETWEEN '7' AND '9'".
+					' Several ranges are joined with OR,
+					' e.g. "[C] BETWEEN '1' AND '5' OR [C] BETWEEN '7' AND '9'".
 					If Not Mid(BetClause, Len(BetClause), Len(BetClause)) <> "," Then
 						BetClause = Mid(BetClause, 1, Len(BetClause) - 1)
 					End If
@@ -563,10 +566,10 @@ Partial Public Class UCFentenoListNew
 
 				' Prepare WhereClause
 				If Not InClause = "" And Not BetClause = "" Then
-					' Both parts are joined with AND, e.g. "[C] IN ('A') AND [C] BETWEEN '1' AND
+					' Both parts are joined with OR, e.g. "[C] IN ('A') OR [C] BETWEEN '1' AND
 					' '5'".
 					WhereClause = "[" & tmpNodeProperties.CodePath & "] IN (" & InClause & _
-					 ") AND " & BetClause
+					 ") OR " & BetClause
 				ElseIf InClause = "" And Not BetClause = "" Then
 					WhereClause = BetClause
 				ElseIf Not InClause = "" And BetClause = "" Then

@@ -479,10 +479,12 @@ Public Class UCSQLEditor
     End Sub
 
     ''' <summary>
-    ''' Clears the references clsCommon holds to this editor's controls and form.
+    ''' Stops handling clsCommon's events and clears the references clsCommon holds to this
+    ''' editor's controls and form; clsCommon keeps the editor, whose text it still reads.
     ''' </summary>
     Private Sub UCSQLEditor_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Try
+            clsCommonEvents = Nothing
             Me.clsCommon.pSQLEditorFormControls = Nothing
             Me.clsCommon.pSQLEditorForm = Nothing
 
@@ -606,7 +608,12 @@ Public Class UCSQLEditor
                         FpSpreadOutput.SaveExcel(.FileName, FarPoint.Excel.ExcelSaveFlags.SaveAsFiltered)
                     End If
                 Else
-                    FpSpreadOutput.SaveExcel(.FileName, FarPoint.Excel.ExcelSaveFlags.SaveAsFiltered)
+                    Try
+                        FpSpreadOutput.SaveExcel(.FileName, FarPoint.Excel.ExcelSaveFlags.SaveAsFiltered)
+                    Catch ex As Exception
+                        MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@ALREADY_OPEN", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
+                        Err.Clear()
+                    End Try
                     If Err.Number = 5 Then
                         MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@ALREADY_OPEN", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
                         Err.Clear()
@@ -631,7 +638,12 @@ Public Class UCSQLEditor
                         FpSpreadOutput.Save(.FileName, True)
                     End If
                 Else
-                    FpSpreadOutput.Save(.FileName, True)
+                    Try
+                        FpSpreadOutput.Save(.FileName, True)
+                    Catch ex As Exception
+                        MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@ALREADY_OPEN", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
+                        Err.Clear()
+                    End Try
                     If Err.Number = 5 Then
                         MsgBox(Me.clsCommon.poAgora.Culture.TransMes("@ALREADY_OPEN", .FileName), MsgBoxStyle.Exclamation, "Datalink SQL")
                         Err.Clear()
@@ -746,11 +758,10 @@ Public Class UCSQLEditor
         fnt = OutputFontDialog.Font
         FpSpreadOutput.Font = fnt
         rkey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\Font", True)
-        ' The Font subkey is created under its parent, which must already exist for OpenSubKey to
-        ' return a key.
+        ' The Font subkey is created under its parent, which is itself created when absent.
         If rkey Is Nothing Then
-            rkey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL", True)
-            rkey.CreateSubKey("Font")
+            rkey = My.Computer.Registry.CurrentUser.CreateSubKey("Software\Vision\FentenoSQL")
+            rkey.CreateSubKey("Font").Close()
             rkey.Close()
             rkey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\Font", True)
             rkey.SetValue("size", fnt.Size)
@@ -761,6 +772,7 @@ Public Class UCSQLEditor
             rkey.SetValue("family", fnt.FontFamily.Name)
             rkey.SetValue("style", CInt(fnt.Style))
         End If
+        rkey.Close()
     End Sub
     ''' <summary>
     ''' Reads back the three values SetFont writes and leaves the designer font when the key is
@@ -777,6 +789,7 @@ Public Class UCSQLEditor
             fsize = rkey.GetValue("size")
             ffamily = rkey.GetValue("family")
             fstyle = rkey.GetValue("style")
+            rkey.Close()
             fnt = New Font(ffamily, fsize, fstyle)
             OutputFontDialog.Font = fnt
             FpSpreadOutput.Font = fnt

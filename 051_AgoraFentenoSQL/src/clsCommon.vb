@@ -439,6 +439,7 @@ Public Class clsCommon
             ' the True set at the top; any other message returns False after all are shown. In
             ' both cases the node's children stay as they were.
             If Not oFeedBackList.Item Is Nothing Then
+                Application.UseWaitCursor = False
                 For i = 0 To UBound(oFeedBackList.Item)
                     Microsoft.VisualBasic.MsgBox(oFeedBackList.Item(i).UserMessage)
                     If oFeedBackList.Item(i).Category = LS_DATALINK_USER_MESSAGE_CATEGORY.um_structure_version_mismatch Then
@@ -672,7 +673,7 @@ Public Class clsCommon
                 Exit Function
             End If
 
-            If oSuperFieldList Is Nothing Or oSuperFieldList.Item Is Nothing Then
+            If oSuperFieldList Is Nothing OrElse oSuperFieldList.Item Is Nothing Then
                 GetSuperfield = ""
                 Exit Function
             End If
@@ -1204,8 +1205,8 @@ Public Class clsCommon
                                 setting2.Category = 20
                             End If
                             ' Fields whose code path appears in MandTreeList are drawn bold.
-                            ' MandTreeList itself must not be Nothing.
-                            If Not MandTreeList.Item Is Nothing Then
+                            ' A MandTreeList of Nothing leaves every field plain.
+                            If MandTreeList IsNot Nothing AndAlso MandTreeList.Item IsNot Nothing Then
                                 For y = 0 To UBound(MandTreeList.Item)
                                     If MandTreeList.Item(y).CodePath = .CodePath Then
                                         NodeTextTable.NodeFont = New System.Drawing.Font("Microsoft Sans Serif", 8.0!)
@@ -1472,10 +1473,9 @@ Public Class clsCommon
                     End If
                     Dim servertime As Double = rs.Debug.QueryTimeSec
                     Dim localtime As Double = Microsoft.VisualBasic.DateAndTime.Timer - Beginwork
-                    ' The shown time is the server time plus the local time since Beginwork. For
-                    ' example, 0.25 s from the server and 0.40 s measured locally show as "0.6500
-                    ' secs".
-                    StatusBarObj.items(1).text = oAgora.Culture.TransMes("@QUERY") & ": " & Microsoft.VisualBasic.Format(servertime + localtime, "0.0000") & " secs"
+                    ' The shown time is the local time since Beginwork, which already covers the
+                    ' server time. For example, 0.40 s measured locally shows as "0.4000 secs".
+                    StatusBarObj.items(1).text = oAgora.Culture.TransMes("@QUERY") & ": " & Microsoft.VisualBasic.Format(localtime, "0.0000") & " secs"
                     System.Windows.Forms.Application.DoEvents()
 
                 End If
@@ -1937,6 +1937,7 @@ Public Class clsCommon
             End If
 
 Endit:
+            pLookupWindow.Dispose()
             Exit Function
         Catch ex As Exception
             MsgBox(Err.Description, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, _
@@ -2161,7 +2162,7 @@ Endit:
 
                 'Check if currently selected node have children nodes
                 '-----------------------------------------------------
-                If UserCtrlFentenoListNEW.tvFentenoListNew.SelectedNode.Nodes.Count > 1 Then
+                If UserCtrlFentenoListNEW.tvFentenoListNew.SelectedNode.Nodes.Count > 0 Then
                     For Each XNode In UserCtrlFentenoListNEW.tvFentenoListNew.SelectedNode.Nodes
                         cNode = XNode
 
@@ -2831,7 +2832,9 @@ EndSearching:        'Done searching, Exit function
                 key = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\ShowParameters", True)
                 If key Is Nothing = False Then
                     key.SetValue("", value)
+                    key.Close()
                 Else
+                    ShowParameters = value
                     CreateKeyRegistry()
                 End If
             Catch ex As Exception
@@ -2851,7 +2854,9 @@ EndSearching:        'Done searching, Exit function
                 key = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\HideCodePath", True)
                 If key Is Nothing = False Then
                     key.SetValue("", value)
+                    key.Close()
                 Else
+                    HideCodePath = value
                     CreateKeyRegistry()
                 End If
             Catch ex As Exception
@@ -2871,7 +2876,9 @@ EndSearching:        'Done searching, Exit function
                 key = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\HidePropPane", True)
                 If key Is Nothing = False Then
                     key.SetValue("", value)
+                    key.Close()
                 Else
+                    HidePropPane = value
                     CreateKeyRegistry()
                 End If
             Catch ex As Exception
@@ -3327,6 +3334,10 @@ EndSearching:        'Done searching, Exit function
             If showparams Is Nothing = False Then
                 ShowParameters = IIf(showparams.GetValue("") = "", False, showparams.GetValue(""))
             End If
+            If alriVikql Is Nothing = False Then alriVikql.Close()
+            If codepath Is Nothing = False Then codepath.Close()
+            If hidepane Is Nothing = False Then hidepane.Close()
+            If showparams Is Nothing = False Then showparams.Close()
             ShowParamsEventChange()
         Catch ex As Exception
         End Try
@@ -3343,13 +3354,7 @@ EndSearching:        'Done searching, Exit function
             Dim hidepane As Microsoft.Win32.RegistryKey
             Dim showparams As Microsoft.Win32.RegistryKey
             Dim key, font As Microsoft.Win32.RegistryKey
-            alriVikql = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL", True)
-            If alriVikql Is Nothing Then
-                key = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision", True)
-                key.CreateSubKey("AlriVikQL")
-                key.Close()
-                alriVikql = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL", True)
-            End If
+            alriVikql = My.Computer.Registry.CurrentUser.CreateSubKey("Software\Vision\FentenoSQL")
             hidepane = My.Computer.Registry.CurrentUser.OpenSubKey("Software\Vision\FentenoSQL\HideCodePath", True)
             If hidepane Is Nothing Then
                 alriVikql.CreateSubKey("HideCodePath")
@@ -3378,6 +3383,10 @@ EndSearching:        'Done searching, Exit function
                 font.SetValue("family", "")
                 font.SetValue("style", "0")
             End If
+            alriVikql.Close()
+            If hidepane Is Nothing = False Then hidepane.Close()
+            If showparams Is Nothing = False Then showparams.Close()
+            If font Is Nothing = False Then font.Close()
         Catch ex As Exception
         End Try
     End Sub

@@ -15,4 +15,17 @@ Public Class ParameterTests
         Assert.That(Tool.GetParmList("SELECT [A] FROM [B]"), [Is].Null)
     End Sub
 
+    ''' <summary>Show Parameters switched on where no setting is stored yet is still on at the next start.</summary>
+    <Test>
+    Public Sub ShowParametersIsKeptForTheNextStart()
+        Dim Settings = Microsoft.Win32.Registry.CurrentUser
+        Settings.DeleteSubKeyTree("Software\Vision\FentenoSQL", False)
+        Try
+            Dim Tool As New clsCommon With {.pShowParameters = True}
+            Assert.That(New clsCommon().pShowParameters, [Is].True)
+        Finally
+            Settings.DeleteSubKeyTree("Software\Vision\FentenoSQL", False)
+        End Try
+    End Sub
+
 End Class

@@ -323,6 +323,8 @@ Public Class CommonDataGridView
 
       End If
 
+      headerFormat.Dispose()
+
       ' Marks the header as painted whenever there is more than one header row, even for columns
       ' that have no header list. Such columns get only their background.
       e.Handled = True
@@ -1158,7 +1160,7 @@ Public Class CommonDataGridView
       Case DataGridViewHitTestType.ColumnHeader
         toreturn.IsColumnSelection = True
         toreturn.FromRowIndex = 0
-        toreturn.ToRowIndex = Me.RowCount
+        toreturn.ToRowIndex = Me.RowCount - 1
         toreturn.FromColumnIndex = hit.ColumnIndex
         toreturn.ToColumnIndex = hit.ColumnIndex
 
@@ -1169,16 +1171,16 @@ Public Class CommonDataGridView
         toreturn.FromRowIndex = hit.RowIndex
         toreturn.ToRowIndex = hit.RowIndex
         toreturn.FromColumnIndex = 0
-        toreturn.ToColumnIndex = Me.ColumnCount
+        toreturn.ToColumnIndex = Me.ColumnCount - 1
 
         ' return an entire grid selection range
       Case DataGridViewHitTestType.TopLeftHeader
         toreturn.IsColumnSelection = True
         toreturn.IsRowSelection = True
         toreturn.FromRowIndex = 0
-        toreturn.ToRowIndex = Me.RowCount
+        toreturn.ToRowIndex = Me.RowCount - 1
         toreturn.FromColumnIndex = 0
-        toreturn.ToColumnIndex = Me.ColumnCount
+        toreturn.ToColumnIndex = Me.ColumnCount - 1
     End Select
     Return toreturn
   End Function
@@ -1250,10 +1252,15 @@ Public Class CommonDataGridView
     Catch
     Finally
       If Not goodSelection Then
-        Me.CurrentCell = Me(_lastAcceptedCurrentCell.FromColumnIndex, _
-                            _lastAcceptedCurrentCell.FromRowIndex)
+        If _lastAcceptedCurrentCell IsNot Nothing Then
+          Me.CurrentCell = Me(_lastAcceptedCurrentCell.FromColumnIndex, _
+                              _lastAcceptedCurrentCell.FromRowIndex)
+        End If
 
+        Dim wasIgnoring As Boolean = _ignoreEvents
+        _ignoreEvents = False
         SetSelection(_lastAcceptedSelection)
+        _ignoreEvents = wasIgnoring
       Else
         _lastAcceptedSelection = selection
         _lastAcceptedCurrentCell = Me.GetCurrentCellAsCellRange()

@@ -12,6 +12,9 @@ Public Class CommonDataGridViewTests
       OnCellMouseMove(New DataGridViewCellMouseEventArgs(column, row, location.X, location.Y, New MouseEventArgs(MouseButtons.None, 0, location.X, location.Y, 0)))
       OnCellMouseClick(New DataGridViewCellMouseEventArgs(column, row, location.X, location.Y, New MouseEventArgs(MouseButtons.Left, 1, location.X, location.Y, 0)))
     End Sub
+    Public Sub SelectionChangedByUser()
+      OnSelectionChanged(EventArgs.Empty)
+    End Sub
   End Class
 
   Private _form As Form
@@ -54,6 +57,16 @@ Public Class CommonDataGridViewTests
     Using bmp As New Bitmap(_grid.Width, _grid.Height)
       _grid.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
     End Using
+  End Sub
+
+  <Test>
+  Public Sub ANonRectangularSelectionGoesBackToTheLastRectangle()
+    _grid.SetSelection(New CommonDataGridViewCellRange(0, 1, 1, 2))
+    ' a click that adds a cell outside the rectangle (Mono raises no event for Selected itself)
+    _grid(2, 3).Selected = True
+    _grid.SelectionChangedByUser()
+    Assert.That(_grid(2, 3).Selected, [Is].False)
+    Assert.That(_grid(1, 2).Selected, [Is].True)
   End Sub
 
   <Test>

@@ -11,7 +11,11 @@ Public Class CommonDataGridViewCalendarCell
         Dim calendar As CalendarEditingControl = CType(DataGridView.EditingControl, CalendarEditingControl)
         ' Parse throws on text that is not a date. A DateTimePicker rejects values below MinDate,
         ' so earlier dates start the edit at MinDate.
-        If DateTime.Parse(CStr(initialFormattedValue)) < calendar.MinDate Then
+        ' An empty cell starts the edit at the current date, as a new row does.
+        If String.IsNullOrEmpty(CStr(initialFormattedValue)) Then
+            MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+            calendar.Value = DateTime.Now
+        ElseIf DateTime.Parse(CStr(initialFormattedValue)) < calendar.MinDate Then
             MyBase.InitializeEditingControl(rowIndex, calendar.MinDate.ToString(), dataGridViewCellStyle)
             calendar.Value = calendar.MinDate
         Else

@@ -14,8 +14,8 @@ Public Class CommonDataGridViewCalendarColumn
         End Get
         Set(ByVal value As DataGridViewCell)
             ' Ensure that the cell used for the template is a CalendarCell.
-            If value IsNot Nothing AndAlso Not value.[GetType]().IsAssignableFrom(GetType(CommonDataGridViewCalendarCell)) Then
-                ' Reached only for a non-Nothing value whose type cannot hold a
+            If value IsNot Nothing AndAlso Not GetType(CommonDataGridViewCalendarCell).IsAssignableFrom(value.[GetType]()) Then
+                ' Reached only for a non-Nothing value that is not a
                 ' CommonDataGridViewCalendarCell; Nothing is stored unchecked.
                 Throw New InvalidCastException("Must be a CalendarCell")
             End If

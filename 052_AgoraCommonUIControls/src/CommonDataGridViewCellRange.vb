@@ -67,7 +67,7 @@ Public Class CommonDataGridViewCellRange
                 ' RowCount is 0 only when ToRowIndex is one less than FromRowIndex.
                 Return colCount
             ElseIf colCount = 0 Then
-                Return 0
+                Return rowCount
             Else
                 Return rowCount * colCount
             End If

@@ -157,7 +157,9 @@ Partial Public Class CommonDataGridViewImageButtonCell
         _mouseLocation = e.Location
 
         ' Layout is recomputed against the cell's displayed rectangle on every mouse move.
-        CalculateRenderDetail(_dgv.CreateGraphics, _dgv.GetCellDisplayRectangle(Me.ColumnIndex, Me.RowIndex, True))
+        Using g As Graphics = _dgv.CreateGraphics
+            CalculateRenderDetail(g, _dgv.GetCellDisplayRectangle(Me.ColumnIndex, Me.RowIndex, True))
+        End Using
     End Sub
 
     Protected Overrides Function GetPreferredSize(graphics As Graphics, cellStyle As DataGridViewCellStyle, rowIndex As Integer, constraintSize As Size) As Size

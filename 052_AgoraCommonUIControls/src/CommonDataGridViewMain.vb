@@ -266,10 +266,10 @@ Public Module CommonDataGridViewMain
             End If
 
             Try
-                ' Splits on each of the characters {, # and } separately, not on the whole
-                ' separator, so header and text must not contain them. Example: "Warning{#}Disk
+                ' Splits on the whole separator, not on its characters, so header and text must
+                ' not contain the separator itself. Example: "Warning{#}Disk
                 ' low{#}2{#}" gives header Warning, text Disk low and icon Warning.
-                Dim parts() As String = toolTipText.Split(_tokenSeparator.ToCharArray, StringSplitOptions.RemoveEmptyEntries)
+                Dim parts() As String = toolTipText.Split(New String() {_tokenSeparator}, StringSplitOptions.RemoveEmptyEntries)
                 _headerText = parts(0).Trim
                 _text = parts(1).Trim
                 ' The enum cast does not check the range, so any integer is accepted.

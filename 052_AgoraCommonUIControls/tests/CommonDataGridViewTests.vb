@@ -70,6 +70,14 @@ Public Class CommonDataGridViewTests
   End Sub
 
   <Test>
+  Public Sub ACommentWithAHashOrBraceReadsBackWhole()
+    Dim text As String = New CommonDataGridViewCellCommentValue("Note {1}", "Item #5", ToolTipIcon.Warning).ToString
+    Dim back As New CommonDataGridViewCellCommentValue(text)
+    Assert.That({back.HeaderText, back.Text}, [Is].EqualTo({"Note {1}", "Item #5"}))
+    Assert.That(back.Icon, [Is].EqualTo(ToolTipIcon.Warning))
+  End Sub
+
+  <Test>
   Public Sub SortCellRaisesNewThenCancelFromItsCheckBoxAndModeFromItsImage()
     Dim cell As New CommonDataGridViewSortCell(_grid)
     _grid(1, 0) = cell

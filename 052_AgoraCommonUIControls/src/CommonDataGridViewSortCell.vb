@@ -87,8 +87,8 @@ Partial Public Class CommonDataGridViewSortCell
 
         ' If the parts don't fit, only a centred "..." is drawn, and _sizeTooSmall makes the
         ' mouse and key handlers ignore input until a paint finds room again.
-        If (newRect.Width < preferredSize.Width - borders.Width) _
-            Or (newRect.Height - borders.Height < preferredSize.Height) Then
+        If (newRect.Width < preferredSize.Width) _
+            Or (newRect.Height < preferredSize.Height) Then
             _sizeTooSmall = True
             Dim penColour As Brush
             Dim sizeOfString As Size
@@ -269,7 +269,9 @@ Partial Public Class CommonDataGridViewSortCell
         Dim originalGlyph As CommonDataGridViewSortCellMouseOverGlyphStyle = _mouseOverGlyph
         ' Redoes the layout against the cell's displayed bounds just to see whether the part
         ' under the mouse changed; the cell is repainted only when it did.
-        CalculateRenderDetail(_dgv.CreateGraphics, _dgv.GetCellDisplayRectangle(ColumnIndex, RowIndex, True))
+        Using g As Graphics = _dgv.CreateGraphics
+            CalculateRenderDetail(g, _dgv.GetCellDisplayRectangle(ColumnIndex, RowIndex, True))
+        End Using
         If originalGlyph <> _mouseOverGlyph Then
             _dgv.InvalidateCell(e.ColumnIndex, e.RowIndex)
         End If

@@ -314,11 +314,11 @@ namespace Agora.DataProvider.V20
 
         public override object ExecuteScalar()
         {
-            // Uses the reader's own NextResult to move to the first row before reading column 0.
+            // Moves to the first row before reading column 0.
             LsAgDataReader20 dr = (LsAgDataReader20)ExecuteDbDataReader(System.Data.CommandBehavior.Default);
             if (dr.HasRows)
             {
-                dr.NextResult();
+                dr.Read();
                 return dr[0];
             }
             else
@@ -369,13 +369,19 @@ namespace Agora.DataProvider.V20
 
             parms = BubbleSort();
 
-            // Plain string replace, longest names first. For example, with @IdX and @Id, @IdX is
+            // One pass over the text, longest names first. For example, with @IdX and @Id, @IdX is
             // replaced whole before @Id can match its first three characters. A value whose
-            // formatted text contains another @name would itself get replaced later.
+            // formatted text contains another @name is put in as it is.
+            Dictionary<string, string> values = new Dictionary<string, string>();
+            List<string> names = new List<string>();
             foreach (LsAgParameter20 p in parms)
             {
-                ret = ret.Replace(param + p.ParameterName, p.FormattedValue());
+                if (values.ContainsKey(param + p.ParameterName)) continue;
+                values[param + p.ParameterName] = p.FormattedValue();
+                names.Add(System.Text.RegularExpressions.Regex.Escape(param + p.ParameterName));
             }
+            if (names.Count > 0)
+                ret = System.Text.RegularExpressions.Regex.Replace(ret, string.Join("|", names.ToArray()), m => values[m.Value]);
 
             return ret;
         }

@@ -281,7 +281,7 @@ namespace Agora.DataProvider.V20
         }
 
         // Note: this is also the way to advance to the FIRST record
-        public override bool NextResult()
+        public override bool Read()
         {
             mCurrentRecord++;
             if (mPaging)
@@ -305,9 +305,10 @@ namespace Agora.DataProvider.V20
             return mCmd.NextPage(mHandle, mCurrentPage + 1);
         }
 
-        public override bool Read()
+        // Only a single result set is returned.
+        public override bool NextResult()
         {
-            return NextResult();
+            return false;
         }
 
         /// <summary>

@@ -226,7 +226,7 @@ namespace Agora.DataProvider.V20
             return (this.Groom(ordinal) == DBNull.Value);
         }
 
-        public override bool NextResult()
+        public override bool Read()
         {
             mCurrentRecord++;
             if (mPaging && !mLastPage && mCurrentRecord >= mMaxRecords)
@@ -242,9 +242,9 @@ namespace Agora.DataProvider.V20
             return mCmd.NextPage(mHandle, mCurrentPage + 1);
         }
 
-        public override bool Read()
+        public override bool NextResult()
         {
-            return this.NextResult();
+            return false;
         }
 
         public override int RecordsAffected

@@ -54,6 +54,7 @@ namespace Agora.DataProvider.V20.Tests
             using (var Reader = Cmd.ExecuteReader())
             {
                 Assert.That(Reader.FieldCount, Is.EqualTo(2));
+                Assert.That(Reader.NextResult(), Is.False);
                 while (Reader.Read()) Rows.Add(Reader.GetString(0) + "|" + Reader.GetValue(1));
             }
             Assert.That(Rows, Is.EqualTo(new[] { "C002|Birch Supplies" }));

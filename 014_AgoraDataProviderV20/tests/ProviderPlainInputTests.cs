@@ -105,6 +105,15 @@ namespace Agora.DataProvider.V20.Tests
         }
 
         [Test]
+        public void AValueHoldingAnotherParametersNameIsPutInAsItIs()
+        {
+            var Cmd = new LsAgCommand20("WHERE [M] = @Mail AND [S] = @Site");
+            Cmd.Parameters.Add(new LsAgParameter20 { ParameterName = "Mail", Value = "bob@Site.com" });
+            Cmd.Parameters.Add(new LsAgParameter20 { ParameterName = "Site", Value = "Main" });
+            Assert.That(Call(Cmd, "SubstituteParms", Cmd.CommandText), Is.EqualTo("WHERE [M] = 'bob@Site.com' AND [S] = 'Main'"));
+        }
+
+        [Test]
         public void FillPutsOneTableInTheDataSet()
         {
             var S = LocalEngine.Start();

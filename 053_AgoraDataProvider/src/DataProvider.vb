@@ -3,6 +3,7 @@ Imports System.Data.ODBC
 Imports System
 Imports System.Collections
 Imports System.Text
+Imports System.Text.RegularExpressions
 
 Imports System.Web.Services
 
@@ -71,9 +72,15 @@ Public Class LsAgDataReader
     Private Function SubstituteParms(ByVal cmd As String) As String
         Dim ModifiedCmd As String = cmd
         Dim Substitutor As LsAgParameter
+        Dim Values As New Hashtable()
+        Dim Names As New ArrayList()
         For Each Param As LsAgParameter In BubbleSort()
-            ModifiedCmd = Replace(ModifiedCmd, Param.ParameterName, Param.FormattedValue)
+            If Not Values.ContainsKey(Param.ParameterName) Then
+                Values(Param.ParameterName) = Param.FormattedValue
+                Names.Add(Regex.Escape(Param.ParameterName))
+            End If
         Next
+        ModifiedCmd = Regex.Replace(ModifiedCmd, String.Join("|", CType(Names.ToArray(GetType(String)), String())), Function(m As Match) CStr(Values(m.Value)))
         Return ModifiedCmd
     End Function
 
@@ -192,6 +199,11 @@ Public Class LsAgDataReader
     End Property
 
     Public Function NextResult() As Boolean Implements IDataReader.NextResult
+        ' only a single result set is returned
+        Return False
+    End Function
+
+    Public Function Read() As Boolean Implements IDataReader.Read
         ' moves to the next record.  This is also used as the initiator
         mCurrentRecord = mCurrentRecord + 1
         If mPaging Then
@@ -205,10 +217,6 @@ Public Class LsAgDataReader
         End If
 
         Return Not (mCurrentRecord >= mMaxRecords Or mMaxRecords = 0)
-    End Function
-
-    Public Function Read() As Boolean Implements IDataReader.Read
-        Return Me.NextResult()
     End Function
 
     ReadOnly Property RecordsAffected() As Integer Implements IDataReader.RecordsAffected
@@ -657,12 +665,15 @@ Public Class LsAgParameter
                 ' SqlDbType.VarBinary
                 Return DbType.Object
             Case TypeCode.SByte
+                Return DbType.SByte
             Case TypeCode.Single
                 Return DbType.Single
             Case TypeCode.String
                 Return DbType.String
             Case TypeCode.UInt16
+                Return DbType.UInt16
             Case TypeCode.UInt32
+                Return DbType.UInt32
             Case TypeCode.UInt64
                 Throw New SystemException("Invalid data type")
             Case TypeCode.Empty

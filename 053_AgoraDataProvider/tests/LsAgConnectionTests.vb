@@ -12,4 +12,15 @@ Public Class LsAgConnectionTests
         Assert.AreEqual(ConnectionState.Closed, cn.State)
     End Sub
 
+    <Test>
+    Public Sub EachValueIsPutInOnceAndUnsignedNumbersGoUnquoted()
+        ' Without a session the query fails, and the error carries the command as it was sent.
+        Dim Cmd As New LsAgCommand("SELECT [A] FROM [B] WHERE [M] = @Mail AND [S] = @Site AND [N] = @No", New LsAgConnection())
+        Cmd.Parameters.Add(New LsAgParameter("@Mail", "bob@Site.com"))
+        Cmd.Parameters.Add(New LsAgParameter("@Site", "Main"))
+        Cmd.Parameters.Add(New LsAgParameter("@No", CUShort(7)))
+        Dim Failure = Assert.Throws(Of Exception)(Sub() Cmd.ExecuteReader())
+        StringAssert.Contains("WHERE [M] = 'bob@Site.com' AND [S] = 'Main' AND [N] = 7", Failure.Message)
+    End Sub
+
 End Class

@@ -82,6 +82,7 @@ Public Class ServedProviderTests
         Dim Rows As New List(Of String)
         Using Reader = Cmd.ExecuteReader()
             Assert.That(Reader.FieldCount, [Is].EqualTo(2))
+            Assert.That(Reader.NextResult(), [Is].False)
             While Reader.Read()
                 Rows.Add(Reader.GetString(0) & "|" & CStr(Reader.GetValue(1)))
             End While

@@ -270,8 +270,7 @@ namespace Agora.DataProvider.V20
 
         /// <summary>
         /// Splits on ';' then '='; keys are case-insensitive and unknown keys are ignored. A pair
-        /// without '=' or a bad boolean throws and silently stops parsing, leaving the remaining
-        /// keys at their defaults.
+        /// without '=' or a bad boolean is skipped silently; the other keys are still read.
         /// </summary>
         private void ParseConnectionString(string mConnectionString)
         {
@@ -287,6 +286,8 @@ namespace Agora.DataProvider.V20
                 {
                     if (arr[i].IndexOf("=") != 0)           // illegal connection string keyword/value pairs have '=' as 0th pos - ignore
                     {    // example left is 'user', right is the username itself
+                      try
+                      {
                         l = arr[i].Split("=".ToCharArray())[0];
                         // Everything after the first '=' is kept, so a value may contain '='.
                         k = arr[i].Split("=".ToCharArray(), 2)[1];
@@ -329,6 +330,10 @@ namespace Agora.DataProvider.V20
                                 mToken = k;
                                 break;
                         }
+                      }
+                      catch (Exception)
+                      {
+                      }
                     }
                 }
             }

@@ -105,6 +105,14 @@ namespace Agora.DataProvider.V20.Tests
         }
 
         [Test]
+        public void KeysAfterABadFlagAreStillRead()
+        {
+            var Con = (InternalConnection)FormatterServices.GetUninitializedObject(typeof(InternalConnection));
+            Call(Con, "ParseConnectionString", "POOLED=yes;USERNAME=ANNA");
+            Assert.That(Con.Username, Is.EqualTo("ANNA"));
+        }
+
+        [Test]
         public void AValueHoldingAnotherParametersNameIsPutInAsItIs()
         {
             var Cmd = new LsAgCommand20("WHERE [M] = @Mail AND [S] = @Site");

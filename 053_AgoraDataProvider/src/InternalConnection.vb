@@ -143,6 +143,7 @@ Class InternalConnection
                             'We just attempt to fix it by:
                             I += 1
                             If I < 3 Then
+                                Me.KillSession()
                                 Me.mSessionId = Me.Start(Me.mURL, Me.mUserName, Me.mPassword)
                                 Threading.Thread.Sleep(100)
                                 ' This recursive call logs on with the new session and stores
@@ -306,15 +307,16 @@ Me.mId.ToString)
         Dim mValue As String
 
         ' A bad value, such as a non-boolean for POOLED or a TIMEOUT outside the Int16 range,
-        ' ends parsing silently. Settings read before it are kept.
+        ' is skipped silently. The other keys are still read.
         Try
             Dim I As Integer
             For I = 0 To mArray.Length - 1
-                ' Keys are upper-cased and trimmed but values are not. Only the text between
-                ' the first and second "=" is kept as the value.
+                ' Keys are upper-cased and trimmed but values are not. All the text after
+                ' the first "=" is kept as the value.
                 If InStr(mArray(I), "=") Then
                     mID = UCase(Split(mArray(I), "=")(0))
-                    mValue = Split(mArray(I), "=")(1)
+                    mValue = Strings.Mid(mArray(I), InStr(mArray(I), "=") + 1)
+                    Try
                     Select Case Trim(mID)
 
                         Case "INTEGRATED_SECURITY", "INTEGRATEDSECURITY", "INTEGRATED SECURITY"
@@ -351,6 +353,8 @@ Me.mId.ToString)
                             Me.mTimeoutInMinutes = CShort(CInt(mValue))
 
                     End Select
+                    Catch
+                    End Try
                 End If
             Next I
             ' Integrated security replaces any USERNAME or PASSWORD, whatever order the keys
@@ -444,9 +448,8 @@ Me.mId.ToString)
             Catch ex As Exception
                 Counts.Log(Me.mLogTitle & "START ERROR", "InternalConnection: VISION START EXCEPTION:" & ex.Message, Me.mId.ToString)
 
-                ' Setting Broken runs the State setter, which tries Start again while no
-                ' session id is held, before this exception is re-thrown.
-                Me.State = ConnectionState.Broken
+                ' The state is marked Broken before this exception is re-thrown.
+                Me.mState = ConnectionState.Broken
                 Throw ex
             End Try
 

@@ -13,6 +13,17 @@ Public Class LsAgConnectionTests
     End Sub
 
     <Test>
+    Public Sub AValueWithEqualsSignsAndTheKeysAfterABadFlagAreRead()
+        Dim T = GetType(LsAgConnection).Assembly.GetType("Agora.DataProvider.InternalConnection")
+        Dim Con = Runtime.Serialization.FormatterServices.GetUninitializedObject(T)
+        Dim Any = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        T.GetField("mConnectionString", Any).SetValue(Con, "POOLED=yes;USERNAME=ANNA;PASSWORD=c2VjcmV0MQ==")
+        T.GetMethod("ParseConnectionString", Any).Invoke(Con, {""})
+        Assert.AreEqual("ANNA", T.GetField("mUserName", Any).GetValue(Con))
+        Assert.AreEqual("c2VjcmV0MQ==", T.GetField("mPassword", Any).GetValue(Con))
+    End Sub
+
+    <Test>
     Public Sub EachValueIsPutInOnceAndUnsignedNumbersGoUnquoted()
         ' Without a session the query fails, and the error carries the command as it was sent.
         Dim Cmd As New LsAgCommand("SELECT [A] FROM [B] WHERE [M] = @Mail AND [S] = @Site AND [N] = @No", New LsAgConnection())

@@ -7,7 +7,7 @@ Public Class ExtensionTests
     ''' <summary>
     ''' The example's job, the report server's part, against the running web service: its session
     ''' start is refused (the engine refuses the placeholder key), so Open fails with the
-    ''' extension's first line over the provider's text, and the example ends with code 1.
+    ''' extension's first line over the service's own refusal, and the example ends with code 1.
     ''' </summary>
     <Test>
     Public Sub ReportServerRunAgainstTheWebServiceAnswersTheRefusal()
@@ -17,7 +17,7 @@ Public Class ExtensionTests
             Conn.ConnectionString = ConnStr
             Dim ex = Assert.Throws(Of Exception)(Sub() Conn.Open())
             StringAssert.StartsWith("Error opening connection ..." & vbCrLf, ex.Message)
-            StringAssert.Contains("Cannot start engine", ex.Message)
+            StringAssert.Contains("LS_SESSION_START.ERROR_START", ex.Message)
 
             Dim Err As New StringWriter
             Dim Saved = Console.Error

@@ -117,7 +117,7 @@ namespace Agora.DataProvider.V20
             }
         }
 
-        private CommandType mCommandType;
+        private CommandType mCommandType = CommandType.Text;
 
         public override System.Data.CommandType CommandType
         {

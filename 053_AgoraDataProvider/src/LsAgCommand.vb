@@ -32,7 +32,7 @@ Public Class LsAgCommand
 #Region " Private & Local "
     Private mConnection As LsAgConnection
     Private mCommandText As String
-    Private mCommandType As CommandType
+    Private mCommandType As CommandType = System.Data.CommandType.Text
     Private mTransaction As LsAgTransaction
     Private mUpdatedRowSource As UpdateRowSource = UpdateRowSource.None
     Private mParameters As LsAgParameters = New LsAgParameters()
@@ -156,10 +156,10 @@ Public Class LsAgCommand
     End Function
 
     Public Sub Dispose() Implements System.Data.IDbCommand.Dispose
-        ' Disposing the command also closes its connection, including when other commands
-        ' share that connection.
+        ' Disposing the command releases its reference to the connection but leaves the
+        ' connection open for other commands that share it.
         If (mConnection IsNot Nothing) Then
-            mConnection.Close()
+            mConnection = Nothing
         End If
     End Sub
 

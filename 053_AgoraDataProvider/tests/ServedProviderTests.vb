@@ -88,6 +88,8 @@ Public Class ServedProviderTests
             End While
         End Using
         Assert.That(Rows, [Is].EqualTo({"C002|Birch Supplies"}))
+        Cmd.Dispose()
+        Assert.That(Con.State, [Is].EqualTo(ConnectionState.Open))
         Con.Close()
         Assert.That(Con.State, [Is].EqualTo(ConnectionState.Closed))
     End Sub

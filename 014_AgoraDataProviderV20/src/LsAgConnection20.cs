@@ -642,7 +642,7 @@ namespace Agora.DataProvider.V20
                 catch (Exception ex2) {
                 }                    
                 
-                this.mInternalConnection.Log("LsAgConnection: Query Execute Exception: " + ex.Message);
+                if (mInternalConnection != null) this.mInternalConnection.Log("LsAgConnection: Query Execute Exception: " + ex.Message);
                 throw ex;
             }
            

@@ -36,6 +36,8 @@ Public Class LsAgConnection
 
     Private mHandle As String
 
+    Private ReadOnly mOpenLock As New Object
+
     Private Sub CloseQueryHandle(ByVal handle As String)
         ' Visual Basic compares Nothing as empty text, so both a null and an empty handle are
         ' skipped.
@@ -312,7 +314,7 @@ Public Class LsAgConnection
         Dim count As Short = 0
         Dim ex As Exception
 
-        Dim lock As New Object
+        Dim lock As Object = mOpenLock
 
         SyncLock lock
             Try
@@ -434,7 +436,7 @@ Public Class LsAgConnection
             Catch ex As Exception
                 ' ignore the error
             End Try
-            Counts.Log(mLogTitle, "Internal connection = " & mInternalConnection.ID & vbCrLf & _
+            Counts.Log(mLogTitle, "Internal connection = " & If(mInternalConnection Is Nothing, "", mInternalConnection.ID.ToString) & vbCrLf & _
                                " Query Execute Exception: " & handledError.Message & vbLf & SQL, mCounter.ToString)
             Throw handledError
         Finally

@@ -165,6 +165,11 @@ namespace Agora.DataProvider.V20
                     {
                         try
                         {
+                            // With the maximum already pooled, no further connection is added.
+                            if (i >= MAX_CONNECTIONS)
+                            {
+                                throw (new Exception(string.Format("Maximum number of connections ({0}) exceeded.", MAX_CONNECTIONS)));
+                            }
                             mId++;
                             // A new connection starts its session and logs on in its constructor
                             // and, unlike a reused one, is not marked unavailable here.

@@ -65,7 +65,7 @@ Friend NotInheritable Class LsAgConnectionPool
                 Catch Ex As Exception
                 Finally
                     ' makes sure the Mutexes are really freed on release
-                    mUserCount += 1
+                    If mUserCount < Short.MaxValue Then mUserCount += 1
 
                     ' The mutex is released in Finally so it is freed even if creating the
                     ' pool throws. It must be released on the same thread that waited on it.
@@ -206,6 +206,7 @@ Friend NotInheritable Class LsAgConnectionPool
                                 ' match. The scan stops at the first free match, so the cap is
                                 ' fully checked only when no free connection fits.
                                 If (lngCount > MAX_CONNECTIONS) Then
+                                    mconReturn = Nothing
                                     Throw New System.Exception("Maximum number of connections (" & MAX_CONNECTIONS.ToString() & ") exceeded.")
                                 End If
 
@@ -227,7 +228,12 @@ Friend NotInheritable Class LsAgConnectionPool
                         ' doesn't exist or is not available, add it to the collection
                         If Not blnFound Then
                             ' The ID counter is shared by all pool instances and is used as
-                            ' the table key.
+                            ' the table key. The last entry scanned is let go first, so a
+                            ' failure below never marks that unrelated entry Broken.
+                            mconReturn = Nothing
+                            If (lngCount >= MAX_CONNECTIONS) Then
+                                Throw New System.Exception("Maximum number of connections (" & MAX_CONNECTIONS.ToString() & ") exceeded.")
+                            End If
                             mId += 1
                             mconReturn = New InternalConnection(strConnectionString, mId, mdefaultuid, mdefaultpwd)
                             mConnections.Add(mId, mconReturn)

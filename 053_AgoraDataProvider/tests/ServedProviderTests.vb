@@ -106,6 +106,16 @@ Public Class ServedProviderTests
     End Sub
 
     <Test>
+    Public Sub AnOpenThatFailsOnAnotherServiceLeavesAnOpenConnectionOpen()
+        Dim Con As New LsAgConnection("URL=" & mUrl & ";USERNAME=ANNA;PASSWORD=secret1;LANGUAGE=ENGLISH")
+        Con.Open()
+        Dim Other As New LsAgConnection("URL=http://127.0.0.1:9/Alrivik.asmx;USERNAME=ANNA;PASSWORD=secret1;LANGUAGE=ENGLISH")
+        Assert.Throws(Of InvalidOperationException)(Sub() Other.Open())
+        Assert.That(Con.State, [Is].EqualTo(ConnectionState.Open))
+        Con.Close()
+    End Sub
+
+    <Test>
     Public Sub AWrongPasswordIsRefusedAtOpen()
         Dim Con As New LsAgConnection("URL=" & mUrl & ";USERNAME=ANNA;PASSWORD=wrong;LANGUAGE=ENGLISH")
         Assert.Throws(Of InvalidOperationException)(Sub() Con.Open())

@@ -92,8 +92,8 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
     End Property
 
     ''' <summary>
-    ''' The new parameter is already in Parameters on return. The collection does not check for
-    ''' duplicates, so adding it again lists it twice.
+    ''' The new parameter is already in Parameters on return. Adding that same parameter again,
+    ''' as the report server does, keeps it listed once.
     ''' </summary>
     Public Function CreateParameter() As DataProcessing.IDataParameter Implements DataProcessing.IDbCommand.CreateParameter
         Dim parm As New Parameter
@@ -143,7 +143,7 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
     Private Function GetNames() As ArrayList
 
         Try
-            Dim CommandPattern As String = "@((\w|\d)+)(\s|$|\r|\n)"
+            Dim CommandPattern As String = "@((\w|\d)+)(\s|$|\r|\n|,|\))"
             Dim ParameterNames As ArrayList
             Dim r As New Regex(CommandPattern, RegexOptions.IgnoreCase)
             ParameterNames = New ArrayList
@@ -151,12 +151,12 @@ Public Class Command : Inherits Agora.DataProvider.LsAgCommand
             Dim MyMatch As Match
             MyMatch = Regex.Match(Me.CommandText, CommandPattern)
 
-            ' Each match consumes its trailing whitespace character, and NextMatch resumes
+            ' Each match consumes its trailing whitespace, comma or parenthesis, and NextMatch resumes
             ' after it. In "@a @b", the space ends "@a", and "@b" then matches at the end of
             ' the text.
             Do While MyMatch.Success And Not MyMatch.Value Is Nothing
                 If Not MyMatch.Value Is Nothing Then
-                    ParameterNames.Add(MyMatch.Value.ToString.Trim)
+                    ParameterNames.Add(MyMatch.Value.ToString.Trim.TrimEnd(","c, ")"c))
                     MyMatch = MyMatch.NextMatch()
                 End If
             Loop

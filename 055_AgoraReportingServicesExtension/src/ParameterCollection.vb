@@ -32,9 +32,11 @@ Public Class ParameterCollection
     End Property
 
     ''' <summary>
-    ''' A failed add is written to the event log and is not rethrown to the caller.
+    ''' A failed add is written to the event log and is not rethrown to the caller. A parameter
+    ''' that is already in the collection keeps its place and is not listed again.
     ''' </summary>
     Public Function Add(ByVal parameter As DataProcessing.IDataParameter) As Integer Implements Microsoft.ReportingServices.DataProcessing.IDataParameterCollection.Add
+        If Me.mParms.Contains(parameter) Then Return Me.mParms.IndexOf(parameter)
         Try
             Me.mParms.Add(parameter)
         Catch ex As Exception

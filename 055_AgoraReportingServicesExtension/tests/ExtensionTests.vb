@@ -32,8 +32,9 @@ Public Class ExtensionTests
     End Sub
 
     ''' <summary>
-    ''' GetParameters lists each @name followed by whitespace or the end of the text, with an
-    ''' empty value, in order and with repeats; a text without names gives Nothing.
+    ''' GetParameters lists each @name followed by whitespace, a comma, a closing parenthesis or
+    ''' the end of the text, with an empty value, in order and with repeats; a text without names
+    ''' gives Nothing.
     ''' </summary>
     <Test>
     Public Sub GetParametersParsesAtNames()
@@ -46,6 +47,13 @@ Public Class ExtensionTests
             Assert.AreEqual("", P.Value)
         Next
         Assert.AreEqual({"@Region", "@Year", "@Region"}, Names.ToArray())
+
+        Cmd.CommandText = "SELECT [A] FROM [B] WHERE [A] IN (@Region,@Year)"
+        Names.Clear()
+        For Each P As DP.IDataParameter In CType(Cmd, DP.IDbCommandAnalysis).GetParameters()
+            Names.Add(P.ParameterName)
+        Next
+        Assert.AreEqual({"@Region", "@Year"}, Names.ToArray())
 
         Cmd.CommandText = "SELECT [A] FROM [B] WHERE [E] = 'x@y.z'"
         Assert.IsNull(CType(Cmd, DP.IDbCommandAnalysis).GetParameters())

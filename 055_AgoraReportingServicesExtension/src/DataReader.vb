@@ -62,16 +62,16 @@ Public Class DataReader
                 Return DbType.Object
 
             Case TypeCode.Char
-                Exit Select
+                Return DbType.String
 
             Case TypeCode.SByte
-                Exit Select
+                Return DbType.SByte
 
             Case TypeCode.UInt16
-                Exit Select
+                Return DbType.UInt16
 
             Case TypeCode.UInt32
-                Exit Select
+                Return DbType.UInt32
 
             Case TypeCode.UInt64
                 Throw New SystemException("Invalid data type")

@@ -73,6 +73,7 @@ Public Class DataReaderSchema
                 Return CInt(dr.Item("ColumnOrdinal"))
             End If
         Next
+        Throw New IndexOutOfRangeException("Column not found: " & fieldName)
     End Function
 
     Public Function GetValue(ByVal fieldIndex As Integer) As Object Implements DataProcessing.IDataReader.GetValue

@@ -38,7 +38,7 @@ Public Class ParameterCollection
     Public Function Add(ByVal parameter As DataProcessing.IDataParameter) As Integer Implements Microsoft.ReportingServices.DataProcessing.IDataParameterCollection.Add
         If Me.mParms.Contains(parameter) Then Return Me.mParms.IndexOf(parameter)
         Try
-            Me.mParms.Add(parameter)
+            Return Me.mParms.Add(parameter)
         Catch ex As Exception
             Utilities.Log("ERROR Adding parameter: " & parameter.ParameterName & vbCrLf & ex.Message)
         End Try

@@ -17,8 +17,9 @@ Module Utilities
             If Not EventLog.SourceExists(appName, otherMachineName) Then
                 EventLog.CreateEventSource(appName, logName, otherMachineName)
             End If
-            Dim el As New EventLog(logName, otherMachineName, appName)
-            el.WriteEntry(blurb)
+            Using el As New EventLog(logName, otherMachineName, appName)
+                el.WriteEntry(blurb)
+            End Using
         Catch ex As Exception
 
         End Try

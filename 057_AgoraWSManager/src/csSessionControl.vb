@@ -43,7 +43,7 @@ Public Class csSessionControl
                 ' normal read.
                 oKey2 = oKey.CreateSubKey(csSessionControl.LS_REG_SQS_GROUP)
             Catch
-                oKey2 = oKey.OpenSubKey("Software\Fenteno Query Services")
+                oKey2 = oKey.OpenSubKey(csSessionControl.LS_REG_SQS_GROUP)
             End Try
 
             Dim lsString As Object
@@ -82,6 +82,8 @@ Public Class csSessionControl
             Catch
                 Me.SessionTimeOutInMinutes = csSessionControl.LS_SESSION_TIMEOUT_MINUTES
             End Try
+            If oKey2 IsNot Nothing Then oKey2.Close()
+            oKey.Close()
 
         Catch ex As Exception
         End Try
@@ -98,7 +100,7 @@ Public Class csSessionControl
             Try
                 oKey2 = oKey.CreateSubKey(csSessionControl.LS_REG_SQS_GROUP)
             Catch
-                oKey2 = oKey.OpenSubKey("Software\Fenteno Query Services")
+                oKey2 = oKey.OpenSubKey(csSessionControl.LS_REG_SQS_GROUP)
             End Try
 
             Dim i As Object
@@ -134,6 +136,8 @@ Public Class csSessionControl
                 oKey2.SetValue(csSessionControl.LS_REG_SQS_SESSION_TIMEOUT, i)
             Catch
             End Try
+            If oKey2 IsNot Nothing Then oKey2.Close()
+            oKey.Close()
 
         Catch ex As Exception
         End Try

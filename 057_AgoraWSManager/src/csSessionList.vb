@@ -32,14 +32,16 @@ Public Class csSessionList
                         End If
                     Next
                 End If
+                ' The array grows and the new slot is filled before Count takes it in, so
+                ' readers that take no lock never meet a missing slot.
                 If iIndex = -1 Then
-                    Me.Count += 1
-                    ReDim Preserve Me.Item(Me.Count)
-                    iIndex = Me.Count
+                    ReDim Preserve Me.Item(Me.Count + 1)
+                    iIndex = Me.Count + 1
                 End If
                 Me.Item(iIndex) = New csSessionItem(pSessionID)
                 Me.Item(iIndex).Active = True
                 Me.Item(iIndex).Access.StartTime = Now
+                If iIndex > Me.Count Then Me.Count = iIndex
                 Return Me.Item(iIndex)
             End SyncLock
         Catch ex As Exception

@@ -10,10 +10,11 @@ Public Class csWorkerList
     ''' </summary>
     Public Function Add() As Integer
         SyncLock Me
-            Me.Count += 1
             Try
-                ReDim Preserve Me.Item(Me.Count)
-                Me.Item(Me.Count) = New csWorkerItem
+                ' Count takes the new slot in last, so readers without the lock stay inside the array.
+                ReDim Preserve Me.Item(Me.Count + 1)
+                Me.Item(Me.Count + 1) = New csWorkerItem
+                Me.Count += 1
                 Return Me.Count
             Catch ex As Exception
                 Throw ex

@@ -560,7 +560,7 @@ Public Class wnSample1
                 Exit Sub
             Else
                 ' The button stays disabled during the request, and DisplayResults re-enables it
-                ' unless the page is the last one.
+                ' unless the page is the last one; a page that is not ready yet re-enables it below.
                 cmPageNext.Enabled = False
 
                 Dim oRsFeedBack As csDtoQueryFeedBackList
@@ -583,7 +583,8 @@ Public Class wnSample1
                     DisplayResults(oRS)
                 Else
                     'Cannot get page right now
-                    MsgBox("Page " & mPageNo & " is not ready yet", MsgBoxStyle.Information)
+                    MsgBox("Page " & (mPageNo + 1) & " is not ready yet", MsgBoxStyle.Information)
+                    cmPageNext.Enabled = True
                 End If
             End If
 
@@ -682,27 +683,28 @@ Public Class wnSample1
 
 
         'Show Dialog Form
-        Dim o As New Agora.CommonUI.QueryDefinitionForm
-        ' The current statement text is passed in as the starting definition.
-        o.SQL = TxSQL.Text
-        'If we have a settings file pass the value
-        o.Settings = sSettings
+        Using o As New Agora.CommonUI.QueryDefinitionForm
+            ' The current statement text is passed in as the starting definition.
+            o.SQL = TxSQL.Text
+            'If we have a settings file pass the value
+            o.Settings = sSettings
 
-        o.ShowDialog() 'Modal Dialog
+            o.ShowDialog() 'Modal Dialog
 
-        ' The text box, the settings file and the execution are touched only when the dialog is
-        ' confirmed. Cancelling leaves all three unchanged.
-        If o.Cancelled = False Then
+            ' The text box, the settings file and the execution are touched only when the dialog is
+            ' confirmed. Cancelling leaves all three unchanged.
+            If o.Cancelled = False Then
 
-            ' Bare LF line breaks from the dialog are turned into CRLF so the multiline TextBox
-            ' shows them as separate lines.
-            TxSQL.Text = o.SQL.Replace(vbLf, vbCrLf)
-            'Save to settings
-            System.IO.File.WriteAllText(SettingsPath, o.Settings, System.Text.Encoding.Unicode)
+                ' Bare LF line breaks from the dialog are turned into CRLF so the multiline TextBox
+                ' shows them as separate lines.
+                TxSQL.Text = o.SQL.Replace(vbLf, vbCrLf)
+                'Save to settings
+                System.IO.File.WriteAllText(SettingsPath, o.Settings, System.Text.Encoding.Unicode)
 
-            'Execute the Query
-            cmExecuteSQL_Click(Nothing, Nothing)
-        End If
+                'Execute the Query
+                cmExecuteSQL_Click(Nothing, Nothing)
+            End If
+        End Using
 
     End Sub
 #End Region

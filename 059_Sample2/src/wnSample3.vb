@@ -210,7 +210,7 @@ Partial Public Class wnSample3
                         ' Items that follow go under this grouping until its matching end item.
                         LastNode = LastNode + 1
 
-                        NodeRef(LastNode) = BranchNode.Nodes.Add(ListItem.Description)
+                        NodeRef(LastNode) = NodeRef(LastNode - 1).Nodes.Add(ListItem.Description)
                         NodeRef(LastNode).Tag = ListItem.CodePath
 
                     Case Is = csDtoTree.LS_TREE_NODE_CATEGORY.IS_GROUP_END

@@ -301,6 +301,11 @@ Partial Public Class wnSample5
             ' Expand is called again after the children are replaced so the node shows them open.
             e.Node.Expand()
         Catch ex As Exception
+            If Position > 0 AndAlso InStr(CStr(e.Node.Tag), vbTab) = 0 Then
+                e.Node.Tag = CStr(e.Node.Tag) & vbTab & Parent
+                If e.Node.Nodes.Count = 0 Then e.Node.Nodes.Add("...")
+            End If
+            oAgora.Debug.ShowError(Me.GetType.FullName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name, ex.Message)
         End Try
     End Sub
 

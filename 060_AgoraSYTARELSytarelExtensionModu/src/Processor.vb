@@ -119,9 +119,9 @@ Public Class Processor
                     PosEnd = CreateTableScript.ToUpper.IndexOf("TAG SYTAREL,")
                     If PosEnd <> -1 Then
                         ' Cuts from the start of "PRIMARY KEY" through the end of "TAG SYTAREL,",
-                        ' whose length is 8, so the temporary table gets no primary key clause.
-                        ' For example, PosStart 40 and PosEnd 100 remove 68 characters.
-                        Return CreateTableScript.Remove(PosStart, ((PosEnd + 8) - PosStart))
+                        ' whose length is 12, so the temporary table gets no primary key clause.
+                        ' For example, PosStart 40 and PosEnd 100 remove 72 characters.
+                        Return CreateTableScript.Remove(PosStart, ((PosEnd + "TAG SYTAREL,".Length) - PosStart))
                     End If
                 End If
 
@@ -285,7 +285,7 @@ Exit_Bad:
     End Function
 
     ''' <summary>
-    ''' Builds the cleardown table from the budget table with SELECT ... INTO.
+    ''' Creates the cleardown table and fills it from the budget table with INSERT ... SELECT.
     ''' </summary>
     Private Function CleardownCreateTemporaryTable() As Boolean
 
@@ -321,7 +321,7 @@ Exit_Bad:
 
         Dim LineSub As String = "SUM({amt}) AS {amt}, "
 
-        ' Every amount column is summed. The columns in Sql form the grouping key.
+        ' Every amount column is summed. The columns in Sql start the grouping key.
         For i As Integer = 1 To CountAmount
             SqlSub.Append(Replace(LineSub, "{amt}", "Amount" & i.ToString))
         Next
@@ -332,7 +332,7 @@ Exit_Bad:
 
 
         SqlSub.Append("WorkbookStatusGuid, ")
-        SqlSub.Append("LastUpdatedUserName")
+        SqlSub.Append("LastUpdatedUserName, ")
         ' Now is evaluated once when the SQL is built, so every inserted row gets the same
         ' timestamp.
         SqlSub.Append(ValueFormatForSql(Now) & " AS LastUpdatedDateTime")
@@ -340,12 +340,17 @@ Exit_Bad:
 
         SqlFull = New System.Text.StringBuilder
 
+        SqlFull.Append("INSERT INTO " & TemporaryTableNameCleardown & vbCrLf)
         SqlFull.Append(SqlSub.ToString & vbCrLf)
-        SqlFull.Append("INTO " & TemporaryTableNameCleardown & vbCrLf)
         SqlFull.Append("FROM " & BudgetTableName & vbCrLf)
-        ' The GROUP BY reuses the same column list as the start of the SELECT, so the grouped
-        ' columns and the selected columns stay in step.
-        SqlFull.Append("GROUP BY " & Sql.ToString)
+        ' The GROUP BY reuses the column list from the start of the SELECT and adds the other
+        ' selected columns that are not summed.
+        Dim GroupBy As New System.Text.StringBuilder(Sql.ToString)
+        For i As Integer = 1 To CountAnalysisCode
+            GroupBy.Append("AnalysisCode" & i.ToString & ", ")
+        Next
+        GroupBy.Append("WorkbookStatusGuid, LastUpdatedUserName")
+        SqlFull.Append("GROUP BY " & GroupBy.ToString)
 
 
         ErrorData = Nothing
@@ -397,7 +402,7 @@ Exit_Bad:
 
                 ' Later steps in this loop read this field, so it must be rebuilt for each
                 ' worksheet before they run.
-                VirtualWorksheetTable = "(SELECT * FROM " & TemporaryTableNameWorkbook & " WHERE WorkbookGuid = " & Wb.File.Guid & " AND WorksheetCodeName = " & WorksheetCodeName & " )"
+                VirtualWorksheetTable = "(SELECT * FROM " & TemporaryTableNameWorkbook & " WHERE WorkbookGuid = " & ValueFormatForSql(Wb.File.Guid) & " AND WorksheetCodeName = " & ValueFormatForSql(WorksheetCodeName) & " )"
 
                 'Cleardown TT
                 If TemporaryTableBalancesClear() = False Then
@@ -515,8 +520,8 @@ Exit_Bad:
 
         Sql.Append(vbCrLf)
         Sql.Append("FROM " & Me.BudgetTableName & " M" & vbCrLf)
-        Sql.Append("WHERE WorkbookGuid=" & Wb.File.Guid & vbCrLf)
-        Sql.Append("  AND WorksheetCodeName=" & WorksheetCodeName)
+        Sql.Append("WHERE WorkbookGuid=" & ValueFormatForSql(Wb.File.Guid) & vbCrLf)
+        Sql.Append("  AND WorksheetCodeName=" & ValueFormatForSql(WorksheetCodeName))
 
         SubQuerySql = New System.Text.StringBuilder
         ' INSERT without a column list, so this order must match the balances table's columns.
@@ -571,8 +576,8 @@ Exit_Bad:
             SelectSql.Append("A.AccountCode" & i.ToString & ", ")
         Next
         SelectSql.Append("A.Period, ")
-        SelectSql.Append(Wb.File.Guid & " AS WorkbookGuid, ")
-        SelectSql.Append(WorksheetCodeName & " AS WorksheetCodeName, ")
+        SelectSql.Append(ValueFormatForSql(Wb.File.Guid) & " AS WorkbookGuid, ")
+        SelectSql.Append(ValueFormatForSql(WorksheetCodeName) & " AS WorksheetCodeName, ")
         ' LineNumber starts at 0. UpdateNewRecordsTable numbers the rows before the flush on dBASE
         ' and Oracle only.
         SelectSql.Append("0 AS LineNumber, ")
@@ -592,8 +597,8 @@ Exit_Bad:
         Next
         ' The status comes from the workbook file, whereas unmatched worksheet rows keep their own
         ' WorkbookStatusGuid.
-        SelectSql.Append(Me.Wb.File.FileStatusGuid & " AS WorkbookStatusGuid, ")
-        SelectSql.Append(Me.UserName & " AS LastUpdatedUserName")
+        SelectSql.Append(ValueFormatForSql(Me.Wb.File.FileStatusGuid) & " AS WorkbookStatusGuid, ")
+        SelectSql.Append(ValueFormatForSql(Me.UserName) & " AS LastUpdatedUserName, ")
         SelectSql.Append(ValueFormatForSql(Now) & " AS LastUpdatedDateTime")
 
 
@@ -638,8 +643,8 @@ Exit_Bad:
             SqlSub.Append("A.AccountCode" & i.ToString & ", ")
         Next
         SqlSub.Append("A.Period, ")
-        SqlSub.Append(Wb.File.Guid & " AS WorkbookGuid, ")
-        SqlSub.Append(WorksheetCodeName & " AS WorksheetCodeName, ")
+        SqlSub.Append(ValueFormatForSql(Wb.File.Guid) & " AS WorkbookGuid, ")
+        SqlSub.Append(ValueFormatForSql(WorksheetCodeName) & " AS WorksheetCodeName, ")
         SqlSub.Append("0 AS LineNumber, ")
 
 
@@ -655,7 +660,7 @@ Exit_Bad:
             SqlSub.Append("A.AnalysisCode" & i.ToString & ", ")
         Next
         SqlSub.Append("A.WorkbookStatusGuid, ")
-        SqlSub.Append(Me.UserName & " AS LastUpdatedUserName")
+        SqlSub.Append(ValueFormatForSql(Me.UserName) & " AS LastUpdatedUserName, ")
         SqlSub.Append(ValueFormatForSql(Now) & " AS LastUpdatedDateTime")
 
 
@@ -674,7 +679,7 @@ Exit_Bad:
         Sql.Append("                         AND A.WorkbookGuid = X.WorkbookGuid")
         Sql.Append("                         AND A.WorksheetCodeName = X.WorksheetCodeName")
         For i As Integer = 1 To CountAnalysisCode
-            Sql.Append("                         AND X.AnalysisCode " & i.ToString & " = A.AnalysisCode " & i.ToString & ", ")
+            Sql.Append("                         AND X.AnalysisCode" & i.ToString & " = A.AnalysisCode" & i.ToString & vbCrLf)
         Next
         Sql.Append("                      )")
 
@@ -706,8 +711,8 @@ Exit_Bad:
             SqlSub.Append("A.AccountCode" & i.ToString & ", ")
         Next
         SqlSub.Append("A.Period, ")
-        SqlSub.Append(Wb.File.Guid & " AS WorkbookGuid, ")
-        SqlSub.Append(WorksheetCodeName & " AS WorksheetCodeName, ")
+        SqlSub.Append(ValueFormatForSql(Wb.File.Guid) & " AS WorkbookGuid, ")
+        SqlSub.Append(ValueFormatForSql(WorksheetCodeName) & " AS WorksheetCodeName, ")
         SqlSub.Append("0 AS LineNumber, ")
 
 
@@ -722,8 +727,8 @@ Exit_Bad:
         For i As Integer = 1 To CountAnalysisCode
             SqlSub.Append("A.AnalysisCode" & i.ToString & ", ")
         Next
-        SqlSub.Append(Me.Wb.File.FileStatusGuid & " AS WorkbookStatusGuid, ")
-        SqlSub.Append(Me.UserName & " AS LastUpdatedUserName")
+        SqlSub.Append(ValueFormatForSql(Me.Wb.File.FileStatusGuid) & " AS WorkbookStatusGuid, ")
+        SqlSub.Append(ValueFormatForSql(Me.UserName) & " AS LastUpdatedUserName, ")
         SqlSub.Append(ValueFormatForSql(Now) & " AS LastUpdatedDateTime")
 
 
@@ -748,7 +753,7 @@ Exit_Bad:
 
 
         For i As Integer = 1 To CountAnalysisCode
-            Sql.Append("                         AND X.AnalysisCode " & i.ToString & " = A.AnalysisCode " & i.ToString & ", ")
+            Sql.Append("                         AND X.AnalysisCode" & i.ToString & " = A.AnalysisCode" & i.ToString & vbCrLf)
         Next
         Sql.Append("                      )")
 
@@ -796,7 +801,7 @@ Exit_Bad:
             ' logged, and the insert below still runs.
             FoundRows = False
             If RowSet Is Nothing = False Then
-                If RowSet.RecordCount > 0 Then
+                If RowSet.RecordCount > 0 AndAlso CLng(RowSet.Fields(0).Value) > 0 Then
                     FoundRows = True
                 End If
             End If
@@ -808,12 +813,12 @@ Exit_Bad:
         Sql.Append("INSERT INTO " & Me.BudgetTableName & vbCrLf)
         Sql.Append("    SELECT *" & vbCrLf)
         Sql.Append("    FROM " & Me.TemporaryTableNameNewRecords & vbCrLf)
-        ' A row is copied only when all five amounts are non-zero.
+        ' A row is copied when any of the five amounts is non-zero.
         Sql.Append("    WHERE Amount1 <> 0 " & vbCrLf)
-        Sql.Append("      AND Amount2 <> 0 " & vbCrLf)
-        Sql.Append("      AND Amount3 <> 0 " & vbCrLf)
-        Sql.Append("      AND Amount4 <> 0 " & vbCrLf)
-        Sql.Append("      AND Amount5 <> 0 " & vbCrLf)
+        Sql.Append("       OR Amount2 <> 0 " & vbCrLf)
+        Sql.Append("       OR Amount3 <> 0 " & vbCrLf)
+        Sql.Append("       OR Amount4 <> 0 " & vbCrLf)
+        Sql.Append("       OR Amount5 <> 0 " & vbCrLf)
 
 
 

@@ -829,7 +829,6 @@ Public Class frmMain
             If rs.Page.Active = False Then
                 If rs.Item Is Nothing Then
                     ' ** No Results were retrieved
-                    _RecordsCount = 0
                     Return False
                 Else
                     ' ** In list height
@@ -900,8 +899,8 @@ Public Class frmMain
                         If cmStop.Tag <> "" Then Exit Do
                     End While
 
-' Reached after a page arrives and also by the GoTo on feedback errors; after a GoTo, LastPage is
-' read from whatever NextList last held.
+' Reached after a page arrives and also by the GoTo on feedback errors; after a GoTo, the stop flag
+' ends the page loop before LastPage is read.
 exit_and_cleanup:
 
                     ' ** Increment records on Progress Bar
@@ -912,6 +911,7 @@ exit_and_cleanup:
                         pgBar.Value += 1
                     End If
 
+                    If cmStop.Tag <> "" Then Exit Do
                     LastPage = NextList.Page.LastPage
                     ManualClose = NextList.Page.ManualClose
                 Loop
@@ -921,13 +921,13 @@ exit_and_cleanup:
                 If ManualClose Then
                     ' ** Close handle on server to free resources
                     QueryFeedBacks = oAgora.Fenteno.Query.PageHandleClose(_PageHandle)
-                    _PageHandle = ""
                     ' ** Check for communications errors
                     If Not QueryFeedBacks.Item Is Nothing Then
                         For Func = 0 To UBound(QueryFeedBacks.Item)
                             oAgora.Debug.ShowError("Feedback error on PageHandleClose " & _PageHandle, _
                                             QueryFeedBacks.Item(Func).DeveloperMessage)
                         Next
+                        _PageHandle = ""
                         ' ** Prevent Another Query Loop
                         cmStop.Tag = "Stop"
                         Return True
@@ -1181,10 +1181,10 @@ exit_and_cleanup:
                 Sleep(50)
             Next
 
-            ' Each of the five passes ends the session of at most the first tester whose End
-            ' Session button is still enabled. The wait between checks grows with the tester
-            ' index: 100 ms for tester 1, 200 ms for tester 2.
-            For Count = 1 To 5
+            ' Each of the passes (five, or one per tester when there are more) ends the session of
+            ' at most the first tester whose End Session button is still enabled. The wait between
+            ' checks grows with the tester index: 100 ms for tester 1, 200 ms for tester 2.
+            For Count = 1 To Math.Max(5, _ThreadCount)
                 Application.DoEvents()
                 For n = 1 To _ThreadCount
                     If _Tester(n).cmSessionEnd.Enabled Then
@@ -1304,19 +1304,19 @@ exit_and_cleanup:
             ' only samples taken since this one.
             For n1 = 1 To _Tester(n)._StatsCount
                 ' Each sample becomes one tab-separated clipboard line and one list row keyed by
-                ' time as hhmmss plus the three-digit thread, so 02:15:07 on thread 4 gives the
+                ' time as HHmmss plus the three-digit thread, so 02:15:07 on thread 4 gives the
                 ' key "021507004". The list sorts these keys descending as text.
                 Buffer &= Format(_Tester(n)._Stats(n1).ThreadID, "000") & vbTab & _
                         _Tester(n)._Stats(n1).SessionID & vbTab & _
-                        Format(_Tester(n)._Stats(n1).TimeStamp, "hh:mm:ss") & vbTab & _
+                        Format(_Tester(n)._Stats(n1).TimeStamp, "HH:mm:ss") & vbTab & _
                         _Tester(n)._Stats(n1).Queries & vbTab & _
                         Format(_Tester(n)._Stats(n1).RecordsPerSecond, "0.0000") & vbTab & _
                         Format(_Tester(n)._Stats(n1).QueriesPerSecond, "0.0000") & vbCrLf
                 ' ** Set the Column Text
-                itm = lvLog.Items.Add(Format(_Tester(n)._Stats(n1).TimeStamp, "hhmmss") & Format(_Tester(n)._Stats(n1).ThreadID, "000"))
+                itm = lvLog.Items.Add(Format(_Tester(n)._Stats(n1).TimeStamp, "HHmmss") & Format(_Tester(n)._Stats(n1).ThreadID, "000"))
                 itm.SubItems.Add(_Tester(n)._Stats(n1).ThreadID)
                 itm.SubItems.Add(_Tester(n)._Stats(n1).SessionID)
-                itm.SubItems.Add(Format(_Tester(n)._Stats(n1).TimeStamp, "hh:mm:ss"))
+                itm.SubItems.Add(Format(_Tester(n)._Stats(n1).TimeStamp, "HH:mm:ss"))
                 itm.SubItems.Add(_Tester(n)._Stats(n1).Queries)
                 itm.SubItems.Add(Format(_Tester(n)._Stats(n1).RecordsPerSecond, "0.0000"))
                 itm.SubItems.Add(Format(_Tester(n)._Stats(n1).QueriesPerSecond, "0.0000"))
@@ -1461,12 +1461,15 @@ exit_and_cleanup:
             LoadTester = New csAgoraLoadTester
             Dim s As New System.Xml.Serialization.XmlSerializer(GetType(csAgoraLoadTester))
             Dim fs As New System.IO.FileStream(_FileName, System.IO.FileMode.Open)
-            Dim reader As New System.Xml.XmlTextReader(fs)
-            ' A file containing a DTD is rejected with an XmlException, shown by the MsgBox below.
-            reader.DtdProcessing = System.Xml.DtdProcessing.Prohibit
+            Try
+                Dim reader As New System.Xml.XmlTextReader(fs)
+                ' A file containing a DTD is rejected with an XmlException, shown by the MsgBox below.
+                reader.DtdProcessing = System.Xml.DtdProcessing.Prohibit
 
-            LoadTester = CType(s.Deserialize(reader), csAgoraLoadTester)
-            fs.Close()
+                LoadTester = CType(s.Deserialize(reader), csAgoraLoadTester)
+            Finally
+                fs.Close()
+            End Try
 
             TxUserCode.Text = LoadTester.UserName
             TxUserPassword.Text = LoadTester.Password

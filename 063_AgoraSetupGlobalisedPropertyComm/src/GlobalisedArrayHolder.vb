@@ -264,16 +264,32 @@ Public Class GlobalizedArrayTypeDescriptor
 		Dim v As Object = GetValue2(holder.Objects(0))
 		For Each item In holder.Objects
 			Dim v2 As Object = GetValue2(item)
-			' Object.Equals is used, so arrays match only when they are the same instance. For
-			' example, two separate arrays holding 1,2,3 count as different and the grid shows
-			' no value.
-			If Not Equals(v2, v) Then
+			' One-dimensional arrays are compared element by element, so two separate arrays
+			' holding 1,2,3 count as equal. Other values use Object.Equals.
+			If Not ValuesEqual(v2, v) Then
 				' Any disagreement yields Nothing, which the grid shows as an empty value.
 				Return Nothing
 			End If
 
 		Next
 		Return v
+	End Function
+
+	Private Shared Function ValuesEqual(ByVal a As Object, ByVal b As Object) As Boolean
+		Dim a1 As Array = TryCast(a, Array)
+		Dim b1 As Array = TryCast(b, Array)
+		If a1 Is Nothing OrElse b1 Is Nothing OrElse a1.Rank <> 1 OrElse b1.Rank <> 1 Then
+			Return Equals(a, b)
+		End If
+		If a1.Length <> b1.Length Then
+			Return False
+		End If
+		For i As Integer = 0 To a1.Length - 1
+			If Not Equals(a1.GetValue(i), b1.GetValue(i)) Then
+				Return False
+			End If
+		Next
+		Return True
 	End Function
 	''' <summary>
 	''' Returns basedesc.IsReadOnly.
@@ -304,19 +320,21 @@ Public Class GlobalizedArrayTypeDescriptor
 	''' <remarks></remarks>
 	Private Sub ResetValue2(ByVal subobject As Object)
 
-		' These checks do not return early, so an object matching several steps is reset once
-		' per match.
+		' Each check returns after its call, so an object is reset once, by the first match.
 		If baseDescs.ContainsKey(subobject.GetType()) Then
 			baseDescs(subobject.GetType()).ResetValue(subobject)
+			Return
 		End If
 		If basedesc.ComponentType.IsAssignableFrom(subobject.GetType()) Then
 			basedesc.ResetValue(subobject)
+			Return
 		End If
 
 		For Each te In baseDescs.Keys
 
 			If te.IsAssignableFrom(subobject.GetType()) Then
 				baseDescs(te).ResetValue(subobject)
+				Return
 			End If
 		Next
 
@@ -345,19 +363,22 @@ Public Class GlobalizedArrayTypeDescriptor
 	''' <param name="value"></param>
 	''' <remarks></remarks>
 	Private Sub SetValue2(ByVal subobject As Object, ByVal value As Object)
-		' As in ResetValue2, there is no early return. An object matching the exact type, the
-		' seed type and a loop entry receives the same value up to three times.
+		' As in ResetValue2, each check returns after its call, so an object receives the
+		' value once, through the first match.
 		If baseDescs.ContainsKey(subobject.GetType()) Then
 			baseDescs(subobject.GetType()).SetValue(subobject, value)
+			Return
 		End If
 		If basedesc.ComponentType.IsAssignableFrom(subobject.GetType()) Then
 			basedesc.SetValue(subobject, value)
+			Return
 		End If
 
 		For Each te In baseDescs.Keys
 
 			If te.IsAssignableFrom(subobject.GetType()) Then
 				baseDescs(te).SetValue(subobject, value)
+				Return
 			End If
 		Next
 
@@ -415,11 +436,14 @@ Public Class GlobalizedArrayTypeDescriptor
 		If holder Is Nothing Then
 			Return basedesc.ShouldSerializeValue(component)
 		End If
-		' The loop returns on its first pass, so only the first object decides the result.
-		' With an empty holder the function falls off the end and returns False.
+		' Every object is consulted, and any object that should not be serialized makes the
+		' result False. With an empty holder the function returns False.
 		For Each item In holder.Objects
-			Return ShouldSerializeValue2(item)
+			If Not ShouldSerializeValue2(item) Then
+				Return False
+			End If
 		Next
+		Return holder.Objects.Count > 0
 	End Function
 
 	Private Function CanResetValue2(ByVal subobject As Object) As Boolean
@@ -450,12 +474,15 @@ Public Class GlobalizedArrayTypeDescriptor
 			Return basedesc.CanResetValue(component)
 		End If
 
-		' As in ShouldSerializeValue, only the first object is consulted, and an empty holder
+		' As in ShouldSerializeValue, every object is consulted, and an empty holder
 		' gives False.
 		For Each item In holder.Objects
-			Return CanResetValue2(item)
+			If Not CanResetValue2(item) Then
+				Return False
+			End If
 
 		Next
+		Return holder.Objects.Count > 0
 	End Function
 
 	''' <summary>

@@ -10,6 +10,7 @@ Public Class GlobalisedArrayHolderTests
         Implements ICustomTypeDescriptor
         Public Property Language As String
         Public Property MaxRows As Integer
+        Public Property Codes As Integer()
         Public Function GetAttributes() As AttributeCollection Implements ICustomTypeDescriptor.GetAttributes
             Return TypeDescriptor.GetAttributes(Me, True)
         End Function
@@ -60,6 +61,12 @@ Public Class GlobalisedArrayHolderTests
         Assert.AreEqual(50, a.MaxRows)
         Assert.AreEqual(50, b.MaxRows)
         Assert.AreEqual(50, props("MaxRows").GetValue(holder))
+    End Sub
+
+    <Test>
+    Public Sub EqualArraysShowAsTheSharedValue()
+        Dim holder As New GlobalisedArrayHolder(New Object() {New Item With {.Codes = {1, 2, 3}}, New Item With {.Codes = {1, 2, 3}}})
+        Assert.AreEqual({1, 2, 3}, TypeDescriptor.GetProperties(holder)("Codes").GetValue(holder))
     End Sub
 
 End Class

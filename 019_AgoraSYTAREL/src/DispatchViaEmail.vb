@@ -751,7 +751,11 @@ Public Class DispatchViaEmail
                     End If
                     ' The per-contact archive is removed whether or not a mail was sent, so
                     ' the next contact starts from a new copy.
-                    oFileDispatch.Delete()
+                    Try
+                        oFileDispatch.Delete()
+                    Catch ex As System.Exception
+                        oNeedle.Debug.Diagnostic(ex.Message)
+                    End Try
                 End If
                 ' Cancel from the adjustment prompt ends the whole run, not only the current
                 ' contact.

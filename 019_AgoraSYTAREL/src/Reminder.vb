@@ -155,6 +155,7 @@ Public Class Reminder
       ' about.
       If bdWorkbooks(k).File.DateDispatched > DateTimeDefault Then DispatchItems.Add(bdWorkbooks(k))
     Next
+    DispatchItems.Sort(Me)
 
     If DispatchItems.Count = 0 Then
       SafeMessage(oAgora.Translate("@REMIND_NONE"), "", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
@@ -678,7 +679,11 @@ Cancelled:    'Just fall through here
             End If
           End If
           'delete the copy of the zip otherwise the zip grows and grows....
-          DestinationFile.Delete()
+          Try
+            DestinationFile.Delete()
+          Catch ex As Exception
+            oNeedle.Debug.Diagnostic(ex.Message)
+          End Try
         End If
         If IsAdjustmentWorkbooksOptionCancelled Then GoTo CancelFinished
       Next

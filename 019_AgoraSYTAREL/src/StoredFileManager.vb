@@ -108,8 +108,9 @@ Public Class StoredFileManager
                 Dim ConsoleTreeItem As ConsoleTreeItem = SytarelMain.oConsole.GetSelectedNode().ConsoleTreeItemGet
                 Dim Index As Integer
                 If TypeOf ConsoleTreeItem Is TreeItemFileStoredFile Then
-                    Dim Guid As String = CType(ConsoleTreeItem, TreeItemFileStoredFile).Item.File.Guid
+                    Dim Guid As String = CType(ConsoleTreeItem, TreeItemFileStoredFile).Item.File.FileGuid
                     Index = Connection.Database.TableHandlers.BudgetFileStoredFile.FindIndexByFileGuid(_Item, Guid)
+                    If Index = -1 Then Index = 0
                 End If
                 RecordCurrentChange(Index + 1)
             Catch
@@ -149,8 +150,9 @@ Public Class StoredFileManager
 
     ''' <summary>
     ''' A new record is editable whatever the permissions, except while a just-saved new record is
-    ''' redisplayed. Existing records need bit 128. No budget-user row means no permissions. A
-    ''' profile passing the check below gets 67108863, which includes bits 128 and 512.
+    ''' redisplayed. Existing records need bit 128 in the budget-user row of the file's group, and no
+    ''' such row means no permissions. A profile passing the check below gets 67108863, which
+    ''' includes bits 128 and 512.
     ''' </summary>
     Private Sub SynchroniseFormFromEditItem(ByVal Enabled As Boolean)
 
@@ -158,7 +160,7 @@ Public Class StoredFileManager
         IsIgnoreEvents = True
 
         Dim CurrentUser As VbmUser = Connection.Filter.CurrentUser
-        Dim BudgetUser As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, EditItem.File.Guid)
+        Dim BudgetUser As VbmBudgetUser = Connection.Database.TableHandlers.BudgetUser.FindByIdAndGuid(CurrentUser.UserId, EditItem.File.BudgetGroupGuid)
         If Not BudgetUser Is Nothing Then LastPermissions = BudgetUser.Permissions
 
         ' Ensure the end user can use the edit controls by making the current user the owner.
@@ -942,15 +944,11 @@ Finished:
 
             If rcsRecordIndex.DisplayMode = Agora.Needle.RecordSelector.DisplayModes.IsNew Then
                 Try
-                    If EditItem.StoredFile.FileImage Is Nothing Then
-                        If System.IO.Path.GetDirectoryName(txtName.Text) = "" Then Exit Sub
-                        If Not System.IO.File.Exists(txtName.Text) Then
-                            ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@INVALID_GEN", New String() {"@FILENAME", txtName.Text}))
-                            _IsNameErrorAlreadyReported = True
-                            Exit Sub
-                        End If
-                    Else
-                        If System.IO.Path.GetDirectoryName(txtName.Text) = "" Then Exit Sub
+                    If System.IO.Path.GetDirectoryName(txtName.Text) = "" Then Exit Sub
+                    If Not System.IO.File.Exists(txtName.Text) Then
+                        ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@INVALID_GEN", New String() {"@FILENAME", txtName.Text}))
+                        _IsNameErrorAlreadyReported = True
+                        Exit Sub
                     End If
                 Catch ex As Exception
                     ErrorProvider1.SetError(txtName, SytarelMain.oAgora.Translate("@INVALID_GEN", New String() {"@FILENAME", txtName.Text}) & ControlChars.NewLine & ex.Message)

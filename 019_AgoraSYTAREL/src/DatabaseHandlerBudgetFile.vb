@@ -337,6 +337,7 @@ ErrExit:
                     " AND f.Guid=bu.ObjectGuid AND bu.UserId=" & Connection.Filter.CurrentUser.UserId
         End If
         list = GetResultList(SqlCommand)
+        If list Is Nothing Then Return False
         For i = 0 To list.Count - 1
             list(i).ContactGuid = ""
             ' Each file commits in its own transaction. A failure stops the loop, and the files
@@ -664,7 +665,7 @@ ErrExit:
                 Return False
             End Try
         Next
-        If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) = False Then
+        If Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetFile) = False Then
             Return False
         End If
         Return True
@@ -930,6 +931,9 @@ ErrExit:
             Return CInt(rs.Fields(0).Value)
         Catch ex As Exception
             oAgora.Debug.Warning("Failed to read records " & TableName, ex.Message)
+            Return -1
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)
         End Try
     End Function
 
@@ -955,6 +959,9 @@ ErrExit:
             Return CInt(rs.Fields(0).Value)
         Catch ex As Exception
             oAgora.Debug.Warning("Failed to read records " & TableName, ex.Message)
+            Return -1
+        Finally
+            oAgora.Fenteno.RecordSetWrapup(rs)
         End Try
     End Function
 

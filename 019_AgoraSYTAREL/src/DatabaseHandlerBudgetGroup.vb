@@ -840,7 +840,7 @@ AbortAndExit:
       End Try
     Next
 
-    If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.Budget) Then Return False
+    If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetGroup) Then Return False
 
     Return True
   End Function
@@ -1206,6 +1206,8 @@ AbortAndExit:
       Return CInt(oRecordSet.Fields(0).Value)
     Catch ex As Exception
       oAgora.Debug.Warning("Failed to read records " & TableName, ex.Message)
+    Finally
+      oAgora.Fenteno.RecordSetWrapup(oRecordSet)
     End Try
 
     Return 0
@@ -1233,6 +1235,8 @@ AbortAndExit:
       Return CInt(oRecordSet.Fields(0).Value)
     Catch ex As Exception
       oAgora.Debug.Warning("Failed to read records " & TableName, ex.Message)
+    Finally
+      oAgora.Fenteno.RecordSetWrapup(oRecordSet)
     End Try
 
     Return 0

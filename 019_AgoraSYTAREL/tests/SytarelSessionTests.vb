@@ -128,6 +128,18 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' The schema upgrade from version 1 to 2 renumbers the budget files and writes the budget
+    ''' file table's last-update record, so cached budget files are read again.
+    ''' </summary>
+    <Test()>
+    Public Sub SchemaUpgradeFrom1To2MarksTheBudgetFilesUpdated()
+        Dim Handlers = Connect().Database.TableHandlers
+        SqlRun(SERVER & ";Database=" & DATABASE, "DELETE FROM lasAG_GvbmSystem WHERE Name='LastUpdateBudgetFile'")
+        Assert.That(Handlers.BudgetFile.UpgradeSchemaFrom1To2ForData(), [Is].True)
+        Assert.That(Handlers.System.Find("LastUpdateBudgetFile"), [Is].Not.Null)
+    End Sub
+
+    ''' <summary>
     ''' A group node for a group no longer in the database (shown as "??") is still built, and
     ''' its information pane stays empty.
     ''' </summary>

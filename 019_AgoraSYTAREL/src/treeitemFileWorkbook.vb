@@ -108,7 +108,7 @@ Public Class TreeItemFileWorkbook
 
         Dim oFileItem As VbmBudgetFileItem = Connection.Database.TableHandlers.BudgetFile.FindByGuid(Guid)
         ' A file named "..." keeps whatever icons it already had.
-        If oFileItem.Name = "..." Then Exit Sub
+        If oFileItem Is Nothing OrElse oFileItem.Name = "..." Then Exit Sub
 
         ' Indexes are reset first, so a processing status not listed below shows no status
         ' icon.
@@ -151,6 +151,8 @@ Public Class TreeItemFileWorkbook
         ' The pane is rebuilt on each call. Rows for lookups that find nothing are left out
         ' rather than shown blank.
         lv.Items.Clear()
+
+        If oFile Is Nothing Then Exit Sub
 
         oLvi = lv.Items.Add(SytarelMain.oAgora.Translate("@XLBM_BOOK_NAME"))
         oLvi.SubItems.Add(oFile.File.Name)

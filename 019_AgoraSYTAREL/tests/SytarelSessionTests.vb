@@ -128,6 +128,32 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' The schema upgrade from version 1 to 2 renumbers the budget files and writes the budget
+    ''' file table's last-update record, so cached budget files are read again.
+    ''' </summary>
+    <Test()>
+    Public Sub SchemaUpgradeFrom1To2MarksTheBudgetFilesUpdated()
+        Dim Handlers = Connect().Database.TableHandlers
+        SqlRun(SERVER & ";Database=" & DATABASE, "DELETE FROM lasAG_GvbmSystem WHERE Name='LastUpdateBudgetFile'")
+        Assert.That(Handlers.BudgetFile.UpgradeSchemaFrom1To2ForData(), [Is].True)
+        Assert.That(Handlers.System.Find("LastUpdateBudgetFile"), [Is].Not.Null)
+    End Sub
+
+    ''' <summary>
+    ''' A group node for a group no longer in the database (shown as "??") is still built, and
+    ''' its information pane stays empty.
+    ''' </summary>
+    <Test()>
+    Public Sub GroupGoneFromTheDatabaseStillGetsItsTreeNode()
+        Connect()
+        Dim Node As New TreeItemGroup("GONE", 0)
+        Assert.That(Node.Text, [Is].EqualTo("??"))
+        Dim Information As New ListView
+        Node.UpdateInformation(Information)
+        Assert.That(Information.Items, [Is].Empty)
+    End Sub
+
+    ''' <summary>
     ''' Manage user defined fields (the add): the field is stored and the system table's
     ''' last-update record of the user defined fields is written.
     ''' </summary>
@@ -300,6 +326,37 @@ Partial Public Class SytarelSessionTests
         Assert.That(Values, Has.Member("Budget 2028").And.Member("3").And.Member("Travel").And.Member("West.xlsx"))
         Assert.That(Values, Has.Member("Vision\Budget 2028"))
         Assert.That(New PagePrinter(Lines).PageCount, [Is].EqualTo(3))
+    End Sub
+
+    ''' <summary>
+    ''' A profile from a backup that holds two super field values (the model has three) is
+    ''' restored as Restore does it, with the third value blank.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileFromABackupWithFewerSuperFieldsIsRestored()
+        Dim Connection = Connect()
+        Dim Reader As New System.Xml.XmlTextReader(New IO.StringReader("<Item><Guid /><Name>North</Name><SuperFieldCount>2</SuperFieldCount><SuperFieldValue>A</SuperFieldValue><SuperFieldValue>B</SuperFieldValue><TemplateGuid /><TransferName /></Item>"))
+        Reader.ReadStartElement("Item")
+        Dim Profile As New VbmProfileItem(Connection.Database.DatabaseModelSuperFieldCount)
+        Profile.Restore(Reader, 2, "")
+        Assert.That(Connection.Database.TableHandlers.Profile.Add(Profile), [Is].True)
+        Assert.That(Connection.Database.TableHandlers.Profile.FindByGuid(Profile.Guid).SuperFieldValue, [Is].EqualTo({"A", "B", ""}))
+    End Sub
+
+    ''' <summary>
+    ''' A stored-file and a workbook node for a guid with no budget file (one deleted meanwhile)
+    ''' are built as "??", and their information pane stays empty.
+    ''' </summary>
+    <Test()>
+    Public Sub NodesOfAMissingFileShowAsUnknown()
+        Connect()
+        Dim Pane As New ListView
+        Dim StoredFile As New TreeItemFileStoredFile("NOSUCHFILE", 0)
+        StoredFile.UpdateInformation(Pane)
+        Dim Workbook As New TreeItemFileWorkbook("NOSUCHFILE", 0)
+        Workbook.UpdateInformation(Pane)
+        Assert.That({StoredFile.Text, Workbook.Text}, [Is].EqualTo({"??", "??"}))
+        Assert.That(Pane.Items, [Is].Empty)
     End Sub
 
     ''' <summary>

@@ -29,6 +29,19 @@ Public Class SytarelTests
         Assert.That(Application.Data.NameInternal, [Is].EqualTo(Detail.NameInternal))
     End Sub
 
+    ''' <summary>
+    ''' A profile's extension module settings with an item more or fewer are a change to save.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileDetailsWithAnotherItemCountDiffer()
+        Dim One As New SytarelExtensionModuleProfileDetail, Two As New SytarelExtensionModuleProfileDetail
+        One.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Ledger"})
+        Two.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Ledger"})
+        Two.Item.Add(New SytarelExtensionModuleProfileItem With {.Name = "Year"})
+        Assert.That(One.Equals(Two), [Is].False)
+        Assert.That(Two.Equals(One), [Is].False)
+    End Sub
+
     Private Shared Function Budget(ByVal Guid As String, ByVal Version As Integer, ByVal IsAudit As Boolean, ByVal DateDue As Date) As VbmBudgetItem
         Return New VbmBudgetItem With {.Guid = Guid, .Name = Guid, .Version = Version, .IsAudit = IsAudit, .DateDue = DateDue}
     End Function
@@ -98,6 +111,21 @@ Public Class SytarelTests
         Dim Matches = Function(Value As String) Condition(FilterExpressionFilterStyleValue.WorksheetTransferFileName, FilterExpressionFilterOperatorValue.Contains, Value).ExpressionFilter.EvaluateFileWorkbook(Workbook)
         Assert.That(Matches("SOUTH"), [Is].True)
         Assert.That(Matches("WEST"), [Is].False)
+    End Sub
+
+    ''' <summary>
+    ''' An automation task whose application detail can't be read (its version is no number) is
+    ''' refused, so the console ends the run, and the failure is written to its result.
+    ''' </summary>
+    <Test()>
+    Public Sub AutomationTaskWithUnreadableDetailIsRefused()
+        Dim Console As New ConsoleDetail, Written As List(Of String) = Nothing
+        AddHandler Console._AutomationTaskWriteErrorFile, Sub(Errors) Written = Errors
+        Dim Application As New VbmApplication
+        Application.ConsolePass(Console)
+        Dim Task As New AutomationTaskFileForApplications With {.ApplicationDetail = New List(Of String) From {"Version|one"}, .TaskList = New List(Of List(Of String))}
+        Assert.That(Application.AutomationTaskDetailPass(Task), [Is].False)
+        Assert.That(Written.Take(2), [Is].EqualTo({"Failed", "Can't read Task details"}))
     End Sub
 
 End Class

@@ -82,11 +82,14 @@ Public Class ServedProviderTests
         Dim Rows As New List(Of String)
         Using Reader = Cmd.ExecuteReader()
             Assert.That(Reader.FieldCount, [Is].EqualTo(2))
+            Assert.That(Reader.NextResult(), [Is].False)
             While Reader.Read()
                 Rows.Add(Reader.GetString(0) & "|" & CStr(Reader.GetValue(1)))
             End While
         End Using
         Assert.That(Rows, [Is].EqualTo({"C002|Birch Supplies"}))
+        Cmd.Dispose()
+        Assert.That(Con.State, [Is].EqualTo(ConnectionState.Open))
         Con.Close()
         Assert.That(Con.State, [Is].EqualTo(ConnectionState.Closed))
     End Sub
@@ -99,6 +102,16 @@ Public Class ServedProviderTests
         Cmd.CommandText = "SET QUERYMODE DETAIL_REPORT" & vbCrLf & "SELECT [Vision.SA_CUSTOMER.NO_SUCH_FIELD] FROM [Vision.SA_CUSTOMER]"
         Dim Failure = Assert.Throws(Of Exception)(Sub() Cmd.ExecuteReader())
         Assert.That(Failure.Message, Does.Contain("NO_SUCH_FIELD"))
+        Con.Close()
+    End Sub
+
+    <Test>
+    Public Sub AnOpenThatFailsOnAnotherServiceLeavesAnOpenConnectionOpen()
+        Dim Con As New LsAgConnection("URL=" & mUrl & ";USERNAME=ANNA;PASSWORD=secret1;LANGUAGE=ENGLISH")
+        Con.Open()
+        Dim Other As New LsAgConnection("URL=http://127.0.0.1:9/Alrivik.asmx;USERNAME=ANNA;PASSWORD=secret1;LANGUAGE=ENGLISH")
+        Assert.Throws(Of InvalidOperationException)(Sub() Other.Open())
+        Assert.That(Con.State, [Is].EqualTo(ConnectionState.Open))
         Con.Close()
     End Sub
 

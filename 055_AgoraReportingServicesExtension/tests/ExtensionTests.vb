@@ -7,7 +7,7 @@ Public Class ExtensionTests
     ''' <summary>
     ''' The example's job, the report server's part, against the running web service: its session
     ''' start is refused (the engine refuses the placeholder key), so Open fails with the
-    ''' extension's first line over the provider's text, and the example ends with code 1.
+    ''' extension's first line over the service's own refusal, and the example ends with code 1.
     ''' </summary>
     <Test>
     Public Sub ReportServerRunAgainstTheWebServiceAnswersTheRefusal()
@@ -17,7 +17,7 @@ Public Class ExtensionTests
             Conn.ConnectionString = ConnStr
             Dim ex = Assert.Throws(Of Exception)(Sub() Conn.Open())
             StringAssert.StartsWith("Error opening connection ..." & vbCrLf, ex.Message)
-            StringAssert.Contains("Cannot start engine", ex.Message)
+            StringAssert.Contains("LS_SESSION_START.ERROR_START", ex.Message)
 
             Dim Err As New StringWriter
             Dim Saved = Console.Error
@@ -32,8 +32,9 @@ Public Class ExtensionTests
     End Sub
 
     ''' <summary>
-    ''' GetParameters lists each @name followed by whitespace or the end of the text, with an
-    ''' empty value, in order and with repeats; a text without names gives Nothing.
+    ''' GetParameters lists each @name followed by whitespace, a comma, a closing parenthesis or
+    ''' the end of the text, with an empty value, in order and with repeats; a text without names
+    ''' gives Nothing.
     ''' </summary>
     <Test>
     Public Sub GetParametersParsesAtNames()
@@ -46,6 +47,13 @@ Public Class ExtensionTests
             Assert.AreEqual("", P.Value)
         Next
         Assert.AreEqual({"@Region", "@Year", "@Region"}, Names.ToArray())
+
+        Cmd.CommandText = "SELECT [A] FROM [B] WHERE [A] IN (@Region,@Year)"
+        Names.Clear()
+        For Each P As DP.IDataParameter In CType(Cmd, DP.IDbCommandAnalysis).GetParameters()
+            Names.Add(P.ParameterName)
+        Next
+        Assert.AreEqual({"@Region", "@Year"}, Names.ToArray())
 
         Cmd.CommandText = "SELECT [A] FROM [B] WHERE [E] = 'x@y.z'"
         Assert.IsNull(CType(Cmd, DP.IDbCommandAnalysis).GetParameters())

@@ -125,17 +125,17 @@ namespace Agora.Athena.Render.Web
         }
         public string AthenaUndoManagerToJSON(Agora.Athena.UndoControl.AthenaUndoRedoManager manager, bool showAll, HTMLHelper h)
         {
-            int num = (manager.Index - 10 > 0) ? (manager.Index - 10) : 0;
-            int num2 = (manager.Index + 10 < manager.Count) ? (manager.Index + 10) : manager.Count;
+            int shownStart = (manager.Index - 10 > 0) ? (manager.Index - 10) : 0;
+            int shownEnd = (manager.Index + 10 < manager.Count) ? (manager.Index + 10) : manager.Count;
             StringBuilder stringBuilder = new StringBuilder();
-            stringBuilder.Append(h.JSONObjectKey(1, "UndoRedoPosition", (manager.Index - num).ToString(), true));
+            stringBuilder.Append(h.JSONObjectKey(1, "UndoRedoPosition", (manager.Index - shownStart).ToString(), true));
             if (showAll)
             {
                 stringBuilder.Append(h.JSONObjectKey(1, "UndoRedoArray", false, true, true));
                 stringBuilder.Append(h.JSONArray(false, false, 1));
-                for (int i = num; i < num2; i++)
+                for (int i = shownStart; i < shownEnd; i++)
                 {
-                    stringBuilder.Append(h.debugTab(2) + "\"" + h.escapeJSONValue(manager.GetDescriptionAt(i)) + "\"" + ((i != num2 - 1) ? "," : "") + h.debugLine());
+                    stringBuilder.Append(h.debugTab(2) + "\"" + h.escapeJSONValue(manager.GetDescriptionAt(i)) + "\"" + ((i != shownEnd - 1) ? "," : "") + h.debugLine());
                 }
                 stringBuilder.Append(h.JSONArray(true, false, 1));
             }
@@ -148,23 +148,23 @@ namespace Agora.Athena.Render.Web
         public string AthenaNamedRangesToJSON(Dictionary<string, AthenaNamedRange[]>.Enumerator BookNamedRanges, Dictionary<string, AthenaNamedRange[]>.Enumerator SheetNamedRanges, HTMLHelper h)
         {
             StringBuilder stringBuilder = new StringBuilder();
-            StringBuilder stringBuilder2 = new StringBuilder();
+            StringBuilder sheetIndexes = new StringBuilder();
             bool showComma = false;
             while (BookNamedRanges.MoveNext())
             {
                 stringBuilder.Append(this.AthenaNamedRangeToJSON(BookNamedRanges.Current, h, showComma));
-                stringBuilder2.Append(h.JSONObjectKey(3, BookNamedRanges.Current.Key, BookNamedRanges.Current.Value[0].StartCell.Sheet.SheetID.ToString(), showComma, true));
+                sheetIndexes.Append(h.JSONObjectKey(3, BookNamedRanges.Current.Key, BookNamedRanges.Current.Value[0].StartCell.Sheet.SheetID.ToString(), showComma, true));
                 showComma = true;
             }
             while (SheetNamedRanges.MoveNext())
             {
                 stringBuilder.Append(this.AthenaNamedRangeToJSON(SheetNamedRanges.Current, h, showComma));
-                stringBuilder2.Append(h.JSONObjectKey(3, SheetNamedRanges.Current.Key, SheetNamedRanges.Current.Value[0].StartCell.Sheet.SheetID.ToString(), showComma, true));
+                sheetIndexes.Append(h.JSONObjectKey(3, SheetNamedRanges.Current.Key, SheetNamedRanges.Current.Value[0].StartCell.Sheet.SheetID.ToString(), showComma, true));
                 showComma = true;
             }
-            stringBuilder2.Insert(0, h.JSONObjectKey(2, "SheetIndexes", showComma, true, true, true) + h.JSONObject(false));
-            stringBuilder2.Append(h.JSONObject(true));
-            stringBuilder.Append(stringBuilder2.ToString());
+            sheetIndexes.Insert(0, h.JSONObjectKey(2, "SheetIndexes", showComma, true, true, true) + h.JSONObject(false));
+            sheetIndexes.Append(h.JSONObject(true));
+            stringBuilder.Append(sheetIndexes.ToString());
             return stringBuilder.ToString();
         }
         private string AthenaNamedRangeToJSON(KeyValuePair<string, AthenaNamedRange[]> NamedRange, HTMLHelper h, bool showComma)
@@ -217,7 +217,7 @@ namespace Agora.Athena.Render.Web
         private string AthenaPromptsToWeb(Agora.Athena.Datasources.AthenaWorkbook workbook, Agora.Athena.Datasources.AthenaWorksheet worksheet, HTMLHelper h, bool returnOnlyJSON, bool returnBothBookAndSheet)
         {
             StringBuilder stringBuilder = new StringBuilder();
-            StringBuilder stringBuilder2 = new StringBuilder();
+            StringBuilder jsonBuilder = new StringBuilder();
             if (!returnBothBookAndSheet || (returnBothBookAndSheet && workbook != null))
             {
                 if (!returnOnlyJSON)
@@ -227,7 +227,7 @@ namespace Agora.Athena.Render.Web
                 }
                 else
                 {
-                    stringBuilder2.Append(h.JSONArray(false));
+                    jsonBuilder.Append(h.JSONArray(false));
                 }
             }
             if (((workbook != null) ? workbook.PromptCount : worksheet.PromptCount) == 0 && !returnBothBookAndSheet)
@@ -247,7 +247,7 @@ namespace Agora.Athena.Render.Web
                     }
                     else
                     {
-                        stringBuilder2.Append(this.AthenaPromptToJSON(((workbook != null) ? workbook.GetPromptAt(i) : worksheet.GetPromptAt(i)), h, false) + ((i != ((workbook != null) ? workbook.PromptCount : worksheet.PromptCount) - 1) ? "," : ""));
+                        jsonBuilder.Append(this.AthenaPromptToJSON(((workbook != null) ? workbook.GetPromptAt(i) : worksheet.GetPromptAt(i)), h, false) + ((i != ((workbook != null) ? workbook.PromptCount : worksheet.PromptCount) - 1) ? "," : ""));
                     }
                 }
                 if (!returnOnlyJSON && (!returnBothBookAndSheet || (returnBothBookAndSheet && (workbook == null || (workbook != null && worksheet != null && worksheet.PromptCount == 0)))))
@@ -277,15 +277,15 @@ namespace Agora.Athena.Render.Web
             {
                 if (workbook.PromptCount > 0 && worksheet.PromptCount > 0)
                 {
-                    stringBuilder2.Append(",");
+                    jsonBuilder.Append(",");
                 }
-                stringBuilder2.Append(this.AthenaPromptsToWeb(null, worksheet, h, returnOnlyJSON, returnBothBookAndSheet));
+                jsonBuilder.Append(this.AthenaPromptsToWeb(null, worksheet, h, returnOnlyJSON, returnBothBookAndSheet));
             }
             else
             {
-                stringBuilder2.Append(h.JSONArray(true));
+                jsonBuilder.Append(h.JSONArray(true));
             }
-            return stringBuilder2.ToString();
+            return jsonBuilder.ToString();
         }
         public string AthenaPromptToHTML(Agora.Athena.Datasources.AthenaPrompt prompt, HTMLHelper h, bool InnerHTMLOnly)
         {
@@ -359,14 +359,14 @@ namespace Agora.Athena.Render.Web
         public string AthenaSheetDetailsToJSON(Agora.Athena.Datasources.AthenaWorkbook workbook, HTMLHelper h)
         {
             StringBuilder stringBuilder = new StringBuilder();
-            int num = 0;
+            int visibleIndex = 0;
             stringBuilder.Append(h.JSONArray(false, false, false));
             for (int i = 0; i < workbook.SheetsCount; i++)
             {
                 if (workbook.GetSheetAt(i).Options.VisiblityMode == AthenaVisibiltyModes.Visible)
                 {
-                    stringBuilder.Append(((num > 0) ? "," : "") + "{\"Index\":" + num + ", \"ID\": " + workbook.GetSheetAt(i).SheetID + ", \"Name\": \"" + h.escapeJSONValue(workbook.GetSheetAt(i).Name) + "\"}");
-                    num++;
+                    stringBuilder.Append(((visibleIndex > 0) ? "," : "") + "{\"Index\":" + visibleIndex + ", \"ID\": " + workbook.GetSheetAt(i).SheetID + ", \"Name\": \"" + h.escapeJSONValue(workbook.GetSheetAt(i).Name) + "\"}");
+                    visibleIndex++;
                 }
             }
             stringBuilder.Append(h.JSONArray(true, false, false));
@@ -375,9 +375,9 @@ namespace Agora.Athena.Render.Web
         public string CellValueArrayTOJSON(HTMLHelper HTMLer, string[,] ValueArray, int RowStart, int ColStart, int MaxRow, int MaxCol, string PrePendStr, string PostPendStr, int Tabs, bool ShowPreComma)
         {
             StringBuilder stringBuilder = new StringBuilder();
-            bool flag = true;
-            int num = -1;
-            int num2 = 0;
+            bool noRowWritten = true;
+            int openRow = -1;
+            int cellsInRow = 0;
             for (int i = 0; i <= MaxRow; i++)
             {
                 if (i != MaxRow)
@@ -386,23 +386,23 @@ namespace Agora.Athena.Render.Web
                     {
                         if (ValueArray[i, j] != null)
                         {
-                            if (i != num)
+                            if (i != openRow)
                             {
-                                if (num >= 0)
+                                if (openRow >= 0)
                                 {
                                     stringBuilder.Append(HTMLer.JSONObject(true, Tabs));
                                 }
-                                stringBuilder.Append(HTMLer.JSONObjectKey(Tabs, (i + RowStart).ToString(), !flag, true, true) + HTMLer.JSONObject(false, Tabs));
-                                num2 = 0;
-                                num = i;
+                                stringBuilder.Append(HTMLer.JSONObjectKey(Tabs, (i + RowStart).ToString(), !noRowWritten, true, true) + HTMLer.JSONObject(false, Tabs));
+                                cellsInRow = 0;
+                                openRow = i;
                             }
-                            stringBuilder.Append(HTMLer.JSONObjectKey(Tabs + 1, (j + ColStart).ToString(), PrePendStr + ValueArray[i, j] + PostPendStr, num2 != 0, true, false, true));
-                            num2++;
-                            flag = false;
+                            stringBuilder.Append(HTMLer.JSONObjectKey(Tabs + 1, (j + ColStart).ToString(), PrePendStr + ValueArray[i, j] + PostPendStr, cellsInRow != 0, true, false, true));
+                            cellsInRow++;
+                            noRowWritten = false;
                         }
                     }
                 }
-                else if (!flag)
+                else if (!noRowWritten)
                 {
                     stringBuilder.Append(HTMLer.JSONObject(true, Tabs));
                 }

@@ -386,12 +386,12 @@ namespace Agora.Athena.Datasources
             if (!_isInited) Init();
             if (_rows.IsDefined(row)) {
                 if (_rows[row].IsDefaultSize) {
-                    return 17;
+                    return AthenaRowColumnCollection.DefaultRowHeight;
                 } else {
                     return _rows[row].Size;
                 }
             } else {
-                return 17;
+                return AthenaRowColumnCollection.DefaultRowHeight;
             }
         }
 
@@ -403,12 +403,12 @@ namespace Agora.Athena.Datasources
             if (!_isInited) Init();
             if (_columns.IsDefined(column)) {
                 if (_columns[column].IsDefaultSize) {
-                    return 64;
+                    return AthenaRowColumnCollection.DefaultColumnWidth;
                 } else {
                     return _columns[column].Size;
                 }
             } else {
-                return 64;
+                return AthenaRowColumnCollection.DefaultColumnWidth;
             }
         }
 
@@ -486,11 +486,11 @@ namespace Agora.Athena.Datasources
 
             // 17 and 64 are the default row height and column width used across this class, and
             // they are passed to the row and column writers.
-            byte[] d1 = _rows.ToBytes(17);
+            byte[] d1 = _rows.ToBytes(AthenaRowColumnCollection.DefaultRowHeight);
             writer.Write(d1.Length);
             writer.Write(d1);
 
-            d1 = _columns.ToBytes(64);
+            d1 = _columns.ToBytes(AthenaRowColumnCollection.DefaultColumnWidth);
             writer.Write(d1.Length);
             writer.Write(d1);
 
@@ -2616,7 +2616,7 @@ namespace Agora.Athena.Datasources
             int width = 0;
             for (int i = Col1; i <= Col2; i++) {
                 if (!Sheet.IsColumnDefined(i)) {
-                    width += 64;
+                    width += AthenaRowColumnCollection.DefaultColumnWidth;
                 } else {
                     if (Sheet.GetColumnAt(i).IsVisible) {
                         width += Sheet.GetColumnWidthAt(i);
@@ -2636,7 +2636,7 @@ namespace Agora.Athena.Datasources
             int height = 0;
             for (int i = Row1; i <= Row2; i++) {
                 if (!Sheet.IsRowDefined(i)) {
-                    height += 17;
+                    height += AthenaRowColumnCollection.DefaultRowHeight;
                 } else {
                     if (Sheet.GetRowAt(i).IsVisible) {
                         height += Sheet.GetRowHeightAt(i);
@@ -2656,7 +2656,7 @@ namespace Agora.Athena.Datasources
             int serialInvisibleColumnCount = 0;
             for (int i = 0; i < Cell.Column; i ++) {
                 if (!Cell.Sheet.IsColumnDefined(i)) {
-                    PixelPosition += 64;
+                    PixelPosition += AthenaRowColumnCollection.DefaultColumnWidth;
                     serialInvisibleColumnCount = 0;
                 } else {
                     if (Cell.Sheet.GetColumnAt(i).IsVisible) {
@@ -2679,7 +2679,7 @@ namespace Agora.Athena.Datasources
             int serialInvisibleRowCount = 0;
             for (int i = 0; i < Cell.Row; i ++) {
                 if (!Cell.Sheet.IsRowDefined(i)) {
-                    PixelPosition += 17;
+                    PixelPosition += AthenaRowColumnCollection.DefaultRowHeight;
                     serialInvisibleRowCount = 0;
                 } else { 
                     if (Cell.Sheet.GetRowAt(i).IsVisible) {

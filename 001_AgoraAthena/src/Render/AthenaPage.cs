@@ -490,7 +490,7 @@ namespace Agora.Athena.Render
 				// if not defined is default 17
 				if (Sheet.IsRowDefined(row)==false) {
 					// An undefined row counts as the default height of 17 pixels.
-					curr_height += 17;
+					curr_height += AthenaRowColumnCollection.DefaultRowHeight;
                     adj_row = 0;
                 } else {
                     if (Sheet.GetRowAt(row).IsVisible==true) {
@@ -518,7 +518,7 @@ namespace Agora.Athena.Render
                             {
                                 row--;
                                 if (Sheet.IsRowDefined(row)==false) {
-                                    curr_height -= 17;
+                                    curr_height -= AthenaRowColumnCollection.DefaultRowHeight;
                                     adj_row = 0;
                                 } else {
                                     if (Sheet.GetRowAt(row).IsVisible==true) {
@@ -617,7 +617,7 @@ namespace Agora.Athena.Render
             for (int col = StartCol; col < EndCol; col++) {
 
 				if (Sheet.IsColumnDefined(col) == false) {
-					curr_width += 64;
+					curr_width += AthenaRowColumnCollection.DefaultColumnWidth;
                     adj_col = 0;
                 } else {
 					if (Sheet.GetColumnAt(col).IsVisible==true) {
@@ -642,7 +642,7 @@ namespace Agora.Athena.Render
                             {
                                 col--;
                                 if (Sheet.IsColumnDefined(col) == false) {
-                                    curr_width -= 64;
+                                    curr_width -= AthenaRowColumnCollection.DefaultColumnWidth;
                                     adj_col = 0;
                                 } else {
                                     if (Sheet.GetColumnAt(col).IsVisible==true) {
@@ -928,7 +928,7 @@ namespace Agora.Athena.Render
 						// The closing break sits one past the padded last row. Its pixel adds 17
 						// per padding row to the sheet height.
 						_PageRowBreaks.Add(_LastPageRowReach+1);
-						_PageRowBreakPixel.Add(SheetHeight+((_LastPageRowReach-_SheetRows)*17));
+						_PageRowBreakPixel.Add(SheetHeight+((_LastPageRowReach-_SheetRows)*AthenaRowColumnCollection.DefaultRowHeight));
 
 					} else {
 
@@ -962,7 +962,7 @@ namespace Agora.Athena.Render
 					if (!this.IsViewArea) {
 
 						_PageColBreaks.Add(_LastPageColReach+1);
-						_PageColBreakPixel.Add(SheetWidth+((_LastPageColReach-_SheetColumns)*64));
+						_PageColBreakPixel.Add(SheetWidth+((_LastPageColReach-_SheetColumns)*AthenaRowColumnCollection.DefaultColumnWidth));
 
 					} else {
 

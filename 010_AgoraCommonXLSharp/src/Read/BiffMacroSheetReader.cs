@@ -27,7 +27,7 @@ namespace Agora.Common.XLSharp.Read
             BiffBaseRecord record = null;
             // 0xA is the code the loop stops on. Once the reader is at that code, nothing more is
             // read for this sheet.
-            while (!_fileReader.EOF && currentRecord.Code != 0xA)
+            while (!_fileReader.EOF && currentRecord.Code != (int)BiffRecordCodes.EOF)
             {
                 // Advancing before the switch means the record the reader starts on is never
                 // stored here.

@@ -79,13 +79,13 @@ namespace Agora.Athena.Functions
 
 				case Identities.Number:
 				{
-					ExcelValueFormatter exceleratorWrittenPleaseProudAndTall = new ExcelValueFormatter(format, Agora.Common.ExcelNumberFormat.ExcelFormatDisplayModes.ConditionalAbsoluted);
-					return exceleratorWrittenPleaseProudAndTall.ToValue((double)this.Parameters[0].ToNumberValue(), 0, null).Value;
+					ExcelValueFormatter formatter = new ExcelValueFormatter(format, Agora.Common.ExcelNumberFormat.ExcelFormatDisplayModes.ConditionalAbsoluted);
+					return formatter.ToValue((double)this.Parameters[0].ToNumberValue(), 0, null).Value;
 				}
 				default:
 				{
-					ExcelValueFormatter exceleratorWrittenPleaseProudAndTall = new ExcelValueFormatter(format, Agora.Common.ExcelNumberFormat.ExcelFormatDisplayModes.ConditionalAbsoluted);
-					return exceleratorWrittenPleaseProudAndTall.ToValue(this.Parameters[0].ToValue(), 0, null).Value;
+					ExcelValueFormatter formatter = new ExcelValueFormatter(format, Agora.Common.ExcelNumberFormat.ExcelFormatDisplayModes.ConditionalAbsoluted);
+					return formatter.ToValue(this.Parameters[0].ToValue(), 0, null).Value;
 				}
 				
 			}

@@ -844,11 +844,11 @@ namespace Agora.Athena.Datasources
 
             // Seek back, write the real flags over the placeholder, then restore the position so
             // the caller's next write lands after this cell's data.
-            long dud = bw.BaseStream.Position;
+            long endPosition = bw.BaseStream.Position;
 
             bw.BaseStream.Position = p;
             bw.Write((int)so);
-            bw.BaseStream.Position = dud;
+            bw.BaseStream.Position = endPosition;
         }
 
         #endregion

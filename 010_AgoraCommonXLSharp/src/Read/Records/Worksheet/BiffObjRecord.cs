@@ -15,11 +15,11 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet
             ObjBaseRecord objBase = ObjFactory.ReadObjRecord(Record);
 
             _objs.Add(objBase);
-            int offset = objBase.Length+4;
+            int offset = objBase.Length+ObjBaseRecord.HeaderSize;
             while (objBase.Type != XLObjRecordTypes.End)
             {
                 objBase = ObjFactory.ReadObjRecord(Record,offset);
-                offset += objBase.Length+4;
+                offset += objBase.Length+ObjBaseRecord.HeaderSize;
                 _objs.Add(objBase);
                 if (offset >= Record.Length)
                     break;

@@ -30,12 +30,12 @@ namespace Agora.Common.XLSharp.Read.Records.Worksheet.Obj
                 case XLObjRecordTypes.End:
                     return new ObjEndRecord();
                 case XLObjRecordTypes.CommonObjectData:
-                    return new ObjCommonObjectDataRecord(offset + 4, _length, record);
+                    return new ObjCommonObjectDataRecord(offset + ObjBaseRecord.HeaderSize, _length, record);
             }
 
             // Types not listed above are still wrapped rather than rejected, so a reader can step
             // past them using the length.
-            return new UnsupportedObjRecord(_type, offset + 4, _length, record);
+            return new UnsupportedObjRecord(_type, offset + ObjBaseRecord.HeaderSize, _length, record);
         }
     }
 

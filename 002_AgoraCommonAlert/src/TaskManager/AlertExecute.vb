@@ -7,7 +7,7 @@ Public Class AlertExecute
     ''' <summary>
     ''' The request goes to port 6666 unless Port is set first.
     ''' </summary>
-    Private _port As Long = 6666
+    Private _port As Long = AlertRequest.DEFAULT_PORT
 
     WriteOnly Property ID() As Long
         Set(ByVal value As Long)

@@ -18,7 +18,7 @@ Namespace TaskManager
                 _computer = value
             End Set
         End Property
-        Dim _port As Long = 6666
+        Dim _port As Long = AlertRequest.DEFAULT_PORT
         '''<value>Set the port of the computer to access</value>
         Public WriteOnly Property Port() As Long
             Set(ByVal value As Long)

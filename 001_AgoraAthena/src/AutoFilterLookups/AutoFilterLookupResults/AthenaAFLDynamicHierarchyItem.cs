@@ -109,10 +109,10 @@ namespace Agora.Athena.AutoFilterLookups.AutoFilterLookupResults
                             item.Category = default(csDtoLookupHierarchyListItem.LS_LOOKUP_HIERARCHY_ITEM_CATEGORY);
                             // Columns follow the SELECT order: 0 is Code, 1 is Description and 3
                             // is Child. Child holds the key for the next level down.
-                            item.ChildCode = ((object[])list.Item[i].Value)[3].ToString();
+                            item.ChildCode = list.Item[i].Value[3].ToString();
                             item.Depth = _depth + 1;
-                            item.Description = (string)((object[])list.Item[i].Value)[1];
-                            item.FilterCode = (string)((object[])list.Item[i].Value)[0];
+                            item.Description = (string)list.Item[i].Value[1];
+                            item.FilterCode = (string)list.Item[i].Value[0];
                             item.ParentCode = _childCode;
                             _children.Add(item);
                         }

@@ -258,7 +258,7 @@ namespace Agora.Athena.Functions.SQS {
                             // Column 1 keeps the bare key and later columns get _2, _3 and so on;
                             // for example, three columns on K_1 give K_1, K_1_2 and K_1_3. Only
                             // the first row is read; a record set without rows gives null.
-                            _sqsResults.Add(en.Key + ((recordSetList.Item[i].ColumnCount > 1 && j != 0) ? "_" + (j + 1) : ""), new AthenaFormulaSQSLinkQueryResult(recordSetList.Item[i].Item == null ? null : ((object[])recordSetList.Item[i].Item[0].Value)[j], recordSetList.Item[i].Columns.Item[j].DataType));
+                            _sqsResults.Add(en.Key + ((recordSetList.Item[i].ColumnCount > 1 && j != 0) ? "_" + (j + 1) : ""), new AthenaFormulaSQSLinkQueryResult(recordSetList.Item[i].Item == null ? null : recordSetList.Item[i].Item[0].Value[j], recordSetList.Item[i].Columns.Item[j].DataType));
                         }
                     }
                     i++;

@@ -349,7 +349,7 @@ namespace Agora.Athena.Functions.SQS
 				{
 					if (_rtnType == Identities.Number)
 					{
-						rtnValue = ((object[]) rs.Item[0].Value)[0];			
+						rtnValue = rs.Item[0].Value[0];			
 						_rtnType = AthenaAgoraQueryConvertor.ToReturnType(rs.Columns.Item[0].DataType);
 					}
 
@@ -375,7 +375,7 @@ namespace Agora.Athena.Functions.SQS
 								// formula's own row, meaning no headers or captions were written.
 								if (hrow + row != _cell.Row || col != 0)
 								{
-									_cell.Sheet.SetFormulaAt(row + hrow, col + hcol, ((object[])rs.Item[row].Value)[col].ToString(), ((object[])rs.Item[row].Value)[col]);
+									_cell.Sheet.SetFormulaAt(row + hrow, col + hcol, rs.Item[row].Value[col].ToString(), rs.Item[row].Value[col]);
 									_cell.Sheet.GetCellAt(row + hrow, col + hcol).SetDrillerCell(_cell);
 								}
 							}

@@ -188,7 +188,7 @@ namespace Agora.Common.Calculon.Functions.DateAndTime
         /// </summary>
         private bool IsDayCounted(DateTime date, List<DateTime> holidays)
         {
-            if (date.DayOfWeek != DayOfWeek.Saturday && (int)date.DayOfWeek != (int)DayOfWeek.Sunday)
+            if (date.DayOfWeek != DayOfWeek.Saturday && date.DayOfWeek != DayOfWeek.Sunday)
             {
                 if (!holidays.Contains(date))
                 {

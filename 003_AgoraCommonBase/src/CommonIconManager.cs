@@ -161,14 +161,14 @@ namespace Agora.Common.Base
             }
             try
             {
-                IconEntry efip = _iconImages[index];
+                IconEntry entry = _iconImages[index];
                 // The extra byte is written out with the image, so the rebuilt resource is one
                 // byte longer than BytesInResource says.
-                byte[] data = new byte[efip.BytesInResource + 1];
+                byte[] data = new byte[entry.BytesInResource + 1];
                 MemoryStream stream = new MemoryStream();
                 BinaryWriter writer = new BinaryWriter(stream);
                 // Construct our Icon file header
-                short nType = 1;                            // Constant. Always 1 from my experience.
+                short imageCount = 1;                            // Constant. Always 1 from my experience.
                 // The image data begins right after the 6-byte header and one 16-byte directory
                 // entry.
                 int offset = 6 + 16;                        // Constant. Always this length in a one-icon file.
@@ -177,17 +177,17 @@ namespace Agora.Common.Base
                 writer.Write(_iconHeader.Type);
                 // This is the image count field of the rebuilt file, which holds just this single
                 // entry.
-                writer.Write(nType);
-                writer.Write(efip.Width);
-                writer.Write(efip.Height);
-                writer.Write(efip.ColorCount);
-                writer.Write(efip.Reserved);
-                writer.Write(efip.Planes);
-                writer.Write(efip.BitCount);
-                writer.Write(efip.BytesInResource);
+                writer.Write(imageCount);
+                writer.Write(entry.Width);
+                writer.Write(entry.Height);
+                writer.Write(entry.ColorCount);
+                writer.Write(entry.Reserved);
+                writer.Write(entry.Planes);
+                writer.Write(entry.BitCount);
+                writer.Write(entry.BytesInResource);
                 writer.Write(offset);
-                _iconStream.Seek(efip.ImageOffset, SeekOrigin.Begin);
-                _iconStream.Read(data, 0, efip.BytesInResource);
+                _iconStream.Seek(entry.ImageOffset, SeekOrigin.Begin);
+                _iconStream.Read(data, 0, entry.BytesInResource);
                 writer.Write(data);
                 writer.Flush();
                 stream.Seek(0, SeekOrigin.Begin);
@@ -195,7 +195,7 @@ namespace Agora.Common.Base
                 {
                     // Any failure to decode the image yields a null icon rather than an exception;
                     // the caller stores that null as is.
-                    icon = new Icon(stream, (int)efip.Width, (int)efip.Height);
+                    icon = new Icon(stream, (int)entry.Width, (int)entry.Height);
                 }
                 catch { };
                 writer.Close();

@@ -434,10 +434,9 @@ namespace Agora.Athena.Render.Web
                         break;
                     case AthenaReferenceTypes.NamedRange:
                         namedRange = Book.GetNamedRange((current as AthenaReferenceNamedRange).Name);
-                        AthenaNamedRange[] array = namedRange;
-                        for (int i = 0; i < array.Length; i++)
+                        for (int i = 0; i < namedRange.Length; i++)
                         {
-                            AthenaNamedRange athenaNamedRange = array[i];
+                            AthenaNamedRange athenaNamedRange = namedRange[i];
                             stringBuilder.Append(HTMLer.JSONArray(false, showComma, 2));
                             stringBuilder.Append(HTMLer.debugTab(3) + athenaNamedRange.StartCell.Column + "," + athenaNamedRange.StartCell.Row + "," + athenaNamedRange.EndCell.Column + "," + athenaNamedRange.EndCell.Row + HTMLer.debugLine());
                             stringBuilder.Append(HTMLer.JSONArray(true, false, 2));

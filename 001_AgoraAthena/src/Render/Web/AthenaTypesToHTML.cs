@@ -465,18 +465,18 @@ namespace Agora.Athena.Render.Web
                 rangeFinder.Add(current.Column, current.Row);
             }
             List<Agora.Common.ExcelNumberFormat.RangeFinderRange> ranges = rangeFinder.Ranges;
-            foreach (Agora.Common.ExcelNumberFormat.RangeFinderRange current2 in ranges)
+            foreach (Agora.Common.ExcelNumberFormat.RangeFinderRange range in ranges)
             {
                 stringBuilder.Append(HTMLer.JSONArray(false, showComma, 2, false));
                 stringBuilder.Append(string.Concat(new object[]
                 {
-                    current2.X,
+                    range.X,
                     ",",
-                    current2.Y,
+                    range.Y,
                     ",",
-                    current2.X + current2.Width - 1,
+                    range.X + range.Width - 1,
                     ",",
-                    current2.Y + current2.Height - 1,
+                    range.Y + range.Height - 1,
                     HTMLer.debugLine()
                 }));
                 stringBuilder.Append(HTMLer.JSONArray(true, false, false));

@@ -297,7 +297,7 @@ namespace Agora.Athena.Datasources
 
             _cells = new AthenaCell[_rows.Count, _columns.Count];
             // The header holds one 4-byte offset for each cell, in row-major order.
-            byte[] headers = r.ReadBytes(_rows.Count * _columns.Count * 4);
+            byte[] headers = r.ReadBytes(_rows.Count * _columns.Count * CellHeaderEntrySize);
             _headerReader = new BinaryReader(new MemoryStream(headers));
 
             // Everything left in the stream is the cell block. ReadBytes stops at the stream's

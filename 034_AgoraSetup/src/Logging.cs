@@ -16,7 +16,7 @@ namespace Agora.Setup
         private csAgora oAgora;
         private Utilities oUtilities;
         private csLibrary oLibrary;
-        public csCulture oCulture; //55012 #57685 made this public as messages are translated by VSet - can not get this to work from Gateway
+        public csCulture oCulture; //made this public as messages are translated by VSet - can not get this to work from Gateway
         public Icon icon;
 
         public event LoggingListEventHandler loggingListChanged;
@@ -88,11 +88,9 @@ namespace Agora.Setup
         }
         public void ClearAllLoggingDetails(ref string err)
         {
-            //41550 
             err = "";
             try
             {
-                //54686 
                 oAgora.Store.Server.Delete("AGULOG-", "*");
             }
             catch (Exception exp)

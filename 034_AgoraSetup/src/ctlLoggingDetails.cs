@@ -107,7 +107,6 @@ namespace Agora.Setup
         {
             //load  headers
             this.Visible = false;
-            //#31523 58050
 
             if (IsRunningWithMONO)
             {
@@ -426,14 +425,14 @@ namespace Agora.Setup
                     ListViewItem lvi = lvLogDetails.Items[i];
                     // The date is padded only to 8 characters, so a longer date simply runs into
                     // the session column.
-                    strText += lvi.SubItems[0].Text.PadRight(4 + WidthSp); //#31523 58046 Date
-                    strText += lvi.SubItems[1].Text.PadRight(20 + WidthSp);  //#31523 58046 Session
-                    strText += lvi.SubItems[2].Text.PadRight(20 + WidthSp); //#31523 User Id
-                    strText += lvi.SubItems[3].Text.PadRight(20 + WidthSp); //#31523 58046 Type
-                    strText += lvi.SubItems[4].Text.PadRight(20 + WidthSp); //#31523 58046 Description
+                    strText += lvi.SubItems[0].Text.PadRight(4 + WidthSp); // Date
+                    strText += lvi.SubItems[1].Text.PadRight(20 + WidthSp);  // Session
+                    strText += lvi.SubItems[2].Text.PadRight(20 + WidthSp); // User Id
+                    strText += lvi.SubItems[3].Text.PadRight(20 + WidthSp); // Type
+                    strText += lvi.SubItems[4].Text.PadRight(20 + WidthSp); // Description
                     // Application is printed on the first line and the computer name on its own
                     // second line, followed by a blank line between entries.
-                    strText += lvi.SubItems[6].Text.PadRight(20 + WidthSp); //#31523 58046 Applicaiton
+                    strText += lvi.SubItems[6].Text.PadRight(20 + WidthSp); // Applicaiton
                     strText = strText + '\n';
                     strText += lvi.SubItems[5].Text;
                     strText = strText + '\n';
@@ -466,7 +465,6 @@ namespace Agora.Setup
         private void btRefresh_Click(object sender, EventArgs e)
         {
             string err = "";
-            //55291
             oLogging.setLoggingListChanged();
             // Marks the cached list as changed first so the following load reads the store again.
             oLogging.refreshLoggingList(ref err);

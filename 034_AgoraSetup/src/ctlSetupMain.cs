@@ -719,7 +719,7 @@ namespace Agora.Setup
 						// no selected user, nothing happens.
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserConfiguration")
 						{
-							ctlUserConfiguration ctl = (ctlUserConfiguration)((object)this.mainPanel.Controls[p]);
+							ctlUserConfiguration ctl = (ctlUserConfiguration)this.mainPanel.Controls[p];
 							code = ctl.getSelectedUserCode();
 							break;
 						}
@@ -766,7 +766,7 @@ namespace Agora.Setup
 					{
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserConfiguration")
 						{
-							ctlUserConfiguration ctl = (ctlUserConfiguration)((object)this.mainPanel.Controls[p]);
+							ctlUserConfiguration ctl = (ctlUserConfiguration)this.mainPanel.Controls[p];
 							code = ctl.getSelectedUserCode();
 							break;
 						}
@@ -806,7 +806,7 @@ namespace Agora.Setup
 					{
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserConfiguration")
 						{
-							ctlUserConfiguration ctl = (ctlUserConfiguration)((object)this.mainPanel.Controls[p]);
+							ctlUserConfiguration ctl = (ctlUserConfiguration)this.mainPanel.Controls[p];
 							code = ctl.getSelectedUserCode();
 							break;
 						}
@@ -937,7 +937,7 @@ namespace Agora.Setup
 					{
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserProfile")
 						{
-							ctlUserProfile ctl = (ctlUserProfile)((object)this.mainPanel.Controls[p]);
+							ctlUserProfile ctl = (ctlUserProfile)this.mainPanel.Controls[p];
 							code = ctl.getSelectedProfileCode();
 							break;
 						}
@@ -985,7 +985,7 @@ namespace Agora.Setup
 					{
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserProfile")
 						{
-							ctlUserProfile ctl = (ctlUserProfile)((object)this.mainPanel.Controls[p]);
+							ctlUserProfile ctl = (ctlUserProfile)this.mainPanel.Controls[p];
 							code = ctl.getSelectedProfileCode();
 							break;
 						}
@@ -1030,7 +1030,7 @@ namespace Agora.Setup
 					{
 						if(this.mainPanel.Controls[p].GetType().FullName == "Agora.Setup.ctlUserConfiguration")
 						{
-							ctlUserConfiguration ctl = (ctlUserConfiguration)((object)this.mainPanel.Controls[p]);
+							ctlUserConfiguration ctl = (ctlUserConfiguration)this.mainPanel.Controls[p];
 							code = ctl.getSelectedUserCode();
 							break;
 						}

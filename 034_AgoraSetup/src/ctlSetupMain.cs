@@ -1040,7 +1040,7 @@ namespace Agora.Setup
                         UserConfiguration uc = this.oMain.getUserConfigurationObject(ref err);
 						if(err != "")
 							throw new Exception(err);
-						csDtoUserAdminItem user52 = uc.getUserAdmin(code,ref err);
+						csDtoUserAdminItem user = uc.getUserAdmin(code,ref err);
 						if(err != "")
 							throw new Exception(err);
 						frmUserConfigurationProfileSelect frm = new Agora.Setup.frmUserConfigurationProfileSelect(uc);
@@ -1048,13 +1048,13 @@ namespace Agora.Setup
 						// Unlike the edit forms, this one is translated to the current culture
 						// language.
 						uc.oCulture.TransWindowsForm(ref tmpForm,this.oCulture.Language);
-						frm.setSelectedProfile(user52.Profile.Code);
+						frm.setSelectedProfile(user.Profile.Code);
 						// The user's profile changes only when the dialog returns OK. The whole
 						// user record is then written back with the new profile code.
 						if(frm.ShowDialog() == DialogResult.OK)
 						{
-							user52.Profile.Code = frm.CODE;
-							uc.setUserDetails(user52,ref err);
+							user.Profile.Code = frm.CODE;
+							uc.setUserDetails(user,ref err);
 							if(err != "")
 								throw new Exception(err);
 						}

@@ -332,7 +332,7 @@ namespace Agora.ReportDesk.Documents.Executive
                     //couldn't get the drill paths attribute at all so we need to create a blob and an attribute
                     blob = new ReportDeskBlob(CATEGORY, ReportDeskBlob.MediaTypes.UncompressedBuffer, drillDataStream.ToArray(), 0);
                     ReportDeskData.AddBlob(blob, user);
-                    ReportDeskData.AddAttribute(node, new ReportDeskAttribute(node, DrillPathAttributeKey, "Drill Paths For Workbook", "", (object)blob.BlobID), user);
+                    ReportDeskData.AddAttribute(node, new ReportDeskAttribute(node, DrillPathAttributeKey, "Drill Paths For Workbook", "", blob.BlobID), user);
                 }
 
                 return new ReportDeskResult();

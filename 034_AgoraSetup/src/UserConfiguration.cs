@@ -478,7 +478,6 @@ namespace Agora.Setup
             try
             {
                 ArrayList arrayList = new ArrayList();
-                string stringArrayType = "";
                 // The "WinNT:" provider root lists the visible domains and workgroups as its
                 // children.
                 root = new DirectoryEntry("WinNT:");
@@ -488,9 +487,9 @@ namespace Agora.Setup
                 }
                 // ToArray with the string type produces a real string[], which makes the cast
                 // valid.
-                this.domainArray = (string[])arrayList.ToArray(stringArrayType.GetType());
+                this.domainArray = (string[])arrayList.ToArray(typeof(string));
                 if (domainListLoadComplete != null) domainListLoadComplete(this);
-                return (string[])arrayList.ToArray(stringArrayType.GetType());
+                return (string[])arrayList.ToArray(typeof(string));
             }
             catch (Exception e)
             {
@@ -536,7 +535,6 @@ namespace Agora.Setup
             try
             {
                 ArrayList arrayList = new ArrayList();
-                string stringArrayType = "";
                 domainEntry = new DirectoryEntry("LDAP://" + domain);
                 DirectorySearcher domainSearcher = new DirectorySearcher(domainEntry);
                 // Client-side searches give up after 30 seconds.
@@ -591,9 +589,9 @@ namespace Agora.Setup
                         }
                     }
                 }
-                this.domainItemArray = (string[])arrayList.ToArray(stringArrayType.GetType());
+                this.domainItemArray = (string[])arrayList.ToArray(typeof(string));
                 if (domainItemLoadComplete != null) domainItemLoadComplete(this);
-                return (string[])arrayList.ToArray(stringArrayType.GetType());
+                return (string[])arrayList.ToArray(typeof(string));
             }
             catch (Exception e)
             {
@@ -617,7 +615,6 @@ namespace Agora.Setup
             try
             {
                 ArrayList arrayList = new ArrayList();
-                string stringArrayType = "";
                 domainEntry = new DirectoryEntry("LDAP://" + domain);
                 DirectorySearcher domainSearcher = new DirectorySearcher(domainEntry);
                 domainSearcher.Filter = "(&(objectCategory=Person)(objectClass=user))";
@@ -640,9 +637,9 @@ namespace Agora.Setup
                         arrayList.Add(user.GetDirectoryEntry().Name.Substring(3));
                     }
                 }
-                this.domainItemArray = (string[])arrayList.ToArray(stringArrayType.GetType());
+                this.domainItemArray = (string[])arrayList.ToArray(typeof(string));
                 if (domainItemLoadComplete != null) domainItemLoadComplete(this);
-                return (string[])arrayList.ToArray(stringArrayType.GetType());
+                return (string[])arrayList.ToArray(typeof(string));
             }
             catch (Exception e)
             {

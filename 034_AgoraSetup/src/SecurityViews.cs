@@ -216,8 +216,7 @@ namespace Agora.Setup
         {
             try
             {
-                csDtoSecurityViewItem item = new csDtoSecurityViewItem();
-                return (csDtoSecurityViewItem[])securityList.ToArray(item.GetType());
+                return (csDtoSecurityViewItem[])securityList.ToArray(typeof(csDtoSecurityViewItem));
             }
             catch (Exception e)
             {

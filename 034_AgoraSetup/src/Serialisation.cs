@@ -61,10 +61,9 @@ namespace Agora.Setup
                     return null;      
                 }
 
-                Agora.Engine.csDtoProductItem efNow = new Agora.Engine.csDtoProductItem();
                 // The element type must be passed so ToArray returns a typed array that can be
                 // cast.
-                return (Agora.Engine.csDtoProductItem[]) productList.ToArray(efNow.GetType());
+                return (Agora.Engine.csDtoProductItem[]) productList.ToArray(typeof(Agora.Engine.csDtoProductItem));
             }
             catch (System.Exception x)
             {

@@ -326,7 +326,7 @@ namespace Agora.Setup
         {
             // Passing the element type makes ToArray return a typed array that can be cast to
             // csDtoProductItem[]. An empty list gives an empty array.
-            return (csDtoProductItem[])productList.ToArray(new csDtoProductItem().GetType());
+            return (csDtoProductItem[])productList.ToArray(typeof(csDtoProductItem));
         }
         private void refreshProductList(ArrayList list, ref string err)
         {

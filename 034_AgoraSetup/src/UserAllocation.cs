@@ -107,10 +107,9 @@ namespace Agora.Setup
 					err = oCulture.TransMes("@DRE_T_TARGERR", "@PROD_DET", "", "", "");
 					return null;
 				}
-				Agora.Engine.csDtoProductItem t=new Agora.Engine.csDtoProductItem();
 				// A typed array is needed because ArrayList.ToArray without a type returns
 				// object[], which cannot be cast to the DTO array.
-				return (Agora.Engine.csDtoProductItem[]) productList.ToArray(t.GetType());
+				return (Agora.Engine.csDtoProductItem[]) productList.ToArray(typeof(Agora.Engine.csDtoProductItem));
 			}
 			catch(Exception e)
 			{

@@ -61,10 +61,9 @@ namespace Agora.Setup
 
 		public Agora.Engine.csDtoProductItem[] getProductList()
 		{
-			Agora.Engine.csDtoProductItem v = new Agora.Engine.csDtoProductItem();
 			// ToArray with the element type gives a typed array, and it is empty when no products
 			// were loaded.
-			return (Agora.Engine.csDtoProductItem[])productList.ToArray(v.GetType());
+			return (Agora.Engine.csDtoProductItem[])productList.ToArray(typeof(Agora.Engine.csDtoProductItem));
 		}
 
 		public Agora.Engine.csDtoUserProfileItem[] getUserProfileList()
@@ -121,8 +120,7 @@ namespace Agora.Setup
 		{
 			try 
 			{
-				UserImportItem x = new UserImportItem();
-				return (UserImportItem[])this.userList.ToArray(x.GetType());
+				return (UserImportItem[])this.userList.ToArray(typeof(UserImportItem));
 			}
 			catch (Exception e)
 			{
@@ -136,7 +134,6 @@ namespace Agora.Setup
 			try 
 			{
 				System.Collections.ArrayList sUsers = new System.Collections.ArrayList();
-				UserImportItem x = new UserImportItem();
 				for (int i=0; i < this.userList.Count; i++)
 				{
 					if (((UserImportItem)this.userList[i]).IsSelected)
@@ -144,7 +141,7 @@ namespace Agora.Setup
 						sUsers.Add(this.userList[i]);
 					}
 				}
-				return (UserImportItem[])sUsers.ToArray(x.GetType());
+				return (UserImportItem[])sUsers.ToArray(typeof(UserImportItem));
 			}
 			catch (Exception e)
 			{

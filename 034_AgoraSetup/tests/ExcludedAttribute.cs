@@ -5,7 +5,7 @@ using NUnit.Framework.Internal;
 namespace Agora.Setup.Tests
 {
     /// <summary>
-    /// A test of the first commit's fixtures that needs what this machine can't have: named, with the
+    /// A test of the fixtures in src/ that needs what this machine can't have: named, with the
     /// reason, in the project file (an AssemblyAttribute item), it is skipped with that reason.
     /// </summary>
     [AttributeUsage(AttributeTargets.Assembly, AllowMultiple = true)]

@@ -19,7 +19,7 @@ namespace Agora.ReportDesk.Documents.Executive
 		private ArrayList _children = new ArrayList();
 		private ArrayList _namedRanges = new ArrayList();
 
-		private String _workingDirector = "";
+		private String _workingDirectory = "";
 		/// <summary>
 		/// Four slots each. Index 0..3 only, otherwise the getters and setters throw
 		/// IndexOutOfRangeException.
@@ -147,7 +147,7 @@ namespace Agora.ReportDesk.Documents.Executive
 		/// </summary>
 		public String getSheetHeaderFooterFilename(Int32 media, Int32 location)
 		{
-			return this._workingDirector + "X" + this._sheetID.Replace(".", "_") + "_HF" + media + "_" + location + "R.txw";
+			return this._workingDirectory + "X" + this._sheetID.Replace(".", "_") + "_HF" + media + "_" + location + "R.txw";
 		}
 
 		/// <summary>
@@ -155,12 +155,12 @@ namespace Agora.ReportDesk.Documents.Executive
 		/// </summary>
 		public String getSheetSpreadFilename()
 		{
-			return this._workingDirector + "X" + this._sheetID.Replace(".", "_") + ".ss6";
+			return this._workingDirectory + "X" + this._sheetID.Replace(".", "_") + ".ss6";
 		}
 
 		public String getCubeDataFilename()
 		{
-			return this._workingDirector + "X" + this._sheetID.Replace(".", "_") + ".lcb";
+			return this._workingDirectory + "X" + this._sheetID.Replace(".", "_") + ".lcb";
 		}
 
 		/// <summary>
@@ -169,12 +169,12 @@ namespace Agora.ReportDesk.Documents.Executive
 		/// </summary>
 		public String getCubeStateFilename()
 		{
-			return this._workingDirector + "X" + this._sheetID.Replace(".", "_") + ".lcb2";
+			return this._workingDirectory + "X" + this._sheetID.Replace(".", "_") + ".lcb2";
 		}
 
 		public String getSheetTXFilename()
 		{
-			return this._workingDirector + "X" + this._sheetID.Replace(".", "_") + ".txw";
+			return this._workingDirectory + "X" + this._sheetID.Replace(".", "_") + ".txw";
 		}
 		#endregion
 
@@ -203,8 +203,8 @@ namespace Agora.ReportDesk.Documents.Executive
 
 		public String WorkingDirectory
 		{
-			get { return this._workingDirector; }
-			set { this._workingDirector = value; }
+			get { return this._workingDirectory; }
+			set { this._workingDirectory = value; }
 		}
 
 

@@ -792,7 +792,7 @@ namespace Agora.ReportDesk.GUI.Console.Settings
             this.chkAllowExpandCollapse.TabIndex = 0;
             this.chkAllowExpandCollapse.Tag = "@EXPAND_CL_ALLW";
             this.chkAllowExpandCollapse.Text = "Allow Expand/Collapse";
-            this.chkAllowExpandCollapse.CheckedChanged += new System.EventHandler(this.chkAllowExpandCollapse_CheckedChanged_1);
+            this.chkAllowExpandCollapse.CheckedChanged += new System.EventHandler(this.chkAllowExpandCollapse_CheckedChanged);
             // 
             // chkLazyLoad
             // 
@@ -1499,7 +1499,7 @@ namespace Agora.ReportDesk.GUI.Console.Settings
             this.fireSettingsChanged();
         }
 
-        private void chkAllowExpandCollapse_CheckedChanged_1(object sender, EventArgs e)
+        private void chkAllowExpandCollapse_CheckedChanged(object sender, EventArgs e)
         {
             this.fireSettingsChanged();
         }

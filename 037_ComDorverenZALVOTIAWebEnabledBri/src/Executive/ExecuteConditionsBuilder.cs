@@ -348,7 +348,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
             // content table keeps the title page.
             ExecuteFlag disable = _option.OutputContentTable ? ExecuteFlag.Disable : ExecuteFlag.Enable;
             // A disabled format is sent with an empty file name instead of a path.
-            string pdfFileName = ((int)enable == (int)ExecuteFlag.Disable) ? string.Empty : string.Format(PDF_EXTENSION, _folder, _fileName);
+            string pdfFileName = (enable == ExecuteFlag.Disable) ? string.Empty : string.Format(PDF_EXTENSION, _folder, _fileName);
 
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.FunctionEXECPDF, (int)enable));
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.ExecPDFFilename, pdfFileName));
@@ -363,7 +363,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
         private void BuildHtmlCondition()
         {
             ExecuteFlag enable = (_option.OutputFormats & OutputFormat.HTML) == OutputFormat.HTML ? ExecuteFlag.Enable : ExecuteFlag.Disable;
-            string htmlFileName = ((int)enable == (int)ExecuteFlag.Disable) ? string.Empty : string.Format(HTML_EXTENSION, _folder, _fileName);
+            string htmlFileName = (enable == ExecuteFlag.Disable) ? string.Empty : string.Format(HTML_EXTENSION, _folder, _fileName);
 
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.FunctionEXECHTML, (int)enable));
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.ExecHTMLFilename, htmlFileName));
@@ -391,7 +391,7 @@ namespace Com.Dorveren.ZALVOTIA.WebEnabled.Bridge.Executive
         private void BuildOfficeCondition()
         {
             ExecuteFlag enable = (_option.OutputFormats & OutputFormat.MS_Office) == OutputFormat.MS_Office ? ExecuteFlag.Enable : ExecuteFlag.Disable;
-            string officeFileName = ((int)enable == (int)ExecuteFlag.Disable) ? string.Empty : string.Format(OFFICE_EXTENSION, _folder, _fileName);
+            string officeFileName = (enable == ExecuteFlag.Disable) ? string.Empty : string.Format(OFFICE_EXTENSION, _folder, _fileName);
 
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.FunctionEXECOFFICE, (int)enable));
             _builder.AppendLine(string.Format(ICE_EXECUTE_PARAMS.ExecOFFICEFilename, officeFileName));

@@ -1037,7 +1037,7 @@ Public Class clsCommon
                             ' Categories set here are 30 for tables, 35 for branches, 80 for
                             ' mandatory groups, 20 for fields and 50 for superfield values. Field
                             ' nodes test for 35 to recognise a branch parent.
-                            setting2.Category = 30
+                            setting2.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_table
                             setting2.ProductCode = Query.ProductCode
                             setting2.ProductInfo = Query
                             setting2.Description = .Description
@@ -1081,7 +1081,7 @@ Public Class clsCommon
                             End If
                             setting2.TableInternalCode = .Table.Code
                             setting2.TableUserCode = .Table.UserCode
-                            setting2.Category = 35
+                            setting2.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_branch
                             setting2.ProductCode = Query.ProductCode
                             setting2.ProductInfo = Query
                             setting2.Description = .Description
@@ -1130,7 +1130,7 @@ Public Class clsCommon
                             ' A field whose path equals the parent's gets no code path or table
                             ' codes of its own.
                             If setting1.CodePath <> .CodePath Then
-                                If setting1.Category = 35 Then
+                                If setting1.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_branch Then
                                     If HideCodePath = False Then
                                         NodeTextTable.Text = .CodePath & " " & .Description
                                     Else

@@ -484,8 +484,7 @@ namespace Ixritra.PM.Olap
             CubeDefCubeData cubeDefCubeData = cubeDefModelData.Cubes.FindByName(cubeName);
             // If FindByName finds no cube and returns null, the overload throws
             // ArgumentNullException.
-            CubeInfo cubeInfo = CreateCubeInfo(cubeDefCubeData);
-            return cubeInfo;
+            return CreateCubeInfo(cubeDefCubeData);
         }
         /// <summary>
         /// Creates cube info from cube def.
@@ -580,8 +579,7 @@ namespace Ixritra.PM.Olap
             CubeDefModelData cubeDefModelData = GetCachedCubeDefModelData();
             CubeDefCubeData cubeDefCubeData = cubeDefModelData.Cubes.FindByName(cubeName);
             CubeDefDimensionData cubeDefDimensionData = cubeDefCubeData.Dimensions.FindByName(dimensionName);
-            CubeDimInfo cubeDimInfo = CreateCubeDimInfo(cubeDefDimensionData, cubeName);
-            return cubeDimInfo;
+            return CreateCubeDimInfo(cubeDefDimensionData, cubeName);
         }
         /// <summary>
         /// Creates a set of calculations for a cube.

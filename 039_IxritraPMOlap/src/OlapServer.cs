@@ -1258,8 +1258,7 @@ namespace Ixritra.PM.Olap
 			this.ValidateConnected(true, false, false);
 			this._olapTools.DatabaseName = databaseName;
 
-			bool readback = this._olapTools.GetWritebackState(cubeName);
-			return readback;
+			return this._olapTools.GetWritebackState(cubeName);
 		}
 		#endregion
 	}

@@ -1259,7 +1259,7 @@ Public Class clsCommon
         Dim rs As csDtoRecordSet = Nothing
         Dim itm As Control
         Dim sqlstr As String = ""
-        Dim itm3 As Object = Nothing
+        Dim editorControls As Object = Nothing
         Dim SpreadObj As FarPoint.Win.Spread.FpSpread = Nothing
         Dim StatusBarObj As Object = Nothing
         Dim SQLHere As Boolean = False
@@ -1280,13 +1280,13 @@ Public Class clsCommon
                         StatusBarObj = itm
                     Case "splitcontainer"
                         x = itm
-                        itm3 = x.Panel1.Controls
+                        editorControls = x.Panel1.Controls
                         ' A selection in the editor wins, so only the highlighted part is run.
                         ' With no selection, the whole text is used.
-                        If itm3.item(0).SelectedText = "" Then
-                            sqlstr = itm3.item(0).Text
+                        If editorControls.item(0).SelectedText = "" Then
+                            sqlstr = editorControls.item(0).Text
                         Else
-                            sqlstr = itm3.item(0).SelectedText
+                            sqlstr = editorControls.item(0).SelectedText
                         End If
                         SpreadObj = x.Panel2.Controls.item(0)
                     Case Else

@@ -41,9 +41,9 @@ Namespace Sample1
 
             ' The array grows by exactly one per call, copying all earlier items each time. For
             ' example, with 2 filters the new array has 3 slots and the new filter goes in slot 2.
-            Dim operand As csDtoQueryFilterItem() = New csDtoQueryFilterItem(ArrayRef) {}
-            If Query.FilterList.Item IsNot Nothing Then Array.Copy(Query.FilterList.Item, operand, Math.Min(Query.FilterList.Item.Length, operand.Length))
-            Query.FilterList.Item = operand
+            Dim grownItems As csDtoQueryFilterItem() = New csDtoQueryFilterItem(ArrayRef) {}
+            If Query.FilterList.Item IsNot Nothing Then Array.Copy(Query.FilterList.Item, grownItems, Math.Min(Query.FilterList.Item.Length, grownItems.Length))
+            Query.FilterList.Item = grownItems
 
             Query.FilterList.Item(ArrayRef) = New csDtoQueryFilterItem()
             Query.FilterList.Item(ArrayRef).CodePath = CodePath
@@ -92,9 +92,9 @@ Namespace Sample1
             If (Query.OutputList Is Nothing) Then Query.OutputList = New csDtoQueryOuputList()
             If (Query.OutputList.Item Is Nothing) Then ArrayRef = 0 Else ArrayRef = Query.OutputList.Item.Length
 
-            Dim operand As csDtoQueryOutputItem() = New csDtoQueryOutputItem(ArrayRef) {}
-            If Query.OutputList.Item IsNot Nothing Then Array.Copy(Query.OutputList.Item, operand, Math.Min(Query.OutputList.Item.Length, operand.Length))
-            Query.OutputList.Item = operand
+            Dim grownItems As csDtoQueryOutputItem() = New csDtoQueryOutputItem(ArrayRef) {}
+            If Query.OutputList.Item IsNot Nothing Then Array.Copy(Query.OutputList.Item, grownItems, Math.Min(Query.OutputList.Item.Length, grownItems.Length))
+            Query.OutputList.Item = grownItems
 
             Query.OutputList.Item(ArrayRef) = New csDtoQueryOutputItem()
             Query.OutputList.Item(ArrayRef).CodePath = CodePath

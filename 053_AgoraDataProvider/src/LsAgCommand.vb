@@ -136,17 +136,17 @@ Public Class LsAgCommand
     End Function
     Public Function Deserialize(ByVal xml As String) As csDtoQueryItem
         Dim X As New XmlSerializer(GetType(csDtoQueryItem))
-        Dim WriteFlag As New StringReader(xml)
+        Dim Reader As New StringReader(xml)
         ' Malformed XML, or XML whose root does not match csDtoQueryItem, throws
         ' InvalidOperationException.
-        Return CType(X.Deserialize(WriteFlag), csDtoQueryItem)
+        Return CType(X.Deserialize(Reader), csDtoQueryItem)
     End Function
     Public Function Serialize(ByVal X As Object) As String
         ' The serializer is built from the runtime type, so X must not be Nothing and its type
         ' must be XML-serializable.
-        Dim WriteFlag As New XmlSerializer(X.GetType)
+        Dim Serializer As New XmlSerializer(X.GetType)
         Dim WriteString As New StringWriter
-        WriteFlag.Serialize(WriteString, X)
+        Serializer.Serialize(WriteString, X)
         Return WriteString.ToString()
     End Function
     Public Function ExecuteScalar() As Object Implements System.Data.IDbCommand.ExecuteScalar

@@ -488,7 +488,7 @@ Public Class clsCommon
                             'use the OA to add a root node if the depth is zero
                             Dim RootNODETEMP As New TreeNode
                             Dim nodeCaptionProps As New clsNodeProperties
-                            Dim oNodeList As New TreeNode
+                            Dim dummyNode As New TreeNode
                             'add the node
                             With oHierLookup.Item(i)
 
@@ -526,10 +526,10 @@ Public Class clsCommon
                             End With
                             RootNODETEMP.Tag = nodeCaptionProps
                             'Add dummy node
-                            oNodeList.Text = "..."
+                            dummyNode.Text = "..."
                             ' The "..." child gives the node an expander before its own children
                             ' are fetched. RemoveDummyNEW and CleanUpTree match exactly this text.
-                            RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                            RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
 
                             'Add the root node to the treeview
                             trFentenoListSelectedItem.Nodes.AddRange(New TreeNode() {RootNODETEMP})
@@ -542,7 +542,7 @@ Public Class clsCommon
 
                             Dim RootNODETEMP As New TreeNode
                             Dim nodeCaptionProps As New clsNodeProperties
-                            Dim oNodeList As New TreeNode
+                            Dim dummyNode As New TreeNode
 
                             'add the node
                             With oHierLookup.Item(i)
@@ -580,8 +580,8 @@ Public Class clsCommon
 
 
                             'Add dummy node
-                            oNodeList.Text = "..."
-                            RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                            dummyNode.Text = "..."
+                            RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
 
                             'Add the root node to the treeview
                             oNodes(Depth - 1).Nodes.AddRange(New TreeNode() {RootNODETEMP})
@@ -595,7 +595,7 @@ Public Class clsCommon
                     For i = 0 To UBound(oFixedLookup.Item)
                         Dim RootNODETEMP As New TreeNode
                         Dim nodeCaptionProps As New clsNodeProperties
-                        Dim oNodeList As New TreeNode
+                        Dim dummyNode As New TreeNode
 
                         Query.TableCode = oFixedLookup.Item(i).FilterCode
                         ' Each listed table costs one MandatoryFiltersGet call; its field list is
@@ -626,8 +626,8 @@ Public Class clsCommon
                         End If
                         RootNODETEMP.Tag = nodeCaptionProps
 
-                        oNodeList.Text = "..."
-                        RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                        dummyNode.Text = "..."
+                        RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
                         'Add the root node to the treeview
                         trFentenoListSelectedItem.Nodes.AddRange(New TreeNode() {RootNODETEMP})
                         oNodes(0) = RootNODETEMP
@@ -2572,12 +2572,12 @@ EndSearching:        'Done searching, Exit function
     ''' Shows product details in the property grid; trSelection is not read. Setting Fenteno to
     ''' Nothing afterwards does not clear the grid, which holds its own reference.
     ''' </summary>
-    Public Sub DisplayFentenoPropertiesOnPropertyGridNEW(ByVal trSelection As TreeNode, ByVal ProductList As Object)
-        Dim oProductList As csDtoProductItem
+    Public Sub DisplayFentenoPropertiesOnPropertyGridNEW(ByVal trSelection As TreeNode, ByVal ProductItem As Object)
+        Dim oProductItem As csDtoProductItem
         Dim Fenteno As New FentenoProperties
         Try
-            oProductList = ProductList
-            With oProductList
+            oProductItem = ProductItem
+            With oProductItem
                 Fenteno.Code = .FentenoCode
                 Fenteno.Description = .Description
                 Fenteno.SubCode = .AlriVikubCode

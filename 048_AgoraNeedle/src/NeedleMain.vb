@@ -197,7 +197,7 @@ Module NeedleMain
     End If
     s.Append(NumberToText(d.Millisecond, 999))
 
-    s.Append(NumberToText(myRandom.Next(Limit), 3600))
+    s.Append(NumberToText(myRandom.Next(Limit), Limit))
     myCount = 0
     myName = s.ToString
 
@@ -213,7 +213,7 @@ Module NeedleMain
       End If
       Threading.Thread.Sleep(30)
       myMillisecond = NumberToText(Now.Millisecond, 999)
-      myRandomNumber = NumberToText(myRandom.Next(Limit), 3600)
+      myRandomNumber = NumberToText(myRandom.Next(Limit), Limit)
       myName = myStringPart1 & myMillisecond & myRandomNumber
     Loop
     _LastSerialisedStrings.Add(myName)

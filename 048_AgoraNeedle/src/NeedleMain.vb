@@ -234,11 +234,9 @@ Module NeedleMain
   Private Function NumberToText(ByVal Number As Integer, Optional ByVal MaxNumber As Integer = 0) As String
     Dim s As String
     Dim myMaxLength As Integer
-    Dim myMaxString As String
     s = NumberToTextHelper(Number)
     If MaxNumber > 0 Then
-      myMaxString = MaxNumber.ToString
-      myMaxLength = NumberToText(CInt(myMaxString)).Length
+      myMaxLength = NumberToText(MaxNumber).Length
       If s.Length < myMaxLength Then
         Return New String("0"c, myMaxLength - s.Length) & s
       Else

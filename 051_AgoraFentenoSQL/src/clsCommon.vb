@@ -3263,22 +3263,22 @@ EndSearching:        'Done searching, Exit function
     Public Sub ChangeTreeCodePath()
         Application.UseWaitCursor = True
         Application.DoEvents()
-        Dim aa As TreeNode
+        Dim productNode As TreeNode
         Dim PropList As New clsNodeProperties
         Dim ctr As Integer
-        For Each aa In UserCtrlFentenoListNEW.tvFentenoListNew.Nodes
-            PropList = aa.Tag
+        For Each productNode In UserCtrlFentenoListNEW.tvFentenoListNew.Nodes
+            PropList = productNode.Tag
             If HideCodePath = True Then
                 If PropList.Description Is Nothing = False Then
-                    aa.Text = PropList.Description
+                    productNode.Text = PropList.Description
                 End If
             Else
                 If PropList.Description Is Nothing = False Then
-                    aa.Text = PropList.Description2
+                    productNode.Text = PropList.Description2
                 End If
             End If
-            If aa.Nodes.Count > 0 Then
-                ChangeTreeCodePath2(aa.Nodes)
+            If productNode.Nodes.Count > 0 Then
+                ChangeTreeCodePath2(productNode.Nodes)
             End If
         Next
 

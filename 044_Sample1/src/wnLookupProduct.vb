@@ -18,10 +18,10 @@ Public Class wnLookupProduct
     Private Sub wnLookupProduct_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Reset on every load so only an OK with a selection reports a result.
         Cancelled = True
-        Dim x As Agora.WS.csDtoProductList
+        Dim DtoProductList As Agora.WS.csDtoProductList
         Dim img As Image
         Try
-            x = Fenteno.ProductListGet(SessionID)
+            DtoProductList = Fenteno.ProductListGet(SessionID)
             ilProducts.Images.Clear()
             lvProducts.SmallImageList = ilProducts
             ' Clear also removes the columns, so the headers are added again below.
@@ -32,17 +32,17 @@ Public Class wnLookupProduct
             lvProducts.Columns.Add("Description", 150, HorizontalAlignment.Left)
             lvProducts.Columns.Add("Version", 80, HorizontalAlignment.Left)
             Dim i As Integer
-            For i = 0 To UBound(x.Item)
+            For i = 0 To UBound(DtoProductList.Item)
                 'Create Item 
                 Dim lsi As ListViewItem
-                lsi = lvProducts.Items.Add(x.Item(i).Code)
-                lsi.SubItems.Add(x.Item(i).Description)
-                lsi.SubItems.Add(x.Item(i).Version)
+                lsi = lvProducts.Items.Add(DtoProductList.Item(i).Code)
+                lsi.SubItems.Add(DtoProductList.Item(i).Description)
+                lsi.SubItems.Add(DtoProductList.Item(i).Version)
                 ' The code is kept in Tag and read back when OK is pressed.
-                lsi.Tag = x.Item(i).Code
+                lsi.Tag = DtoProductList.Item(i).Code
                 'Create Image
-                If Not x.Item(i).Branding.IconSmall Is Nothing Then
-                    img = Drawing.Image.FromStream(New System.IO.MemoryStream(x.Item(i).Branding.IconSmall))
+                If Not DtoProductList.Item(i).Branding.IconSmall Is Nothing Then
+                    img = Drawing.Image.FromStream(New System.IO.MemoryStream(DtoProductList.Item(i).Branding.IconSmall))
                     ilProducts.Images.Add(img)
                     ' Only items with an icon get an index; it points at the image just added,
                     ' which matches because the image list was emptied first.

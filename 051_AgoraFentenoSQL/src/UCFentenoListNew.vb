@@ -15,11 +15,11 @@ Partial Public Class UCFentenoListNew
 		MyBase.New()
 
 		clsCommon = classobj
-		' The same object is also held in the WithEvents field x, so its QueryModeTypeChange and
+		' The same object is also held in the WithEvents field clsCommonEvents, so its QueryModeTypeChange and
 		' CodePathChange events reach UpdateQModeDropDownList and UpdateHideCodePath. The
 		' assignment happens before InitializeComponent, so the handlers are wired from
 		' construction on.
-		x = clsCommon
+		clsCommonEvents = clsCommon
 
 		InitializeComponent()
 	End Sub
@@ -29,7 +29,7 @@ Partial Public Class UCFentenoListNew
 	' CLASS: Common Methods and Function for tree processing
 	' **************************************************************************************************************
 
-	Private WithEvents x As clsCommon
+	Private WithEvents clsCommonEvents As clsCommon
 
 	' **************************************************************************************************************
 	' SUB: DisplayItemDetailsOnTree
@@ -451,7 +451,7 @@ Partial Public Class UCFentenoListNew
 			End If
 
 			' prepare here the objFieldQueryLink    as a starting point for the MandatoryFilterGet and the FieldDetailsGet,
-			' when calling LaunchLookup,   the objFieldQueryLink should have been formed using the x.pQuery object
+			' when calling LaunchLookup,   the objFieldQueryLink should have been formed using the clsCommonEvents.pQuery object
 			objFieldQueryLink = New csDtoQueryItem(CType(CInt(Me.clsCommon.pQueryMode), csDtoQuery.LS_QUERY_MODE), _
 			  tmpNodeProperties.ProductCode, tmpNodeProperties.TableInternalCode)
 
@@ -744,7 +744,7 @@ Partial Public Class UCFentenoListNew
 	' **************************************************************************************************************
 	' SUB: UpdateQModeDropDownList
 	' **************************************************************************************************************
-	Public Sub UpdateQModeDropDownList() Handles x.QueryModeTypeChange
+	Public Sub UpdateQModeDropDownList() Handles clsCommonEvents.QueryModeTypeChange
 
 		' Every check mark is cleared first, so exactly one item ends up checked for the known
 		' modes.
@@ -829,7 +829,7 @@ Partial Public Class UCFentenoListNew
 	' SUB: UpdateHideCodePath
 	' **************************************************************************************************************
 	'
-	Public Sub UpdateHideCodePath() Handles x.CodePathChange
+	Public Sub UpdateHideCodePath() Handles clsCommonEvents.CodePathChange
 
 		' This keeps the menu check in step when the code path setting is changed elsewhere and
 		' CodePathChange is raised.

@@ -155,14 +155,14 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
         {
 
             // Zip all files in current directory
-            String[] actualStrs = null;
+            String[] files = null;
             String[] subDirs = null;
 
-            actualStrs = Directory.GetFiles(fullDirectoryName);
+            files = Directory.GetFiles(fullDirectoryName);
             
             String thisEntryName = String.Empty;
             
-            foreach (String fileName in actualStrs)
+            foreach (String fileName in files)
             {
                 thisEntryName = String.Empty;
                 ZipEntry zipFile = null;
@@ -195,10 +195,10 @@ namespace Dorveren.ZALVOTIA.WebEnabled.Facade.ICEFile
             }
 
             subDirs = Directory.GetDirectories(fullDirectoryName);
-            foreach (String actualStr in subDirs)
+            foreach (String subDir in subDirs)
             {
                 // Subfolder entries use a backslash prefix, for example "sub\\a.txt".
-                RecursivelyZipFoldersAndFiles(actualStr, zipStream, pathInZip + new DirectoryInfo(actualStr).Name + @"\", ZipFullFileName, filterByExt);
+                RecursivelyZipFoldersAndFiles(subDir, zipStream, pathInZip + new DirectoryInfo(subDir).Name + @"\", ZipFullFileName, filterByExt);
             }
 
         }

@@ -12,12 +12,12 @@ Module Utilities
         Try
             Dim appName As String = "Fenteno Reporting Services Extension"
             Dim logName As String = "Application"
-            Dim otherMachineName As String = "."
+            Dim machineName As String = "."
 
-            If Not EventLog.SourceExists(appName, otherMachineName) Then
-                EventLog.CreateEventSource(appName, logName, otherMachineName)
+            If Not EventLog.SourceExists(appName, machineName) Then
+                EventLog.CreateEventSource(appName, logName, machineName)
             End If
-            Using el As New EventLog(logName, otherMachineName, appName)
+            Using el As New EventLog(logName, machineName, appName)
                 el.WriteEntry(blurb)
             End Using
         Catch ex As Exception

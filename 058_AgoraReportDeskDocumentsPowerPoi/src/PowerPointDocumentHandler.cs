@@ -251,7 +251,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
                     ContentTitle = cl.GetSlideNameAt((short)i);
                     blob = ReportDeskData.AddBlob(CATEGORY, destDir + "SlideImg" + i + ".jpg", 0, ReportDeskBlob.MediaTypes.UncompressedFile, user);
 
-                    nodeSlide = new ReportDeskNode(CATEGORY, tmpNode.NodeID, 1, 0);
+                    nodeSlide = new ReportDeskNode(CATEGORY, tmpNode.NodeID, (short)PowerPointNodeTypes.PublishedSlide, 0);
                         nodeSlide.Title = ContentTitle;
                         nodeSlide.Code = "Slide" + i;
                         nodeSlide.DisplayOrder = i;
@@ -409,7 +409,7 @@ namespace Agora.ReportDesk.Documents.PowerPoint
 
         public override bool GetSupportsAutoUpgrade(ReportDeskNode node, ReportDeskUser user)
         {
-            return node.Category == 100001;
+            return node.Category == ReportDeskDefaultDocument.CATEGORY;
         }
         public override void UpgradeDocumentHandler(ReportDeskNode node, ReportDeskUser user)
         {

@@ -93,18 +93,18 @@ namespace AlnoLix_ComTree60
             // Walks the enumeration in order, so the cost is O(n). Index is zero-based, and a
             // value out of range returns null instead of throwing.
             int n = 0;
-            SsoCustomUserManualGroup rxDataObject = null;
+            SsoCustomUserManualGroup item = null;
             try
             {
                 n = -1;
                 SsoCustomUserManualGroupsEnumerator _loopEnum = this.GetStrongEnumerator();
                 while (_loopEnum.MoveNext())
                 {
-                    rxDataObject = _loopEnum.Current;
+                    item = _loopEnum.Current;
                     n += 1;
                     if (n == Index)
                     {
-                        return rxDataObject;
+                        return item;
                     }
                 }
                 return null;

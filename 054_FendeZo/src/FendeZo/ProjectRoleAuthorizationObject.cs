@@ -259,9 +259,9 @@ namespace FendeZo
                     // Guid.ToString is lower case, so it is upper-cased for the filter.
                     if (m_IDRole != System.Guid.Empty)
                     {
-                        ProjectRoles l_c_ = Root.Factory.CreateProjectRoles(null, this.IsReadOnly);
-                        l_c_.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
-                        return l_c_.ItemByGuid(m_IDRole);
+                        ProjectRoles list = Root.Factory.CreateProjectRoles(null, this.IsReadOnly);
+                        list.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
+                        return list.ItemByGuid(m_IDRole);
                     }
                     else
                     {
@@ -323,9 +323,9 @@ namespace FendeZo
                     // and an exception when unset.
                     if (m_IDAuthorizationObject != System.Guid.Empty)
                     {
-                        AuthorizationObjects l_c_ = Root.Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-                        l_c_.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-                        return l_c_.ItemByGuid(m_IDAuthorizationObject);
+                        AuthorizationObjects list = Root.Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+                        list.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
+                        return list.ItemByGuid(m_IDAuthorizationObject);
                     }
                     else
                     {

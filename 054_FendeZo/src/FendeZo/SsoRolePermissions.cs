@@ -117,15 +117,15 @@ namespace FendeZo
 				// returns null.
 				int Current = -1;
 				
-				SsoRolePermission ssoRolePermission2Ret = null;
+				SsoRolePermission item = null;
 				SsoRolePermissionsEnumerator enumerator = this.GetStrongEnumerator();
 				while (enumerator.MoveNext())
 				{
 					Current++;
-					ssoRolePermission2Ret = enumerator.Current;
+					item = enumerator.Current;
 					
 					if (Current == Index)
-						return ssoRolePermission2Ret;
+						return item;
 				}
 				return null;
 			}

@@ -803,12 +803,12 @@ Public Class frmMain
         Dim PageNo As Integer
         Dim LastPage As Boolean
         Dim ManualClose As Boolean
-        Dim Pagerend As Integer
+        Dim PageDelay As Integer
         Dim Wait As Boolean
         Dim DelayStart As DateTime
         Dim QueryFeedBacks As csDtoQueryFeedBackList
         Dim NextList As csDtoRecordSet
-        Dim Func As Int16
+        Dim FeedBackNo As Int16
 
         ' _PageHandle is non-empty only while pages of the current result are being read;
         ' SessionClose and the Closing handler close it if a run ends mid-paging.
@@ -839,7 +839,7 @@ Public Class frmMain
                 End If
             Else
                 ' ** Table retrieval was page, get each page in turn.
-                Pagerend = CInt(Val(txPageDelay.Text))
+                PageDelay = CInt(Val(txPageDelay.Text))
 
                 ' The handle, page number and close flag come from the first page; later pages
                 ' update LastPage and ManualClose from NextList.
@@ -857,9 +857,9 @@ Public Class frmMain
                     ' **PageGet is Asynchronus. DoEvents executes completion of the thread
                     Wait = False
                     DelayStart = Now
-                    If Pagerend > 0 Then
+                    If PageDelay > 0 Then
 
-                        Sleep(Pagerend)
+                        Sleep(PageDelay)
                     End If
                     While Not Wait
                         Application.DoEvents()
@@ -877,9 +877,9 @@ Public Class frmMain
                         QueryFeedBacks = oAgora.Fenteno.Query.PageGet(_PageHandle, PageNo, NextList, Wait)
                         ' ** Check for communications errors
                         If Not QueryFeedBacks.Item Is Nothing Then
-                            For Func = 0 To UBound(QueryFeedBacks.Item)
+                            For FeedBackNo = 0 To UBound(QueryFeedBacks.Item)
                                 oAgora.Debug.ShowError("Feedback error in PageGet " & _PageHandle, _
-                                                QueryFeedBacks.Item(Func).DeveloperMessage)
+                                                QueryFeedBacks.Item(FeedBackNo).DeveloperMessage)
                             Next
                             ' ** Prevent Another Query Loop
                             cmStop.Tag = "Stop"
@@ -923,9 +923,9 @@ exit_and_cleanup:
                     QueryFeedBacks = oAgora.Fenteno.Query.PageHandleClose(_PageHandle)
                     ' ** Check for communications errors
                     If Not QueryFeedBacks.Item Is Nothing Then
-                        For Func = 0 To UBound(QueryFeedBacks.Item)
+                        For FeedBackNo = 0 To UBound(QueryFeedBacks.Item)
                             oAgora.Debug.ShowError("Feedback error on PageHandleClose " & _PageHandle, _
-                                            QueryFeedBacks.Item(Func).DeveloperMessage)
+                                            QueryFeedBacks.Item(FeedBackNo).DeveloperMessage)
                         Next
                         _PageHandle = ""
                         ' ** Prevent Another Query Loop

@@ -129,9 +129,9 @@ namespace AlnoLix_ComTree60
 
         internal override void RefreshMember(DataRow dr)
         {
-            this.m_ID = DWConvertion.ToGuid((object)dr[MEMBER_ID].ToString());
-            this.m_IDPerm = DWConvertion.ToGuid((object)dr[MEMBER_IDPERM].ToString());
-            this.m_IDRole = DWConvertion.ToGuid((object)dr[MEMBER_IDROLE].ToString());
+            this.m_ID = DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
+            this.m_IDPerm = DWConvertion.ToGuid(dr[MEMBER_IDPERM].ToString());
+            this.m_IDRole = DWConvertion.ToGuid(dr[MEMBER_IDROLE].ToString());
         }
 
         /// <summary>

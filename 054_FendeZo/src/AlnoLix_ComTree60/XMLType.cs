@@ -164,7 +164,7 @@ namespace AlnoLix_ComTree60
         {
             // The column value goes through ToString before conversion, so both Guid and string
             // columns are accepted.
-            this.m_ID = DWConvertion.ToGuid((object)dr[MEMBER_ID].ToString());
+            this.m_ID = DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
             // Name and Version are cast directly, so a DBNull in either column throws
             // InvalidCastException.
             this.m_Name = (string)dr[MEMBER_NAME];

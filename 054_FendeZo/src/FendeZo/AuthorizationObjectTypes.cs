@@ -343,8 +343,7 @@ namespace FendeZo{
 			{
 				get 
 				{
-					object o = (AuthorizationObjectType)baseEnumerator.Current;
-					return (AuthorizationObjectType)o;
+					return (AuthorizationObjectType)baseEnumerator.Current;
 				}
 			}
 			public void Reset()

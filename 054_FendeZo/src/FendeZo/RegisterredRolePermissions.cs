@@ -67,7 +67,7 @@ namespace FendeZo
 				OnAccess();
 				// A malformed GUID string throws and is wrapped in COMTreeException, the same as a
 				// missing key.
-				Object item = m_Collection[(object) new Guid(key)];
+				Object item = m_Collection[new Guid(key)];
 				if(item == null) {throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);}
 				return (RegisterredRolePermission)item;
 			}
@@ -80,7 +80,7 @@ namespace FendeZo
 			{	
 				CheckTimeStamp();
 				OnAccess();
-				Object item = m_Collection[(object) key];
+				Object item = m_Collection[key];
 				if(item == null) {throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);}
 				return (RegisterredRolePermission)item;
 			}

@@ -68,7 +68,7 @@ namespace FendeZo
 				OnAccess();
 				// The string key is parsed as a GUID; a malformed key throws FormatException,
 				// which is wrapped like a missing key.
-				Object item = m_Collection[(object) new Guid(key)];
+				Object item = m_Collection[new Guid(key)];
 				if(item == null) {throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);}
 				return (SsoRole)item;
 			}
@@ -81,7 +81,7 @@ namespace FendeZo
 			{	
 				CheckTimeStamp();
 				OnAccess();
-				Object item = m_Collection[(object) key];
+				Object item = m_Collection[key];
 				if(item == null) {throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), key);}
 				return (SsoRole)item;
 			}

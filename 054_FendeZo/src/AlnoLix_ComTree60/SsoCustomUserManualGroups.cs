@@ -37,7 +37,7 @@ namespace AlnoLix_ComTree60
         /// </summary>
         internal SsoCustomUserManualGroupsEnumerator GetStrongEnumerator()
         {
-            int msg = CheckTimeStamp();
+            CheckTimeStamp();
             this.OnAccess();
             return (new SsoCustomUserManualGroupsEnumerator(this.m_Collection.Values.GetEnumerator()));
         }
@@ -49,7 +49,7 @@ namespace AlnoLix_ComTree60
         {
             try
             {
-                int msg = CheckTimeStamp();
+                CheckTimeStamp();
                 this.OnAccess();
                 // new Guid throws FormatException on a malformed key. That error is wrapped the
                 // same way as a missing key.
@@ -70,7 +70,7 @@ namespace AlnoLix_ComTree60
         {
             try
             {
-                int msg = CheckTimeStamp();
+                CheckTimeStamp();
                 this.OnAccess();
                 object obj = m_Collection[key];
                 if (obj == null)
@@ -124,7 +124,7 @@ namespace AlnoLix_ComTree60
             SsoCustomUserManualGroup objDataObject;
             try
             {
-                int msg = this.CheckTimeStamp();
+                this.CheckTimeStamp();
                 this.OnAccess();
                 // Builds a read-only trash collection with no parent on the same root, filled from
                 // the deleted items held in memory.

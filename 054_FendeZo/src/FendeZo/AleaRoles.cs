@@ -112,16 +112,16 @@ namespace FendeZo
 		{
 			try
 			{
-				int member_tester = -1;
+				int position = -1;
 
 				AleaRole current = null;
-				AleaRolesEnumerator EnumUnknown = GetStrongEnumerator();
-				while (EnumUnknown.MoveNext())
+				AleaRolesEnumerator enumerator = GetStrongEnumerator();
+				while (enumerator.MoveNext())
 				{
-					member_tester++;
-					current = EnumUnknown.Current;
+					position++;
+					current = enumerator.Current;
 
-					if (member_tester == Index)
+					if (position == Index)
 						return current;
 				}
 
@@ -183,10 +183,10 @@ namespace FendeZo
 			else
 			{
 				AleaRole member = null;
-				AleaRolesEnumerator EnumUnknown = GetStrongEnumerator();
-				while (EnumUnknown.MoveNext())
+				AleaRolesEnumerator enumerator = GetStrongEnumerator();
+				while (enumerator.MoveNext())
 				{
-					member = EnumUnknown.Current;
+					member = enumerator.Current;
 					if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
 					{
 						return member;

@@ -133,16 +133,16 @@ namespace FendeZo
 		[System.ComponentModel.Description("Returns a AuthorizationSettingValueHistory by index. Returns null if no AuthorizationSettingValueHistory with the given index was found.")]
 		public AuthorizationSettingValueHistory Item(int index)
 		{
-			int member_tester = -1;
+			int position = -1;
 
 			AuthorizationSettingValueHistory current = null;
-			AuthorizationSettingValueHistoriesEnumerator EnumUnknown = GetEnumerator();
-			while (EnumUnknown.MoveNext())
+			AuthorizationSettingValueHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				member_tester++;
-				current = EnumUnknown.Current;
+				position++;
+				current = enumerator.Current;
 
-				if (member_tester == index)
+				if (position == index)
 					return current;
 			}
 
@@ -179,10 +179,10 @@ namespace FendeZo
 		private AuthorizationSettingValueHistory TimeStamp(DateTime TimeStamp)
 		{
 			AuthorizationSettingValueHistory current = null;
-			AuthorizationSettingValueHistoriesEnumerator EnumUnknown = GetEnumerator();
-			while (EnumUnknown.MoveNext())
+			AuthorizationSettingValueHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				current = EnumUnknown.Current;
+				current = enumerator.Current;
 				if (current != null)
 				{
 					if (current.StampTime.Equals(TimeStamp))
@@ -204,10 +204,10 @@ namespace FendeZo
 		public AuthorizationSettingValueHistory GetHistoryByVersion(int Version)
 		{
 			AuthorizationSettingValueHistory current = null;
-			AuthorizationSettingValueHistoriesEnumerator EnumUnknown = GetEnumerator();
-			while (EnumUnknown.MoveNext())
+			AuthorizationSettingValueHistoriesEnumerator enumerator = GetEnumerator();
+			while (enumerator.MoveNext())
 			{
-				current = EnumUnknown.Current;
+				current = enumerator.Current;
 				if (current.StampVersion == Version)
 				{
 					return current;

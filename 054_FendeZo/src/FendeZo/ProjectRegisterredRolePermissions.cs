@@ -113,25 +113,25 @@ namespace FendeZo {
             {
                 CheckTimeStamp();
                 OnAccess();
-                ProjectRegisterredRolePermissions l_object_ = new ProjectRegisterredRolePermissions(null, true);
-                l_object_.m_isTrash = true;
-                l_object_.SetRoot(Root);
+                ProjectRegisterredRolePermissions trash = new ProjectRegisterredRolePermissions(null, true);
+                trash.m_isTrash = true;
+                trash.SetRoot(Root);
 
                 foreach (System.Collections.DictionaryEntry entry in m_trashcan)
                 {
-                    ProjectRegisterredRolePermission l_objectXX = (ProjectRegisterredRolePermission)entry.Value;
-                    if (l_objectXX != null)
+                    ProjectRegisterredRolePermission rolePermission = (ProjectRegisterredRolePermission)entry.Value;
+                    if (rolePermission != null)
                     {
-                        l_object_.m_Collection.Add(l_objectXX.Identification(), l_objectXX);
+                        trash.m_Collection.Add(rolePermission.Identification(), rolePermission);
                     }
                 }
 
-                if (l_object_.Count == 0)
+                if (trash.Count == 0)
                 {
                     try
                     {
-                        l_object_.Refresh(true);
-                        foreach (DataObjectBase obj in l_object_)
+                        trash.Refresh(true);
+                        foreach (DataObjectBase obj in trash)
                         {
                             m_trashcan[obj.Identification()] = obj;
                         }
@@ -142,7 +142,7 @@ namespace FendeZo {
                     }
                 }
 
-                if (l_object_.Count > 0) return l_object_;
+                if (trash.Count > 0) return trash;
 
                 return null;
             }

@@ -234,9 +234,9 @@ namespace FendeZo
                 try
                 {
                     // Builds a new history collection on each access; the result is not cached.
-                    ProjectRoleAuthorizationObjectHistories l_object_ = new ProjectRoleAuthorizationObjectHistories(Root);
-                    l_object_.Init(this);
-                    return l_object_;
+                    ProjectRoleAuthorizationObjectHistories histories = new ProjectRoleAuthorizationObjectHistories(Root);
+                    histories.Init(this);
+                    return histories;
                 }
                 catch (Exception e)
                 {

@@ -112,25 +112,25 @@ namespace FendeZo {
             {
                 CheckTimeStamp();
                 OnAccess();
-                ProjectRoleAuthorizationObjects l_object_ = new ProjectRoleAuthorizationObjects(null, true);
-                l_object_.m_isTrash = true;
-                l_object_.SetRoot(Root);
+                ProjectRoleAuthorizationObjects trash = new ProjectRoleAuthorizationObjects(null, true);
+                trash.m_isTrash = true;
+                trash.SetRoot(Root);
 
                 foreach (System.Collections.DictionaryEntry entry in m_trashcan)
                 {
-                    ProjectRoleAuthorizationObject l_objectXX = (ProjectRoleAuthorizationObject)entry.Value;
-                    if (l_objectXX != null)
+                    ProjectRoleAuthorizationObject roleAuthorizationObject = (ProjectRoleAuthorizationObject)entry.Value;
+                    if (roleAuthorizationObject != null)
                     {
-                        l_object_.m_Collection.Add(l_objectXX.Identification(), l_objectXX);
+                        trash.m_Collection.Add(roleAuthorizationObject.Identification(), roleAuthorizationObject);
                     }
                 }
 
-                if (l_object_.Count == 0)
+                if (trash.Count == 0)
                 {
                     try
                     {
-                        l_object_.Refresh(true);
-                        foreach (DataObjectBase obj in l_object_)
+                        trash.Refresh(true);
+                        foreach (DataObjectBase obj in trash)
                         {
                             m_trashcan[obj.Identification()] = obj;
                         }
@@ -141,7 +141,7 @@ namespace FendeZo {
                     }
                 }
 
-                if (l_object_.Count > 0) return l_object_;
+                if (trash.Count > 0) return trash;
 
                 return null;
             }

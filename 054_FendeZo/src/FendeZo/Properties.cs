@@ -185,11 +185,11 @@ namespace FendeZo
 				// zero or at Count or above returns null.
 				int i=-1;
 				Property obj = null;
-				PropertiesEnumerator member = GetEnumerator();
-				while(member.MoveNext())
+				PropertiesEnumerator enumerator = GetEnumerator();
+				while(enumerator.MoveNext())
 				{
 					i++;
-					obj = member.Current;
+					obj = enumerator.Current;
 					if(i==Index) return obj;
 				}
 				return null;
@@ -214,10 +214,10 @@ namespace FendeZo
 					if(PropertyName==null) {return null;}
 
 					Property obj=null;
-					PropertiesEnumerator member = GetEnumerator();
-					while(member.MoveNext())
+					PropertiesEnumerator enumerator = GetEnumerator();
+					while(enumerator.MoveNext())
 					{
-						obj = member.Current;
+						obj = enumerator.Current;
 						// Names are compared without regard to case, unlike the case-sensitive
 						// dictionary key.
 						if(obj!=null && obj.PropertyName.ToUpper().Equals(PropertyName.ToUpper()))

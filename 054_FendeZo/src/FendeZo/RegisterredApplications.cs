@@ -120,9 +120,9 @@ namespace FendeZo {
             {
                 CheckTimeStamp();
                 OnAccess();
-                RegisterredApplication l_object_ = Name(memberName);
-                if (l_object_ == null) throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
-                return l_object_;
+                RegisterredApplication application = Name(memberName);
+                if (application == null) throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(), memberName);
+                return application;
             }
             catch (Exception ex)
             {
@@ -148,14 +148,14 @@ namespace FendeZo {
         private RegisterredApplication Name(string membername)
         {
             if (membername == null) return null;
-            RegisterredApplication l_object_ = null;
+            RegisterredApplication application = null;
             RegisterredApplicationsEnumerator enumer = GetStrongEnumerator();
             while (enumer.MoveNext())
             {
-                l_object_ = enumer.Current;
-                if ((l_object_ != null) && (l_object_.Name != null))
-                    if (l_object_.Name.ToUpper().Equals(membername.ToUpper()))
-                        return l_object_;
+                application = enumer.Current;
+                if ((application != null) && (application.Name != null))
+                    if (application.Name.ToUpper().Equals(membername.ToUpper()))
+                        return application;
             }
 
             return null;
@@ -173,30 +173,30 @@ namespace FendeZo {
             {
                 CheckTimeStamp();
                 OnAccess();
-                RegisterredApplications l_object_ = new RegisterredApplications(null, true);
-                l_object_.m_isTrash = true;
-                l_object_.SetRoot(Root);
+                RegisterredApplications trash = new RegisterredApplications(null, true);
+                trash.m_isTrash = true;
+                trash.SetRoot(Root);
 
                 // Objects already held in the local trashcan are copied in first. Null entries are
                 // skipped.
                 foreach (System.Collections.DictionaryEntry entry in m_trashcan)
                 {
-                    RegisterredApplication l_objectXX = (RegisterredApplication)entry.Value;
-                    if (l_objectXX != null)
+                    RegisterredApplication application = (RegisterredApplication)entry.Value;
+                    if (application != null)
                     {
-                        l_object_.m_Collection.Add(l_objectXX.Identification(), l_objectXX);
+                        trash.m_Collection.Add(application.Identification(), application);
                     }
                 }
 
                 // Only when the local trashcan is empty is the trash loaded through Refresh. The
                 // loaded objects are then cached in m_trashcan, so the next call answers from
                 // memory.
-                if (l_object_.Count == 0)
+                if (trash.Count == 0)
                 {
                     try
                     {
-                        l_object_.Refresh(true);
-                        foreach (DataObjectBase obj in l_object_)
+                        trash.Refresh(true);
+                        foreach (DataObjectBase obj in trash)
                         {
                             m_trashcan[obj.Identification()] = obj;
                         }
@@ -209,7 +209,7 @@ namespace FendeZo {
                     }
                 }
 
-                if (l_object_.Count > 0) return l_object_;
+                if (trash.Count > 0) return trash;
 
                 return null;
             }

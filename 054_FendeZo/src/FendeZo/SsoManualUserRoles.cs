@@ -112,16 +112,16 @@ namespace FendeZo
 		{
 			try
 			{
-				int member_tester = -1;
+				int position = -1;
 
 				SsoManualUserRole current = null;
-				SsoManualUserRolesEnumerator EnumUnknown = GetStrongEnumerator();
-				while (EnumUnknown.MoveNext())
+				SsoManualUserRolesEnumerator enumerator = GetStrongEnumerator();
+				while (enumerator.MoveNext())
 				{
-					member_tester++;
-					current = EnumUnknown.Current;
+					position++;
+					current = enumerator.Current;
 
-					if (member_tester == Index)
+					if (position == Index)
 						return current;
 				}
 

@@ -141,15 +141,15 @@ namespace FendeZo
 			// Position follows hashtable order, not version or time order.
 			int Current = -1;
 
-			SsoPropertyDefinitionHistory ssoPropertyDefinitionHistory2Ret = null;
+			SsoPropertyDefinitionHistory item = null;
 			SsoPropertyDefinitionHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
 				Current++;
-				ssoPropertyDefinitionHistory2Ret = enumerator.Current;
+				item = enumerator.Current;
 				
 				if (Current == index)
-					return ssoPropertyDefinitionHistory2Ret;
+					return item;
 			}
 			
 			return null;

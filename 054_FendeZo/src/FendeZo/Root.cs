@@ -459,7 +459,7 @@ namespace FendeZo
             try
             {
                 Init();
-                bool DWCore = false;
+                bool loggedIn = false;
                 // The ticket is reset before the attempt so that a failed login leaves no ticket
                 // from the previous session in place.
                 m_Ticket = string.Empty;
@@ -467,8 +467,8 @@ namespace FendeZo
                 m_Data = DwConnect.GetDataObject();
                 // m_Data is replaced before the result is known. On a false result m_Connected
                 // stays false, but m_Data keeps the unconnected object until the next Logout or login.
-                DWCore = m_Data.Login(repositoryName, Ticket, m_Culture);
-                if (DWCore)
+                loggedIn = m_Data.Login(repositoryName, Ticket, m_Culture);
+                if (loggedIn)
                 {
                     m_Ticket = Ticket;
                     // The user id is captured once at login and used afterwards by User and by the
@@ -490,15 +490,15 @@ namespace FendeZo
             try
             {
                 Init(ConnectionString, ProviderType);
-                bool DWCore = false;
+                bool loggedIn = false;
                 m_Ticket = string.Empty;
                 // The direct variant connects by the connection string and provider stored by
                 // Init(string, EDatabaseProviderType) instead of a configured repository name.
                 DWCoreDataConnect DwConnect = new DWCoreDataConnect(m_ConnString,m_ProviderType);
                 m_Data = DwConnect.GetDataObject();
-                DWCore = m_Data.Login(string.Empty, Ticket, m_Culture);
+                loggedIn = m_Data.Login(string.Empty, Ticket, m_Culture);
 
-                if (DWCore)
+                if (loggedIn)
                 {
                     m_Ticket = Ticket;
                     m_UserID = m_Data.UserID();

@@ -364,16 +364,16 @@ namespace FendeZo{
                 WhatIf);
             try
             {
-                StringBuilder collBildr = new StringBuilder();
+                StringBuilder sbWhere = new StringBuilder();
                 foreach (DataRow dr in dt.Rows)
                 {
                     // The returned IDs are combined into an OR filter, for example two rows give
                     // "ID='A' or ID='B'" with the prefix on each term.
                     string s = WC_PREFIX + "ID='" + dr[MEMBER_ID].ToString().ToUpper() + "'";
-                    if (collBildr.Length > 0) collBildr.Append(" or ");
-                    collBildr.Append(s);
+                    if (sbWhere.Length > 0) sbWhere.Append(" or ");
+                    sbWhere.Append(s);
                 }
-                IDCollection = collBildr.ToString();
+                IDCollection = sbWhere.ToString();
             }
             finally
             {
@@ -405,17 +405,17 @@ namespace FendeZo{
                 UserOrGroup.Identification().ToString().ToUpper());
             try
             {
-                StringBuilder collBildr = new StringBuilder();
+                StringBuilder sbWhere = new StringBuilder();
                 foreach (DataRow dr in dt.Rows)
                 {
                     // Each ID goes through Guid parsing before it is quoted, so a malformed ID
                     // throws instead of reaching the filter.
                     Guid guid = new Guid(dr[MEMBER_ID].ToString());
                     string s = "'" + guid.ToString().ToUpper() + "'";
-                    if (collBildr.Length > 0) collBildr.Append(",");
-                    collBildr.Append(s);
+                    if (sbWhere.Length > 0) sbWhere.Append(",");
+                    sbWhere.Append(s);
                 }
-                IDCollection = collBildr.ToString();
+                IDCollection = sbWhere.ToString();
                 // Here one IN list is built instead of an OR chain, for example "ID in ('A','B')".
                 if (IDCollection.Length > 0) IDCollection = WC_PREFIX + "ID in (" + IDCollection + ")";
             }

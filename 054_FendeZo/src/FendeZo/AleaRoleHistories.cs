@@ -97,13 +97,13 @@ namespace FendeZo
                 // upper case.
                 System.Data.DataTable DT = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),
                         m_Parent.Identification().ToString().ToUpper());
-                AleaRoleHistory tmpAleaRole;
+                AleaRoleHistory history;
                 foreach (DataRow dr in DT.Rows)
                 {
-                    tmpAleaRole = CreateMember(dr);
-                    if (tmpAleaRole != null)
+                    history = CreateMember(dr);
+                    if (history != null)
                     {
-                        AddMemberToCollection(tmpAleaRole);
+                        AddMemberToCollection(history);
                     }
                 }
             }

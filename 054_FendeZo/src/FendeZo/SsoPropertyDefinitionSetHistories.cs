@@ -170,18 +170,18 @@ namespace FendeZo
 		
 		private SsoPropertyDefinitionSetHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			SsoPropertyDefinitionSetHistory ssoPropertyDefinitionHistoryCurrent = null;
+			SsoPropertyDefinitionSetHistory history = null;
 			SsoPropertyDefinitionSetHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				ssoPropertyDefinitionHistoryCurrent = enumerator.Current;
+				history = enumerator.Current;
 				
-				if (ssoPropertyDefinitionHistoryCurrent != null)
+				if (history != null)
 				{
 					// This is exact DateTime equality, ticks included, so a time that differs by
 					// any fraction of a second does not match.
-					if (ssoPropertyDefinitionHistoryCurrent.StampTime.Equals(TimeStamp))
-						return ssoPropertyDefinitionHistoryCurrent;
+					if (history.StampTime.Equals(TimeStamp))
+						return history;
 				}
 			}
 			return null;
@@ -191,14 +191,14 @@ namespace FendeZo
 		[System.ComponentModel.Description("Returns a SsoPropertyDefinitionSetHistory by version. Returns null if no SsoPropertyDefinitionSetHistory with the given version was found.")	]
 		public SsoPropertyDefinitionSetHistory GetHistoryByVersion(int Version)
 		{
-			SsoPropertyDefinitionSetHistory ssoPropertyDefinitionHistoryCurrent = null;
+			SsoPropertyDefinitionSetHistory history = null;
 			SsoPropertyDefinitionSetHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				ssoPropertyDefinitionHistoryCurrent = enumerator.Current;
+				history = enumerator.Current;
 				// The int argument is compared numerically against each entry's StampVersion.
-				if (ssoPropertyDefinitionHistoryCurrent.StampVersion == Version)
-					return ssoPropertyDefinitionHistoryCurrent;
+				if (history.StampVersion == Version)
+					return history;
 			}
 			return null;
 		}

@@ -553,8 +553,7 @@ namespace FendeZo
                 foreach ( DictionaryEntry dictitem in members )
                 {
                     Guid key = (Guid)dictitem.Key;
-                    object valObj = m_trashcan[key];
-                    DataObjectBase val = (DataObjectBase)valObj;
+                    DataObjectBase val = (DataObjectBase)m_trashcan[key];
                     if ( val.IsAvailableInDatabase() == false )
                     {
                         m_trashcan.Remove(val.Identification());

@@ -178,7 +178,7 @@ Public Class Processor
         End If
     End Function
 
-    Private Function TemporaryTableBudgetTable() As Boolean
+    Private Function BudgetTableClear() As Boolean
 
         ' Deletes every row of the budget table, not only this workbook's rows. Cleardown puts
         ' back the grouped copy taken just before.
@@ -237,7 +237,7 @@ Public Class Processor
             End If
 
             'Truncate Budget Table
-            If TemporaryTableBudgetTable() = False Then
+            If BudgetTableClear() = False Then
                 GoTo Exit_Bad
             End If
 

@@ -383,7 +383,7 @@ ExitPath:
                 ElseIf Me.Worker.Count >= Me.Session.Control.WorkersLimitBalance Or Me.Worker.Count <= 2 And Me.Session.Control.WorkersLimitBalance >= 2 Then
                     xCnt = 0
                     For iCnt = 1 To Me.Session.Count
-                        If Me.Session.Item(iCnt).WorkerInUseIndex <> -1 Then xCnt = xCnt + 1
+                        If Me.Session.Item(iCnt).WorkerInUseIndex <> csSessionItem.LS_SESSION_WORKER_UNALLOCATED Then xCnt = xCnt + 1
                     Next
                     If xCnt <= Me.Worker.Count - 2 Then
                         WorkerStart = LS_SESSION_START.OK
@@ -450,14 +450,14 @@ ExitPath:
                 Catch ex As Exception
                     ErrorMessage = ErrorMessage & ControlChars.Lf & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & _
                         "Runtime exception in start worker thread " & ex.Message
-                    xSessionItem.WorkerInUseIndex = -1
+                    xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                     WorkerStart = LS_SESSION_START.ERROR_RUNTIME
                     Exit Function
                 End Try
             Catch ex As Exception
                 ErrorMessage = ErrorMessage & ControlChars.Lf & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & _
                     "(1)Runtime exception Error:= " & ex.Message
-                xSessionItem.WorkerInUseIndex = -1
+                xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                 WorkerStart = LS_SESSION_START.ERROR_RUNTIME
                 Exit Function
             End Try
@@ -467,43 +467,43 @@ Case7:
                 If xWorkerIndex > Me.Worker.Count Or xWorkerIndex < 0 Then
                     ErrorMessage = ErrorMessage & ControlChars.Lf & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & _
                         "Alchemy Web Service(2), invalid WorkerIndex " & xWorkerIndex
-                    xSessionItem.WorkerInUseIndex = -1
+                    xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                     WorkerStart = LS_SESSION_START.ERROR_RUNTIME
                     Exit Function
                 End If
                 Select Case Me.Worker.Item(xWorkerIndex).SystemStart(xSessionItem.DevKey, Agora.Engine.csEngineConstants.LS_APPLICATION.IS_FENTENO_QUERY_SERVICES, xWorkerIndex, ErrorMessage)
                     Case Agora.Engine.csEngineConstants.LS_START.IS_OK
-                        If UseWorkerIndex = False Then xSessionItem.WorkerInUseIndex = -1
+                        If UseWorkerIndex = False Then xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         WorkerStart = LS_SESSION_START.OK
                     Case Agora.Engine.csEngineConstants.LS_START.IS_CONNECTION_ERROR
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_CONNECTION_FAILED"
                         WorkerStart = LS_SESSION_START.ERROR_CONNECTION_FAILED
                     Case Agora.Engine.csEngineConstants.LS_START.IS_RUNTIME_ERROR
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_RUNTIME"
                         WorkerStart = LS_SESSION_START.ERROR_RUNTIME
                     Case Agora.Engine.csEngineConstants.LS_START.IS_PERMISSIONS_PROBLEM
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_PERMISSIONS"
                         WorkerStart = LS_SESSION_START.ERROR_PERMISSIONS
                     Case Agora.Engine.csEngineConstants.LS_START.IS_INSTALL_REQUIRED
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_INSTALL_REQUIRED"
                         WorkerStart = LS_SESSION_START.ERROR_INSTALL_REQUIRED
                     Case Agora.Engine.csEngineConstants.LS_START.IS_OTHER_ERROR
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_START"
                         WorkerStart = LS_SESSION_START.ERROR_START
                     Case Else
-                        xSessionItem.WorkerInUseIndex = -1
+                        xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                         ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & "LS_SESSION_START.ERROR_OTHER"
                         WorkerStart = LS_SESSION_START.ERROR_OTHER
                 End Select
             Catch ex As Exception
                 ErrorMessage = ErrorMessage & ControlChars.Lf & ControlChars.Lf & Me.GetType.FullName & "." & Reflection.MethodBase.GetCurrentMethod().Name & ControlChars.Lf & _
                     "Alchemy Web Service(9), Runtime exception when starting worker thread. Error:= " & ex.Message
-                xSessionItem.WorkerInUseIndex = -1
+                xSessionItem.WorkerInUseIndex = csSessionItem.LS_SESSION_WORKER_UNALLOCATED
                 WorkerStart = LS_SESSION_START.ERROR_RUNTIME
             End Try
         End SyncLock

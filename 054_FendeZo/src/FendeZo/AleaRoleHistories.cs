@@ -130,15 +130,15 @@ namespace FendeZo
             // The index is zero-based, counted over the dictionary's enumeration order, which is
             // not sorted by version; out of range, negative included, returns null.
             int i = -1;
-            AleaRoleHistory AleaRole = null;
+            AleaRoleHistory history = null;
             AleaRoleHistoriesEnumerator enumerator = this.GetEnumerator();
             while (enumerator.MoveNext())
             {
                 i++;
-                AleaRole = enumerator.Current;
+                history = enumerator.Current;
                 if (i == index)
                 {
-                    return AleaRole;
+                    return history;
                 }
             }
             return null;
@@ -160,18 +160,18 @@ namespace FendeZo
 
         private AleaRoleHistory TimeStamp(System.DateTime TimeStamp)
         {
-            AleaRoleHistory AleaRole = null;
+            AleaRoleHistory history = null;
             AleaRoleHistoriesEnumerator enumerator = this.GetEnumerator();
             while (enumerator.MoveNext())
             {
-                AleaRole = enumerator.Current;
-                if (AleaRole != null)
+                history = enumerator.Current;
+                if (history != null)
                 {
                     // Note: Equals does compare the dates in ticks only, ToLongDateString looks only for the date,
                     // ToLongTimeString for the time.
-                    if (AleaRole.StampTime.Equals(TimeStamp))
+                    if (history.StampTime.Equals(TimeStamp))
                     {
-                        return AleaRole;
+                        return history;
                     }
                 }
 
@@ -185,16 +185,16 @@ namespace FendeZo
         [DispId(50012), Description("Returns a AleaRoleHistory by version. Returns null if no AleaRoleHistory with the given version was found.")]
         public AleaRoleHistory GetHistoryByVersion(int Version)
         {
-            AleaRoleHistory AleaRole = null;
+            AleaRoleHistory history = null;
             AleaRoleHistoriesEnumerator enumerator = this.GetEnumerator();
             while (enumerator.MoveNext())
             {
-                AleaRole = enumerator.Current;
+                history = enumerator.Current;
                 // A null entry would throw here, unlike in the time-stamp search, which skips null
                 // entries.
-                if (AleaRole.StampVersion == Version)
+                if (history.StampVersion == Version)
                 {
-          return AleaRole;
+          return history;
         }
       }
       return null;

@@ -372,7 +372,7 @@ namespace FendeZo
 						{
 							// Definitions from a different Root are rejected, because their IDs
 							// are only meaningful within one Root.
-							if ((object)Root == (object)value.Root)
+							if (Root == value.Root)
 							{
 								m_IDSsoPropertyDefinition = value.Identification();
 							}

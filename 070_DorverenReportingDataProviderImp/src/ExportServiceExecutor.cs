@@ -493,9 +493,8 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 		/// <param name="value">Hierarchical node to set.</param>
 		public void SetParameterValue(string parameter, IHierarchyNode value)
 		{
-			// Sends the node's unique name rather than the node itself; a node that is not an
-			// IHierarchyObject fails on the cast.
-			SetValueInternal(service.FindParameter(parameter), DataType.List, new object[] { (value as IHierarchyObject).UniqueName });
+			// Sends the node's unique name rather than the node itself.
+			SetValueInternal(service.FindParameter(parameter), DataType.List, new object[] { value.UniqueName });
 		}
 
 		/// <summary>
@@ -510,7 +509,7 @@ namespace Dorveren.Reporting.DataProvider.Implementation
 			List<string> valuesInternal = new List<string>();
 			foreach (IHierarchyNode node in values)
 			{
-				valuesInternal.Add((node as IHierarchyObject).UniqueName);
+				valuesInternal.Add(node.UniqueName);
 			}
 			SetValueInternal(service.FindParameter(parameter), DataType.List, ConvertArray(valuesInternal));
 		}

@@ -45,7 +45,7 @@ namespace Dorveren.Common.Controls
         /// </summary>
         public void UpdateColor() 
         {
-            border.Background = (Brush)Helpers.ColorHelper.GetCurrentFormBackgroundColor();
+            border.Background = Helpers.ColorHelper.GetCurrentFormBackgroundColor();
         }
     }
 }

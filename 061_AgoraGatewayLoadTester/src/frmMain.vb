@@ -446,10 +446,10 @@ Public Class frmMain
         Dim rs As New csDtoRecordSet
         Dim n As Long = 0
         Dim TotalSeconds As Double
-        Dim TotalLastSeconds As Double
+        Dim CounterMilliSeconds As Double
         Dim SleepMilliSeconds As Integer
         Dim LastTime As DateTime
-        Dim TotalLastMilliSeconds As DateTime
+        Dim CounterTime As DateTime
         Dim Good As Double
         Dim TotalGood As Double
         Dim RandomQuery As Int16
@@ -495,7 +495,7 @@ Public Class frmMain
             LbStats.Text = "Starting Queries"
             _StartTime = Now
             LastTime = Now
-            TotalLastMilliSeconds = Now
+            CounterTime = Now
 
             ' ** Get Any Relevant Text
             _Querys(1) = Trim(TxQuery1.Text)
@@ -637,14 +637,14 @@ Public Class frmMain
                         TotalSeconds = 0.000001
                     End If
 
-                    ' TotalLastSeconds holds milliseconds, hence the * 1000 below. In thread mode
+                    ' CounterMilliSeconds is in milliseconds, hence the * 1000 below. In thread mode
                     ' TotalGood and the clock are reset after every write, so each write covers
                     ' only the last query: one query over 250 ms gives 1 / 250 * 1000 = 4 queries
                     ' per second.
-                    TotalLastSeconds = Now.Subtract(TotalLastMilliSeconds).TotalMilliseconds
+                    CounterMilliSeconds = Now.Subtract(CounterTime).TotalMilliseconds
                     ' The counters exist only in thread mode, so this test also keeps the writes
                     ' away from Nothing objects.
-                    If _ThreadMode And TotalLastSeconds <> 0 And CounterQueryPerSec IsNot Nothing Then
+                    If _ThreadMode And CounterMilliSeconds <> 0 And CounterQueryPerSec IsNot Nothing Then
                         ' Counters built with the four-argument constructor are read-only, so
                         ' ReadOnly has to be turned off before RawValue can be written.
                         Try
@@ -654,16 +654,16 @@ Public Class frmMain
                             ' holds whichever tester wrote last, not a total. RawValue is a Long, so
                             ' the rate is rounded to a whole number.
                             CounterQueryPerSec.InstanceName = _ThreadID
-                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
-                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
+                            CounterQueryPerSec.RawValue = (TotalGood / CounterMilliSeconds * 1000)
+                            CounterQueryPerSec.RawValue = (TotalGood / CounterMilliSeconds * 1000)
                             CounterQueryPerSec.InstanceName = "ALL"
-                            CounterQueryPerSec.RawValue = (TotalGood / TotalLastSeconds * 1000)
+                            CounterQueryPerSec.RawValue = (TotalGood / CounterMilliSeconds * 1000)
 
                             CounterRecordsPerSec.ReadOnly = False
                             CounterRecordsPerSec.InstanceName = _ThreadID
-                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
+                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / CounterMilliSeconds * 1000)
                             CounterRecordsPerSec.InstanceName = "ALL"
-                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / TotalLastSeconds * 1000)
+                            CounterRecordsPerSec.RawValue = (_RecordsCountThread / CounterMilliSeconds * 1000)
                         Catch
                             ' Where the machine takes no writes to these counters (Mono keeps none of its
                             ' own), the run goes on without them.
@@ -678,7 +678,7 @@ Public Class frmMain
                         TotalGood = 0
                         _RecordsCountThread = 0
 
-                        TotalLastMilliSeconds = Now
+                        CounterTime = Now
                     End If
 
                     ' Display rates use the counts since the last display: 120 queries and 3000
@@ -1036,17 +1036,17 @@ exit_and_cleanup:
                 Total += 1
                 QueryResult = oAgora.Fenteno.System.Ping(FeedBackMessage)
 
-                Dim TotalMilliSeconds As Double = Now.Subtract(LastTime).TotalSeconds
+                Dim ElapsedSeconds As Double = Now.Subtract(LastTime).TotalSeconds
                 ' DoEvents runs only inside this 10-second branch, so a Stop click is noticed up
-                ' to about 10 seconds late. TotalMilliSeconds holds seconds: 230 pings over 10 s
+                ' to about 10 seconds late. For example, 230 pings over 10 s
                 ' show "23.0000 p/sec".
-                If TotalMilliSeconds >= 10 Then
+                If ElapsedSeconds >= 10 Then
                     ' ** Slow down the display link to every 10 seconds
                     Application.DoEvents()
                     ' Checked right after DoEvents so a stop clicked during it leaves the last
                     ' rate on screen.
                     If [Stop] Then Exit Do
-                    LbPingResults.Text = Format(Total / TotalMilliSeconds, "0.0000") & " p/sec"
+                    LbPingResults.Text = Format(Total / ElapsedSeconds, "0.0000") & " p/sec"
                     State = Not State
                     If State Then
                         LbPingResults.ForeColor = LbChange.ForeColor

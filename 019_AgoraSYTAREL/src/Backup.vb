@@ -303,7 +303,7 @@ NoDefault:
                 oXMLW.WriteComment("SYTAREL Backup file")
 
                 oXMLW.WriteStartElement("Backup")
-                oXMLW.WriteAttributeString("BackupVersion", (3).ToString)
+                oXMLW.WriteAttributeString("BackupVersion", SytarelMain.BackupVersionCurrentlySupported.ToString)
                 oXMLW.WriteAttributeString("VisionVersion", SytarelMain.oAgora.Direct.System.AssemblyDetailsGet.Version)
                 ' 14 digits with the year first, so the values sort as text.
                 oXMLW.WriteAttributeString("GenerationDate", Connection.GetDateTime.ToString("yyyyMMddHHmmss"))

@@ -483,7 +483,7 @@ Partial Public Class Restore
                     ' non-numeric mode throws, and the catch below turns that into a rollback.
                     intBackupMode = CType(xmlReader.GetAttribute(0), Integer)
 
-                    If intBackupMode <> 3 Then
+                    If intBackupMode <> SytarelMain.BackupVersionCurrentlySupported Then
                       SytarelMain.MessageCollector.AddMessage(SytarelMain.oAgora.Translate("@BACKUP_WRNOLD"))
                       SytarelMain.MessageCollector.FindCounter("WarningCount").Value += 1
                     End If

@@ -34,7 +34,7 @@ Public Class FentenoConfigurationPostTransferMethod
 		' Version 1 backups have no IsWorkbookOptionsAvailable element, so the field keeps
 		' whatever value it held before Restore.
 		If BackupVersion > 1 Then
-			If Style = FentenoConfigurationPostTransferMethodStyle.SytarelControlled And Value = 2 Then
+			If Style = FentenoConfigurationPostTransferMethodStyle.SytarelControlled And Value = FentenoConfigurationPostTransferMethodValue.RollOverNewBalance Then
 				' Read the value and force it to be set as true.  Workbook options must always be selected
 				Reader.ReadElementString("IsWorkbookOptionsAvailable")
 				IsWorkbookOptionsAvailable = True

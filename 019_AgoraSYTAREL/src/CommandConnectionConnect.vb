@@ -23,7 +23,7 @@ Public Class CommandConnectionConnect
 	End Property
 
 	Public Overrides Function Execute() As Boolean
-		Dim Node As TreeNode = CType(Connection.Extender, TreeNode)
+		Dim Node As TreeNode = Connection.Extender
 		If Node Is Nothing Then Return False
 		Node.Expand()
 		Return True

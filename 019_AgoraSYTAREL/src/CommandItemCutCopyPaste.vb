@@ -68,9 +68,9 @@ Public Class CommandItemCollapseAll
 
         If oItem Is Nothing Then Return False
 
-        ' The tree item's Extender must be a TreeNode, or the cast throws. Passing False also
+        ' The tree item's Extender must be set, or the call throws. Passing False also
         ' collapses every descendant, so expanding the node again shows only its first level.
-        CType(oItem.Extender, TreeNode).Collapse(False)
+        oItem.Extender.Collapse(False)
 
         Return True
 
@@ -389,7 +389,7 @@ Public Class CommandItemExpandAll
         If oItem Is Nothing Then Return False
 
         ' ExpandAll opens every descendant level, not just the selected node.
-        CType(oItem.Extender, TreeNode).ExpandAll()
+        oItem.Extender.ExpandAll()
 
         Return True
 

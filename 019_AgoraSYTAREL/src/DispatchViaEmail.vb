@@ -737,15 +737,15 @@ Public Class DispatchViaEmail
                     If CountOfWorkbooksProcessedForContact > 0 Then
                         Dim bIsSent As Boolean = False
                         Try
-                            bIsSent = DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag), ListOfWorkbookFileName)
+                            bIsSent = DataProcessSendEmail(CStr(Me.tvDispatchItem.Nodes(iContact).Tag), ListOfWorkbookFileName)
                         Catch ex As System.Exception
                             oNeedle.Debug.Diagnostic(ex.Message)
                         End Try
                         If bIsSent Then
-                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag) & ")")
+                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(Me.tvDispatchItem.Nodes(iContact).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailSuccess").Value += 1
                         Else
-                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_NO_SEND") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(iContact), TreeNode).Tag) & ")")
+                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_NO_SEND") & " (" & CStr(Me.tvDispatchItem.Nodes(iContact).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailFailure").Value += 1
                         End If
                     End If
@@ -822,7 +822,7 @@ Public Class DispatchViaEmail
 
                     Dim CountOfWorkbooksProcessedForContact As Integer = 0
 
-                    Dim ArrayOfWorkbookNode As ArrayList = FindSelectedWorkbooksUnderNode(CType(Me.tvDispatchItem.Nodes(i), NeedleTreeNode))
+                    Dim ArrayOfWorkbookNode As ArrayList = FindSelectedWorkbooksUnderNode(Me.tvDispatchItem.Nodes(i))
                     For iNode As Integer = 0 To ArrayOfWorkbookNode.Count - 1
                         Dim WorkbookNode As NeedleTreeNode = CType(ArrayOfWorkbookNode(iNode), NeedleTreeNode)
                         If WorkbookNode.Checked Then
@@ -929,15 +929,15 @@ Public Class DispatchViaEmail
                     If (CountOfWorkbooksProcessedForContact > 0) Then
                         Dim bIsSent As Boolean = False
                         Try
-                            bIsSent = DataProcessSendEmail(CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag), ListOfWorkbookFileName)
+                            bIsSent = DataProcessSendEmail(CStr(Me.tvDispatchItem.Nodes(i).Tag), ListOfWorkbookFileName)
                         Catch ex As System.Exception
                             oNeedle.Debug.Diagnostic(ex.Message)
                         End Try
                         If bIsSent = True Then
-                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag) & ")")
+                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_SENT") & " (" & CStr(Me.tvDispatchItem.Nodes(i).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailSuccess").Value += 1
                         Else
-                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_NO_SEND") & " (" & CStr(CType(Me.tvDispatchItem.Nodes(i), TreeNode).Tag) & ")")
+                            SYTARELMain.MessageCollector.AddMessage(oAgora.Translate("@EMAIL_NO_SEND") & " (" & CStr(Me.tvDispatchItem.Nodes(i).Tag) & ")")
                             SYTARELMain.MessageCollector.FindCounter("EmailFailure").Value += 1
                         End If
                     End If

@@ -535,7 +535,7 @@ Public Class FentenoConfiguration
         Select Case Item.Style
 
             Case FentenoConfigurationPostTransferMethodStyle.SytarelControlled
-                Select Case CInt(Item.Value)
+                Select Case Item.Value
                     Case FentenoConfigurationPostTransferMethodValue.None
                         Return SytarelMain.oAgora.Translate("@NONE")
                     Case FentenoConfigurationPostTransferMethodValue.RollOverOldBalance

@@ -344,7 +344,7 @@ Partial Public Class GridView
             Case TreeItemStyle.Workbook
                 Dim FoundWorkbook As VbmBudgetFileItemHelperWorkbook = Connection.Database.TableHandlers.BudgetFileWorkbookFile.FindByGuid(tib.Guid)
                 _Workbooks.Add(FoundWorkbook)
-                _Workbooks(_Workbooks.Count - 1).Tag = New WorkbookTagData(_Workbooks.Count - 1, CType(tib.Extender, TreeNodeExtender).FullPath)
+                _Workbooks(_Workbooks.Count - 1).Tag = New WorkbookTagData(_Workbooks.Count - 1, tib.Extender.FullPath)
         End Select
     End Sub
 

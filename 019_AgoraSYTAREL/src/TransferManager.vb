@@ -393,7 +393,7 @@ Partial Public Class TransferManager
                                         Else
                                             ' The results map as 0 Yes, 1 No, 2 Yes to all, 3 No
                                             ' to all and 4 Cancel.
-                                            Select Case CInt(SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", System.Drawing.SystemIcons.Question))
+                                            Select Case SytarelMain.SafeMessageYesNoBothAllCancel(SytarelMain.oAgora.Translate("@WB_PROC_ADJ?", wb.File.Name), "", System.Drawing.SystemIcons.Question)
                                                 Case 0
                                                     IsStransferValueTooOld = True
                                                 Case 1

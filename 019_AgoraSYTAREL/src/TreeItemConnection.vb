@@ -623,7 +623,7 @@ Public Class TreeItemConnection
         For a = 0 To ChildCount() - 1
             myBudget = Me.ChildGet(a)
             If Not myBudget.Extender Is Nothing Then
-                If CType(myBudget.Extender, TreeNode).IsExpanded Then
+                If myBudget.Extender.IsExpanded Then
                     If myProducts Is Nothing Then
                         ReDim myProducts(0)
                     Else

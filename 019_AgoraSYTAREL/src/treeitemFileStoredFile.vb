@@ -151,7 +151,7 @@ Public Class TreeItemFileStoredFile
         If Extender Is Nothing Then
             LineQueue.Enqueue(New BudgetReportPrintCommand(SytarelMain.oAgora.Translate("@BGT_PATH"), Connection.BudgetObjectFullPathGet(Guid), True))
         Else
-            LineQueue.Enqueue(New BudgetReportPrintCommand(SytarelMain.oAgora.Translate("@BGT_PATH"), CType(Extender, System.Windows.Forms.TreeNode).FullPath, True))
+            LineQueue.Enqueue(New BudgetReportPrintCommand(SytarelMain.oAgora.Translate("@BGT_PATH"), Extender.FullPath, True))
         End If
         Dim oBudgetGroup As VbmBudgetGroupItem
         oBudgetGroup = Connection.Database.TableHandlers.BudgetGroup.FindByGuid(oFile.BudgetGroupGuid)

@@ -267,7 +267,7 @@ Public Class TreeItemFileWorkbook
         If Extender Is Nothing Then
             sPath = Connection.BudgetObjectFullPathGet(Guid)
         Else
-            sPath = CType(Extender, System.Windows.Forms.TreeNode).FullPath
+            sPath = Extender.FullPath
         End If
         ' Print lines, including any descendants, history and notes, are added by the workbook
         ' helper, not by this node.

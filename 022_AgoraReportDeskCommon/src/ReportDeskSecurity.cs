@@ -116,7 +116,7 @@ namespace Agora.ReportDesk.Common
 			str.Append("VALUES (" + _category);
 			str.Append("," + _nodeID);
 			str.Append("," + (int) _secMode);
-			for (int i = 0; i < 9;i++)
+			for (int i = 0; i < SEC_MASK_LENGTH;i++)
 				str.Append("," + _secMask[i]);
 			
 			str.Append("," + _CRC);
@@ -131,7 +131,7 @@ namespace Agora.ReportDesk.Common
 			str.Append(",CRC = " + _CRC);
 			str.Append("," + DBCOL_NodeID + " = " + _nodeID);
 			str.Append("," + DBCOL_SecMode + " = " + (int) _secMode);
-			for (int i = 0; i < 9;i++)
+			for (int i = 0; i < SEC_MASK_LENGTH;i++)
 				str.Append("," + DBCOL_SecMaskX +(i+1) + " = " + _secMask[i]);
 			
 			return str.ToString();

@@ -170,7 +170,7 @@ namespace Agora.ReportDesk.Data
                             {
                                 case ReportDeskSecurity.SecurityModes.CanCreate:
                                     if (security[i].EveryoneAccess)
-                                        secCreate = new int[9];
+                                        secCreate = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
                                     else
                                         for (int j = 0; j < secCreate.Length; j++)
                                             secCreate[j] = secCreate[j] | security[i][j];
@@ -178,7 +178,7 @@ namespace Agora.ReportDesk.Data
 
                                 case ReportDeskSecurity.SecurityModes.CanDelete:
                                     if (security[i].EveryoneAccess)
-                                        secDelete = new int[9];
+                                        secDelete = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
                                     else
                                         for (int j = 0; j < secDelete.Length; j++)
                                             secDelete[j] = secDelete[j] | security[i][j];
@@ -186,7 +186,7 @@ namespace Agora.ReportDesk.Data
 
                                 case ReportDeskSecurity.SecurityModes.CanModify:
                                     if (security[i].EveryoneAccess)
-                                        secModify = new int[9];
+                                        secModify = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
                                     else
                                         for (int j = 0; j < secModify.Length; j++)
                                             secModify[j] = secModify[j] | security[i][j];
@@ -194,7 +194,7 @@ namespace Agora.ReportDesk.Data
 
                                 case ReportDeskSecurity.SecurityModes.Read:
                                     if (security[i].EveryoneAccess)
-                                        secRead = new int[9];
+                                        secRead = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
                                     else
                                         for (int j = 0; j < secRead.Length; j++)
                                             secRead[j] = secRead[j] | security[i][j];
@@ -288,7 +288,7 @@ namespace Agora.ReportDesk.Data
                 comm.Dispose();
 
                 // let's fix the security...
-                int[] mask = new int[9];
+                int[] mask = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
                 for (int i = 0; i < oldSecurity.Count; i++)
                 {
                     oldSecurity[i].Category = newCategory;
@@ -481,7 +481,7 @@ namespace Agora.ReportDesk.Data
 			IDbConnection conn = null;
 			try
 			{
-                if (category < 100000 || category > 200000)
+                if (category < ReportDeskNode.CategoryMin || category > ReportDeskNode.CategoryMax)
                     throw new Exception("Invalid Category Value");
 
                 ReportDeskNode node = null;
@@ -519,7 +519,7 @@ namespace Agora.ReportDesk.Data
                     sql += ",Sec.NodeID AS SecNodeID";
                     sql += ",Sec.SecMode";
 
-                    for (int i = 1; i <= 9; i++)
+                    for (int i = 1; i <= ReportDeskSecurity.SEC_MASK_LENGTH; i++)
                         sql += ",Sec.SecMask" + i;
 
                     sql += ",Sec.CRC AS SecCRC";
@@ -539,7 +539,7 @@ namespace Agora.ReportDesk.Data
                     where += " AND (";
 
                     int k = 0;
-                    for (int i = 0; i < 9; i++)
+                    for (int i = 0; i < ReportDeskSecurity.SEC_MASK_LENGTH; i++)
                         if (user.SecurityMask[i] != 0)
                         {
                             if (k == 0)
@@ -640,7 +640,7 @@ namespace Agora.ReportDesk.Data
                     sql += ",Sec.NodeID AS SecNodeID";
                     sql += ",Sec.SecMode";
 
-                    for (int i = 1; i <= 9; i++)
+                    for (int i = 1; i <= ReportDeskSecurity.SEC_MASK_LENGTH; i++)
                         sql += ",Sec.SecMask" + i;
 
                     sql += ",Sec.CRC AS SecCRC";
@@ -661,7 +661,7 @@ namespace Agora.ReportDesk.Data
                     where += " AND (";
 
                     int k = 0;
-                    for (int i = 0; i < 9; i++)
+                    for (int i = 0; i < ReportDeskSecurity.SEC_MASK_LENGTH; i++)
                         if (user.SecurityMask[i] != 0)
                         {
                             if (k == 0)
@@ -1287,7 +1287,7 @@ namespace Agora.ReportDesk.Data
 		/// </summary>
 		public static void ApplySecurity(ReportDeskNode node, ReportDeskUser user, ReportDeskNode secNode)
 		{
-			int[] secMask = new int[9];
+			int[] secMask = new int[ReportDeskSecurity.SEC_MASK_LENGTH];
 
 			List<ReportDeskSecurity> security = GetSecurity(secNode, user);
 			for (int i=0;i<security.Count;i++)

@@ -503,8 +503,8 @@ namespace Agora.ReportDesk.Documents
 
                     // Inclusive range; the built-in folder (100000) and default (100001)
                     // categories lie within it.
-                    if (category < 100000 || category > 200000)
-                        return new ReportDeskResult("Category MUST Be Between " + 100000 + " And " + 200000);
+                    if (category < ReportDeskNode.CategoryMin || category > ReportDeskNode.CategoryMax)
+                        return new ReportDeskResult("Category MUST Be Between " + ReportDeskNode.CategoryMin + " And " + ReportDeskNode.CategoryMax);
 
                     // Register it
                     _registedDocuments.Add(new RegisteredDocument(extensions, category, newAssemblyName, typeName));

@@ -261,8 +261,8 @@ namespace Agora.ReportDesk.Documents
                         string errorMsg = "";
                         ReportDeskResult result = null;
                         string curNode = "";
-                        string curGroup = "";
-                        string curProduct = "";
+                        string curAssemblyName = "";
+                        string curTypeName = "";
 
                         // First update documents.xml with any installable plugin
                         result = checkForInstallablePlugins(path);
@@ -291,12 +291,12 @@ namespace Agora.ReportDesk.Documents
                                     switch (curNode)
                                     {
                                         case "AssemblyName":
-                                            curGroup = reader.Value;
+                                            curAssemblyName = reader.Value;
                                             break;
                                         case "TypeName":
-                                            curProduct = reader.Value;
+                                            curTypeName = reader.Value;
 
-                                            result=add(curGroup, curProduct, path);
+                                            result=add(curAssemblyName, curTypeName, path);
                                             if (!result.Success)
                                             {
                                                 errorMsg += result.ErrorMessage + "\r\n";

@@ -254,15 +254,15 @@ Partial Public Class ValidationManager
 
         If Not SytarelMain.oExcel.IsExcelReady() Then Return False
 
-        Dim sDensity As String = ""
+        Dim sDefinitionName As String = ""
 
-        ' sDensity is filled in by the call. When it comes back empty, the generic definition
+        ' sDefinitionName is filled in by the call. When it comes back empty, the generic definition
         ' message is shown instead of the named one.
-        If Not Me.Connection.GEM.Active.IsDataSendDefinitionAllowed(sDensity) Then
-            If sDensity = "" Then
+        If Not Me.Connection.GEM.Active.IsDataSendDefinitionAllowed(sDefinitionName) Then
+            If sDefinitionName = "" Then
                 SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@ACCESS_DEN") + vbCrLf + SytarelMain.oAgora.Translate("@DEFINITION"), SytarelMain.oAgora.Translate("@DATASEND"), MessageBoxButtons.OK, MessageBoxIcon.Stop, Nothing)
             Else
-                SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@ACCESS_DEN") + vbCrLf + SytarelMain.oAgora.Translate("@DEFINITION%", sDensity), SytarelMain.oAgora.Translate("@DATASEND"), MessageBoxButtons.OK, MessageBoxIcon.Stop, Nothing)
+                SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@ACCESS_DEN") + vbCrLf + SytarelMain.oAgora.Translate("@DEFINITION%", sDefinitionName), SytarelMain.oAgora.Translate("@DATASEND"), MessageBoxButtons.OK, MessageBoxIcon.Stop, Nothing)
             End If
             Return False
         End If

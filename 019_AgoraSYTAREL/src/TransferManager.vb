@@ -313,7 +313,7 @@ Partial Public Class TransferManager
                     Dim wbbak As VbmBudgetFileItemHelperWorkbook = CType(wb.Clone(), VbmBudgetFileItemHelperWorkbook)
                     Dim IsTransferPassed As Boolean
                     Dim IsTransferAllowed As Boolean
-                    Dim IsDateTransferred As DateTime
+                    Dim DateTransferred As DateTime
                     Dim ch As IO.FileStream
                     Dim IsTransferCancelled As Boolean
                     Dim UpdateWorkbook As Boolean
@@ -465,7 +465,7 @@ Partial Public Class TransferManager
                                             temporarybackupfilename &= ".gvvf"
                                             ch = IO.File.Create(temporarybackupfilename)
                                             ch.Close()
-                                            IsTransferAllowed = SytarelMain.oExcel.Transfer(_ConnectionClone, wb, True, "", PrimaryWorkbookFullPath, IsDateTransferred, temporarybackupfilename)
+                                            IsTransferAllowed = SytarelMain.oExcel.Transfer(_ConnectionClone, wb, True, "", PrimaryWorkbookFullPath, DateTransferred, temporarybackupfilename)
                                             If IsTransferAllowed Then
                                                 If Not Connection.Database.TableHandlers.WorkbookTransferValues.ValuesFileSafeUpdate(wb.File.Guid, temporarybackupfilename) Then
                                                     EnumeratorStatus = VbmBudgetFileProcessingStatus.Failed
@@ -562,11 +562,11 @@ Partial Public Class TransferManager
                                         ' next, so a failed workbook keeps its own transferred date.
                                         wb.File.ProcessingStatus = EnumeratorStatus
                                         If IsTransferAllowed Then wb.File.DateTransferred = EnumeratorDateTransferred
-                                        Dim IsTransferMessageAction As VbmAuditMessageStyle
+                                        Dim TransferMessageAction As VbmAuditMessageStyle
                                         If IsTransferAllowed Then
-                                            IsTransferMessageAction = VbmAuditMessageStyle.Transferred
+                                            TransferMessageAction = VbmAuditMessageStyle.Transferred
                                         Else
-                                            IsTransferMessageAction = VbmAuditMessageStyle.IsInvalid
+                                            TransferMessageAction = VbmAuditMessageStyle.IsInvalid
                                         End If
                                         Try
                                             ' All writes commit together. Any handler returning
@@ -665,25 +665,25 @@ UpdateFinished:
         ' extra character on each side, 2 the transfer date as "yyyyMMdd HHmmss", 3 the user name,
         ' 4 the site id. Entries 5 and 6 are read only when the count exceeds 1.
         Dim ValuesValueStartPosition As Integer = CInt(CStr(Values(0)))
-        Dim IsDateTransferred As Date
+        Dim DateTransferred As Date
         Dim ValuesArrayCount As String = CStr(Values.Item(1))
         ' Drops the first and last character of entry 1, so "#12#" gives "12". An entry shorter
         ' than two characters throws.
         Dim ValueCount As String = ValuesArrayCount.Substring(1, ValuesArrayCount.Length - 2)
-        IsDateTransferred = Connection.Database.TableHandlers.System.ConvertStringToDate(CStr(Values.Item(2)), "yyyyMMdd HHmmss")
+        DateTransferred = Connection.Database.TableHandlers.System.ConvertStringToDate(CStr(Values.Item(2)), "yyyyMMdd HHmmss")
         Dim FileUserName As String = CStr(Values.Item(3)) 'Extract line
-        Dim IsUserSiteId As String = CStr(Values.Item(4))
-        Dim IsStartTransferValueCount As Integer = -1
+        Dim FileUserSiteId As String = CStr(Values.Item(4))
+        Dim StartTransferValueCount As Integer = -1
         Dim ValuesValueCount As Integer = -1
         ' With a count of 1 or less, entries 5 and 6 are not read, both counts stay -1 and no
         ' adjustment prompt is shown.
         If CDbl(ValueCount) > 1 Then
-            IsStartTransferValueCount = CInt(CStr(Values.Item(5)))
+            StartTransferValueCount = CInt(CStr(Values.Item(5)))
             ValuesValueCount = CInt(CStr(Values.Item(6)))
             If IsAdjustmentWorkbook Then
                 ' Returning False makes the caller count the workbook as cancelled. Its file
                 ' status, dates and audit are then left unchanged.
-                If SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@BGT_TRANCOUNT", (IsStartTransferValueCount + ValuesValueCount).ToString, IsStartTransferValueCount.ToString), "", MessageBoxButtons.OKCancel, MessageBoxIcon.Question, Nothing) <> Windows.Forms.DialogResult.OK Then
+                If SytarelMain.SafeMessage(SytarelMain.oAgora.Translate("@BGT_TRANCOUNT", (StartTransferValueCount + ValuesValueCount).ToString, StartTransferValueCount.ToString), "", MessageBoxButtons.OKCancel, MessageBoxIcon.Question, Nothing) <> Windows.Forms.DialogResult.OK Then
                     Return False
                 End If
             End If
@@ -697,16 +697,16 @@ UpdateFinished:
         ' Compares today's date at midnight with the stored date and time. For a stored 15 Jan
         ' 10:00, AddMonths gives 15 Feb 10:00. The warning first appears on 16 Feb and reports 31
         ' days (31 days 14 hours, truncated).
-        If Now.Date >= IsDateTransferred.AddMonths(1) Then
-            SytarelMain.MessageCollector.AddMessage(WorkbookFullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_WRN2", CStr(Now.Date.Subtract(IsDateTransferred).Days)))
+        If Now.Date >= DateTransferred.AddMonths(1) Then
+            SytarelMain.MessageCollector.AddMessage(WorkbookFullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_WRN2", CStr(Now.Date.Subtract(DateTransferred).Days)))
             SytarelMain.MessageCollector.FindCounter("TransferWarning").Value += 1
         End If
 
         ' A file written by the current user at the current site is never checked. Otherwise the
         ' writer must exist and still have a budget user record for this file, or a warning is
         ' added. The transfer goes ahead either way.
-        If FileUserName <> SytarelMain.User.UserName Or IsUserSiteId <> SytarelMain.User.SiteId Then
-            Dim User As VbmUser = Connection.Database.TableHandlers.User.FindByNameAndSiteId(FileUserName, IsUserSiteId)
+        If FileUserName <> SytarelMain.User.UserName Or FileUserSiteId <> SytarelMain.User.SiteId Then
+            Dim User As VbmUser = Connection.Database.TableHandlers.User.FindByNameAndSiteId(FileUserName, FileUserSiteId)
             Dim IsOwnerInvalidWarning As Boolean
             If User Is Nothing Then
                 IsOwnerInvalidWarning = True
@@ -717,7 +717,7 @@ UpdateFinished:
                 End If
             End If
             If IsOwnerInvalidWarning Then
-                SytarelMain.MessageCollector.AddMessage(WorkbookFullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_WRN1", FileUserName & "[" & IsUserSiteId & "]"))
+                SytarelMain.MessageCollector.AddMessage(WorkbookFullPath & " " & SytarelMain.oAgora.Translate("@TRANSFER_WRN1", FileUserName & "[" & FileUserSiteId & "]"))
                 SytarelMain.MessageCollector.FindCounter("TransferWarning").Value += 1
             End If
         End If

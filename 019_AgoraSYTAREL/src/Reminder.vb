@@ -223,7 +223,7 @@ Public Class Reminder
           Dim SelectedNode As Agora.Console.TreeNodeExtender = oConsole.GetSelectedNode
           If Not SelectedNode Is Nothing Then
             Dim ParentPart As String
-            Dim LastType As String
+            Dim PathToMatch As String
             Dim SearchPath() As String = SelectedNode.FullPath.Split("\"c)
             ParentPart = ""
             Dim j As Integer
@@ -238,8 +238,8 @@ Public Class Reminder
               If SearchPath.Length = 3 Then
                 tvDispatchItem.Nodes(j).Checked = True
               Else
-                LastType = tvDispatchItem.Nodes(j).Text & "\" & ParentPart
-                Dim Node As Needle.NeedleTreeNode = CType(oNeedle.FormsControlFunctions.FindNode(tvDispatchItem.Nodes(j), LastType), Needle.NeedleTreeNode)
+                PathToMatch = tvDispatchItem.Nodes(j).Text & "\" & ParentPart
+                Dim Node As Needle.NeedleTreeNode = CType(oNeedle.FormsControlFunctions.FindNode(tvDispatchItem.Nodes(j), PathToMatch), Needle.NeedleTreeNode)
                 If Not Node Is Nothing Then
                   Node.Checked = True
                 End If

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The tree's icon indices: the console's own icon (root node) and one per console application, in
 ''' console application index order (-1 where an application's icon could not be loaded).
-''' The first commit uses this class (LsSystem.InitialiseTreeNode) without holding it.
+''' Used by LsSystem.InitialiseTreeNode.
 ''' </summary>
 Friend Class TreeNodeIconIndex
     Public Console As Integer = -1
@@ -10,7 +10,7 @@ End Class
 
 ''' <summary>
 ''' The root node of the console tree: the console itself, parent of every application node.
-''' The first commit uses this class (LsSystem.InitialiseTreeNode) without holding it.
+''' Used by LsSystem.InitialiseTreeNode.
 ''' </summary>
 Friend Class RootTreeItem
     Inherits ConsoleTreeItem
@@ -40,7 +40,7 @@ End Class
 
 ''' <summary>
 ''' The node of one console application under the root; a "..." child of the same type keeps a logged-off
-''' application expandable. The first commit uses this class (LsSystem, agConsoleClasses) without holding it.
+''' application expandable. Used by LsSystem and agConsoleClasses.
 ''' </summary>
 Friend Class ApplicationTreeItem
     Inherits ConsoleTreeItem

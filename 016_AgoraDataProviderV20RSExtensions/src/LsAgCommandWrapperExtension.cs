@@ -19,8 +19,7 @@ namespace Agora.DataProvider.V20.RSExtensions
 		{
 			// Each parameter is wrapped so a multi-value report parameter can be handed to the
 			// underlying provider through the wrapper.
-			object dataParameter = (System.Data.IDataParameter) UnderlyingCommand.CreateParameter();
-			return new ParameterMultiValueWrapper((System.Data.IDataParameter) dataParameter);
+			return new ParameterMultiValueWrapper(UnderlyingCommand.CreateParameter());
 		}
 
 		public override IDataReader ExecuteReader(CommandBehavior behavior)

@@ -83,9 +83,8 @@ namespace Agora.DataProvider.V20.RSExtensions
 			get
 			{
 				string conString;
-				// The cast routes through the overridden getter, so the new connection gets the
-				// credential-merged string.
-				conString = ((ConnectionWrapper)this).ConnectionString;
+				// The overridden getter gives the new connection the credential-merged string.
+				conString = this.ConnectionString;
 				// A fresh connection is returned on every read; the caller owns and must dispose
 				// it.
 				return  new LsAgConnection20(conString);

@@ -254,8 +254,8 @@ namespace Agora.DataProvider.V20
                     for (int i = 0; i < result.Item.Length; i++)
                     {
                         //Care about the first field only...
-                        if (((object[])result.Item[i].Value)[0] == null || 
-                            ((object[])result.Item[i].Value)[0].ToString() == "")
+                        if (result.Item[i].Value[0] == null || 
+                            result.Item[i].Value[0].ToString() == "")
                         {
                             hasBlankRow = true;
                             break;
@@ -280,17 +280,17 @@ namespace Agora.DataProvider.V20
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_SINGLE:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.Boolean:
-                                    ((object[])lastItem.Value)[j] = (int)0;
+                                    lastItem.Value[j] = 0;
                                     break;
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_STRING:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LARGE_VARCHAR:
-                                    ((object[])lastItem.Value)[j] = "";
+                                    lastItem.Value[j] = "";
                                     break;
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DATE:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_TIME:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_TIMESTAMP:
                                 case csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_DATATYPE_INT64:
-                                    ((object[])lastItem.Value)[j] = null;
+                                    lastItem.Value[j] = null;
                                     break;
                             }
                         }

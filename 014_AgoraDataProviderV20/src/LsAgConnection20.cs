@@ -740,16 +740,16 @@ namespace Agora.DataProvider.V20
                         case "datetime":
                             // Date columns take DBNull for any value that IsDate rejects, so the
                             // typed DateTime column never receives an unparsable value.
-                            if (!LsAgDataReader20.IsDate(((object[])rs.Item[i].Value)[j])) {
+                            if (!LsAgDataReader20.IsDate(rs.Item[i].Value[j])) {
                                 dr[j] = System.DBNull.Value;
                             }
                             else {
-                                dr[j] = ((object[])rs.Item[i].Value)[j];
+                                dr[j] = rs.Item[i].Value[j];
 
                             }
                             break;
                         default:
-                            dr[j] = ((object[])rs.Item[i].Value)[j];
+                            dr[j] = rs.Item[i].Value[j];
                             break;
                     }
                 }
@@ -799,7 +799,7 @@ namespace Agora.DataProvider.V20
                 System.Data.DataColumn dc = new System.Data.DataColumn();
 
                 dc.ColumnName = DTO.Description;
-                dc.MaxLength = (int)DTO.Attributes.MaxLength;
+                dc.MaxLength = DTO.Attributes.MaxLength;
                 dc.DataType = ConvertAgoraTypeToSystemType(DTO.DataType);
 
                 return dc;

@@ -105,13 +105,13 @@ namespace Agora.DataProvider.V20
             // Typed getters call Read on first use, so reading a field before Read still returns
             // row 0.
             if (mCurrentRecord < 0) Read();
-            return (bool)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (bool)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override byte GetByte(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (Byte)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (Byte)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override long GetBytes(int ordinal, long dataOffset, byte[] buffer, int bufferOffset, int length)
@@ -122,7 +122,7 @@ namespace Agora.DataProvider.V20
         public override char GetChar(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (Char)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (Char)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override long GetChars(int ordinal, long dataOffset, char[] buffer, int bufferOffset, int length)
@@ -144,13 +144,13 @@ namespace Agora.DataProvider.V20
         public override decimal GetDecimal(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (decimal)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (decimal)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override double GetDouble(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (double)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (double)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override IEnumerator GetEnumerator()
@@ -173,31 +173,31 @@ namespace Agora.DataProvider.V20
         public override float GetFloat(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (float)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (float)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override Guid GetGuid(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (Guid)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (Guid)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override short GetInt16(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (short)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (short)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override int GetInt32(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (int)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (int)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override long GetInt64(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return (long)((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            return (long)mDataset.Item[mCurrentRecord].Value[ordinal];
         }
 
         public override string GetName(int ordinal)
@@ -243,7 +243,7 @@ namespace Agora.DataProvider.V20
         public override string GetString(int ordinal)
         {
             if (mCurrentRecord < 0) Read();
-            return ((object[])mDataset.Item[mCurrentRecord].Value)[ordinal] as string;
+            return mDataset.Item[mCurrentRecord].Value[ordinal] as string;
         }
 
         public override object GetValue(int ordinal)
@@ -345,7 +345,7 @@ namespace Agora.DataProvider.V20
         {
             object result = null;
 
-            result = ((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            result = mDataset.Item[mCurrentRecord].Value[ordinal];
             string typestr = GetFieldType(ordinal).Name;
             switch (typestr)
             {

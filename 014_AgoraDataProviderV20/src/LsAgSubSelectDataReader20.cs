@@ -208,7 +208,7 @@ namespace Agora.DataProvider.V20
             {
                 values[i] = this.Groom(i);
             }
-            return (int)mDataset.ColumnCount;
+            return mDataset.ColumnCount;
         }
 
         public override bool HasRows
@@ -265,7 +265,7 @@ namespace Agora.DataProvider.V20
         private object Groom(int ordinal)
         {            
             object eObject = null;
-            eObject = ((object[])mDataset.Item[mCurrentRecord].Value)[ordinal];
+            eObject = mDataset.Item[mCurrentRecord].Value[ordinal];
 
             string typeName = this.GetFieldType(ordinal).Name;
             switch (typeName)

@@ -87,11 +87,9 @@ namespace Agora.Console.Setup
         /// </summary>
         private void setMenuEventHandlers()
         {
-            ToolStripMenuItem item;
             foreach (ToolStripMenuItem menuItem in _menu.Items)
             {
-                item = (ToolStripMenuItem)menuItem;
-                foreach (ToolStripMenuItem subItem in item.DropDownItems)
+                foreach (ToolStripMenuItem subItem in menuItem.DropDownItems)
                 {
                     if (subItem.Tag != null)
                         subItem.Click += new EventHandler(menuClick);
@@ -104,11 +102,9 @@ namespace Agora.Console.Setup
         /// </summary>
         private void clearMenuEventHandlers()
         {
-            ToolStripMenuItem item;
             foreach (ToolStripMenuItem menuItem in _menu.Items)
             {
-                item = (ToolStripMenuItem)menuItem;
-                foreach (ToolStripMenuItem subItem in item.DropDownItems)
+                foreach (ToolStripMenuItem subItem in menuItem.DropDownItems)
                 {
                     if (subItem.Tag != null)
                         subItem.Click -= new EventHandler(menuClick);

@@ -220,7 +220,7 @@ namespace Agora.Console.Setup.Tree
                            if (this.ChildCount() == 0)
                            {
                               string username = tags[2];
-                              Agora.Engine.csEngineConstants.LS_APPLICATION iApp = (Agora.Engine.csEngineConstants.LS_APPLICATION)0;
+                              Agora.Engine.csEngineConstants.LS_APPLICATION iApp = Agora.Engine.csEngineConstants.LS_APPLICATION.IS_NONE;
                               // The check is always true inside this branch, so iApp always comes
                               // from tags[3]; the enum cast accepts any integer, even one with no
                               // named value.
@@ -238,7 +238,7 @@ namespace Agora.Console.Setup.Tree
                         else if (tags.Length == 5)
                         {
                            string username = tags[2];
-                           Agora.Engine.csEngineConstants.LS_APPLICATION iApp = (Agora.Engine.csEngineConstants.LS_APPLICATION)0;
+                           Agora.Engine.csEngineConstants.LS_APPLICATION iApp = Agora.Engine.csEngineConstants.LS_APPLICATION.IS_NONE;
                            iApp = (Agora.Engine.csEngineConstants.LS_APPLICATION)Convert.ToInt32(tags[4]);
                            // Cast from int to short is unchecked here, so a value beyond the short
                            // range wraps instead of throwing.

@@ -439,8 +439,7 @@ namespace Agora.DataProvider.V20
         }
 
         protected override System.Data.Common.DbTransaction BeginDbTransaction(System.Data.IsolationLevel isolationLevel) {
-            LsAgTransaction20 oLsAgTransaction = new LsAgTransaction20(this, isolationLevel);
-            return oLsAgTransaction;
+            return new LsAgTransaction20(this, isolationLevel);
         }
 
         //
@@ -500,8 +499,7 @@ namespace Agora.DataProvider.V20
         // CreateDbCommand - Allocates an agoraCommand class
         //
         protected override System.Data.Common.DbCommand CreateDbCommand() {
-            LsAgCommand20 oLsAgCommand = new LsAgCommand20(this);
-            return oLsAgCommand;
+            return new LsAgCommand20(this);
         }
 
         //

@@ -440,7 +440,7 @@ Public Class frmExplorer
 
             ' Both directions use the form width, not the container width. For example, 296 / 800
             ' gives back 0.37.
-            Me._SplitterRatio = CDbl(splcMain.SplitterDistance / Me.Width)
+            Me._SplitterRatio = splcMain.SplitterDistance / Me.Width
 
         Catch pException As System.Exception
             oAgora.Debug.Warning("Unhandled Exception", pException.Message)

@@ -232,28 +232,28 @@ err_:
                 PassDate = Date.FromOADate(workdate.ToOADate + PlusDaysMonths)
 
             Case LS_CAL_DATE.IS_CURRENT_MONTH
-                temp = CStr(Format(workdate, "yyyy-MM-dd"))
+                temp = Format(workdate, "yyyy-MM-dd")
                 ' When no1to2 is 1, the result is the 1st of the work month moved by
                 ' PlusDaysMonths months. Any other value gives the last day of that month.
                 If no1to2 = 1 Then
-                    PassDate = CDate(DateAdd(DateInterval.Month, CDbl(PlusDaysMonths), CDate(Left(temp, 8) & "01")))
+                    PassDate = DateAdd(DateInterval.Month, CDbl(PlusDaysMonths), CDate(Left(temp, 8) & "01"))
                 Else
                     ' Day 25 plus 10 days always lands in the next month, since no month has
                     ' more than 31 days. The month shift is then applied, and the day before
                     ' the 1st of the resulting month is the last day of the wanted month. For
                     ' example, a February work date with PlusDaysMonths 0 gives early March,
                     ' then the last day of February (28 or 29).
-                    PassDate = CDate(DateAdd(DateInterval.Day, 10, CDate(Left(temp, 8) & "25")))
-                    PassDate = CDate(DateAdd(DateInterval.Month, CDbl(PlusDaysMonths), PassDate))
-                    temp = CStr(Format(PassDate, "yyyy-MM-dd"))
-                    PassDate = CDate(DateAdd(DateInterval.Day, -1, CDate(Left(temp, 8) & "01")))
+                    PassDate = DateAdd(DateInterval.Day, 10, CDate(Left(temp, 8) & "25"))
+                    PassDate = DateAdd(DateInterval.Month, CDbl(PlusDaysMonths), PassDate)
+                    temp = Format(PassDate, "yyyy-MM-dd")
+                    PassDate = DateAdd(DateInterval.Day, -1, CDate(Left(temp, 8) & "01"))
                 End If
 
             Case LS_CAL_DATE.IS_1ST_DAY_CURRENT_MONTH
-                temp = CStr(Format(workdate, "yyyy-MM-dd"))
+                temp = Format(workdate, "yyyy-MM-dd")
                 ' PlusDaysMonths counts days here, not months. It is added to the 1st of the
                 ' work month.
-                PassDate = CDate(DateAdd(DateInterval.Day, CDbl(PlusDaysMonths), CDate(Left(temp, 8) & "01")))
+                PassDate = DateAdd(DateInterval.Day, CDbl(PlusDaysMonths), CDate(Left(temp, 8) & "01"))
 
             Case LS_CAL_DATE.IS_WEEKDAY_START, _
                    LS_CAL_DATE.IS_WEEKDAY_MON, _

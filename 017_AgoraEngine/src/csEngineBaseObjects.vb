@@ -41,7 +41,7 @@ Partial Friend Class csEngineBase
             Case BitIsThisInIndex = 1
                 BitMask(IndexInBitMask) = BitMask(IndexInBitMask) Or 1
             Case BitIsThisInIndex >= 32 Or BitIsThisInIndex < 1
-                SystemWarning("oSecurityView.SecViewMakeBitMask", "Invalid BitPosition " & CInt(BitIsThisInIndex) & vbLf & "Don't allow bit position " & CInt(32) & " as this will cause a overflow as this is a signed long int")
+                SystemWarning("oSecurityView.SecViewMakeBitMask", "Invalid BitPosition " & BitIsThisInIndex & vbLf & "Don't allow bit position " & 32 & " as this will cause a overflow as this is a signed long int")
             Case Else
                 BitMask(IndexInBitMask) = BitMask(IndexInBitMask) Or 2 ^ (BitIsThisInIndex - 1)
         End Select
@@ -61,7 +61,7 @@ Partial Friend Class csEngineBase
             Case BitIsThisInIndex = 1
                 SecViewMakeBitMaskIsSet = (BitMask(IndexInBitMask) And 1) <> 0
             Case BitIsThisInIndex >= 32 Or BitIsThisInIndex < 1
-                SystemWarning("oSecurityView.SecViewMakeBitMask", "Invalid BitPosition " & CInt(BitIsThisInIndex) & vbLf & "Don't allow bit position " & CInt(32) & " as this will cause a overflow as this is a signed long int")
+                SystemWarning("oSecurityView.SecViewMakeBitMask", "Invalid BitPosition " & BitIsThisInIndex & vbLf & "Don't allow bit position " & 32 & " as this will cause a overflow as this is a signed long int")
             Case Else
                 SecViewMakeBitMaskIsSet = (BitMask(IndexInBitMask) And 2 ^ (BitIsThisInIndex - 1)) <> 0
         End Select
@@ -129,7 +129,7 @@ LRestart:
                         .Description = curServerReg.Dtext1
                         .BitPosition = lCurBitPosistion
                         InValueBuffer = ""
-                        curSecView.UsedBitPositions = curSecView.UsedBitPositions & "{" & CInt(lCurBitPosistion) & "}"
+                        curSecView.UsedBitPositions = curSecView.UsedBitPositions & "{" & lCurBitPosistion & "}"
                         If curSecView.MaxBitPosition < lCurBitPosistion Then
                             curSecView.MaxBitPosition = lCurBitPosistion
                         End If
@@ -209,7 +209,7 @@ LRestart:
 
         Exit Function
 ErrorHandler:
-        SystemWarning("SecViewFind", "Error " & CInt(Err.Number) & " " & CInt(Err.Number) & vbLf & "BitPosition " & CInt(SpecificBitPosition))
+        SystemWarning("SecViewFind", "Error " & Err.Number & " " & Err.Number & vbLf & "BitPosition " & SpecificBitPosition)
         ' just resume without this sec view
         Exit Function
 
@@ -231,15 +231,15 @@ ErrorHandler:
         ' delete bit mak
         ServerRegisterDelete(SecViewKey(BitPosition, -1), False)
         ' uodate existing bitmask
-        InValueBuffer = Replace(InValueBuffer, "_" & CInt(BitPosition) & "<", "")
+        InValueBuffer = Replace(InValueBuffer, "_" & BitPosition & "<", "")
         If Len(InValueBuffer) <= 90 Then
-            InValueBuffer = InValueBuffer & "_" & CInt(BitPosition) & "<"
+            InValueBuffer = InValueBuffer & "_" & BitPosition & "<"
         End If
 
         ServerRegisterCommit(LS_SERCURITY_VIEW_REG_BIT_KEY_PREFIX_TAG, 0, InValueBuffer, "", "", "", False, LS_SERVER_REG_COMMIT.IS_AUTO, False)
         Exit Sub
 ErrorHandler:
-        SystemWarning("SecViewDelete", "Error " & CInt(Err.Number) & " " & CInt(Err.Number) & vbLf & "BitPosition " & CInt(BitPosition))
+        SystemWarning("SecViewDelete", "Error " & Err.Number & " " & Err.Number & vbLf & "BitPosition " & BitPosition)
     End Sub
 
     ''' <summary>
@@ -281,7 +281,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
-        SystemWarning("SecViewCommit", "Error " & CInt(Err.Number) & " " & CInt(Err.Number) & vbLf & "BitPosition " & CInt(BitPosition))
+        SystemWarning("SecViewCommit", "Error " & Err.Number & " " & Err.Number & vbLf & "BitPosition " & BitPosition)
         ' just resume without this object
         Exit Sub
     End Sub
@@ -344,7 +344,7 @@ ErrorHandler:
             Exit Sub
         End If
         i = curSecView.Current
-        LogMessage("SecViewWindowsIntegratedSecurity", "Start BitPosition " & CInt(curSecView.Item(i).BitPosition) & " Desc=" & curSecView.Item(i).Description)
+        LogMessage("SecViewWindowsIntegratedSecurity", "Start BitPosition " & curSecView.Item(i).BitPosition & " Desc=" & curSecView.Item(i).Description)
         For j = 1 To curSecView.Item(i).UserNameCount
             ' Names are wrapped as tab, brace, name, brace so the later InStr test matches whole
             ' codes only, e.g. "AB" does not match "{ABC}".
@@ -408,7 +408,7 @@ ErrorHandler:
         LogMessage("SecViewWindowsIntegratedSecurity", "End")
         Exit Sub
 ErrorHandler:
-        SystemWarning("SecViewBitMaskAccessGranted", "Error " & CInt(Err.Number) & " " & Err.Description)
+        SystemWarning("SecViewBitMaskAccessGranted", "Error " & Err.Number & " " & Err.Description)
     End Sub
 
     ''' <summary>
@@ -455,7 +455,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         SecViewBitMaskAccessGranted = False
-        SystemWarning("SecViewBitMaskAccessGranted", "Error " & CInt(Err.Number) & " " & Err.Description & vbLf & "Check your array dim is 1 to " & CInt(9))
+        SystemWarning("SecViewBitMaskAccessGranted", "Error " & Err.Number & " " & Err.Description & vbLf & "Check your array dim is 1 to " & 9)
         Exit Function
 
     End Function

@@ -152,7 +152,7 @@ Imports Microsoft.VisualBasic.Compatibility
 			_ValDouble_SepDone = True
 			' The separator is read once from the current culture, for example "," when 1.2
 			' formats as "1,2". Later culture changes are not seen.
-			_ValDouble_DecSep = Mid(Format(CDbl(1.2), "0.0"), 2, 1)
+			_ValDouble_DecSep = Mid(Format(1.2, "0.0"), 2, 1)
 		End If
 
 		On Error Resume Next
@@ -560,11 +560,11 @@ ErrorHandler:
 
 		ElseIf SetupDataType = "Dbl" Then
 			SetupType = VariantType.Double
-			SetupData = CDbl(ValDouble(Workbuffer))
+			SetupData = ValDouble(Workbuffer)
 
 		ElseIf SetupDataType = "Cur" Then
 			SetupType = VariantType.Decimal
-			SetupData = CDec(ValCurrency(Workbuffer))
+			SetupData = ValCurrency(Workbuffer)
 
 		ElseIf SetupDataType = "Dat" Then
 			SetupType = VariantType.Date

@@ -85,9 +85,9 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' The first period of the year that the period falls in.
     ''' </summary>
-    Public Function AlchemyPeriodGetStart(ByRef p1 As Object) As Object
+    Public Function AlchemyPeriodGetStart(ByRef Period As Object) As Object
         AlchemyPeriodLoad()
-        Return (CInt(p1) \ 1000) * 1000 + CInt(xif(curAlchemy.Periods.Range.AllowZeroPeriods, 0, 1))
+        Return (CInt(Period) \ 1000) * 1000 + CInt(xif(curAlchemy.Periods.Range.AllowZeroPeriods, 0, 1))
     End Function
 
     ''' <summary>
@@ -103,7 +103,7 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' Starts a calculation of the period calendar: its codes, and its first period.
     ''' </summary>
-    Public Function AlchemyPeriodCalFirstPeriod(ByRef p1 As Object) As Object
+    Public Function AlchemyPeriodCalFirstPeriod(ByRef FirstPeriod As Object) As Object
         With curAlchemy.Periods
             If Not .Cal.InitializeDone Or .Cal.CodeArray Is Nothing Then
                 .Cal.Initialize()
@@ -112,7 +112,7 @@ Partial Public Class csAlchemyBase
                 Next
                 .Cal.InitializeDone = True
             End If
-            .Cal.FirstPeriod = CInt(p1)
+            .Cal.FirstPeriod = CInt(FirstPeriod)
             .Cal.Offset = 0
             .Cal.Offset2 = 0
             .Cal.PeriodFrom = 0
@@ -122,15 +122,15 @@ Partial Public Class csAlchemyBase
         Return Nothing
     End Function
 
-    Public Function AlchemyPeriodCalMaxPeriods(ByRef p1 As Object, ByRef p2 As Object) As Object
-        curAlchemy.Periods.Cal.MaxPeriods = CShort(p1)
-        curAlchemy.Periods.Cal.AllowZeroPeriods = CBool(p2)
+    Public Function AlchemyPeriodCalMaxPeriods(ByRef MaxPeriods As Object, ByRef AllowZeroPeriods As Object) As Object
+        curAlchemy.Periods.Cal.MaxPeriods = CShort(MaxPeriods)
+        curAlchemy.Periods.Cal.AllowZeroPeriods = CBool(AllowZeroPeriods)
         Return Nothing
     End Function
 
-    Public Function AlchemyPeriodCalCurrentPeriod(ByRef p1 As Object) As Object
+    Public Function AlchemyPeriodCalCurrentPeriod(ByRef CurrentPeriod As Object) As Object
         With curAlchemy.Periods.Cal
-            .CurrentPeriod = CInt(p1)
+            .CurrentPeriod = CInt(CurrentPeriod)
             .CurrentYear = .CurrentPeriod \ 1000
             .CurrentPPP = CShort(.CurrentPeriod Mod 1000)
         End With
@@ -212,8 +212,8 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' A period as the user reads it: YYYY/PPP.
     ''' </summary>
-    Public Function AlchemyConvPeriodLocal(ByRef p1 As Object) As Object
-        Return EngineBase.PeriodConvLocal(CInt(p1))
+    Public Function AlchemyConvPeriodLocal(ByRef Period As Object) As Object
+        Return EngineBase.PeriodConvLocal(CInt(Period))
     End Function
 
     ''' <summary>
@@ -257,8 +257,8 @@ Partial Public Class csAlchemyBase
     ''' The session's date and time: with UseOverride the date of the report logon's override,
     ''' when one uses a date, else now.
     ''' </summary>
-    Public Function AlchemyDateSessionNowGet(ByRef p1 As Object) As DateTime
-        If CBool(p1) Then
+    Public Function AlchemyDateSessionNowGet(ByRef UseOverride As Object) As DateTime
+        If CBool(UseOverride) Then
             With curAlchemy.OverrideSystem.Reports
                 For i As Integer = 1 To .Count
                     If .Item(i).UseDate Then Return .Item(i).DateValue
@@ -307,17 +307,17 @@ Partial Public Class csAlchemyBase
     ''' codes) as entered: ValueFrom and ValueTo come back as dates (with the time when ShowTime),
     ''' ValueTo empty in SingleMode. True (nothing taken) when a value is no date.
     ''' </summary>
-    Public Function AlchemyDateWindow(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object) As Object
-        Dim Values() As String = {CStr(p1), CStr(xif(CBool(p3), "", p2))}
-        Dim Format As String = CStr(xif(CBool(p4), "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd"))
+    Public Function AlchemyDateWindow(ByRef ValueFrom As Object, ByRef ValueTo As Object, ByRef SingleMode As Object, ByRef ShowTime As Object) As Object
+        Dim Values() As String = {CStr(ValueFrom), CStr(xif(CBool(SingleMode), "", ValueTo))}
+        Dim Format As String = CStr(xif(CBool(ShowTime), "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd"))
         For i As Integer = 0 To 1
             If Trim(Values(i)) = "" Then Continue For
             Dim Value As Date = AlchemyDateResolve(Values(i))
             If Value = EngineBase.LE_DATE_IS_NULL Then Return True
             Values(i) = Value.ToString(Format, Globalization.CultureInfo.InvariantCulture)
         Next
-        p1 = Values(0)
-        p2 = Values(1)
+        ValueFrom = Values(0)
+        ValueTo = Values(1)
         Return False
     End Function
 
@@ -350,15 +350,15 @@ Partial Public Class csAlchemyBase
     ''' <summary>
     ''' The time window: the times given come back as HH:mm:ss. True when one is no time.
     ''' </summary>
-    Public Function AlchemyFieldLookupTime(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Dim Values() As String = {Trim(CStr(p1)), CStr(xif(CBool(p5), "", Trim(CStr(p2))))}
+    Public Function AlchemyFieldLookupTime(ByRef PassValueFrom As Object, ByRef PassValueTo As Object, ByRef ValueFrom As Object, ByRef ValueTo As Object, ByRef SingleMode As Object) As Object
+        Dim Values() As String = {Trim(CStr(PassValueFrom)), CStr(xif(CBool(SingleMode), "", Trim(CStr(PassValueTo))))}
         For i As Integer = 0 To 1
             If Values(i) = "" Then Continue For
             If Not IsDate(Values(i)) Then Return True
             Values(i) = CDate(Values(i)).ToString("HH:mm:ss")
         Next
-        p3 = Values(0)
-        p4 = Values(1)
+        ValueFrom = Values(0)
+        ValueTo = Values(1)
         Return False
     End Function
 
@@ -366,16 +366,16 @@ Partial Public Class csAlchemyBase
     ''' The period window: the periods given (as AlchemyConvPeriodSmart reads them) come back as
     ''' YYYY/PPP. True when one is no period of the current product's calendar.
     ''' </summary>
-    Public Function AlchemyFieldLookupPeriodBasic(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
-        Dim Values() As String = {CStr(p1), CStr(xif(CBool(p5), "", p2))}
+    Public Function AlchemyFieldLookupPeriodBasic(ByRef PassValueFrom As Object, ByRef PassValueTo As Object, ByRef ValueFrom As Object, ByRef ValueTo As Object, ByRef SingleMode As Object) As Object
+        Dim Values() As String = {CStr(PassValueFrom), CStr(xif(CBool(SingleMode), "", PassValueTo))}
         Dim Period As Integer
         For i As Integer = 0 To 1
             If Trim(Values(i)) = "" Then Continue For
             If AlchemyConvPeriodSmart(Values(i), Period) Then Return True
             Values(i) = CStr(xif(Period = 0, "", AlchemyConvPeriodLocal(Period)))
         Next
-        p3 = Values(0)
-        p4 = Values(1)
+        ValueFrom = Values(0)
+        ValueTo = Values(1)
         Return False
     End Function
 
@@ -595,19 +595,19 @@ Partial Public Class csAlchemyBase
     ''' Adds a query buffer to a list of saved queries (a QueryList document), with the cell (Row,
     ''' Col) and the tag it is kept under.
     ''' </summary>
-    Public Function AlchemyQueryBufferAddToList(ByRef p1 As Object, ByRef p2 As Object, ByRef p3 As Object, ByRef p4 As Object, ByRef p5 As Object) As Object
+    Public Function AlchemyQueryBufferAddToList(ByRef ListBuffer As Object, ByRef QueryBuffer As Object, ByRef Row As Object, ByRef Col As Object, ByRef Tag As Object) As Object
         Dim Document As New Xml.XmlDocument
-        If Trim(CStr(p1)) = "" OrElse AlchemyQueryBufferListRead(CStr(p1), Document) Then
+        If Trim(CStr(ListBuffer)) = "" OrElse AlchemyQueryBufferListRead(CStr(ListBuffer), Document) Then
             Document = New Xml.XmlDocument
             Document.AppendChild(Document.CreateElement("QueryList"))
         End If
         Dim Item As Xml.XmlElement = Document.CreateElement("Query")
-        Item.SetAttribute("Row", CStr(CInt(p3)))
-        Item.SetAttribute("Col", CStr(CInt(p4)))
-        Item.SetAttribute("Tag", CStr(p5))
-        Item.InnerText = CStr(p2)
+        Item.SetAttribute("Row", CStr(CInt(Row)))
+        Item.SetAttribute("Col", CStr(CInt(Col)))
+        Item.SetAttribute("Tag", CStr(Tag))
+        Item.InnerText = CStr(QueryBuffer)
         Document.DocumentElement.AppendChild(Item)
-        p1 = Document.OuterXml
+        ListBuffer = Document.OuterXml
         Return Nothing
     End Function
 
@@ -688,12 +688,12 @@ Partial Public Class csAlchemyBase
         Return curAlchemy.TransLimit
     End Function
 
-    Public Function AlchemyTransLimitSet(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Dim Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = CType(p1, csEngineConstants.LS_CONNECTION_TRANS_LIMIT)
+    Public Function AlchemyTransLimitSet(ByRef LimitCategory As Object, ByRef Limit As Object) As Object
+        Dim Category As csEngineConstants.LS_CONNECTION_TRANS_LIMIT = CType(LimitCategory, csEngineConstants.LS_CONNECTION_TRANS_LIMIT)
         If Category > csEngineConstants.LS_CONNECTION_TRANS_LIMIT.IS_GENERAL And Category <= csEngineConstants.LS_CONNECTION_TRANS_LIMIT.IS_MAX Then
-            _TransLimits(Category) = Math.Max(CInt(p2), 0)
+            _TransLimits(Category) = Math.Max(CInt(Limit), 0)
         Else
-            curAlchemy.TransLimit = Math.Max(CInt(p2), 0)
+            curAlchemy.TransLimit = Math.Max(CInt(Limit), 0)
         End If
         Return Nothing
     End Function
@@ -702,8 +702,8 @@ Partial Public Class csAlchemyBase
         Return _ShowDetailsState
     End Function
 
-    Public Function AlchemyShowDetailsStateSet(ByRef p1 As Object) As Object
-        _ShowDetailsState = CBool(p1)
+    Public Function AlchemyShowDetailsStateSet(ByRef State As Object) As Object
+        _ShowDetailsState = CBool(State)
         Return Nothing
     End Function
 

@@ -63,7 +63,6 @@ Partial Friend Class csEngineBase
 		Else
 			If DontActuallyLogon Then
 			Else
-				'Ticket 2097
 				'Do not allow users to logon with no password
 				'However allow superuser to do this with user2SU()
 				If CurUser.PasswordIsMandatory And _
@@ -73,7 +72,7 @@ Partial Friend Class csEngineBase
 					Return LS_USER_LOGON.IS_PASSWORD_INVALID
 				Else
 					If Not DontActuallyLogon Then
-						'End of Ticket 2097
+						'End of the mandatory password check
 						If UseComputerName <> "" Then
 							ComputerName = UseComputerName
 						Else

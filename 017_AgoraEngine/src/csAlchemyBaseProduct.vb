@@ -147,14 +147,14 @@ Partial Public Class csAlchemyBase
     ''' Runs a product's logoff SQL (ProductIndex in the product definitions) on its connection.
     ''' True when it fails.
     ''' </summary>
-    Public Function AlchemyProductSqlTerminate2(ByRef p1 As Object, ByRef p2 As Object) As Object
-        Dim ProductIndex As Short = CShort(p1)
+    Public Function AlchemyProductSqlTerminate2(ByRef ProductNo As Object, ByRef SqlText As Object) As Object
+        Dim ProductIndex As Short = CShort(ProductNo)
         If ProductIndex < 1 Or ProductIndex > curAlchemyDef.ProductCount Then Return True
         Dim ConIndex As Short = AlchemyConnectionIndexOf(curAlchemyDef.Product(ProductIndex).Code)
-        If ConIndex = 0 OrElse Trim(CStr(p2)) = "" Then Return True
+        If ConIndex = 0 OrElse Trim(CStr(SqlText)) = "" Then Return True
         Try
             Using Cmd As IDbCommand = EngineBase.curcon.Item(ConIndex).db.IdbConnection.CreateCommand()
-                Cmd.CommandText = CStr(p2)
+                Cmd.CommandText = CStr(SqlText)
                 Cmd.ExecuteNonQuery()
             End Using
             Return False

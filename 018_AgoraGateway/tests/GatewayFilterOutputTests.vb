@@ -22,7 +22,7 @@ Public Class GatewayFilterOutputTests
 
     Friend Shared Function Rows(ByVal Rs As csDtoRecordSet) As String()
         If Rs.Item Is Nothing Then Return {}
-        Return Rs.Item.Select(Function(r) String.Join("|", CType(r.Value, Object()).Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))).ToArray()
+        Return Rs.Item.Select(Function(r) String.Join("|", r.Value.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))).ToArray()
     End Function
 
     <Test>

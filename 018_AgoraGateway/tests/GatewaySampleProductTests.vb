@@ -42,7 +42,7 @@ Public Class GatewaySampleProductTests
         Dim Rs As csDtoRecordSet = Nothing
         Dim Result = S.Client.Fenteno.Query.ExecuteSQL("select * from [SS4.CA] where [DbC]='DEM'", Rs)
         Assert.That(Result.Item, [Is].Null, Feedback(Result))
-        Assert.That(Rs.Item.Select(Function(r) String.Join("|", CType(r.Value, Object()))), [Is].EqualTo({"DEM|1000|Bank|B", "DEM|4000|Sales|P"}))
+        Assert.That(Rs.Item.Select(Function(r) String.Join("|", r.Value)), [Is].EqualTo({"DEM|1000|Bank|B", "DEM|4000|Sales|P"}))
     End Sub
 
 End Class

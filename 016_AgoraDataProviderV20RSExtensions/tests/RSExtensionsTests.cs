@@ -110,7 +110,7 @@ namespace Agora.DataProvider.V20.RSExtensions.Tests
             Tool.pSQLString = SQL.Replace("@Region", "'SOUTH'");
             Assert.That(Cmd.CommandText, Is.EqualTo(Tool.pSQLString));
 
-            var Run = ((ToolBar)Designer.toolbar).Buttons.Cast<ToolBarButton>().Single();
+            var Run = Designer.toolbar.Buttons.Cast<ToolBarButton>().Single();
             var Click = typeof(ToolBar).GetMethod("OnButtonClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
             Sparing(Host, () => Click.Invoke(Designer.toolbar, new object[] { new ToolBarButtonClickEventArgs(Run) }));
             var Sheet = Tool.pUserCtrlSQLEditor.FpSpreadOutput.Sheets[0];

@@ -224,7 +224,7 @@ Public Class ConsoleTests
             Dim Minutes As Object = ConsoleHost.OnUi(Function() Enumerable.Range(0, Repository.ChildCount()).Select(Function(i) Repository.ChildGet(i)).Single(Function(c) c.Text = "Minutes"))
             Dim Notes As Object = ConsoleHost.OnUi(Function()
                                                        Minutes.Expand(False, New String() {})
-                                                       Return Enumerable.Range(0, CInt(Minutes.ChildCount())).Select(Function(i) Minutes.ChildGet(i)).Single(Function(c) c.Text = "notes.txt")
+                                                       Return Enumerable.Range(0, Minutes.ChildCount()).Select(Function(i) Minutes.ChildGet(i)).Single(Function(c) c.Text = "notes.txt")
                                                    End Function)
             Dim Documents = Assembly.LoadFrom(Path.Combine(ConsoleHost.Root, "033_AgoraReportDeskGUIConsole", "src", "bin", "Debug", "Agora.ReportDesk.Documents.dll")).GetType("Agora.ReportDesk.Documents.ReportDeskDocuments")
             Dim Handler = Function(Key As Object) Documents.GetMethod("getDocument", {Key.GetType()}).Invoke(Nothing, {Key}).GetType()

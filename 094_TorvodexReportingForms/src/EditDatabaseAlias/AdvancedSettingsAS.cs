@@ -26,9 +26,9 @@ namespace Torvodex.Reporting.Forms.EditDatabaseAlias
 		protected override void AddSpecificProperties(Torvodex.ListControls.ITreeNodeExt2 parent)
 		{
 			AddProperty(parent, AdvancedSettingsType.CommandTimeout, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_CommandTimeout, (object)Settings.CommandTimeOut);
-			AddEnumProperty<UniqueNameStyleType>(parent, AdvancedSettingsType.UniqueNameStyle, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_UniqueNameStyle, Settings.UniqueNameStyle, (Func<UniqueNameStyleType, string>)((UniqueNameStyleType v) => v.Caption()), (UniqueNameStyleType)255);
+			AddEnumProperty<UniqueNameStyleType>(parent, AdvancedSettingsType.UniqueNameStyle, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_UniqueNameStyle, Settings.UniqueNameStyle, (Func<UniqueNameStyleType, string>)((UniqueNameStyleType v) => v.Caption()), UniqueNameStyleType.Unknown);
 			AddBoolProperty(parent, AdvancedSettingsType.ExposePlaceHolderMember, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExposePlaceHolderMember, Settings.ExposePlaceHolderMembers);
-			AddEnumProperty<ExecutionLocationType>(parent, AdvancedSettingsType.ExecutionLocation, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExecutionLocation, Settings.ExecutionLocation, (Func<ExecutionLocationType, string>)((ExecutionLocationType v) => v.Caption()), (ExecutionLocationType)255);
+			AddEnumProperty<ExecutionLocationType>(parent, AdvancedSettingsType.ExecutionLocation, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExecutionLocation, Settings.ExecutionLocation, (Func<ExecutionLocationType, string>)((ExecutionLocationType v) => v.Caption()), ExecutionLocationType.Unknown);
 			AddProperty(parent, AdvancedSettingsType.LanguageIdentifier, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_LanguageIdentifier, (object)Settings.LanguageIdentifier);
 			AddBoolProperty(parent, AdvancedSettingsType.KeepAlive, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_KeepAlive, base.Settings.KeepConnectionAlive);
 			AddEnumProperty<ASVersion>(parent, AdvancedSettingsType.ASProviderVersion, Torvodex.Reporting.Forms.Resources.Strings.EDA_Setting_AS_ProviderVersion, Settings.ASVersion, (Func<ASVersion, string>)((ASVersion v) => v.Caption()), null);

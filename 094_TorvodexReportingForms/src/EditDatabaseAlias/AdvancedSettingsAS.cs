@@ -25,13 +25,13 @@ namespace Torvodex.Reporting.Forms.EditDatabaseAlias
 
 		protected override void AddSpecificProperties(Torvodex.ListControls.ITreeNodeExt2 parent)
 		{
-			AddProperty(parent, AdvancedSettingsType.CommandTimeout, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_CommandTimeout, (object)Settings.CommandTimeOut);
-			AddEnumProperty<UniqueNameStyleType>(parent, AdvancedSettingsType.UniqueNameStyle, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_UniqueNameStyle, Settings.UniqueNameStyle, (Func<UniqueNameStyleType, string>)((UniqueNameStyleType v) => v.Caption()), UniqueNameStyleType.Unknown);
+			AddProperty(parent, AdvancedSettingsType.CommandTimeout, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_CommandTimeout, Settings.CommandTimeOut);
+			AddEnumProperty<UniqueNameStyleType>(parent, AdvancedSettingsType.UniqueNameStyle, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_UniqueNameStyle, Settings.UniqueNameStyle, (UniqueNameStyleType v) => v.Caption(), UniqueNameStyleType.Unknown);
 			AddBoolProperty(parent, AdvancedSettingsType.ExposePlaceHolderMember, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExposePlaceHolderMember, Settings.ExposePlaceHolderMembers);
-			AddEnumProperty<ExecutionLocationType>(parent, AdvancedSettingsType.ExecutionLocation, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExecutionLocation, Settings.ExecutionLocation, (Func<ExecutionLocationType, string>)((ExecutionLocationType v) => v.Caption()), ExecutionLocationType.Unknown);
-			AddProperty(parent, AdvancedSettingsType.LanguageIdentifier, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_LanguageIdentifier, (object)Settings.LanguageIdentifier);
+			AddEnumProperty<ExecutionLocationType>(parent, AdvancedSettingsType.ExecutionLocation, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AS2K_ExecutionLocation, Settings.ExecutionLocation, (ExecutionLocationType v) => v.Caption(), ExecutionLocationType.Unknown);
+			AddProperty(parent, AdvancedSettingsType.LanguageIdentifier, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_LanguageIdentifier, Settings.LanguageIdentifier);
 			AddBoolProperty(parent, AdvancedSettingsType.KeepAlive, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_KeepAlive, base.Settings.KeepConnectionAlive);
-			AddEnumProperty<ASVersion>(parent, AdvancedSettingsType.ASProviderVersion, Torvodex.Reporting.Forms.Resources.Strings.EDA_Setting_AS_ProviderVersion, Settings.ASVersion, (Func<ASVersion, string>)((ASVersion v) => v.Caption()), null);
+			AddEnumProperty<ASVersion>(parent, AdvancedSettingsType.ASProviderVersion, Torvodex.Reporting.Forms.Resources.Strings.EDA_Setting_AS_ProviderVersion, Settings.ASVersion, (ASVersion v) => v.Caption(), null);
 			// The node is kept so OnDriverChanged can show or hide it when the driver changes.
 			nodeCertificate = AddBoolProperty(parent, AdvancedSettingsType.AcceptSelfCertificate, Torvodex.Reporting.Forms.Resources.Strings.EDA_Settings_AcceptSelfCertificate, Settings.AcceptSelfSignedCertificate);
 		}

@@ -86,7 +86,7 @@ namespace AlnoLix.ObjectModel
 			{
 				// Common requests are answered by the parent's security subsystem, not by the
 				// loaded common subsystem.
-				if ( ( int ) type == ( int ) SubSystemType.Common ) {
+				if ( type == SubSystemType.Common ) {
 					return Parent.Parent.SecuritySubSystem;
 				}
 				foreach ( ISubSystem sys in Values ) {

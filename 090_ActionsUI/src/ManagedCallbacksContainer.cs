@@ -20,7 +20,7 @@ internal unsafe partial class ManagedCallbacksContainer : INativeCallback, ISpre
   public void ResetTimeStamp()
   {
     // A null timestamp marks that no report context time has been recorded yet.
-    lastReportContextTimeStamp = (ValueType)null;
+    lastReportContextTimeStamp = null;
   }
 
   /// <summary>

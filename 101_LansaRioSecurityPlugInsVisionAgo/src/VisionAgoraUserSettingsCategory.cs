@@ -25,10 +25,8 @@ namespace LansaRio.Security.PlugIns.VisionAgora
             {
                 this._panel = new ucUserEdit(user, service);
             }
-            bool flag = false;
             // Editing is enabled only when the signed-in user belongs to the user-admin group.
-            flag = ((Principals<UserGroup>)GlobalUserGroups.Instance.UserGroups)[GlobalUserGroups.USER_ADMIN_GROUP_GUID].Includes(service, service.AuthenticatedCredentials.User);
-            ((ucUserEdit)this._panel).Enabled = flag;
+            ((ucUserEdit)this._panel).Enabled = ((Principals<UserGroup>)GlobalUserGroups.Instance.UserGroups)[GlobalUserGroups.USER_ADMIN_GROUP_GUID].Includes(service, service.AuthenticatedCredentials.User);
             return _panel;
         }
 

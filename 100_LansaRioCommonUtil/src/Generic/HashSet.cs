@@ -187,14 +187,14 @@ namespace LansaRio.Common.Util.Generic
         {
             StringBuilder result = new StringBuilder();
             result.Append("HashSet:[");
-            // Despite its name, this flag becomes true once an item has been written, so a comma
-            // goes before every item but the first.
-            bool first = false;
+            // This flag becomes true once an item has been written, so a comma goes before every
+            // item but the first.
+            bool elementInserted = false;
             foreach(T obj in _hashtable.Keys)
             {
-                if (first) { result.Append(","); }
+                if (elementInserted) { result.Append(","); }
                 result.Append(obj);
-                first = true;
+                elementInserted = true;
             }
             result.Append("]");
             return result.ToString();

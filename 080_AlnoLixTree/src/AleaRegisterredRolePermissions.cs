@@ -227,7 +227,7 @@ namespace AlnoLix.Tree {
 			}
 			catch (Exception) {
 			}
-			return (AleaRegisterredRolePermission) tempAleaRegisterredRolePermission;
+			return tempAleaRegisterredRolePermission;
 		}
 	
 		/// <summary> Method: Add()

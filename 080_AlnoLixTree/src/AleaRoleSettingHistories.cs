@@ -65,7 +65,7 @@ namespace AlnoLix.Tree {
 		/// Parameterless Constructor
 		/// </summary>
 		internal AleaRoleSettingHistories() : base() {
-			m_diction =(IDictionary) this;
+			m_diction = this;
 		}
 
 		/// <summary>

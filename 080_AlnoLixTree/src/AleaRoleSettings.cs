@@ -236,7 +236,7 @@ namespace AlnoLix.Tree {
 			}
 			catch (Exception) {
 			}
-			return (AleaRoleSetting) tempAleaRoleSetting;
+			return tempAleaRoleSetting;
 		}
 	
 		/// <summary> Method: Add()

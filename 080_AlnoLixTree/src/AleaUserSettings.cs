@@ -239,7 +239,7 @@ namespace AlnoLix.Tree {
 			}
 			catch (Exception) {
 			}
-			return (AleaUserSetting) tempAleaUserSetting;
+			return tempAleaUserSetting;
 		}
 	
 		/// <summary> Method: Add()

@@ -289,7 +289,7 @@ namespace AlnoLix.Tree {
 			}
 			catch (Exception) {
 			}
-			return (Alea) tempAlea;
+			return tempAlea;
 		}
 	
 		/// <summary> Method: Add()

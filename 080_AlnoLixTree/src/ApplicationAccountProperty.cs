@@ -239,7 +239,7 @@ namespace AlnoLix.Tree
             Guid local = System.Guid.Empty;
             Type enumType = enumKey.GetType();
             System.Reflection.FieldInfo fi = enumType.GetField(enumKey.ToString(), System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static);
-            if (fi != (System.Reflection.FieldInfo)null)
+            if (fi != null)
             {
                 object[] attrs = fi.GetCustomAttributes(false);
                 for (int counter = 0; counter < attrs.Length; counter += 1)

@@ -283,7 +283,7 @@ namespace AlnoLix.Tree
 					member.InitStatus(EObjectStatus.New, true);
 					// The back reference is set only when the parent is a booking store; with
 					// other parent types it is left unset.
-					if((object)m_Parent is ApplicationBookingStore)
+					if(m_Parent is ApplicationBookingStore)
 					{
 						member.ApplicationBookingStore= (ApplicationBookingStore)(object)m_Parent ;
 					}

@@ -293,7 +293,7 @@ namespace AlnoLix.Tree
 					member.InitStatus(EObjectStatus.New, true);
 					// The back reference is set only when the parent is a role; with other parent
 					// types it is left unset.
-					if((object)m_Parent is ApplicationBookingStoreRole)
+					if(m_Parent is ApplicationBookingStoreRole)
 					{
 						member.ApplicationBookingStoreRole= (ApplicationBookingStoreRole)(object)m_Parent ;
 					}

@@ -234,7 +234,7 @@ namespace AlnoLix.Tree {
 			}
 			catch (Exception) {
 			}
-			return (ApplicationParticipationChange) tempApplicationParticipationChange;
+			return tempApplicationParticipationChange;
 		}
 	
 		/// <summary> Method: Add()

@@ -226,7 +226,7 @@ namespace AlnoLix.Tree
 			catch (Exception )
 			{	//StatusTag should never be NULL: DBUtil or DBRead must be fault
 			}
-			return (DataObjectBase) newObj;
+			return newObj;
 		}
 		/// <summary>
 		/// Add a new ApplicationPlanningRoleAuthorizationObject to the collection ApplicationPlanningRoleAuthorizationObjects with a random new Guid as identification.

@@ -277,7 +277,7 @@ namespace AlnoLix.Tree
 			catch (Exception )
 			{	//StatusTag should never be NULL: DBUtil or DBRead must be fault
 			}
-			return (DataObjectBase) newObj;
+			return newObj;
 		}
 		/// <summary>
 		/// Add a new ApplicationPlanningRole to the collection ApplicationPlanningRoles with a random new Guid as identification.

@@ -367,7 +367,7 @@ namespace AlnoLix.Tree
 						return (ApplicationBookingStore)Test;
 					else
 					{
-						ApplicationBookingStores Collection = Root().Factory.CreateApplicationBookingStores((DataObjectBase)null, IsReadOnly);
+						ApplicationBookingStores Collection = Root().Factory.CreateApplicationBookingStores(null, IsReadOnly);
 						// The ID is upper-cased in the where clause so it matches the form the
 						// other lookups here use.
 						Collection.Init(WC_PREFIX + MEMBER_ID + "='" + m_IDApplicationBookingStore.ToString().ToUpper() + "'");
@@ -630,7 +630,7 @@ namespace AlnoLix.Tree
 						return (XMLType)Test;
 					else
 					{
-						XMLTypes Collection = Root().Factory.CreateXMLTypes((DataObjectBase)null, IsReadOnly);
+						XMLTypes Collection = Root().Factory.CreateXMLTypes(null, IsReadOnly);
 						Collection.Init(WC_PREFIX + MEMBER_ID + "='" + m_IDXMLReportDefinition.ToString().ToUpper() + "'");
 						return Collection[m_IDXMLReportDefinition];
 					}

@@ -38,7 +38,7 @@ namespace AlnoLix.Tree
 		{
 			// m_diction is this instance seen as IDictionary, so entries go into the
 			// DictionaryBase store.
-			m_diction = (IDictionary) this;
+			m_diction = this;
 		}	
 
 		#endregion

@@ -209,14 +209,14 @@ namespace AlnoLix.Tree
 		/// </summary>
 		internal override void RefreshMember(DataRow dr)
 		{
-			m_ID = DWConvertion.ToGuid((object)dr[MEMBER_ID].ToString());
+			m_ID = DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
 			m_Ordinal = Convert.ToInt32(dr[MEMBER_ORDINAL]);
-			m_IDModelCube = DWConvertion.ToGuid((object)dr[MEMBER_IDMODELCUBE].ToString());
+			m_IDModelCube = DWConvertion.ToGuid(dr[MEMBER_IDMODELCUBE].ToString());
 
 			// A null project command column maps to Guid.Empty, which UpdateMember turns back into
 			// DBNull.
 			if (!(dr[MEMBER_IDPROJECTCOMMAND] is DBNull))
-				m_IDProjectCommand = DWConvertion.ToGuid((object)dr[MEMBER_IDPROJECTCOMMAND].ToString());
+				m_IDProjectCommand = DWConvertion.ToGuid(dr[MEMBER_IDPROJECTCOMMAND].ToString());
 			else
 				m_IDProjectCommand = Guid.Empty;
 

@@ -348,7 +348,7 @@ namespace AlnoLix.Tree{
 					// on its id.
 					ITreeBase tmpObj=Root().Cache.GetObject(m_IDModelDimensionAttributTable);
 					if(tmpObj is ModelDimensionAttributeTable)return (ModelDimensionAttributeTable)tmpObj;
-						ModelDimensionAttributeTables col =Root().Factory.CreateModelDimensionAttributeTables((DataObjectBase)null,this.IsReadOnly);
+						ModelDimensionAttributeTables col =Root().Factory.CreateModelDimensionAttributeTables(null,this.IsReadOnly);
 						// The id is upper-cased in the filter to match how ids are written in
 						// other queries.
 						col.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + ModelDimensionAttributeTable.MEMBER_ID + "='" + m_IDModelDimensionAttributTable.ToString().ToUpper()+ "'");
@@ -383,7 +383,7 @@ namespace AlnoLix.Tree{
 					if(m_IDProjectCommand!=System.Guid.Empty){
 						ITreeBase tmpObj=Root().Cache.GetObject(m_IDProjectCommand);
 						if(tmpObj is ProjectCommand)return (ProjectCommand)tmpObj;
-						ProjectCommands col =Root().Factory.CreateProjectCommands((DataObjectBase)null,this.IsReadOnly);
+						ProjectCommands col =Root().Factory.CreateProjectCommands(null,this.IsReadOnly);
 						col.Init(AlnoLix.Tree.DataObjectBase.WC_PREFIX + ProjectCommand.MEMBER_ID + "='" + m_IDProjectCommand.ToString().ToUpper()+ "'");
 						return col[m_IDProjectCommand];
 					}

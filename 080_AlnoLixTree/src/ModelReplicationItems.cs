@@ -127,7 +127,7 @@ namespace AlnoLix.Tree
 					{
 						// Rows found in the database are stored in this collection's trashcan so
 						// the next call finds them locally.
-						m_trashcan[((ModelReplicationItem)dWObject).Identification()] = (DataObjectBase)dWObject;
+						m_trashcan[((ModelReplicationItem)dWObject).Identification()] = dWObject;
 					}
 				}
 				catch (Exception e)

@@ -19,7 +19,7 @@ namespace AlnoLix.Tree{
 		{
 			// Items are stored keyed by StampVersion, so two rows with the same version make Add
 			// throw and abort loading.
-			m_diction = (System.Collections.IDictionary)this;
+			m_diction = this;
 		}
 
 		#endregion		

@@ -211,14 +211,14 @@ namespace AlnoLix.Tree
         /// </summary>
         internal override void RefreshMember(DataRow dr)
         {
-            m_ID                       = AlnoLix.Tools.DWConvertion.ToGuid((object)dr[MEMBER_ID].ToString());
+            m_ID                       = AlnoLix.Tools.DWConvertion.ToGuid(dr[MEMBER_ID].ToString());
             m_Ordinal                  = System.Convert.ToInt32(dr[MEMBER_ORDINAL]);
-            m_IDModelSubcube                  = AlnoLix.Tools.DWConvertion.ToGuid((object)dr[MEMBER_IDMODELSUBCUBE].ToString());
+            m_IDModelSubcube                  = AlnoLix.Tools.DWConvertion.ToGuid(dr[MEMBER_IDMODELSUBCUBE].ToString());
             // IDProjectCommand is optional. DBNull maps to Guid.Empty, and UpdateMember maps
             // Guid.Empty back to DBNull, so a missing command round-trips.
             if (dr[MEMBER_IDPROJECTCOMMAND] is System.DBNull == false)
             {
-                m_IDProjectCommand                  = AlnoLix.Tools.DWConvertion.ToGuid((object)dr[MEMBER_IDPROJECTCOMMAND].ToString());
+                m_IDProjectCommand                  = AlnoLix.Tools.DWConvertion.ToGuid(dr[MEMBER_IDPROJECTCOMMAND].ToString());
             }
             else
             {

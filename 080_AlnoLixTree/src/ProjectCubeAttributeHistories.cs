@@ -20,8 +20,8 @@ namespace AlnoLix.Tree
 		internal ProjectCubeAttributeHistories()
 		{
 			// DictionaryBase's IDictionary methods are explicit, so the collection reaches them
-			// through this cast of itself.
-			m_diction = this as IDictionary;
+			// through m_diction, itself seen as IDictionary.
+			m_diction = this;
 		}
 		#endregion
 

@@ -566,7 +566,7 @@ public static System.Guid GetEnumID(AlnoLix.Tree.EProjectListType enumKey)
 	// The field is looked up by name, so a value that is not a named member of the enum, such as a
 	// combined or cast number, finds no field.
 	System.Reflection.FieldInfo fi = t.GetField(enumKey.ToString(), System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.Public);
-	if (fi != (System.Reflection.FieldInfo)null)
+	if (fi != null)
 	{
 		object[] atts = fi.GetCustomAttributes(false);
 		for (int i = 0; i <= atts.Length - 1; i++)

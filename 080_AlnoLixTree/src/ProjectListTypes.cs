@@ -364,7 +364,7 @@ namespace AlnoLix.Tree
                     // A new member starts as new and valid, so the next Update inserts it.
                     newdataObjectmember.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
                     newdataObjectmember.PostInitialize();
-                    this.AddMemberToCollection((ProjectListType)newdataObjectmember);
+                    this.AddMemberToCollection(newdataObjectmember);
                     result = newdataObjectmember;
                 }
                 // else if the identifying attribute is not unique the member allready exists and is returned.

@@ -299,7 +299,7 @@ namespace AlnoLix.Tree
 
             }
 
-            return (DataObjectBase)tmp;
+            return tmp;
         }
         /// <summary>
         /// Creates the new member of type ProjectTask

@@ -147,7 +147,7 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The result is a detached, read-only collection sharing this root and filter. It is
 			// queried only when no deleted aliases are cached.
-			ReportingAliass rcol = new ReportingAliass((DataObjectBase)null, true);
+			ReportingAliass rcol = new ReportingAliass(null, true);
 			rcol.m_isTrash = true;
 			rcol.Root(this.Root());
 			rcol.m_WhereClause = m_WhereClause;

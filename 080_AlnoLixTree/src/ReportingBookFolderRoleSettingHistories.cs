@@ -22,7 +22,7 @@ namespace AlnoLix.Tree
 
         internal ReportingBookFolderRoleSettingHistories()
         {
-            m_diction = (IDictionary)this;
+            m_diction = this;
         }
         ///<summary>
         /// Returns true if the collection contains an item with the specified key. 

@@ -22,7 +22,7 @@ namespace AlnoLix.Tree
 
         internal ReportingBookRoleSettingHistories()
         {
-            m_diction = Dictionary as IDictionary;
+            m_diction = Dictionary;
         }
 
 

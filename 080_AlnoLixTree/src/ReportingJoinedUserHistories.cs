@@ -67,7 +67,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		internal ReportingJoinedUserHistories()
 		{
-			m_diction = this as IDictionary;
+			m_diction = this;
 		}
 		#endregion
 		#region Standard ddcs interfaces

@@ -156,7 +156,7 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The result is a detached, read-only collection that shares this root and filter, so
 			// a refresh reads the same scope.
-			ReportingReportTypes rcol = new ReportingReportTypes((DataObjectBase)null, true);
+			ReportingReportTypes rcol = new ReportingReportTypes(null, true);
 			rcol.m_isTrash = true;
 			rcol.Root(this.Root());
 			rcol.m_WhereClause = m_WhereClause;

@@ -107,7 +107,7 @@ namespace AlnoLix.Tree
             ReportingReportVariableHistoriesEnumerator oEnum = GetEnumerator();
             while (oEnum.MoveNext())
             {
-                Obj = oEnum.Current as ReportingReportVariableHistory;
+                Obj = oEnum.Current;
                 if (Obj != null)
                 {
                     if (Obj.StampTime.Equals(TimeStamp))   { return Obj; }
@@ -125,7 +125,7 @@ namespace AlnoLix.Tree
             ReportingReportVariableHistoriesEnumerator oEnum = GetEnumerator();
             while (oEnum.MoveNext())
             {
-                Obj = oEnum.Current as ReportingReportVariableHistory;
+                Obj = oEnum.Current;
                 if (Obj.StampVersion == Version)
                 {
                     return Obj;

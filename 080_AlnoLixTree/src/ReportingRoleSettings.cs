@@ -202,7 +202,7 @@ namespace AlnoLix.Tree
             // A read-only collection throws instead of returning null.
             if (!this.IsReadOnly)
             {
-                ReportingRoleSetting createdObject = this.Root().Factory.CreateReportingRoleSetting(id, (AlnoLix.Tree.DataCollectionBase)this, this.IsReadOnly);
+                ReportingRoleSetting createdObject = this.Root().Factory.CreateReportingRoleSetting(id, this, this.IsReadOnly);
                 if (createdObject != null)
                 {
                     createdObject.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);

@@ -69,7 +69,7 @@ namespace AlnoLix.Tree
 		/// </summary>
 		internal ReportingTaskPOVHistories()
 		{
-			m_diction = this as IDictionary;
+			m_diction = this;
 		}
 		#endregion
 		#region Standard ddcs interfaces

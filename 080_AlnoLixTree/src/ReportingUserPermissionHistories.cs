@@ -112,7 +112,7 @@ namespace AlnoLix.Tree
             ReportingUserPermissionHistoriesEnumerator oEnum = GetEnumerator();
             while (oEnum.MoveNext())
             {
-                Obj = oEnum.Current as ReportingUserPermissionHistory;
+                Obj = oEnum.Current;
                 if (Obj != null)
                 {
                     if (Obj.StampTime.Equals(TimeStamp))   { return Obj; }
@@ -131,7 +131,7 @@ namespace AlnoLix.Tree
             ReportingUserPermissionHistoriesEnumerator oEnum = GetEnumerator();
             while (oEnum.MoveNext())
             {
-                Obj = oEnum.Current as ReportingUserPermissionHistory;
+                Obj = oEnum.Current;
                 if (Obj.StampVersion == Version)
                 {
                     return Obj;

@@ -129,7 +129,7 @@ namespace AlnoLix.Tree
 				SsoRolePermission obj = (SsoRolePermission)entry.Value;
 				if(obj != null)
 				{
-					SubSettingSsoRolePermissions.m_diction.Add(obj.Identification(), (SsoRolePermission)obj);
+					SubSettingSsoRolePermissions.m_diction.Add(obj.Identification(), obj);
 				}	
 			}
 			// When nothing is cached in the trash, the trashed items are refreshed from the store

@@ -134,7 +134,7 @@ namespace AlnoLix.Tree
 				VisualFrameworkMenu o = (VisualFrameworkMenu)((System.Collections.DictionaryEntry)obj).Value;
 				if(o!= null)
 				{
-					colObjs.m_diction.Add((object)o.Identification(),(object)o);
+					colObjs.m_diction.Add(o.Identification(),o);
 				}
 			}
 

@@ -29,8 +29,7 @@ namespace AlnoLix.Tools
 		{
 			// Each call returns a fresh enumerator positioned before the first element, so
 			// concurrent enumerations do not share position.
-			IEnumerator enumer = new ColBaseEnumerator(this);
-			return enumer;
+			return new ColBaseEnumerator(this);
 		}
 
 		private class ColBaseEnumerator: IEnumerator

@@ -190,7 +190,7 @@ namespace AlnoLix.Tree
 			{
 				// The status is always set to 0 for activity logs and StampStatus is never read;
 				// errors from initialisation are ignored.
-				EObjectStatus status = (EObjectStatus)(0);
+				EObjectStatus status = EObjectStatus.Confirmed;
 				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}

@@ -306,7 +306,7 @@ return null;
             {
                 // The status passed on is always the enum's zero value. It is not read from the
                 // row.
-                AlnoLix.ServerAPI.Database.EObjectStatus status = (AlnoLix.ServerAPI.Database.EObjectStatus)0;
+                AlnoLix.ServerAPI.Database.EObjectStatus status = AlnoLix.ServerAPI.Database.EObjectStatus.Confirmed;
                 VisualFrameworkToolBarItemType.InitStatus(status, false);
                 VisualFrameworkToolBarItemType.PostInitialize();
             }

@@ -362,7 +362,7 @@ namespace AlnoLix.Tree
                 if (newdataObjectmember != null)
                 {
                     // A new member starts as new and valid, so the next Update inserts it.
-                    newdataObjectmember.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
+                    newdataObjectmember.InitStatus(EObjectStatus.New, true);
                     newdataObjectmember.PostInitialize();
                     this.AddMemberToCollection(newdataObjectmember);
                     result = newdataObjectmember;

@@ -317,7 +317,7 @@ namespace AlnoLix.Tree
                 {
                     // New | Dirty marks the member as not yet stored, unlike status zero for
                     // loaded rows.
-                    newTSimple.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
+                    newTSimple.InitStatus(EObjectStatus.New, true);
                     newTSimple.PostInitialize();
 
                     AddMemberToCollection(newTSimple);

@@ -332,7 +332,7 @@ namespace AlnoLix.Tree
                 if (newTSimple != null)
                 {
                     // New | Dirty marks the member as not yet stored.
-                    newTSimple.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
+                    newTSimple.InitStatus(EObjectStatus.New, true);
                     newTSimple.PostInitialize();
 
                     AddMemberToCollection(newTSimple);

@@ -219,7 +219,7 @@ namespace AlnoLix.Tree
 		
 		private ReportingPOVAreaBackground Name(string membername)
 		{ 
-			//	#4104 - Null returned on the Name property 
+			//	Null is returned for a null name 
 			if (membername == null)
 				return null; 
 

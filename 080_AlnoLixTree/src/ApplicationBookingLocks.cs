@@ -251,13 +251,13 @@ namespace AlnoLix.Tree
 		{
 			System.Guid id = new System.Guid(dr[this.IdentificationColumn()].ToString()) ;
 			
-			ApplicationBookingLock buf = this.Root().Factory.CreateApplicationBookingLock(id, this, this.IsReadOnly);
+			ApplicationBookingLock member = this.Root().Factory.CreateApplicationBookingLock(id, this, this.IsReadOnly);
 			
 			// Data from the row is applied only to objects that are not yet valid and not checked
 			// out, so local edits of a checked-out object are kept.
-			if(buf!=null && !buf.IsValid && !buf.IsCheckedout)
+			if(member!=null && !member.IsValid && !member.IsCheckedout)
 			{
-				buf.Refresh(dr);
+				member.Refresh(dr);
 			}
 			
 			// A missing or unconvertible StampStatus column is ignored. The object is then
@@ -265,13 +265,13 @@ namespace AlnoLix.Tree
 			try
 			{
 				EObjectStatus status = (EObjectStatus) (Convert.ToInt32(dr["StampStatus"]));
-				buf.InitStatus(status, false);
-				buf.PostInitialize();
+				member.InitStatus(status, false);
+				member.PostInitialize();
 			}
 			catch(Exception)
 			{
 			}
-			return buf;
+			return member;
 		}
 		
 		#endregion
@@ -293,16 +293,16 @@ namespace AlnoLix.Tree
 			ApplicationBookingLock newObj = null;
 			if (!this.IsReadOnly)
 			{
-				ApplicationBookingLock buf = this.Root().Factory.CreateApplicationBookingLock(id, this, this.IsReadOnly);
-				if (buf != null)
+				ApplicationBookingLock member = this.Root().Factory.CreateApplicationBookingLock(id, this, this.IsReadOnly);
+				if (member != null)
 				{
 					// The status is set before the parent id is assigned and PostInitialize runs,
 					// and the object joins the collection last.
-					buf.InitStatus(EObjectStatus.New, true);
-					buf.IDApplicationBookingStore = this.m_Parent.Identification();
-					buf.PostInitialize();
-					this.AddMemberToCollection(buf);
-					newObj = buf;
+					member.InitStatus(EObjectStatus.New, true);
+					member.IDApplicationBookingStore = this.m_Parent.Identification();
+					member.PostInitialize();
+					this.AddMemberToCollection(member);
+					newObj = member;
 				}
 			}
 			else

@@ -101,15 +101,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ApplicationPlanningRoleAuthorizationObjectHistory B;
+                ApplicationPlanningRoleAuthorizationObjectHistory member;
                 ApplicationPlanningRoleAuthorizationObjectHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

@@ -99,15 +99,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ApplicationPlanningRolePermissionHistory B;
+                ApplicationPlanningRolePermissionHistory member;
                 ApplicationPlanningRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

@@ -98,15 +98,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ModelCubeHistory B;
+                ModelCubeHistory member;
                 ModelCubeHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

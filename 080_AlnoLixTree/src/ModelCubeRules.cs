@@ -35,17 +35,17 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ModelCubeRule B;
+                ModelCubeRule member;
                 if (m_orderlist == null)
                 {
                     ModelCubeRulesEnumerator enumerator = GetEnumerator();
                     while (enumerator.MoveNext())
                     {
                         x++;
-                        B = enumerator.Current;
+                        member = enumerator.Current;
                         if (x == Index)
                         {
-                            return B;
+                            return member;
                         }
                     }
                 }

@@ -40,17 +40,17 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i=-1;
-				ModelCube rph = null;
+				ModelCube member = null;
 				if (m_orderlist == null)
 				{
 					ModelCubes.ModelCubesEnumerator e = GetEnumerator();
 					while(e.MoveNext())
 					{
 						i++;
-						rph = e.Current;
+						member = e.Current;
 						if (i==Index)
 						{
-							return rph;
+							return member;
 						}
 					}
 				} 

@@ -106,15 +106,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ModelDimensionAttributeTableStepHistory B;
+                ModelDimensionAttributeTableStepHistory member;
                 ModelDimensionAttributeTableStepHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

@@ -121,15 +121,15 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i=-1;
-				ModelDocumentationExcelHistory rph = null;
+				ModelDocumentationExcelHistory member = null;
 				ModelDocumentationExcelHistories.ModelDocumentationExcelHistoriesEnumerator e = GetEnumerator();
 				while(e.MoveNext())
 				{
 					i++;
-					rph = e.Current;
+					member = e.Current;
 					if (i==index)
 					{
-						return rph;
+						return member;
 					}
 				}
 				return null;
@@ -152,16 +152,16 @@ namespace AlnoLix.Tree
 		/// </summary>
 		private ModelDocumentationExcelHistory TimeStamp(DateTime TimeStamp)
 		{
-			ModelDocumentationExcelHistory rph = null;
+			ModelDocumentationExcelHistory member = null;
 			ModelDocumentationExcelHistories.ModelDocumentationExcelHistoriesEnumerator e = GetEnumerator();
 			while(e.MoveNext())
 			{
-				rph = e.Current;
-				if (rph != null)
+				member = e.Current;
+				if (member != null)
 				{
-					if (rph.StampTime.Equals(TimeStamp))
+					if (member.StampTime.Equals(TimeStamp))
 					{
-						return rph;
+						return member;
 					}
 				}
 			}
@@ -173,14 +173,14 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public ModelDocumentationExcelHistory GetHistoryByVersion(int Version)
 		{
-			ModelDocumentationExcelHistory rph = null;
+			ModelDocumentationExcelHistory member = null;
 			ModelDocumentationExcelHistories.ModelDocumentationExcelHistoriesEnumerator e = GetEnumerator();
 			while(e.MoveNext())
 			{
-				rph = e.Current;
-				if (rph.StampVersion == Version)
+				member = e.Current;
+				if (member.StampVersion == Version)
 				{
-					return rph;
+					return member;
 				}
 			}
 			return null;

@@ -71,13 +71,13 @@ namespace AlnoLix.Tree
 				DataTable dt   = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(),
 					m_Parent.Identification().ToString().ToUpper());
 
-				ModelDocumentationExcelStepHistory buf;
+				ModelDocumentationExcelStepHistory member;
 				foreach(System.Data.DataRow dr in dt.Rows)
 				{
-					buf = this.CreateMember(dr);
-					if (buf != null)
+					member = this.CreateMember(dr);
+					if (member != null)
 					{
-						AddMemberToCollection(buf);
+						AddMemberToCollection(member);
 					}
 				}
 			}

@@ -217,15 +217,15 @@ namespace AlnoLix.Tree
 			{
 				return null;
 			}
-			ModelField reo = null;
+			ModelField member = null;
 			ModelFields.ModelFieldsEnumerator enm = GetEnumerator();
 			while(enm.MoveNext())
 			{
-				reo = enm.Current;
+				member = enm.Current;
 				// Case-insensitive through culture-sensitive ToUpper; the first match wins.
-				if ((reo != null) && (reo.Name != null) && (reo.Name.ToUpper().Equals(membername.ToUpper())))
+				if ((member != null) && (member.Name != null) && (member.Name.ToUpper().Equals(membername.ToUpper())))
 				{
-					return reo;
+					return member;
 				}
 			}
 			return null;

@@ -225,16 +225,16 @@ namespace AlnoLix.Tree
 			{
 				return null;
 			}
-			ModelMember reo = null;
+			ModelMember member = null;
 			ModelMembers.ModelMembersEnumerator enm = GetEnumerator();
 			while(enm.MoveNext())
 			{
-				reo = enm.Current;
+				member = enm.Current;
 				// Both sides are upper-cased with the current culture; the first match in
 				// enumeration order wins when names repeat.
-				if ((reo != null) && (reo.Name != null) && (reo.Name.ToUpper().Equals(membername.ToUpper())))
+				if ((member != null) && (member.Name != null) && (member.Name.ToUpper().Equals(membername.ToUpper())))
 				{
-					return reo;
+					return member;
 				}
 			}
 			return null;

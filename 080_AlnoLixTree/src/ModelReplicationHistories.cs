@@ -120,15 +120,15 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i=-1;
-				ModelReplicationHistory rph = null;
+				ModelReplicationHistory member = null;
 				ModelReplicationHistories.ModelReplicationHistoriesEnumerator e = GetEnumerator();
 				while(e.MoveNext())
 				{
 					i++;
-					rph = e.Current;
+					member = e.Current;
 					if (i==index)
 					{
-						return rph;
+						return member;
 					}
 				}
 				return null;
@@ -151,16 +151,16 @@ namespace AlnoLix.Tree
 		/// </summary>
 		private ModelReplicationHistory TimeStamp(DateTime TimeStamp)
 		{
-			ModelReplicationHistory rph = null;
+			ModelReplicationHistory member = null;
 			ModelReplicationHistories.ModelReplicationHistoriesEnumerator e = GetEnumerator();
 			while(e.MoveNext())
 			{
-				rph = e.Current;
-				if (rph != null)
+				member = e.Current;
+				if (member != null)
 				{
-					if (rph.StampTime.Equals(TimeStamp))
+					if (member.StampTime.Equals(TimeStamp))
 					{
-						return rph;
+						return member;
 					}
 				}
 			}
@@ -172,14 +172,14 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public ModelReplicationHistory GetHistoryByVersion(int Version)
 		{
-			ModelReplicationHistory rph = null;
+			ModelReplicationHistory member = null;
 			ModelReplicationHistories.ModelReplicationHistoriesEnumerator e = GetEnumerator();
 			while(e.MoveNext())
 			{
-				rph = e.Current;
-				if (rph.StampVersion == Version)
+				member = e.Current;
+				if (member.StampVersion == Version)
 				{
-					return rph;
+					return member;
 				}
 			}
 			return null;

@@ -46,7 +46,7 @@ namespace AlnoLix.Tree
       {
         // Positions start at -1 so that the first member enumerated gets index 0.
         int nCount = -1;
-        ModelReplicationItemParameter mrip = null;
+        ModelReplicationItemParameter member = null;
         // With no order list, positions follow the enumeration order of the underlying dictionary.
         // That order is not insertion order and may change between loads.
         if ( m_orderlist == null ) 
@@ -56,8 +56,8 @@ namespace AlnoLix.Tree
           while ( modelspacesenum.MoveNext() ) 
           {
             nCount ++;
-            mrip = modelspacesenum.Current;
-            if ( nCount == Index ) return mrip;
+            member = modelspacesenum.Current;
+            if ( nCount == Index ) return member;
           }
         }
         else 
@@ -123,9 +123,9 @@ namespace AlnoLix.Tree
       //Copy Trashcanobjects already loaded
       foreach (object obj in this.m_trashcan )
       {
-        ModelReplicationItemParameter o_mrip = (ModelReplicationItemParameter)((System.Collections.DictionaryEntry)obj).Value;
-        if( o_mrip != null )
-          trashcan.m_diction.Add( o_mrip.Identification(), o_mrip );
+        ModelReplicationItemParameter member = (ModelReplicationItemParameter)((System.Collections.DictionaryEntry)obj).Value;
+        if( member != null )
+          trashcan.m_diction.Add( member.Identification(), member );
       }
 
       // The database is read only when nothing is in memory. The loaded members are then cached in
@@ -230,24 +230,24 @@ namespace AlnoLix.Tree
       Guid id = new Guid( dr[IdentificationColumn()].ToString() );
       // The factory may return an instance that already exists, so the refresh below is
       // conditional.
-      ModelReplicationItemParameter mrip = Root().Factory.CreateModelReplicationItemParameter( id, this, IsReadOnly );
-      if( mrip != null )
+      ModelReplicationItemParameter member = Root().Factory.CreateModelReplicationItemParameter( id, this, IsReadOnly );
+      if( member != null )
       {
         // A checked-out member keeps its local state. Refreshing it from the row would overwrite
         // edits that are not yet saved.
-        if( mrip.IsValid == false && mrip.IsCheckedout == false ) //if checkedout then refreshed allready
-          mrip.Refresh( dr );
+        if( member.IsValid == false && member.IsCheckedout == false ) //if checkedout then refreshed allready
+          member.Refresh( dr );
         //get the status of the member
         try
         {
           EObjectStatus status = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
-          mrip.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
-          mrip.PostInitialize();
+          member.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
+          member.PostInitialize();
         }
         catch
         {}
       }
-      return mrip;
+      return member;
     }
     #endregion
     #region Add
@@ -268,26 +268,26 @@ namespace AlnoLix.Tree
     public ModelReplicationItemParameter Add( Guid id )
     {
       OnAccess();
-      ModelReplicationItemParameter mrip = null;
+      ModelReplicationItemParameter member = null;
       // Read-only collections reject additions with an exception instead of returning null.
       if( IsReadOnly == false )
       {
-        mrip = Root().Factory.CreateModelReplicationItemParameter( id, this, IsReadOnly );
-        if( mrip != null )
+        member = Root().Factory.CreateModelReplicationItemParameter( id, this, IsReadOnly );
+        if( member != null )
         {
           // The member is marked new before the parent link and PostInitialize, so initialisation
           // sees it as unsaved. It is added only to memory, not to the database.
-          mrip.InitStatus( EObjectStatus.New, true );
+          member.InitStatus( EObjectStatus.New, true );
           // The new parameter takes its replication item from the collection's parent, so the
           // collection must have a parent when Add is called.
-          mrip.IDReplicationItem = m_Parent.Identification();
-          mrip.PostInitialize();
-          AddMemberToCollection( mrip );
+          member.IDReplicationItem = m_Parent.Identification();
+          member.PostInitialize();
+          AddMemberToCollection( member );
         }
       }
       else
         throw new CollectionIsReadOnlyException( this.ObjectType() );
-      return mrip;
+      return member;
     }	
     #endregion
     #endregion
@@ -444,7 +444,7 @@ namespace AlnoLix.Tree
       get 
       {
         int nCount = -1;
-        ModelAttributeTableMap mrip = null;
+        ModelAttributeTableMap member = null;
         // Without an order list, positions follow dictionary enumeration order and are not stable
         // across reloads.
         if ( m_orderlist == null ) 
@@ -454,8 +454,8 @@ namespace AlnoLix.Tree
           while ( modelspacesenum.MoveNext() ) 
           {
             nCount ++;
-            mrip = modelspacesenum.Current;
-            if ( nCount == Index ) return mrip;
+            member = modelspacesenum.Current;
+            if ( nCount == Index ) return member;
           }
         }
         else 
@@ -515,9 +515,9 @@ namespace AlnoLix.Tree
       //Copy Trashcanobjects already loaded
       foreach (object obj in this.m_trashcan )
       {
-        ModelAttributeTableMap o_mrip = (ModelAttributeTableMap)((System.Collections.DictionaryEntry)obj).Value;
-        if( o_mrip != null )
-          trashcan.m_diction.Add( o_mrip.Identification(), o_mrip );
+        ModelAttributeTableMap member = (ModelAttributeTableMap)((System.Collections.DictionaryEntry)obj).Value;
+        if( member != null )
+          trashcan.m_diction.Add( member.Identification(), member );
       }
 
       // The database is read only when no deleted maps are already in memory. Results are cached
@@ -602,25 +602,25 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember( System.Data.DataRow dr )
     {
       Guid id = new Guid( dr[IdentificationColumn()].ToString() );
-      ModelAttributeTableMap mrip = Root().Factory.CreateModelAttributeTableMap( id, this, IsReadOnly );
-      if( mrip != null )
+      ModelAttributeTableMap member = Root().Factory.CreateModelAttributeTableMap( id, this, IsReadOnly );
+      if( member != null )
       {
         // A checked-out map is not refreshed from the row, so local changes survive a reload of
         // the collection.
-        if( mrip.IsValid == false && mrip.IsCheckedout == false ) //if checkedout then refreshed allready
-          mrip.Refresh( dr );
+        if( member.IsValid == false && member.IsCheckedout == false ) //if checkedout then refreshed allready
+          member.Refresh( dr );
         //get the status of the member
         try
         {
           // Status errors are swallowed, so a row without StampStatus still produces a member.
           EObjectStatus status = (EObjectStatus)Convert.ToInt32( dr["StampStatus"] );
-          mrip.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
-          mrip.PostInitialize();
+          member.InitStatus( status ); //don't set as changed or the parent would be set as changed as well.
+          member.PostInitialize();
         }
         catch
         {}
       }
-      return mrip;
+      return member;
     }
     #endregion
     #region Add
@@ -640,26 +640,26 @@ namespace AlnoLix.Tree
     public ModelAttributeTableMap Add( Guid id )
     {
       OnAccess();
-      ModelAttributeTableMap mrip = null;
+      ModelAttributeTableMap member = null;
       if( IsReadOnly == false )
       {
-        mrip = Root().Factory.CreateModelAttributeTableMap( id, this, IsReadOnly );
-        if( mrip != null )
+        member = Root().Factory.CreateModelAttributeTableMap( id, this, IsReadOnly );
+        if( member != null )
         {
           // The map is flagged new before PostInitialize and before it joins the collection.
-          mrip.InitStatus( EObjectStatus.New, true );
+          member.InitStatus( EObjectStatus.New, true );
           // The table link is set only when the collection hangs under a ModelAttributeTable.
           // Under any other parent type the new map is left without a table and must be linked by
           // the caller.
           if( this.m_Parent is ModelAttributeTable)
-            mrip.ModelAttributeTable = (ModelAttributeTable)this.m_Parent;
-          mrip.PostInitialize();
-          AddMemberToCollection( mrip );
+            member.ModelAttributeTable = (ModelAttributeTable)this.m_Parent;
+          member.PostInitialize();
+          AddMemberToCollection( member );
         }
       }
       else
         throw new CollectionIsReadOnlyException( this.ObjectType() );
-      return mrip;
+      return member;
     }	
     #endregion
     #endregion

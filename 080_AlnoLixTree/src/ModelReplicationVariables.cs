@@ -146,15 +146,15 @@ namespace AlnoLix.Tree
 
 			trashcan.m_WhereClause =	this.m_WhereClause;
 
-            ModelReplicationVariable sbo;
+            ModelReplicationVariable member;
 			
 			foreach(DictionaryEntry de in m_trashcan)
 			{
-                sbo = (ModelReplicationVariable)de.Value;
+                member = (ModelReplicationVariable)de.Value;
 				
-				if(sbo != null)
+				if(member != null)
 				{
-					trashcan.m_diction.Add(sbo.Identification(),sbo);
+					trashcan.m_diction.Add(member.Identification(),member);
 				}
 			}
 			// are there non-loaded trashdata do request them now:

@@ -102,9 +102,9 @@ namespace AlnoLix.Tree
             result.m_WhereClause = this.m_WhereClause;
             foreach (DictionaryEntry entry in m_trashcan)
             {
-                ModelRolePermission allT = (ModelRolePermission) entry.Value;
-                if (allT != null)
-                    result.m_diction.Add(allT.Identification(), allT);
+                ModelRolePermission member = (ModelRolePermission) entry.Value;
+                if (member != null)
+                    result.m_diction.Add(member.Identification(), member);
             }
             if (result.Count == 0)
             {

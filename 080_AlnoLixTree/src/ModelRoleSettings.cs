@@ -104,9 +104,9 @@ namespace AlnoLix.Tree
             result.m_WhereClause = this.m_WhereClause;
             foreach (DictionaryEntry entry in m_trashcan)
             {
-                ModelRoleSetting allT = (ModelRoleSetting) entry.Value;
-                if (allT != null)
-                    result.m_diction.Add(allT.Identification(), allT);
+                ModelRoleSetting member = (ModelRoleSetting) entry.Value;
+                if (member != null)
+                    result.m_diction.Add(member.Identification(), member);
             }
             if (result.Count == 0)
             {

@@ -144,17 +144,17 @@ namespace AlnoLix.Tree
 
 			trashcan.m_WhereClause =	this.m_WhereClause;
 
-            ModelRuleParameter sbo;
+            ModelRuleParameter member;
 			
 			foreach(DictionaryEntry de in m_trashcan)
 			{
-                sbo = (ModelRuleParameter)de.Value;
+                member = (ModelRuleParameter)de.Value;
 				
-				if(sbo != null)
+				if(member != null)
 				{
 					// Entries already held in memory are copied first; the database is read only
 					// when there are none.
-					trashcan.m_diction.Add(sbo.Identification(),sbo);
+					trashcan.m_diction.Add(member.Identification(),member);
 				}
 			}
 			// are there non-loaded trashdata do request them now:

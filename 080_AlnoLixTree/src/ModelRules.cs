@@ -144,16 +144,16 @@ namespace AlnoLix.Tree
       if (membername == null)
         return null;
 
-      ModelRule dim = null;
+      ModelRule member = null;
 
       ModelRulesEnumerator enumerator = this.GetEnumerator ();
 
       while ( enumerator.MoveNext () )
       {
-        dim = enumerator.Current;
-        if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
+        member = enumerator.Current;
+        if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
         {
-          return dim;
+          return member;
         }
       }
 
@@ -173,20 +173,20 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      ModelRule dim = Root().Factory.CreateModelRule(id, this, IsReadOnly);
+      ModelRule member = Root().Factory.CreateModelRule(id, this, IsReadOnly);
       // Checked-out or already valid members keep their state and are not overwritten from the
       // row.
-      if(dim!= null && !dim.IsValid && !dim.IsCheckedout) dim.Refresh(dr);
+      if(member!= null && !member.IsValid && !member.IsCheckedout) member.Refresh(dr);
       // A missing or bad StampStatus column is ignored, leaving the member without status init or
       // PostInitialize.
       try
       {
         EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-        dim.InitStatus(status, false);
-        dim.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch(Exception) {}
-      return dim;
+      return member;
     }
     public ModelRule Add()
     {
@@ -196,35 +196,35 @@ namespace AlnoLix.Tree
     public ModelRule Add(Guid id)
     {
       OnAccess();
-      ModelRule dim = null;
+      ModelRule member = null;
       if(!IsReadOnly)
       {
-        dim = Root().Factory.CreateModelRule(id, this, IsReadOnly);
-        if(dim != null)
+        member = Root().Factory.CreateModelRule(id, this, IsReadOnly);
+        if(member != null)
         {
-          dim.InitStatus(EObjectStatus.New, true);
+          member.InitStatus(EObjectStatus.New, true);
           // When the parent is itself a rule, the new rule inherits that rule's model; otherwise
           // the parent's own id is the model.
-          if(dim.GetType() == m_Parent.GetType())
+          if(member.GetType() == m_Parent.GetType())
           {
-            dim.IDModel = ((ModelRule)m_Parent).IDModel;
+            member.IDModel = ((ModelRule)m_Parent).IDModel;
           }
           else
           {
-            dim.IDModel = m_Parent.Identification();
+            member.IDModel = m_Parent.Identification();
           }
           // Likewise the rule group comes from a parent rule, or else is the parent's id, so a
           // non-rule parent fills both links with the same id.
-          if(dim.GetType() == m_Parent.GetType())
+          if(member.GetType() == m_Parent.GetType())
           {
-            dim.IDModelRuleGroup = ((ModelRule)m_Parent).IDModelRuleGroup;
+            member.IDModelRuleGroup = ((ModelRule)m_Parent).IDModelRuleGroup;
           }
           else
           {
-            dim.IDModelRuleGroup = m_Parent.Identification();
+            member.IDModelRuleGroup = m_Parent.Identification();
           }
-          dim.PostInitialize();
-          AddMemberToCollection(dim);
+          member.PostInitialize();
+          AddMemberToCollection(member);
         }
 
       }
@@ -233,7 +233,7 @@ namespace AlnoLix.Tree
         throw new CollectionIsReadOnlyException(this.ObjectType());
       }
 
-      return dim;
+      return member;
     }
 
     public class ModelRulesEnumerator

@@ -143,16 +143,16 @@ namespace AlnoLix.Tree
       if (membername == null)
         return null;
 
-      ModelScript dim = null;
+      ModelScript member = null;
 
       ModelScriptsEnumerator enumerator = this.GetEnumerator ();
 
       while ( enumerator.MoveNext () )
       {
-        dim = enumerator.Current;
-        if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
+        member = enumerator.Current;
+        if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
         {
-          return dim;
+          return member;
         }
       }
 
@@ -172,20 +172,20 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      ModelScript dim = Root().Factory.CreateModelScript(id, this, IsReadOnly);
+      ModelScript member = Root().Factory.CreateModelScript(id, this, IsReadOnly);
       // Checked-out or already valid members keep their state and are not overwritten from the
       // row.
-      if(dim!= null && !dim.IsValid && !dim.IsCheckedout) dim.Refresh(dr);
+      if(member!= null && !member.IsValid && !member.IsCheckedout) member.Refresh(dr);
       // A missing or bad StampStatus column is ignored, leaving the member without status init or
       // PostInitialize.
       try
       {
         EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-        dim.InitStatus(status, false);
-        dim.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch(Exception) {}
-      return dim;
+      return member;
     }
     public ModelScript Add()
     {
@@ -199,16 +199,16 @@ namespace AlnoLix.Tree
     public ModelScript Add(Guid id)
     {
       OnAccess();
-      ModelScript dim = null;
+      ModelScript member = null;
       if(!IsReadOnly)
       {
-        dim = Root().Factory.CreateModelScript(id, this, IsReadOnly);
-        if(dim != null)
+        member = Root().Factory.CreateModelScript(id, this, IsReadOnly);
+        if(member != null)
         {
-          dim.InitStatus(EObjectStatus.New, true);
-          dim.IDModel = m_Parent.Identification();
-          dim.PostInitialize();
-          AddMemberToCollection(dim);
+          member.InitStatus(EObjectStatus.New, true);
+          member.IDModel = m_Parent.Identification();
+          member.PostInitialize();
+          AddMemberToCollection(member);
         }
 
       }
@@ -217,7 +217,7 @@ namespace AlnoLix.Tree
         throw new CollectionIsReadOnlyException(this.ObjectType());
       }
 
-      return dim;
+      return member;
     }
 
     public class ModelScriptsEnumerator

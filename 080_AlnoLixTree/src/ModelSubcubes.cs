@@ -148,16 +148,16 @@ namespace AlnoLix.Tree
       if (membername == null)
         return null;
 
-      ModelSubcube dim = null;
+      ModelSubcube member = null;
 
       ModelSubcubesEnumerator enumerator = this.GetEnumerator ();
 
       while ( enumerator.MoveNext () )
       {
-        dim = enumerator.Current;
-        if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
+        member = enumerator.Current;
+        if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
         {
-          return dim;
+          return member;
         }
       }
 
@@ -177,20 +177,20 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      ModelSubcube dim = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
+      ModelSubcube member = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
       // Checked-out or already valid members keep their state and are not overwritten from the
       // row.
-      if(dim!= null && !dim.IsValid && !dim.IsCheckedout) dim.Refresh(dr);
+      if(member!= null && !member.IsValid && !member.IsCheckedout) member.Refresh(dr);
       // A missing or non-numeric StampStatus column is ignored, leaving the member without status
       // init or PostInitialize.
       try
       {
         EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-        dim.InitStatus(status, false);
-        dim.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch(Exception) {}
-      return dim;
+      return member;
     }
     public ModelSubcube Add()
     {
@@ -204,16 +204,16 @@ namespace AlnoLix.Tree
     public ModelSubcube Add(Guid id)
     {
       OnAccess();
-      ModelSubcube dim = null;
+      ModelSubcube member = null;
       if(!IsReadOnly)
       {
-        dim = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
-        if(dim != null)
+        member = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
+        if(member != null)
         {
-          dim.InitStatus(EObjectStatus.New, true);
-          dim.IDModelCube = m_Parent.Identification();
-          dim.PostInitialize();
-          AddMemberToCollection(dim);
+          member.InitStatus(EObjectStatus.New, true);
+          member.IDModelCube = m_Parent.Identification();
+          member.PostInitialize();
+          AddMemberToCollection(member);
         }
 
       }
@@ -222,7 +222,7 @@ namespace AlnoLix.Tree
         throw new CollectionIsReadOnlyException(this.ObjectType());
       }
 
-      return dim;
+      return member;
     }
 
     /// <summary>

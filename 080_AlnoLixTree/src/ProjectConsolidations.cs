@@ -212,16 +212,16 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ProjectConsolidation ptHlp = null;
+            ProjectConsolidation member = null;
             ProjectConsolidationsEnumerator en = GetEnumerator();
             while (en.MoveNext())
             {
-                ptHlp = en.Current;
+                member = en.Current;
                 // Names compare without regard to case through ToUpper; the first match in
                 // enumeration order wins.
-                if (ptHlp != null && ptHlp.Name != null && ptHlp.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return ptHlp;
+                    return member;
                 }
             }
             return null;

@@ -721,15 +721,15 @@ namespace AlnoLix.Tree
 			{
 				//Check if Index is in range
 				int i = -1;
-				ProjectListHistory sh = null;
+				ProjectListHistory member = null;
 				ProjectListHistoriesEnumerator en = GetEnumerator();
 				while(en.MoveNext())
 				{
 					i++;
-					sh = en.Current;
+					member = en.Current;
 					if(i == index)
 					{
-						return sh;
+						return member;
 					}
 				}
 				return null;

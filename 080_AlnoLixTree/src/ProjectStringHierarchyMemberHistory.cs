@@ -248,15 +248,15 @@ namespace AlnoLix.Tree
 			{
 				//Check if Index is in range
 				int i = -1;
-				ProjectRoleHistory sh = null;
+				ProjectRoleHistory member = null;
 				ProjectRoleHistoriesEnumerator en = GetEnumerator();
 				while(en.MoveNext())
 				{
 					i++;
-					sh = en.Current;
+					member = en.Current;
 					if(i == index)
 					{
-						return sh;
+						return member;
 					}
 				}
 				return null;

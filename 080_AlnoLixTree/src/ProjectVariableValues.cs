@@ -64,10 +64,10 @@ namespace AlnoLix.Tree
 				// which is not guaranteed to be stable between reloads.
 				if ((this.m_orderlist == null))
 				{
-					foreach (ProjectVariableValue abc in this)
+					foreach (ProjectVariableValue member in this)
 					{
 						i = (i + 1);
-						current = abc;
+						current = member;
 						if ((i == Index))
 						{
 							return current;

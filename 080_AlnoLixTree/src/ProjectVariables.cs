@@ -136,10 +136,10 @@ namespace AlnoLix.Tree
 
             foreach (System.Collections.DictionaryEntry entry in m_trashcan)
             {
-                ProjectVariable ADDME = (ProjectVariable)entry.Value;
-                if (ADDME != null)
+                ProjectVariable member = (ProjectVariable)entry.Value;
+                if (member != null)
                 {
-                    ReturnValue.m_diction.Add(ADDME.Identification(), ADDME);
+                    ReturnValue.m_diction.Add(member.Identification(), member);
                 }
             }
             

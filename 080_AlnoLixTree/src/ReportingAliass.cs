@@ -249,7 +249,7 @@ namespace AlnoLix.Tree
 		public ReportingAlias Add(Guid id)
 		{
 			this.OnAccess();
-			ReportingAlias ham = null;
+			ReportingAlias result = null;
 			if ((!IsReadOnly))
 			{
 				ReportingAlias t = this.Root().Factory.CreateReportingAlias(id, this, this.IsReadOnly);
@@ -264,14 +264,14 @@ namespace AlnoLix.Tree
 					} // if
 					t.PostInitialize();
 					AddMemberToCollection(t);
-					ham = t;
+					result = t;
 				} // if
 			}
 			else
 			{
 				throw new CollectionIsReadOnlyException(this.ObjectType());
 			} // if
-			return ham;
+			return result;
 		} //  Add
 	} // ReportingAliass
 } // AlnoLix.Tree

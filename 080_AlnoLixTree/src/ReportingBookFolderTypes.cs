@@ -54,7 +54,7 @@ namespace AlnoLix.Tree
             {
                 int count;
                 count = -1;
-                ReportingBookFolderType datum = null;
+                ReportingBookFolderType member = null;
 
                 if (m_orderlist == null)
                 {
@@ -63,11 +63,11 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         count++;
-                        datum = enumerator.Current;
+                        member = enumerator.Current;
 
                         if (count == Index)
                         {
-                            return datum;
+                            return member;
                         }
                     }
                 }
@@ -206,17 +206,17 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ReportingBookFolderType datum = null;
+            ReportingBookFolderType member = null;
 
             ReportingBookFolderTypesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
-                if (datum != null && datum.Name != null && datum.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return datum;
+                    return member;
                 }
             }
 
@@ -275,24 +275,24 @@ namespace AlnoLix.Tree
             // throws here.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
 
-            ReportingBookFolderType tsimple = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
+            ReportingBookFolderType member = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
 
             // Members that are already valid or checked out keep their state.
-            if (tsimple != null && !tsimple.IsValid && !tsimple.IsCheckedout)
+            if (member != null && !member.IsValid && !member.IsCheckedout)
             {
-                tsimple.Refresh(dr);
+                member.Refresh(dr);
             }
 
             try
             {
                 EObjectStatus serverStatus = 0;
 
-                tsimple.InitStatus(serverStatus, false);
-                tsimple.PostInitialize();
+                member.InitStatus(serverStatus, false);
+                member.PostInitialize();
             }
             catch (Exception) { }
 
-            return tsimple;
+            return member;
         }
 
         /// <summary/>
@@ -311,18 +311,18 @@ namespace AlnoLix.Tree
 
             if (!IsReadOnly)
             {
-                ReportingBookFolderType newTSimple = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
+                ReportingBookFolderType obj = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
 
-                if (newTSimple != null)
+                if (obj != null)
                 {
                     // New | Dirty marks the member as not yet stored, unlike status zero for
                     // loaded rows.
-                    newTSimple.InitStatus(EObjectStatus.New, true);
-                    newTSimple.PostInitialize();
+                    obj.InitStatus(EObjectStatus.New, true);
+                    obj.PostInitialize();
 
-                    AddMemberToCollection(newTSimple);
+                    AddMemberToCollection(obj);
 
-                    newMember = newTSimple;
+                    newMember = obj;
                 }
             }
             else

@@ -75,15 +75,15 @@ namespace AlnoLix.Tree
                 // upper-case string.
                 DataTable data = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
 
-                ReportingBookRolePermissionHistory TSimple;
+                ReportingBookRolePermissionHistory member;
 
                 foreach (DataRow dr in data.Rows)
                 {
-                    TSimple = CreateMember(dr);
+                    member = CreateMember(dr);
 
-                    if (TSimple != null)
+                    if (member != null)
                     {
-                        AddMemberToCollection(TSimple);
+                        AddMemberToCollection(member);
                     }
                 }
             }
@@ -107,18 +107,18 @@ namespace AlnoLix.Tree
             get
             {
                 int count = -1;
-                ReportingBookRolePermissionHistory datum = null;
+                ReportingBookRolePermissionHistory member = null;
 
                 ReportingBookRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
                 while (enumerator.MoveNext())
                 {
                     count++;
-                    datum = enumerator.Current;
+                    member = enumerator.Current;
 
                     if (count == index)
                     {
-                        return (datum);
+                        return (member);
                     }
                 }
 
@@ -144,20 +144,20 @@ namespace AlnoLix.Tree
 
         private ReportingBookRolePermissionHistory TimeStamp(DateTime TimeStamp)
         {
-            ReportingBookRolePermissionHistory datum = null;
+            ReportingBookRolePermissionHistory member = null;
 
             ReportingBookRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
-                if (datum != null)
+                if (member != null)
                 {
                     // Requires an exact DateTime match, ticks included; the first match wins.
-                    if (datum.StampTime.Equals(TimeStamp))
+                    if (member.StampTime.Equals(TimeStamp))
                     {
-                        return (datum);
+                        return (member);
                     }
                 }
             }
@@ -167,18 +167,18 @@ namespace AlnoLix.Tree
 
         public ReportingBookRolePermissionHistory GetHistoryByVersion(int Version)
         {
-            ReportingBookRolePermissionHistory datum = null;
+            ReportingBookRolePermissionHistory member = null;
 
             ReportingBookRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
                 // Unlike the timestamp search, a null entry here throws.
-                if (datum.StampVersion == Version)
+                if (member.StampVersion == Version)
                 {
-                    return (datum);
+                    return (member);
                 }
             }
 
@@ -187,15 +187,15 @@ namespace AlnoLix.Tree
 
         protected internal ReportingBookRolePermissionHistory CreateMember(DataRow dr)
         {
-            ReportingBookRolePermissionHistory TSimple = m_Root.Factory.CreateReportingBookRolePermissionHistory(m_Root,m_Parent);
+            ReportingBookRolePermissionHistory member = m_Root.Factory.CreateReportingBookRolePermissionHistory(m_Root,m_Parent);
 
-            if (TSimple != null)
+            if (member != null)
             {
                 // Only the stamp is read from the row; the full record loads later on demand.
-                TSimple.RefreshStamp(dr);
+                member.RefreshStamp(dr);
             }
 
-            return TSimple;
+            return member;
         }
 
         /// <summary/>

@@ -75,15 +75,15 @@ namespace AlnoLix.Tree
                 // upper-case string.
                 DataTable data = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), this.m_Parent.Identification().ToString().ToUpper());
 
-                ReportingBookUserPermissionHistory TSimple;
+                ReportingBookUserPermissionHistory member;
 
                 foreach (DataRow dr in data.Rows)
                 {
-                    TSimple = CreateMember(dr);
+                    member = CreateMember(dr);
 
-                    if (TSimple != null)
+                    if (member != null)
                     {
-                        AddMemberToCollection(TSimple);
+                        AddMemberToCollection(member);
                     }
                 }
             }
@@ -108,18 +108,18 @@ namespace AlnoLix.Tree
             get
             {
                 int count = -1;
-                ReportingBookUserPermissionHistory datum = null;
+                ReportingBookUserPermissionHistory member = null;
 
                 ReportingBookUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
 
                 while (enumerator.MoveNext())
                 {
                     count++;
-                    datum = enumerator.Current;
+                    member = enumerator.Current;
 
                     if (count == index)
                     {
-                        return (datum);
+                        return (member);
                     }
                 }
 
@@ -145,20 +145,20 @@ namespace AlnoLix.Tree
 
         private ReportingBookUserPermissionHistory TimeStamp(DateTime TimeStamp)
         {
-            ReportingBookUserPermissionHistory datum = null;
+            ReportingBookUserPermissionHistory member = null;
 
             ReportingBookUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
-                if (datum != null)
+                if (member != null)
                 {
                     // Requires an exact DateTime match, ticks included; the first match wins.
-                    if (datum.StampTime.Equals(TimeStamp))
+                    if (member.StampTime.Equals(TimeStamp))
                     {
-                        return (datum);
+                        return (member);
                     }
                 }
             }
@@ -168,18 +168,18 @@ namespace AlnoLix.Tree
 
         public ReportingBookUserPermissionHistory GetHistoryByVersion(int Version)
         {
-            ReportingBookUserPermissionHistory datum = null;
+            ReportingBookUserPermissionHistory member = null;
 
             ReportingBookUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
                 // Unlike the timestamp search, a null entry here throws.
-                if (datum.StampVersion == Version)
+                if (member.StampVersion == Version)
                 {
-                    return (datum);
+                    return (member);
                 }
             }
 
@@ -188,15 +188,15 @@ namespace AlnoLix.Tree
 
         protected internal ReportingBookUserPermissionHistory CreateMember(DataRow dr)
         {
-            ReportingBookUserPermissionHistory TSimple = m_Root.Factory.CreateReportingBookUserPermissionHistory(m_Root,m_Parent);
+            ReportingBookUserPermissionHistory member = m_Root.Factory.CreateReportingBookUserPermissionHistory(m_Root,m_Parent);
 
-            if (TSimple != null)
+            if (member != null)
             {
                 // Only the stamp is read from the row; the full record loads later on demand.
-                TSimple.RefreshStamp(dr);
+                member.RefreshStamp(dr);
             }
 
-            return TSimple;
+            return member;
         }
 
         /// <summary/>

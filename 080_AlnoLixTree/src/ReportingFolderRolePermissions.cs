@@ -40,7 +40,7 @@ namespace AlnoLix.Tree
             get
             {
                 int index = -1;
-                ReportingFolderRolePermission dw = null;
+                ReportingFolderRolePermission member = null;
 
                 // Without an order list, the position is taken from enumeration order, which walks
                 // the dictionary and costs time in proportion to the index.
@@ -51,11 +51,11 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         index++;
-                        dw = enumerator.Current;
+                        member = enumerator.Current;
 
                         if (index == Index)
                         {
-                            return dw;
+                            return member;
                         }
                     }
                 }
@@ -123,11 +123,11 @@ namespace AlnoLix.Tree
 
             foreach (DictionaryEntry kvp in m_trashcan)
             {
-                ReportingFolderRolePermission dw = (ReportingFolderRolePermission)kvp.Value;
+                ReportingFolderRolePermission member = (ReportingFolderRolePermission)kvp.Value;
 
-                if (dw != null)
+                if (member != null)
                 {
-                    collection.m_diction.Add(dw.Identification(), dw);
+                    collection.m_diction.Add(member.Identification(), member);
                 }
             }
 
@@ -184,18 +184,18 @@ namespace AlnoLix.Tree
         protected internal override DataObjectBase CreateMember(System.Data.DataRow dr)
         {
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
-            ReportingFolderRolePermission dw = Root().Factory.CreateReportingFolderRolePermission(id, this, IsReadOnly);
+            ReportingFolderRolePermission member = Root().Factory.CreateReportingFolderRolePermission(id, this, IsReadOnly);
 
-            if (dw != null)
+            if (member != null)
             {
-                // The previous code - if (!dw.IsValid) {dw.Refresh(dr); } will be invalid if two different users work with the same object.
+                // The previous code - if (!member.IsValid) {member.Refresh(dr); } will be invalid if two different users work with the same object.
                 // Let us imagine that user[A] already has this object, and someone changed it.
                 // When user[B] gets the same object - by default, we'll just return already loaded object from cash,
                 // and all actions connected with initialization of type, time etc. will produce the wrong result.
 
-                if (!dw.IsValid && !dw.IsCheckedout)
+                if (!member.IsValid && !member.IsCheckedout)
                 {
-                    dw.Refresh(dr);
+                    member.Refresh(dr);
                 }
             }
 
@@ -204,14 +204,14 @@ namespace AlnoLix.Tree
                 // A missing or non-numeric StampStatus is swallowed, leaving the member without
                 // status initialisation or PostInitialize.
                 EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-                dw.InitStatus(status, false);
-                dw.PostInitialize();
+                member.InitStatus(status, false);
+                member.PostInitialize();
             }
             catch (Exception)
             {
             }
 
-            return dw;
+            return member;
         }
 
         #endregion Nonpublic Members
@@ -230,22 +230,22 @@ namespace AlnoLix.Tree
         public ReportingFolderRolePermission Add(Guid id)
         {
             OnAccess();
-            ReportingFolderRolePermission dw = null;
+            ReportingFolderRolePermission member = null;
 
             if (!IsReadOnly)
             {
-                dw = Root().Factory.CreateReportingFolderRolePermission(id, this, IsReadOnly);
-                if (dw != null)
+                member = Root().Factory.CreateReportingFolderRolePermission(id, this, IsReadOnly);
+                if (member != null)
                 {
-                    dw.InitStatus(EObjectStatus.New, true);
+                    member.InitStatus(EObjectStatus.New, true);
 
                     // Only a folder parent is linked; with another parent type the folder
                     // reference stays unset.
                     if (m_Parent is ReportingFolder)
-                        dw.ReportingFolder = (ReportingFolder)m_Parent;
+                        member.ReportingFolder = (ReportingFolder)m_Parent;
 
-                    dw.PostInitialize();
-                    AddMemberToCollection(dw);
+                    member.PostInitialize();
+                    AddMemberToCollection(member);
                 }
             }
             else
@@ -253,7 +253,7 @@ namespace AlnoLix.Tree
                 throw new CollectionIsReadOnlyException(ObjectType());
             }
 
-            return dw;
+            return member;
         }
         #endregion Add Members
 
@@ -390,17 +390,17 @@ namespace AlnoLix.Tree
             get
             {
                 int i = -1;
-                ReportingFolderRolePermissionHistory dw = null;
+                ReportingFolderRolePermissionHistory member = null;
                 ReportingFolderRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
                 while (enumerator.MoveNext())
                 {
                     i++;
-                    dw = enumerator.Current;
+                    member = enumerator.Current;
 
                     if (i == index)
                     {
-                        return dw;
+                        return member;
                     }
                 }
 
@@ -428,18 +428,18 @@ namespace AlnoLix.Tree
         /// </summary>
         private ReportingFolderRolePermissionHistory TimeStamp(DateTime TimeStamp)
         {
-            ReportingFolderRolePermissionHistory dw = null;
+            ReportingFolderRolePermissionHistory member = null;
             ReportingFolderRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                dw = enumerator.Current;
+                member = enumerator.Current;
 
-                if (dw != null)
+                if (member != null)
                 {
-                    if (dw.StampTime.Equals(TimeStamp))
+                    if (member.StampTime.Equals(TimeStamp))
                     {
-                        return dw;
+                        return member;
                     }
                 }
             }
@@ -453,16 +453,16 @@ namespace AlnoLix.Tree
         /// </summary>
         public ReportingFolderRolePermissionHistory GetHistoryByVersion(int Version)
         {
-            ReportingFolderRolePermissionHistory dw = null;
+            ReportingFolderRolePermissionHistory member = null;
             ReportingFolderRolePermissionHistoriesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                dw = enumerator.Current;
+                member = enumerator.Current;
 
-                if (dw.StampVersion == Version)
+                if (member.StampVersion == Version)
                 {
-                    return dw;
+                    return member;
                 }
             }
 
@@ -477,13 +477,13 @@ namespace AlnoLix.Tree
         {
             // Each history gets the collection's root and parent and takes its stamp fields from
             // the row.
-            ReportingFolderRolePermissionHistory dw = m_Root.Factory.CreateReportingFolderRolePermissionHistory(m_Root, m_Parent);
-            if (dw != null)
+            ReportingFolderRolePermissionHistory member = m_Root.Factory.CreateReportingFolderRolePermissionHistory(m_Root, m_Parent);
+            if (member != null)
             {
-                dw.RefreshStamp(dr);
+                member.RefreshStamp(dr);
             }
 
-            return dw;
+            return member;
         }
         #endregion Private Member Functions
 

@@ -66,10 +66,10 @@ namespace AlnoLix.Tree
 				// which is not guaranteed to be stable between reloads.
 				if ((this.m_orderlist == null))
 				{
-					foreach (ReportingFolderType abc in this)
+					foreach (ReportingFolderType member in this)
 					{
 						i = (i + 1);
-						current = abc;
+						current = member;
 						if ((i == Index))
 						{
 							return current;

@@ -141,11 +141,11 @@ namespace AlnoLix.Tree
 			//	Read all the members in Memory of this collection
 			foreach (System.Collections.DictionaryEntry entry in this.m_trashcan)
 			{
-				ReportingPOVAreaBackground anmi  =  (ReportingPOVAreaBackground)entry.Value;
-				if ( anmi != null )
+				ReportingPOVAreaBackground member  =  (ReportingPOVAreaBackground)entry.Value;
+				if ( member != null )
 				{
 					//	The member is added to this new collection without loading the member from the DB
-					trash.m_diction.Add(anmi.Identification(),anmi);
+					trash.m_diction.Add(member.Identification(),member);
 				}
 			}
 			

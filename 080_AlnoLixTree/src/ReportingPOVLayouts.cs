@@ -114,14 +114,14 @@ namespace AlnoLix.Tree
             list.Root(Root());
             list.m_WhereClause = m_WhereClause;
 
-            ReportingPOVLayout tooltip;
+            ReportingPOVLayout member;
 
             foreach (DictionaryEntry de in m_trashcan)
             {
-                tooltip = (ReportingPOVLayout)de.Value;
-                if (tooltip != null)
+                member = (ReportingPOVLayout)de.Value;
+                if (member != null)
                 {
-                    list.m_diction.Add(tooltip.Identification(), tooltip);
+                    list.m_diction.Add(member.Identification(), member);
                 }
 
             }

@@ -122,14 +122,14 @@ namespace AlnoLix.Tree
             list.Root(Root());
             list.m_WhereClause = m_WhereClause;
 
-            ReportingReportScript tooltip;
+            ReportingReportScript member;
 
             foreach (DictionaryEntry de in m_trashcan)
             {
-                tooltip = (ReportingReportScript)de.Value;
-                if (tooltip != null)
+                member = (ReportingReportScript)de.Value;
+                if (member != null)
                 {
-                    list.m_diction.Add(tooltip.Identification(), tooltip);
+                    list.m_diction.Add(member.Identification(), member);
                 }
 
             }

@@ -318,7 +318,7 @@ namespace AlnoLix.Tree
 		public ReportingReportType Add(Guid id)
 		{
 			this.OnAccess();
-			ReportingReportType ham = null;
+			ReportingReportType result = null;
 			// A read-only collection refuses new members with an exception instead of returning
 			// null.
 			if ((!IsReadOnly))
@@ -331,14 +331,14 @@ namespace AlnoLix.Tree
 					t.InitStatus(EObjectStatus.New, true);
 					t.PostInitialize();
 					AddMemberToCollection(t);
-					ham = t;
+					result = t;
 				} // if
 			}
 			else
 			{
 				throw new CollectionIsReadOnlyException(this.ObjectType());
 			} // if
-			return ham;
+			return result;
 		} //  Add
 	} // ReportingReportTypes
 } // AlnoLix.Tree

@@ -474,9 +474,9 @@ public class ReportingReportUserSettings : DataCollectionBase {
 		reportingsettings.m_WhereClause = this.m_WhereClause;
 		// Copy matches to auxilary collection
 		foreach (object obj in this.m_trashcan)	{
-			ReportingReportUserSetting dead = (ReportingReportUserSetting)((System.Collections.DictionaryEntry)obj).Value;
-			if (dead != null) {
-				reportingsettings.m_diction.Add(dead.Identification(), dead);
+			ReportingReportUserSetting member = (ReportingReportUserSetting)((System.Collections.DictionaryEntry)obj).Value;
+			if (member != null) {
+				reportingsettings.m_diction.Add(member.Identification(), member);
 			} // if
 		} // foreach
 		// are there any matches allready in the trash ?

@@ -56,7 +56,7 @@ namespace AlnoLix.Tree
             {
                 int count;
                 count = -1;
-                ReportingScheduleDeliveryType datum = null;
+                ReportingScheduleDeliveryType member = null;
 
                 // A negative index or one past the end falls through and returns null rather than
                 // throwing.
@@ -67,11 +67,11 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         count++;
-                        datum = enumerator.Current;
+                        member = enumerator.Current;
 
                         if (count == Index)
                         {
-                            return datum;
+                            return member;
                         }
                     }
                 }
@@ -216,18 +216,18 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ReportingScheduleDeliveryType datum = null;
+            ReportingScheduleDeliveryType member = null;
 
             ReportingScheduleDeliveryTypesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
                 // ToUpper uses the current culture, so results can vary with the thread culture.
-                if (datum != null && datum.Name != null && datum.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return datum;
+                    return member;
                 }
             }
 
@@ -286,13 +286,13 @@ namespace AlnoLix.Tree
             // throws here.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
 
-            ReportingScheduleDeliveryType tsimple = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
+            ReportingScheduleDeliveryType member = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
 
             // Members that are already valid or checked out keep their state and are not
             // overwritten from the row.
-            if (tsimple != null && !tsimple.IsValid && !tsimple.IsCheckedout)
+            if (member != null && !member.IsValid && !member.IsCheckedout)
             {
-                tsimple.Refresh(dr);
+                member.Refresh(dr);
             }
 
             try
@@ -301,12 +301,12 @@ namespace AlnoLix.Tree
                 // Dirty in Add.
                 EObjectStatus serverStatus = 0;
 
-                tsimple.InitStatus(serverStatus, false);
-                tsimple.PostInitialize();
+                member.InitStatus(serverStatus, false);
+                member.PostInitialize();
             }
             catch (Exception) { }
 
-            return tsimple;
+            return member;
         }
 
         /// <summary/>
@@ -327,17 +327,17 @@ namespace AlnoLix.Tree
 
             if (!IsReadOnly)
             {
-                ReportingScheduleDeliveryType newTSimple = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
+                ReportingScheduleDeliveryType obj = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
 
-                if (newTSimple != null)
+                if (obj != null)
                 {
                     // New | Dirty marks the member as not yet stored.
-                    newTSimple.InitStatus(EObjectStatus.New, true);
-                    newTSimple.PostInitialize();
+                    obj.InitStatus(EObjectStatus.New, true);
+                    obj.PostInitialize();
 
-                    AddMemberToCollection(newTSimple);
+                    AddMemberToCollection(obj);
 
-                    newMember = newTSimple;
+                    newMember = obj;
                 }
             }
             else

@@ -458,11 +458,11 @@ public class ReportingTaskPOVs : DataCollectionBase {
 		reportingtaskpovs.m_WhereClause = this.m_WhereClause;
 		// Copy matches to auxilary collection
 		foreach (object obj in this.m_trashcan)	{
-			ReportingTaskPOV dead = (ReportingTaskPOV)((System.Collections.DictionaryEntry)obj).Value;
-			if (dead != null) {
+			ReportingTaskPOV member = (ReportingTaskPOV)((System.Collections.DictionaryEntry)obj).Value;
+			if (member != null) {
 				// Adding to the dictionary throws on a duplicate ID, so the trashcan must not hold
 				// two entries with the same identification.
-				reportingtaskpovs.m_diction.Add(dead.Identification(), dead);
+				reportingtaskpovs.m_diction.Add(member.Identification(), member);
 			} // if
 		} // foreach
 		// are there any matches allready in the trash ?

@@ -106,15 +106,15 @@ namespace AlnoLix.Tree
 				// Position follows hashtable enumeration order, not version order. A negative or
 				// too-large index returns null.
 				int i = -1;
-				RepositoryRolePermissionHistory lb = null;
+				RepositoryRolePermissionHistory member = null;
 				RepositoryRolePermissionHistoriesEnumerator enm =  GetEnumerator();
 				while(enm.MoveNext())
 				{
 					i++;
-					lb = enm.Current;
+					member = enm.Current;
 					if(i == index)
 					{
-						return lb;
+						return member;
 					}
 				}
 				return null;

@@ -108,10 +108,10 @@ namespace AlnoLix.Tree
       coll.m_WhereClause = m_WhereClause;
       foreach(object e in m_trashcan)
       {
-				SsoCustomUserRole sit = (SsoCustomUserRole)((System.Collections.DictionaryEntry)e).Value;
-        if ((sit != null))
+				SsoCustomUserRole member = (SsoCustomUserRole)((System.Collections.DictionaryEntry)e).Value;
+        if ((member != null))
         {
-          coll.m_diction.Add(sit.Identification(), sit);
+          coll.m_diction.Add(member.Identification(), member);
         }
       }
       if ((coll.Count == 0))
@@ -178,25 +178,25 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      SsoCustomUserRole _sit = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
+      SsoCustomUserRole member = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
       // A cached member that is already valid or checked out keeps its state, so local edits are
       // not overwritten by the row.
-      if ((_sit != null && !_sit.IsValid && !_sit.IsCheckedout))
+      if ((member != null && !member.IsValid && !member.IsCheckedout))
       {
-        _sit.Refresh(dr);
+        member.Refresh(dr);
       }
       try
       {
         // A row without a usable StampStatus is ignored on purpose; the member is still returned,
         // just without its status being set.
         EObjectStatus status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
-        _sit.InitStatus(status, false);
-        _sit.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch (Exception)
       {
       }
-      return _sit;
+      return member;
     }
 
     public SsoCustomUserRole Add()
@@ -207,34 +207,34 @@ namespace AlnoLix.Tree
     public SsoCustomUserRole Add(Guid id)
     {
       OnAccess();
-      SsoCustomUserRole newsit = null;
+      SsoCustomUserRole result = null;
       // Read-only collections throw, so Add never returns null for them; a null return can only
       // come from the factory.
       if ((!this.IsReadOnly))
       {
-        newsit = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
-        if ((newsit != null))
+        result = Root().Factory.CreateSsoCustomUserRole(id, this, IsReadOnly);
+        if ((result != null))
         {
           // The status is set to new before the parent links are set, so that the setters'
           // CanChange check lets them through.
-          newsit.InitStatus(EObjectStatus.New, true);
+          result.InitStatus(EObjectStatus.New, true);
           if ((m_Parent is SsoCustomUser))
           {
-            newsit.SsoCustomUser = (SsoCustomUser)m_Parent;
+            result.SsoCustomUser = (SsoCustomUser)m_Parent;
           }
           if ((m_Parent is SsoRole))
           {
-            newsit.SsoRole = (SsoRole)m_Parent;
+            result.SsoRole = (SsoRole)m_Parent;
           }
-          newsit.PostInitialize();
-          this.AddMemberToCollection(newsit);
+          result.PostInitialize();
+          this.AddMemberToCollection(result);
         }
       }
       else
       {
         throw new CollectionIsReadOnlyException(ObjectType());
       }
-      return newsit;
+      return result;
     }
 
     #region SsoCustomUserRolesEnumerator

@@ -106,15 +106,15 @@ namespace AlnoLix.Tree
 				// Position follows hashtable enumeration order, not version order. A negative or
 				// too-large index returns null.
 				int i = -1;
-				SsoManualGroupHistory lb = null;
+				SsoManualGroupHistory member = null;
 				SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
 				while(enm.MoveNext())
 				{
 					i++;
-					lb = enm.Current;
+					member = enm.Current;
 					if(i == index)
 					{
-						return lb;
+						return member;
 					}
 				}
 				return null;

@@ -42,7 +42,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				SsoManualUserManualGroup hs = null;
+				SsoManualUserManualGroup current = null;
 
 				// Without an order list, position is hashtable enumeration order, which can change
 				// as members are added.
@@ -53,10 +53,10 @@ namespace AlnoLix.Tree
 					while(enm.MoveNext())
 					{
 						i++;
-						hs = enm.Current;
+						current = enm.Current;
 						if(i == Index)
 						{
-							return hs;
+							return current;
 						}
 					}
 				}
@@ -117,10 +117,10 @@ namespace AlnoLix.Tree
 
 			foreach(object obj in m_trashcan)
 			{
-				SsoManualUserManualGroup hs = (SsoManualUserManualGroup)((DictionaryEntry)obj).Value;
-				if(hs != null)
+				SsoManualUserManualGroup current = (SsoManualUserManualGroup)((DictionaryEntry)obj).Value;
+				if(current != null)
 				{
-					thecollection.m_diction.Add(hs.Identification(), hs);
+					thecollection.m_diction.Add(current.Identification(), current);
 				}
 			}
 

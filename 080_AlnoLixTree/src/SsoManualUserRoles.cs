@@ -34,7 +34,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int count = -1;
-				SsoManualUserRole ctd = null;
+				SsoManualUserRole current = null;
 				
 				//We don't support ordering, use the identifying way
 				if (m_orderlist == null)
@@ -42,9 +42,9 @@ namespace AlnoLix.Tree
 					foreach (SsoManualUserRole o in this)
 					{
 						count ++;
-						ctd = o; 
+						current = o; 
 						if (count == Index)
-							return ctd;
+							return current;
 					}
 				}
 				else

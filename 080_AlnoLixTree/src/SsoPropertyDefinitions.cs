@@ -35,7 +35,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int count = -1;
-				SsoPropertyDefinition ctd = null;
+				SsoPropertyDefinition current = null;
 				
 				//We don't support ordering, use the identifying way
 				if (m_orderlist == null)
@@ -43,9 +43,9 @@ namespace AlnoLix.Tree
 					foreach (SsoPropertyDefinition o in this)
 					{
 						count ++;
-						ctd = o; 
+						current = o; 
 						if (count == Index)
-							return ctd;
+							return current;
 					}
 				}
 				else

@@ -109,15 +109,15 @@ namespace AlnoLix.Tree
 				// Position follows hashtable enumeration order, not version order. A negative or
 				// too-large index returns null.
 				int i = -1;
-				SsoRoleHistory lb = null;
+				SsoRoleHistory member = null;
 				SsoRoleHistoriesEnumerator enm =  GetEnumerator();
 				while(enm.MoveNext())
 				{
 					i++;
-					lb = enm.Current;
+					member = enm.Current;
 					if(i == index)
 					{
-						return lb;
+						return member;
 					}
 				}
 				return null;

@@ -32,13 +32,13 @@ namespace AlnoLix.Tree
 				OnAccess();
 
 							
-				Object efFound = m_diction[key];
-				if(efFound == null && Root().IndexerThrowsException)
+				Object found = m_diction[key];
+				if(found == null && Root().IndexerThrowsException)
 				{
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(),key);
 				}
 			
-				return (VisualFrameworkMenu)efFound;
+				return (VisualFrameworkMenu)found;
 			}
 		}
 

@@ -322,7 +322,7 @@ namespace AlnoLix.Tree
 
 			OnAccess();
 
-			XMLType PlaceHolder = null;
+			XMLType result = null;
 			
 			// A read-only collection throws. A null from the factory returns null without adding
 			// anything.
@@ -337,13 +337,13 @@ namespace AlnoLix.Tree
 					Obj.PostInitialize();
 
 					AddMemberToCollection(Obj);
-					PlaceHolder = Obj;
+					result = Obj;
 				}
 			}
 			else
 				throw new CollectionIsReadOnlyException(ObjectType());
 
-			return PlaceHolder;
+			return result;
 		}
 	}
 }

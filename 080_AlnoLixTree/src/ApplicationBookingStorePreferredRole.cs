@@ -273,14 +273,14 @@ namespace AlnoLix.Tree
 				if (m_IDProjectOrModel != Guid.Empty)
 				{
 					// Check Cache first
-					ITreeBase reft = Root().Cache.GetObject(m_IDProjectOrModel);
-					if (reft is ApplicationBookingStore)
-						return (ApplicationBookingStore) reft;
+					ITreeBase obj = Root().Cache.GetObject(m_IDProjectOrModel);
+					if (obj is ApplicationBookingStore)
+						return (ApplicationBookingStore) obj;
                     // On a cache miss, loads a one-item collection filtered by the upper-case ID
                     // and takes the entry with that key.
-                    ApplicationBookingStores tmprefts = Root().Factory.CreateApplicationBookingStores(null, IsReadOnly);
-                    tmprefts.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
-					return tmprefts[m_IDProjectOrModel];
+                    ApplicationBookingStores coll = Root().Factory.CreateApplicationBookingStores(null, IsReadOnly);
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
+					return coll[m_IDProjectOrModel];
 				}
 				else
 					throw (new EmptyMemberPropertyException(ObjectType(), Identification(), "ApplicationBookingStore"));
@@ -341,13 +341,13 @@ namespace AlnoLix.Tree
 				if (m_IDAuthorizationObject != Guid.Empty)
 				{
 					// Check Cache first
-					ITreeBase reft = Root().Cache.GetObject(m_IDAuthorizationObject);
-					if (reft is AuthorizationObject)
-						return (AuthorizationObject) reft;
+					ITreeBase obj = Root().Cache.GetObject(m_IDAuthorizationObject);
+					if (obj is AuthorizationObject)
+						return (AuthorizationObject) obj;
                     // On a cache miss, loads a one-item collection filtered by the upper-case ID.
-                    AuthorizationObjects tmprefts = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
-                    tmprefts.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-					return tmprefts[m_IDAuthorizationObject];
+                    AuthorizationObjects coll = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
+					return coll[m_IDAuthorizationObject];
 				}
 				else
 					throw (new EmptyMemberPropertyException(ObjectType(), Identification(), "AuthorizationObject"));
@@ -405,13 +405,13 @@ namespace AlnoLix.Tree
 				if (m_IDRole != Guid.Empty)
 				{
 					// Check Cache first
-					ITreeBase reft = Root().Cache.GetObject(m_IDRole);
-					if (reft is ApplicationBookingStoreRole)
-						return (ApplicationBookingStoreRole) reft;
+					ITreeBase obj = Root().Cache.GetObject(m_IDRole);
+					if (obj is ApplicationBookingStoreRole)
+						return (ApplicationBookingStoreRole) obj;
                     // On a cache miss, loads a one-item collection filtered by the upper-case ID.
-                    ApplicationBookingStoreRoles tmprefts = Root().Factory.CreateApplicationBookingStoreRoles(null, IsReadOnly);
-                    tmprefts.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
-					return tmprefts[m_IDRole];
+                    ApplicationBookingStoreRoles coll = Root().Factory.CreateApplicationBookingStoreRoles(null, IsReadOnly);
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
+					return coll[m_IDRole];
 				}
 				else
 					throw (new EmptyMemberPropertyException(ObjectType(), Identification(), "ApplicationBookingStoreRole"));

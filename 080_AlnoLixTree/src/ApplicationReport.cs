@@ -362,9 +362,9 @@ namespace AlnoLix.Tree
 				// the Root cache before querying.
 				if (m_IDApplicationBookingStore != Guid.Empty)
 				{
-					ITreeBase Test = this.Root().Cache.GetObject(m_IDApplicationBookingStore);
-					if (Test is ApplicationBookingStore)
-						return (ApplicationBookingStore)Test;
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDApplicationBookingStore);
+					if (obj is ApplicationBookingStore)
+						return (ApplicationBookingStore)obj;
 					else
 					{
 						ApplicationBookingStores Collection = Root().Factory.CreateApplicationBookingStores(null, IsReadOnly);
@@ -625,9 +625,9 @@ namespace AlnoLix.Tree
 				
 				if (m_IDXMLReportDefinition != Guid.Empty)
 				{
-					ITreeBase Test = Root().Cache.GetObject( m_IDXMLReportDefinition );
-					if (Test is XMLType)
-						return (XMLType)Test;
+					ITreeBase obj = Root().Cache.GetObject( m_IDXMLReportDefinition );
+					if (obj is XMLType)
+						return (XMLType)obj;
 					else
 					{
 						XMLTypes Collection = Root().Factory.CreateXMLTypes(null, IsReadOnly);

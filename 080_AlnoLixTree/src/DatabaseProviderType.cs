@@ -193,11 +193,11 @@ namespace AlnoLix.Tree
                     {
                         return (Project)Obj;
                     }
-                    Projects os = Root().Factory.CreateProjects(null, IsReadOnly);
+                    Projects coll = Root().Factory.CreateProjects(null, IsReadOnly);
                     // The where clause uses the upper-case Guid string so it matches the stored
                     // form.
-                    os.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProject.ToString().ToUpper() + "'");
-                    return os[m_IDProject];
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDProject.ToString().ToUpper() + "'");
+                    return coll[m_IDProject];
                 }
                 return null;
             }
@@ -230,9 +230,9 @@ namespace AlnoLix.Tree
                     {
                         return (DatabaseProvider)Obj;
                     }
-                    DatabaseProviders os = Root().Factory.CreateDatabaseProviders(null, IsReadOnly);
-                    os.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDDatabaseProvider.ToString().ToUpper() + "'");
-                    return os[m_IDDatabaseProvider];
+                    DatabaseProviders coll = Root().Factory.CreateDatabaseProviders(null, IsReadOnly);
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDDatabaseProvider.ToString().ToUpper() + "'");
+                    return coll[m_IDDatabaseProvider];
                 }
                 // An empty provider ID is treated as an error, unlike Project, which returns null.
                 throw new EmptyMemberPropertyException(ObjectType(),Identification(),"DatabaseProvider");

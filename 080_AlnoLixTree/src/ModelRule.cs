@@ -309,11 +309,11 @@ namespace AlnoLix.Tree
                         return ((Model)(obj));
                     }
                     // Create Model and force the initializer to load
-                    Models tt = Root().Factory.CreateModels(null, IsReadOnly); 
+                    Models coll = Root().Factory.CreateModels(null, IsReadOnly); 
                     // The ID is written upper-case into the filter because the filter text is
                     // compared as a string; the fresh collection is not bound to this object.
-                    tt.Init(WC_PREFIX + "ID='" + m_IDModel.ToString().ToUpper() + "'");
-                    return tt[m_IDModel];
+                    coll.Init(WC_PREFIX + "ID='" + m_IDModel.ToString().ToUpper() + "'");
+                    return coll[m_IDModel];
                 }
                 return null;
             }
@@ -486,9 +486,9 @@ namespace AlnoLix.Tree
                         return ((ProjectCommand)(obj));
                     }
                     // Create ProjectCommand and forces the initializer to run
-                    ProjectCommands tt = Root().Factory.CreateProjectCommands(null, IsReadOnly);
-                    tt.Init(WC_PREFIX + "ID='" + m_IDProjectCommand.ToString().ToUpper() + "'");
-                    return tt[m_IDProjectCommand];
+                    ProjectCommands coll = Root().Factory.CreateProjectCommands(null, IsReadOnly);
+                    coll.Init(WC_PREFIX + "ID='" + m_IDProjectCommand.ToString().ToUpper() + "'");
+                    return coll[m_IDProjectCommand];
                 }
                 return null;
             }

@@ -252,9 +252,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						ProjectRolePermissions y = Root().Factory.CreateProjectRolePermissions(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDRolePerm.ToString().ToUpper() + "'");
-						return y[m_IDRolePerm];
+						ProjectRolePermissions coll = Root().Factory.CreateProjectRolePermissions(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDRolePerm.ToString().ToUpper() + "'");
+						return coll[m_IDRolePerm];
 					}
 				}
                 // An empty role permission ID is treated as an error rather than returning null.
@@ -322,9 +322,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						RegisterredApplications y = Root().Factory.CreateRegisterredApplications(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDRegisterredApplication.ToString().ToUpper() + "'");
-						return y[m_IDRegisterredApplication];
+						RegisterredApplications coll = Root().Factory.CreateRegisterredApplications(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDRegisterredApplication.ToString().ToUpper() + "'");
+						return coll[m_IDRegisterredApplication];
 					}
 				}
                 // An empty application ID throws, so both links must be set before these getters

@@ -247,9 +247,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						ProjectRoles y = Root().Factory.CreateProjectRoles(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
-						return y[m_IDRole];
+						ProjectRoles coll = Root().Factory.CreateProjectRoles(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
+						return coll[m_IDRole];
 					}
 				}
                 // An empty role ID is treated as an error rather than returning null.
@@ -315,9 +315,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						AuthorizationObjects y = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-						return y[m_IDAuthorizationObject];
+						AuthorizationObjects coll = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
+						return coll[m_IDAuthorizationObject];
 					}
 				}
                 throw new EmptyMemberPropertyException(ObjectType(), Identification(), "AuthorizationObject");

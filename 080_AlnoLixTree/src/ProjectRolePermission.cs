@@ -269,11 +269,11 @@ namespace AlnoLix.Tree
           }
           else
           {
-  					ProjectRoles tc = this.Root().Factory.CreateProjectRoles(null, this.IsReadOnly);
+  					ProjectRoles coll = this.Root().Factory.CreateProjectRoles(null, this.IsReadOnly);
             // Falls back to a query for that single ID with the upper-cased key, then looks it up
             // in the result.
-            tc.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
-  					return tc[m_IDRole];
+            coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDRole.ToString().ToUpper() + "'");
+  					return coll[m_IDRole];
           }
         }
         else
@@ -342,9 +342,9 @@ namespace AlnoLix.Tree
           }
           else
           {
-  					Permissions tc = this.Root().Factory.CreatePermissions(null, this.IsReadOnly);
-            tc.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDPermission.ToString().ToUpper() + "'");
-  					return tc[m_IDPermission];
+  					Permissions coll = this.Root().Factory.CreatePermissions(null, this.IsReadOnly);
+            coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDPermission.ToString().ToUpper() + "'");
+  					return coll[m_IDPermission];
           }
         }
         else

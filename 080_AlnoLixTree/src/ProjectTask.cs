@@ -525,10 +525,10 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						Projects co = this.Root().Factory.CreateProjects(null, this.IsReadOnly);
-						co.Init((DataObjectBase.WC_PREFIX + ("ID=\'" 
+						Projects coll = this.Root().Factory.CreateProjects(null, this.IsReadOnly);
+						coll.Init((DataObjectBase.WC_PREFIX + ("ID=\'" 
 										+ (this.m_IDProject.ToString().ToUpper() + "\'"))));
-						return co[this.m_IDProject];
+						return coll[this.m_IDProject];
 					}
 				}
 				return null;
@@ -733,10 +733,10 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						XMLTypes co = this.Root().Factory.CreateXMLTypes(null, this.IsReadOnly);
-						co.Init((DataObjectBase.WC_PREFIX + ("ID=\'" 
+						XMLTypes coll = this.Root().Factory.CreateXMLTypes(null, this.IsReadOnly);
+						coll.Init((DataObjectBase.WC_PREFIX + ("ID=\'" 
 										+ (this.m_IDXMLDefinition.ToString().ToUpper() + "\'"))));
-						return co[this.m_IDXMLDefinition];
+						return coll[this.m_IDXMLDefinition];
 					}
 				}
 				return null;

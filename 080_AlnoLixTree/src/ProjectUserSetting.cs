@@ -310,9 +310,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						Projects y = Root().Factory.CreateProjects(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
-						return y[m_IDProjectOrModel];
+						Projects coll = Root().Factory.CreateProjects(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDProjectOrModel.ToString().ToUpper() + "'");
+						return coll[m_IDProjectOrModel];
 					}
 				}
 
@@ -350,9 +350,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						AuthorizationObjects y = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
-						return y[m_IDAuthorizationObject];
+						AuthorizationObjects coll = Root().Factory.CreateAuthorizationObjects(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDAuthorizationObject.ToString().ToUpper() + "'");
+						return coll[m_IDAuthorizationObject];
 					}
 				}
 				
@@ -417,9 +417,9 @@ namespace AlnoLix.Tree
 					}
 					else
 					{
-						Settings y = Root().Factory.CreateSettings(null, IsReadOnly);
-						y.Init(WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");
-						return y[m_IDSetting];
+						Settings coll = Root().Factory.CreateSettings(null, IsReadOnly);
+						coll.Init(WC_PREFIX + "ID='" + m_IDSetting.ToString().ToUpper() + "'");
+						return coll[m_IDSetting];
 					}
 				}
                 // Setting is required: an empty ID throws here, while an empty authorization

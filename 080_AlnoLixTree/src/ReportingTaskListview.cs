@@ -244,9 +244,9 @@ namespace AlnoLix.Tree
                     {
                         return (ReportingTaskReport)obj;
                     }
-                    ReportingTaskReports objFam = this.Root().Factory.CreateReportingTaskReports(null, this.IsReadOnly);
-                    objFam.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDReportingTaskReport.ToString().ToUpper() + "'");
-                    return objFam[this.m_IDReportingTaskReport];
+                    ReportingTaskReports coll = this.Root().Factory.CreateReportingTaskReports(null, this.IsReadOnly);
+                    coll.Init(DataObjectBase.WC_PREFIX + "ID='" + this.m_IDReportingTaskReport.ToString().ToUpper() + "'");
+                    return coll[this.m_IDReportingTaskReport];
                 }
                 return null;
             }

@@ -359,11 +359,11 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDReporting);
 					if (obj is Reporting) return obj as Reporting;
 
-					Reportings repords = this.Root().Factory.CreateReportings(null, this.IsReadOnly);
-					repords.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDReporting.ToString().ToUpper() + "'");
+					Reportings coll = this.Root().Factory.CreateReportings(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDReporting.ToString().ToUpper() + "'");
 					// If the referenced row does not exist, the result is null or an exception,
 					// depending on the root's IndexerThrowsException.
-					return repords[m_IDReporting];
+					return coll[m_IDReporting];
 				}
 				else
 				{

@@ -218,9 +218,9 @@ namespace AlnoLix.Tree
 			// upper-case ID, and the indexer's behaviour on a missing row decides what comes back.
 			get { 
 				if(m_IDVisualFrameworkSubSystem != Guid.Empty) {
-					ITreeBase TB = Root().Cache.GetObject(m_IDVisualFrameworkSubSystem);
-					if((TB is VisualFrameworkSubSystem))
-						return(VisualFrameworkSubSystem)TB;
+					ITreeBase obj = Root().Cache.GetObject(m_IDVisualFrameworkSubSystem);
+					if((obj is VisualFrameworkSubSystem))
+						return(VisualFrameworkSubSystem)obj;
 					VisualFrameworkSubSystems Collection = this.Root().Factory.CreateVisualFrameworkSubSystems(null, IsReadOnly);
 					Collection.Init(WC_PREFIX + "ID='" + m_IDVisualFrameworkSubSystem.ToString().ToUpper() + "'");
 					return Collection[m_IDVisualFrameworkSubSystem];
@@ -266,9 +266,9 @@ namespace AlnoLix.Tree
 				// Same lookup order as the subsystem reference: cache first, then a filtered load
 				// by upper-case ID.
 				if(m_IDVisualFrameworkAction != Guid.Empty) {
-					ITreeBase TB = Root().Cache.GetObject(m_IDVisualFrameworkAction);
-					if((TB is VisualFrameworkAction))
-						return(VisualFrameworkAction)TB;
+					ITreeBase obj = Root().Cache.GetObject(m_IDVisualFrameworkAction);
+					if((obj is VisualFrameworkAction))
+						return(VisualFrameworkAction)obj;
 					VisualFrameworkActions Collection = this.Root().Factory.CreateVisualFrameworkActions(null, IsReadOnly);
 					Collection.Init(WC_PREFIX + "ID='" + m_IDVisualFrameworkAction.ToString().ToUpper() + "'");
 					return Collection[m_IDVisualFrameworkAction];

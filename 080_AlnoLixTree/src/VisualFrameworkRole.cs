@@ -273,9 +273,9 @@ namespace AlnoLix.Tree
 						return (VisualFramework)i;
 					} else {
 						// not found -> building collection containing this object 
-						VisualFrameworks refincoll = this.Root().Factory.CreateVisualFrameworks(null,IsReadOnly);
-						refincoll.Init(WC_PREFIX+"ID='"+m_IDProjectOrModel.ToString().ToUpper()+"'");
-						return refincoll[m_IDProjectOrModel];
+						VisualFrameworks coll = this.Root().Factory.CreateVisualFrameworks(null,IsReadOnly);
+						coll.Init(WC_PREFIX+"ID='"+m_IDProjectOrModel.ToString().ToUpper()+"'");
+						return coll[m_IDProjectOrModel];
 					} // end if in cache
 				}
 				else

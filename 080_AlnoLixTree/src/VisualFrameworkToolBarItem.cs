@@ -382,9 +382,9 @@ namespace AlnoLix.Tree
                     if (Obj is VisualFrameworkToolBar)
                         return (VisualFrameworkToolBar)Obj;
 
-					VisualFrameworkToolBars cpc = Root().Factory.CreateVisualFrameworkToolBars(null, IsReadOnly);
-					cpc.Init(WC_PREFIX + Property_ID + "='" + m_IDVisualFrameworkToolBar.ToString().ToUpper() + "'");
-					return cpc[m_IDVisualFrameworkToolBar];
+					VisualFrameworkToolBars coll = Root().Factory.CreateVisualFrameworkToolBars(null, IsReadOnly);
+					coll.Init(WC_PREFIX + Property_ID + "='" + m_IDVisualFrameworkToolBar.ToString().ToUpper() + "'");
+					return coll[m_IDVisualFrameworkToolBar];
 				}
 				else
 				    return null;
@@ -471,9 +471,9 @@ namespace AlnoLix.Tree
                     if (Obj is VisualFrameworkToolBarItemType)
                         return (VisualFrameworkToolBarItemType)Obj;
 
-					VisualFrameworkToolBarItemTypes cpc = Root().Factory.CreateVisualFrameworkToolBarItemTypes(null, IsReadOnly);
-					cpc.Init(WC_PREFIX + Property_ID + "='" + m_IDToolBarItemType.ToString().ToUpper() + "'");
-					return cpc[m_IDToolBarItemType];
+					VisualFrameworkToolBarItemTypes coll = Root().Factory.CreateVisualFrameworkToolBarItemTypes(null, IsReadOnly);
+					coll.Init(WC_PREFIX + Property_ID + "='" + m_IDToolBarItemType.ToString().ToUpper() + "'");
+					return coll[m_IDToolBarItemType];
 				}
 				// Unlike the other references, an empty type throws instead of returning null.
 				throw new EmptyMemberPropertyException(ObjectType(), Identification(), "ToolBarItemType");
@@ -563,9 +563,9 @@ namespace AlnoLix.Tree
                     if (Obj is VisualFrameworkMenuItem)
                         return (VisualFrameworkMenuItem)Obj;
 
-					VisualFrameworkMenuItems cpc = Root().Factory.CreateVisualFrameworkMenuItems(null, IsReadOnly);
-					cpc.Init(WC_PREFIX + Property_ID + "='" + m_IDVisualFrameworkMenuItem.ToString().ToUpper() + "'");
-					return cpc[m_IDVisualFrameworkMenuItem];
+					VisualFrameworkMenuItems coll = Root().Factory.CreateVisualFrameworkMenuItems(null, IsReadOnly);
+					coll.Init(WC_PREFIX + Property_ID + "='" + m_IDVisualFrameworkMenuItem.ToString().ToUpper() + "'");
+					return coll[m_IDVisualFrameworkMenuItem];
 				}
 				else
 				    return null;
@@ -619,9 +619,9 @@ namespace AlnoLix.Tree
                     if (Obj is ProjectSharedMedia)
                         return (ProjectSharedMedia)Obj;
 
-					ProjectSharedMedias cpc = Root().Factory.CreateProjectSharedMedias(null, IsReadOnly);
-					cpc.Init(WC_PREFIX + Property_ID + "='" + m_IDSharedMediaIcon.ToString().ToUpper() + "'");
-					return cpc[m_IDSharedMediaIcon];
+					ProjectSharedMedias coll = Root().Factory.CreateProjectSharedMedias(null, IsReadOnly);
+					coll.Init(WC_PREFIX + Property_ID + "='" + m_IDSharedMediaIcon.ToString().ToUpper() + "'");
+					return coll[m_IDSharedMediaIcon];
 				}
 				else
 				    return null;

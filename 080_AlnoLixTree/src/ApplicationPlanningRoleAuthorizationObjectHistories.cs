@@ -64,14 +64,14 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ApplicationPlanningRoleAuthorizationObjectHistory ApplicationPlanningRoleAuthorizationObjectHistoryTemp;
             try
             {
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ApplicationPlanningRoleAuthorizationObjectHistoryTemp = CreateMember(Mdr);
+                    ApplicationPlanningRoleAuthorizationObjectHistoryTemp = CreateMember(dr);
                     if (ApplicationPlanningRoleAuthorizationObjectHistoryTemp != null)
                     {
                         AddMemberToCollection(ApplicationPlanningRoleAuthorizationObjectHistoryTemp);

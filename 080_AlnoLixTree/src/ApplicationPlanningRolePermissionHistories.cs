@@ -63,14 +63,14 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ApplicationPlanningRolePermissionHistory ApplicationPlanningRolePermissionHistoryTemp;
             try
             {
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ApplicationPlanningRolePermissionHistoryTemp = CreateMember(Mdr);
+                    ApplicationPlanningRolePermissionHistoryTemp = CreateMember(dr);
                     if (ApplicationPlanningRolePermissionHistoryTemp != null)
                     {
                         AddMemberToCollection(ApplicationPlanningRolePermissionHistoryTemp);

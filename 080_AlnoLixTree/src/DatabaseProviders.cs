@@ -136,13 +136,13 @@ namespace AlnoLix.Tree
 			OnAccess();
 
 			// Creating a new collection to hold the rummaged members:
-			DatabaseProviders rummaged = new DatabaseProviders(null, true);
+			DatabaseProviders trash = new DatabaseProviders(null, true);
 			// Make sure this new collection doesn't try to load rest of members from DB and overwrite:
-			rummaged.m_isTrash = true;
+			trash.m_isTrash = true;
 			// Set root of new collection to same as this:
-			rummaged.Root(Root());
+			trash.Root(Root());
 			// Give the same filter to the new collection as this:
-			rummaged.m_WhereClause = this.m_WhereClause;
+			trash.m_WhereClause = this.m_WhereClause;
 
 			// Step through all entries of trashcan:
 			foreach(object dt in this.m_trashcan)
@@ -151,19 +151,19 @@ namespace AlnoLix.Tree
 				// cast throw.
 				DatabaseProvider dataobj = (DatabaseProvider)(((DictionaryEntry)dt).Value);
 				if (dataobj != null)
-					rummaged.m_diction.Add(dataobj.Identification(), dataobj);
+					trash.m_diction.Add(dataobj.Identification(), dataobj);
 			}
 
 			// An empty trashcan may only mean it was never filled, so the trashed rows are loaded
 			// from the database once.
-			if (rummaged.Count == 0) // If we didn't rummage anything, the collection is probably empty.
+			if (trash.Count == 0) // If we didn't rummage anything, the collection is probably empty.
 			{
 				try
 				{ // We'll try to refresh it from DB, so we get the trashed members:
-					rummaged.Refresh(true); // with trash = true.
+					trash.Refresh(true); // with trash = true.
 					// Results are written back into this trashcan, so the next call is served from
 					// memory.
-					foreach(DataObjectBase dataobj in rummaged)
+					foreach(DataObjectBase dataobj in trash)
 						m_trashcan[dataobj.Identification()] = dataobj;
 				}
 				catch(Exception e)
@@ -174,10 +174,10 @@ namespace AlnoLix.Tree
 				}
 			}
 
-			if (rummaged.Count == 0) // If we still didn't rummage anything, we return null.
+			if (trash.Count == 0) // If we still didn't rummage anything, we return null.
 				return null;
 			else
-				return rummaged;
+				return trash;
 		}
 
 

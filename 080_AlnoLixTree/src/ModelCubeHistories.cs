@@ -62,14 +62,14 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ModelCubeHistory ModelCubeHistoryTemp;
             try
             {
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ModelCubeHistoryTemp = CreateMember(Mdr);
+                    ModelCubeHistoryTemp = CreateMember(dr);
                     if (ModelCubeHistoryTemp != null)
                     {
                         AddMemberToCollection(ModelCubeHistoryTemp);

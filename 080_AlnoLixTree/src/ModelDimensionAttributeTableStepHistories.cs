@@ -68,15 +68,15 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ModelDimensionAttributeTableStepHistory ModelDimensionAttributeTableStepHistoryTemp;
             try
             {
                 // The parent id is sent upper-cased, which is the form the history query is given.
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ModelDimensionAttributeTableStepHistoryTemp = CreateMember(Mdr);
+                    ModelDimensionAttributeTableStepHistoryTemp = CreateMember(dr);
                     if (ModelDimensionAttributeTableStepHistoryTemp != null)
                     {
                         AddMemberToCollection(ModelDimensionAttributeTableStepHistoryTemp);

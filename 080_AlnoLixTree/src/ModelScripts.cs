@@ -89,25 +89,25 @@ namespace AlnoLix.Tree
       OnAccess();
       // Built with no parent, so the root and where clause are copied over by hand before any
       // refresh can query.
-      ModelScripts sh = new ModelScripts(null, true);
-      sh.m_isTrash = true;
-      sh.Root(Root());
-      sh.m_WhereClause = m_WhereClause;
+      ModelScripts trash = new ModelScripts(null, true);
+      trash.m_isTrash = true;
+      trash.Root(Root());
+      trash.m_WhereClause = m_WhereClause;
       foreach(DictionaryEntry de in m_trashcan)
       {
         ModelScript d = (ModelScript)de.Value;
         if(d != null)
         {
-          sh.m_diction.Add(d.Identification(), d);
+          trash.m_diction.Add(d.Identification(), d);
         }
       }
       // Only an empty cache triggers a store query; results are cached back into m_trashcan.
-      if(sh.Count == 0)
+      if(trash.Count == 0)
       {
         try
         {
-          sh.Refresh(true);
-          foreach(DataObjectBase dob in sh) m_trashcan[dob.Identification()] = dob;
+          trash.Refresh(true);
+          foreach(DataObjectBase dob in trash) m_trashcan[dob.Identification()] = dob;
         }
         catch(Exception e)
         {
@@ -116,8 +116,8 @@ namespace AlnoLix.Tree
           LOG.WriteError(e);
         }
       }
-      if(sh.Count == 0) return null;
-      return sh;
+      if(trash.Count == 0) return null;
+      return trash;
     }
     public ModelScript this[string memberName]
     {
@@ -125,9 +125,9 @@ namespace AlnoLix.Tree
       {
         CheckTimeStamp();
         OnAccess();
-        ModelScript sh = Name(memberName);
-        if(sh == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
-        return sh;
+        ModelScript member = Name(memberName);
+        if(member == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
+        return member;
       }
     }
     public bool ContainsName(string name)

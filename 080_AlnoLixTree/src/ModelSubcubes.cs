@@ -92,26 +92,26 @@ namespace AlnoLix.Tree
       OnAccess();
       // Built with no parent, so the root and where clause are copied over by hand before any
       // refresh can query.
-      ModelSubcubes sh = new ModelSubcubes(null, true);
-      sh.m_isTrash = true;
-      sh.Root(Root());
-      sh.m_WhereClause = m_WhereClause;
+      ModelSubcubes trash = new ModelSubcubes(null, true);
+      trash.m_isTrash = true;
+      trash.Root(Root());
+      trash.m_WhereClause = m_WhereClause;
       foreach(DictionaryEntry de in m_trashcan)
       {
         ModelSubcube d = (ModelSubcube)de.Value;
         if(d != null)
         {
-          sh.m_diction.Add(d.Identification(), d);
+          trash.m_diction.Add(d.Identification(), d);
         }
       }
       // Only when nothing is cached in the trashcan is the store queried; the results are cached
       // back into m_trashcan for the next call.
-      if(sh.Count == 0)
+      if(trash.Count == 0)
       {
         try
         {
-          sh.Refresh(true);
-          foreach(DataObjectBase dob in sh) m_trashcan[dob.Identification()] = dob;
+          trash.Refresh(true);
+          foreach(DataObjectBase dob in trash) m_trashcan[dob.Identification()] = dob;
         }
         catch(Exception e)
         {
@@ -120,8 +120,8 @@ namespace AlnoLix.Tree
           LOG.WriteError(e);
         }
       }
-      if(sh.Count == 0) return null;
-      return sh;
+      if(trash.Count == 0) return null;
+      return trash;
     }
     public ModelSubcube this[string memberName]
     {
@@ -129,9 +129,9 @@ namespace AlnoLix.Tree
       {
         CheckTimeStamp();
         OnAccess();
-        ModelSubcube sh = Name(memberName);
-        if(sh == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
-        return sh;
+        ModelSubcube member = Name(memberName);
+        if(member == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
+        return member;
       }
     }
     public bool ContainsName(string name)

@@ -99,29 +99,29 @@ public ProjectPreferredRoles RummageTrashcan()
   CheckTimeStamp();
   OnAccess(); 
 
-  ProjectPreferredRoles tc = new ProjectPreferredRoles(null, true);
-  tc.m_isTrash = true;
-  tc.Root(this.Root());
+  ProjectPreferredRoles trash = new ProjectPreferredRoles(null, true);
+  trash.m_isTrash = true;
+  trash.Root(this.Root());
   
-  tc.m_WhereClause = m_WhereClause;
+  trash.m_WhereClause = m_WhereClause;
 
   foreach (DictionaryEntry entry in m_trashcan)
   {
     ProjectPreferredRole _objectTmp = (ProjectPreferredRole)entry.Value;
     if (_objectTmp!=null)
     {
-      tc.m_diction.Add(_objectTmp.Identification(), _objectTmp);
+      trash.m_diction.Add(_objectTmp.Identification(), _objectTmp);
     }
   }
   
   // When nothing deleted is held in memory, asks the repository, and remembers what it finds for
   // later calls.
-  if (tc.Count==0)
+  if (trash.Count==0)
   {
     try
     {
-      tc.Refresh(true);
-      foreach (DataObjectBase member in tc)
+      trash.Refresh(true);
+      foreach (DataObjectBase member in trash)
       {
         m_trashcan[member.Identification()] = member;
       }
@@ -133,10 +133,10 @@ public ProjectPreferredRoles RummageTrashcan()
     }
   }
   
-  if (tc.Count == 0) 
+  if (trash.Count == 0) 
    return null;
   
-  return tc;
+  return trash;
 }
 
     public override string ObjectType()

@@ -327,8 +327,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    Object retorno = baseEnumerator.Current;
-                    return (ReportingPOVLayout)((DictionaryEntry)retorno).Value;
+                    Object entry = baseEnumerator.Current;
+                    return (ReportingPOVLayout)((DictionaryEntry)entry).Value;
                 }
             }
 

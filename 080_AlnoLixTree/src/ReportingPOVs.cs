@@ -323,8 +323,8 @@ namespace AlnoLix.Tree
 			// factory.
 			try
 			{
-				int iEO = Convert.ToInt32(dr["StampStatus"]);
-				tmpObj.InitStatus((AlnoLix.ServerAPI.Database.EObjectStatus)iEO, false);
+				int stampStatus = Convert.ToInt32(dr["StampStatus"]);
+				tmpObj.InitStatus((AlnoLix.ServerAPI.Database.EObjectStatus)stampStatus, false);
                 tmpObj.PostInitialize();
 			}
 			catch (Exception)

@@ -312,8 +312,8 @@ namespace AlnoLix.Tree
 			{
 				get
 				{
-					Object retorno = baseEnumerator.Current;
-                    return (ReportingPreferredRoleHistory)((DictionaryEntry)retorno).Value;
+					Object entry = baseEnumerator.Current;
+                    return (ReportingPreferredRoleHistory)((DictionaryEntry)entry).Value;
 				}
 			}
 

@@ -284,10 +284,10 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    Object retorno = baseEnumerator.Current;
+                    Object entry = baseEnumerator.Current;
                     // The base enumerator yields DictionaryEntry items; the script object is in
                     // Value.
-                    return (ReportingReportScript)((DictionaryEntry)retorno).Value;
+                    return (ReportingReportScript)((DictionaryEntry)entry).Value;
                 }
             }
 

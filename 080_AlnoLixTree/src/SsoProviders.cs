@@ -216,10 +216,10 @@ namespace AlnoLix.Tree
             {
                 // If the StampStatus column is missing or invalid, the exception is swallowed and
                 // both InitStatus and PostInitialize are skipped.
-                EObjectStatus eSt;
-                eSt = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
+                EObjectStatus status;
+                status = (EObjectStatus)Convert.ToInt32(dr["StampStatus"]);
                 // all methods except refresh is disallowed for non current objects
-                obj.InitStatus(eSt, false);
+                obj.InitStatus(status, false);
                 // post initialize
                 obj.PostInitialize();
             }

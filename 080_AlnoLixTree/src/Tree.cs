@@ -741,10 +741,10 @@ namespace AlnoLix.Tree
 
 			// The trash view is a separate read-only collection in the same root with the same
 			// where clause. It is flagged as trash so that its Refresh reads trashed rows.
-			RegisterredRolePermissions trn = new RegisterredRolePermissions(null, true);
-			trn.m_isTrash = true;
-			trn.Root(this.Root());
-			trn.m_WhereClause = m_WhereClause;
+			RegisterredRolePermissions trash = new RegisterredRolePermissions(null, true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause = m_WhereClause;
 
 			RegisterredRolePermission obj;
 			// Null entries in the trash can are skipped, so only live trashed objects are copied.
@@ -753,18 +753,18 @@ namespace AlnoLix.Tree
 				obj = (RegisterredRolePermission)member.Value;
 				if (obj != null)
 				{
-					trn.m_diction.Add(obj.Identification(),obj);
+					trash.m_diction.Add(obj.Identification(),obj);
 				}
 			}
 			// Only when nothing is cached in memory is the repository asked. The fetched members
 			// are written back into m_trashcan so that the next call can answer from memory.
-			if (trn.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					trn.Refresh(true);
+					trash.Refresh(true);
 
-					foreach (DataObjectBase member in trn)
+					foreach (DataObjectBase member in trash)
 					{
 						m_trashcan[member.Identification()] = member;
 					}
@@ -776,13 +776,13 @@ namespace AlnoLix.Tree
 			}
 			// An empty trash returns null, not an empty collection, so callers must check for
 			// null.
-			if (trn.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return trn;
+				return trash;
 			}
 		}
 

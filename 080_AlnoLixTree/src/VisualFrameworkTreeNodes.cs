@@ -134,28 +134,28 @@ namespace AlnoLix.Tree
 
             OnAccess();
 
-            VisualFrameworkTreeNodes vrcoll2 = new VisualFrameworkTreeNodes(null, true);
-            vrcoll2.m_isTrash = true;
-            vrcoll2.Root( this.Root() );
+            VisualFrameworkTreeNodes trash = new VisualFrameworkTreeNodes(null, true);
+            trash.m_isTrash = true;
+            trash.Root( this.Root() );
             // The trash collection copies this collection's where clause, so a refresh selects the
             // same set.
-            vrcoll2.m_WhereClause = m_WhereClause;
+            trash.m_WhereClause = m_WhereClause;
             foreach(object obj in m_trashcan)
             {
                 VisualFrameworkTreeNode temp = (VisualFrameworkTreeNode)((System.Collections.DictionaryEntry) obj).Value;
                 if(temp != null)
                 {
-                    vrcoll2.m_diction.Add(temp.Identification(), temp);
+                    trash.m_diction.Add(temp.Identification(), temp);
                 }
             }
             // Only when the cache is empty is the database asked, and the results are stored back
             // into m_trashcan for later calls.
-            if( vrcoll2.Count==0 )
+            if( trash.Count==0 )
             {
                 try
                 {
-                    vrcoll2.Refresh( true );
-                    foreach(DataObjectBase obj in vrcoll2)
+                    trash.Refresh( true );
+                    foreach(DataObjectBase obj in trash)
                     {
                         m_trashcan[obj.Identification()]=obj;
                     }
@@ -167,11 +167,11 @@ namespace AlnoLix.Tree
                     Log.LOG.WriteError(ex);
                 }
             }
-            if(vrcoll2.Count==0)
+            if(trash.Count==0)
             {
                 return null;
             }
-            return vrcoll2;
+            return trash;
         }
         #endregion
 

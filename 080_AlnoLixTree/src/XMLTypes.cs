@@ -163,27 +163,27 @@ namespace AlnoLix.Tree
 
 			// The trash view has no parent, is read-only, and reuses this collection's where
 			// clause so that a refresh selects the same scope.
-			XMLTypes replicas = new XMLTypes (null, true);
+			XMLTypes trash = new XMLTypes (null, true);
 
-			replicas.m_isTrash = true;
-			replicas.Root (this.Root ());
-			replicas.m_WhereClause = this.m_WhereClause;
+			trash.m_isTrash = true;
+			trash.Root (this.Root ());
+			trash.m_WhereClause = this.m_WhereClause;
 
 			foreach (Object oDictionary in m_trashcan)
 			{
 				XMLType member = (XMLType)((System.Collections.DictionaryEntry)oDictionary).Value;
 				if (member != null)
-					replicas.m_diction.Add(member.Identification(), member);
+					trash.m_diction.Add(member.Identification(), member);
 			}
 
 			// When nothing deleted is held in memory, deleted members are read from the database
 			// and cached in m_trashcan. A failure is logged, and the result is then null.
-			if (replicas.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					replicas.Refresh();
-					foreach (DataObjectBase Obj  in replicas)
+					trash.Refresh();
+					foreach (DataObjectBase Obj  in trash)
 						m_trashcan[Obj.Identification()] = Obj;
 				}
 				catch (Exception ex)
@@ -193,10 +193,10 @@ namespace AlnoLix.Tree
 			}
 
 			// Callers get null rather than an empty collection.
-			if (replicas.Count == 0)
+			if (trash.Count == 0)
 				return null;
 			else
-				return replicas;
+				return trash;
 		}
 
 		/// <summary>

@@ -89,17 +89,17 @@ namespace AlnoLix.Tree
 			{
 				// Starts at -1 so that the first MoveNext brings it to position 0.
 				int counter = -1;
-				ReportingAlias order = null;
+				ReportingAlias member = null;
 				if ((m_orderlist == null))
 				{
 					ReportingAliass.ReportingAliassEnumerator enumerator = this.GetEnumerator();
 					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = enumerator.Current;
+						member = enumerator.Current;
 						if ((counter == Index))
 						{
-							return order;
+							return member;
 						} // if
 					} // while
 				}

@@ -93,7 +93,7 @@ namespace AlnoLix.Tree
 			{
 				// Starts at -1 so that the first MoveNext brings it to 0, the first position.
 				int counter = -1;
-				ReportingReportType order = null;
+				ReportingReportType member = null;
 				// With no explicit order list, the position follows dictionary enumeration order,
 				// which is not a stable ordering.
 				if ((m_orderlist == null))
@@ -102,10 +102,10 @@ namespace AlnoLix.Tree
 					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = enumerator.Current;
+						member = enumerator.Current;
 						if ((counter == Index))
 						{
-							return order;
+							return member;
 						} // if
 					} // while
 				}

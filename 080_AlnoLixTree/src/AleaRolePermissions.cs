@@ -91,13 +91,13 @@ namespace AlnoLix.Tree
 		public AleaRolePermissions RummageTrashcan()
 		{CheckTimeStamp();
 			OnAccess();
-			AleaRolePermissions dummy 	= new AleaRolePermissions(null, true);
+			AleaRolePermissions trash 	= new AleaRolePermissions(null, true);
 
-			dummy.m_isTrash = true;
+			trash.m_isTrash = true;
 
-			dummy.Root(Root());
+			trash.Root(Root());
 
-			dummy.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
@@ -105,19 +105,19 @@ namespace AlnoLix.Tree
 				AleaRolePermission sub = (AleaRolePermission)item.Value;
 				if(sub != null)
 				{
-					dummy.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(sub.Identification(), sub);
 				}
 			}
 
 			// Request the database
 			// But only if we have not yet got anything in the temporary
 			// objects collection
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					dummy.Refresh(true);
-					foreach(DataObjectBase obj in dummy)
+					trash.Refresh(true);
+					foreach(DataObjectBase obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -130,13 +130,13 @@ namespace AlnoLix.Tree
 				}
 			}
 
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return dummy;
+				return trash;
 			}
 		}
 

@@ -92,13 +92,13 @@ namespace AlnoLix.Tree
 		public AleaUserPermissions RummageTrashcan()
 		{CheckTimeStamp();
 			OnAccess();
-			AleaUserPermissions dummy 	= new AleaUserPermissions(null, true);
+			AleaUserPermissions trash 	= new AleaUserPermissions(null, true);
 
-			dummy.m_isTrash = true;
+			trash.m_isTrash = true;
 
-			dummy.Root(Root());
+			trash.Root(Root());
 
-			dummy.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
@@ -106,19 +106,19 @@ namespace AlnoLix.Tree
 				AleaUserPermission sub = (AleaUserPermission)item.Value;
 				if(sub != null)
 				{
-					dummy.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(sub.Identification(), sub);
 				}
 			}
 
 			// Request the database
 			// But only if we have not yet got anything in the temporary
 			// objects collection
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					dummy.Refresh(true);
-					foreach(DataObjectBase obj in dummy)
+					trash.Refresh(true);
+					foreach(DataObjectBase obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -132,13 +132,13 @@ namespace AlnoLix.Tree
 				}
 			}
 
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return dummy;
+				return trash;
 			}
 		}
 

@@ -137,32 +137,32 @@ namespace AlnoLix.Tree
 			OnAccess();
 
 			// The trash copy is read-only and has no parent, so Add on it always throws.
-			ApplicationParticipations apObj = new ApplicationParticipations(null, true);
-			apObj.m_isTrash = true;
+			ApplicationParticipations trash = new ApplicationParticipations(null, true);
+			trash.m_isTrash = true;
 			// Without the root the copy has no factory or settings, and Refresh and CreateMember
 			// would fail.
-			apObj.Root(this.Root()); // << wichtig !!!
+			trash.Root(this.Root()); // << wichtig !!!
 			// The same where clause keeps the reload limited to the records this collection
 			// covers.
-			apObj.m_WhereClause = this.m_WhereClause;
+			trash.m_WhereClause = this.m_WhereClause;
 
 			foreach(DictionaryEntry de in m_trashcan)
 			{
 				ApplicationParticipation o = (ApplicationParticipation)de.Value;
 				if(o!=null)
 				{
-					apObj.m_diction.Add(o.Identification(), o);
+					trash.m_diction.Add(o.Identification(), o);
 				}
 			}
 
 			// Only when the in-memory trash is empty are deleted records loaded; they are then
 			// cached in m_trashcan so the next call skips the reload.
-			if(apObj.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					apObj.Refresh(true);
-                    foreach (DataObjectBase member in apObj)
+					trash.Refresh(true);
+                    foreach (DataObjectBase member in trash)
                     {
                         m_trashcan[member.Identification()] = member;
                     }
@@ -175,7 +175,7 @@ namespace AlnoLix.Tree
 				}
 			}
 			// Null, never an empty collection, signals that nothing is restorable.
-			return apObj.Count == 0 ? null : apObj;
+			return trash.Count == 0 ? null : trash;
 		}
 		
 		/// <summary>Returns the name of the object type</summary>

@@ -94,13 +94,13 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The trash view is read-only and has no parent; it reuses this collection's where
 			// clause so that it selects the same set of rows.
-			ApplicationPlanningActivityLogs dummy 	= new ApplicationPlanningActivityLogs(null, true);
+			ApplicationPlanningActivityLogs trash 	= new ApplicationPlanningActivityLogs(null, true);
 
-			dummy.m_isTrash = true;
+			trash.m_isTrash = true;
 
-			dummy.Root(Root());
+			trash.Root(Root());
 
-			dummy.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
@@ -108,19 +108,19 @@ namespace AlnoLix.Tree
 				ApplicationPlanningActivityLog sub = (ApplicationPlanningActivityLog)item.Value;
 				if(sub != null)
 				{
-					dummy.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(sub.Identification(), sub);
 				}
 			}
 
 			// Request the database
 			// But only if we have not yet got anything in the temporary
 			// objects collection
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					dummy.Refresh(true);
-					foreach(DataObjectBase obj in dummy)
+					trash.Refresh(true);
+					foreach(DataObjectBase obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -135,13 +135,13 @@ namespace AlnoLix.Tree
 			}
 
 			// Callers get null rather than an empty collection when nothing is in the trash.
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return dummy;
+				return trash;
 			}
 		}
 

@@ -92,34 +92,34 @@ namespace AlnoLix.Tree{
 			CheckTimeStamp();
 			OnAccess();
 			// Read-only, parentless pool; Add on it throws.
-			ModelApplicationViews poolObject=new ModelApplicationViews(null,true);
-			poolObject.m_isTrash = true;
-			poolObject.Root(this.Root());
-			poolObject.m_WhereClause=m_WhereClause;
+			ModelApplicationViews trash=new ModelApplicationViews(null,true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause=m_WhereClause;
 
 			ModelApplicationView obj;
 			foreach(System.Collections.DictionaryEntry entry in m_trashcan){
 				obj=(ModelApplicationView)entry.Value;
 				if(obj!=null){
 					// A duplicate id in the trashcan would make Add throw.
-					poolObject.m_diction.Add(obj.Identification(),obj);
+					trash.m_diction.Add(obj.Identification(),obj);
 
 				}
 			}
 
 			// Loads from the trash store only when the in-memory trashcan gave nothing.
-			if(poolObject.Count==0){ // not found in trashcan, try to hard and find it on disk
+			if(trash.Count==0){ // not found in trashcan, try to hard and find it on disk
 				try{
-					poolObject.Refresh(true);
-					foreach(DataObjectBase member in poolObject){
+					trash.Refresh(true);
+					foreach(DataObjectBase member in trash){
 						// Caches what was found so later calls skip the database.
 						m_trashcan[member.Identification()]=member;
 					}
 				}catch(Exception e){AlnoLix.Tools.Log.LOG.WriteError(e);}
 			}
 			// An empty result is returned as null.
-			if(poolObject.Count==0) return null;
-			else return poolObject;
+			if(trash.Count==0) return null;
+			else return trash;
 		}
 		/// <summary>
 		/// Gets ModelApplicationView by it's name<see cref="ModelApplicationView.Name"/>. 

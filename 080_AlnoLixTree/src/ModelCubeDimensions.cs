@@ -181,32 +181,32 @@ namespace AlnoLix.Tree
 
 			// The trash view is a detached, read-only collection with no parent, sharing this
 			// collection's root and filter.
-			AlnoLix.Tree.ModelCubeDimensions fModelCubeDimensions = 
+			AlnoLix.Tree.ModelCubeDimensions trash = 
 				new AlnoLix.Tree.ModelCubeDimensions(null, true);
-			fModelCubeDimensions.m_isTrash = true;
-			fModelCubeDimensions.Root(this.Root());
-			fModelCubeDimensions.m_WhereClause = m_WhereClause;
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause = m_WhereClause;
 			foreach (object anObject in m_trashcan)
 			{
 				AlnoLix.Tree.ModelCubeDimension aModelCubeDimension = 
 					(AlnoLix.Tree.ModelCubeDimension)((DictionaryEntry)anObject).Value;
 
 				if (aModelCubeDimension != null)
-					fModelCubeDimensions.m_diction.Add(aModelCubeDimension.Identification(), aModelCubeDimension);
+					trash.m_diction.Add(aModelCubeDimension.Identification(), aModelCubeDimension);
 			}
 
 			// When no deleted objects are held in memory, the trash is loaded from the database
 			// and cached back into m_trashcan.
-			if( fModelCubeDimensions.Count == 0 )
+			if( trash.Count == 0 )
 			{
                 // Add references to the trashcan
                 try
                 {
                     // Says we want this collection to refresh also when it is empty,
                     // and that is the major part of this method!
-                    fModelCubeDimensions.Refresh(true);
+                    trash.Refresh(true);
 
-                    foreach (DataObjectBase anObject in fModelCubeDimensions)
+                    foreach (DataObjectBase anObject in trash)
                     {
                         m_trashcan[anObject.Identification()] = anObject;
                     }
@@ -219,10 +219,10 @@ namespace AlnoLix.Tree
                 }
 			}
 			// An empty trashcan yields null rather than an empty collection.
-			if (fModelCubeDimensions.Count == 0)
+			if (trash.Count == 0)
 				return null;
 
-			return fModelCubeDimensions;
+			return trash;
 		}
 		#endregion RummageTrashcan
 

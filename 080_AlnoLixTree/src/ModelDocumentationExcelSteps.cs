@@ -103,11 +103,11 @@ namespace AlnoLix.Tree{
 			OnAccess();
 			// The pool is read-only and has no parent, so Add on it throws
 			// CollectionIsReadOnlyException.
-			ModelDocumentationExcelSteps poolObject=new ModelDocumentationExcelSteps(null,true);
-			poolObject.m_isTrash = true;
-			poolObject.Root(this.Root());
+			ModelDocumentationExcelSteps trash=new ModelDocumentationExcelSteps(null,true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
 			// Shares the where clause so the refresh below looks for the same set of members.
-			poolObject.m_WhereClause=m_WhereClause;
+			trash.m_WhereClause=m_WhereClause;
 
 			ModelDocumentationExcelStep obj;
 			foreach(System.Collections.DictionaryEntry entry in m_trashcan){
@@ -115,16 +115,16 @@ namespace AlnoLix.Tree{
 				if(obj!=null){
 					// Adding a duplicate id to m_diction would throw, so entries in m_trashcan are
 					// expected to have distinct ids.
-					poolObject.m_diction.Add(obj.Identification(),obj);
+					trash.m_diction.Add(obj.Identification(),obj);
 
 				}
 			}
 
 			// Falls back to a trash refresh only when the in-memory trashcan held nothing usable.
-			if(poolObject.Count==0){ // not found in trashcan, try to hard and find it on disk
+			if(trash.Count==0){ // not found in trashcan, try to hard and find it on disk
 				try{
-					poolObject.Refresh(true);
-					foreach(DataObjectBase member in poolObject){
+					trash.Refresh(true);
+					foreach(DataObjectBase member in trash){
 						// Found objects are cached in m_trashcan, so a later call is served from
 						// memory.
 						m_trashcan[member.Identification()]=member;
@@ -132,8 +132,8 @@ namespace AlnoLix.Tree{
 				}catch(Exception e){AlnoLix.Tools.Log.LOG.WriteError(e);}
 			}
 			// Callers get null, never an empty collection.
-			if(poolObject.Count==0) return null;
-			else return poolObject;
+			if(trash.Count==0) return null;
+			else return trash;
 		}
 		/// <summary>
 		/// Gets ModelDocumentationExcelStep by it's name<see cref="ModelDocumentationExcelStep.Name"/>. 

@@ -89,24 +89,24 @@ namespace AlnoLix.Tree
 			CheckTimeStamp();
 			OnAccess();
 			
-			ProjectMediaTypes newthis = new ProjectMediaTypes(null, true);
-			newthis.m_isTrash = true ;
-			newthis.Root( this.Root() );
-			newthis.m_WhereClause = this.m_WhereClause;
+			ProjectMediaTypes trash = new ProjectMediaTypes(null, true);
+			trash.m_isTrash = true ;
+			trash.Root( this.Root() );
+			trash.m_WhereClause = this.m_WhereClause;
 			foreach ( object obj  in m_trashcan )
 			{
 				ProjectMediaType trashed = (ProjectMediaType)((DictionaryEntry)obj).Value;
 				if ( trashed != null )
-					newthis.m_diction.Add( trashed.Identification() , trashed );
+					trash.m_diction.Add( trashed.Identification() , trashed );
 			}
 			// The database is queried only when the cached trash is empty, and the results are
 			// kept in this collection's trashcan.
-			if ( newthis.Count == 0 )
+			if ( trash.Count == 0 )
 			{
 				try
 				{
-					newthis.Refresh( true );
-					foreach ( DataObjectBase member in  newthis )
+					trash.Refresh( true );
+					foreach ( DataObjectBase member in  trash )
 						this.m_trashcan[member.Identification()] = member;
 				}
 				catch( Exception ex)
@@ -116,9 +116,9 @@ namespace AlnoLix.Tree
 			}
 
 
-			if ( newthis.Count == 0 )
+			if ( trash.Count == 0 )
 				return null;
-			return newthis;
+			return trash;
 		}
 		/// <summary>
 		/// Lookup by name ignores case; null or no match returns null unless the root is set to

@@ -95,24 +95,24 @@ namespace AlnoLix.Tree
 			CheckTimeStamp();
 			OnAccess();
 			
-			ProjectRoleAuthorizationObjects newthis = new ProjectRoleAuthorizationObjects(null, true);
-			newthis.m_isTrash = true ;
-			newthis.Root( this.Root() );
-			newthis.m_WhereClause = this.m_WhereClause;
+			ProjectRoleAuthorizationObjects trash = new ProjectRoleAuthorizationObjects(null, true);
+			trash.m_isTrash = true ;
+			trash.Root( this.Root() );
+			trash.m_WhereClause = this.m_WhereClause;
 			foreach ( object obj  in m_trashcan )
 			{
 				ProjectRoleAuthorizationObject trashed = (ProjectRoleAuthorizationObject)((DictionaryEntry)obj).Value;
 				if ( trashed != null )
-					newthis.m_diction.Add( trashed.Identification() , trashed );
+					trash.m_diction.Add( trashed.Identification() , trashed );
 			}
 			// Only when the cached trash is empty is the database queried, and the results are
 			// cached back into this collection's trashcan for later calls.
-			if ( newthis.Count == 0 )
+			if ( trash.Count == 0 )
 			{
 				try
 				{
-					newthis.Refresh( true );
-					foreach ( DataObjectBase member in  newthis )
+					trash.Refresh( true );
+					foreach ( DataObjectBase member in  trash )
 						this.m_trashcan[member.Identification()] = member;
 				}
 				catch( Exception ex)
@@ -122,9 +122,9 @@ namespace AlnoLix.Tree
 			}
 
 
-			if ( newthis.Count == 0 )
+			if ( trash.Count == 0 )
 				return null;
-			return newthis;
+			return trash;
 		}
 
 		public override string ObjectType()

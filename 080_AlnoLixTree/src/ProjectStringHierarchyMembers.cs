@@ -151,10 +151,10 @@ namespace AlnoLix.Tree
 			OnAccess();
 			
 			// Create empty Collection
-			ProjectStringHierarchyMembers tempc = new ProjectStringHierarchyMembers(null,true);
-			tempc.m_isTrash = true;
-			tempc.Root(Root());
-			tempc.m_WhereClause= m_WhereClause;
+			ProjectStringHierarchyMembers trash = new ProjectStringHierarchyMembers(null,true);
+			trash.m_isTrash = true;
+			trash.Root(Root());
+			trash.m_WhereClause= m_WhereClause;
 			
 			// first add objects already in the trashcan to the collection
 			foreach (object entry in m_trashcan)
@@ -162,18 +162,18 @@ namespace AlnoLix.Tree
 				ProjectStringHierarchyMember mtemp = (ProjectStringHierarchyMember)((DictionaryEntry)entry).Value;
 				if (!(mtemp == null))
 				{
-					tempc.m_diction.Add(mtemp.Identification(),mtemp);
+					trash.m_diction.Add(mtemp.Identification(),mtemp);
 				}
 			}
 			// if trashcan is empty, refresh the collection from database
-			if (tempc.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					tempc.Refresh(true);
+					trash.Refresh(true);
 					
 					// add the refreshed objects to the trashcan.
-					foreach (DataObjectBase member in tempc)
+					foreach (DataObjectBase member in trash)
 					{
 						m_trashcan[member.Identification()] = member;
 					}
@@ -185,13 +185,13 @@ namespace AlnoLix.Tree
 					LOG.WriteError(e);
 				}
 			}
-			if (tempc.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return tempc;
+				return trash;
 			}
 		}
 		#endregion

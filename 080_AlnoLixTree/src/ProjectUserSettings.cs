@@ -110,28 +110,28 @@ namespace AlnoLix.Tree
         {
             CheckTimeStamp();
             OnAccess();
-            ProjectUserSettings subres = new ProjectUserSettings(null, true);
-            subres.m_isTrash = true;
-            subres.Root(Root());
+            ProjectUserSettings trash = new ProjectUserSettings(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
             // Copies the where clause so the refresh below loads trash for the same scope as this
             // collection.
-            subres.m_WhereClause = m_WhereClause;
+            trash.m_WhereClause = m_WhereClause;
             foreach (DictionaryEntry de in m_trashcan)
             {
                 ProjectUserSetting bo = (ProjectUserSetting)de.Value;
                 if (bo != null)
                 {
-                    subres.m_diction.Add(bo.Identification(), bo);
+                    trash.m_diction.Add(bo.Identification(), bo);
                 }
             }
-            if (subres.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
                     // Store failures are only logged, so the caller sees null rather than an
                     // exception.
-                    subres.Refresh(true);
-                    foreach (DataObjectBase member in subres)
+                    trash.Refresh(true);
+                    foreach (DataObjectBase member in trash)
                     {
                         // Found items are cached here, so the next call is served from m_trashcan
                         // without a database hit.
@@ -143,11 +143,11 @@ namespace AlnoLix.Tree
                     AlnoLix.Tools.Log.LOG.WriteError(exp);
                 }
             }
-            if (subres.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
-            return subres;
+            return trash;
         }
 
         public override string ObjectType()

@@ -95,24 +95,24 @@ namespace AlnoLix.Tree
         {
             CheckTimeStamp();
             OnAccess();
-            Projects subres = new Projects(null, true);
-            subres.m_isTrash = true;
-            subres.Root(Root());
-            subres.m_WhereClause = m_WhereClause;
+            Projects trash = new Projects(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
+            trash.m_WhereClause = m_WhereClause;
             foreach (DictionaryEntry de in m_trashcan)
             {
                 Project bo = (Project)de.Value;
                 if (bo != null)
                 {
-                    subres.m_diction.Add(bo.Identification(), bo);
+                    trash.m_diction.Add(bo.Identification(), bo);
                 }
             }
-            if (subres.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    subres.Refresh(true);
-                    foreach (DataObjectBase member in subres)
+                    trash.Refresh(true);
+                    foreach (DataObjectBase member in trash)
                     {
                         m_trashcan[member.Identification()] = member;  
                     }
@@ -122,11 +122,11 @@ namespace AlnoLix.Tree
                     AlnoLix.Tools.Log.LOG.WriteError(exp);
                 }
             }
-            if (subres.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
-            return subres;
+            return trash;
         }
 
 		/// <summary>

@@ -119,29 +119,29 @@ namespace AlnoLix.Tree
             OnAccess();
             // Builds a separate read-only collection with no parent that shares this root and
             // where clause.
-            ReportingBookFolderTypes ht = new ReportingBookFolderTypes(null, true);
-            ht.m_isTrash = true;
-            ht.Root(Root());
-            ht.m_WhereClause = this.m_WhereClause;
+            ReportingBookFolderTypes trash = new ReportingBookFolderTypes(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
+            trash.m_WhereClause = this.m_WhereClause;
 
             foreach (DictionaryEntry de in m_trashcan)
             {
                 ReportingBookFolderType dob = (ReportingBookFolderType)de.Value;
                 if (dob != null)
                 {
-                    ht.m_diction.Add(dob.Identification(), dob);
+                    trash.m_diction.Add(dob.Identification(), dob);
                 }
             }
 
             // Only when the cached trashcan is empty is it loaded from the data source, and the
             // results are cached back.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    ht.Refresh(true);
+                    trash.Refresh(true);
 
-                    foreach (DataObjectBase dob in ht)
+                    foreach (DataObjectBase dob in trash)
                     {
                         m_trashcan[dob.Identification()] = dob;
                     }
@@ -153,12 +153,12 @@ namespace AlnoLix.Tree
             }
 
             // An empty trash view is reported as null, never as an empty collection.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
 
-            return ht;
+            return trash;
         }
 
 

@@ -127,10 +127,10 @@ namespace AlnoLix.Tree
             // where clause, so it loads the same kind of rows.
             CheckTimeStamp();
             OnAccess();
-            ReportingScheduleDeliveryTypes ht = new ReportingScheduleDeliveryTypes(null, true);
-            ht.m_isTrash = true;
-            ht.Root(Root());
-            ht.m_WhereClause = this.m_WhereClause;
+            ReportingScheduleDeliveryTypes trash = new ReportingScheduleDeliveryTypes(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
+            trash.m_WhereClause = this.m_WhereClause;
 
             // Null trashcan entries are skipped; a duplicate id here would make Add throw.
             foreach (DictionaryEntry de in m_trashcan)
@@ -138,19 +138,19 @@ namespace AlnoLix.Tree
                 ReportingScheduleDeliveryType dob = (ReportingScheduleDeliveryType)de.Value;
                 if (dob != null)
                 {
-                    ht.m_diction.Add(dob.Identification(), dob);
+                    trash.m_diction.Add(dob.Identification(), dob);
                 }
             }
 
             // Only when the cached trashcan is empty is the trash collection loaded from the data
             // source, and the results are cached back into the trashcan.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    ht.Refresh(true);
+                    trash.Refresh(true);
 
-                    foreach (DataObjectBase dob in ht)
+                    foreach (DataObjectBase dob in trash)
                     {
                         m_trashcan[dob.Identification()] = dob;
                     }
@@ -162,12 +162,12 @@ namespace AlnoLix.Tree
             }
 
             // An empty trash view is reported as null, never as an empty collection.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
 
-            return ht;
+            return trash;
         }
 
 

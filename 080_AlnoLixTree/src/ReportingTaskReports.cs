@@ -88,25 +88,25 @@ namespace AlnoLix.Tree
 		{
 			CheckTimeStamp();
 			OnAccess();
-			ReportingTaskReports c = new ReportingTaskReports(null, true);
-			c.m_isTrash = true;
-			c.Root(Root());
-			c.m_WhereClause = m_WhereClause;
+			ReportingTaskReports trash = new ReportingTaskReports(null, true);
+			trash.m_isTrash = true;
+			trash.Root(Root());
+			trash.m_WhereClause = m_WhereClause;
 			foreach (object objLoopVariable in m_trashcan) 
 			{
 				ReportingTaskReport member =  (ReportingTaskReport)((DictionaryEntry)objLoopVariable).Value;
 				if (member != null)
 				{
-					c.m_diction.Add(member.Identification(), member);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 			//load member but apply local trashcan behavior...
-			if (c.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					c.Refresh(true);
-					foreach (DataObjectBase dob in c)
+					trash.Refresh(true);
+					foreach (DataObjectBase dob in trash)
 					{
 						m_trashcan[dob.Identification()] = dob;
 					}
@@ -117,13 +117,13 @@ namespace AlnoLix.Tree
           // ignore any error
 				}
 			}
-			if (c.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return c;
+				return trash;
 			}
 		}
 

@@ -102,26 +102,26 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The clone is read-only and has no parent; it shares the where clause so a database
 			// refresh finds the same trashed roles.
-			RepositoryRoles cln = new RepositoryRoles(null,true);
-			cln.m_isTrash = true;
-			cln.Root(this.Root());
-			cln.m_WhereClause = this.m_WhereClause;
+			RepositoryRoles trash = new RepositoryRoles(null,true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause = this.m_WhereClause;
 			foreach (object o in m_trashcan) 
 			{
 				RepositoryRole obj = (RepositoryRole) ((DictionaryEntry) o).Value;
 				if(obj !=  null)
 				{
-					cln.m_diction.Add(obj.Identification(), obj);
+					trash.m_diction.Add(obj.Identification(), obj);
 				}
 			}
 			// Only an empty in-memory trash triggers a database read; found entries are cached in
 			// m_trashcan for later calls.
-			if (cln.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					cln.Refresh(true);
-					foreach (DataObjectBase member in cln)
+					trash.Refresh(true);
+					foreach (DataObjectBase member in trash)
 					{
 						m_trashcan[member.Identification()] = member;
 					}
@@ -135,11 +135,11 @@ namespace AlnoLix.Tree
 			}
 			
 			// Callers get null, never an empty collection.
-			if (cln.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
-			return cln;
+			return trash;
 		}
 		
 		public RepositoryRole this[string memberName]

@@ -102,25 +102,25 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The trash view is a read-only collection with no parent that shares this root and
 			// where clause.
-			SsoCustomGroupPropertyValues c = new SsoCustomGroupPropertyValues(null, true);
-			c.m_isTrash = true;
-			c.Root(Root());
-			c.m_WhereClause = m_WhereClause;
+			SsoCustomGroupPropertyValues trash = new SsoCustomGroupPropertyValues(null, true);
+			trash.m_isTrash = true;
+			trash.Root(Root());
+			trash.m_WhereClause = m_WhereClause;
 			foreach (object objLoopVariable in m_trashcan) 
 			{
 				SsoCustomGroupPropertyValue member =  (SsoCustomGroupPropertyValue)((DictionaryEntry)objLoopVariable).Value;
 				if (member != null)
 				{
-					c.m_diction.Add(member.Identification(), member);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 			//load member but apply local trashcan behavior...
-			if (c.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					c.Refresh(true);
-					foreach (DataObjectBase dob in c)
+					trash.Refresh(true);
+					foreach (DataObjectBase dob in trash)
 					{
 						m_trashcan[dob.Identification()] = dob;
 					}
@@ -133,13 +133,13 @@ namespace AlnoLix.Tree
 				}
 			}
 			// An empty trash is reported as null, not as an empty collection.
-			if (c.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return c;
+				return trash;
 			}
 		}
 

@@ -120,25 +120,25 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The result is a separate read-only collection marked as trash that reuses this
 			// collection's root and filter.
-			SsoRolePermissions SubSettingSsoRolePermissions = new SsoRolePermissions(null, true);
-			SubSettingSsoRolePermissions.m_isTrash = true;
-			SubSettingSsoRolePermissions.Root(Root());
-			SubSettingSsoRolePermissions.m_WhereClause = m_WhereClause;
+			SsoRolePermissions trash = new SsoRolePermissions(null, true);
+			trash.m_isTrash = true;
+			trash.Root(Root());
+			trash.m_WhereClause = m_WhereClause;
 			foreach (DictionaryEntry entry in m_trashcan)
 			{
 				SsoRolePermission obj = (SsoRolePermission)entry.Value;
 				if(obj != null)
 				{
-					SubSettingSsoRolePermissions.m_diction.Add(obj.Identification(), obj);
+					trash.m_diction.Add(obj.Identification(), obj);
 				}	
 			}
 			// When nothing is cached in the trash, the trashed items are refreshed from the store
 			// and copied into this collection's trash can for later calls.
-			if(SubSettingSsoRolePermissions.Count == 0)
+			if(trash.Count == 0)
 			{
 				try {
-					SubSettingSsoRolePermissions.Refresh(true);
-					foreach (SsoRolePermission obj in SubSettingSsoRolePermissions)
+					trash.Refresh(true);
+					foreach (SsoRolePermission obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -150,9 +150,9 @@ namespace AlnoLix.Tree
 				}
 			}
 			// An empty trash gives null, not an empty collection.
-			if (SubSettingSsoRolePermissions.Count == 0)
+			if (trash.Count == 0)
 				return null;
-			return SubSettingSsoRolePermissions;
+			return trash;
 		}
 		#endregion
 		#region Protected/Internal Methods

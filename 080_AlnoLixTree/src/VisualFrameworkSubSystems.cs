@@ -188,31 +188,31 @@ namespace AlnoLix.Tree
 
 			// A null parent and ReadOnly true keep Add from running on the trash view; m_isTrash
 			// marks it for Refresh.
-			VisualFrameworkSubSystems newAggregation = new VisualFrameworkSubSystems(null, true);
-			newAggregation.m_isTrash = true;
+			VisualFrameworkSubSystems trash = new VisualFrameworkSubSystems(null, true);
+			trash.m_isTrash = true;
 			
-			newAggregation.Root(this.Root());
+			trash.Root(this.Root());
 
 			// Uses the same filter, so the database fallback covers the same scope as this
 			// collection.
-			newAggregation.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			foreach( object obj in m_trashcan)
 			{
 				VisualFrameworkSubSystem member = (VisualFrameworkSubSystem)((System.Collections.DictionaryEntry)obj).Value;
 				
 				if(member != null)
-					newAggregation.m_diction.Add(member.Identification(), member);
+					trash.m_diction.Add(member.Identification(), member);
 			}
 
 			// The database is read only when the cache is empty; after that the loaded members are
 			// kept in m_trashcan for later calls.
-			if(newAggregation.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					newAggregation.Refresh(true);
-					foreach( DataObjectBase dataObject in newAggregation)
+					trash.Refresh(true);
+					foreach( DataObjectBase dataObject in trash)
 					{
 						m_trashcan[ dataObject.Identification() ] = dataObject;
 					}
@@ -226,7 +226,7 @@ namespace AlnoLix.Tree
 				}
 			}
 
-			return ( newAggregation.Count == 0 ? null : newAggregation );
+			return ( trash.Count == 0 ? null : trash );
 		}
 
 	

@@ -166,10 +166,10 @@ namespace AlnoLix.Tree
 			this.CheckTimeStamp();
 			OnAccess();
 
-			ApplicationBookingDatas enumerator = new ApplicationBookingDatas(null, true);
-			enumerator.m_isTrash = true;
-			enumerator.Root(this.Root());
-			enumerator.m_WhereClause = this.m_WhereClause;
+			ApplicationBookingDatas trash = new ApplicationBookingDatas(null, true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause = this.m_WhereClause;
 			// Cached trash entries are used first; the server is queried only when the cache
 			// yields nothing.
 			foreach (object entry in m_trashcan)
@@ -177,15 +177,15 @@ namespace AlnoLix.Tree
 				ApplicationBookingData obj = (ApplicationBookingData) ((System.Collections.DictionaryEntry)entry).Value ;
 				if (obj!=null)
 				{
-					enumerator.m_diction.Add(obj.Identification(), obj);
+					trash.m_diction.Add(obj.Identification(), obj);
 				}
 			}
-			if (enumerator.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					enumerator.Refresh(true);
-					foreach (DataObjectBase obj in enumerator)
+					trash.Refresh(true);
+					foreach (DataObjectBase obj in trash)
 					{
 						// Objects read from the server are cached in m_trashcan, so the next call
 						// skips the query.
@@ -198,11 +198,11 @@ namespace AlnoLix.Tree
 					LOG.WriteError(ex);
 				}
 			}
-			if (enumerator.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
-			return enumerator;
+			return trash;
 		}
 		#endregion
 

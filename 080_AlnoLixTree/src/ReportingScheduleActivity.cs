@@ -559,21 +559,21 @@ namespace AlnoLix.Tree {
         {
             this.CheckTimeStamp();
             OnAccess();
-            ReportingBookUserSettings l = new ReportingBookUserSettings(null, true);
-            l.m_isTrash = true;
-            l.Root(this.Root());
-            l.m_WhereClause = this.m_WhereClause;
+            ReportingBookUserSettings trash = new ReportingBookUserSettings(null, true);
+            trash.m_isTrash = true;
+            trash.Root(this.Root());
+            trash.m_WhereClause = this.m_WhereClause;
             foreach (object o in m_trashcan)
             {
                 ReportingBookUserSetting d = (ReportingBookUserSetting)((System.Collections.DictionaryEntry)o).Value;
-                if (d != null) l.m_diction.Add(d.Identification(), d);
+                if (d != null) trash.m_diction.Add(d.Identification(), d);
             }
-            if (l.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    l.Refresh(true);
-                    foreach (DataObjectBase member in l)
+                    trash.Refresh(true);
+                    foreach (DataObjectBase member in trash)
                     {
                         this.m_trashcan[member.Identification()] = member;
                     }
@@ -583,8 +583,8 @@ namespace AlnoLix.Tree {
                     AlnoLix.Tools.Log.LOG.WriteError(e);
                 }
             }
-            if (l.Count == 0) return null;
-            return l;
+            if (trash.Count == 0) return null;
+            return trash;
         }
 
         public override string ObjectType() { return "ReportingObjectUserSetting"; }
@@ -752,21 +752,21 @@ namespace AlnoLix.Tree {
         {
             this.CheckTimeStamp();
             OnAccess();
-            ReportingBookRoleSettings l = new ReportingBookRoleSettings(null, true);
-            l.m_isTrash = true;
-            l.Root(this.Root());
-            l.m_WhereClause = this.m_WhereClause;
+            ReportingBookRoleSettings trash = new ReportingBookRoleSettings(null, true);
+            trash.m_isTrash = true;
+            trash.Root(this.Root());
+            trash.m_WhereClause = this.m_WhereClause;
             foreach (object o in m_trashcan)
             {
                 ReportingBookRoleSetting d = (ReportingBookRoleSetting)((System.Collections.DictionaryEntry)o).Value;
-                if (d != null) l.m_diction.Add(d.Identification(), d);
+                if (d != null) trash.m_diction.Add(d.Identification(), d);
             }
-            if (l.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    l.Refresh(true);
-                    foreach (DataObjectBase member in l)
+                    trash.Refresh(true);
+                    foreach (DataObjectBase member in trash)
                     {
                         this.m_trashcan[member.Identification()] = member;
                     }
@@ -776,8 +776,8 @@ namespace AlnoLix.Tree {
                     AlnoLix.Tools.Log.LOG.WriteError(e);
                 }
             }
-            if (l.Count == 0) return null;
-            return l;
+            if (trash.Count == 0) return null;
+            return trash;
         }
 
         public override string ObjectType() { return "ReportingObjectRoleSetting"; }

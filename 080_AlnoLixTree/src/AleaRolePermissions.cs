@@ -42,15 +42,15 @@ namespace AlnoLix.Tree
 		public AleaRolePermission this[int Index]
 		{
 			get
-			{  int count = -1 ; AleaRolePermission rt= null;
+			{  int count = -1 ; AleaRolePermission current= null;
 				if(m_orderlist == null)
 				{
 					AleaRolePermissionsEnumerator Enumerator = this.GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-								if(count == Index) { return rt ;}
+						current = Enumerator.Current;
+								if(count == Index) { return current ;}
 
 					}
 				}
@@ -102,10 +102,10 @@ namespace AlnoLix.Tree
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
 			{
-				AleaRolePermission sub = (AleaRolePermission)item.Value;
-				if(sub != null)
+				AleaRolePermission member = (AleaRolePermission)item.Value;
+				if(member != null)
 				{
-					trash.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 

@@ -43,15 +43,15 @@ namespace AlnoLix.Tree
 		public AleaUserPermission this[int Index]
 		{
 			get
-			{  int count = -1 ; AleaUserPermission rt= null;
+			{  int count = -1 ; AleaUserPermission current= null;
 				if(m_orderlist == null)
 				{
 					AleaUserPermissionsEnumerator Enumerator = this.GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-								if(count == Index) { return rt ;}
+						current = Enumerator.Current;
+								if(count == Index) { return current ;}
 
 					}
 				}
@@ -103,10 +103,10 @@ namespace AlnoLix.Tree
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
 			{
-				AleaUserPermission sub = (AleaUserPermission)item.Value;
-				if(sub != null)
+				AleaUserPermission member = (AleaUserPermission)item.Value;
+				if(member != null)
 				{
-					trash.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 

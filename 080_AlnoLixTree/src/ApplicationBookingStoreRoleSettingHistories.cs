@@ -120,13 +120,13 @@ namespace AlnoLix.Tree
 		{
 			get
 			{
-				int count = -1 ; ApplicationBookingStoreRoleSettingHistory rt= null;					
+				int count = -1 ; ApplicationBookingStoreRoleSettingHistory member= null;					
 				ApplicationBookingStoreRoleSettingHistories.ApplicationBookingStoreRoleSettingHistoriesEnumerator Enumerator = GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-						if(count == index) { return rt ;}
+						member = Enumerator.Current;
+						if(count == index) { return member ;}
 
 					}
 				return null;

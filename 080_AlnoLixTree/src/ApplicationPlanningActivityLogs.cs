@@ -43,15 +43,15 @@ namespace AlnoLix.Tree
 		public ApplicationPlanningActivityLog this[int Index]
 		{
 			get
-			{  int count = -1 ; ApplicationPlanningActivityLog rt= null;
+			{  int count = -1 ; ApplicationPlanningActivityLog current= null;
 				if(m_orderlist == null)
 				{
 					ApplicationPlanningActivityLogsEnumerator Enumerator = this.GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-								if(count == Index) { return rt ;}
+						current = Enumerator.Current;
+								if(count == Index) { return current ;}
 
 					}
 				}
@@ -105,10 +105,10 @@ namespace AlnoLix.Tree
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
 			{
-				ApplicationPlanningActivityLog sub = (ApplicationPlanningActivityLog)item.Value;
-				if(sub != null)
+				ApplicationPlanningActivityLog member = (ApplicationPlanningActivityLog)item.Value;
+				if(member != null)
 				{
-					trash.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 

@@ -132,10 +132,10 @@ namespace AlnoLix.Tree
 			//check collection items first
 			foreach(System.Collections.DictionaryEntry entry in m_trashcan)
 			{
-                ProjectConsolidation ds = (ProjectConsolidation)entry.Value;
-				if (ds != null)
+                ProjectConsolidation member = (ProjectConsolidation)entry.Value;
+				if (member != null)
 				{
-					Col.m_diction.Add(ds.Identification(), ds);
+					Col.m_diction.Add(member.Identification(), member);
 				}
 			}
 			

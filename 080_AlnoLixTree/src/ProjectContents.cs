@@ -272,8 +272,8 @@ namespace AlnoLix.Tree
             {
                 get
                 {
-                    DictionaryEntry cu = (DictionaryEntry)baseEnumerator.Current;
-                    return (ProjectContent)cu.Value;
+                    DictionaryEntry entry = (DictionaryEntry)baseEnumerator.Current;
+                    return (ProjectContent)entry.Value;
                 }
             }
             public void Reset()

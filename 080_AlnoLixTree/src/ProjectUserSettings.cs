@@ -229,16 +229,16 @@ namespace AlnoLix.Tree
             ProjectUserSetting res = null;
             if (!IsReadOnly)
             {
-                ProjectUserSetting ou = this.Root().Factory.CreateProjectUserSetting(id, this, IsReadOnly);
-                if (ou != null)
+                ProjectUserSetting obj = this.Root().Factory.CreateProjectUserSetting(id, this, IsReadOnly);
+                if (obj != null)
                 {
-                    ou.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
+                    obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
                     // The owner link is set from the parent collection before PostInitialize runs
                     // and before the member is added.
-                    ou.IDProjectOrModel = m_Parent.Identification();
-                    ou.PostInitialize();
-                    AddMemberToCollection(ou);
-                    res = ou;
+                    obj.IDProjectOrModel = m_Parent.Identification();
+                    obj.PostInitialize();
+                    AddMemberToCollection(obj);
+                    res = obj;
                 }
             }
             else

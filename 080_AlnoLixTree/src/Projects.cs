@@ -239,13 +239,13 @@ namespace AlnoLix.Tree
             Project res = null;
             if (!IsReadOnly)
             {
-                Project ou = this.Root().Factory.CreateProject(id, this, IsReadOnly);
-                if (ou != null)
+                Project obj = this.Root().Factory.CreateProject(id, this, IsReadOnly);
+                if (obj != null)
                 {
-                    ou.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
-                    ou.PostInitialize();
-                    AddMemberToCollection(ou);
-                    res = ou;
+                    obj.InitStatus(AlnoLix.ServerAPI.Database.EObjectStatus.New, true);
+                    obj.PostInitialize();
+                    AddMemberToCollection(obj);
+                    res = obj;
                 }
             }
             else

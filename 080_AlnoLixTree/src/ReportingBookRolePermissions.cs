@@ -216,7 +216,7 @@ public partial class ReportingBookRolePermissions : DataCollectionBase
 	public ReportingBookRolePermission Add( Guid id )
 	{
 		OnAccess();
-		ReportingBookRolePermission parm = null;
+		ReportingBookRolePermission result = null;
 		// Adding to a read-only collection throws; a null from the factory makes Add return null
 		// without adding anything.
 		if ( !IsReadOnly )
@@ -233,14 +233,14 @@ public partial class ReportingBookRolePermissions : DataCollectionBase
 				}
 				item.PostInitialize();
 				AddMemberToCollection( item );
-				parm = item;
+				result = item;
 			}			
 		}
 		else
 		{
 			throw new CollectionIsReadOnlyException( ObjectType() );
 		}
-		return parm;
+		return result;
 	}
 
 	#region Collection Enumerator

@@ -613,9 +613,9 @@ namespace AlnoLix.Tools.Configuration
 				{
 					loader.ForEachChildElement(() =>
 					{
-						Guid message;
-						loader.ReadElement(out message);
-						_authentications.Add(message);
+						Guid id;
+						loader.ReadElement(out id);
+						_authentications.Add(id);
 					});
 
 					loader.UnselectElement();

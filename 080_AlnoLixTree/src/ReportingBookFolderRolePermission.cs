@@ -221,11 +221,11 @@ namespace AlnoLix.Tree
 					if( baseObject is ReportingBookFolder ) return (ReportingBookFolder)baseObject;
 					
 					
-					ReportingBookFolders enm = this.Root().Factory.CreateReportingBookFolders( null, IsReadOnly );
+					ReportingBookFolders coll = this.Root().Factory.CreateReportingBookFolders( null, IsReadOnly );
 					// The Guid is upper-cased to match the stored text form used in the where
 					// clause.
-					enm.Init( WC_PREFIX + "ID='" + m_IDFolderReport.ToString().ToUpper() + "'" ); 
-					return enm[m_IDFolderReport];
+					coll.Init( WC_PREFIX + "ID='" + m_IDFolderReport.ToString().ToUpper() + "'" ); 
+					return coll[m_IDFolderReport];
 	
 				}
 				// An unset folder id throws instead of returning null.
@@ -288,9 +288,9 @@ namespace AlnoLix.Tree
 					if( baseObject is ReportingRole ) return (ReportingRole)baseObject;
 					
 					
-					ReportingRoles enm = this.Root().Factory.CreateReportingRoles( null, IsReadOnly );
-					enm.Init( WC_PREFIX + "ID='" + m_IDModelRole.ToString().ToUpper() + "'" ); 
-					return enm[m_IDModelRole];
+					ReportingRoles coll = this.Root().Factory.CreateReportingRoles( null, IsReadOnly );
+					coll.Init( WC_PREFIX + "ID='" + m_IDModelRole.ToString().ToUpper() + "'" ); 
+					return coll[m_IDModelRole];
 	
 				}
 				throw new EmptyMemberPropertyException( ObjectType(), Identification(), "ReportingRole" );
@@ -347,9 +347,9 @@ namespace AlnoLix.Tree
 					if( baseObject is Permission ) return (Permission)baseObject;
 					
 					
-					Permissions enm = this.Root().Factory.CreatePermissions( null, IsReadOnly );
-					enm.Init( WC_PREFIX + "ID='" + m_IDPermission.ToString().ToUpper() + "'" ); 
-					return enm[m_IDPermission];
+					Permissions coll = this.Root().Factory.CreatePermissions( null, IsReadOnly );
+					coll.Init( WC_PREFIX + "ID='" + m_IDPermission.ToString().ToUpper() + "'" ); 
+					return coll[m_IDPermission];
 	
 				}
 				throw new EmptyMemberPropertyException( ObjectType(), Identification(), "Permission" );

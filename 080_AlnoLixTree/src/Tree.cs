@@ -449,9 +449,9 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDOriginalUser);
 					if (obj is AuthorizationObject) return obj as AuthorizationObject;
 
-					AuthorizationObjects user = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-					user.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDOriginalUser.ToString().ToUpper() + "'");
-					return user[m_IDOriginalUser];
+					AuthorizationObjects coll = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDOriginalUser.ToString().ToUpper() + "'");
+					return coll[m_IDOriginalUser];
 				}
 				else
 				{
@@ -527,9 +527,9 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDMappedUser);
 					if (obj is AuthorizationObject) return obj as AuthorizationObject;
 
-					AuthorizationObjects user = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-					user.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDMappedUser.ToString().ToUpper() + "'");
-					return user[m_IDMappedUser];
+					AuthorizationObjects coll = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDMappedUser.ToString().ToUpper() + "'");
+					return coll[m_IDMappedUser];
 				}
 				else
 				{

@@ -97,14 +97,14 @@ namespace AlnoLix.Tree{
 			get
 			{
 				int i=-1;
-				ModelApplicationViewHistory col=null;
+				ModelApplicationViewHistory member=null;
 				// Position follows hashtable enumeration, not version or time order.
 				ModelApplicationViewHistoriesEnumerator enu =GetEnumerator();
 				while(enu.MoveNext())
 				{
 					i++;
-					col=enu.Current;
-					if(i==index) return col;
+					member=enu.Current;
+					if(i==index) return member;
 				}
 				return null;
 			}
@@ -131,14 +131,14 @@ namespace AlnoLix.Tree{
 		/// </summary>
 		private ModelApplicationViewHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			ModelApplicationViewHistory col=null;
+			ModelApplicationViewHistory member=null;
 			ModelApplicationViewHistoriesEnumerator enu =GetEnumerator();
 			while(enu.MoveNext())
 			{
-				col=enu.Current;
-				if(col!=null){
+				member=enu.Current;
+				if(member!=null){
 					// Needs an exact DateTime match, including sub-second parts.
-					if(col.StampTime.Equals(TimeStamp))return col;
+					if(member.StampTime.Equals(TimeStamp))return member;
 				}
 			}
 			return null;
@@ -149,14 +149,14 @@ namespace AlnoLix.Tree{
 		/// </summary>
 		public ModelApplicationViewHistory GetHistoryByVersion(int Version)
 		{
-			ModelApplicationViewHistory col=null;
+			ModelApplicationViewHistory member=null;
 			ModelApplicationViewHistoriesEnumerator enu =GetEnumerator();
 			while(enu.MoveNext())
 			{
-				col=enu.Current;
+				member=enu.Current;
 				// No null check, unlike the TimeStamp lookup; AddMemberToCollection already
 				// refuses null entries.
-				if(col.StampVersion==Version)return col;
+				if(member.StampVersion==Version)return member;
 			}
 			return null;
 		}

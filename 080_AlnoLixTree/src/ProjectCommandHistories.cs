@@ -146,18 +146,18 @@ namespace AlnoLix.Tree
 		/// </summary>
 		private ProjectCommandHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			ProjectCommandHistory GetObject = null;
+			ProjectCommandHistory member = null;
 			
 			ProjectCommandHistoriesEnumerator objenum = GetEnumerator();
 			
 			while(objenum.MoveNext())
 			{
-				GetObject = objenum.Current;
-				if(GetObject != null)
+				member = objenum.Current;
+				if(member != null)
 				{
-					if(GetObject.StampTime.Equals(TimeStamp))
+					if(member.StampTime.Equals(TimeStamp))
 					{
-						return GetObject;
+						return member;
 					}
 				}
 			}
@@ -167,17 +167,17 @@ namespace AlnoLix.Tree
 		
 		public ProjectCommandHistory GetHistoryByVersion(int Version)
 		{
-			ProjectCommandHistory GetObject = null;
+			ProjectCommandHistory member = null;
 			
 			ProjectCommandHistoriesEnumerator objenum = GetEnumerator();
 			
 			while(objenum.MoveNext())
 			{
-				GetObject = objenum.Current;
+				member = objenum.Current;
 				
-				if(GetObject.StampVersion == Version)
+				if(member.StampVersion == Version)
 				{
-					return GetObject;
+					return member;
 				}
 				
 			}

@@ -763,16 +763,16 @@ namespace AlnoLix.Tree
 		/// <returns>ProjectListHistory object at the time</returns>
         private ProjectListHistory TimeStamp(DateTime TimeStamp)
 		{
-            ProjectListHistory P = null;
+            ProjectListHistory member = null;
             ProjectListHistoriesEnumerator en = GetEnumerator();
 			while(en.MoveNext())
 			{
-                P = en.Current;
-                if (P != null)
+                member = en.Current;
+                if (member != null)
 				{
-					if (P.StampTime.Equals(TimeStamp))
+					if (member.StampTime.Equals(TimeStamp))
 					{
-						return P;
+						return member;
 					}
 				}
 			}
@@ -786,14 +786,14 @@ namespace AlnoLix.Tree
 		/// <returns>ProjectListHistory history object</returns>
         public ProjectListHistory GetHistoryByVersion(int Version)
 		{
-            ProjectListHistory P = null;
+            ProjectListHistory member = null;
             ProjectListHistoriesEnumerator en = GetEnumerator();
 			while(en.MoveNext())
 			{
-				P = en.Current;
-				if(P.StampVersion == Version)
+				member = en.Current;
+				if(member.StampVersion == Version)
 				{
-					return P;
+					return member;
 				}
 			}
 			return null;

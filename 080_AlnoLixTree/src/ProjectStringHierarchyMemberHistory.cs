@@ -290,16 +290,16 @@ namespace AlnoLix.Tree
 		/// <returns>ProjectRoleHistory object at the time</returns>
         private ProjectRoleHistory TimeStamp(DateTime TimeStamp)
 		{
-            ProjectRoleHistory P = null;
+            ProjectRoleHistory member = null;
             ProjectRoleHistoriesEnumerator en = GetEnumerator();
 			while(en.MoveNext())
 			{
-                P = en.Current;
-                if (P != null)
+                member = en.Current;
+                if (member != null)
 				{
-					if (P.StampTime.Equals(TimeStamp))
+					if (member.StampTime.Equals(TimeStamp))
 					{
-						return P;
+						return member;
 					}
 				}
 			}
@@ -313,16 +313,16 @@ namespace AlnoLix.Tree
 		/// <returns>ProjectRoleHistory history object</returns>
         public ProjectRoleHistory GetHistoryByVersion(int Version)
 		{
-            ProjectRoleHistory P = null;
+            ProjectRoleHistory member = null;
             ProjectRoleHistoriesEnumerator en = GetEnumerator();
 			while(en.MoveNext())
 			{
-				P = en.Current;
+				member = en.Current;
 				// Current is never null here, because CreateMember results are added only when not
 				// null.
-				if(P.StampVersion == Version)
+				if(member.StampVersion == Version)
 				{
-					return P;
+					return member;
 				}
 			}
 			return null;

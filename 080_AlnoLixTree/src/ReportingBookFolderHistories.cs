@@ -161,16 +161,16 @@ namespace AlnoLix.Tree
 		/// <returns></returns>
 		private ReportingBookFolderHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			ReportingBookFolderHistory e =null;
+			ReportingBookFolderHistory member =null;
 			ReportingBookFolderHistories.ReportingBookFolderHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
-				if(e != null)
+				member = enumObj.Current;
+				if(member != null)
 				{
 					// The time must match exactly, down to the tick; the nearest earlier version
 					// is never returned.
-					if(e.StampTime.Equals(TimeStamp)) return e;
+					if(member.StampTime.Equals(TimeStamp)) return member;
 				}
 			}
 			return null;
@@ -178,12 +178,12 @@ namespace AlnoLix.Tree
 
 		public ReportingBookFolderHistory GetHistoryByVersion(int Version)
 		{
-			ReportingBookFolderHistory e =null;
+			ReportingBookFolderHistory member =null;
 			ReportingBookFolderHistories.ReportingBookFolderHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
-				if(e.StampVersion == Version) return e;
+				member = enumObj.Current;
+				if(member.StampVersion == Version) return member;
 			}
 			return null;
 		}

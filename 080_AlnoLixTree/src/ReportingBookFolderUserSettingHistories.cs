@@ -159,16 +159,16 @@ namespace AlnoLix.Tree
 		/// <returns></returns>
 		private ReportingBookFolderUserSettingHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			ReportingBookFolderUserSettingHistory e =null;
+			ReportingBookFolderUserSettingHistory member =null;
 			ReportingBookFolderUserSettingHistories.ReportingBookFolderUserSettingHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
-				if(e != null)
+				member = enumObj.Current;
+				if(member != null)
 				{
 					// Exact DateTime equality, including ticks and Kind as compared by Equals;
 					// there is no range or nearest match.
-					if(e.StampTime.Equals(TimeStamp)) return e;
+					if(member.StampTime.Equals(TimeStamp)) return member;
 				}
 			}
 			return null;
@@ -176,13 +176,13 @@ namespace AlnoLix.Tree
 
 		public ReportingBookFolderUserSettingHistory GetHistoryByVersion(int Version)
 		{
-			ReportingBookFolderUserSettingHistory e =null;
+			ReportingBookFolderUserSettingHistory member =null;
 			ReportingBookFolderUserSettingHistories.ReportingBookFolderUserSettingHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
+				member = enumObj.Current;
 				// Unlike the time lookup, this dereferences each entry without a null check.
-				if(e.StampVersion == Version) return e;
+				if(member.StampVersion == Version) return member;
 			}
 			return null;
 		}

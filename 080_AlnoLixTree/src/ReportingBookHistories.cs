@@ -157,15 +157,15 @@ namespace AlnoLix.Tree
 		/// <returns></returns>
 		private ReportingBookHistory TimeStamp(System.DateTime TimeStamp)
 		{
-			ReportingBookHistory e =null;
+			ReportingBookHistory member =null;
 			ReportingBookHistories.ReportingBookHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
-				if(e != null)
+				member = enumObj.Current;
+				if(member != null)
 				{
 					// Only an exact timestamp match is returned; otherwise the result is null.
-					if(e.StampTime.Equals(TimeStamp)) return e;
+					if(member.StampTime.Equals(TimeStamp)) return member;
 				}
 			}
 			return null;
@@ -173,13 +173,13 @@ namespace AlnoLix.Tree
 
 		public ReportingBookHistory GetHistoryByVersion(int Version)
 		{
-			ReportingBookHistory e =null;
+			ReportingBookHistory member =null;
 			ReportingBookHistories.ReportingBookHistoriesEnumerator enumObj = this.GetEnumerator();
 			while (enumObj.MoveNext())
 			{
-				e = enumObj.Current;
+				member = enumObj.Current;
 				// Entries are dereferenced without a null check, unlike the time lookup.
-				if(e.StampVersion == Version) return e;
+				if(member.StampVersion == Version) return member;
 			}
 			return null;
 		}

@@ -141,18 +141,18 @@ namespace AlnoLix.Tree
 		/// <summary>按时间点搜索,返回时间相同的stamp</summary>
 		private SsoManualGroupHistory TimeStamp(DateTime TimeStamp)
 		{
-			SsoManualGroupHistory sourcestamp = null;
+			SsoManualGroupHistory member = null;
 			SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
-				if(sourcestamp!=null)
+				member = enm.Current;
+				if(member!=null)
 				{
 					// Exact DateTime equality, down to the tick. The first match in enumeration
 					// order wins.
-					if(sourcestamp.StampTime.Equals(TimeStamp))
+					if(member.StampTime.Equals(TimeStamp))
 					{
-						return sourcestamp;
+						return member;
 					}
 				}
 			}
@@ -162,15 +162,15 @@ namespace AlnoLix.Tree
 		/// <summary>按版本号搜索,返回该版本的stamp</summary>
 		public SsoManualGroupHistory GetHistoryByVersion(int Version)
 		{
-			SsoManualGroupHistory sourcestamp = null;
+			SsoManualGroupHistory member = null;
 			SsoManualGroupHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
+				member = enm.Current;
 				// Linear scan over every entry. Returns null when no entry has this version.
-				if(sourcestamp.StampVersion == Version)
+				if(member.StampVersion == Version)
 				{
-					return sourcestamp;
+					return member;
 				}
 			}
 			return null;

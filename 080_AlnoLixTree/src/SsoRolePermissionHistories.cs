@@ -112,13 +112,13 @@ namespace AlnoLix.Tree
 
 		private SsoRolePermissionHistory TimeStamp(DateTime TimeStamp)
 		{
-			SsoRolePermissionHistory lastmember = null;
+			SsoRolePermissionHistory member = null;
 			SsoRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				lastmember = enumerator.Current;
+				member = enumerator.Current;
 				// Needs an exact DateTime match, including ticks and Kind.
-				if (lastmember != null) if (lastmember.StampTime.Equals(TimeStamp)) return lastmember;
+				if (member != null) if (member.StampTime.Equals(TimeStamp)) return member;
 			}
 			
 			return null;
@@ -126,13 +126,13 @@ namespace AlnoLix.Tree
 
 		public SsoRolePermissionHistory GetHistoryByVersion(int Version)
 		{
-			SsoRolePermissionHistory lastmember = null;
+			SsoRolePermissionHistory member = null;
 			SsoRolePermissionHistoriesEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				lastmember = enumerator.Current;
+				member = enumerator.Current;
 				// Assumes no null members; a null value here would throw.
-				if (lastmember.StampVersion == Version) return lastmember;
+				if (member.StampVersion == Version) return member;
 			}
 			return null;
 		}

@@ -177,18 +177,18 @@ namespace AlnoLix.Tree
 		{
 			if(membername == null)
 				return null;
-			ModelRuleGroup GetObject = null;
+			ModelRuleGroup member = null;
 			ModelRuleGroupsEnumerator objenum = GetEnumerator();
 			while(objenum.MoveNext())
 			{
-				GetObject = objenum.Current;
-				if(GetObject != null && GetObject.Name != null)
+				member = objenum.Current;
+				if(member != null && member.Name != null)
 				{
 					// The name comparison is case-insensitive through ToUpper; the first match in
 					// enumeration order is returned.
-					if(GetObject.Name.ToUpper().Equals(membername.ToUpper()))
+					if(member.Name.ToUpper().Equals(membername.ToUpper()))
 					{
-						return GetObject;
+						return member;
 
 					}
 				}

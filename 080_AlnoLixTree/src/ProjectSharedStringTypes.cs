@@ -216,16 +216,16 @@ namespace AlnoLix.Tree
             {
                 return null;
             }
-            ProjectSharedStringType mo = null;
+            ProjectSharedStringType member = null;
 
             foreach (ProjectSharedStringType tmp_member in this)
             {
-                mo = tmp_member;
+                member = tmp_member;
                 // Names are matched case-insensitively by upper-casing both sides; members with no
                 // name never match, and the first match in enumeration order wins.
-                if (mo != null && mo.Name != null && mo.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return mo;
+                    return member;
                 }
             }
             return null;

@@ -143,14 +143,14 @@ namespace AlnoLix.Tree
 		{
 			if(membername == null)
 			    return null;
-			SsoPropertyDefinition ac = null;
+			SsoPropertyDefinition member = null;
 			
-			foreach(SsoPropertyDefinition act in this )
+			foreach(SsoPropertyDefinition item in this )
 			{
-				ac = act;
-				if(ac != null && ac.Name != null && ac.Name.ToUpper().Equals(membername.ToUpper()) )
+				member = item;
+				if(member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()) )
 				{
-					return ac;
+					return member;
 				}
 			}
 			return null;

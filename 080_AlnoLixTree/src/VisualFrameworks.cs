@@ -148,14 +148,14 @@ namespace AlnoLix.Tree
 		private VisualFramework Name(string membername)
 		{
 			if (membername == null) return null;
-			VisualFramework lastmember = null;
+			VisualFramework member = null;
 			VisualFrameworksEnumerator enumerator = this.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				lastmember = enumerator.Current;
+				member = enumerator.Current;
 				// Name match ignores case by upper-casing both sides; the first match in
 				// enumeration order wins.
-				if (lastmember != null) if (lastmember.Name != null) if (lastmember.Name.ToUpper().Equals(membername.ToUpper())) return lastmember;
+				if (member != null) if (member.Name != null) if (member.Name.ToUpper().Equals(membername.ToUpper())) return member;
 			}
 			return null;
 		}

@@ -37,7 +37,7 @@ namespace AlnoLix.Tree{
 			get
 			{
 				int i=-1;
-				ModelApplicationView col=null;
+				ModelApplicationView current=null;
 				// With no order list, position follows enumeration order of m_diction.
 				if(m_orderlist==null)
 				{
@@ -45,8 +45,8 @@ namespace AlnoLix.Tree{
 					while(enu.MoveNext())
 					{
 						i++;
-						col=enu.Current;
-						if(i==Index) return col;
+						current=enu.Current;
+						if(i==Index) return current;
 					}
 				}
 				else

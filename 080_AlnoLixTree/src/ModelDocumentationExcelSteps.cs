@@ -42,7 +42,7 @@ namespace AlnoLix.Tree{
 			{
 				// Starts at -1 so the first member counts as position 0.
 				int i=-1;
-				ModelDocumentationExcelStep col=null;
+				ModelDocumentationExcelStep current=null;
 				// Without an order list the position follows enumeration order of m_diction, which
 				// is not a stored ordering.
 				if(m_orderlist==null)
@@ -51,8 +51,8 @@ namespace AlnoLix.Tree{
 					while(enu.MoveNext())
 					{
 						i++;
-						col=enu.Current;
-						if(i==Index) return col;
+						current=enu.Current;
+						if(i==Index) return current;
 					}
 				}
 				else

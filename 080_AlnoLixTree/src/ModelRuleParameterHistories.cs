@@ -92,13 +92,13 @@ namespace AlnoLix.Tree{
 			{
 
 				int i = -1;
-				ModelRuleParameterHistory Value = null;							
+				ModelRuleParameterHistory member = null;							
 				ModelRuleParameterHistoriesEnumerator enu = GetEnumerator();
 				while (enu.MoveNext())
 				{
 					i++;
-					Value = enu.Current;
-					if (i == index) { return Value;	}
+					member = enu.Current;
+					if (i == index) { return member;	}
 				}
 
 				// A negative or too large index returns null instead of throwing.
@@ -151,15 +151,15 @@ namespace AlnoLix.Tree{
 		/// returns a ModelRuleParameterHistory with specified TimeStamp
 		private ModelRuleParameterHistory TimeStamp(DateTime TimeStamp)
 		{
-		    ModelRuleParameterHistory Value = null;						
+		    ModelRuleParameterHistory member = null;						
 			ModelRuleParameterHistoriesEnumerator enu	=	GetEnumerator();
 			while (enu.MoveNext())
 			{
-				Value = enu.Current;
-				if(Value != null){
+				member = enu.Current;
+				if(member != null){
 				// Matching uses exact DateTime equality, so a timestamp that differs even in ticks
 				// finds nothing.
-				if(Value.StampTime.Equals(TimeStamp)) { return Value; }}
+				if(member.StampTime.Equals(TimeStamp)) { return member; }}
 				}
 			return null;
 		}
@@ -171,14 +171,14 @@ namespace AlnoLix.Tree{
 		/// returns the ModelRuleParameterHistory for the indicated Version
 		public ModelRuleParameterHistory GetHistoryByVersion(int Version)
 		{
-		    ModelRuleParameterHistory Value = null;						
+		    ModelRuleParameterHistory member = null;						
 			ModelRuleParameterHistoriesEnumerator enu	=	GetEnumerator();
 			while (enu.MoveNext())
 			{
-				Value = enu.Current;
+				member = enu.Current;
                 // A null entry in the collection would throw here, unlike the timestamp lookup
                 // above.
-                if (Value.StampVersion == Version) { return Value;}
+                if (member.StampVersion == Version) { return member;}
 			}
 		
 			return null;

@@ -98,12 +98,12 @@ namespace AlnoLix.Tree
             get 
             {
                 int root = -1;
-                ReportingBookRoleSettingHistory ChildObject = null;
+                ReportingBookRoleSettingHistory member = null;
                 ReportingBookRoleSettingHistoriesEnumerator enumerator = GetEnumerator();
                 while(enumerator.MoveNext()) {
                     root++;
-                    ChildObject = enumerator.Current;
-                    if (root == index) return ChildObject;
+                    member = enumerator.Current;
+                    if (root == index) return member;
                 }
                 return null;
             }

@@ -55,7 +55,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				ReportingJoinedUser RJU = null;
+				ReportingJoinedUser current = null;
 				
 				// Without an order list, position follows dictionary enumeration order, which is
 				// not guaranteed stable across changes.
@@ -66,10 +66,10 @@ namespace AlnoLix.Tree
 					while( enumerator.MoveNext() )
 					{
 						i++;
-						RJU = enumerator.Current;
+						current = enumerator.Current;
 						if ( i == Index )
 						{
-							return (RJU);
+							return (current);
 						}
 					}
 				}

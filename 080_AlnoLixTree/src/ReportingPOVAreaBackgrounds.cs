@@ -55,7 +55,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				ReportingPOVAreaBackground RPASB = null;
+				ReportingPOVAreaBackground current = null;
 				
 				// Without an order list, position means enumeration order of the underlying
 				// dictionary, so the result for a given index can shift as members are added or
@@ -67,10 +67,10 @@ namespace AlnoLix.Tree
 					while( enumerator.MoveNext() )
 					{
 						i++;
-						RPASB = enumerator.Current;
+						current = enumerator.Current;
 						if ( i == Index )
 						{
-							return (RPASB);
+							return (current);
 						}
 					}
 				}

@@ -53,17 +53,17 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				ReportingSchedule ChildObject;
+				ReportingSchedule member;
 				if( m_orderlist == null )
 				{
 					ReportingSchedules.ReportingSchedulesEnumerator enm = GetEnumerator();
 					while( enm.MoveNext() )
 					{
 						i++;
-						ChildObject = enm.Current;
+						member = enm.Current;
 						if( i == Index )
 						{
-							return( ChildObject );
+							return( member );
 						}
 					}
 				}
@@ -149,14 +149,14 @@ namespace AlnoLix.Tree
 			Collection.Root( Root() );
 			Collection.m_WhereClause = m_WhereClause;
 
-			ReportingSchedule ChildObject;
+			ReportingSchedule member;
 			foreach( object key in m_trashcan )
 			{
-				ChildObject = (ReportingSchedule)( ((DictionaryEntry)( key )).Value );
+				member = (ReportingSchedule)( ((DictionaryEntry)( key )).Value );
 				
-				if( ChildObject != null )
+				if( member != null )
 				{
-					Collection.m_diction.Add( ChildObject.Identification(), ChildObject );
+					Collection.m_diction.Add( member.Identification(), member );
 				}
 			}
 

@@ -45,17 +45,17 @@ namespace AlnoLix.Tree
 			get
       {
         int i = -1;
-        SsoCustomUserRole coll = null;
+        SsoCustomUserRole current = null;
         if (m_orderlist == null)
         {
           SsoCustomUserRolesEnumerator enumarator = GetEnumerator();
           while (enumarator.MoveNext())
           {
             i++;
-            coll = enumarator.Current;
+            current = enumarator.Current;
             if ((i == Index))
             {
-              return coll;
+              return current;
             }
           }
         }

@@ -51,7 +51,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				VisualFrameworkMenu fuObj = null;
+				VisualFrameworkMenu member = null;
 
 				if(m_orderlist == null)
 				{
@@ -60,10 +60,10 @@ namespace AlnoLix.Tree
 					while(enu.MoveNext())
 					{
 						i+=1;
-						fuObj = enu.Current;
+						member = enu.Current;
 						if (i == Index)
 						{
-							return fuObj;
+							return member;
 						}
 					}
 

@@ -176,13 +176,13 @@ namespace AlnoLix.Tree
 
 		protected internal ApplicationPlanningPreferredRoleHistory CreateMember(DataRow dr)
 		{
-			ApplicationPlanningPreferredRoleHistory col = m_Root.Factory.CreateApplicationPlanningPreferredRoleHistory(m_Root, m_Parent);
-			if (col != null)
+			ApplicationPlanningPreferredRoleHistory member = m_Root.Factory.CreateApplicationPlanningPreferredRoleHistory(m_Root, m_Parent);
+			if (member != null)
 			{
-				col.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}		
 
-			return col;
+			return member;
 		}
 
 		#endregion

@@ -226,24 +226,24 @@ namespace AlnoLix.Tree
 			// The ID column is parsed with the Guid constructor, so a null or malformed value
 			// throws here.
 			Guid Identification = new Guid (dr[IdentificationColumn()].ToString());
-			AuthorizationObjectType col = Root().Factory.CreateAuthorizationObjectType (Identification, this, IsReadOnly);
-			if (col != null && !col.IsValid && !col.IsCheckedout)
+			AuthorizationObjectType member = Root().Factory.CreateAuthorizationObjectType (Identification, this, IsReadOnly);
+			if (member != null && !member.IsValid && !member.IsCheckedout)
 			{
-				col.Refresh(dr);
+				member.Refresh(dr);
 			}
 			// Errors while setting the status are swallowed; the member is still returned.
 			try
 			{
 				AlnoLix.ServerAPI.Database.EObjectStatus _status = AlnoLix.ServerAPI.Database.EObjectStatus.New;
-				col.InitStatus(_status,false);
-				col.PostInitialize();
+				member.InitStatus(_status,false);
+				member.PostInitialize();
 		
 			}
 			catch(Exception)
 			{
 			}
 
-			return col;
+			return member;
 		}
 
 		#endregion
@@ -266,15 +266,15 @@ namespace AlnoLix.Tree
 			AuthorizationObjectType retObj = null;
 			if (!IsReadOnly)
 			{
-				AuthorizationObjectType col = Root().Factory.CreateAuthorizationObjectType(id, this, IsReadOnly);
-				if (col != null)
+				AuthorizationObjectType obj = Root().Factory.CreateAuthorizationObjectType(id, this, IsReadOnly);
+				if (obj != null)
 				{
-					col.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
-					col.PostInitialize();
+					obj.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
+					obj.PostInitialize();
 
-					AddMemberToCollection(col);
+					AddMemberToCollection(obj);
 
-					retObj = col;
+					retObj = obj;
 				}
 			}
 			else

@@ -192,13 +192,13 @@ namespace AlnoLix.Tree
 
 		protected internal DatabaseProviderAuthenticationHistory CreateMember(DataRow dr)
 		{
-			DatabaseProviderAuthenticationHistory col = m_Root.Factory.CreateDatabaseProviderAuthenticationHistory(m_Root, m_Parent);
-			if (col != null)
+			DatabaseProviderAuthenticationHistory member = m_Root.Factory.CreateDatabaseProviderAuthenticationHistory(m_Root, m_Parent);
+			if (member != null)
 			{
-				col.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}		
 
-			return col;
+			return member;
 		}
 
 		#endregion

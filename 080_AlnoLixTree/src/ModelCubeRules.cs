@@ -226,16 +226,16 @@ namespace AlnoLix.Tree
             ModelCubeRule Result = null;
             if (!IsReadOnly)
             {
-                ModelCubeRule i = this.Root().Factory.CreateModelCubeRule(id, this, IsReadOnly);
-                if (i != null)
+                ModelCubeRule obj = this.Root().Factory.CreateModelCubeRule(id, this, IsReadOnly);
+                if (obj != null)
                 {
-                    i.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
+                    obj.InitStatus(ServerAPI.Database.EObjectStatus.New, true);
                     // The back-reference is set only when the owning object is a ModelCube,
                     // because this collection can have several parent types.
-                    if (m_Parent is ModelCube) { i.ModelCube = ((ModelCube)m_Parent); }
-                    i.PostInitialize();
-                    AddMemberToCollection(i);
-                    Result = i;
+                    if (m_Parent is ModelCube) { obj.ModelCube = ((ModelCube)m_Parent); }
+                    obj.PostInitialize();
+                    AddMemberToCollection(obj);
+                    Result = obj;
                 }
             }
             else

@@ -204,16 +204,16 @@ namespace AlnoLix.Tree
             ReportingFolderUserSetting item = null;
             if (!base.IsReadOnly)
             {
-                ReportingFolderUserSetting setting2 = this.Root().Factory.CreateReportingFolderUserSetting(id, this, base.IsReadOnly);
-                if (setting2 != null)
+                ReportingFolderUserSetting setting = this.Root().Factory.CreateReportingFolderUserSetting(id, this, base.IsReadOnly);
+                if (setting != null)
                 {
-                    setting2.InitStatus(EObjectStatus.New, true);
+                    setting.InitStatus(EObjectStatus.New, true);
                     // The new setting is tied to this collection's parent, so a collection without
                     // a parent fails here.
-                    setting2.IDFolderReport = this.m_Parent.Identification();
-                    setting2.PostInitialize();
-                    base.AddMemberToCollection(setting2);
-                    item = setting2;
+                    setting.IDFolderReport = this.m_Parent.Identification();
+                    setting.PostInitialize();
+                    base.AddMemberToCollection(setting);
+                    item = setting;
                 }
                 return item;
             }

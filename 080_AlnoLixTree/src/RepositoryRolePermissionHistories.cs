@@ -179,13 +179,13 @@ namespace AlnoLix.Tree
 		/// <summary>Factory for creating new DataMembers from you dr.</summary>
 		protected internal RepositoryRolePermissionHistory CreateMember(DataRow dr)
 		{
-			RepositoryRolePermissionHistory HISTORY = m_Root.Factory.CreateRepositoryRolePermissionHistory(m_Root, m_Parent);
+			RepositoryRolePermissionHistory member = m_Root.Factory.CreateRepositoryRolePermissionHistory(m_Root, m_Parent);
 
-			if(HISTORY != null)
+			if(member != null)
 			{
-				HISTORY.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}
-			return HISTORY;
+			return member;
 		}
 
 		/// <summary>the Enumerator of the RepositoryRolePermissionHistories</summary>

@@ -179,13 +179,13 @@ namespace AlnoLix.Tree
 		/// <summary>Factory for creating new DataMembers from you dr.</summary>
 		protected internal SsoManualGroupHistory CreateMember(DataRow dr)
 		{
-			SsoManualGroupHistory HISTORY = m_Root.Factory.CreateSsoManualGroupHistory(m_Root, m_Parent);
+			SsoManualGroupHistory member = m_Root.Factory.CreateSsoManualGroupHistory(m_Root, m_Parent);
 
-			if(HISTORY != null)
+			if(member != null)
 			{
-				HISTORY.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}
-			return HISTORY;
+			return member;
 		}
 
 		/// <summary>the Enumerator of the SsoManualGroupHistories</summary>

@@ -182,15 +182,15 @@ namespace AlnoLix.Tree
 		/// <summary>Factory for creating new DataMembers from you dr.</summary>
 		protected internal SsoRoleHistory CreateMember(DataRow dr)
 		{
-			SsoRoleHistory HISTORY = m_Root.Factory.CreateSsoRoleHistory(m_Root, m_Parent);
+			SsoRoleHistory member = m_Root.Factory.CreateSsoRoleHistory(m_Root, m_Parent);
 
-			if(HISTORY != null)
+			if(member != null)
 			{
 				// Only a non-null history is filled from the row; the null is still returned to
 				// the caller.
-				HISTORY.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}
-			return HISTORY;
+			return member;
 		}
 
 		/// <summary>the Enumerator of the SsoRoleHistories</summary>

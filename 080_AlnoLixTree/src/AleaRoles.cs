@@ -129,10 +129,10 @@ namespace AlnoLix.Tree
 
 			foreach (object obj in m_trashcan)
 			{
-				AleaRole dataset = (AleaRole) ((System.Collections.DictionaryEntry) obj).Value;
-				if (dataset != null)
+				AleaRole member = (AleaRole) ((System.Collections.DictionaryEntry) obj).Value;
+				if (member != null)
 				{
-					trashcan.m_diction.Add(dataset.Identification(), dataset);
+					trashcan.m_diction.Add(member.Identification(), member);
 				}
 			}
 			if (trashcan.Count == 0)

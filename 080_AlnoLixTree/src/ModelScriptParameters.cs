@@ -132,9 +132,9 @@ namespace AlnoLix.Tree
 
 			foreach(DictionaryEntry ObjEntry in m_trashcan)
 			{
-				ModelScriptParameter cData = (ModelScriptParameter)ObjEntry.Value;
-				if (cData!=null)
-					ret.m_diction.Add(cData.Identification(), cData);
+				ModelScriptParameter member = (ModelScriptParameter)ObjEntry.Value;
+				if (member!=null)
+					ret.m_diction.Add(member.Identification(), member);
 			}
 
 			//Let's get the collection from the DB if the collection has not been filled

@@ -140,9 +140,9 @@ namespace AlnoLix.Tree
 
 			foreach(DictionaryEntry ObjEntry in m_trashcan)
 			{
-				ProjectLanguage cData = (ProjectLanguage)ObjEntry.Value;
-				if (cData!=null)
-					ret.m_diction.Add(cData.Identification(), cData);
+				ProjectLanguage member = (ProjectLanguage)ObjEntry.Value;
+				if (member!=null)
+					ret.m_diction.Add(member.Identification(), member);
 			}
 
 			//Let's get the collection from the DB if the collection has not been filled

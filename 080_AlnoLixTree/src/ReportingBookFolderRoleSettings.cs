@@ -120,10 +120,10 @@ namespace AlnoLix.Tree
 
 			foreach (object obj in m_trashcan)
 			{
-				ReportingBookFolderRoleSetting dataset = (ReportingBookFolderRoleSetting) ((System.Collections.DictionaryEntry) obj).Value;
-				if (dataset != null)
+				ReportingBookFolderRoleSetting member = (ReportingBookFolderRoleSetting) ((System.Collections.DictionaryEntry) obj).Value;
+				if (member != null)
 				{
-					trashcan.m_diction.Add(dataset.Identification(), dataset);
+					trashcan.m_diction.Add(member.Identification(), member);
 				}
 			}
 			if (trashcan.Count == 0)

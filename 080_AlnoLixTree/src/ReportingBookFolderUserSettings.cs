@@ -120,10 +120,10 @@ namespace AlnoLix.Tree
 
 			foreach (object obj in m_trashcan)
 			{
-				ReportingBookFolderUserSetting dataset = (ReportingBookFolderUserSetting) ((System.Collections.DictionaryEntry) obj).Value;
-				if (dataset != null)
+				ReportingBookFolderUserSetting member = (ReportingBookFolderUserSetting) ((System.Collections.DictionaryEntry) obj).Value;
+				if (member != null)
 				{
-					trashcan.m_diction.Add(dataset.Identification(), dataset);
+					trashcan.m_diction.Add(member.Identification(), member);
 				}
 			}
 			if (trashcan.Count == 0)

@@ -121,10 +121,10 @@ namespace AlnoLix.Tree
 
 			foreach (object obj in m_trashcan)
 			{
-				ReportingScheduleResultType dataset = (ReportingScheduleResultType) ((System.Collections.DictionaryEntry) obj).Value;
-				if (dataset != null)
+				ReportingScheduleResultType member = (ReportingScheduleResultType) ((System.Collections.DictionaryEntry) obj).Value;
+				if (member != null)
 				{
-					trashcan.m_diction.Add(dataset.Identification(), dataset);
+					trashcan.m_diction.Add(member.Identification(), member);
 				}
 			}
 			if (trashcan.Count == 0)

@@ -62,14 +62,14 @@ namespace AlnoLix.Tree
                     // ids and 5 books, indexes 3 and 4 go to the two unlisted books.
                     if(Index >= m_orderlist.Count)
                     {
-                        DataObjectBase entry2;
+                        DataObjectBase member;
                         Guid key;
                         foreach (DictionaryEntry de in m_diction)
                         {
-                            entry2 = (DataObjectBase)de.Value;
-                            key = entry2.Identification();
+                            member = (DataObjectBase)de.Value;
+                            key = member.Identification();
                             if (!m_orderlist.ContainsValue(key))
-                                m_orderlist.Add(m_orderlist.Count, entry2.Identification());
+                                m_orderlist.Add(m_orderlist.Count, member.Identification());
                         }
                     }
 

@@ -113,9 +113,9 @@ namespace AlnoLix.Tree
             col.Root(Root());
             col.m_WhereClause = m_WhereClause;
             //First add what is already in the trashcan
-            foreach (DictionaryEntry trash in m_trashcan)
+            foreach (DictionaryEntry entry in m_trashcan)
             {
-                ApplicationBookingModule member = (ApplicationBookingModule)trash.Value;
+                ApplicationBookingModule member = (ApplicationBookingModule)entry.Value;
                 if (member != null)
                 {
                     col.m_diction.Add(member.Identification(), member);

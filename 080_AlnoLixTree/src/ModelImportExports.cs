@@ -100,9 +100,9 @@ namespace AlnoLix.Tree {
 			m_Trashed_Members.Root(this.Root());
 			m_Trashed_Members.m_WhereClause=this.m_WhereClause;
 
-			foreach (System.Collections.DictionaryEntry btcEntry in m_trashcan)
+			foreach (System.Collections.DictionaryEntry entry in m_trashcan)
 			{
-				ModelImportExport m_Trashed_Member = (ModelImportExport) btcEntry.Value;
+				ModelImportExport m_Trashed_Member = (ModelImportExport) entry.Value;
 				if (m_Trashed_Member!= null)
 					m_Trashed_Members.m_diction.Add(m_Trashed_Member.Identification(), m_Trashed_Member);
 			}
@@ -114,9 +114,9 @@ namespace AlnoLix.Tree {
 				try
 				{
 					m_Trashed_Members.Refresh(true);
-					foreach (DataObjectBase btcMember in m_Trashed_Members)
+					foreach (DataObjectBase member in m_Trashed_Members)
 					{
-						m_trashcan[btcMember.Identification()] = btcMember;
+						m_trashcan[member.Identification()] = member;
 					}
 				}
 				catch (Exception ex)
@@ -297,8 +297,8 @@ namespace AlnoLix.Tree {
 			{
 				get
 				{ 
-					object btcDictionaryEntry = baseEnumerator.Current;
-                    return (ModelImportExport)((System.Collections.DictionaryEntry)btcDictionaryEntry).Value;
+					object entry = baseEnumerator.Current;
+                    return (ModelImportExport)((System.Collections.DictionaryEntry)entry).Value;
 				}
 			}
 			public void Reset()

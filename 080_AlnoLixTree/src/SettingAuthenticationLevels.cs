@@ -70,10 +70,10 @@ namespace AlnoLix.Tree
 					{
 						foreach( DictionaryEntry entry in m_diction)
 						{
-							DataObjectBase Obj2 = (DataObjectBase)(entry.Value);
-							Guid id = Obj2.Identification();
+							DataObjectBase member = (DataObjectBase)(entry.Value);
+							Guid id = member.Identification();
 							if (!m_orderlist.ContainsValue(id))
-								m_orderlist.Add(m_orderlist.Count,Obj2.Identification());//had problems with indexes not begining at 0
+								m_orderlist.Add(m_orderlist.Count,member.Identification());//had problems with indexes not begining at 0
 						}
 					}
 					if (Index < m_orderlist.Count)

@@ -748,9 +748,9 @@ namespace AlnoLix.Tree
 
 			RegisterredRolePermission obj;
 			// Null entries in the trash can are skipped, so only live trashed objects are copied.
-			foreach (DictionaryEntry member in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-				obj = (RegisterredRolePermission)member.Value;
+				obj = (RegisterredRolePermission)entry.Value;
 				if (obj != null)
 				{
 					trash.m_diction.Add(obj.Identification(),obj);

@@ -315,7 +315,7 @@ namespace AlnoLix.Tree
 
                 if (obj != null)
                 {
-                    // New | Dirty marks the member as not yet stored, unlike status zero for
+                    // New marks the member as not yet stored, unlike status zero for
                     // loaded rows.
                     obj.InitStatus(EObjectStatus.New, true);
                     obj.PostInitialize();

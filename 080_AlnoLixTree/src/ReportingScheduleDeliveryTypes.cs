@@ -331,7 +331,7 @@ namespace AlnoLix.Tree
 
                 if (obj != null)
                 {
-                    // New | Dirty marks the member as not yet stored.
+                    // New marks the member as not yet stored.
                     obj.InitStatus(EObjectStatus.New, true);
                     obj.PostInitialize();
 

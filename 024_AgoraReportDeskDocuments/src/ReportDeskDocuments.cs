@@ -261,8 +261,8 @@ namespace Agora.ReportDesk.Documents
                         string errorMsg = "";
                         ReportDeskResult result = null;
                         string curNode = "";
-                        string curGroup = "";
-                        string curProduct = "";
+                        string curAssemblyName = "";
+                        string curTypeName = "";
 
                         // First update documents.xml with any installable plugin
                         result = checkForInstallablePlugins(path);
@@ -291,12 +291,12 @@ namespace Agora.ReportDesk.Documents
                                     switch (curNode)
                                     {
                                         case "AssemblyName":
-                                            curGroup = reader.Value;
+                                            curAssemblyName = reader.Value;
                                             break;
                                         case "TypeName":
-                                            curProduct = reader.Value;
+                                            curTypeName = reader.Value;
 
-                                            result=add(curGroup, curProduct, path);
+                                            result=add(curAssemblyName, curTypeName, path);
                                             if (!result.Success)
                                             {
                                                 errorMsg += result.ErrorMessage + "\r\n";
@@ -503,8 +503,8 @@ namespace Agora.ReportDesk.Documents
 
                     // Inclusive range; the built-in folder (100000) and default (100001)
                     // categories lie within it.
-                    if (category < 100000 || category > 200000)
-                        return new ReportDeskResult("Category MUST Be Between " + 100000 + " And " + 200000);
+                    if (category < ReportDeskNode.CategoryMin || category > ReportDeskNode.CategoryMax)
+                        return new ReportDeskResult("Category MUST Be Between " + ReportDeskNode.CategoryMin + " And " + ReportDeskNode.CategoryMax);
 
                     // Register it
                     _registedDocuments.Add(new RegisteredDocument(extensions, category, newAssemblyName, typeName));

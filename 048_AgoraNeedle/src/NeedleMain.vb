@@ -197,7 +197,7 @@ Module NeedleMain
     End If
     s.Append(NumberToText(d.Millisecond, 999))
 
-    s.Append(NumberToText(myRandom.Next(Limit), 3600))
+    s.Append(NumberToText(myRandom.Next(Limit), Limit))
     myCount = 0
     myName = s.ToString
 
@@ -213,7 +213,7 @@ Module NeedleMain
       End If
       Threading.Thread.Sleep(30)
       myMillisecond = NumberToText(Now.Millisecond, 999)
-      myRandomNumber = NumberToText(myRandom.Next(Limit), 3600)
+      myRandomNumber = NumberToText(myRandom.Next(Limit), Limit)
       myName = myStringPart1 & myMillisecond & myRandomNumber
     Loop
     _LastSerialisedStrings.Add(myName)
@@ -234,11 +234,9 @@ Module NeedleMain
   Private Function NumberToText(ByVal Number As Integer, Optional ByVal MaxNumber As Integer = 0) As String
     Dim s As String
     Dim myMaxLength As Integer
-    Dim myMaxString As String
     s = NumberToTextHelper(Number)
     If MaxNumber > 0 Then
-      myMaxString = MaxNumber.ToString
-      myMaxLength = NumberToText(CInt(myMaxString)).Length
+      myMaxLength = NumberToText(MaxNumber).Length
       If s.Length < myMaxLength Then
         Return New String("0"c, myMaxLength - s.Length) & s
       Else

@@ -488,7 +488,7 @@ Public Class clsCommon
                             'use the OA to add a root node if the depth is zero
                             Dim RootNODETEMP As New TreeNode
                             Dim nodeCaptionProps As New clsNodeProperties
-                            Dim oNodeList As New TreeNode
+                            Dim dummyNode As New TreeNode
                             'add the node
                             With oHierLookup.Item(i)
 
@@ -526,10 +526,10 @@ Public Class clsCommon
                             End With
                             RootNODETEMP.Tag = nodeCaptionProps
                             'Add dummy node
-                            oNodeList.Text = "..."
+                            dummyNode.Text = "..."
                             ' The "..." child gives the node an expander before its own children
                             ' are fetched. RemoveDummyNEW and CleanUpTree match exactly this text.
-                            RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                            RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
 
                             'Add the root node to the treeview
                             trFentenoListSelectedItem.Nodes.AddRange(New TreeNode() {RootNODETEMP})
@@ -542,7 +542,7 @@ Public Class clsCommon
 
                             Dim RootNODETEMP As New TreeNode
                             Dim nodeCaptionProps As New clsNodeProperties
-                            Dim oNodeList As New TreeNode
+                            Dim dummyNode As New TreeNode
 
                             'add the node
                             With oHierLookup.Item(i)
@@ -580,8 +580,8 @@ Public Class clsCommon
 
 
                             'Add dummy node
-                            oNodeList.Text = "..."
-                            RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                            dummyNode.Text = "..."
+                            RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
 
                             'Add the root node to the treeview
                             oNodes(Depth - 1).Nodes.AddRange(New TreeNode() {RootNODETEMP})
@@ -595,7 +595,7 @@ Public Class clsCommon
                     For i = 0 To UBound(oFixedLookup.Item)
                         Dim RootNODETEMP As New TreeNode
                         Dim nodeCaptionProps As New clsNodeProperties
-                        Dim oNodeList As New TreeNode
+                        Dim dummyNode As New TreeNode
 
                         Query.TableCode = oFixedLookup.Item(i).FilterCode
                         ' Each listed table costs one MandatoryFiltersGet call; its field list is
@@ -626,8 +626,8 @@ Public Class clsCommon
                         End If
                         RootNODETEMP.Tag = nodeCaptionProps
 
-                        oNodeList.Text = "..."
-                        RootNODETEMP.Nodes.AddRange(New TreeNode() {oNodeList})
+                        dummyNode.Text = "..."
+                        RootNODETEMP.Nodes.AddRange(New TreeNode() {dummyNode})
                         'Add the root node to the treeview
                         trFentenoListSelectedItem.Nodes.AddRange(New TreeNode() {RootNODETEMP})
                         oNodes(0) = RootNODETEMP
@@ -1037,7 +1037,7 @@ Public Class clsCommon
                             ' Categories set here are 30 for tables, 35 for branches, 80 for
                             ' mandatory groups, 20 for fields and 50 for superfield values. Field
                             ' nodes test for 35 to recognise a branch parent.
-                            setting2.Category = 30
+                            setting2.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_table
                             setting2.ProductCode = Query.ProductCode
                             setting2.ProductInfo = Query
                             setting2.Description = .Description
@@ -1081,7 +1081,7 @@ Public Class clsCommon
                             End If
                             setting2.TableInternalCode = .Table.Code
                             setting2.TableUserCode = .Table.UserCode
-                            setting2.Category = 35
+                            setting2.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_branch
                             setting2.ProductCode = Query.ProductCode
                             setting2.ProductInfo = Query
                             setting2.Description = .Description
@@ -1130,7 +1130,7 @@ Public Class clsCommon
                             ' A field whose path equals the parent's gets no code path or table
                             ' codes of its own.
                             If setting1.CodePath <> .CodePath Then
-                                If setting1.Category = 35 Then
+                                If setting1.Category = LS_DATALINK_TREE_NODE_CATEGORY.nd_branch Then
                                     If HideCodePath = False Then
                                         NodeTextTable.Text = .CodePath & " " & .Description
                                     Else
@@ -1259,7 +1259,7 @@ Public Class clsCommon
         Dim rs As csDtoRecordSet = Nothing
         Dim itm As Control
         Dim sqlstr As String = ""
-        Dim itm3 As Object = Nothing
+        Dim editorControls As Object = Nothing
         Dim SpreadObj As FarPoint.Win.Spread.FpSpread = Nothing
         Dim StatusBarObj As Object = Nothing
         Dim SQLHere As Boolean = False
@@ -1280,13 +1280,13 @@ Public Class clsCommon
                         StatusBarObj = itm
                     Case "splitcontainer"
                         x = itm
-                        itm3 = x.Panel1.Controls
+                        editorControls = x.Panel1.Controls
                         ' A selection in the editor wins, so only the highlighted part is run.
                         ' With no selection, the whole text is used.
-                        If itm3.item(0).SelectedText = "" Then
-                            sqlstr = itm3.item(0).Text
+                        If editorControls.item(0).SelectedText = "" Then
+                            sqlstr = editorControls.item(0).Text
                         Else
-                            sqlstr = itm3.item(0).SelectedText
+                            sqlstr = editorControls.item(0).SelectedText
                         End If
                         SpreadObj = x.Panel2.Controls.item(0)
                     Case Else
@@ -2572,12 +2572,12 @@ EndSearching:        'Done searching, Exit function
     ''' Shows product details in the property grid; trSelection is not read. Setting Fenteno to
     ''' Nothing afterwards does not clear the grid, which holds its own reference.
     ''' </summary>
-    Public Sub DisplayFentenoPropertiesOnPropertyGridNEW(ByVal trSelection As TreeNode, ByVal ProductList As Object)
-        Dim oProductList As csDtoProductItem
+    Public Sub DisplayFentenoPropertiesOnPropertyGridNEW(ByVal trSelection As TreeNode, ByVal ProductItem As Object)
+        Dim oProductItem As csDtoProductItem
         Dim Fenteno As New FentenoProperties
         Try
-            oProductList = ProductList
-            With oProductList
+            oProductItem = ProductItem
+            With oProductItem
                 Fenteno.Code = .FentenoCode
                 Fenteno.Description = .Description
                 Fenteno.SubCode = .AlriVikubCode
@@ -3263,22 +3263,22 @@ EndSearching:        'Done searching, Exit function
     Public Sub ChangeTreeCodePath()
         Application.UseWaitCursor = True
         Application.DoEvents()
-        Dim aa As TreeNode
+        Dim productNode As TreeNode
         Dim PropList As New clsNodeProperties
         Dim ctr As Integer
-        For Each aa In UserCtrlFentenoListNEW.tvFentenoListNew.Nodes
-            PropList = aa.Tag
+        For Each productNode In UserCtrlFentenoListNEW.tvFentenoListNew.Nodes
+            PropList = productNode.Tag
             If HideCodePath = True Then
                 If PropList.Description Is Nothing = False Then
-                    aa.Text = PropList.Description
+                    productNode.Text = PropList.Description
                 End If
             Else
                 If PropList.Description Is Nothing = False Then
-                    aa.Text = PropList.Description2
+                    productNode.Text = PropList.Description2
                 End If
             End If
-            If aa.Nodes.Count > 0 Then
-                ChangeTreeCodePath2(aa.Nodes)
+            If productNode.Nodes.Count > 0 Then
+                ChangeTreeCodePath2(productNode.Nodes)
             End If
         Next
 

@@ -42,15 +42,15 @@ namespace AlnoLix.Tree
 		public AleaRolePermission this[int Index]
 		{
 			get
-			{  int count = -1 ; AleaRolePermission rt= null;
+			{  int count = -1 ; AleaRolePermission current= null;
 				if(m_orderlist == null)
 				{
 					AleaRolePermissionsEnumerator Enumerator = this.GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-								if(count == Index) { return rt ;}
+						current = Enumerator.Current;
+								if(count == Index) { return current ;}
 
 					}
 				}
@@ -91,33 +91,33 @@ namespace AlnoLix.Tree
 		public AleaRolePermissions RummageTrashcan()
 		{CheckTimeStamp();
 			OnAccess();
-			AleaRolePermissions dummy 	= new AleaRolePermissions(null, true);
+			AleaRolePermissions trash 	= new AleaRolePermissions(null, true);
 
-			dummy.m_isTrash = true;
+			trash.m_isTrash = true;
 
-			dummy.Root(Root());
+			trash.Root(Root());
 
-			dummy.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
 			{
-				AleaRolePermission sub = (AleaRolePermission)item.Value;
-				if(sub != null)
+				AleaRolePermission member = (AleaRolePermission)item.Value;
+				if(member != null)
 				{
-					dummy.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 
 			// Request the database
 			// But only if we have not yet got anything in the temporary
 			// objects collection
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					dummy.Refresh(true);
-					foreach(DataObjectBase obj in dummy)
+					trash.Refresh(true);
+					foreach(DataObjectBase obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -130,13 +130,13 @@ namespace AlnoLix.Tree
 				}
 			}
 
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return dummy;
+				return trash;
 			}
 		}
 

@@ -43,15 +43,15 @@ namespace AlnoLix.Tree
 		public ApplicationPlanningActivityLog this[int Index]
 		{
 			get
-			{  int count = -1 ; ApplicationPlanningActivityLog rt= null;
+			{  int count = -1 ; ApplicationPlanningActivityLog current= null;
 				if(m_orderlist == null)
 				{
 					ApplicationPlanningActivityLogsEnumerator Enumerator = this.GetEnumerator();
 					while(Enumerator.MoveNext())
 					{
 						count++;
-						rt = Enumerator.Current;
-								if(count == Index) { return rt ;}
+						current = Enumerator.Current;
+								if(count == Index) { return current ;}
 
 					}
 				}
@@ -94,33 +94,33 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The trash view is read-only and has no parent; it reuses this collection's where
 			// clause so that it selects the same set of rows.
-			ApplicationPlanningActivityLogs dummy 	= new ApplicationPlanningActivityLogs(null, true);
+			ApplicationPlanningActivityLogs trash 	= new ApplicationPlanningActivityLogs(null, true);
 
-			dummy.m_isTrash = true;
+			trash.m_isTrash = true;
 
-			dummy.Root(Root());
+			trash.Root(Root());
 
-			dummy.m_WhereClause = m_WhereClause;
+			trash.m_WhereClause = m_WhereClause;
 
 			// Start with the things in the trashcan
 			foreach (DictionaryEntry item in m_trashcan)
 			{
-				ApplicationPlanningActivityLog sub = (ApplicationPlanningActivityLog)item.Value;
-				if(sub != null)
+				ApplicationPlanningActivityLog member = (ApplicationPlanningActivityLog)item.Value;
+				if(member != null)
 				{
-					dummy.m_diction.Add(sub.Identification(), sub);
+					trash.m_diction.Add(member.Identification(), member);
 				}
 			}
 
 			// Request the database
 			// But only if we have not yet got anything in the temporary
 			// objects collection
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				try
 				{
-					dummy.Refresh(true);
-					foreach(DataObjectBase obj in dummy)
+					trash.Refresh(true);
+					foreach(DataObjectBase obj in trash)
 					{
 						m_trashcan[obj.Identification()] = obj;
 					}
@@ -135,13 +135,13 @@ namespace AlnoLix.Tree
 			}
 
 			// Callers get null rather than an empty collection when nothing is in the trash.
-			if(dummy.Count == 0)
+			if(trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return dummy;
+				return trash;
 			}
 		}
 
@@ -190,7 +190,7 @@ namespace AlnoLix.Tree
 			{
 				// The status is always set to 0 for activity logs and StampStatus is never read;
 				// errors from initialisation are ignored.
-				EObjectStatus status = (EObjectStatus)(0);
+				EObjectStatus status = EObjectStatus.Confirmed;
 				obj.InitStatus(status, false);
 				obj.PostInitialize();
 			}

@@ -62,14 +62,14 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ApplicationPlanningUserPermissionHistory ApplicationPlanningUserPermissionHistoryTemp;
             try
             {
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ApplicationPlanningUserPermissionHistoryTemp = CreateMember(Mdr);
+                    ApplicationPlanningUserPermissionHistoryTemp = CreateMember(dr);
                     if (ApplicationPlanningUserPermissionHistoryTemp != null)
                     {
                         AddMemberToCollection(ApplicationPlanningUserPermissionHistoryTemp);
@@ -99,15 +99,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ApplicationPlanningUserPermissionHistory B;
+                ApplicationPlanningUserPermissionHistory member;
                 ApplicationPlanningUserPermissionHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

@@ -362,12 +362,12 @@ namespace AlnoLix.Tree
 				// the Root cache before querying.
 				if (m_IDApplicationBookingStore != Guid.Empty)
 				{
-					ITreeBase Test = this.Root().Cache.GetObject(m_IDApplicationBookingStore);
-					if (Test is ApplicationBookingStore)
-						return (ApplicationBookingStore)Test;
+					ITreeBase obj = this.Root().Cache.GetObject(m_IDApplicationBookingStore);
+					if (obj is ApplicationBookingStore)
+						return (ApplicationBookingStore)obj;
 					else
 					{
-						ApplicationBookingStores Collection = Root().Factory.CreateApplicationBookingStores((DataObjectBase)null, IsReadOnly);
+						ApplicationBookingStores Collection = Root().Factory.CreateApplicationBookingStores(null, IsReadOnly);
 						// The ID is upper-cased in the where clause so it matches the form the
 						// other lookups here use.
 						Collection.Init(WC_PREFIX + MEMBER_ID + "='" + m_IDApplicationBookingStore.ToString().ToUpper() + "'");
@@ -625,12 +625,12 @@ namespace AlnoLix.Tree
 				
 				if (m_IDXMLReportDefinition != Guid.Empty)
 				{
-					ITreeBase Test = Root().Cache.GetObject( m_IDXMLReportDefinition );
-					if (Test is XMLType)
-						return (XMLType)Test;
+					ITreeBase obj = Root().Cache.GetObject( m_IDXMLReportDefinition );
+					if (obj is XMLType)
+						return (XMLType)obj;
 					else
 					{
-						XMLTypes Collection = Root().Factory.CreateXMLTypes((DataObjectBase)null, IsReadOnly);
+						XMLTypes Collection = Root().Factory.CreateXMLTypes(null, IsReadOnly);
 						Collection.Init(WC_PREFIX + MEMBER_ID + "='" + m_IDXMLReportDefinition.ToString().ToUpper() + "'");
 						return Collection[m_IDXMLReportDefinition];
 					}

@@ -62,14 +62,14 @@ namespace AlnoLix.Tree
         }
         private void GetMembers()
         {
-            System.Data.DataTable Mtbl;
+            System.Data.DataTable dt;
             ModelCubeHistory ModelCubeHistoryTemp;
             try
             {
-                Mtbl = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
-                foreach (System.Data.DataRow Mdr in Mtbl.Rows)
+                dt = m_Root.Data.SelectHistoryIDs(m_Parent.ObjectType(), m_Parent.Identification().ToString().ToUpper());
+                foreach (System.Data.DataRow dr in dt.Rows)
                 {
-                    ModelCubeHistoryTemp = CreateMember(Mdr);
+                    ModelCubeHistoryTemp = CreateMember(dr);
                     if (ModelCubeHistoryTemp != null)
                     {
                         AddMemberToCollection(ModelCubeHistoryTemp);
@@ -98,15 +98,15 @@ namespace AlnoLix.Tree
             get
             {
                 int x = -1;
-                ModelCubeHistory B;
+                ModelCubeHistory member;
                 ModelCubeHistoriesEnumerator enumerator = GetEnumerator();
                 while (enumerator.MoveNext())
                 {
                     x++;
-                    B = enumerator.Current;
+                    member = enumerator.Current;
                     if (x == index)
                     {
-                        return B;
+                        return member;
                     }
                 }
                 return null;

@@ -89,25 +89,25 @@ namespace AlnoLix.Tree
       OnAccess();
       // Built with no parent, so the root and where clause are copied over by hand before any
       // refresh can query.
-      ModelScripts sh = new ModelScripts(null, true);
-      sh.m_isTrash = true;
-      sh.Root(Root());
-      sh.m_WhereClause = m_WhereClause;
+      ModelScripts trash = new ModelScripts(null, true);
+      trash.m_isTrash = true;
+      trash.Root(Root());
+      trash.m_WhereClause = m_WhereClause;
       foreach(DictionaryEntry de in m_trashcan)
       {
         ModelScript d = (ModelScript)de.Value;
         if(d != null)
         {
-          sh.m_diction.Add(d.Identification(), d);
+          trash.m_diction.Add(d.Identification(), d);
         }
       }
       // Only an empty cache triggers a store query; results are cached back into m_trashcan.
-      if(sh.Count == 0)
+      if(trash.Count == 0)
       {
         try
         {
-          sh.Refresh(true);
-          foreach(DataObjectBase dob in sh) m_trashcan[dob.Identification()] = dob;
+          trash.Refresh(true);
+          foreach(DataObjectBase dob in trash) m_trashcan[dob.Identification()] = dob;
         }
         catch(Exception e)
         {
@@ -116,8 +116,8 @@ namespace AlnoLix.Tree
           LOG.WriteError(e);
         }
       }
-      if(sh.Count == 0) return null;
-      return sh;
+      if(trash.Count == 0) return null;
+      return trash;
     }
     public ModelScript this[string memberName]
     {
@@ -125,9 +125,9 @@ namespace AlnoLix.Tree
       {
         CheckTimeStamp();
         OnAccess();
-        ModelScript sh = Name(memberName);
-        if(sh == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
-        return sh;
+        ModelScript member = Name(memberName);
+        if(member == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
+        return member;
       }
     }
     public bool ContainsName(string name)
@@ -143,16 +143,16 @@ namespace AlnoLix.Tree
       if (membername == null)
         return null;
 
-      ModelScript dim = null;
+      ModelScript member = null;
 
       ModelScriptsEnumerator enumerator = this.GetEnumerator ();
 
       while ( enumerator.MoveNext () )
       {
-        dim = enumerator.Current;
-        if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
+        member = enumerator.Current;
+        if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
         {
-          return dim;
+          return member;
         }
       }
 
@@ -172,20 +172,20 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      ModelScript dim = Root().Factory.CreateModelScript(id, this, IsReadOnly);
+      ModelScript member = Root().Factory.CreateModelScript(id, this, IsReadOnly);
       // Checked-out or already valid members keep their state and are not overwritten from the
       // row.
-      if(dim!= null && !dim.IsValid && !dim.IsCheckedout) dim.Refresh(dr);
+      if(member!= null && !member.IsValid && !member.IsCheckedout) member.Refresh(dr);
       // A missing or bad StampStatus column is ignored, leaving the member without status init or
       // PostInitialize.
       try
       {
         EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-        dim.InitStatus(status, false);
-        dim.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch(Exception) {}
-      return dim;
+      return member;
     }
     public ModelScript Add()
     {
@@ -199,16 +199,16 @@ namespace AlnoLix.Tree
     public ModelScript Add(Guid id)
     {
       OnAccess();
-      ModelScript dim = null;
+      ModelScript member = null;
       if(!IsReadOnly)
       {
-        dim = Root().Factory.CreateModelScript(id, this, IsReadOnly);
-        if(dim != null)
+        member = Root().Factory.CreateModelScript(id, this, IsReadOnly);
+        if(member != null)
         {
-          dim.InitStatus(EObjectStatus.New, true);
-          dim.IDModel = m_Parent.Identification();
-          dim.PostInitialize();
-          AddMemberToCollection(dim);
+          member.InitStatus(EObjectStatus.New, true);
+          member.IDModel = m_Parent.Identification();
+          member.PostInitialize();
+          AddMemberToCollection(member);
         }
 
       }
@@ -217,7 +217,7 @@ namespace AlnoLix.Tree
         throw new CollectionIsReadOnlyException(this.ObjectType());
       }
 
-      return dim;
+      return member;
     }
 
     public class ModelScriptsEnumerator

@@ -92,26 +92,26 @@ namespace AlnoLix.Tree
       OnAccess();
       // Built with no parent, so the root and where clause are copied over by hand before any
       // refresh can query.
-      ModelSubcubes sh = new ModelSubcubes(null, true);
-      sh.m_isTrash = true;
-      sh.Root(Root());
-      sh.m_WhereClause = m_WhereClause;
+      ModelSubcubes trash = new ModelSubcubes(null, true);
+      trash.m_isTrash = true;
+      trash.Root(Root());
+      trash.m_WhereClause = m_WhereClause;
       foreach(DictionaryEntry de in m_trashcan)
       {
         ModelSubcube d = (ModelSubcube)de.Value;
         if(d != null)
         {
-          sh.m_diction.Add(d.Identification(), d);
+          trash.m_diction.Add(d.Identification(), d);
         }
       }
       // Only when nothing is cached in the trashcan is the store queried; the results are cached
       // back into m_trashcan for the next call.
-      if(sh.Count == 0)
+      if(trash.Count == 0)
       {
         try
         {
-          sh.Refresh(true);
-          foreach(DataObjectBase dob in sh) m_trashcan[dob.Identification()] = dob;
+          trash.Refresh(true);
+          foreach(DataObjectBase dob in trash) m_trashcan[dob.Identification()] = dob;
         }
         catch(Exception e)
         {
@@ -120,8 +120,8 @@ namespace AlnoLix.Tree
           LOG.WriteError(e);
         }
       }
-      if(sh.Count == 0) return null;
-      return sh;
+      if(trash.Count == 0) return null;
+      return trash;
     }
     public ModelSubcube this[string memberName]
     {
@@ -129,9 +129,9 @@ namespace AlnoLix.Tree
       {
         CheckTimeStamp();
         OnAccess();
-        ModelSubcube sh = Name(memberName);
-        if(sh == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
-        return sh;
+        ModelSubcube member = Name(memberName);
+        if(member == null && Root().IndexerThrowsException) throw new MemberDoesNotExistOrIsNotAccessibleException(this.ObjectType(), memberName);
+        return member;
       }
     }
     public bool ContainsName(string name)
@@ -148,16 +148,16 @@ namespace AlnoLix.Tree
       if (membername == null)
         return null;
 
-      ModelSubcube dim = null;
+      ModelSubcube member = null;
 
       ModelSubcubesEnumerator enumerator = this.GetEnumerator ();
 
       while ( enumerator.MoveNext () )
       {
-        dim = enumerator.Current;
-        if (dim != null && dim.Name != null && dim.Name.ToUpper().Equals(membername.ToUpper()))
+        member = enumerator.Current;
+        if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
         {
-          return dim;
+          return member;
         }
       }
 
@@ -177,20 +177,20 @@ namespace AlnoLix.Tree
     protected internal override DataObjectBase CreateMember(DataRow dr)
     {
       Guid id = new Guid(dr[IdentificationColumn()].ToString());
-      ModelSubcube dim = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
+      ModelSubcube member = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
       // Checked-out or already valid members keep their state and are not overwritten from the
       // row.
-      if(dim!= null && !dim.IsValid && !dim.IsCheckedout) dim.Refresh(dr);
+      if(member!= null && !member.IsValid && !member.IsCheckedout) member.Refresh(dr);
       // A missing or non-numeric StampStatus column is ignored, leaving the member without status
       // init or PostInitialize.
       try
       {
         EObjectStatus status = (EObjectStatus) Convert.ToInt32(dr["StampStatus"]);
-        dim.InitStatus(status, false);
-        dim.PostInitialize();
+        member.InitStatus(status, false);
+        member.PostInitialize();
       }
       catch(Exception) {}
-      return dim;
+      return member;
     }
     public ModelSubcube Add()
     {
@@ -204,16 +204,16 @@ namespace AlnoLix.Tree
     public ModelSubcube Add(Guid id)
     {
       OnAccess();
-      ModelSubcube dim = null;
+      ModelSubcube member = null;
       if(!IsReadOnly)
       {
-        dim = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
-        if(dim != null)
+        member = Root().Factory.CreateModelSubcube(id, this, IsReadOnly);
+        if(member != null)
         {
-          dim.InitStatus(EObjectStatus.New, true);
-          dim.IDModelCube = m_Parent.Identification();
-          dim.PostInitialize();
-          AddMemberToCollection(dim);
+          member.InitStatus(EObjectStatus.New, true);
+          member.IDModelCube = m_Parent.Identification();
+          member.PostInitialize();
+          AddMemberToCollection(member);
         }
 
       }
@@ -222,7 +222,7 @@ namespace AlnoLix.Tree
         throw new CollectionIsReadOnlyException(this.ObjectType());
       }
 
-      return dim;
+      return member;
     }
 
     /// <summary>

@@ -132,10 +132,10 @@ namespace AlnoLix.Tree
 			//check collection items first
 			foreach(System.Collections.DictionaryEntry entry in m_trashcan)
 			{
-                ProjectConsolidation ds = (ProjectConsolidation)entry.Value;
-				if (ds != null)
+                ProjectConsolidation member = (ProjectConsolidation)entry.Value;
+				if (member != null)
 				{
-					Col.m_diction.Add(ds.Identification(), ds);
+					Col.m_diction.Add(member.Identification(), member);
 				}
 			}
 			
@@ -212,16 +212,16 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ProjectConsolidation ptHlp = null;
+            ProjectConsolidation member = null;
             ProjectConsolidationsEnumerator en = GetEnumerator();
             while (en.MoveNext())
             {
-                ptHlp = en.Current;
+                member = en.Current;
                 // Names compare without regard to case through ToUpper; the first match in
                 // enumeration order wins.
-                if (ptHlp != null && ptHlp.Name != null && ptHlp.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return ptHlp;
+                    return member;
                 }
             }
             return null;

@@ -362,9 +362,9 @@ namespace AlnoLix.Tree
                 if (newdataObjectmember != null)
                 {
                     // A new member starts as new and valid, so the next Update inserts it.
-                    newdataObjectmember.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
+                    newdataObjectmember.InitStatus(EObjectStatus.New, true);
                     newdataObjectmember.PostInitialize();
-                    this.AddMemberToCollection((ProjectListType)newdataObjectmember);
+                    this.AddMemberToCollection(newdataObjectmember);
                     result = newdataObjectmember;
                 }
                 // else if the identifying attribute is not unique the member allready exists and is returned.

@@ -89,17 +89,17 @@ namespace AlnoLix.Tree
 			{
 				// Starts at -1 so that the first MoveNext brings it to position 0.
 				int counter = -1;
-				ReportingAlias order = null;
+				ReportingAlias member = null;
 				if ((m_orderlist == null))
 				{
 					ReportingAliass.ReportingAliassEnumerator enumerator = this.GetEnumerator();
 					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = enumerator.Current;
+						member = enumerator.Current;
 						if ((counter == Index))
 						{
-							return order;
+							return member;
 						} // if
 					} // while
 				}
@@ -147,7 +147,7 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The result is a detached, read-only collection sharing this root and filter. It is
 			// queried only when no deleted aliases are cached.
-			ReportingAliass rcol = new ReportingAliass((DataObjectBase)null, true);
+			ReportingAliass rcol = new ReportingAliass(null, true);
 			rcol.m_isTrash = true;
 			rcol.Root(this.Root());
 			rcol.m_WhereClause = m_WhereClause;
@@ -249,7 +249,7 @@ namespace AlnoLix.Tree
 		public ReportingAlias Add(Guid id)
 		{
 			this.OnAccess();
-			ReportingAlias ham = null;
+			ReportingAlias result = null;
 			if ((!IsReadOnly))
 			{
 				ReportingAlias t = this.Root().Factory.CreateReportingAlias(id, this, this.IsReadOnly);
@@ -264,14 +264,14 @@ namespace AlnoLix.Tree
 					} // if
 					t.PostInitialize();
 					AddMemberToCollection(t);
-					ham = t;
+					result = t;
 				} // if
 			}
 			else
 			{
 				throw new CollectionIsReadOnlyException(this.ObjectType());
 			} // if
-			return ham;
+			return result;
 		} //  Add
 	} // ReportingAliass
 } // AlnoLix.Tree

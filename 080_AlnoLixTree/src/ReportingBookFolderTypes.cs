@@ -54,7 +54,7 @@ namespace AlnoLix.Tree
             {
                 int count;
                 count = -1;
-                ReportingBookFolderType datum = null;
+                ReportingBookFolderType member = null;
 
                 if (m_orderlist == null)
                 {
@@ -63,11 +63,11 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         count++;
-                        datum = enumerator.Current;
+                        member = enumerator.Current;
 
                         if (count == Index)
                         {
-                            return datum;
+                            return member;
                         }
                     }
                 }
@@ -119,29 +119,29 @@ namespace AlnoLix.Tree
             OnAccess();
             // Builds a separate read-only collection with no parent that shares this root and
             // where clause.
-            ReportingBookFolderTypes ht = new ReportingBookFolderTypes(null, true);
-            ht.m_isTrash = true;
-            ht.Root(Root());
-            ht.m_WhereClause = this.m_WhereClause;
+            ReportingBookFolderTypes trash = new ReportingBookFolderTypes(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
+            trash.m_WhereClause = this.m_WhereClause;
 
             foreach (DictionaryEntry de in m_trashcan)
             {
                 ReportingBookFolderType dob = (ReportingBookFolderType)de.Value;
                 if (dob != null)
                 {
-                    ht.m_diction.Add(dob.Identification(), dob);
+                    trash.m_diction.Add(dob.Identification(), dob);
                 }
             }
 
             // Only when the cached trashcan is empty is it loaded from the data source, and the
             // results are cached back.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    ht.Refresh(true);
+                    trash.Refresh(true);
 
-                    foreach (DataObjectBase dob in ht)
+                    foreach (DataObjectBase dob in trash)
                     {
                         m_trashcan[dob.Identification()] = dob;
                     }
@@ -153,12 +153,12 @@ namespace AlnoLix.Tree
             }
 
             // An empty trash view is reported as null, never as an empty collection.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
 
-            return ht;
+            return trash;
         }
 
 
@@ -206,17 +206,17 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ReportingBookFolderType datum = null;
+            ReportingBookFolderType member = null;
 
             ReportingBookFolderTypesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
-                if (datum != null && datum.Name != null && datum.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return datum;
+                    return member;
                 }
             }
 
@@ -275,24 +275,24 @@ namespace AlnoLix.Tree
             // throws here.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
 
-            ReportingBookFolderType tsimple = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
+            ReportingBookFolderType member = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
 
             // Members that are already valid or checked out keep their state.
-            if (tsimple != null && !tsimple.IsValid && !tsimple.IsCheckedout)
+            if (member != null && !member.IsValid && !member.IsCheckedout)
             {
-                tsimple.Refresh(dr);
+                member.Refresh(dr);
             }
 
             try
             {
                 EObjectStatus serverStatus = 0;
 
-                tsimple.InitStatus(serverStatus, false);
-                tsimple.PostInitialize();
+                member.InitStatus(serverStatus, false);
+                member.PostInitialize();
             }
             catch (Exception) { }
 
-            return tsimple;
+            return member;
         }
 
         /// <summary/>
@@ -311,18 +311,18 @@ namespace AlnoLix.Tree
 
             if (!IsReadOnly)
             {
-                ReportingBookFolderType newTSimple = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
+                ReportingBookFolderType obj = Root().Factory.CreateReportingBookFolderType(id, this, IsReadOnly);
 
-                if (newTSimple != null)
+                if (obj != null)
                 {
-                    // New | Dirty marks the member as not yet stored, unlike status zero for
+                    // New marks the member as not yet stored, unlike status zero for
                     // loaded rows.
-                    newTSimple.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
-                    newTSimple.PostInitialize();
+                    obj.InitStatus(EObjectStatus.New, true);
+                    obj.PostInitialize();
 
-                    AddMemberToCollection(newTSimple);
+                    AddMemberToCollection(obj);
 
-                    newMember = newTSimple;
+                    newMember = obj;
                 }
             }
             else

@@ -55,7 +55,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				ReportingPOVAreaBackground RPASB = null;
+				ReportingPOVAreaBackground current = null;
 				
 				// Without an order list, position means enumeration order of the underlying
 				// dictionary, so the result for a given index can shift as members are added or
@@ -67,10 +67,10 @@ namespace AlnoLix.Tree
 					while( enumerator.MoveNext() )
 					{
 						i++;
-						RPASB = enumerator.Current;
+						current = enumerator.Current;
 						if ( i == Index )
 						{
-							return (RPASB);
+							return (current);
 						}
 					}
 				}
@@ -141,11 +141,11 @@ namespace AlnoLix.Tree
 			//	Read all the members in Memory of this collection
 			foreach (System.Collections.DictionaryEntry entry in this.m_trashcan)
 			{
-				ReportingPOVAreaBackground anmi  =  (ReportingPOVAreaBackground)entry.Value;
-				if ( anmi != null )
+				ReportingPOVAreaBackground member  =  (ReportingPOVAreaBackground)entry.Value;
+				if ( member != null )
 				{
 					//	The member is added to this new collection without loading the member from the DB
-					trash.m_diction.Add(anmi.Identification(),anmi);
+					trash.m_diction.Add(member.Identification(),member);
 				}
 			}
 			
@@ -219,7 +219,7 @@ namespace AlnoLix.Tree
 		
 		private ReportingPOVAreaBackground Name(string membername)
 		{ 
-			//	#4104 - Null returned on the Name property 
+			//	Null is returned for a null name 
 			if (membername == null)
 				return null; 
 

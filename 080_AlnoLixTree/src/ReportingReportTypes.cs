@@ -93,7 +93,7 @@ namespace AlnoLix.Tree
 			{
 				// Starts at -1 so that the first MoveNext brings it to 0, the first position.
 				int counter = -1;
-				ReportingReportType order = null;
+				ReportingReportType member = null;
 				// With no explicit order list, the position follows dictionary enumeration order,
 				// which is not a stable ordering.
 				if ((m_orderlist == null))
@@ -102,10 +102,10 @@ namespace AlnoLix.Tree
 					while (enumerator.MoveNext())
 					{
 						counter++;
-						order = enumerator.Current;
+						member = enumerator.Current;
 						if ((counter == Index))
 						{
-							return order;
+							return member;
 						} // if
 					} // while
 				}
@@ -156,7 +156,7 @@ namespace AlnoLix.Tree
 			OnAccess();
 			// The result is a detached, read-only collection that shares this root and filter, so
 			// a refresh reads the same scope.
-			ReportingReportTypes rcol = new ReportingReportTypes((DataObjectBase)null, true);
+			ReportingReportTypes rcol = new ReportingReportTypes(null, true);
 			rcol.m_isTrash = true;
 			rcol.Root(this.Root());
 			rcol.m_WhereClause = m_WhereClause;
@@ -318,7 +318,7 @@ namespace AlnoLix.Tree
 		public ReportingReportType Add(Guid id)
 		{
 			this.OnAccess();
-			ReportingReportType ham = null;
+			ReportingReportType result = null;
 			// A read-only collection refuses new members with an exception instead of returning
 			// null.
 			if ((!IsReadOnly))
@@ -331,14 +331,14 @@ namespace AlnoLix.Tree
 					t.InitStatus(EObjectStatus.New, true);
 					t.PostInitialize();
 					AddMemberToCollection(t);
-					ham = t;
+					result = t;
 				} // if
 			}
 			else
 			{
 				throw new CollectionIsReadOnlyException(this.ObjectType());
 			} // if
-			return ham;
+			return result;
 		} //  Add
 	} // ReportingReportTypes
 } // AlnoLix.Tree

@@ -56,7 +56,7 @@ namespace AlnoLix.Tree
             {
                 int count;
                 count = -1;
-                ReportingScheduleDeliveryType datum = null;
+                ReportingScheduleDeliveryType member = null;
 
                 // A negative index or one past the end falls through and returns null rather than
                 // throwing.
@@ -67,11 +67,11 @@ namespace AlnoLix.Tree
                     while (enumerator.MoveNext())
                     {
                         count++;
-                        datum = enumerator.Current;
+                        member = enumerator.Current;
 
                         if (count == Index)
                         {
-                            return datum;
+                            return member;
                         }
                     }
                 }
@@ -127,10 +127,10 @@ namespace AlnoLix.Tree
             // where clause, so it loads the same kind of rows.
             CheckTimeStamp();
             OnAccess();
-            ReportingScheduleDeliveryTypes ht = new ReportingScheduleDeliveryTypes(null, true);
-            ht.m_isTrash = true;
-            ht.Root(Root());
-            ht.m_WhereClause = this.m_WhereClause;
+            ReportingScheduleDeliveryTypes trash = new ReportingScheduleDeliveryTypes(null, true);
+            trash.m_isTrash = true;
+            trash.Root(Root());
+            trash.m_WhereClause = this.m_WhereClause;
 
             // Null trashcan entries are skipped; a duplicate id here would make Add throw.
             foreach (DictionaryEntry de in m_trashcan)
@@ -138,19 +138,19 @@ namespace AlnoLix.Tree
                 ReportingScheduleDeliveryType dob = (ReportingScheduleDeliveryType)de.Value;
                 if (dob != null)
                 {
-                    ht.m_diction.Add(dob.Identification(), dob);
+                    trash.m_diction.Add(dob.Identification(), dob);
                 }
             }
 
             // Only when the cached trashcan is empty is the trash collection loaded from the data
             // source, and the results are cached back into the trashcan.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 try
                 {
-                    ht.Refresh(true);
+                    trash.Refresh(true);
 
-                    foreach (DataObjectBase dob in ht)
+                    foreach (DataObjectBase dob in trash)
                     {
                         m_trashcan[dob.Identification()] = dob;
                     }
@@ -162,12 +162,12 @@ namespace AlnoLix.Tree
             }
 
             // An empty trash view is reported as null, never as an empty collection.
-            if (ht.Count == 0)
+            if (trash.Count == 0)
             {
                 return null;
             }
 
-            return ht;
+            return trash;
         }
 
 
@@ -216,18 +216,18 @@ namespace AlnoLix.Tree
                 return null;
             }
 
-            ReportingScheduleDeliveryType datum = null;
+            ReportingScheduleDeliveryType member = null;
 
             ReportingScheduleDeliveryTypesEnumerator enumerator = GetEnumerator();
 
             while (enumerator.MoveNext())
             {
-                datum = enumerator.Current;
+                member = enumerator.Current;
 
                 // ToUpper uses the current culture, so results can vary with the thread culture.
-                if (datum != null && datum.Name != null && datum.Name.ToUpper().Equals(membername.ToUpper()))
+                if (member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()))
                 {
-                    return datum;
+                    return member;
                 }
             }
 
@@ -286,13 +286,13 @@ namespace AlnoLix.Tree
             // throws here.
             Guid id = new Guid(dr[IdentificationColumn()].ToString());
 
-            ReportingScheduleDeliveryType tsimple = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
+            ReportingScheduleDeliveryType member = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
 
             // Members that are already valid or checked out keep their state and are not
             // overwritten from the row.
-            if (tsimple != null && !tsimple.IsValid && !tsimple.IsCheckedout)
+            if (member != null && !member.IsValid && !member.IsCheckedout)
             {
-                tsimple.Refresh(dr);
+                member.Refresh(dr);
             }
 
             try
@@ -301,12 +301,12 @@ namespace AlnoLix.Tree
                 // Dirty in Add.
                 EObjectStatus serverStatus = 0;
 
-                tsimple.InitStatus(serverStatus, false);
-                tsimple.PostInitialize();
+                member.InitStatus(serverStatus, false);
+                member.PostInitialize();
             }
             catch (Exception) { }
 
-            return tsimple;
+            return member;
         }
 
         /// <summary/>
@@ -327,17 +327,17 @@ namespace AlnoLix.Tree
 
             if (!IsReadOnly)
             {
-                ReportingScheduleDeliveryType newTSimple = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
+                ReportingScheduleDeliveryType obj = Root().Factory.CreateReportingScheduleDeliveryType(id, this, IsReadOnly);
 
-                if (newTSimple != null)
+                if (obj != null)
                 {
-                    // New | Dirty marks the member as not yet stored.
-                    newTSimple.InitStatus((EObjectStatus.New | EObjectStatus.New), true);
-                    newTSimple.PostInitialize();
+                    // New marks the member as not yet stored.
+                    obj.InitStatus(EObjectStatus.New, true);
+                    obj.PostInitialize();
 
-                    AddMemberToCollection(newTSimple);
+                    AddMemberToCollection(obj);
 
-                    newMember = newTSimple;
+                    newMember = obj;
                 }
             }
             else

@@ -106,15 +106,15 @@ namespace AlnoLix.Tree
 				// Position follows hashtable enumeration order, not version order. A negative or
 				// too-large index returns null.
 				int i = -1;
-				RepositoryRolePermissionHistory lb = null;
+				RepositoryRolePermissionHistory member = null;
 				RepositoryRolePermissionHistoriesEnumerator enm =  GetEnumerator();
 				while(enm.MoveNext())
 				{
 					i++;
-					lb = enm.Current;
+					member = enm.Current;
 					if(i == index)
 					{
-						return lb;
+						return member;
 					}
 				}
 				return null;
@@ -141,18 +141,18 @@ namespace AlnoLix.Tree
 		/// <summary>按时间点搜索,返回时间相同的stamp</summary>
 		private RepositoryRolePermissionHistory TimeStamp(DateTime TimeStamp)
 		{
-			RepositoryRolePermissionHistory sourcestamp = null;
+			RepositoryRolePermissionHistory member = null;
 			RepositoryRolePermissionHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
-				if(sourcestamp!=null)
+				member = enm.Current;
+				if(member!=null)
 				{
 					// Exact DateTime equality, down to the tick. The first match in enumeration
 					// order wins.
-					if(sourcestamp.StampTime.Equals(TimeStamp))
+					if(member.StampTime.Equals(TimeStamp))
 					{
-						return sourcestamp;
+						return member;
 					}
 				}
 			}
@@ -162,15 +162,15 @@ namespace AlnoLix.Tree
 		/// <summary>按版本号搜索,返回该版本的stamp</summary>
 		public RepositoryRolePermissionHistory GetHistoryByVersion(int Version)
 		{
-			RepositoryRolePermissionHistory sourcestamp = null;
+			RepositoryRolePermissionHistory member = null;
 			RepositoryRolePermissionHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
+				member = enm.Current;
 				// Linear scan over every entry. Returns null when no entry has this version.
-				if(sourcestamp.StampVersion == Version)
+				if(member.StampVersion == Version)
 				{
-					return sourcestamp;
+					return member;
 				}
 			}
 			return null;
@@ -179,13 +179,13 @@ namespace AlnoLix.Tree
 		/// <summary>Factory for creating new DataMembers from you dr.</summary>
 		protected internal RepositoryRolePermissionHistory CreateMember(DataRow dr)
 		{
-			RepositoryRolePermissionHistory HISTORY = m_Root.Factory.CreateRepositoryRolePermissionHistory(m_Root, m_Parent);
+			RepositoryRolePermissionHistory member = m_Root.Factory.CreateRepositoryRolePermissionHistory(m_Root, m_Parent);
 
-			if(HISTORY != null)
+			if(member != null)
 			{
-				HISTORY.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}
-			return HISTORY;
+			return member;
 		}
 
 		/// <summary>the Enumerator of the RepositoryRolePermissionHistories</summary>

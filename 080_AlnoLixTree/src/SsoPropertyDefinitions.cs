@@ -35,7 +35,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int count = -1;
-				SsoPropertyDefinition ctd = null;
+				SsoPropertyDefinition current = null;
 				
 				//We don't support ordering, use the identifying way
 				if (m_orderlist == null)
@@ -43,9 +43,9 @@ namespace AlnoLix.Tree
 					foreach (SsoPropertyDefinition o in this)
 					{
 						count ++;
-						ctd = o; 
+						current = o; 
 						if (count == Index)
-							return ctd;
+							return current;
 					}
 				}
 				else
@@ -143,14 +143,14 @@ namespace AlnoLix.Tree
 		{
 			if(membername == null)
 			    return null;
-			SsoPropertyDefinition ac = null;
+			SsoPropertyDefinition member = null;
 			
-			foreach(SsoPropertyDefinition act in this )
+			foreach(SsoPropertyDefinition item in this )
 			{
-				ac = act;
-				if(ac != null && ac.Name != null && ac.Name.ToUpper().Equals(membername.ToUpper()) )
+				member = item;
+				if(member != null && member.Name != null && member.Name.ToUpper().Equals(membername.ToUpper()) )
 				{
-					return ac;
+					return member;
 				}
 			}
 			return null;

@@ -109,15 +109,15 @@ namespace AlnoLix.Tree
 				// Position follows hashtable enumeration order, not version order. A negative or
 				// too-large index returns null.
 				int i = -1;
-				SsoRoleHistory lb = null;
+				SsoRoleHistory member = null;
 				SsoRoleHistoriesEnumerator enm =  GetEnumerator();
 				while(enm.MoveNext())
 				{
 					i++;
-					lb = enm.Current;
+					member = enm.Current;
 					if(i == index)
 					{
-						return lb;
+						return member;
 					}
 				}
 				return null;
@@ -144,18 +144,18 @@ namespace AlnoLix.Tree
 		/// <summary>按时间点搜索,返回时间相同的stamp</summary>
 		private SsoRoleHistory TimeStamp(DateTime TimeStamp)
 		{
-			SsoRoleHistory sourcestamp = null;
+			SsoRoleHistory member = null;
 			SsoRoleHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
-				if(sourcestamp!=null)
+				member = enm.Current;
+				if(member!=null)
 				{
 					// Exact DateTime equality, down to the tick. The first match in enumeration
 					// order wins.
-					if(sourcestamp.StampTime.Equals(TimeStamp))
+					if(member.StampTime.Equals(TimeStamp))
 					{
-						return sourcestamp;
+						return member;
 					}
 				}
 			}
@@ -165,15 +165,15 @@ namespace AlnoLix.Tree
 		/// <summary>按版本号搜索,返回该版本的stamp</summary>
 		public SsoRoleHistory GetHistoryByVersion(int Version)
 		{
-			SsoRoleHistory sourcestamp = null;
+			SsoRoleHistory member = null;
 			SsoRoleHistoriesEnumerator enm =  GetEnumerator();
 			while(enm.MoveNext())
 			{
-				sourcestamp = enm.Current;
+				member = enm.Current;
 				// Linear scan over every entry. Returns null when no entry has this version.
-				if(sourcestamp.StampVersion == Version)
+				if(member.StampVersion == Version)
 				{
-					return sourcestamp;
+					return member;
 				}
 			}
 			return null;
@@ -182,15 +182,15 @@ namespace AlnoLix.Tree
 		/// <summary>Factory for creating new DataMembers from you dr.</summary>
 		protected internal SsoRoleHistory CreateMember(DataRow dr)
 		{
-			SsoRoleHistory HISTORY = m_Root.Factory.CreateSsoRoleHistory(m_Root, m_Parent);
+			SsoRoleHistory member = m_Root.Factory.CreateSsoRoleHistory(m_Root, m_Parent);
 
-			if(HISTORY != null)
+			if(member != null)
 			{
 				// Only a non-null history is filled from the row; the null is still returned to
 				// the caller.
-				HISTORY.RefreshStamp(dr);
+				member.RefreshStamp(dr);
 			}
-			return HISTORY;
+			return member;
 		}
 
 		/// <summary>the Enumerator of the SsoRoleHistories</summary>

@@ -359,11 +359,11 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDReporting);
 					if (obj is Reporting) return obj as Reporting;
 
-					Reportings repords = this.Root().Factory.CreateReportings(null, this.IsReadOnly);
-					repords.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDReporting.ToString().ToUpper() + "'");
+					Reportings coll = this.Root().Factory.CreateReportings(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDReporting.ToString().ToUpper() + "'");
 					// If the referenced row does not exist, the result is null or an exception,
 					// depending on the root's IndexerThrowsException.
-					return repords[m_IDReporting];
+					return coll[m_IDReporting];
 				}
 				else
 				{
@@ -449,9 +449,9 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDOriginalUser);
 					if (obj is AuthorizationObject) return obj as AuthorizationObject;
 
-					AuthorizationObjects user = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-					user.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDOriginalUser.ToString().ToUpper() + "'");
-					return user[m_IDOriginalUser];
+					AuthorizationObjects coll = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDOriginalUser.ToString().ToUpper() + "'");
+					return coll[m_IDOriginalUser];
 				}
 				else
 				{
@@ -527,9 +527,9 @@ namespace AlnoLix.Tree
 					ITreeBase obj = this.Root().Cache.GetObject(m_IDMappedUser);
 					if (obj is AuthorizationObject) return obj as AuthorizationObject;
 
-					AuthorizationObjects user = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
-					user.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDMappedUser.ToString().ToUpper() + "'");
-					return user[m_IDMappedUser];
+					AuthorizationObjects coll = this.Root().Factory.CreateAuthorizationObjects(null, this.IsReadOnly);
+					coll.Init(DataObjectBase.WC_PREFIX + "ID='" + m_IDMappedUser.ToString().ToUpper() + "'");
+					return coll[m_IDMappedUser];
 				}
 				else
 				{
@@ -741,30 +741,30 @@ namespace AlnoLix.Tree
 
 			// The trash view is a separate read-only collection in the same root with the same
 			// where clause. It is flagged as trash so that its Refresh reads trashed rows.
-			RegisterredRolePermissions trn = new RegisterredRolePermissions(null, true);
-			trn.m_isTrash = true;
-			trn.Root(this.Root());
-			trn.m_WhereClause = m_WhereClause;
+			RegisterredRolePermissions trash = new RegisterredRolePermissions(null, true);
+			trash.m_isTrash = true;
+			trash.Root(this.Root());
+			trash.m_WhereClause = m_WhereClause;
 
 			RegisterredRolePermission obj;
 			// Null entries in the trash can are skipped, so only live trashed objects are copied.
-			foreach (DictionaryEntry member in m_trashcan)
+			foreach (DictionaryEntry entry in m_trashcan)
 			{
-				obj = (RegisterredRolePermission)member.Value;
+				obj = (RegisterredRolePermission)entry.Value;
 				if (obj != null)
 				{
-					trn.m_diction.Add(obj.Identification(),obj);
+					trash.m_diction.Add(obj.Identification(),obj);
 				}
 			}
 			// Only when nothing is cached in memory is the repository asked. The fetched members
 			// are written back into m_trashcan so that the next call can answer from memory.
-			if (trn.Count == 0)
+			if (trash.Count == 0)
 			{
 				try
 				{
-					trn.Refresh(true);
+					trash.Refresh(true);
 
-					foreach (DataObjectBase member in trn)
+					foreach (DataObjectBase member in trash)
 					{
 						m_trashcan[member.Identification()] = member;
 					}
@@ -776,13 +776,13 @@ namespace AlnoLix.Tree
 			}
 			// An empty trash returns null, not an empty collection, so callers must check for
 			// null.
-			if (trn.Count == 0)
+			if (trash.Count == 0)
 			{
 				return null;
 			}
 			else
 			{
-				return trn;
+				return trash;
 			}
 		}
 

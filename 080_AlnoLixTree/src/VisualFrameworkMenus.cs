@@ -32,13 +32,13 @@ namespace AlnoLix.Tree
 				OnAccess();
 
 							
-				Object efFound = m_diction[key];
-				if(efFound == null && Root().IndexerThrowsException)
+				Object found = m_diction[key];
+				if(found == null && Root().IndexerThrowsException)
 				{
 					throw new MemberDoesNotExistOrIsNotAccessibleException(ObjectType(),key);
 				}
 			
-				return (VisualFrameworkMenu)efFound;
+				return (VisualFrameworkMenu)found;
 			}
 		}
 
@@ -51,7 +51,7 @@ namespace AlnoLix.Tree
 			get
 			{
 				int i = -1;
-				VisualFrameworkMenu fuObj = null;
+				VisualFrameworkMenu member = null;
 
 				if(m_orderlist == null)
 				{
@@ -60,10 +60,10 @@ namespace AlnoLix.Tree
 					while(enu.MoveNext())
 					{
 						i+=1;
-						fuObj = enu.Current;
+						member = enu.Current;
 						if (i == Index)
 						{
-							return fuObj;
+							return member;
 						}
 					}
 
@@ -134,7 +134,7 @@ namespace AlnoLix.Tree
 				VisualFrameworkMenu o = (VisualFrameworkMenu)((System.Collections.DictionaryEntry)obj).Value;
 				if(o!= null)
 				{
-					colObjs.m_diction.Add((object)o.Identification(),(object)o);
+					colObjs.m_diction.Add(o.Identification(),o);
 				}
 			}
 

@@ -37,7 +37,7 @@ namespace AlnoLix_ComTree60
         /// </summary>
         internal SsoCustomUserManualGroupsEnumerator GetStrongEnumerator()
         {
-            int msg = CheckTimeStamp();
+            CheckTimeStamp();
             this.OnAccess();
             return (new SsoCustomUserManualGroupsEnumerator(this.m_Collection.Values.GetEnumerator()));
         }
@@ -49,7 +49,7 @@ namespace AlnoLix_ComTree60
         {
             try
             {
-                int msg = CheckTimeStamp();
+                CheckTimeStamp();
                 this.OnAccess();
                 // new Guid throws FormatException on a malformed key. That error is wrapped the
                 // same way as a missing key.
@@ -70,7 +70,7 @@ namespace AlnoLix_ComTree60
         {
             try
             {
-                int msg = CheckTimeStamp();
+                CheckTimeStamp();
                 this.OnAccess();
                 object obj = m_Collection[key];
                 if (obj == null)
@@ -93,18 +93,18 @@ namespace AlnoLix_ComTree60
             // Walks the enumeration in order, so the cost is O(n). Index is zero-based, and a
             // value out of range returns null instead of throwing.
             int n = 0;
-            SsoCustomUserManualGroup rxDataObject = null;
+            SsoCustomUserManualGroup item = null;
             try
             {
                 n = -1;
                 SsoCustomUserManualGroupsEnumerator _loopEnum = this.GetStrongEnumerator();
                 while (_loopEnum.MoveNext())
                 {
-                    rxDataObject = _loopEnum.Current;
+                    item = _loopEnum.Current;
                     n += 1;
                     if (n == Index)
                     {
-                        return rxDataObject;
+                        return item;
                     }
                 }
                 return null;
@@ -124,7 +124,7 @@ namespace AlnoLix_ComTree60
             SsoCustomUserManualGroup objDataObject;
             try
             {
-                int msg = this.CheckTimeStamp();
+                this.CheckTimeStamp();
                 this.OnAccess();
                 // Builds a read-only trash collection with no parent on the same root, filled from
                 // the deleted items held in memory.

@@ -184,7 +184,7 @@ Imports System.Diagnostics
                 Exit Function
             End If
 
-            If _UserStateCaching = False Then
+            If _UserStateCaching = False Or curUserSession.Item(SessionIndex).UserTokenDataLinkSpecific <> "" Then
                 FullFentenoLogoff = True
             End If
 
@@ -549,7 +549,7 @@ One:
 
             Try
                 SyncLock curUserSession.ThreadLockObject
-                    mUserSessionItem = curUserSession.Add(mUserCode, mUserPassword, mUserProfileCode, _UserStateCaching)
+                    mUserSessionItem = curUserSession.Add(mUserCode, mUserPassword, mUserProfileCode, _UserStateCaching And Not torvoDexTokenLogon)
                 End SyncLock
             Catch ex As Exception
                 DeveloperMessage = Me.GetType.FullName & "." & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbLf & ex.Message
@@ -733,15 +733,11 @@ One:
                                             mItem.Mapping.UserToken = mUserTokenDataLinkSpecific
                                             mItem.TransLimit = 0
                                         Else
-                                            If mItem.IsPrimary Then
-                                                'OK
-                                            Else
-                                                'All other denied
-                                                mItem.DemoMode = False
+                                            'All other denied, the primary too: only the data link is handed the token
+                                            mItem.DemoMode = False
 
-                                                mItem.AccessDenied = True   'Super user cant logon so need to re set 2017-07-09
-                                                mItem.Mapping.UserToken = "" 'Give some defensive security
-                                            End If
+                                            mItem.AccessDenied = True   'Super user cant logon so need to re set 2017-07-09
+                                            mItem.Mapping.UserToken = "" 'Give some defensive security
                                         End If
                                     End If
 

@@ -185,6 +185,35 @@ Public Class EngineQueryTests
         Assert.That(Result, [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message & " / " & Developer)
     End Sub
 
+    ''' <summary>
+    ''' A user code "DataLink=...|Token=..." logs on with any password (as guest, or the super user where
+    ''' there is no guest) and hands its token to the product it names: that product alone is reached, not
+    ''' the primary one, and the super user's own logon before and after keeps its products.
+    ''' </summary>
+    <Test()>
+    Public Sub ATokenLogonReachesOnlyTheDataLinkItNames()
+        Dim Client = StartedWithUser()
+        MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
+        Dim Message As String = "", Developer As String = ""
+        Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")
+        Query.OutputList.Add("CUST_CODE")
+        Dim Rows As Agora.Engine.csDtoRecordSet = Nothing
+        For Each Logon In {"system", "DataLink=Other|Token=T1", "system", "DataLink=Vision|Token=T2"}
+            Dim UserCode = Logon
+            Dim Result = MessagesDismissed(Function() Client.DTO.User.Logon(UserCode, If(UserCode = "system", "secret0", "any"), Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer))
+            Assert.That(Result, [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Logon & ": " & Message)
+            Rows = Nothing
+            Dim Answer = Client.DTO.Query.Execute(Query, Rows)
+            If Logon.StartsWith("DataLink=Other") Then
+                Assert.That(Rows, [Is].Null, Logon)
+                Assert.That(Answer.Item(0).Category, [Is].EqualTo(Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_PRODUCT_CODE), Logon)
+            Else
+                Assert.That(If(Rows Is Nothing, 0, Rows.Item.Length), [Is].EqualTo(3), Logon & ": " & Feedback(Answer))
+            End If
+            Assert.That(Client.DTO.User.Logoff("system", Message, Developer), [Is].True, Logon & ": " & Message)
+        Next
+    End Sub
+
     Private Function LoggedOn() As Agora.Engine.csAgora
         Dim Client = StartedWithUser()
         Dim Message As String = "", Developer As String = ""

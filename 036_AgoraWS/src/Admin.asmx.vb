@@ -90,6 +90,7 @@ Public Class Admin
     <WebMethod(Description:="Reset the Web Service,logs all users off if possible and closes all objects", EnableSession:=True)> _
     Public Sub Reset(ByVal Password As String)
 
+        If Password <> System.Web.Configuration.WebConfigurationManager.AppSettings("AdminPassword") Then Throw New SoapException("Invalid password in Reset", SoapException.ClientFaultCode, "XXX")
         SharedState.Manager.Reset()
 
     End Sub
@@ -109,6 +110,7 @@ Public Class Admin
                                 , ByRef pSessionControl As csSessionControl _
                                 ) As Boolean
 
+        If Password <> System.Web.Configuration.WebConfigurationManager.AppSettings("AdminPassword") Then Throw New SoapException("Invalid password in AdminTuneSet", SoapException.ClientFaultCode, "XXX")
         Return SharedState.Manager.AdminTuneSet(Password, pSessionControl)
 
     End Function

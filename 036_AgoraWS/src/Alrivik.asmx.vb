@@ -82,6 +82,7 @@ Public Class Alrivik
     End Function
     <WebMethod(Description:="Reset the Web Service,logs all users off if possible and closes all objects", EnableSession:=True)> _
         Public Sub Reset(ByVal Password As String)
+        If Password <> System.Web.Configuration.WebConfigurationManager.AppSettings("AdminPassword") Then Throw New System.Web.Services.Protocols.SoapException("Invalid password in Reset", SoapException.ClientFaultCode, "XXX")
         SharedState.Manager.Reset()
     End Sub
     <WebMethod(Description:="Start a new Session. Session IDs are required before any queries can be executed.", EnableSession:=True)> _

@@ -222,13 +222,14 @@ Public Class GatewayWebServiceTests
     End Sub
 
     ''' <summary>
-    ''' Reset and AdminTuneSet with a password other than the service's (web.config AdminPassword)
-    ''' are refused with a SOAP fault: the logged-on session stays.
+    ''' Reset (of Admin.asmx and Alrivik.asmx) and AdminTuneSet with a password other than the
+    ''' service's (web.config AdminPassword) are refused with a SOAP fault: the logged-on session stays.
     ''' </summary>
     <Test>
     Public Sub AResetOrTuningWithAWrongPasswordIsRefused()
         Assert.That(Logon("ANNA", "secret1"), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK))
         Assert.That(Sub() Client.WebServiceAdmin.Reset("wrong"), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in Reset"))
+        Assert.That(Sub() Client.WebService.Reset("wrong"), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in Reset"))
         Dim Tuning As New Global.Agora.WS.Stubs.Admin.csSessionControl With {.WorkersLimitMax = 7}
         Assert.That(Sub() Client.WebServiceAdmin.AdminTuneSet("wrong", Tuning), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in AdminTuneSet"))
         Assert.That(Client.System.SessionIsValid(), [Is].True)

@@ -466,6 +466,7 @@ Public Class Alrivik
         Dim SesssionIndex As Int32
         Dim pResult As Boolean
         Dim WorkerIndex As Object
+        If Password <> System.Web.Configuration.WebConfigurationManager.AppSettings("AdminPassword") Then Return False
         WorkerIndex = _SessionAllocate(SessionID, "ProductDirectoryImageSet", SesssionIndex, "")
         Try
             pResult = SharedState.Manager.Worker.Item(CInt(WorkerIndex)).oAgora.DTO.Product.DirectoryImageSet(Item)

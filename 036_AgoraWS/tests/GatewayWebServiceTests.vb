@@ -235,6 +235,25 @@ Public Class GatewayWebServiceTests
         Assert.That(Client.System.SessionIsValid(), [Is].True)
     End Sub
 
+    ''' <summary>
+    ''' A packed product folder sent with a password other than the service's (web.config
+    ''' AdminPassword) is not installed; with the service's password it is.
+    ''' </summary>
+    <Test>
+    Public Sub AProductImageIsInstalledOnlyWithTheServicesPassword()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "agora_ws_image_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "WSIMAGE.PRO"), "")
+        Dim Item As New Global.Agora.WS.Stubs.Alrivik.csDtoProductDirectoryItem With {.Directory = Folder, .Code = "WSIMAGE"}
+        Assert.That(Client.WebService.ProductDirectoryImageGet(Client.System.SessionID, Item), [Is].True)
+        Directory.Delete(Folder, True)
+        Item.Directory = ""
+        Assert.That(Client.WebService.ProductDirectoryImageSet(Client.System.SessionID, Item, "wrong"), [Is].False)
+        Assert.That(Client.WebService.ProductDirectoryImageSet(Client.System.SessionID, Item, ""), [Is].True)
+        Assert.That(File.Exists(Path.Combine(Item.Directory, "WSIMAGE.PRO")), [Is].True)
+        Directory.Delete(Item.Directory, True)
+    End Sub
+
     <Test>
     Public Sub AWrongPasswordIsRefusedOverTheService()
         Dim Message As String = ""

@@ -710,12 +710,13 @@ Public Class LsAgParameter
         End Select
     End Function
 
-    ' strip special cases from string and trim leading and trailing quotes
+    ' strip the quote markers from the string, but for {/qt},{/qt} between the items of a list, and enclose
+    ' it in quotes, so each item goes in as one literal
     Private Function Groom(ByVal blurb As String) As String
         If blurb.IndexOf("{/qt}") >= 0 Then
-            Return blurb.Replace("'", "''").Replace("{/qt}", "'")
+            Return "'" & blurb.Replace("'", "''").Replace("{/qt},{/qt}", "','").Replace("{/qt}", "") & "'"
         ElseIf blurb.IndexOf("{/^qt}") >= 0 Then
-            Return blurb.Replace("{/^qt}", "")
+            Return "'" & blurb.Replace("{/^qt}", "").Replace("'", "''") & "'"
         Else
             ' enclose value in single quotes
             Return "'" & blurb.Replace("'", "''") & "'"

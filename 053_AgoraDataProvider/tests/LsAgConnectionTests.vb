@@ -34,4 +34,14 @@ Public Class LsAgConnectionTests
         StringAssert.Contains("WHERE [M] = 'bob@Site.com' AND [S] = 'Main' AND [N] = 7", Failure.Message)
     End Sub
 
+    <Test>
+    Public Sub AStringHoldingAQuoteMarkerGoesInAsOneLiteral()
+        Dim Cmd As New LsAgCommand("SELECT [A] FROM [B] WHERE [N] = @Name AND [R] = @Region AND [L] IN (@List)", New LsAgConnection())
+        Cmd.Parameters.Add(New LsAgParameter("@Name", "O'Neil {/qt}Jr{/qt}"))
+        Cmd.Parameters.Add(New LsAgParameter("@Region", "{/^qt}SOUTH"))
+        Cmd.Parameters.Add(New LsAgParameter("@List", "{/qt}A'{/qt},{/qt}B{/qt}"))
+        Dim Failure = Assert.Throws(Of Exception)(Sub() Cmd.ExecuteReader())
+        StringAssert.Contains("WHERE [N] = 'O''Neil Jr' AND [R] = 'SOUTH' AND [L] IN ('A''','B')", Failure.Message)
+    End Sub
+
 End Class

@@ -123,8 +123,8 @@ namespace Agora.DataProvider.V20
             return s;
         }
 
-        // Determine if the string can be passed directly or if it 
-        // requires special treatment
+        // Quote the string for the SQL text. Quote markers that it carries are stripped, but for
+        // {/qt},{/qt} between the items of a list, so each item goes in as one literal
         private string groom(string blurb)
         {
             string delim1 = "{/qt}";
@@ -135,11 +135,11 @@ namespace Agora.DataProvider.V20
             if (blurb.Contains(delim1))
             {
                 // This is a special piece of StrSql with attached quote symbols that needs to be stripped
-                return blurb.Replace(quote, doubleQuote).Replace(delim1, quote);
+                return quote + blurb.Replace(quote, doubleQuote).Replace(delim1 + "," + delim1, quote + "," + quote).Replace(delim1, "") + quote;
             }
             else if (blurb.Contains(delim2))
             {
-                return blurb.Replace(delim2, "");
+                return quote + blurb.Replace(delim2, "").Replace(quote, doubleQuote) + quote;
             }
             else
             {

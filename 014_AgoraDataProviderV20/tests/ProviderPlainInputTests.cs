@@ -122,6 +122,14 @@ namespace Agora.DataProvider.V20.Tests
         }
 
         [Test]
+        public void AStringHoldingAQuoteMarkerGoesInAsOneLiteral()
+        {
+            Assert.That(Call(new LsAgParameter20 { Value = "O'Neil {/qt}Jr{/qt}" }, "FormattedValue"), Is.EqualTo("'O''Neil Jr'"));
+            Assert.That(Call(new LsAgParameter20 { Value = "{/^qt}SOUTH" }, "FormattedValue"), Is.EqualTo("'SOUTH'"));
+            Assert.That(Call(new LsAgParameter20 { Value = "{/qt}A'{/qt},{/qt}B{/qt}" }, "FormattedValue"), Is.EqualTo("'A''','B'"));
+        }
+
+        [Test]
         public void FillPutsOneTableInTheDataSet()
         {
             var S = LocalEngine.Start();

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Net.Http;
 using System.Text;
@@ -95,6 +96,19 @@ namespace Torvodex.onVision.WebServices.Tests
 					Assert.That(answer.Headers.Location, Is.Null, "the other user is sent to the first user's portal with its token");
 				using (HttpResponseMessage answer = portalUser.GetAsync("empty.aspx?InstanceId=1&showPortalErrorMessage=1").Result)
 					StringAssert.EndsWith("portal.htm?msg=Error Incorrect Username or Password&token=T1", answer.Headers.Location == null ? "" : answer.Headers.Location.OriginalString);
+			}
+		}
+
+		[Test]
+		public void ExportReport_SendsFilesOfTheTempFolderOnly()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				using (HttpResponseMessage outside = session.GetAsync("Forms/ExportReport.aspx?fileName=" + HttpUtility.UrlEncode(Path.Combine(WebSite.Root, "tree1.xsl")) + "&documentName=tree1&fileExtension=xsl").Result)
+					StringAssert.DoesNotContain("xsl:stylesheet", outside.Content.ReadAsStringAsync().Result, "a file outside the export folder is sent");
+				Directory.CreateDirectory(Path.Combine(WebSite.Root, "temp"));
+				File.WriteAllText(Path.Combine(WebSite.Root, "temp", "s1_1_Revenue_xml.xpt"), "<p>Revenue</p>");
+				Assert.That(session.GetStringAsync("Forms/ExportReport.aspx?fileName=../temp/s1_1_Revenue_xml.xpt&documentName=Revenue&fileExtension=htm").Result, Does.Contain("<p>Revenue</p>"));
 			}
 		}
 

@@ -36,6 +36,9 @@ namespace Torvodex.onVision.WebServices.Tests
 
 		internal static string Url { get; private set; }
 
+		/// <summary>The served copy of the web application.</summary>
+		internal static string Root { get; private set; }
+
 		[OneTimeSetUp]
 		public void Start()
 		{
@@ -52,7 +55,7 @@ namespace Torvodex.onVision.WebServices.Tests
 			configuration.Registrations.Add(registration);
 			configuration.Save();
 
-			string root = Path.Combine(s_Folder, "web");
+			string root = Root = Path.Combine(s_Folder, "web");
 			Copy(Path.GetFullPath(Path.Combine(testDirectory, "../../../../091_TorvodexonVisionWebServices/src")), root);
 
 			TcpListener probe = new TcpListener(IPAddress.Loopback, 0);

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Web.UI;
 
 namespace Torvodex.onVision.WebServices.Forms
@@ -26,7 +27,7 @@ namespace Torvodex.onVision.WebServices.Forms
 					Response.Charset = "utf-8";
 					Response.AddHeader( "Content-Disposition", "attachment; filename="+documentName+"."+fileExtension );
 					Response.ContentType = "application/download";
-					Response.TransmitFile( fileName );
+					Response.TransmitFile( Path.Combine(Torvodex.onVision.WebServices.TORVODEXSessionVariables.Instance.CurrentTorvodexConnector.WorkingFolderPath, Path.GetFileName(fileName)) );
 					Response.End();
 				}
 			}

@@ -510,12 +510,15 @@ namespace Torvodex.onVision.WebServices
 					this.Session.Add("SUtoken", Request.QueryString.Get("token"));
 			}
 
-			if (Request.QueryString.Get("failURL") != null)
+			// the fail URL is taken only on this site, as a whole URL, so that the token goes back to no other host
+			Uri failURL;
+			if (Uri.TryCreate(Request.Url, Request.QueryString.Get("failURL"), out failURL)
+				&& Uri.Compare(failURL, Request.Url, UriComponents.SchemeAndServer, UriFormat.SafeUnescaped, StringComparison.OrdinalIgnoreCase) == 0)
 			{
 				if (this.Session["SUfailURL"] != null)
-					this.Session["SUfailURL"] = Request.QueryString.Get("failURL");
+					this.Session["SUfailURL"] = failURL.AbsoluteUri;
 				else
-					this.Session.Add("SUfailURL", Request.QueryString.Get("failURL"));                
+					this.Session.Add("SUfailURL", failURL.AbsoluteUri);                
 			}			
 		}
 

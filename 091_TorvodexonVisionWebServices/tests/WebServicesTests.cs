@@ -84,16 +84,17 @@ namespace Torvodex.onVision.WebServices.Tests
 		}
 
 		[Test]
-		public void PortalTokenAndFailUrl_StayWithTheirSession()
+		public void PortalTokenAndFailUrl_StayWithTheirSessionAndSite()
 		{
 			using (HttpClient portalUser = WebSite.NewSession())
 			using (HttpClient otherUser = WebSite.NewSession())
 			{
 				portalUser.GetAsync("default.aspx?ShowLogin=0&InstanceId=1").Result.Dispose();
 				otherUser.GetAsync("default.aspx?ShowLogin=0&InstanceId=1").Result.Dispose();
+				otherUser.GetAsync("empty.aspx?InstanceId=1&token=T2&failURL=" + HttpUtility.UrlEncode("http://portal.example/portal.htm")).Result.Dispose();
 				portalUser.GetAsync("empty.aspx?InstanceId=1&token=T1&failURL=portal.htm").Result.Dispose();
 				using (HttpResponseMessage answer = otherUser.GetAsync("empty.aspx?InstanceId=1&showPortalErrorMessage=1").Result)
-					Assert.That(answer.Headers.Location, Is.Null, "the other user is sent to the first user's portal with its token");
+					Assert.That(answer.Headers.Location, Is.Null, "the other user is sent to the first user's portal, or to another site, with a token");
 				using (HttpResponseMessage answer = portalUser.GetAsync("empty.aspx?InstanceId=1&showPortalErrorMessage=1").Result)
 					StringAssert.EndsWith("portal.htm?msg=Error Incorrect Username or Password&token=T1", answer.Headers.Location == null ? "" : answer.Headers.Location.OriginalString);
 			}

@@ -413,7 +413,8 @@ namespace Torvodex.onVision.WebServices
             spacerButton.Style.Add("vertical-align", "middle");
             cell.Controls.Add(spacerButton);
 
-            string labelText = formatStringHelper(text);
+            // escaped as the display name is, '&' first
+            string labelText = formatStringHelper(text.Replace("&", "&amp;").Replace(">", "&gt;").Replace("<", "&lt;"));
             // The tooltip is a plain attribute, not HTML, so the euro sign is spelled "EUR" there
             // instead of the HTML entity used in the label.
             string toolTip = formatStringHelperForToolTip(text);

@@ -101,6 +101,18 @@ namespace Torvodex.onVision.WebServices.Tests
 		}
 
 		[Test]
+		public void PickList_ShowsTheAttributeValueAsText()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				WebSite.LogOn(session);
+				string page = session.GetStringAsync("PickListManager.aspx?ButtonName=Region&ListDefinition=Region&Title=Region&InstanceId=1").Result;
+				StringAssert.Contains(">Europe</span>", page, page);
+				StringAssert.Contains(">R&amp;D &lt;Europe&gt;</span>", page, page);
+			}
+		}
+
+		[Test]
 		public void ExportReport_SendsFilesOfTheTempFolderOnly()
 		{
 			using (HttpClient session = WebSite.NewSession())

@@ -2,7 +2,7 @@
 // Torvodex.onVision.InteropWebHost), which can't be had. It answers the web client's <ov_command> documents
 // with <ov_result status="..."> documents from the repository content the run supplies: an XML file named by
 // the environment variable MISOVWEB_DATA (report tree with report variables, repository settings, time zones,
-// sign-on providers, scheduled tasks). It renders no reports.
+// sign-on providers, scheduled tasks, one pick list). It renders no reports.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -84,6 +84,10 @@ namespace Torvodex.onVision.InteropWebHost
 					return data.Element("TimeZones") ?? new XElement("TimeZones");
 				case "GetAvailableSsoProviders":
 					return data.Element("SsoProviders") ?? new XElement("SsoProviders");
+				case "GetPickListAttributes":
+					return data.Element("PickListAttributes") ?? new XElement("PickListAttributes");
+				case "PickListGetAllElements":
+					return data.Element("PickList") ?? new XElement("PickList");
 				case "ScheduledTask_GetList":
 					return Tasks(data);
 				case "ScheduledTask_Delete":

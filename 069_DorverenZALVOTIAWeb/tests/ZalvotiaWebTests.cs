@@ -191,6 +191,15 @@ namespace Dorveren.ZALVOTIA.Web.Tests
         }
 
         [Test]
+        public void ShowHelpGivesTheHelpFileOfAHelpCodeOnly()
+        {
+            Browser browser = new Browser(_web.Url);
+
+            Assert.AreEqual("Help/en/IceRecalculationOption.htm", browser.Get("ActionHandler.aspx?execCode=ShowHelp&code=help.IceRecalculationOption").Text);
+            StringAssert.DoesNotContain(_temp, browser.Get("ActionHandler.aspx?execCode=ShowHelp&code=ICEFilePersister.StoringPath").Text);
+        }
+
+        [Test]
         public void TheRecalculationOptionPageShowsItsTexts()
         {
             Browser.Answer page = new Browser(_web.Url).Get("IceRecalculationOption.aspx?operation=recalculate");

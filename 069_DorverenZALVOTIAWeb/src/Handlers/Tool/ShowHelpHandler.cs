@@ -25,7 +25,8 @@ namespace Dorveren.ZALVOTIA.Web.Handlers.Tool {
             try {
                 // Calculate current language
                 String baseUrl = ConfigurationManager.AppSettings["help.file.directory"];
-                String file = ConfigurationManager.AppSettings[code];
+                // a help code names one of the settings keys "help.<page>" (web.config)
+                String file = code != null && code.StartsWith("help.", StringComparison.Ordinal) ? ConfigurationManager.AppSettings[code] : null;
                 String lang = GetCurrentLanguage();
                 String path = baseUrl + "/" + lang + "/" + file;
 

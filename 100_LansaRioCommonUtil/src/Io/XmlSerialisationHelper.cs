@@ -1495,7 +1495,8 @@ namespace LansaRio.Common.Util.Io
         }
 
         /// <summary>
-        /// Reads in a list of untyped un-xml serializable objects as dumb bytes. 
+        /// Reads in a list of untyped atomic values (string, int, decimal, double, bool, datetime etc) as dumb bytes;
+        /// bytes that name any other type are refused.
         /// </summary>
         /// <param name="reader">The reader.</param>
         /// <param name="elementName">Name of the element.</param>
@@ -1505,6 +1506,7 @@ namespace LansaRio.Common.Util.Io
             if (reader.Name.Equals(elementName) && (reader.NodeType != XmlNodeType.EndElement))
             {
                 IFormatter formatter = new BinaryFormatter();
+                formatter.Binder = new AtomicValuesBinder();
                 string base64 = ReadAttribute(reader, "data");
                 ReadPastAttributes(reader);
 			
@@ -1612,6 +1614,17 @@ namespace LansaRio.Common.Util.Io
         {
             return byte.Parse(new StringBuilder().Append(first).Append(second).ToString(),
                               System.Globalization.NumberStyles.HexNumber);
+        }
+
+        /// <summary>
+        /// Binds no type: the formatter reads atomic values and arrays of them without binding one.
+        /// </summary>
+        private class AtomicValuesBinder : SerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                throw new UnsupportedObjectTypeException(typeName);
+            }
         }
 
         #endregion

@@ -1237,6 +1237,22 @@ namespace LansaRio.Common.Util.Io
 		}
 
 		[Test]
+		[ExpectedException(typeof(UnsupportedObjectTypeException))]
+		public void ReadObjectsAsBytes_OtherType()
+		{
+			StringWriter stringWriter = new StringWriter();
+			XmlWriter writer = new XmlTextWriter(stringWriter);
+
+			// Only atomic values are read back: bytes naming any other type are refused.
+			XmlSerialisationHelper.WriteObjectsAsBytes(writer, "elementName", new object[] { "str", new Version(1, 2) });
+
+			XmlReader reader = new XmlTextReader(new StringReader(stringWriter.ToString()));
+			reader.Read();
+
+			XmlSerialisationHelper.ReadObjectsAsBytes(reader, "elementName");
+		}
+
+		[Test]
 		public void ReadAndWriteObjectsAsBytes_Empty()
 		{
 			StringWriter stringWriter = new StringWriter();

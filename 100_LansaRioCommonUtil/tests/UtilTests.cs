@@ -1,19 +1,22 @@
 // Tests for the parts of LansaRio.Common.Util that the tests beside the code (*_Test.cs) leave
 // uncovered: logging, SOAP faults, the error display form, preferences, performance timing, the
-// per-namespace message resources and the XML element helpers.
+// per-namespace message resources, the XML element helpers and the XML-serialisable list.
 using System;
 using System.IO;
 using System.Linq;
 using System.Threading;
 using System.Xml;
+using System.Xml.Serialization;
 using System.Web.Services.Protocols;
 using System.Windows.Forms;
 using LansaRio.Common.Util.Error;
 using LansaRio.Common.Util.I18N;
+using LansaRio.Common.Util.Io;
 using LansaRio.Common.Util.Logging;
 using LansaRio.Common.Util.Performance;
 using LansaRio.Common.Util.Preferences;
 using LansaRio.Common.Util.Threads;
+using LansaRio.Common.Util.Types;
 using NUnit.Framework;
 
 namespace LansaRio.Common.Util.Tests
@@ -284,6 +287,29 @@ namespace LansaRio.Common.Util.Tests
 			Assert.AreEqual("7", XmlUtil.GetSubElementValue(doc.DocumentElement, "id"));
 			XmlUtil.SetSubElementValue(doc.DocumentElement, "id", "8");
 			Assert.AreEqual("<id>8</id>", doc.DocumentElement.LastChild.OuterXml);
+		}
+	}
+
+	[TestFixture]
+	public class SerializableArrayList_Test
+	{
+		private static SerializableArrayList RoundTrip(params object[] items)
+		{
+			SerializableArrayList list = new SerializableArrayList();
+			list.AddRange(items);
+			XmlSerializer serializer = new XmlSerializer(typeof(SerializableArrayList));
+			StringWriter text = new StringWriter();
+			serializer.Serialize(text, list);
+			return (SerializableArrayList)serializer.Deserialize(new StringReader(text.ToString()));
+		}
+
+		[Test]
+		public void AtomicItemsAreReadBackAndOtherTypesRefused()
+		{
+			CollectionAssert.AreEqual(new object[] { "str", 44.552M, true }, RoundTrip("str", 44.552M, true));
+
+			Exception e = Assert.Throws<InvalidOperationException>(() => RoundTrip("str", new Version(1, 2)));
+			Assert.IsInstanceOf<UnsuitableTypeException>(e.InnerException);
 		}
 	}
 }

@@ -2,6 +2,7 @@ using System;
 using System.Xml;
 using System.Xml.Schema;
 using System.Xml.Serialization;
+using LansaRio.Common.Util.Io;
 
 namespace LansaRio.Common.Util.Types
 {
@@ -71,12 +72,16 @@ namespace LansaRio.Common.Util.Types
 			// Items
 			while (r.LocalName == "item" && r.NodeType == XmlNodeType.Element)
 			{
-				// Get type
+				// Get type: items are atomic values (string, int, decimal, bool, datetime etc)
 				string strType = r.GetAttribute("type");
+				System.Type type = System.Type.GetType(strType, true);
+				if (!type.IsPrimitive && type != typeof(string) && type != typeof(decimal) && type != typeof(DateTime))
+				{
+					throw new UnsuitableTypeException(strType);
+				}
 
 				// Move to value
-				XmlSerializer ser = new XmlSerializer(
-					System.Type.GetType(strType, true));
+				XmlSerializer ser = new XmlSerializer(type);
 				r.ReadStartElement();
 				
 				object value = ser.Deserialize(r);

@@ -221,6 +221,39 @@ Public Class GatewayWebServiceTests
         Assert.That(Message, Does.Contain("admin rights"))
     End Sub
 
+    ''' <summary>
+    ''' Reset (of Admin.asmx and Alrivik.asmx) and AdminTuneSet with a password other than the
+    ''' service's (web.config AdminPassword) are refused with a SOAP fault: the logged-on session stays.
+    ''' </summary>
+    <Test>
+    Public Sub AResetOrTuningWithAWrongPasswordIsRefused()
+        Assert.That(Logon("ANNA", "secret1"), [Is].EqualTo(csDtoUser.LS_USER_VALIDATE.OK))
+        Assert.That(Sub() Client.WebServiceAdmin.Reset("wrong"), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in Reset"))
+        Assert.That(Sub() Client.WebService.Reset("wrong"), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in Reset"))
+        Dim Tuning As New Global.Agora.WS.Stubs.Admin.csSessionControl With {.WorkersLimitMax = 7}
+        Assert.That(Sub() Client.WebServiceAdmin.AdminTuneSet("wrong", Tuning), Throws.TypeOf(Of System.Web.Services.Protocols.SoapException).With.Message.Contains("Invalid password in AdminTuneSet"))
+        Assert.That(Client.System.SessionIsValid(), [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' A packed product folder sent with a password other than the service's (web.config
+    ''' AdminPassword) is not installed; with the service's password it is.
+    ''' </summary>
+    <Test>
+    Public Sub AProductImageIsInstalledOnlyWithTheServicesPassword()
+        Dim Folder = Path.Combine(Path.GetTempPath(), "agora_ws_image_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "WSIMAGE.PRO"), "")
+        Dim Item As New Global.Agora.WS.Stubs.Alrivik.csDtoProductDirectoryItem With {.Directory = Folder, .Code = "WSIMAGE"}
+        Assert.That(Client.WebService.ProductDirectoryImageGet(Client.System.SessionID, Item), [Is].True)
+        Directory.Delete(Folder, True)
+        Item.Directory = ""
+        Assert.That(Client.WebService.ProductDirectoryImageSet(Client.System.SessionID, Item, "wrong"), [Is].False)
+        Assert.That(Client.WebService.ProductDirectoryImageSet(Client.System.SessionID, Item, ""), [Is].True)
+        Assert.That(File.Exists(Path.Combine(Item.Directory, "WSIMAGE.PRO")), [Is].True)
+        Directory.Delete(Item.Directory, True)
+    End Sub
+
     <Test>
     Public Sub AWrongPasswordIsRefusedOverTheService()
         Dim Message As String = ""

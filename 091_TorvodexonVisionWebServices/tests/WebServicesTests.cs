@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Net.Http;
 using System.Text;
@@ -83,18 +84,44 @@ namespace Torvodex.onVision.WebServices.Tests
 		}
 
 		[Test]
-		public void PortalTokenAndFailUrl_StayWithTheirSession()
+		public void PortalTokenAndFailUrl_StayWithTheirSessionAndSite()
 		{
 			using (HttpClient portalUser = WebSite.NewSession())
 			using (HttpClient otherUser = WebSite.NewSession())
 			{
 				portalUser.GetAsync("default.aspx?ShowLogin=0&InstanceId=1").Result.Dispose();
 				otherUser.GetAsync("default.aspx?ShowLogin=0&InstanceId=1").Result.Dispose();
+				otherUser.GetAsync("empty.aspx?InstanceId=1&token=T2&failURL=" + HttpUtility.UrlEncode("http://portal.example/portal.htm")).Result.Dispose();
 				portalUser.GetAsync("empty.aspx?InstanceId=1&token=T1&failURL=portal.htm").Result.Dispose();
 				using (HttpResponseMessage answer = otherUser.GetAsync("empty.aspx?InstanceId=1&showPortalErrorMessage=1").Result)
-					Assert.That(answer.Headers.Location, Is.Null, "the other user is sent to the first user's portal with its token");
+					Assert.That(answer.Headers.Location, Is.Null, "the other user is sent to the first user's portal, or to another site, with a token");
 				using (HttpResponseMessage answer = portalUser.GetAsync("empty.aspx?InstanceId=1&showPortalErrorMessage=1").Result)
 					StringAssert.EndsWith("portal.htm?msg=Error Incorrect Username or Password&token=T1", answer.Headers.Location == null ? "" : answer.Headers.Location.OriginalString);
+			}
+		}
+
+		[Test]
+		public void PickList_ShowsTheAttributeValueAsText()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				WebSite.LogOn(session);
+				string page = session.GetStringAsync("PickListManager.aspx?ButtonName=Region&ListDefinition=Region&Title=Region&InstanceId=1").Result;
+				StringAssert.Contains(">Europe</span>", page, page);
+				StringAssert.Contains(">R&amp;D &lt;Europe&gt;</span>", page, page);
+			}
+		}
+
+		[Test]
+		public void ExportReport_SendsFilesOfTheTempFolderOnly()
+		{
+			using (HttpClient session = WebSite.NewSession())
+			{
+				using (HttpResponseMessage outside = session.GetAsync("Forms/ExportReport.aspx?fileName=" + HttpUtility.UrlEncode(Path.Combine(WebSite.Root, "tree1.xsl")) + "&documentName=tree1&fileExtension=xsl").Result)
+					StringAssert.DoesNotContain("xsl:stylesheet", outside.Content.ReadAsStringAsync().Result, "a file outside the export folder is sent");
+				Directory.CreateDirectory(Path.Combine(WebSite.Root, "temp"));
+				File.WriteAllText(Path.Combine(WebSite.Root, "temp", "s1_1_Revenue_xml.xpt"), "<p>Revenue</p>");
+				Assert.That(session.GetStringAsync("Forms/ExportReport.aspx?fileName=../temp/s1_1_Revenue_xml.xpt&documentName=Revenue&fileExtension=htm").Result, Does.Contain("<p>Revenue</p>"));
 			}
 		}
 

@@ -190,5 +190,12 @@ namespace Agora.Common.Calculon.Tests
 				Thread.CurrentThread.CurrentCulture = culture;
 			}
 		}
+
+		[Test]
+		public void CleanDropsOnlyControlCharacters()
+		{
+			_sheet.Cells["T"] = new Cell("T", "\u0141\u00f3d\u017a\t\u041a\u043e\u0442");
+			Assert.AreEqual("\u0141\u00f3d\u017a\u041a\u043e\u0442", Eval("CLEAN(T)"));
+		}
 	}
 }

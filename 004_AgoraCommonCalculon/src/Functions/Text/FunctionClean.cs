@@ -78,16 +78,15 @@ namespace Agora.Common.Calculon.Functions.Text
 
 		private String Clean( string value)
 		{
-			// Each UTF-16 character becomes two bytes, low byte first, so the loop steps by 2 and
-			// looks only at low bytes.
+			// Each UTF-16 character becomes two bytes, low byte first, so the loop steps by 2.
 			byte[] bytes = Encoding.Unicode.GetBytes(value);
 			List<byte> cleanBytes = new List<byte>(value.Length);
 
 			for (Int32 i = 0 ; i < bytes.Length ; i += 2 )
 			{
-				// Only the low byte is tested and kept: a high byte is replaced with 0, so for
-				// example U+0141 comes out as 'A' (0x41).
-				if (bytes[i] > 31
+				// A character above U+00FF is always kept whole; the control codes are tested only
+				// where the high byte is 0.
+				if (bytes[i + 1] != 0 || bytes[i] > 31
 					&& bytes[i] != 129
 					&& bytes[i] != 141
 					&& bytes[i] != 143
@@ -95,7 +94,7 @@ namespace Agora.Common.Calculon.Functions.Text
 					&& bytes[i] != 157)
 				{
 					cleanBytes.Add( bytes[i] );
-					cleanBytes.Add( 0 );
+					cleanBytes.Add( bytes[i + 1] );
 				}
 			}
 

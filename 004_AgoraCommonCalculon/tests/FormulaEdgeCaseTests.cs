@@ -197,5 +197,18 @@ namespace Agora.Common.Calculon.Tests
 			_sheet.Cells["T"] = new Cell("T", "\u0141\u00f3d\u017a\t\u041a\u043e\u0442");
 			Assert.AreEqual("\u0141\u00f3d\u017a\u041a\u043e\u0442", Eval("CLEAN(T)"));
 		}
+
+		[Test]
+		public void ByteFunctionsKeepWholeCharacters()
+		{
+			Assert.Multiple(() =>
+			{
+				Assert.AreEqual("", Eval("LEFTB(\"abc\")"));
+				Assert.AreEqual("a", Eval("LEFTB(\"abc\",3)"));
+				Assert.AreEqual("c", Eval("RIGHTB(\"abc\",3)"));
+				Assert.AreEqual("b", Eval("MIDB(\"abc\",2,3)"));
+				Assert.AreEqual("xbc", Eval("REPLACEB(\"abc\",1,3,\"x\")"));
+			});
+		}
 	}
 }

@@ -4,8 +4,8 @@ using System;
 namespace Agora.Common.Calculon.Functions.Text
 {
 	/// <summary>
-	/// LEFTB returns the first countBytes UTF-16 bytes of the text form of a value, and one byte
-	/// when no count is given.
+	/// LEFTB returns the whole characters in the first countBytes UTF-16 bytes of the text form of
+	/// a value, and one byte when no count is given.
 	/// </summary>
 	public class FunctionLeftB : FunctionBase
 	{
@@ -90,9 +90,9 @@ namespace Agora.Common.Calculon.Functions.Text
 			}
 			else
 			{
-				// "abc" with 4 bytes gives "ab"; with an odd count the last byte is only half a
-				// code unit.
-				Array.Resize<byte>(ref tmpArray, lengthToExtract);
+				// "abc" with 4 bytes gives "ab"; an odd count leaves out the half code unit it would
+				// end in, so 3 bytes give "a".
+				Array.Resize<byte>(ref tmpArray, lengthToExtract - lengthToExtract % 2);
 				return Encoding.Unicode.GetString(tmpArray);
 			}
 		}

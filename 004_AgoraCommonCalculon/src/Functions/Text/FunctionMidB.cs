@@ -4,7 +4,7 @@ using System;
 namespace Agora.Common.Calculon.Functions.Text
 {
   /// <summary>
-  /// MIDB returns countBytes UTF-16 bytes starting at a one-based character position.
+  /// MIDB returns the whole characters in countBytes UTF-16 bytes starting at a one-based character position.
   /// </summary>
   internal class FunctionMidB : FunctionBase
   {
@@ -110,8 +110,8 @@ namespace Agora.Common.Calculon.Functions.Text
 			if (countBytes + (startIndex - 1.0M) * 2.0M > sourceBytes.Length)
 				return sourceValue.Substring((int)startIndex - 1);
 			
-			// An odd byte count leaves half a code unit at the end, which the decoding below has
-			// to deal with.
+			// An odd byte count would end in half a code unit, so that half is left out.
+			countBytes -= countBytes % 2;
 			byte[] tmpArray = new byte[(int)countBytes];
 
 			Array.Copy(sourceBytes, ((int)startIndex - 1) * 2, tmpArray, 0, (int)countBytes); 

@@ -131,7 +131,9 @@ namespace Agora.Common.Calculon.Functions.Text
 				return origValue.Substring(0, (int)startIndex - 1) + valueToInsert;
 
 			// The tail from the start character is encoded, and countBytes bytes are dropped from
-			// its front before it is decoded again.
+			// its front before it is decoded again; an odd count would split a character, so its
+			// half code unit stays.
+			countBytes -= countBytes % 2;
 			byte[] stringBytes = Encoding.Unicode.GetBytes(origValue.Substring((int)startIndex - 1));
 			byte[] tmpBytes = new byte[stringBytes.Length - (int)countBytes];
 

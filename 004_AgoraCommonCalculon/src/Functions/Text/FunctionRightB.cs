@@ -96,8 +96,9 @@ namespace Agora.Common.Calculon.Functions.Text
 				return value;
 			}
 
-			// An odd count splits a character: for "abc" with count 3 the bytes start at the high
-			// byte of 'a' and decode as a partial character followed by 'c'.
+			// An odd count would split a character, so its half code unit is left out: for "abc"
+			// with count 3 the result is "c".
+			count -= count % 2;
 			Byte[] withoutLeftmost = new Byte[count];
 			Array.Copy(bytes, bytes.Length - count, withoutLeftmost, 0, count);
             return Encoding.Unicode.GetString(withoutLeftmost);

@@ -210,5 +210,19 @@ namespace Agora.Common.Calculon.Tests
 				Assert.AreEqual("xbc", Eval("REPLACEB(\"abc\",1,3,\"x\")"));
 			});
 		}
+
+		[Test]
+		public void SearchTakesPlainTextAndWildcards()
+		{
+			Assert.Multiple(() =>
+			{
+				Assert.AreEqual(3m, Convert.ToDecimal(Eval("SEARCH(\".\",\"ab.c\")")));
+				Assert.AreEqual(2m, Convert.ToDecimal(Eval("SEARCH(\"[\",\"a[b\")")));
+				Assert.AreEqual(2m, Convert.ToDecimal(Eval("SEARCH(\"B?D\",\"abcd\")")));
+				Assert.AreEqual(3m, Convert.ToDecimal(Eval("SEARCH(\"c*f\",\"abcdef\")")));
+				Assert.AreEqual(4m, Convert.ToDecimal(Eval("SEARCH(\"~?\",\"why?\")")));
+				Assert.AreEqual(2m, Convert.ToDecimal(Eval("SEARCH(\"~~*\",\"a~b\")")));
+			});
+		}
 	}
 }

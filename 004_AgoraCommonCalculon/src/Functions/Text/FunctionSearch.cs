@@ -3,8 +3,8 @@ using System.Text.RegularExpressions;
 namespace Agora.Common.Calculon.Functions.Text
 {
   /// <summary>
-  /// SEARCH returns the one-based character position of a case-insensitive regular-expression
-  /// match, from an optional start.
+  /// SEARCH returns the one-based character position of a case-insensitive match, in which ?
+  /// and * are wildcards, from an optional start.
   /// </summary>
   internal class FunctionSearch : FunctionBase
   {
@@ -93,9 +93,11 @@ namespace Agora.Common.Calculon.Functions.Text
 			if (startIndex < zero)
 				throw new InvalidFunctionParameterException(_functionName, "Only positive values are allowed (Parameter 3)");
 
-			// Lower-casing both sides makes the match ignore case, and findValue is taken as a
-			// regex pattern.
-			Regex findRegEx = new Regex(findValue.ToLower());
+			// Lower-casing both sides makes the match ignore case. findValue is plain text in
+			// which ? stands for any one character and * for any run; ~ before ?, * or ~ keeps
+			// that character.
+			Regex findRegEx = new Regex(Regex.Replace(Regex.Escape(findValue.ToLower()), @"~(~|\\[*?])|\\([*?])",
+				m => m.Groups[1].Success ? m.Groups[1].Value : (m.Value == "\\*" ? ".*" : ".")), RegexOptions.Singleline);
 			Match match = findRegEx.Match(searchValue.Substring((int)startIndex - 1).ToLower());
 
 			if (match.Success)

@@ -3,8 +3,8 @@ using System.Text.RegularExpressions;
 namespace Agora.Common.Calculon.Functions.Text
 {
   /// <summary>
-  /// SEARCHB returns twice the one-based character position of a case-insensitive
-  /// regular-expression match.
+  /// SEARCHB returns twice the one-based character position of a case-insensitive match, in
+  /// which ? and * are wildcards.
   /// </summary>
   internal class FunctionSearchB : FunctionBase
   {
@@ -95,8 +95,10 @@ namespace Agora.Common.Calculon.Functions.Text
 				throw new InvalidFunctionParameterException(_functionName, "Only positive values are allowed (Parameter 3)");
 
 			// Both the pattern and the text are lower-cased, which makes the match
-			// case-insensitive, and the pattern is read as a regular expression.
-			Regex findRegEx = new Regex(findValue.ToLower());
+			// case-insensitive. The pattern is plain text in which ? stands for any one
+			// character and * for any run; ~ before ?, * or ~ keeps that character.
+			Regex findRegEx = new Regex(Regex.Replace(Regex.Escape(findValue.ToLower()), @"~(~|\\[*?])|\\([*?])",
+				m => m.Groups[1].Success ? m.Groups[1].Value : (m.Value == "\\*" ? ".*" : ".")), RegexOptions.Singleline);
 			// The start is one-based, so the substring begins at index startIndex - 1.
 			Match match = findRegEx.Match(searchValue.Substring((int)startIndex - 1).ToLower());
 

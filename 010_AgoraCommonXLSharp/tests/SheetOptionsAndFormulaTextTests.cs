@@ -43,6 +43,7 @@ namespace Agora.Common.XLSharp.Tests
             row.GetCell(1).CellComment = shown;
 
             HSSFFormulaEvaluator.EvaluateAllFormulaCells(book);
+            row.CreateCell(5).CellFormula = "SYD(A1,B1,5,1)";
             using (FileStream stream = File.Create(_file))
                 book.Write(stream);
         }
@@ -79,6 +80,14 @@ namespace Agora.Common.XLSharp.Tests
 
             Assert.AreEqual("FACT(A1)", sheet.GetCell(0, 2).Formula.ToUpper());
             Assert.AreEqual("PRODUCT(A1:B1)", sheet.GetCell(0, 3).Formula.ToUpper());
+        }
+
+        [Test]
+        public void SydReadsItsFourArguments()
+        {
+            XLWorksheet sheet = XLWorkbook.FromFile(_file, XLPopulateModes.All).WorkSheets[0];
+
+            Assert.AreEqual("SYD(A1,B1,5,1)", sheet.GetCell(0, 5).Formula.ToUpper());
         }
 
         [Test]

@@ -57,7 +57,6 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.DATE:     /// 065 DATE 3 ...3 V Vtype
                 case XLFunctions.TIME:     /// 066 TIME 3 ...3 V Vtype
                 case XLFunctions.SLN:      /// 142 SLN 3 ...3 V Vtype
-                case XLFunctions.SYD:      /// 143 SYD 4 ...4 V Vtype
                 case XLFunctions.DPRODUCT:  /// 189 DPRODUCT 3 ...3 V Vtype
                 case XLFunctions.SEARCHB:   /// 206 SEARCHB 2,3 ...2 or 3 V Vtype
                 case XLFunctions.MIDB:     /// 241 MIDB 3 ...3 V Vtype
@@ -81,6 +80,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.HYPGEOMDIST:  /// 197 HYPGEOMDIST 4 ...4 V Vtype
                 case XLFunctions.NORMDIST:    /// 297 NORMDIST 4 ...4 V Vtype
                 case XLFunctions.WEIBULL:     /// 302 WEIBULL 4 ...4 V Vtype
+                case XLFunctions.SYD:      /// 143 SYD 4 ...4 V Vtype
                 case XLFunctions.REPLACE:        ///  06 REPLACE 4 ...4 V Vtype   
             case XLFunctions.REPLACEB:      /// 119 REPLACEB 4 ...4 V Vtype
                     return 4;

@@ -44,6 +44,7 @@ namespace Agora.Common.XLSharp.Tests
 
             HSSFFormulaEvaluator.EvaluateAllFormulaCells(book);
             row.CreateCell(5).CellFormula = "SYD(A1,B1,5,1)";
+            row.CreateCell(6).CellFormula = "LARGE(A1:B1,1)";
             using (FileStream stream = File.Create(_file))
                 book.Write(stream);
         }
@@ -83,11 +84,12 @@ namespace Agora.Common.XLSharp.Tests
         }
 
         [Test]
-        public void SydReadsItsFourArguments()
+        public void FixedArgumentFunctionsReadAllTheirArguments()
         {
             XLWorksheet sheet = XLWorkbook.FromFile(_file, XLPopulateModes.All).WorkSheets[0];
 
             Assert.AreEqual("SYD(A1,B1,5,1)", sheet.GetCell(0, 5).Formula.ToUpper());
+            Assert.AreEqual("LARGE(A1:B1,1)", sheet.GetCell(0, 6).Formula.ToUpper());
         }
 
         [Test]

@@ -38,6 +38,24 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.TINV:      /// 332 TINV 2 2 V Vtype
                 case XLFunctions.POWER:     /// 337 POWER 2 2 V Vtype
                 case XLFunctions.COUNTIF:   /// 346 COUNTIF 2 2 V Vtype
+                case XLFunctions.ATAN2:      /// 097 ATAN2 2 2 V Vtype
+                case XLFunctions.MMULT:      /// 165 MMULT 2 2 V Vtype
+                case XLFunctions.SUMXMY2:    /// 303 SUMXMY2 2 2 V Vtype
+                case XLFunctions.SUMX2MY2:   /// 304 SUMX2MY2 2 2 V Vtype
+                case XLFunctions.SUMX2PY2:   /// 305 SUMX2PY2 2 2 V Vtype
+                case XLFunctions.CHITEST:    /// 306 CHITEST 2 2 V Vtype
+                case XLFunctions.CORREL:     /// 307 CORREL 2 2 V Vtype
+                case XLFunctions.COVAR:      /// 308 COVAR 2 2 V Vtype
+                case XLFunctions.FTEST:      /// 310 FTEST 2 2 V Vtype
+                case XLFunctions.INTERCEPT:  /// 311 INTERCEPT 2 2 V Vtype
+                case XLFunctions.PEARSON:    /// 312 PEARSON 2 2 V Vtype
+                case XLFunctions.RSQ:        /// 313 RSQ 2 2 V Vtype
+                case XLFunctions.STEYX:      /// 314 STEYX 2 2 V Vtype
+                case XLFunctions.LARGE:      /// 325 LARGE 2 2 V Vtype
+                case XLFunctions.SMALL:      /// 326 SMALL 2 2 V Vtype
+                case XLFunctions.QUARTILE:   /// 327 QUARTILE 2 2 V Vtype
+                case XLFunctions.PERCENTILE: /// 328 PERCENTILE 2 2 V Vtype
+                case XLFunctions.TRIMMEAN:   /// 331 TRIMMEAN 2 2 V Vtype
                     return 2;
 
                 case XLFunctions.HYPERLINK: /// 359 HYPERLINK 1,2 ...1 or 2 V Vtype
@@ -73,6 +91,10 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.STANDARDIZE: /// 297 STANDARDIZE 3 ...3 V Vtype
                 case XLFunctions.POISSON:     /// 300 POISSON 3 ...3 V Vtype
                 case XLFunctions.TDIST:       /// 301 TDIST 3 ...3 V Vtype
+                case XLFunctions.DSTDEVP:    /// 195 DSTDEVP 3 3 V Vtype
+                case XLFunctions.DVARP:      /// 196 DVARP 3 3 V Vtype
+                case XLFunctions.DCOUNTA:    /// 199 DCOUNTA 3 3 V Vtype
+                case XLFunctions.FORECAST:   /// 309 FORECAST 3 3 V Vtype
                     return 3;
 
                 case XLFunctions.BINOMDIST:   /// 007 BINOMDIST 4 ...4 V Vtype
@@ -81,6 +103,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.NORMDIST:    /// 297 NORMDIST 4 ...4 V Vtype
                 case XLFunctions.WEIBULL:     /// 302 WEIBULL 4 ...4 V Vtype
                 case XLFunctions.SYD:      /// 143 SYD 4 ...4 V Vtype
+                case XLFunctions.TTEST:      /// 316 TTEST 4 4 V Vtype
                 case XLFunctions.REPLACE:        ///  06 REPLACE 4 ...4 V Vtype   
             case XLFunctions.REPLACEB:      /// 119 REPLACEB 4 ...4 V Vtype
                     return 4;

@@ -335,7 +335,7 @@ namespace Agora.DataProvider.V20
                             dt.Columns.Add("Ordinal");
 
                             String pTable_c = restrictionValues[0];
-                            String pColumn_c = restrictionValues[1];
+                            String pColumn_c = restrictionValues.Length > 1 ? restrictionValues[1] : null;
 
                             String product_c = pTable_c.Split('-')[0];
                             String pBranch_c = pTable_c.Split('-')[2];

@@ -87,6 +87,9 @@ namespace Agora.DataProvider.V20.Tests
             var Tables = Con.GetSchema("Tables", new[] { "[Vision]-[]-[]", "" });
             Assert.That(Tables.Rows.Cast<DataRow>().Select(r => (string)r["TableName"]), Has.Member("SA_CUSTOMER"));
             Assert.That(Tables.Rows.Cast<DataRow>().Select(r => (string)r["SchemaName"]).Distinct(), Is.EqualTo(new[] { "Vision--" }));
+            // The unique key columns of the product, asked for with the schema name alone.
+            var Keys = LocalEngine.Dismissing(() => Con.GetSchema("UniqueKeyColumns", new[] { "Vision--" }));
+            Assert.That(Keys.Rows.Cast<DataRow>().Select(r => r["TableName"] + "." + r["ColumnName"]), Has.Member("BA.CODE"));
         }
 
         [Test]

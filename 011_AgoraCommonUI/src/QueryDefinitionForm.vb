@@ -379,7 +379,7 @@ Public Class QueryDefinitionForm
       Exit Sub
     End If
     Dim xmlReader As XmlTextReader
-    Dim sr As New System.IO.StringReader(_settings.Trim())
+    Dim sr As New System.IO.StringReader(_settings.Trim().TrimStart(ChrW(&HFEFF)))
 
     xmlReader = New XmlTextReader(sr)
     Restore(xmlReader)

@@ -81,27 +81,27 @@ Partial Public Class QueryDefinitionControl
                                 ' on to its children.
                                 Continue Do
                             Case "CellReadOnly"
-                                _cellReadOnly = ConvertStringToColour(r.ReadElementString())
+                                _cellReadOnly = ConvertStringToColour(r.ReadString())
                             Case "CellNormal"
-                                _cellNormal = ConvertStringToColour(r.ReadElementString())
+                                _cellNormal = ConvertStringToColour(r.ReadString())
                             Case "CellReference"
-                                _cellReference = ConvertStringToColour(r.ReadElementString())
+                                _cellReference = ConvertStringToColour(r.ReadString())
 
                             Case "NodeJoinLookup"
-                                _nodeJoinLookup = ConvertStringToColour(r.ReadElementString())
+                                _nodeJoinLookup = ConvertStringToColour(r.ReadString())
                             Case "NodeMeasure"
-                                _nodeMeasure = ConvertStringToColour(r.ReadElementString())
+                                _nodeMeasure = ConvertStringToColour(r.ReadString())
                             Case "NodeSpecial"
-                                _nodeSpecial = ConvertStringToColour(r.ReadElementString())
+                                _nodeSpecial = ConvertStringToColour(r.ReadString())
                             Case "NodeHierarchy"
-                                _nodeHierarchy = ConvertStringToColour(r.ReadElementString())
+                                _nodeHierarchy = ConvertStringToColour(r.ReadString())
                             Case "NodeOutput"
-                                _nodeOutput = ConvertStringToColour(r.ReadElementString())
+                                _nodeOutput = ConvertStringToColour(r.ReadString())
                             Case "NodeNormal"
-                                _nodeNormal = ConvertStringToColour(r.ReadElementString())
+                                _nodeNormal = ConvertStringToColour(r.ReadString())
 
                             Case "SelectionDrag"
-                                _selectionDrag = ConvertStringToColour(r.ReadElementString())
+                                _selectionDrag = ConvertStringToColour(r.ReadString())
                         End Select
 
                         ' Get out of XmlElement.EndElement here.

@@ -447,15 +447,15 @@ Partial Public Class QueryDefinitionControl
                 Case XmlNodeType.Element
                     Select Case r.Name
                         Case "product"
-                            _defaultProduct = r.ReadElementString
+                            _defaultProduct = r.ReadString
                         Case "superField"
                             isSuperFields = True
                         Case "v0"
-                            If isSuperFields Then defaultSuperFieldV(0) = r.ReadElementString
+                            If isSuperFields Then defaultSuperFieldV(0) = r.ReadString
                         Case "v1"
-                            If isSuperFields Then defaultSuperFieldV(1) = r.ReadElementString
+                            If isSuperFields Then defaultSuperFieldV(1) = r.ReadString
                         Case "table"
-                            _defaultTable = r.ReadElementString
+                            _defaultTable = r.ReadString
                         Case Else
                             If isSuperFields Then
                                 defaultSuperFieldX = r.Name
@@ -550,9 +550,9 @@ Partial Public Class QueryDefinitionControl
                         Case "n1"
                             ' The element text is converted to an integer and must fit the
                             ' splitter's current range.
-                            If keySplits Then splMain.SplitterDistance = r.ReadElementString
+                            If keySplits Then splMain.SplitterDistance = r.ReadString
                         Case "n2"
-                            If keySplits Then splBottom.SplitterDistance = r.ReadElementString
+                            If keySplits Then splBottom.SplitterDistance = r.ReadString
 
                         Case "WindowMetrics"
                             keyWindowMetrics = True

@@ -399,14 +399,14 @@ Public Class QueryDefinitionForm
               If _isShown Then
                 Me.ucQueryDefinition.Restore(r)
               Else
-                r.ReadInnerXml()
+                r.ReadSubtree().Close()
 
               End If
             Case "Sql"
               If _isShown Then
                 Me.ucQuerySql.Restore(r)
               Else
-                r.ReadInnerXml()
+                r.ReadSubtree().Close()
               End If
             Case "WindowMetrics"
               If Not _isShown Then
@@ -414,7 +414,7 @@ Public Class QueryDefinitionForm
                 _windowMetrics.Restore(r)
 
               Else
-                r.ReadInnerXml()
+                r.ReadSubtree().Close()
               End If
           End Select
 

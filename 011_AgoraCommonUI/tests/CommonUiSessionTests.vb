@@ -218,7 +218,8 @@ Public Class CommonUiSessionTests
 
     ''' <summary>
     ''' The designer accepted with OK answers with its query's SQL, not cancelled, and with its
-    ''' settings as a whole XML document.
+    ''' settings as a whole XML document, which a designer given them restores, also when they are
+    ''' written without whitespace between elements.
     ''' </summary>
     <Test>
     Public Sub TheQueryDesignerAcceptedWithOkAnswersWithItsSqlAndSettings()
@@ -239,6 +240,20 @@ Public Class CommonUiSessionTests
         Assert.That(designer.SQL, Does.Contain("CUST_NAME"))
         Assert.That(designer.Settings, Does.Contain("<QueryDefinitionForm>").And.Not.Contain(vbNullChar))
         Assert.That(S.Messages.Skip(before), [Is].Empty)
+
+        Dim compact = Text.RegularExpressions.Regex.Replace(designer.Settings, ">\s+<", "><")
+        compact = Text.RegularExpressions.Regex.Replace(compact, "<(Cell\w+|Node\w+|SelectionDrag)>\w+<", "<$1>FF102030<")
+        Dim again As New QueryDefinitionForm With {.SQL = sql, .Settings = compact}
+        Dim colours As New List(Of Color)
+        WhileOpen(Of QueryDefinitionForm, DialogResult)(
+            Sub(f)
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                Dim held = GetType(QueryDefinitionControl).GetField("_colours", flags).GetValue(f.ucQueryDefinition)
+                colours.AddRange(held.GetType().GetFields(flags).Select(Function(x) CType(x.GetValue(held), Color)))
+                f.cmdCancel.PerformClick()
+            End Sub,
+            Function() again.ShowDialog())
+        Assert.That(colours, Has.Count.EqualTo(10).And.All.EqualTo(Color.FromArgb(&HFF102030)), compact)
     End Sub
 
     ''' <summary>

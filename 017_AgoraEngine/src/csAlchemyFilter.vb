@@ -146,12 +146,14 @@ Public Class csAlchemyFilter
 
         ' Uses AlchemyFilterAdd as a converter: success is detected by the filter count changing,
         ' and the raw value is then read from the last filter, index FilterCount. Value is passed
-        ' as both the low and the high value. The added filter stays in the current list after
-        ' this call.
+        ' as both the low and the high value. The added filter is then taken off again, so the
+        ' current list is as it was.
         FilterCount = AlchemyBase.curAlchemy.Filter.FilterCount
         AlchemyBase.AlchemyFilterAdd(CodePath, Value, Value, 0, False, False, "")
         If AlchemyBase.curAlchemy.Filter.FilterCount <> FilterCount Then
             ConvToRaw = AlchemyBase.curAlchemy.Filter.Item(AlchemyBase.curAlchemy.Filter.FilterCount).Value(1)
+            AlchemyBase.curAlchemy.Filter.FilterCount = FilterCount
+            ReDim Preserve AlchemyBase.curAlchemy.Filter.Item(FilterCount)
         Else
             ' If the count does not change, the value was not added, so the result stays an empty
             ' string.

@@ -254,6 +254,9 @@ Public Class EngineQueryTests
         Assert.That(Result.Item, [Is].Null, Feedback(Result))
         Assert.That(Rows.Item.Length, [Is].EqualTo(1))
         Assert.That(CDec(Rows.Item(0).Value(1)), [Is].EqualTo(1250.5D))
+        ' A value converted to its raw form leaves the query's filters as they were.
+        Assert.That(Client.Alchemy.Filter.ConvToRaw("SA_CUSTOMER.REGION", "SOUTH"), [Is].EqualTo("SOUTH"))
+        Assert.That(Client.Alchemy.Filter.Count, [Is].EqualTo(1))
     End Sub
 
     <Test()>

@@ -53,7 +53,7 @@ Imports Agora.Engine.csEngineConstants
     End Function
 
     Public Function DeleteValue(ByRef NodeID As Int32, Optional ByRef AttrID As Int32 = 0) As Int32
-        Return EngineBase.TreeAttrDelete(NodeID, AttrID)
+        Return EngineBase.TreeAttrValueDelete(NodeID, AttrID)
     End Function
     ''' <summary>
     ''' AttrID 0 and an empty Code are the values sent when the caller omits them.

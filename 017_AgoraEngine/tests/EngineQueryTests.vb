@@ -385,6 +385,9 @@ Public Class EngineQueryTests
         Assert.That(CStr(Values.Item(1).Value), [Is].EqualTo("BEN"))
         Dim Found = Attribute.Find(7, 0, "Owner")
         Assert.That({Found.Count, Found.Item(1).AttrID, Found.Item(1).ChildCount}, [Is].EqualTo({1, 40, 1}))
+        ' Deleting the node's value leaves the attribute's definition.
+        Attribute.DeleteValue(11, 40)
+        Assert.That({Attribute.FindValue(7, 11, 40).Count, Attribute.Find(7, 0, "Owner").Count}, [Is].EqualTo({0, 1}))
     End Sub
 
     <Test()>

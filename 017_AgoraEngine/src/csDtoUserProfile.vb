@@ -503,12 +503,10 @@ Public Class csDtoUserProfile
                             Dim t1 As Integer
                             If Not (.Options.Item Is Nothing) Then
                                 For t1 = 0 To UBound(.Options.Item)
-                                    ' Position t1+1 follows array order, while loading places
-                                    ' each flag at position UserOptionIndex. The round trip
-                                    ' holds only while Options.Item keeps that order with no
-                                    ' gaps. Positions without an item keep "X", which loading
-                                    ' reads as the tag default.
-                                    Mid(Options, t1 + 1, 1) = Engine.EngineBase.xif(.Options.Item(t1).State, "Y", "N")
+                                    ' Each flag goes to position ID, where loading reads it
+                                    ' back (UserOptionIndex). Positions without an item keep
+                                    ' "X", which loading reads as the tag default.
+                                    Mid(Options, .Options.Item(t1).ID, 1) = Engine.EngineBase.xif(.Options.Item(t1).State, "Y", "N")
                                 Next
                             End If
                         End If

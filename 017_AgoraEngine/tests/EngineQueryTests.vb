@@ -176,6 +176,29 @@ Public Class EngineQueryTests
         Assert.That(Result, [Is].Not.EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK))
     End Sub
 
+    ''' <summary>
+    ''' A profile's product options are stored at their option numbers, whatever their order.
+    ''' </summary>
+    <Test()>
+    Public Sub AProfilesProductOptionsAreStoredAtTheirOptionNumbers()
+        Dim Client = LoggedOn()
+        Dim Message As String = ""
+        Dim Profile As New Agora.Engine.csDtoUserProfileItem With {.Code = "AGTEST", .Description = "Test", .Settings = New Agora.Engine.csDtoUserProfileSettingsItem}
+        Assert.That(MessagesDismissed(Function() Client.DTO.UserProfile.Create(Profile, Message)), [Is].True, Message)
+        ' The sample product stands as a product of its own, not as the primary connection.
+        Client.Engine.EngineBase.curcon.Item(1).UseAsPrimary = False
+        Profile = Client.DTO.UserProfile.Find("AGTEST")
+        Dim Product = Profile.Settings.Products.Item.Single(Function(p) p.Code = "Vision")
+        Product.Options.Item = {New Agora.Engine.csDtoUserProfileProductOptionsItem With {.ID = 3, .State = True},
+                                New Agora.Engine.csDtoUserProfileProductOptionsItem With {.ID = 2, .State = False}}
+        Assert.That(MessagesDismissed(Function() Client.DTO.UserProfile.Update(Profile, Message)), [Is].True, Message)
+        Using Con As New OdbcConnection(SERVER & ";Database=" & DATABASE), Cmd = Con.CreateCommand()
+            Con.Open()
+            Cmd.CommandText = "SELECT DAT_TEXT1 FROM lasAG_SYSTEM WHERE KEY_ID = '" & Client.Engine.EngineBase.UserProfileTableAccessUserOptions(1, "Vision", "AGTEST") & "'"
+            Assert.That(Left(CStr(Cmd.ExecuteScalar()), 4), [Is].EqualTo("XNYX"))
+        End Using
+    End Sub
+
     <Test()>
     Public Sub TheSuperUserLogsOnWhereAdminsAreAllowed()
         Dim Client = StartedWithUser()

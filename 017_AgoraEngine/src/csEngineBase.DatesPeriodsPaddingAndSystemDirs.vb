@@ -332,7 +332,7 @@ err_:
     '*************************************************************************
     '''
 
-    Public Function PeriodConvSmart(ByRef Period As Integer, ByRef YYYYPPP As Integer) As Boolean
+    Public Function PeriodConvSmart(ByRef Period As String, ByRef YYYYPPP As Integer) As Boolean
         ' The return value is False on success. It is True when the input matches no pattern,
         ' in which case YYYYPPP is set to 0, or when the year is out of range.
         PeriodConvSmart = False

@@ -60,4 +60,11 @@ Partial Public Class EngineJobsTests
         Assert.That(Setup.Read("Notes"), [Is].EqualTo("first" & vbCrLf & vbCrLf & "third"))
     End Sub
 
+    <Test()>
+    Public Sub APeriodWithASeparatorIsReadAsYearAndPeriod()
+        Dim Period As Integer
+        Assert.That(New Agora.Engine.csAgora().Engine.EngineBase.PeriodConvSmart("2001-5", Period), [Is].False)
+        Assert.That(Period, [Is].EqualTo(2001005))
+    End Sub
+
 End Class

@@ -565,10 +565,10 @@ ErrorEncountered:
 		
 		If Err.Number Then
 			LogMessage("ERROR", "CreateObjectVbScript OCX failed")
+			CreateObjectVbScript = True
 			Temp = "No"
 			ClientFind("LS_ALC", "VbScriptSupErr", Temp)
-			' Once VbScriptSupErr is Yes, the repair prompt and the True return are skipped, and
-			' the function returns False.
+			' Once VbScriptSupErr is Yes, the repair prompt is skipped.
 			If Not IsYes(Temp) Then
 				Err.Clear()
 				If Not ec.SilentRunning Then
@@ -582,6 +582,7 @@ ErrorEncountered:
 						Shell(GetSystemDir & "Regsvr32.exe " & GetSystemDir & "msscript.ocx", AppWinStyle.NormalFocus)
 						Thread.Sleep(5000)
 						Err.Clear()
+						CreateObjectVbScript = False
 						VbScriptObject = CreateObject("MSScriptControl.ScriptControl")
 						VbScriptObject.Language = "VBScript"
 						' After a repair the control always gets AllowUI = True, whatever AllowUI
@@ -591,7 +592,7 @@ ErrorEncountered:
 				End If
 				
 				' Err was cleared before the prompt, so this only sees errors from the repair
-				' attempt. Declining the repair, or running silently, returns False.
+				' attempt. Declining the repair, or running silently, returns the True set above.
 				If Err.Number Then
 					LogMessage("ERROR", "Failed to Regsvr32 OCX")
 					CreateObjectVbScript = True

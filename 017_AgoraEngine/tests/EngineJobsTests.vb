@@ -210,6 +210,30 @@ Public Class EngineJobsTests
     End Sub
 
     ''' <summary>
+    ''' A script control that fails to take its language, as an unregistered one does, is
+    ''' reported as not created, also when the engine runs silently or its message is turned off.
+    ''' </summary>
+    <Test()>
+    Public Sub AScriptControlThatFailsToStartIsReportedWhenSilent()
+        Dim Client As New Agora.Engine.csAgora()
+        Client.Engine.System.SilentRunning = True
+        Dim Script As Object = Nothing
+        Assert.That(MessagesDismissed(Function() Client.Engine.EngineBase.CreateObjectVbScript(Script, False)), [Is].True)
+        Client.Engine.System.SilentRunning = False
+        Client.Engine.EngineBase.ClientSetData("LS_ALC", "VbScriptSupErr", "Yes")
+        Assert.That(MessagesDismissed(Function() Client.Engine.EngineBase.CreateObjectVbScript(Script, False)), [Is].True)
+    End Sub
+
+    <Runtime.InteropServices.ProgId("MSScriptControl.ScriptControl")>
+    Public Class ScriptControlUnregistered
+        Public WriteOnly Property Language As String
+            Set(ByVal Value As String)
+                Throw New InvalidOperationException("The script control is not registered.")
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
     ''' Without the client settings database, the engine falls back to its local settings cache
     ''' (Agora.Cache.DataProvider): the three cache files in the Cache folder beside the settings,
     ''' one table each.

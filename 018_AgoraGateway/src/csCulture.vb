@@ -56,9 +56,9 @@ Public Class csCulture
         _Agora.LocalClient.Engine.Client.SetData("LS_LAN", "Default", sLang)
       End If
       If _Agora.LocalClient.Engine.Library.WinRegFind(Engine.csEngineConstants.LS_WINREG.IS_HKEY_CURRENT_USER, "Software\Vision\", "DefaultLang", sData) Then
-        _Agora.LocalClient.Engine.Library.WinRegCreate(Engine.csEngineConstants.LS_WINREG.IS_HKEY_CURRENT_USER, "Software\Vision\", "DefaultLang")
+        _Agora.LocalClient.Engine.Library.WinRegCreate(Engine.csEngineConstants.LS_WINREG.IS_HKEY_CURRENT_USER, "Software\", "Vision")
       End If
-      _Agora.LocalClient.Engine.Library.WinRegCommit(Engine.csEngineConstants.LS_WINREG.IS_HKEY_CURRENT_USER, "\Software\Vision", "DefaultLang", sLang)
+      _Agora.LocalClient.Engine.Library.WinRegCommit(Engine.csEngineConstants.LS_WINREG.IS_HKEY_CURRENT_USER, "Software\Vision", "DefaultLang", sLang)
     Catch ex As Exception
 
     End Try

@@ -143,6 +143,20 @@ Public Class GatewayUserTests
     End Sub
 
     <Test>
+    Public Sub TheDefaultLanguageIsWrittenToTheUsersRegistry()
+        S = LocalSession.Start()
+        Dim Saved = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Vision", "DefaultLang", Nothing)
+        Try
+            S.Client.Culture.LanguageSetDefault(csEngineConstants.LS_LANGUAGE.GERMAN)
+            Assert.That(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Vision", "DefaultLang", Nothing), [Is].EqualTo(CInt(csEngineConstants.LS_LANGUAGE.GERMAN).ToString))
+        Finally
+            Using Key = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Vision")
+                If Saved Is Nothing Then Key.DeleteValue("DefaultLang", False) Else Key.SetValue("DefaultLang", Saved)
+            End Using
+        End Try
+    End Sub
+
+    <Test>
     Public Sub ABeanQueryIsRefusedAtTheEnginesGateAndReturnsNothing()
         S = LocalSession.Start()
         Dim Bean As New Agora.Gateway.csBean

@@ -198,10 +198,10 @@ ErrorHandler:
 
                                 Case Is > 0
                                     If AlchemyBase.AlchemyConvEnglishCodeToUserLocal(mLookupTableNo, mLookupFieldNo, UCase$(curAlchemyDef.Product(LookupIndex).Lookup.Table(RowIndex).Item(mLookupRowCount).Code), xMsg, 0) = True Then
-                                        ' After a successful conversion, the converted text is
-                                        ' used only for rows marked !!FilterOnly!! or whose code
-                                        ' is the system Bang value. Any other row returns the raw
-                                        ' code and raises a warning.
+                                        ' True means the code has no conversion and xMsg holds the
+                                        ' code itself. Rows marked !!FilterOnly!! or whose code
+                                        ' is the system Bang value take xMsg. Any other row returns
+                                        ' the raw code and raises a warning.
                                         If InStr(curAlchemyDef.Product(LookupIndex).Lookup.Table(RowIndex).Item(mLookupRowCount).Combinations, "!!FilterOnly!!") Or curAlchemyDef.Product(LookupIndex).Lookup.Table(RowIndex).Item(mLookupRowCount).Code = AlchemyBase.Engine.System.Bang Then
                                             RowValue = xMsg
                                         Else

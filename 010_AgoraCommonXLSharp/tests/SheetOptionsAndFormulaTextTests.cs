@@ -43,6 +43,8 @@ namespace Agora.Common.XLSharp.Tests
             row.GetCell(1).CellComment = shown;
 
             HSSFFormulaEvaluator.EvaluateAllFormulaCells(book);
+            row.CreateCell(5).CellFormula = "SYD(A1,B1,5,1)";
+            row.CreateCell(6).CellFormula = "LARGE(A1:B1,1)";
             using (FileStream stream = File.Create(_file))
                 book.Write(stream);
         }
@@ -79,6 +81,15 @@ namespace Agora.Common.XLSharp.Tests
 
             Assert.AreEqual("FACT(A1)", sheet.GetCell(0, 2).Formula.ToUpper());
             Assert.AreEqual("PRODUCT(A1:B1)", sheet.GetCell(0, 3).Formula.ToUpper());
+        }
+
+        [Test]
+        public void FixedArgumentFunctionsReadAllTheirArguments()
+        {
+            XLWorksheet sheet = XLWorkbook.FromFile(_file, XLPopulateModes.All).WorkSheets[0];
+
+            Assert.AreEqual("SYD(A1,B1,5,1)", sheet.GetCell(0, 5).Formula.ToUpper());
+            Assert.AreEqual("LARGE(A1:B1,1)", sheet.GetCell(0, 6).Formula.ToUpper());
         }
 
         [Test]

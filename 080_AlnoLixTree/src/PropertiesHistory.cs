@@ -25,7 +25,7 @@ namespace AlnoLix.Tree
             m_Root = root;
         }
 
-        public bool Contains(Int64 key)
+        public bool Contains(string key)
         {
             return m_diction.Contains(key);
         }

@@ -1,4 +1,5 @@
 using System;
+using MySqlConnector;
 using NUnit.Framework;
 
 namespace AlnoLix.Tree.Tests
@@ -69,6 +70,27 @@ namespace AlnoLix.Tree.Tests
 
 			rule.ForceRefresh();
 			Assert.That(rule.Model.Identification(), Is.EqualTo(second.Identification()));
+		}
+
+		[Test]
+		public void AnExtendedPropertyOfAModelVersionIsFoundByName()
+		{
+			Model model = NewModel(NewProject(TreeDatabase.Open(), "Properties " + Guid.NewGuid()));
+			using (MySqlConnection c = new MySqlConnection(TreeDatabase.ConnectionString))
+			{
+				c.Open();
+				MySqlCommand insert = new MySqlCommand("INSERT INTO Property (ObjectType, IDObject, Name, Value) VALUES (@t, @i, 'Owner', 'Finance')", c);
+				insert.Parameters.AddWithValue("@t", model.ObjectType());
+				insert.Parameters.AddWithValue("@i", model.Identification().ToString().ToUpper());
+				insert.ExecuteNonQuery();
+			}
+			model.Checkout(true);
+			model.Description = "second version";
+			Assert.That(model.Checkin(true), Is.True);
+
+			PropertiesHistory properties = model.History.GetHistoryByVersion(2).Properties;
+			Assert.That(properties["Owner"].Value, Is.EqualTo("Finance"));
+			Assert.That(properties.Contains("Owner"), Is.True);
 		}
 
 		[Test]

@@ -38,8 +38,8 @@ namespace AlnoLix.Tree
 		/// </summary>
 		public bool Initialize(Reporting reportCatalog, bool throwException)
 		{
-			// Only ApplicationStudio catalogs report true; OfficePlus catalogs are seeded but
-			// still return false.
+			// ApplicationStudio and OfficePlus catalogs report true once seeded; other types
+			// return false.
 			bool initialized = false;
 			m_Reporting = reportCatalog;
 			m_thowException = throwException;
@@ -89,6 +89,8 @@ namespace AlnoLix.Tree
 					CreateOrGetRootFolder(new ObjectDescriptor<EReportingFolderType> { UniqueName = "GlobalReports", Name = "Global Reports", Description = "Global reports folder", Type = EReportingFolderType.StandardFolder });
 					CreateOrGetRootFolder(new ObjectDescriptor<EReportingFolderType> { UniqueName = "LocalReports", Name = "Local Reports", Description = "Local reports folder", Type = EReportingFolderType.PlainLocalFolder });
 					CreateOrGetRootFolder(new ObjectDescriptor<EReportingFolderType> { UniqueName = "Templates", Name = "Templates", Description = "Templates folder", Type = EReportingFolderType.TemplateFolder });
+
+					initialized = true;
 				}
 			}
 			return initialized;

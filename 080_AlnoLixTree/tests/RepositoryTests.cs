@@ -238,6 +238,13 @@ namespace AlnoLix.Tree.Tests
 			ProjectVariableValueHistories valueHistory = value.History;
 			Assert.That(valueHistory.GetHistoryByVersion(2).Content, Is.EqualTo("2025"));
 			Assert.That(valueHistory[1], Is.Not.Null);
+
+			Permission permission = TreeDatabase.Open().Permissions.Add();
+			permission.Name = "Open " + Guid.NewGuid();
+			permission.Checkin(true);
+			VisualFrameworkRolePermission rolePermission = permission.VisualFrameworkRolePermissions.Add();
+			Assert.That(rolePermission.Checkin(true), Is.True);
+			Assert.That(rolePermission.History.Contains(1), Is.True);
 		}
 	}
 }

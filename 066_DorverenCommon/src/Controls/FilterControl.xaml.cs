@@ -130,8 +130,9 @@ namespace Dorveren.Common.Controls
             if (containingGrid == null) return;
 
             var column = GetParentColumn();
-            // Unlike SetWidths this does not check for a missing column, so a null header or
-            // OwningColumn here throws NullReferenceException.
+
+            if (column == null) return;
+
             var columnType = column.GetType();
 
             if (columnType == typeof (DataGridTextColumn))

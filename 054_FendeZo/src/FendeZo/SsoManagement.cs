@@ -103,8 +103,8 @@ namespace FendeZo
         [DispId(300003), Description("register one valid SsoProvider dll and store all neccessary information on it for all database versions.")]
         public SsoProviderInfo RegisterSsoProvider(string Path, bool FullNameOnly)
         {
-            // A null version is passed through; the overload below registers for the last known
-            // version either way.
+            // A null version is passed through; the overload below then registers for every known
+            // version.
             return RegisterSsoProvider(Path, null, FullNameOnly);
         }
 
@@ -121,12 +121,17 @@ namespace FendeZo
                 // registered and null is returned, not an exception.
                 if (this.HasAdminRight() && (m_Root.Data != null))
                 {
-                    // A dictionary with a single entry is built, mapping the last entry of
-                    // Versions to the given path; the version and FullNameOnly arguments are not
-                    // read.
+                    // The given path is mapped to every entry of Versions, or to the one whose Name
+                    // is the given version; the FullNameOnly argument is not read.
                     Dictionary<AlnoLix.ServerAPI.Database.ISsoProviderVersion, string> pathPerVersion =
                         new Dictionary<AlnoLix.ServerAPI.Database.ISsoProviderVersion, string>();
-                    pathPerVersion.Add(((AlnoLix.ServerAPI.Database.ISsoProviderManager)m_Root.SsoData).Versions.Last(), Path);
+                    foreach (AlnoLix.ServerAPI.Database.ISsoProviderVersion providerVersion in ((AlnoLix.ServerAPI.Database.ISsoProviderManager)m_Root.SsoData).Versions)
+                    {
+                        if (version == null || providerVersion.Name == version)
+                        {
+                            pathPerVersion.Add(providerVersion, Path);
+                        }
+                    }
                     ISsoProviderInformation ProviderInformation = ((AlnoLix.ServerAPI.Database.ISsoProviderManager)m_Root.SsoData).RegisterSsoProvider(pathPerVersion);
                     // A null result from the manager also ends in a null return rather than an
                     // empty info object.

@@ -106,6 +106,21 @@ namespace FendeZo.Tests
 			Assert.That(userHistory.Contains(1), Is.True);
 		}
 
+		[Test]
+		public void APropertyOfAProjectAndOfItsVersionIsFoundByName()
+		{
+			string name = "Project " + Guid.NewGuid();
+			string id = Guid.NewGuid().ToString().ToUpper();
+			RepositoryDatabase.Execute("INSERT INTO Project (ID, Name, UpgradeVersion, StampVersion) VALUES (@p0, @p1, 0, 1)", id, name);
+			RepositoryDatabase.Execute("INSERT INTO ProjectHistory (HistoryID, ID, Name, StampVersion, StampTime, StampActor) VALUES (@p0, @p0, @p1, 1, NOW(), 'alice')", id, name);
+			RepositoryDatabase.Execute("INSERT INTO Property (ObjectType, IDObject, Name, Value) VALUES ('Project', @p0, 'Owner', 'Finance')", id);
+			RepositoryDatabase.Execute("INSERT INTO PropertyHistory (ObjectType, IDObject, StampVersion, Name, Value) VALUES ('Project', @p0, 1, 'Owner', 'Finance')", id);
+
+			var project = RepositoryDatabase.SignOn().Projects.ItemByName(name);
+			Assert.That(project.Properties.Contains("Owner"), Is.True);
+			Assert.That(project.History.GetHistoryByVersion(1).Properties.Contains("Owner"), Is.True);
+		}
+
 		/// <summary>
 		/// The server's sessions on the test repository, this one's included; waits up to five
 		/// seconds for the count <paramref name="expected"/>.

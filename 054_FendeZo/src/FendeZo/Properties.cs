@@ -55,12 +55,10 @@ namespace FendeZo
 		internal Root Root(){return m_Root;}
 		internal DataObjectBase Parent() {return m_Parent;}
 		///<summary><c>Contains</c> </summary>
-		[Description("Tests if the member with the long/Key key is contained in this collection.")]
+		[Description("Tests if the member with the string/Key key is contained in this collection.")]
 		[DispId(300001)]
-		public bool Contains(long key)
+		public bool Contains(string key)
 		{
-			// Keys are property name strings, as added by AddMemberToCollection, so a long key
-			// matches no entry.
 			return m_diction.Contains(key);
 			
 		}

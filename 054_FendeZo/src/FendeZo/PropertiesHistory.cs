@@ -28,15 +28,13 @@ namespace FendeZo
             m_Root = root;
         }
 
-        /// <summary>Tests if the member with the long/Key is contained in this collection.
+        /// <summary>Tests if the member with the string/Key is contained in this collection.
         /// </summary>
         ///
         [DispId(300000)]
-        [Description("Tests if the member with the long/Key is contained in this collection.")]
-        public bool Contains(long key)
+        [Description("Tests if the member with the string/Key is contained in this collection.")]
+        public bool Contains(string key)
         {
-            // Keys are property name strings, so a boxed long key never matches and this returns
-            // false for any input.
             return m_diction.Contains(key);
         }
 

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using AlnoLix.Tools.Configuration;
+using Microsoft.Win32;
 using NUnit.Framework;
 
 namespace AlnoLix.Tools.Tests
@@ -76,6 +77,25 @@ namespace AlnoLix.Tools.Tests
 			CollectionAssert.AreEquivalent(new[] { "Own", "Linked" }, merged.Registrations.Select(r => r.Name).ToArray());
 			Assert.AreEqual(1, root.Registrations.Count);
 			Assert.Throws<ReadonlyConfigurationException>(() => merged.Save());
+		}
+
+		[Test]
+		public void ServiceConfiguration_DescriptionWithSemicolon_SavedAndReadBack()
+		{
+			using (RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\TORVODEX AG\DecisionWare Common Object Store Administration\Service Configurations"))
+				key.SetValue("Svc", "http://svc;old;;;");
+			DWCoreConfiguration.Singleton.Refresh();
+			IRepositoryConfiguration service = DWCoreConfiguration.Singleton.Configurations.Single(c => c.Name == "Svc");
+			Assert.AreEqual("old", service.Description);
+			service.Description = "north; south";
+			service.SetAdministrationAccess("admin", "secret");
+			service.Save();
+
+			DWCoreConfiguration.Singleton.Refresh();
+			service = DWCoreConfiguration.Singleton.Configurations.Single(c => c.Name == "Svc");
+			Assert.AreEqual("http://svc", service.Source);
+			Assert.AreEqual("north; south", service.Description);
+			Assert.AreEqual("admin", service.AdminUserName);
 		}
 
 		[Test]

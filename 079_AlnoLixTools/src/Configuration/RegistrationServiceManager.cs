@@ -101,8 +101,16 @@ namespace AlnoLix.Tools.Configuration
             string userPassword = string.IsNullOrEmpty(configuration.AdminUserPassword) ? null : DWCryptographyInternal.Encrypt(configuration.AdminUserPassword);
             string fingerPrint = string.IsNullOrEmpty(configuration.CertificateFingerprint) ? null : DWCryptographyInternal.Encrypt(configuration.CertificateFingerprint);
             // Fields are Source;Description;user;password;fingerprint. Credentials are encrypted,
-            // and empty ones become empty fields.
-            return string.Format("{0};{1};{2};{3};{4}", configuration.Source, configuration.Description, userName, userPassword, fingerPrint);
+            // and empty ones become empty fields. A source or description holding ';' is written
+            // escaped, with an empty sixth field to mark it.
+            string source = configuration.Source, description = configuration.Description, escaped = null;
+            if ((source + description).Contains(";"))
+            {
+                source = Uri.EscapeDataString(source ?? string.Empty);
+                description = Uri.EscapeDataString(description ?? string.Empty);
+                escaped = ";";
+            }
+            return string.Format("{0};{1};{2};{3};{4}{5}", source, description, userName, userPassword, fingerPrint, escaped);
         }
 
         /// <summary>
@@ -117,8 +125,9 @@ namespace AlnoLix.Tools.Configuration
                 // On any failure, such as fewer than four fields or a decrypt error, it logs and
                 // keeps whatever fields were already set.
                 string[] data = value.Split(';');
-                configuration.Source = data[0];
-                configuration.Description = data[1];
+                bool escaped = data.Length > 5;
+                configuration.Source = escaped ? Uri.UnescapeDataString(data[0]) : data[0];
+                configuration.Description = escaped ? Uri.UnescapeDataString(data[1]) : data[1];
                 // Empty user and password become string.Empty, but an empty or absent fingerprint
                 // becomes null.
                 configuration.AdminUserName = string.IsNullOrEmpty(data[2]) ? string.Empty : DWCryptographyInternal.Decrypt(data[2]);

@@ -34,12 +34,14 @@ namespace AlnoLix.Tools.Tests
 		{
 			LOG.WriteInfo(17, "Loading {0} of {1}", "cube", "sales");
 			LOG.WriteInfo(17, "first", "second");
-			LOG.WriteWarning("bob", "warned");
+			LOG.WriteWarning("bob", new[] { "warned" });
+			LOG.WriteError("Reading {0} failed", "cube");
 
 			string log = ReadLog();
 			StringAssert.Contains("\tInfo\t17\t", log);
 			StringAssert.Contains("Loading cube of sales", log);
 			StringAssert.Contains("first;second", log);
+			StringAssert.Contains("Reading cube failed", log);
 			StringAssert.Contains("\tWarning\t3\tvm\tbob\t".Replace("vm", System.Environment.MachineName), log);
 		}
 

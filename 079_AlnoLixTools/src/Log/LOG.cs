@@ -38,7 +38,7 @@ namespace AlnoLix.Tools.Log
 		{
 			Write( null, LogDWCore.CriticalError, LogLevelType.Critical, Text );
 		}
-		public static void WriteCriticalError(string Username, params string[] Text)
+		public static void WriteCriticalError(string Username, string[] Text)
 		{
 			Write( Username, LogDWCore.CriticalError, LogLevelType.Critical, Text );
 		}
@@ -61,7 +61,7 @@ namespace AlnoLix.Tools.Log
 		{
 			Write( null, LogDWCore.Error, LogLevelType.Error, Text );
 		}
-		public static void WriteError(string Username, params string[] Text)
+		public static void WriteError(string Username, string[] Text)
 		{
 			Write( Username, LogDWCore.Error, LogLevelType.Error, Text );
 		}
@@ -80,7 +80,7 @@ namespace AlnoLix.Tools.Log
 		{
 			Write( null, LogDWCore.Warning, LogLevelType.Warning, Text );
 		}
-		public static void WriteWarning(string Username, params string[] Text)
+		public static void WriteWarning(string Username, string[] Text)
 		{
 			Write( Username, LogDWCore.Warning, LogLevelType.Warning, Text );
 		}

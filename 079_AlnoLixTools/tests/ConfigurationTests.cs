@@ -107,6 +107,10 @@ namespace AlnoLix.Tools.Tests
 			Assert.AreEqual("202-204;7;*", filter.IDs.DisplayName);
 			Assert.Throws<DWCoreToolsConfigurationBadLogFilterMatchException>(() => filter.IDs.DisplayName = "1;x");
 			Assert.Throws<DWCoreToolsConfigurationBadLogFilterValueException>(() => filter.IDs.DisplayName = "9-3");
+			Assert.Throws<DWCoreToolsConfigurationFilterIDInvalidException>(() => filter.IDs.DisplayName = "7;1-2--3");
+			Assert.AreEqual("202-204;7;*", filter.IDs.DisplayName);
+			filter.IDs.DisplayName = "7;* ";
+			Assert.AreEqual("7;*", filter.IDs.DisplayName);
 		}
 	}
 }

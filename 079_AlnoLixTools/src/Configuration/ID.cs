@@ -121,7 +121,7 @@ namespace AlnoLix.Tools.Configuration
                 return;
             }
 
-            var result = Regex.Matches(id, @"[0-9]+");
+            var result = Regex.Matches(id, @"^[0-9]+$");
             if (result.Count == 1) {
                 try {
                     from = Convert.ToInt32(id);
@@ -130,7 +130,7 @@ namespace AlnoLix.Tools.Configuration
                     throw new DWCoreToolsConfigurationFilterIDOverflowException(ex);
                 }
             } else {
-                result = Regex.Matches(id, @"[0-9]+\-[0-9]+");
+                result = Regex.Matches(id, @"^[0-9]+\-[0-9]+$");
                 if (result.Count != 1) {
                     throw new DWCoreToolsConfigurationFilterIDInvalidException(id);
                 }

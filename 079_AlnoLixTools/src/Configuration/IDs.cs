@@ -147,7 +147,7 @@ namespace AlnoLix.Tools.Configuration
 				{
 					// Reset per segment so an unparsed part does not inherit the previous range.
 					from = 0; to = 0;
-					ID.TryParse(s, out from, out to);
+					ID.TryParse(s.Trim(), out from, out to);
 
 					_ids.Add(new ID(from, to));
 				}

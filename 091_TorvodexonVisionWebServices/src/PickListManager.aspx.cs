@@ -619,8 +619,6 @@ namespace Torvodex.onVision.WebServices
             ArrayList elements = getPickListArray();
             int foundIndex = -1;
             PickListItem expandedItem = null;
-            // If no item matches, foundIndex stays -1 and expandedItem is the last element. The
-            // removal loop then starts at index 0.
             for (int i = 0; i < elements.Count; i++)
             {
                 expandedItem = (PickListItem)elements[i];
@@ -630,6 +628,12 @@ namespace Torvodex.onVision.WebServices
                     expandedItem.Flag = 1;
                     break;
                 }
+            }
+            // A name that is no longer in the list changes nothing: the list is shown as it is.
+            if (foundIndex < 0)
+            {
+                showPickList();
+                return;
             }
 
             bool removing = true;
@@ -692,7 +696,8 @@ namespace Torvodex.onVision.WebServices
             }
 
             bool removing = true;
-            while (removing && foundIndex + 1 < elements.Count)
+            // A name that is no longer in the list removes nothing; the server is still told.
+            while (removing && foundIndex >= 0 && foundIndex + 1 < elements.Count)
             {
                 PickListItem nextItem = (PickListItem)elements[foundIndex + 1];
                 if (isChildOf(collapsedItem, nextItem, elements))

@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using System.Net.Http;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Web;
 using System.Web.Script.Serialization;
 using System.Xml.Linq;
@@ -106,9 +107,21 @@ namespace Torvodex.onVision.WebServices.Tests
 			using (HttpClient session = WebSite.NewSession())
 			{
 				WebSite.LogOn(session);
-				string page = session.GetStringAsync("PickListManager.aspx?ButtonName=Region&ListDefinition=Region&Title=Region&InstanceId=1").Result;
+				string url = "PickListManager.aspx?ButtonName=Region&ListDefinition=Region&Title=Region&InstanceId=1";
+				string page = session.GetStringAsync(url).Result;
 				StringAssert.Contains(">Europe</span>", page, page);
 				StringAssert.Contains(">R&amp;D &lt;Europe&gt;</span>", page, page);
+
+				// Expanding or collapsing a name that is no longer in the list leaves the list as it is.
+				foreach (string command in new[] { "Collapse;[Region].[Asia]", "Expand;[Region].[Asia]" })
+				{
+					var fields = Regex.Matches(page, "<input[^>]*type=\"hidden\"[^>]*>").Cast<Match>().ToDictionary(
+						m => Regex.Match(m.Value, " name=\"([^\"]*)\"").Groups[1].Value, m => HttpUtility.HtmlDecode(Regex.Match(m.Value, " value=\"([^\"]*)\"").Groups[1].Value));
+					fields["T_Dummy"] = command;
+					using (HttpResponseMessage answer = session.PostAsync(url, new FormUrlEncodedContent(fields)).Result)
+						page = answer.Content.ReadAsStringAsync().Result;
+				}
+				StringAssert.Contains(">Europe</span>", page, page);
 			}
 		}
 

@@ -169,9 +169,9 @@ namespace Torvodex.Reporting.ObjectModel.onVision
                         }
                         else
                         {
-                            // The old ID was already mapped by an earlier paste, and the lookup
-                            // uses the old ID, so this may return null and the element is then
-                            // skipped.
+                            // The old ID was already mapped by an earlier paste: the variable
+                            // created for it is the one meant.
+                            coManager.Update(ref contextObjectID);
                             variable = variables[contextObjectID.ID];
                         }
                     }
@@ -220,6 +220,7 @@ namespace Torvodex.Reporting.ObjectModel.onVision
                     }
                     else
                     {
+                        coManager.Update(ref contextObjectID);
                         variable = variables[contextObjectID.ID];
                     }
                 }

@@ -26,6 +26,7 @@ namespace Torvodex.Reporting.OlapObjectModel.Tests
             Assert.That(sales.Measures.Select(d => d.UniqueName), Is.EqualTo(new[] { "[Measures]" }));
             IHierarchy time = sales.Dimensions["[Time]"].Hierarchies.Single();
             Assert.That(time.UniqueName, Is.EqualTo("[Time]"));
+            Assert.That(sales.Permission, Is.EqualTo(ObjectPermissionAccess.None), "the server's cubes are read-only");
 
             Assert.That(sales.ValidateMember("[Time].[2024].[Q1]"), Is.True);
             Assert.That(sales.ValidateMember("[Time].[2025]"), Is.False);

@@ -101,10 +101,10 @@ namespace Torvodex.Olap.ObjectModel
             get
             {
                 // Starts empty; the only right granted here is Delete, and only when the database
-                // object reports ReadOnly.
+                // object reports Writable.
                 ObjectPermissionAccess permissions = ObjectPermissionAccess.None;
 
-                if (this.inner != null && this.inner.IsWritable == CubeWritableState.ReadOnly)
+                if (this.inner != null && this.inner.IsWritable == CubeWritableState.Writable)
                 {
                     permissions |= ObjectPermissionAccess.Delete;
                 }

@@ -88,11 +88,11 @@ public class Controls_SelectReportBookControl : System.Web.UI.UserControl
 
 		if (string.IsNullOrEmpty(currentReportGuid))
 		{
-			hiddenHasCurrentReport.Value = "1";
+			hiddenHasCurrentReport.Value = "0";
 		}
 		else
 		{
-			hiddenHasCurrentReport.Value = "0";
+			hiddenHasCurrentReport.Value = "1";
 		}
 	}
 

@@ -126,6 +126,19 @@ namespace Torvodex.onVision.WebServices.Tests
 		}
 
 		[Test]
+		public void SelectReportBook_WithoutCurrentReport_SaysSo()
+		{
+			File.WriteAllText(Path.Combine(WebSite.Root, "book.aspx"), "<%@ Page Language=\"C#\" %><%@ Register TagPrefix=\"t\" TagName=\"Book\" Src=\"~/Controls/SelectReportBookControl.ascx\" %>"
+				+ "<form runat=\"server\"><t:Book ID=\"book\" runat=\"server\" /></form>");
+			using (HttpClient session = WebSite.NewSession())
+			{
+				WebSite.LogOn(session);
+				string page = session.GetStringAsync("book.aspx").Result;
+				StringAssert.IsMatch("id=\"book_hiddenHasCurrentReport\"[^>]* value=\"0\"", page, page);
+			}
+		}
+
+		[Test]
 		public void ExportReport_SendsFilesOfTheTempFolderOnly()
 		{
 			using (HttpClient session = WebSite.NewSession())

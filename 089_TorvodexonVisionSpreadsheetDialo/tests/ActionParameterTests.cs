@@ -62,5 +62,11 @@ namespace Torvodex.onVision.SpreadsheetDialogs.Tests
             loaded.ReadXml(loader, false);
             Assert.That(loaded.Bool, Is.False);
         }
+
+        [Test]
+        public void AVariableParameterIsNamedVariable()
+        {
+            Assert.That(new VariableParameter(null).Name, Is.EqualTo("Variable"));
+        }
     }
 }

@@ -42,8 +42,7 @@ namespace Torvodex.onVision.SpreadsheetDialogs.Actions
         {
             get
             {
-                // This uses the global list name string as the parameter's display name.
-                return Strings.ACTIONS_PARAMETER_NAME_GLOBALLIST;
+                return Strings.ACTIONS_PARAMETER_NAME_VARIABLE;
             }
         }
 

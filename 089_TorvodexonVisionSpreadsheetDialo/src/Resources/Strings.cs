@@ -63,6 +63,11 @@ namespace Torvodex.onVision.SpreadsheetDialogs.Resources
             get { return ResourceManager.GetString("ACTIONS_PARAMETER_NAME_SHOWSCROLLBARS", resourceCulture); }
         }
 
+        internal static string ACTIONS_PARAMETER_NAME_VARIABLE
+        {
+            get { return ResourceManager.GetString("ACTIONS_PARAMETER_NAME_VARIABLE", resourceCulture); }
+        }
+
         internal static string ACTIONS_EXPORTTYPE_HTML
         {
             get { return ResourceManager.GetString("ACTIONS_EXPORTTYPE_HTML", resourceCulture); }

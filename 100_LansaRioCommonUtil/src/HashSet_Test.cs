@@ -362,8 +362,9 @@ namespace LansaRio.Common.Util
 			XmlSerializer serializer = new XmlSerializer( typeof(HashSet) );
 			MemoryStream stream = new MemoryStream();
 			serializer.Serialize( stream, _hashSet );
-			// GetBuffer returns the whole internal buffer, which may extend past the written data.
-			byte[] buffer = stream.GetBuffer();
+			// Only the bytes written: GetBuffer's whole internal buffer has zeros after the XML,
+			// which an XML reader rejects.
+			byte[] buffer = stream.ToArray();
 			stream.Close();
 
 			stream = new MemoryStream( buffer );
@@ -384,7 +385,7 @@ namespace LansaRio.Common.Util
 			XmlSerializer serializer = new XmlSerializer( typeof(HashSetContainer) );
 			MemoryStream stream = new MemoryStream();
 			serializer.Serialize( stream, container );
-			byte[] buffer = stream.GetBuffer();
+			byte[] buffer = stream.ToArray();
 			stream.Close();
 
 			stream = new MemoryStream( buffer );

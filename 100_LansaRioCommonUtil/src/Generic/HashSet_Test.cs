@@ -375,9 +375,9 @@ namespace LansaRio.Common.Util.Generic
 			MemoryStream memStream = new MemoryStream();
 
 			xmlSerializer.Serialize(memStream, _hashSet);
-			// GetBuffer returns the whole internal buffer, which can have zeros after the XML.
-			// Deserialization must still accept it.
-			byte[] binaryData = memStream.GetBuffer();
+			// Only the bytes written: GetBuffer's whole internal buffer has zeros after the XML,
+			// which an XML reader rejects.
+			byte[] binaryData = memStream.ToArray();
 			memStream.Close();
 
 			memStream = new MemoryStream(binaryData);
@@ -400,7 +400,7 @@ namespace LansaRio.Common.Util.Generic
 			MemoryStream memStream = new MemoryStream();
 
 			xmlSerializer.Serialize(memStream, container);
-			byte[] binaryData = memStream.GetBuffer();
+			byte[] binaryData = memStream.ToArray();
 			memStream.Close();
 
 			memStream = new MemoryStream(binaryData);

@@ -195,7 +195,7 @@ Public Class DatabaseHandlerBudgetWorkbook
                 Catch pException As Exception
                     SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                     SytarelMain.oAgora.Debug.Warning("Unable to update record", TableName, pException.Message)
-                    Return False
+                    GoTo badreturn
                 End Try
 
                 ' Worksheets must not be Nothing. Otherwise the exception is caught and the
@@ -283,7 +283,7 @@ badreturn:  SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
             Catch pException As Exception
                 SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                 SytarelMain.oAgora.Debug.Warning("Unable to update record", TableName, pException.Message)
-                Return False
+                GoTo badreturn
             End Try
 
             If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetWorkbook) Then GoTo badreturn
@@ -327,10 +327,10 @@ badreturn:  SytarelMain.oAgora.Fenteno.ConnectionRollback(Connection.Object)
             Catch pException As Exception
                 SytarelMain.oAgora.Fenteno.RecordSetWrapup(rs)
                 SytarelMain.oAgora.Debug.Warning("Unable to update record", TableName, pException.Message)
-                Return False
+                GoTo badreturn
             End Try
 
-            If Not Connection.Database.TableHandlers.BudgetWorksheet.UpdateWorksheets(Item.Guid, Item.Worksheets, IsBatchMode) Then Return False
+            If Not Connection.Database.TableHandlers.BudgetWorksheet.UpdateWorksheets(Item.Guid, Item.Worksheets, IsBatchMode) Then GoTo badreturn
             If Not IsBatchMode Then
                 If Not Connection.Database.TableHandlers.System.UpdateRecordWrite(SytarelSystemTableLastUpdateStyle.BudgetWorkbook) Then GoTo badreturn
                 If Not Connection.WriteSynchronisationRecord() Then GoTo badreturn

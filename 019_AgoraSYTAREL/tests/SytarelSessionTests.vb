@@ -125,6 +125,18 @@ Partial Public Class SytarelSessionTests
         Dim Stored = Handlers.BudgetFileWorkbookFile.FindListByParentGuid(Group.Guid)
         Assert.That(Stored.Select(Function(w) w.File.Name), [Is].EqualTo({"North"}))
         Assert.That(Stored(0).Workbook.Guid, [Is].EqualTo(Stored(0).File.FileGuid))
+
+        ' A workbook whose file image the database refuses is not stored, nor left pending. The
+        ' connection is closed (ending a transaction left open) and the check dropped before the
+        ' asserts, so that a failure holds no lock on the table.
+        SqlRun(SERVER & ";Database=" & DATABASE, "ALTER TABLE lasAG_GvbmWorkbook ADD CONSTRAINT Refused CHECK (Name <> 'Refused' OR LENGTH(FileImage) < 2)")
+        Dim Refused As New VbmBudgetWorkbook With {.Name = "Refused", .FileImage = {1, 2, 3}}
+        Dim Added = Handlers.BudgetWorkbook.Add(Refused)
+        Dim Pending = Handlers.BudgetWorkbook.FindByGuid(Refused.Guid)
+        Connection.Object.Close()
+        SqlRun(SERVER & ";Database=" & DATABASE, "ALTER TABLE lasAG_GvbmWorkbook DROP CONSTRAINT Refused")
+        Assert.That(Added, [Is].False)
+        Assert.That(Pending, [Is].Null)
     End Sub
 
     ''' <summary>

@@ -67,14 +67,15 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemMap
         Return False
     End Function
     ''' <summary>
-    ''' Same sequence as Delete, but only the link for this one budget item is removed.
+    ''' Same sequence as Delete, but only the link for this one budget item and object type is
+    ''' removed, with the field's values on the objects of that type in the budget.
     ''' </summary>
-    Public Function DeleteByBudgetGuid(ByVal BudgetGuid As String, ByVal UdfGuid As String) As Boolean
+    Public Function DeleteByBudgetGuid(ByVal BudgetItem As VbmBudgetItem, ByVal UdfGuid As String, ByVal ObjectType As VbmBudgetObjectStyle) As Boolean
         Try
             oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
-            If Not DatabaseDeleteByBudgetGuid(BudgetGuid, UdfGuid) Then Exit Try
+            If Not DatabaseDeleteByBudgetGuid(BudgetItem.Guid, UdfGuid, ObjectType) Then Exit Try
             If Not OrderFix() Then Exit Try
-            If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.DeleteMap(UdfGuid) Then Exit Try
+            If Not Connection.Database.TableHandlers.UserDefinedFieldsBudgetItemValue.DeleteMap(BudgetItem, UdfGuid, ObjectType) Then Exit Try
             oAgora.Fenteno.ConnectionCommit(Connection.Object)
             Return True
         Catch ex As Exception
@@ -97,12 +98,13 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemMap
         oAgora.Fenteno.ConnectionRollback(Connection.Object)
         Return False
     End Function
-    Private Function DatabaseDeleteByBudgetGuid(ByVal BudgetGuid As String, ByVal UdfGuid As String) As Boolean
+    Private Function DatabaseDeleteByBudgetGuid(ByVal BudgetGuid As String, ByVal UdfGuid As String, ByVal ObjectType As VbmBudgetObjectStyle) As Boolean
         oAgora.Fenteno.ConnectionBeginTransaction(Connection.Object)
         Try
             Dim s As New SqlHandlerDelete(TableName)
             s.AddWhereValue("BudgetGuid", BudgetGuid, "=")
             s.AddWhereValue("UdfGuid", UdfGuid, "=")
+            s.AddWhereValue("ObjectType", CInt(ObjectType), "=")
             If Not s.Execute(Connection.Object, Connection.FentenoProductCode) Then Exit Try
             oAgora.Fenteno.ConnectionCommit(Connection.Object)
             Return True
@@ -250,7 +252,7 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemMap
         If Cancel Then Return False
 
         ' At last, remove it
-        If DeleteByBudgetGuid(SourceObject(Connection).Guid, SourceList(MapIndex).Guid) = False Then Return False
+        If DeleteByBudgetGuid(SourceObject(Connection), SourceList(MapIndex).Guid, SourceObject.Style) = False Then Return False
 
         Return True
     End Function

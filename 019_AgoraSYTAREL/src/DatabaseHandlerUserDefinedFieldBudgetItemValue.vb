@@ -185,6 +185,41 @@ Public Class DatabaseHandlerUserDefinedFieldBudgetItemValue
         Return False
     End Function
 
+    ''' <summary>
+    ''' Removes the value of one field from the objects of one type in one budget, those that
+    ''' AddMap gave it to.
+    ''' </summary>
+    Public Function DeleteMap(ByVal BudgetItem As VbmBudgetItem, ByVal UdfGuid As String, ByVal ObjectType As VbmBudgetObjectStyle) As Boolean
+        Dim ObjectGuids As List(Of String) = Nothing
+        Select Case ObjectType
+            Case VbmBudgetObjectStyle.Budget
+                ObjectGuids = New List(Of String)
+                ObjectGuids.Add(BudgetItem.Guid)
+            Case VbmBudgetObjectStyle.Group
+                ObjectGuids = Me.Connection.Database.TableHandlers.BudgetGroup.FindGuidListByBudget(BudgetItem)
+            Case VbmBudgetObjectStyle.Workbook
+                ObjectGuids = Me.Connection.Database.TableHandlers.BudgetFileWorkbookFile.FindGuidListByBudget(BudgetItem)
+        End Select
+        If ObjectGuids Is Nothing Then Return False
+        oAgora.Fenteno.ConnectionBeginTransaction(Me.Connection.Object)
+        Try
+            For i As Integer = 0 To ObjectGuids.Count - 1
+                Dim SqlHandler As New SqlHandlerDelete(Me.TableName)
+                SqlHandler.AddWhereValue("ObjectGuid", ObjectGuids(i), "=")
+                SqlHandler.AddWhereValue("ObjectType", CInt(ObjectType), "=")
+                SqlHandler.AddWhereValue("UdfGuid", UdfGuid, "=")
+                If Not SqlHandler.Execute(Me.Connection.Object, Me.Connection.FentenoProductCode) Then GoTo Failure
+            Next
+            oAgora.Fenteno.ConnectionCommit(Me.Connection.Object)
+            Return True
+        Catch ex As Exception
+            oAgora.Debug.Warning(ex.Message)
+        End Try
+Failure:
+        oAgora.Fenteno.ConnectionRollback(Me.Connection.Object)
+        Return False
+    End Function
+
     Public Function Update(ByVal Udf As VbmUserDefinedField, ByVal Item As VbmUserDefinedFieldBudgetItemValue) As Boolean
         Return DatabaseUpdate(Udf, Item)
     End Function

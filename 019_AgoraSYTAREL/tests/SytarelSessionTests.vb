@@ -356,6 +356,31 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' A user defined field removed from one budget's groups loses its values there only: the
+    ''' budget itself and another budget keep theirs.
+    ''' </summary>
+    <Test()>
+    Public Sub UserDefinedFieldRemovedFromOneBudgetsGroupsKeepsTheOtherValues()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Field As New VbmUserDefinedField With {.UdfName = "Owner", .UdfType = VbmUdfStyle.String}
+        Dim Budget As New VbmBudgetItem With {.Name = "Fields A", .Version = 1, .DateDue = New Date(2034, 6, 30)}
+        Dim Other As New VbmBudgetItem With {.Name = "Fields B", .Version = 1, .DateDue = New Date(2034, 6, 30)}
+        Assert.That(Handlers.UserDefinedFields.Add(Field) AndAlso Handlers.Budget.Add(Budget) AndAlso Handlers.Budget.Add(Other), [Is].True)
+        Dim Group As New VbmBudgetGroupItem With {.Name = "Fields group", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
+        Assert.That(Handlers.BudgetGroup.Add(Group), [Is].True)
+        For Each Item In {Tuple.Create(Budget, VbmBudgetObjectStyle.Budget), Tuple.Create(Budget, VbmBudgetObjectStyle.Group), Tuple.Create(Other, VbmBudgetObjectStyle.Budget)}
+            Dim Map As New VbmUserDefinedFieldBudgetItemMap With {.BudgetGuid = Item.Item1.Guid, .UdfGuid = Field.Guid, .ObjectType = Item.Item2, .DisplayIndex = 1}
+            Assert.That(Handlers.UserDefinedFieldsBudgetItemMap.Add(Item.Item1, Map, Field), [Is].True)
+        Next
+
+        Assert.That(Handlers.UserDefinedFieldsBudgetItemMap.DeleteByBudgetGuid(Budget, Field.Guid, VbmBudgetObjectStyle.Group), [Is].True)
+
+        Dim Values = Function(Item As Object) Handlers.UserDefinedFieldsBudgetItemValue.FindListByObject(New SytarelBudgetObject(Item)).Count
+        Assert.That({Values(Group), Values(Budget), Values(Other)}, [Is].EqualTo({0, 1, 1}))
+    End Sub
+
+    ''' <summary>
     ''' A stored-file and a workbook node for a guid with no budget file (one deleted meanwhile)
     ''' are built as "??", and their information pane stays empty.
     ''' </summary>

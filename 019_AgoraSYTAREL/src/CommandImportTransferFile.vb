@@ -115,8 +115,12 @@ Public Class CommandImportTransferFile
             oAgora.Fenteno.RecordSetWrapup(oRecordSet)
 
         Catch e As Exception
-            ' On failure the recordset is wrapped up and a warning is logged, with no commit.
+            ' On failure the recordset is wrapped up, the transaction begun above is rolled back and
+            ' a warning is logged.
             oAgora.Fenteno.RecordSetWrapup(oRecordSet)
+            If oAgora.Direct.LocalClient.Alchemy.Product.ConnectionEngine() = csEngineConstants.LS_CONNECTION.IS_MSSQL Then
+                oAgora.Fenteno.ConnectionRollback(Connection.Object)
+            End If
             oAgora.Debug.Warning("Unable to update record", TableName, e.Message)
             Return False
         End Try

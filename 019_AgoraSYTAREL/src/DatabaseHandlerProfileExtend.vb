@@ -81,9 +81,9 @@ Public Class DatabaseHandlerProfileExtend
         ' the SQL string literal.
         ResultList = GetResultList("SELECT * FROM " & Me.TableName & " WHERE ProfileGuid='" & ProfileGuid.Replace("'", "''") & "' AND ProductCode='" & ProductCode.Replace("'", "''") & "' ORDER BY ItemIndex")
         If ResultList Is Nothing Then Return Nothing
-        ' The array bound in VB is the upper index, so this holds Count + 1 slots, indexed by
-        ' the stored ItemIndex, not by row position.
-        Dim ResultArray(ResultList.Count) As SytarelExtensionModuleProfileItem
+        ' The array bound in VB is the upper index: the highest stored ItemIndex (the last row,
+        ' in ItemIndex order), as the array is indexed by the stored ItemIndex, not by row position.
+        Dim ResultArray(If(ResultList.Count = 0, 0, ResultList.Item(ResultList.Count - 1).ItemIndex)) As SytarelExtensionModuleProfileItem
         Dim MaxIdx As Integer = -1
         For idx As Integer = 0 To ResultList.Count - 1
             ResultArray(ResultList.Item(idx).ItemIndex) = CType(ResultList.Item(idx).ToSytarelExtensionModuleProfileItem.Clone, SytarelExtensionModuleProfileItem)
@@ -94,9 +94,9 @@ Public Class DatabaseHandlerProfileExtend
         Next
         If Detail.Version = -1 Then Return Nothing
         Detail.Item = New List(Of SytarelExtensionModuleProfileItem)
-        ' An ItemIndex with no row leaves a Nothing entry at that position in Detail.Item.
+        ' An ItemIndex with no row gets a blank item at that position in Detail.Item.
         For idx As Integer = 0 To MaxIdx
-            Detail.Item.Add(ResultArray(idx))
+            Detail.Item.Add(If(ResultArray(idx), New SytarelExtensionModuleProfileItem))
         Next
         Detail.IsInitialised = True
         Return Detail

@@ -356,6 +356,20 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' A profile's extension module settings stored with a gap in their item indexes are read
+    ''' with each item at its stored index.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileExtensionDetailWithAGapInItsIndexesIsRead()
+        Dim Connection = Connect()
+        SqlRun(SERVER & ";Database=" & DATABASE, "INSERT INTO lasAG_GvbmProfileExtend VALUES ('GAPPED', 'Vision', 0, 'Ledger', 'L1', 'LK', 0, 1), ('GAPPED', 'Vision', 5, 'Year', '2025', 'YK', 0, 1)")
+        Dim Detail = Connection.Database.TableHandlers.ProfileExtend.GetDetail("GAPPED", "Vision")
+        ' As the profile manager takes it for its edit.
+        Detail = CType(Detail.Clone, SytarelExtensionModuleProfileDetail)
+        Assert.That(Detail.Item.Select(Function(i) i.Value), [Is].EqualTo({"L1", "", "", "", "", "2025"}))
+    End Sub
+
+    ''' <summary>
     ''' A user defined field removed from one budget's groups loses its values there only: the
     ''' budget itself and another budget keep theirs.
     ''' </summary>

@@ -1038,7 +1038,7 @@ AbortAndExit:
     '--------------------------------------------------------------------------------------
     ' Business rule routine to see if a name occurs more than once in a group
     '--------------------------------------------------------------------------------------
-    Dim SqlCommand As String = "SELECT * FROM " & TableName & " WHERE Guid=" & oAgora.Fenteno.ValueFormatForSql(ParentGuid) & _
+    Dim SqlCommand As String = "SELECT * FROM " & TableName & " WHERE ParentGuid=" & oAgora.Fenteno.ValueFormatForSql(ParentGuid) & _
                      " AND Name=" & oAgora.Fenteno.ValueFormatForSql(Name)
     Dim Records As ADODB.Recordset = Nothing
     ' Result starts True, so a failed read reports the name as existing.

@@ -115,6 +115,7 @@ Partial Public Class SytarelSessionTests
         Assert.That(Handlers.Budget.Add(Budget), [Is].True)
         Dim Group As New VbmBudgetGroupItem With {.Name = "Sales", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
         Assert.That(Handlers.BudgetGroup.Add(Group), [Is].True)
+        Assert.That(Handlers.BudgetGroup.IsExistsName(Budget.Guid, "Sales"), [Is].True)
         Dim Workbook As New VbmBudgetFileItemHelperWorkbook
         Workbook.Workbook.Name = "North"
         Workbook.Workbook.FileImage = {1, 2, 3}

@@ -115,6 +115,7 @@ Partial Public Class SytarelSessionTests
         Assert.That(Handlers.Budget.Add(Budget), [Is].True)
         Dim Group As New VbmBudgetGroupItem With {.Name = "Sales", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
         Assert.That(Handlers.BudgetGroup.Add(Group), [Is].True)
+        Assert.That(Handlers.BudgetGroup.IsExistsName(Budget.Guid, "Sales"), [Is].True)
         Dim Workbook As New VbmBudgetFileItemHelperWorkbook
         Workbook.Workbook.Name = "North"
         Workbook.Workbook.FileImage = {1, 2, 3}
@@ -125,6 +126,18 @@ Partial Public Class SytarelSessionTests
         Dim Stored = Handlers.BudgetFileWorkbookFile.FindListByParentGuid(Group.Guid)
         Assert.That(Stored.Select(Function(w) w.File.Name), [Is].EqualTo({"North"}))
         Assert.That(Stored(0).Workbook.Guid, [Is].EqualTo(Stored(0).File.FileGuid))
+
+        ' A workbook whose file image the database refuses is not stored, nor left pending. The
+        ' connection is closed (ending a transaction left open) and the check dropped before the
+        ' asserts, so that a failure holds no lock on the table.
+        SqlRun(SERVER & ";Database=" & DATABASE, "ALTER TABLE lasAG_GvbmWorkbook ADD CONSTRAINT Refused CHECK (Name <> 'Refused' OR LENGTH(FileImage) < 2)")
+        Dim Refused As New VbmBudgetWorkbook With {.Name = "Refused", .FileImage = {1, 2, 3}}
+        Dim Added = Handlers.BudgetWorkbook.Add(Refused)
+        Dim Pending = Handlers.BudgetWorkbook.FindByGuid(Refused.Guid)
+        Connection.Object.Close()
+        SqlRun(SERVER & ";Database=" & DATABASE, "ALTER TABLE lasAG_GvbmWorkbook DROP CONSTRAINT Refused")
+        Assert.That(Added, [Is].False)
+        Assert.That(Pending, [Is].Null)
     End Sub
 
     ''' <summary>
@@ -341,6 +354,45 @@ Partial Public Class SytarelSessionTests
         Profile.Restore(Reader, 2, "")
         Assert.That(Connection.Database.TableHandlers.Profile.Add(Profile), [Is].True)
         Assert.That(Connection.Database.TableHandlers.Profile.FindByGuid(Profile.Guid).SuperFieldValue, [Is].EqualTo({"A", "B", ""}))
+    End Sub
+
+    ''' <summary>
+    ''' A profile's extension module settings stored with a gap in their item indexes are read
+    ''' with each item at its stored index.
+    ''' </summary>
+    <Test()>
+    Public Sub ProfileExtensionDetailWithAGapInItsIndexesIsRead()
+        Dim Connection = Connect()
+        SqlRun(SERVER & ";Database=" & DATABASE, "INSERT INTO lasAG_GvbmProfileExtend VALUES ('GAPPED', 'Vision', 0, 'Ledger', 'L1', 'LK', 0, 1), ('GAPPED', 'Vision', 5, 'Year', '2025', 'YK', 0, 1)")
+        Dim Detail = Connection.Database.TableHandlers.ProfileExtend.GetDetail("GAPPED", "Vision")
+        ' As the profile manager takes it for its edit.
+        Detail = CType(Detail.Clone, SytarelExtensionModuleProfileDetail)
+        Assert.That(Detail.Item.Select(Function(i) i.Value), [Is].EqualTo({"L1", "", "", "", "", "2025"}))
+    End Sub
+
+    ''' <summary>
+    ''' A user defined field removed from one budget's groups loses its values there only: the
+    ''' budget itself and another budget keep theirs.
+    ''' </summary>
+    <Test()>
+    Public Sub UserDefinedFieldRemovedFromOneBudgetsGroupsKeepsTheOtherValues()
+        Dim Connection = Connect()
+        Dim Handlers = Connection.Database.TableHandlers
+        Dim Field As New VbmUserDefinedField With {.UdfName = "Owner", .UdfType = VbmUdfStyle.String}
+        Dim Budget As New VbmBudgetItem With {.Name = "Fields A", .Version = 1, .DateDue = New Date(2034, 6, 30)}
+        Dim Other As New VbmBudgetItem With {.Name = "Fields B", .Version = 1, .DateDue = New Date(2034, 6, 30)}
+        Assert.That(Handlers.UserDefinedFields.Add(Field) AndAlso Handlers.Budget.Add(Budget) AndAlso Handlers.Budget.Add(Other), [Is].True)
+        Dim Group As New VbmBudgetGroupItem With {.Name = "Fields group", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget}
+        Assert.That(Handlers.BudgetGroup.Add(Group), [Is].True)
+        For Each Item In {Tuple.Create(Budget, VbmBudgetObjectStyle.Budget), Tuple.Create(Budget, VbmBudgetObjectStyle.Group), Tuple.Create(Other, VbmBudgetObjectStyle.Budget)}
+            Dim Map As New VbmUserDefinedFieldBudgetItemMap With {.BudgetGuid = Item.Item1.Guid, .UdfGuid = Field.Guid, .ObjectType = Item.Item2, .DisplayIndex = 1}
+            Assert.That(Handlers.UserDefinedFieldsBudgetItemMap.Add(Item.Item1, Map, Field), [Is].True)
+        Next
+
+        Assert.That(Handlers.UserDefinedFieldsBudgetItemMap.DeleteByBudgetGuid(Budget, Field.Guid, VbmBudgetObjectStyle.Group), [Is].True)
+
+        Dim Values = Function(Item As Object) Handlers.UserDefinedFieldsBudgetItemValue.FindListByObject(New SytarelBudgetObject(Item)).Count
+        Assert.That({Values(Group), Values(Budget), Values(Other)}, [Is].EqualTo({0, 1, 1}))
     End Sub
 
     ''' <summary>

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using AlnoLix.Tools.Configuration;
+using Microsoft.Win32;
 using NUnit.Framework;
 
 namespace AlnoLix.Tools.Tests
@@ -79,6 +80,25 @@ namespace AlnoLix.Tools.Tests
 		}
 
 		[Test]
+		public void ServiceConfiguration_DescriptionWithSemicolon_SavedAndReadBack()
+		{
+			using (RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\TORVODEX AG\DecisionWare Common Object Store Administration\Service Configurations"))
+				key.SetValue("Svc", "http://svc;old;;;");
+			DWCoreConfiguration.Singleton.Refresh();
+			IRepositoryConfiguration service = DWCoreConfiguration.Singleton.Configurations.Single(c => c.Name == "Svc");
+			Assert.AreEqual("old", service.Description);
+			service.Description = "north; south";
+			service.SetAdministrationAccess("admin", "secret");
+			service.Save();
+
+			DWCoreConfiguration.Singleton.Refresh();
+			service = DWCoreConfiguration.Singleton.Configurations.Single(c => c.Name == "Svc");
+			Assert.AreEqual("http://svc", service.Source);
+			Assert.AreEqual("north; south", service.Description);
+			Assert.AreEqual("admin", service.AdminUserName);
+		}
+
+		[Test]
 		public void LogFilterIDs_ParseRangesAndRejectOtherCharacters()
 		{
 			var filter = new Filter("Logon", null, AlnoLix.LogAPI.LogLevelType.Info, AlnoLix.LogAPI.LogType.System);
@@ -87,6 +107,10 @@ namespace AlnoLix.Tools.Tests
 			Assert.AreEqual("202-204;7;*", filter.IDs.DisplayName);
 			Assert.Throws<DWCoreToolsConfigurationBadLogFilterMatchException>(() => filter.IDs.DisplayName = "1;x");
 			Assert.Throws<DWCoreToolsConfigurationBadLogFilterValueException>(() => filter.IDs.DisplayName = "9-3");
+			Assert.Throws<DWCoreToolsConfigurationFilterIDInvalidException>(() => filter.IDs.DisplayName = "7;1-2--3");
+			Assert.AreEqual("202-204;7;*", filter.IDs.DisplayName);
+			filter.IDs.DisplayName = "7;* ";
+			Assert.AreEqual("7;*", filter.IDs.DisplayName);
 		}
 	}
 }

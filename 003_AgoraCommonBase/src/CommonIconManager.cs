@@ -139,9 +139,10 @@ namespace Agora.Common.Base
             {
                 ManagedIcon mIcon = new ManagedIcon();
                 mIcon.Icon = BuildIcon(index);
-                // An entry whose width is not 16, 24, 32 or 48 throws here, which aborts
-                // construction of the whole manager.
-                mIcon.Style = ConvertIconEntryToStyle(index);
+                // An entry whose width is not 16, 24, 32 or 48, such as a 64 or 256 pixel image,
+                // has no style and is left out.
+                try { mIcon.Style = ConvertIconEntryToStyle(index); }
+                catch { continue; }
                 _managedIcons.Add(mIcon);
             }
             // We're done, get rid of these so they can get garbage collected 

@@ -59,6 +59,7 @@ namespace Agora.Common.Base.Tests
             Assert.AreEqual(16, small.Width);
             Assert.AreEqual(32, large.Width);
             Assert.IsNull(manager.FindIcon(CommonIconStyle.TrueColour48));
+            Assert.AreEqual(16, new CommonIconManager(new MemoryStream(IconFile(16, 64))).FindIcon(CommonIconStyle.Xp16).Width);
         }
 
         // A 32-bit .ico file holding one blank image per size given.

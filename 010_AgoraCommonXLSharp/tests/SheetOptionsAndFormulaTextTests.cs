@@ -45,6 +45,7 @@ namespace Agora.Common.XLSharp.Tests
             HSSFFormulaEvaluator.EvaluateAllFormulaCells(book);
             row.CreateCell(5).CellFormula = "SYD(A1,B1,5,1)";
             row.CreateCell(6).CellFormula = "LARGE(A1:B1,1)";
+            row.CreateCell(7).CellFormula = "DATEDIF(A1,B1,\"d\")";
             using (FileStream stream = File.Create(_file))
                 book.Write(stream);
         }
@@ -90,6 +91,7 @@ namespace Agora.Common.XLSharp.Tests
 
             Assert.AreEqual("SYD(A1,B1,5,1)", sheet.GetCell(0, 5).Formula.ToUpper());
             Assert.AreEqual("LARGE(A1:B1,1)", sheet.GetCell(0, 6).Formula.ToUpper());
+            Assert.AreEqual("DATEDIF(A1,B1,\"D\")", sheet.GetCell(0, 7).Formula.ToUpper());
         }
 
         [Test]

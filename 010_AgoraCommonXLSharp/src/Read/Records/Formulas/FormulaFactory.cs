@@ -56,6 +56,8 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.QUARTILE:   /// 327 QUARTILE 2 2 V Vtype
                 case XLFunctions.PERCENTILE: /// 328 PERCENTILE 2 2 V Vtype
                 case XLFunctions.TRIMMEAN:   /// 331 TRIMMEAN 2 2 V Vtype
+                case XLFunctions.FREQUENCY:  /// 252 FREQUENCY 2 2 A Atype
+                case XLFunctions.NUMBERSTRING: /// 353 NUMBERSTRING 2 2 V Vtype
                     return 2;
 
                 case XLFunctions.HYPERLINK: /// 359 HYPERLINK 1,2 ...1 or 2 V Vtype
@@ -95,6 +97,9 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.DVARP:      /// 196 DVARP 3 3 V Vtype
                 case XLFunctions.DCOUNTA:    /// 199 DCOUNTA 3 3 V Vtype
                 case XLFunctions.FORECAST:   /// 309 FORECAST 3 3 V Vtype
+                case XLFunctions.MIRR:       /// 061 MIRR 3 3 V Vtype
+                case XLFunctions.DGET:       /// 235 DGET 3 3 V Vtype
+                case XLFunctions.DATEDIF:    /// 351 DATEDIF 3 3 V Vtype
                     return 3;
 
                 case XLFunctions.BINOMDIST:   /// 007 BINOMDIST 4 ...4 V Vtype
@@ -104,6 +109,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas
                 case XLFunctions.WEIBULL:     /// 302 WEIBULL 4 ...4 V Vtype
                 case XLFunctions.SYD:      /// 143 SYD 4 ...4 V Vtype
                 case XLFunctions.TTEST:      /// 316 TTEST 4 4 V Vtype
+                case XLFunctions.ISPMT:      /// 350 ISPMT 4 4 V Vtype
                 case XLFunctions.REPLACE:        ///  06 REPLACE 4 ...4 V Vtype   
             case XLFunctions.REPLACEB:      /// 119 REPLACEB 4 ...4 V Vtype
                     return 4;

@@ -68,6 +68,7 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas {
       NPER =         58  ,
       PMT =          59  ,
       RATE =         60  ,
+      MIRR =         61  ,
       RAND =         63  ,
       MATCH =        64  ,
       DATE =         65  ,
@@ -160,9 +161,11 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas {
       ASINH =        232 ,
       ACOSH =        233 ,
       ATANH =        234 ,
+      DGET =         235 ,
       INFO =         244 ,
+      FREQUENCY =    252 ,
       /// <summary>
-      /// Ids between 244 and 269 have no member here.
+      /// Ids between 244 and 269 other than 252 have no member here.
       /// </summary>
       AVEDEV =       269 ,
       BETADIST =     270 ,
@@ -236,6 +239,9 @@ namespace Agora.Common.XLSharp.Read.Records.Formulas {
       SUMIF =        345 ,
       COUNTIF =      346 ,
       COUNTBLANK =   347 ,
+      ISPMT =        350 ,
+      DATEDIF =      351 ,
+      NUMBERSTRING = 353 ,
       HYPERLINK =    359 ,
       AVERAGEA =     361 ,
       MAXA =         362 ,

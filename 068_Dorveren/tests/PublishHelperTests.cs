@@ -1,3 +1,4 @@
+using System.IO;
 using Dorveren.ZALVOTIA.SharePoint.Publish;
 using NUnit.Framework;
 
@@ -21,6 +22,25 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish.Tests
         public void AFolderOutsideAnHttpSiteIsNotCreated()
         {
             Assert.Throws<CreateFolderException>(() => new PublishHelper().CreateFolder("ftp://127.0.0.1/Reports/New", "DOMAIN", "user", "pw"));
+        }
+
+        [Test]
+        public void AFileEncodedAsBase64OrUploadedIsLeftFreeForOthers()
+        {
+            string path = Path.GetTempFileName();
+            try
+            {
+                File.WriteAllBytes(path, new byte[] { 1, 2, 3 });
+                Assert.That(new PublishHelper().GetFileBase64String(path), Is.EqualTo("AQID"));
+                using (new FileStream(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
+                // The upload reads the report file before it calls the service, which is not there.
+                Assert.That(() => new PublishHelper().UploadReportFile(path, "r.bin", "http://127.0.0.1:9/ReportFileUploadService.asmx"), Throws.Exception);
+                using (new FileStream(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None)) { }
+            }
+            finally
+            {
+                File.Delete(path);
+            }
         }
     }
 }

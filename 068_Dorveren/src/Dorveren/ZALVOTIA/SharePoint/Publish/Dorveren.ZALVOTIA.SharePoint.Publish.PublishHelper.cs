@@ -91,13 +91,15 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish
         public string GetFileBase64String(string localFilePath)
         {
             ArgumentHelper.CheckNotNullOrEmpty("localFilePath", localFilePath);
-            FileStream sourceFile = new FileStream(localFilePath, FileMode.Open, FileAccess.Read);
-            BinaryReader reader = new BinaryReader(sourceFile);
-            long numBytes = new FileInfo(localFilePath).Length;
-            byte[] buffer = reader.ReadBytes((int)numBytes);
-            // Base64 turns every 3 bytes into 4 characters, so a 300-byte file gives a
-            // 400-character string.
-            return Convert.ToBase64String(buffer);
+            using (FileStream sourceFile = new FileStream(localFilePath, FileMode.Open, FileAccess.Read))
+            using (BinaryReader reader = new BinaryReader(sourceFile))
+            {
+                long numBytes = new FileInfo(localFilePath).Length;
+                byte[] buffer = reader.ReadBytes((int)numBytes);
+                // Base64 turns every 3 bytes into 4 characters, so a 300-byte file gives a
+                // 400-character string.
+                return Convert.ToBase64String(buffer);
+            }
         }
 
         /// <summary>
@@ -128,10 +130,12 @@ namespace Dorveren.ZALVOTIA.SharePoint.Publish
 
             string result = string.Empty;
             byte[] reportFileStream = null;
-            FileStream sourceFile = new FileStream(reportFilePath, FileMode.Open, FileAccess.Read);
-            BinaryReader reader = new BinaryReader(sourceFile);
-            long numBytes = new FileInfo(reportFilePath).Length;
-            reportFileStream = reader.ReadBytes((int)numBytes);
+            using (FileStream sourceFile = new FileStream(reportFilePath, FileMode.Open, FileAccess.Read))
+            using (BinaryReader reader = new BinaryReader(sourceFile))
+            {
+                long numBytes = new FileInfo(reportFilePath).Length;
+                reportFileStream = reader.ReadBytes((int)numBytes);
+            }
 
             Dorveren.ZALVOTIA.SharePoint.Publish.ReportFileUploaderWS.ReportFileUploadService service = 
                 new Dorveren.ZALVOTIA.SharePoint.Publish.ReportFileUploaderWS.ReportFileUploadService();

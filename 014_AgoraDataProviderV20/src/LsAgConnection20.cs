@@ -843,7 +843,7 @@ namespace Agora.DataProvider.V20
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.LS_ALCHEMY_FIELD_VARTYPE_STRING:
                     return (' ').ToString().GetType();
                 case (int)csAlchemyConstants.LS_ALCHEMY_FIELD_VARTYPE.IS_DOUBLE:
-                    return new float().GetType();
+                    return new double().GetType();
                 default:
                     return (' ').ToString().GetType();
 

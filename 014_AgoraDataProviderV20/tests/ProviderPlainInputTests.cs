@@ -146,6 +146,12 @@ namespace Agora.DataProvider.V20.Tests
                 int Rows = Adapter.Fill(Set);
                 Assert.That(Set.Tables.Count, Is.EqualTo(1));
                 Assert.That(Rows, Is.EqualTo(Set.Tables[0].Rows.Count));
+                // An average is an engine double: a double column that keeps the database's six places.
+                Cmd.CommandText = "SET QUERYMODE DETAIL_REPORT\nSELECT AVG([Vision.SA_CUSTOMER.BALANCE]) FROM [Vision.SA_CUSTOMER]";
+                Set = new DataSet();
+                Adapter.Fill(Set);
+                Assert.That(Set.Tables[0].Columns[0].DataType, Is.EqualTo(typeof(double)));
+                Assert.That(Set.Tables[0].Rows[0][0], Is.EqualTo(520.166667));
             }
             finally
             {

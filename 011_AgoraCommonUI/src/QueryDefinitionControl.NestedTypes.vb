@@ -329,7 +329,7 @@ Partial Public Class QueryDefinitionControl
         ''' <summary>
         ''' The setter writes the same field as IsSingleValueField. The getter overrides it by
         ''' action: member and range-in selections honour the field setting, the exclude and range
-        ''' actions always give True, top members always gives False, and any other action falls
+        ''' actions always give False, top members always gives True, and any other action falls
         ''' back to the field setting.
         ''' </summary>
         Public Property IsSingleValue() As Boolean
@@ -348,10 +348,10 @@ Partial Public Class QueryDefinitionControl
                          csDtoQuery.LS_QUERY_FILTER_ACTION.EXCLUDERANGE, _
                          csDtoQuery.LS_QUERY_FILTER_ACTION.SELECTDATERANGE, _
                          csDtoQuery.LS_QUERY_FILTER_ACTION.EXCLUDEDATERANGE
-                        Return True
+                        Return False
                     Case csDtoQuery.LS_QUERY_FILTER_ACTION.SELECTTOPMEMBERS
                         ' You can only select a single top x%/n value 
-                        Return False
+                        Return True
                     Case Else
                         Return _isSingleValue
                 End Select

@@ -5,7 +5,9 @@ Public Class csBean
     Public Function QueryDataTable(ByVal ConnectionString As String, ByVal SqlStatement As String) As System.Data.DataTable
         Dim WorkDataSet As System.Data.DataSet
         WorkDataSet = QueryDataSet(ConnectionString, SqlStatement)
-        ' Assumes QueryDataSet returned a data set that holds at least one table.
+        ' Nothing where QueryDataSet returned no data set (no user name, logon refused) or one
+        ' without a table (the query failed).
+        If WorkDataSet Is Nothing OrElse WorkDataSet.Tables.Count = 0 Then Return Nothing
         Return WorkDataSet.Tables(0)
     End Function
     Public Function QueryDataSet(ByVal ConnectionString As String, ByVal SqlStatement As String) As System.Data.DataSet

@@ -164,6 +164,8 @@ Public Class GatewayUserTests
         Assert.That(Result, [Is].Null)
         ' The bean's own session went as far as the engine's key check, which refused it.
         Assert.That(S.Messages, Has.Some.Contains("Invaild Development Key"))
+        ' Asked for as a table, the refused query returns Nothing too.
+        Assert.That(S.Dismissing(Function() Bean.QueryDataTable("URL=LOCALHOST;USERNAME=ANNA;PASSWORD=secret1", "SELECT CUST_CODE FROM SA_CUSTOMER")), [Is].Null)
     End Sub
 
 End Class

@@ -247,9 +247,16 @@ Public Class WorkbookUtilityManager
         TransferStatusBar = Nothing
         oAgora.Debug.Log(csEngineConstants.LS_DEBUG_TYPE.IS_INFO, "DataProcess")
 
-        ' Only the deleted-file case raises this counter. If the display can't be brought up to
-        ' date the form aborts, and the tree update and finished message are skipped.
+        ' A deleted file or a workbook that failed raises this counter. Their messages go to the
+        ' automation log, or else to a report, as TransferManager reports its run. If the display
+        ' can't be brought up to date the form aborts, and the tree update and finished message
+        ' are skipped.
         If MessageCollector.FindCounter("WorkbookFailure").Value <> 0 Then
+            If IsAutomating Then
+                AutomationLog.AddRange(MessageCollector.ToList)
+            Else
+                MessageCollector.Report(Me.Text, New WindowMetricDetail("SYTAREL", "wmUtilityReport" & _ConnectionClone.AlchemyConnectionIndex.ToString), Nothing)
+            End If
             If Connection.EnsureDisplayIsUpToDate = False Then
                 Me.Abort() : Return False
             End If
@@ -375,11 +382,12 @@ Public Class WorkbookUtilityManager
                     GC.Collect()
 
                 Catch ex As Exception
-                    ' Outside debug mode an exception here leaves no message and is not added to
-                    ' WorkbookFailure. Only deleted files count as failures.
-                    If oNeedle.Debug.DeveloperFile.IsDebugMode Then
-                        MessageCollector.AddMessage(" -- " & n.FullPath & oAgora.Translate("@WB_NOPROC") & " (" & oAgora.Translate("@ERR_CRITCL_MSG") & ").")
-                    End If
+                    ' A workbook whose open or macro call throws is counted as a failure, as a
+                    ' deleted file is.
+                    MessageCollector.AddMessage(" -- " & n.FullPath & oAgora.Translate("@WB_NOPROC") & " (" & oAgora.Translate("@ERR_CRITCL_MSG") & ").")
+                    With MessageCollector.FindCounter("WorkbookFailure")
+                        .Value += 1
+                    End With
                 End Try
             End If
         Else

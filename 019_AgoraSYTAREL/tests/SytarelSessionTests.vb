@@ -212,8 +212,8 @@ Partial Public Class SytarelSessionTests
     ''' Automation task RecalculateAll as the console hands it on (VbmApplication's task detail,
     ''' then its task run): SYTAREL starts Excel and logs on silently to its Vision add-in, opens
     ''' each workbook under the task's budget from its stored image, has the add-in recalculate
-    ''' it, saves and closes it, and reports success in the task's result; the same task on a
-    ''' budget that doesn't exist fails.
+    ''' it, saves and closes it, and reports success in the task's result, a workbook whose image
+    ''' can't be opened reported there as failed; the same task on a budget that doesn't exist fails.
     ''' </summary>
     <Test()>
     Public Sub AutomationRecalculateAllRecalculatesTheBudgetsWorkbooks()
@@ -222,8 +222,10 @@ Partial Public Class SytarelSessionTests
         Dim Result As List(Of String) = Nothing
         AddHandler Console._AutomationTaskWriteErrorFile, Sub(Details) Result = Details
         Application.ConsolePass(Console)
-        ' The temporary folder that the application's Initialise makes for the workbooks it opens.
+        ' The temporary folder that the application's Initialise makes for the workbooks it opens,
+        ' and its mutex that the display check takes.
         Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "Renverex", "SYTAREL"))
+        SytarelMain.MutexSytarelApplication = New Threading.Mutex
 
         ' A budget with a group and a blank workbook, made in an earlier session with its own Excel.
         Dim Connection = Connect()
@@ -240,6 +242,12 @@ Partial Public Class SytarelSessionTests
         Workbook.File.Name = "South.xlsx"
         Workbook.File.BudgetGroupGuid = Group.Guid
         Assert.That(Handlers.BudgetFileWorkbookFile.Add(Workbook) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Workbook.File.Guid, Group.Guid), [Is].True)
+        ' And a workbook whose stored image is no workbook, so that its open fails.
+        Dim Broken As New VbmBudgetFileItemHelperWorkbook
+        Broken.Workbook.FileImage = {1, 2, 3}
+        Broken.File.Name = "West.xlsx"
+        Broken.File.BudgetGroupGuid = Group.Guid
+        Assert.That(Handlers.BudgetFileWorkbookFile.Add(Broken) AndAlso Handlers.BudgetUser.AddDefaultUsers(VbmBudgetObjectStyle.Workbook, Broken.File.Guid, Group.Guid), [Is].True)
 
         ' The Vision add-in that Excel loads at start-up (its stand-in, on this session's engine).
         Dim Excel As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
@@ -271,7 +279,8 @@ Partial Public Class SytarelSessionTests
 
         Assert.That(Application.AutomationTaskProcess(), [Is].True)
 
-        Assert.That(Result, [Is].EqualTo({"Failed", "Task 0 Succeeded", "South.xlsx (Vision\Budget 2027\Costs\South.xlsx)", "Task 1 Failed", "Can't find object " & Unknown}), String.Join(" / ", Result))
+        Dim Failure = " -- Vision\Budget 2027\Costs\West.xlsx" & SytarelMain.oAgora.Translate("@WB_NOPROC") & " (" & SytarelMain.oAgora.Translate("@ERR_CRITCL_MSG") & ")."
+        Assert.That(Result, [Is].EqualTo({"Failed", "Task 0 Succeeded", "South.xlsx (Vision\Budget 2027\Costs\South.xlsx)", "West.xlsx (Vision\Budget 2027\Costs\West.xlsx)", Failure, "Task 1 Failed", "Can't find object " & Unknown}), String.Join(" / ", Result))
         Assert.That(Excel.Workbooks.Count, [Is].EqualTo(OpenBooks))
     End Sub
 

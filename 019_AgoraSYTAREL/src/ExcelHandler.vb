@@ -277,10 +277,11 @@ Public Class ExcelHandler
 
         On Error Resume Next
 
-        ' Excel is started only when no Application is held.
+        ' Excel is started only when no Application is held; a held one is ready.
         If Application Is Nothing Then
             InitialiseExcel = EnsureExistsExcelApplication()
         Else
+            InitialiseExcel = True
         End If
 
 

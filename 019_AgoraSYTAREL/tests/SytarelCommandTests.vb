@@ -122,9 +122,10 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
-    ''' Automation task Validate with the Vision add-in (its stand-in) logged on: the budget is
-    ''' found and Excel is ready, and the generic extension module's rule (no data-send definition
-    ''' allowed) refuses the validation, with no other message.
+    ''' Automation task Validate with the Vision add-in (its stand-in) logged on in the Excel that
+    ''' SYTAREL already holds: the budget is found and Excel is ready, and the generic extension
+    ''' module's rule (no data-send definition allowed) refuses the validation, with no other
+    ''' message.
     ''' </summary>
     <Test()>
     Public Sub AutomationValidateIsRefusedByTheGenericModule()
@@ -139,8 +140,9 @@ Partial Public Class SytarelSessionTests
         LsAgXLB.AddIn.Engine = Needle.Agora.Direct.LocalClient.Engine
         Dim AddInLoad As Action(Of Microsoft.Office.Interop.Excel.ApplicationClass) =
             Sub(Xl) Xl.Workbooks.Open(Path.Combine(TestContext.CurrentContext.TestDirectory, "LsAgXLB.xla"))
-        SytarelMain.oExcel.Application = Nothing
         AddHandler Microsoft.Office.Interop.Excel.ApplicationClass.Started, AddInLoad
+        ' Excel already held, as a logon at the console's start leaves it.
+        SytarelMain.oExcel.Application = New Microsoft.Office.Interop.Excel.ApplicationClass With {.Visible = True}
         Dim Task As New Agora.Console.AutomationTaskFileForApplications With {
             .ApplicationDetail = New List(Of String) From {"Version|1", "UserName|ANNA", "Password|ANNAsecret1", "Language|0"},
             .TaskList = New List(Of List(Of String)) From {New List(Of String) From {"ConnectionCode|Vision", "TaskName|Validate", "ObjectGuid|" & Budget.Guid, "ObjectType|0"}}}

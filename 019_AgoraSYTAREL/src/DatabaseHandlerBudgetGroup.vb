@@ -951,7 +951,7 @@ AbortAndExit:
       Dim GroupItem As List(Of VbmBudgetGroupItem)
 
       'Find the source and target groups
-      GroupItem = GetResultList("SELECT * FROM " & TableName & " ORDER BY Guid")
+      GroupItem = GetResultList(SqlCommand)
       SytarelToBeMoved = FindByGuid(GroupItem, GuidToMove)
       SytarelTarget = FindByGuid(GroupItem, TargetGuid)
 

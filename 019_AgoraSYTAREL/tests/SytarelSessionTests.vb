@@ -141,6 +141,27 @@ Partial Public Class SytarelSessionTests
     End Sub
 
     ''' <summary>
+    ''' A group reordered onto a target that is no longer among its budget's groups (moved to the
+    ''' end) goes last under its budget, whatever groups other budgets hold.
+    ''' </summary>
+    <Test()>
+    Public Sub GroupReorderedWithoutItsTargetGoesLastInItsBudget()
+        Dim Handlers = Connect().Database.TableHandlers
+        Dim Budget As New VbmBudgetItem With {.Name = "Reordered", .Version = 1, .DateDue = New Date(2035, 6, 30)}
+        Dim Other As New VbmBudgetItem With {.Name = "Kept in order", .Version = 1, .DateDue = New Date(2035, 6, 30)}
+        Assert.That(Handlers.Budget.Add(Budget) AndAlso Handlers.Budget.Add(Other), [Is].True)
+        Dim First As New VbmBudgetGroupItem With {.Name = "First", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget, .DisplayIndex = 1}
+        Dim Second As New VbmBudgetGroupItem With {.Name = "Second", .ParentGuid = Budget.Guid, .ParentType = VbmBudgetGroupParentType.Budget, .DisplayIndex = 2}
+        ' The other budget's group comes last in the table by Guid.
+        Dim Elsewhere As New VbmBudgetGroupItem With {.Guid = "zzzzzzzzzzzz", .Name = "Elsewhere", .ParentGuid = Other.Guid, .ParentType = VbmBudgetGroupParentType.Budget, .DisplayIndex = 1}
+        Assert.That(Handlers.BudgetGroup.Add(First) AndAlso Handlers.BudgetGroup.Add(Second) AndAlso Handlers.BudgetGroup.Add(Elsewhere), [Is].True)
+
+        Assert.That(Handlers.BudgetGroup.Reorder(Budget.Guid, First.Guid, "GONE"), [Is].True)
+
+        Assert.That(Handlers.BudgetGroup.FindListByParentGuid(Budget.Guid).OrderBy(Function(g) g.DisplayIndex).Select(Function(g) g.Name), [Is].EqualTo({"Second", "First"}))
+    End Sub
+
+    ''' <summary>
     ''' The schema upgrade from version 1 to 2 renumbers the budget files and writes the budget
     ''' file table's last-update record, so cached budget files are read again.
     ''' </summary>

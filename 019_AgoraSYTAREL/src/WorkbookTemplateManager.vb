@@ -734,8 +734,8 @@ Partial Public Class WorkbookTemplateManager
     End Sub
 
     Private Sub SynchronisePopupItems()
-        ' Export is offered only when templates exist and the current item holds file content.
-        BarItemUnload.Enabled = Not _Item.Count = 0 And Not EditItem.FileImage Is Nothing
+        ' Export is offered only when the current item is stored and holds file content.
+        BarItemUnload.Enabled = Not Connection.Database.TableHandlers.Templates.FindIndexByGuid(_Item, EditItem.Guid) = -1 And Not EditItem.FileImage Is Nothing
     End Sub
 
 

@@ -87,6 +87,9 @@ Partial Public Class csDtoQuery
                     If dex = 0 Then dex = InStr(sqlText, "WHERE" & vbLf)
                     If dex <> 0 Then
 
+                        ' The statement still gets its QueryList entry, holding the code path only, so
+                        ' that the grouping below finds statement i at index i.
+                        QueryList.Add().FilterList.Add(RetColletion.Item(i).CodePath)
                         Dim condition As String = Mid(sqlText, dex)
                         dex = InStr(condition, "ORDER BY")
                         If dex <> 0 Then condition = Left(condition, dex)
@@ -144,8 +147,6 @@ Partial Public Class csDtoQuery
                             End If
 
                         Next
-                        ' Jumping here skips QueryList.Add, so a statement the engine could not
-                        ' parse gets no QueryList entry.
                         GoTo END_TAG_ENUMERATION
                     End If
                 End If

@@ -322,6 +322,19 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub LookupGroupingGivesEachStatementItsOwnGroupID()
+        Dim Client = LoggedOn()
+        Dim List As New Agora.Engine.csDtoQuerySqlList()
+        ' The first statement names no field of the table, so the engine rejects it.
+        List.Add("SELECT [Vision.SA_CUSTOMER.NO_SUCH_FIELD] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_NAME] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        Dim Grouping = Client.DTO.Query.LookupSQLGrouping(List, "@PARAM|", "|::|")
+        Assert.That(Grouping.Item.Select(Function(g) g.GroupID), [Is].EqualTo({1, 2, 2}))
+        Assert.That(Grouping.NumberOfGroups, [Is].EqualTo(2))
+    End Sub
+
+    <Test()>
     Public Sub TheQuerysRowLimitComesBackFromTheEngine()
         Dim Client = LoggedOn()
         Dim Query As New Agora.Engine.csDtoQueryItem(Agora.Engine.csDtoQuery.LS_QUERY_MODE.IS_DETAIL_REPORT, "Vision", "SA_CUSTOMER")

@@ -461,6 +461,9 @@
                 End If
 
 
+                ' As in Create, an item without mapping details (Find without them) leaves the mapping as it is.
+                If UserAdminItem.ProductMapping Is Nothing OrElse UserAdminItem.ProductMapping.Item Is Nothing Then Return True
+
                 Return Me._UserMappingCommit(UserAdminItem, ErrorMessage, AdminKey)
 
             End With

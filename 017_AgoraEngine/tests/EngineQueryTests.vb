@@ -200,6 +200,18 @@ Public Class EngineQueryTests
     End Sub
 
     <Test()>
+    Public Sub AUserFoundWithoutMappingDetailsIsUpdated()
+        Dim Client = StartedWithUser()
+        MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
+        Dim Message As String = "", Developer As String = ""
+        Assert.That(MessagesDismissed(Function() Client.DTO.User.Logon("system", "secret0", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer)), [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message)
+        Dim User = Client.DTO.UserAdmin.Find("ANNA")
+        User.Description = "Anna Admin"
+        Assert.That(MessagesDismissed(Function() Client.DTO.UserAdmin.Update(User, Message)), [Is].True, Message)
+        Assert.That(Client.DTO.UserAdmin.Find("ANNA").Description, [Is].EqualTo("Anna Admin"))
+    End Sub
+
+    <Test()>
     Public Sub TheSuperUserLogsOnWhereAdminsAreAllowed()
         Dim Client = StartedWithUser()
         MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))

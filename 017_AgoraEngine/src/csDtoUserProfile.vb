@@ -263,7 +263,7 @@ Public Class csDtoUserProfile
                         Next
 
                         ' Options load only for enabled products, so a disabled product gets
-                        ' none and a commit writes all 80 of its flags as "X".
+                        ' none and a commit keeps its stored flags.
                         If .Enabled Then _UserProfileTransferOptions(UserProfileProductItem, Options)
                     End With
                 End If
@@ -497,8 +497,10 @@ Public Class csDtoUserProfile
                             TransLimit(i) = .TransLimit(i)
                         Next
 
-                        'Initialize Options.
+                        'Initialize Options. A product without loaded options (a disabled one)
+                        ' starts from its stored flags.
                         Options = New String("X"c, 80)
+                        If .Options Is Nothing OrElse .Options.Item Is Nothing Then Engine.User.ProfileProductAttributesGet(xIdCon, "", "", False, "", "", "", "", Options, New Integer(5) {}, "")
                         If Not (.Options Is Nothing) Then
                             Dim t1 As Integer
                             If Not (.Options.Item Is Nothing) Then

@@ -196,6 +196,11 @@ Public Class EngineQueryTests
             Con.Open()
             Cmd.CommandText = "SELECT DAT_TEXT1 FROM lasAG_SYSTEM WHERE KEY_ID = '" & Client.Engine.EngineBase.UserProfileTableAccessUserOptions(1, "Vision", "AGTEST") & "'"
             Assert.That(Left(CStr(Cmd.ExecuteScalar()), 4), [Is].EqualTo("XNYX"))
+            ' A disabled product loads no options: found and updated again, the profile keeps its stored flags.
+            Client.Engine.EngineBase.curcon.Item(1).Enabled = False
+            Profile = Client.DTO.UserProfile.Find("AGTEST")
+            Assert.That(MessagesDismissed(Function() Client.DTO.UserProfile.Update(Profile, Message)), [Is].True, Message)
+            Assert.That(Left(CStr(Cmd.ExecuteScalar()), 4), [Is].EqualTo("XNYX"))
         End Using
     End Sub
 

@@ -413,6 +413,8 @@
     '---------------------------------------------------------------------------
     'Admin User Update
     Public Function Update(ByRef UserAdminItem As csDtoUserAdminItem, ByRef ErrorMessage As String) As Boolean
+        Dim P As Integer
+        Dim ItemList As String = ""
         Dim Password As String
         Dim AdminKey As String
 
@@ -454,8 +456,15 @@
                 End Try
 
 
+                ' The integrated security logons as in Create: an empty list removes them all.
+                If .IntegratedSecurity.Item IsNot Nothing Then
+                    For P = 0 To UBound(.IntegratedSecurity.Item)
+                        Me.Engine.User.IntegratedSecurityBufferAddItem(ItemList, .IntegratedSecurity.Item(P).Code)
+                    Next
+                End If
+
                 'Update
-                If Me.Engine.User.Update(.Code, .Description, Password, .Profile.Code, .Password.IsMandatory, .Password.ExpiresAfterDays, "", .Password.MinLength, .Password.IsComplex, .Password.ForceChange) Then
+                If Me.Engine.User.Update(.Code, .Description, Password, .Profile.Code, .Password.IsMandatory, .Password.ExpiresAfterDays, ItemList, .Password.MinLength, .Password.IsComplex, .Password.ForceChange) Then
                     ErrorMessage = "Failed to update User " & .Code
                     Return False
                 End If

@@ -212,8 +212,11 @@ Public Class EngineQueryTests
         Assert.That(MessagesDismissed(Function() Client.DTO.User.Logon("system", "secret0", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer)), [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message)
         Dim User = Client.DTO.UserAdmin.Find("ANNA")
         User.Description = "Anna Admin"
+        User.IntegratedSecurity.Add().Code = "OFFICE\anna"
         Assert.That(MessagesDismissed(Function() Client.DTO.UserAdmin.Update(User, Message)), [Is].True, Message)
-        Assert.That(Client.DTO.UserAdmin.Find("ANNA").Description, [Is].EqualTo("Anna Admin"))
+        User = Client.DTO.UserAdmin.Find("ANNA")
+        Assert.That(User.Description, [Is].EqualTo("Anna Admin"))
+        Assert.That(User.IntegratedSecurity.Item?.Select(Function(i) i.Code), [Is].EqualTo({"OFFICE\anna"}))
     End Sub
 
     <Test()>

@@ -168,7 +168,7 @@ Partial Public Class csDtoQuery
                 Dim k As Integer
                 ' The first filter on the same code path supplies both values. BETWEEN and NOT
                 ' BETWEEN mark it as a range.
-                For k = 0 To query.FilterList.Item.Length - 1
+                For k = 0 To query.FilterListCount - 1
 
                     If query.FilterList.Item(k).CodePath = RetColletion.Item(i).CodePath Then
 
@@ -265,7 +265,7 @@ NEXT_QUERY:
                     ' If either query has no filters, they group on mode, product and table alone.
                     ' When q0's first filter path does not start with "/", q1's must not either,
                     ' and both first values must be equal. A "/" path on q0 accepts any q1.
-                    If (q0.FilterList.Item.Length >= 1 And q1.FilterList.Item.Length >= 1) Then
+                    If (q0.FilterListCount >= 1 And q1.FilterListCount >= 1) Then
 
                         If Left(q0.FilterList.Item(0).CodePath, 1) <> "/" Then
                             If Left(q1.FilterList.Item(0).CodePath, 1) = "/" Then Continue For

@@ -349,9 +349,12 @@ Public Class EngineQueryTests
         List.Add("SELECT [Vision.SA_CUSTOMER.NO_SUCH_FIELD] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
         List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
         List.Add("SELECT [Vision.SA_CUSTOMER.CUST_NAME] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        ' A statement without a WHERE has no filters, so it groups on mode, product and table alone.
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER]")
         Dim Grouping = Client.DTO.Query.LookupSQLGrouping(List, "@PARAM|", "|::|")
-        Assert.That(Grouping.Item.Select(Function(g) g.GroupID), [Is].EqualTo({1, 2, 2}))
+        Assert.That(Grouping.Item.Select(Function(g) g.GroupID), [Is].EqualTo({1, 2, 2, 2}))
         Assert.That(Grouping.NumberOfGroups, [Is].EqualTo(2))
+        Assert.That(Grouping.ErrorsDetected, [Is].False)
     End Sub
 
     <Test()>

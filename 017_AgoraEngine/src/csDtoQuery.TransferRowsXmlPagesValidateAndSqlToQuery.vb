@@ -651,11 +651,13 @@ Partial Public Class csDtoQuery
         Dim SqlStatementMsg As String = ""
         If Alchemy.AlchemyBase.AlchemyQueryBufferSet(pQuerySqlList.Item(x).SQLstatement, SqlStatementMsg) <> csAlchemyConstants.LS_ALCHEMY_QUERY_CHECK.IS_OK Then
           FeedBackList.Add(csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_SQL, SqlStatementMsg)
-          ' With AbortOnErrors off, a rejected statement still gets an entry, so pQueryList stays
-          ' index-aligned with pQuerySqlList.
+          ' With AbortOnErrors off, a rejected statement still gets an entry, an empty one as
+          ' ConvertSQLToQuery gives, so pQueryList stays index-aligned with pQuerySqlList.
           If pQuerySqlList.AbortOnErrors Then
             Return FeedBackList
           End If
+          pQueryList.Add()
+          Continue For
         End If
         Dim y As csDtoQueryItem = pQueryList.Add()
         ' Add creates the slot, which is then replaced by the converted query.

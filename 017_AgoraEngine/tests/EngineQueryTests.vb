@@ -339,6 +339,15 @@ Public Class EngineQueryTests
         Assert.That(Client.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
         Result = Client.DTO.Query.ConvertSQLToQuery(Sql, Back)
         Assert.That(Result.Item(0).Category, [Is].EqualTo(Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_SQL))
+
+        ' A batch that goes on past a statement that does not parse gives it an empty query, not the one before it.
+        Dim List As New Agora.Engine.csDtoQuerySqlList()
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER]")
+        List.Add("SELECT FROM [Vision.SA_CUSTOMER]")
+        Dim Queries As Agora.Engine.csDtoQueryList = Nothing
+        Result = Client.DTO.Query.ConvertSQLToQueryBatch(List, Queries)
+        Assert.That(Result.Item.Select(Function(f) f.Category), [Is].EqualTo({Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_SQL}))
+        Assert.That(Queries.Item.Select(Function(q) q.TableCode), [Is].EqualTo({"SA_CUSTOMER", ""}))
     End Sub
 
     <Test()>

@@ -413,6 +413,8 @@
     '---------------------------------------------------------------------------
     'Admin User Update
     Public Function Update(ByRef UserAdminItem As csDtoUserAdminItem, ByRef ErrorMessage As String) As Boolean
+        Dim P As Integer
+        Dim ItemList As String = ""
         Dim Password As String
         Dim AdminKey As String
 
@@ -454,12 +456,22 @@
                 End Try
 
 
+                ' The integrated security logons as in Create: an empty list removes them all.
+                If .IntegratedSecurity.Item IsNot Nothing Then
+                    For P = 0 To UBound(.IntegratedSecurity.Item)
+                        Me.Engine.User.IntegratedSecurityBufferAddItem(ItemList, .IntegratedSecurity.Item(P).Code)
+                    Next
+                End If
+
                 'Update
-                If Me.Engine.User.Update(.Code, .Description, Password, .Profile.Code, .Password.IsMandatory, .Password.ExpiresAfterDays, "", .Password.MinLength, .Password.IsComplex, .Password.ForceChange) Then
+                If Me.Engine.User.Update(.Code, .Description, Password, .Profile.Code, .Password.IsMandatory, .Password.ExpiresAfterDays, ItemList, .Password.MinLength, .Password.IsComplex, .Password.ForceChange) Then
                     ErrorMessage = "Failed to update User " & .Code
                     Return False
                 End If
 
+
+                ' As in Create, an item without mapping details (Find without them) leaves the mapping as it is.
+                If UserAdminItem.ProductMapping Is Nothing OrElse UserAdminItem.ProductMapping.Item Is Nothing Then Return True
 
                 Return Me._UserMappingCommit(UserAdminItem, ErrorMessage, AdminKey)
 

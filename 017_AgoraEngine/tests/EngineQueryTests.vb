@@ -196,7 +196,27 @@ Public Class EngineQueryTests
             Con.Open()
             Cmd.CommandText = "SELECT DAT_TEXT1 FROM lasAG_SYSTEM WHERE KEY_ID = '" & Client.Engine.EngineBase.UserProfileTableAccessUserOptions(1, "Vision", "AGTEST") & "'"
             Assert.That(Left(CStr(Cmd.ExecuteScalar()), 4), [Is].EqualTo("XNYX"))
+            ' A disabled product loads no options: found and updated again, the profile keeps its stored flags.
+            Client.Engine.EngineBase.curcon.Item(1).Enabled = False
+            Profile = Client.DTO.UserProfile.Find("AGTEST")
+            Assert.That(MessagesDismissed(Function() Client.DTO.UserProfile.Update(Profile, Message)), [Is].True, Message)
+            Assert.That(Left(CStr(Cmd.ExecuteScalar()), 4), [Is].EqualTo("XNYX"))
         End Using
+    End Sub
+
+    <Test()>
+    Public Sub AUserFoundWithoutMappingDetailsIsUpdated()
+        Dim Client = StartedWithUser()
+        MessagesDismissed(Function() Client.Engine.User.Create("system", "System", "secret0", Agora.Engine.csEngineConstants.LE_USER_PROFILE_CODE_ADMIN, True, 0, "", 0, False, False))
+        Dim Message As String = "", Developer As String = ""
+        Assert.That(MessagesDismissed(Function() Client.DTO.User.Logon("system", "secret0", Agora.Engine.csDtoUser.LS_USER_VALIDATE_MODE.ADMIN_OR_NORMAL, 0, Message, Developer)), [Is].EqualTo(Agora.Engine.csDtoUser.LS_USER_VALIDATE.OK), Message)
+        Dim User = Client.DTO.UserAdmin.Find("ANNA")
+        User.Description = "Anna Admin"
+        User.IntegratedSecurity.Add().Code = "OFFICE\anna"
+        Assert.That(MessagesDismissed(Function() Client.DTO.UserAdmin.Update(User, Message)), [Is].True, Message)
+        User = Client.DTO.UserAdmin.Find("ANNA")
+        Assert.That(User.Description, [Is].EqualTo("Anna Admin"))
+        Assert.That(User.IntegratedSecurity.Item?.Select(Function(i) i.Code), [Is].EqualTo({"OFFICE\anna"}))
     End Sub
 
     <Test()>
@@ -319,6 +339,31 @@ Public Class EngineQueryTests
         Assert.That(Client.DTO.Query.ConvertQueryToSQL(Query, Sql).Item, [Is].Null)
         Result = Client.DTO.Query.ConvertSQLToQuery(Sql, Back)
         Assert.That(Result.Item(0).Category, [Is].EqualTo(Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_SQL))
+
+        ' A batch that goes on past a statement that does not parse gives it an empty query, not the one before it.
+        Dim List As New Agora.Engine.csDtoQuerySqlList()
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER]")
+        List.Add("SELECT FROM [Vision.SA_CUSTOMER]")
+        Dim Queries As Agora.Engine.csDtoQueryList = Nothing
+        Result = Client.DTO.Query.ConvertSQLToQueryBatch(List, Queries)
+        Assert.That(Result.Item.Select(Function(f) f.Category), [Is].EqualTo({Agora.Engine.csDtoQueryFeedBackItem.LS_QUERY_FEEDBACK_CAT.ERROR_SQL}))
+        Assert.That(Queries.Item.Select(Function(q) q.TableCode), [Is].EqualTo({"SA_CUSTOMER", ""}))
+    End Sub
+
+    <Test()>
+    Public Sub LookupGroupingGivesEachStatementItsOwnGroupID()
+        Dim Client = LoggedOn()
+        Dim List As New Agora.Engine.csDtoQuerySqlList()
+        ' The first statement names no field of the table, so the engine rejects it.
+        List.Add("SELECT [Vision.SA_CUSTOMER.NO_SUCH_FIELD] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_NAME] FROM [Vision.SA_CUSTOMER] WHERE [Vision.SA_CUSTOMER.REGION] = 'NORTH'")
+        ' A statement without a WHERE has no filters, so it groups on mode, product and table alone.
+        List.Add("SELECT [Vision.SA_CUSTOMER.CUST_CODE] FROM [Vision.SA_CUSTOMER]")
+        Dim Grouping = Client.DTO.Query.LookupSQLGrouping(List, "@PARAM|", "|::|")
+        Assert.That(Grouping.Item.Select(Function(g) g.GroupID), [Is].EqualTo({1, 2, 2, 2}))
+        Assert.That(Grouping.NumberOfGroups, [Is].EqualTo(2))
+        Assert.That(Grouping.ErrorsDetected, [Is].False)
     End Sub
 
     <Test()>
